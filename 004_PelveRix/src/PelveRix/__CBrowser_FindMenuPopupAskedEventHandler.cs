@@ -1,0 +1,11 @@
+namespace PelveRix
+{
+    using System.Runtime.InteropServices;
+
+    /// <summary>
+    /// Event delegate matching DispId 1 of __CBrowser. Its parameter list must stay identical to
+    /// the interface method.
+    /// </summary>
+    [ComVisible(false)]
+    public delegate void __CBrowser_FindMenuPopupAskedEventHandler([In, Out] ref GridEX20.jgexHitTestConstants iHitTest, [In, Out] ref bool Docked, [In, Out] ref bool GroupByBoxVisible, [In, Out] ref int RowCount, [In, Out] ref bool IsRowSelected, [In, Out] ref bool CanRefresh, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string HitExtraInfo);
+}

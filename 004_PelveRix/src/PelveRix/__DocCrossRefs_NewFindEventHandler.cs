@@ -1,0 +1,10 @@
+namespace PelveRix
+{
+    using System.Runtime.InteropServices;
+
+    /// <summary>
+    /// Delegate for DispId 4, which receives the pane guid by reference as a BStr.
+    /// </summary>
+    [ComVisible(false)]
+    public delegate void __DocCrossRefs_NewFindEventHandler([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sGuid);
+}

@@ -1,0 +1,31 @@
+Option Strict On
+Option Explicit On
+
+''' <summary>
+''' Shared settings object, created on the first read of Value and then returned on every later
+''' read.
+''' </summary>
+Friend NotInheritable Class MySettings
+    Inherits System.Configuration.ApplicationSettingsBase
+
+    Private Shared m_Value As MySettings
+
+    Private Shared m_SyncObject As New Object
+
+    <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
+    Public Shared ReadOnly Property Value() As MySettings
+        Get
+            If m_Value Is Nothing Then
+                System.Threading.Monitor.Enter(m_SyncObject)
+                If m_Value Is Nothing Then
+                    Try
+                        m_Value = New MySettings
+                    Finally
+                        System.Threading.Monitor.Exit(m_SyncObject)
+                    End Try
+                End If
+            End If
+            Return m_Value
+        End Get
+    End Property
+End Class

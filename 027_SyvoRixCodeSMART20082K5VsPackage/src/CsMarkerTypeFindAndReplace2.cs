@@ -1,0 +1,137 @@
+using System;
+using System.Runtime.InteropServices;
+using Microsoft.VisualStudio;
+using Microsoft.VisualStudio.Shell;
+using Microsoft.VisualStudio.OLE.Interop;
+using Microsoft.VisualStudio.TextManager.Interop;
+
+namespace SyvoRix.CodeSMART2008_2K5.VsPackage
+{
+    /// <summary>
+    /// This service GUID must match sGuidServiceMarkerFindAndReplace2 as registered for the
+    /// package.
+    /// </summary>
+    [Guid(Guids.sGuidServiceMarkerFindAndReplace2)]
+    class CsMarkerProviderExtendeFind2 : IVsTextMarkerTypeProvider
+    {
+        /// <summary>
+        /// Created on first request and shared by every later call.
+        /// </summary>
+        CsMarkerTypeFindAndReplace2 _csTextMarkerType;
+
+        /// <summary>
+        /// Serves only guidMarkerFindAndReplace2. Any other GUID yields null and -1, a failing
+        /// HRESULT.
+        /// </summary>
+        public int GetTextMarkerType(ref System.Guid pguidMarker, out Microsoft.VisualStudio.TextManager.Interop.IVsPackageDefinedTextMarkerType ppMarkerType)
+        {
+            if (pguidMarker == Guids.guidMarkerFindAndReplace2)
+            {
+                // After the first call, the same instance is always returned.
+                if (_csTextMarkerType == null) // we do not need to keep a pointer for the whole VS session - but just enough to be valid when VS calls us
+                    _csTextMarkerType = new CsMarkerTypeFindAndReplace2();
+
+                ppMarkerType = _csTextMarkerType; // this returns a marker object to VS
+                return VSConstants.S_OK;
+            }
+            ppMarkerType = null;
+            // The negative result tells the editor that this provider does not supply the
+            // requested GUID.
+            return -1;
+        }
+    }
+
+    /// <summary>
+    ///		new marker type
+    /// </summary>
+    class CsMarkerTypeFindAndReplace2 : IVsPackageDefinedTextMarkerType, IVsMergeableUIItem
+    {
+        #region IVsPackageDefinedTextMarkerType Members
+
+        public int DrawGlyphWithColors(System.IntPtr hdc, RECT[] pRect, int iMarkerType, IVsTextMarkerColorSet pMarkerColors, uint dwGlyphDrawFlags, int iLineHeight)
+        {
+            // notifies the client to draw the given marker type
+            // we don't need this as we supply colors
+            return VSConstants.S_OK;
+        }
+
+        public int GetBehaviorFlags(out uint pdwFlags)
+        {
+            // tells VS that it can navigate to this marker kind (marker navigation) and that this is custom kind (used in margins and lines)
+            // if 0 - we cannot navigate to this marker or is the systems reserved marker
+            pdwFlags = 0;
+            return VSConstants.S_OK;
+        }
+
+        /// <summary>
+        /// Only index 0 is written, so each array needs at least one element.
+        /// </summary>
+        public int GetDefaultColors(COLORINDEX[] piForeground, COLORINDEX[] piBackground)
+        {
+            // colors for paint operation per char
+            piForeground[0] = COLORINDEX.CI_BLACK;
+            // Green differs from pass 1's yellow. If both used the same colour, the two result
+            // sets could not be told apart.
+            piBackground[0] = COLORINDEX.CI_GREEN;            
+            return VSConstants.S_OK;
+        }
+
+        public int GetDefaultFontFlags(out uint pdwFontFlags)
+        {
+            pdwFontFlags = 0;
+            return VSConstants.S_OK;
+        }
+
+        public int GetDefaultLineStyle(COLORINDEX[] piLineColor, LINESTYLE[] piLineIndex)
+        {
+            // specify off, underline, strikethru, solidbox, dashbox as well as color
+            piLineIndex[0] = LINESTYLE.LI_NONE;
+            return VSConstants.S_OK;
+        }
+
+        public int GetPriorityIndex(out int piPriorityIndex)
+        {
+            // >= MAX_ADORNMENT = 100 and <= 300 (i.e., CMS_BACK), else TM_R_BACK constant
+            piPriorityIndex = 300;
+            return VSConstants.S_OK;
+        }
+
+        public int GetVisualStyle(out uint pdwVisualFlags)
+        {
+            // how to draw things: margin or text or both / foreground, background, or both
+            pdwVisualFlags = 18;
+            return VSConstants.S_OK;
+        }
+
+        #endregion
+        #region IVsMergeableUIItem Members
+
+        public int GetCanonicalName(out string pbstrNonLocalizeName)
+        {
+            // Only the "2" separates this key from the pass 1 style. Keep the two names unique.
+            pbstrNonLocalizeName = "CS: Find-and-Replace 2 Result";
+            return VSConstants.S_OK;
+        }
+
+        public int GetDescription(out string pbstrDesc)
+        {
+            pbstrDesc = "CS: Find-and-Replace 2 Result";
+            return VSConstants.S_OK;
+        }
+
+        public int GetDisplayName(out string pbstrDisplayName)
+        {
+            pbstrDisplayName = "CS: Find-and-Replace 2 Result";
+            return VSConstants.S_OK;
+        }
+
+        public int GetMergingPriority(out int piMergingPriority)
+        {
+            // merge with non-active window and normal text for sorting purposes
+            piMergingPriority = 16385;
+            return VSConstants.S_OK;
+        }
+
+        #endregion
+    }
+}

@@ -1,0 +1,132 @@
+using System;
+using System.Runtime.InteropServices;
+using Microsoft.VisualStudio;
+using Microsoft.VisualStudio.Shell;
+using Microsoft.VisualStudio.OLE.Interop;
+using Microsoft.VisualStudio.TextManager.Interop;
+
+namespace SyvoRix.CodeSMART2008_2K5.VsPackage
+{
+    /// <summary>
+    /// This must equal the registered sGuidServiceMarkerFindReferences.
+    /// </summary>
+    [Guid(Guids.sGuidServiceMarkerFindReferences)]
+    class CsMarkerProviderFindReferences : IVsTextMarkerTypeProvider
+    {
+        /// <summary>
+        /// Created once on first request and reused afterwards.
+        /// </summary>
+        CsMarkerTypeFindReferences _csTextMarkerType;
+
+        /// <summary>
+        /// Serves only guidMarkerFindReferences. Other GUIDs get null and -1.
+        /// </summary>
+        public int GetTextMarkerType(ref System.Guid pguidMarker, out Microsoft.VisualStudio.TextManager.Interop.IVsPackageDefinedTextMarkerType ppMarkerType)
+        {
+            if (pguidMarker == Guids.guidMarkerFindReferences)
+            {
+                // Because of this check, all successful calls return the same instance.
+                if (_csTextMarkerType == null) // we do not need to keep a pointer for the whole VS session - but just enough to be valid when VS calls us
+                    _csTextMarkerType = new CsMarkerTypeFindReferences();
+                ppMarkerType = _csTextMarkerType; // this returns a marker object to VS
+                return VSConstants.S_OK;
+            }
+            ppMarkerType = null;
+            // Any negative value is a failing HRESULT to the caller.
+            return -1;
+        }
+    }
+
+    /// <summary>
+    ///		new marker type
+    /// </summary>
+    class CsMarkerTypeFindReferences : IVsPackageDefinedTextMarkerType, IVsMergeableUIItem
+    {
+        #region IVsPackageDefinedTextMarkerType Members
+
+        public int DrawGlyphWithColors(System.IntPtr hdc, RECT[] pRect, int iMarkerType, IVsTextMarkerColorSet pMarkerColors, uint dwGlyphDrawFlags, int iLineHeight)
+        {
+            // notifies the client to draw the given marker type
+            // we don't need this as we supply colors
+            return VSConstants.S_OK;
+        }
+
+        public int GetBehaviorFlags(out uint pdwFlags)
+        {
+            // tells VS that it can navigate to this marker kind (marker navigation) and that this is custom kind (used in margins and lines)
+            // if 0 - we cannot navigate to this marker or is the systems reserved marker
+            pdwFlags = 0;
+            return VSConstants.S_OK;
+        }
+
+        /// <summary>
+        /// Only index 0 of each array is written, so at least one element is required.
+        /// </summary>
+        public int GetDefaultColors(COLORINDEX[] piForeground, COLORINDEX[] piBackground)
+        {
+            // colors for paint operation per char
+            piForeground[0] = COLORINDEX.CI_BLACK;
+            // Cyan keeps references apart from yellow and green find results.
+            piBackground[0] = COLORINDEX.CI_CYAN;
+            return VSConstants.S_OK;
+        }
+
+        public int GetDefaultFontFlags(out uint pdwFontFlags)
+        {
+            pdwFontFlags = 0;
+            return VSConstants.S_OK;
+        }
+
+        public int GetDefaultLineStyle(COLORINDEX[] piLineColor, LINESTYLE[] piLineIndex)
+        {
+            // specify off, underline, strikethru, solidbox, dashbox as well as color
+            piLineIndex[0] = LINESTYLE.LI_NONE;
+            return VSConstants.S_OK;
+        }
+
+        public int GetPriorityIndex(out int piPriorityIndex)
+        {
+            // >= MAX_ADORNMENT = 100 and <= 300 (i.e., CMS_BACK), else TM_R_BACK constant
+            piPriorityIndex = 300;
+            return VSConstants.S_OK;
+        }
+
+        public int GetVisualStyle(out uint pdwVisualFlags)
+        {
+            // how to draw things: margin or text or both / foreground, background, or both
+            pdwVisualFlags = 18;
+            return VSConstants.S_OK;
+        }
+
+        #endregion
+        #region IVsMergeableUIItem Members
+
+        public int GetCanonicalName(out string pbstrNonLocalizeName)
+        {
+            // Stable non-localized key. Renaming it loses any colours the user stored.
+            pbstrNonLocalizeName = "CS: Find References Result";
+            return VSConstants.S_OK;
+        }
+
+        public int GetDescription(out string pbstrDesc)
+        {
+            pbstrDesc = "CS: Find References Result";
+            return VSConstants.S_OK;
+        }
+
+        public int GetDisplayName(out string pbstrDisplayName)
+        {
+            pbstrDisplayName = "CS: Find References Result";
+            return VSConstants.S_OK;
+        }
+
+        public int GetMergingPriority(out int piMergingPriority)
+        {
+            // merge with non-active window and normal text for sorting purposes
+            piMergingPriority = 8194;
+            return VSConstants.S_OK;
+        }
+
+        #endregion
+    }
+}

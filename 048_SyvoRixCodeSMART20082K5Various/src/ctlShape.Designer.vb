@@ -1,0 +1,33 @@
+Partial Class ctlShape
+	Inherits System.Windows.Forms.UserControl
+
+	Public Sub New()
+		MyBase.New()
+
+		InitializeComponent()
+	End Sub
+
+	'UserControl overrides dispose to clean up the component list.
+	Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+		If disposing Then
+			If Not (components Is Nothing) Then
+				components.Dispose()
+			End If
+		End If
+		MyBase.Dispose(disposing)
+	End Sub
+
+	'Required by the Windows Form Designer
+	Private components As System.ComponentModel.IContainer
+
+	'NOTE: The following procedure is required by the Windows Form Designer
+	'It can be modified using the Windows Form Designer. 
+	'Do not modify it using the code editor.
+	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+		Me.ForeColor = System.Drawing.SystemColors.ControlDark
+		Me.Name = "ctlShape"
+		Me.Size = New System.Drawing.Size(174, 85)
+
+	End Sub
+
+End Class

@@ -1,0 +1,27 @@
+Partial Class ctlShape
+    Inherits System.Windows.Forms.UserControl
+
+#Region "Windows Form Designer generated code "
+    'UserControl overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)
+        If Disposing Then
+            If Not components Is Nothing Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(Disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.ForeColor = System.Drawing.SystemColors.ControlDark
+        Me.Name = "ctlShape"
+        Me.Size = New System.Drawing.Size(174, 85)
+    End Sub
+#End Region
+End Class

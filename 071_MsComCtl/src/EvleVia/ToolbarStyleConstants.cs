@@ -1,0 +1,15 @@
+using System;
+using System.Runtime.InteropServices;
+
+namespace MsComCtl.EvleVia
+{
+	/// <summary>
+	/// Zero-based values in declaration order, matched by the control.
+	/// </summary>
+	[Guid("66833FE2-8583-11D1-B16A-00C0F0283628")]
+	public enum ToolbarStyleConstants
+	{
+		tbrStandard,
+		tbrFlat
+	}
+}
