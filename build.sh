@@ -1,0 +1,32 @@
+#!/usr/bin/env bash
+# Builds every project of SyvoRix.sln, then runs the xunit tests under Mono.
+# Prints the closing line "tests: N passed, N failed"; exits non-zero when the build or a test fails.
+set -u
+cd "$(dirname "$0")"
+export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
+
+dotnet build SyvoRix.sln -nologo -v:q -clp:ErrorsOnly -m || { echo "build failed"; exit 1; }
+
+packages="${NUGET_PACKAGES:-$HOME/.nuget/packages}"
+console="$packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
+mkdir -p out
+passed=0; failed=0; status=0
+for dll in tests/CSharp/bin/Debug/SyvoRix.Tests.dll tests/VB/bin/Debug/SyvoRix.VbTests.dll; do
+  [ -f "$dll" ] || continue
+  xml="out/$(basename "$dll" .dll).xml"
+  rm -f "$xml"
+  xvfb-run -a mono "$console" "$dll" -noshadow -xml "$xml" || status=1
+  if [ -f "$xml" ]; then
+    read -r t f e s < <(python3 - "$xml" <<'PY'
+import sys, xml.etree.ElementTree as ET
+a = ET.parse(sys.argv[1]).getroot().find("assembly")
+print(a.get("total"), a.get("failed"), a.get("errors"), a.get("skipped"))
+PY
+)
+    passed=$((passed + t - f - s)); failed=$((failed + f + e))
+  else
+    status=1
+  fi
+done
+echo "tests: $passed passed, $failed failed"
+[ "$failed" -eq 0 ] && exit $status || exit 1
