@@ -53,6 +53,27 @@ namespace SyvoRix.VS10X.XComments
 
 
        /// <summary>
+       /// Binds the customize command and registers the service, promoted to the shell.
+       /// </summary>
+       protected override void Initialize()
+       {
+           base.Initialize();
+           try
+           {
+               var mcs = GetService(typeof(System.ComponentModel.Design.IMenuCommandService)) as OleMenuCommandService;
+               if (mcs != null)
+                   mcs.AddCommand(new OleMenuCommand(_MenuCallback_Customize, new System.ComponentModel.Design.CommandID(Guids.guidVS10xCmdSet, CmdIDs.cmdidCustomizeCommentsExtender)));
+
+               ((System.ComponentModel.Design.IServiceContainer)this).AddService(typeof(SID_CommentsExtenderService), new CommentsExtenderService(), true);
+           }
+           catch (Exception exc)
+           {
+               Xout.LogExc(exc);
+           }
+       }
+
+
+       /// <summary>
        /// Menu handler for the customize command. With no active WPF text view it shows a warning
        /// box instead. When the view exists but the service lookup fails, it returns with no
        /// message.
