@@ -23,6 +23,28 @@ namespace SyvoRix.VS10X.CodeMap
     public sealed class VS10xCodeMapPackage : Package
     {
         /// <summary>
+        /// Publishes the controller service and wires the Show and Customize commands.
+        /// </summary>
+        protected override void Initialize()
+        {
+            base.Initialize();
+            try
+            {
+                ((System.ComponentModel.Design.IServiceContainer)this).AddService(typeof(SID_CodeMapControllerService), new CodeMapControllerService(), true);
+                var mcs = GetService(typeof(System.ComponentModel.Design.IMenuCommandService)) as OleMenuCommandService;
+                if (mcs != null)
+                {
+                    mcs.AddCommand(new OleMenuCommand(_MenuCallback_Show, new System.ComponentModel.Design.CommandID(Guids.guidVS10xCmdSet, CmdIDs.cmdidShowCodeMap)));
+                    mcs.AddCommand(new OleMenuCommand(_MenuCallback_Customize, new System.ComponentModel.Design.CommandID(Guids.guidVS10xCmdSet, CmdIDs.cmdidCustomizeCodeMap)));
+                }
+            }
+            catch (Exception e)
+            {
+                Xout.LogExc(e);
+            }
+        }
+
+        /// <summary>
         /// Show command: may first offer to enable the current language, then shows the panel and
         /// moves focus to it.
         /// </summary>

@@ -141,27 +141,27 @@ namespace SyvoRix.VS10X.CS10Support
                 switch (markerKind) {
                 case MarkerKind.markerExtFind1:
                     walist = _spansExtFind1;
-                    scrollMapKind = ScrollMapKind.mmAxWhiteSchemeKind_S;
+                    scrollMapKind = ScrollMapKind.ExtFind1;
                     break;
                 case MarkerKind.markerExtFind2:
                     walist = _spansExtFind2;
-                    scrollMapKind = ScrollMapKind.mmAxWhiteSchemeKind_M;
+                    scrollMapKind = ScrollMapKind.ExtFind2;
                     break;
                 case MarkerKind.markerFindRefs:
                     walist = _spansFindRefs;
-                    scrollMapKind = ScrollMapKind.mmAxWhiteSchemeKind_L;
+                    scrollMapKind = ScrollMapKind.FindRefs;
                     break;
                 case MarkerKind.markerCodeAnalyzer:
                     walist = _spansCodeAnalyzer;
-                    scrollMapKind = ScrollMapKind.mmAxWhiteSchemeKind_P;
+                    scrollMapKind = ScrollMapKind.CodeAnalyzer;
                     break;
                 case MarkerKind.markerSpellingChecker:
                     walist = _spansSpellingChecker;
-                    scrollMapKind = ScrollMapKind.mmAxWhiteSchemeKind_R;
+                    scrollMapKind = ScrollMapKind.SpellingChecker;
                     break;
                 case MarkerKind.markerReviewStrings:
                     walist = _spansReviewStrings;
-                    scrollMapKind = ScrollMapKind.mmAxWhiteSchemeKind_KA;
+                    scrollMapKind = ScrollMapKind.ReviewStrings;
                     break;
                 case MarkerKind.markerAutoText:
                     walist = _spansAutoText;
@@ -205,27 +205,27 @@ namespace SyvoRix.VS10X.CS10Support
                 switch (markerKind) {
                 case MarkerKind.markerExtFind1:
                     walist = _spansExtFind1;
-                    scrollMapKind = ScrollMapKind.mmAxWhiteSchemeKind_S;
+                    scrollMapKind = ScrollMapKind.ExtFind1;
                     break;
                 case MarkerKind.markerExtFind2:
                     walist = _spansExtFind2;
-                    scrollMapKind = ScrollMapKind.mmAxWhiteSchemeKind_M;
+                    scrollMapKind = ScrollMapKind.ExtFind2;
                     break;
                 case MarkerKind.markerFindRefs:
                     walist = _spansFindRefs;
-                    scrollMapKind = ScrollMapKind.mmAxWhiteSchemeKind_L;
+                    scrollMapKind = ScrollMapKind.FindRefs;
                     break;
                 case MarkerKind.markerCodeAnalyzer:
                     walist = _spansCodeAnalyzer;
-                    scrollMapKind = ScrollMapKind.mmAxWhiteSchemeKind_P;
+                    scrollMapKind = ScrollMapKind.CodeAnalyzer;
                     break;
                 case MarkerKind.markerSpellingChecker:
                     walist = _spansSpellingChecker;
-                    scrollMapKind = ScrollMapKind.mmAxWhiteSchemeKind_R;
+                    scrollMapKind = ScrollMapKind.SpellingChecker;
                     break;
                 case MarkerKind.markerReviewStrings:
                     walist = _spansReviewStrings;
-                    scrollMapKind = ScrollMapKind.mmAxWhiteSchemeKind_KA;
+                    scrollMapKind = ScrollMapKind.ReviewStrings;
                     break;
                 case MarkerKind.markerAutoText:
                     walist = _spansAutoText;

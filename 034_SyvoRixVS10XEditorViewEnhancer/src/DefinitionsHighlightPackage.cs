@@ -25,6 +25,25 @@ namespace SyvoRix.VS10X.EditorViewEnhancer
         {
         }
 
+        /// <summary>
+        /// Publishes the controller service and wires the Customize command.
+        /// </summary>
+        protected override void Initialize()
+        {
+            base.Initialize();
+            try
+            {
+                ((System.ComponentModel.Design.IServiceContainer)this).AddService(typeof(SID_DefinitionsHighlightService), new DefinitionsHighlightService(), true);
+                var mcs = base.GetService(typeof(System.ComponentModel.Design.IMenuCommandService)) as OleMenuCommandService;
+                if (mcs != null)
+                    mcs.AddCommand(new OleMenuCommand(_MenuCallback_Customize, new System.ComponentModel.Design.CommandID(Guids.guidVS10xCmdSet, CmdIDs.cmdidCustomizeEve)));
+            }
+            catch (Exception ex)
+            {
+                Xos.LogExc(ex);
+            }
+        }
+
     #endregion
 
     #region Misc Methods

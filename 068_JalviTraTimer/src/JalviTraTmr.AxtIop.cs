@@ -162,7 +162,7 @@ namespace JalviTraTimer
 	[ComSourceInterfaces("JalviTraTimer.__CTimer\0\0")]
 	[Guid("7D8E6A7E-4AD3-4BD9-85CE-5E3ED9CCE612")]
 	[ComImport]
-	public class CTimerClass : CTimer, _CTimer, __CTimer_Event
+	public partial class CTimerClass : CTimer, _CTimer, __CTimer_Event
 	{
 		// Methods
 		[DispId(0x60030003)]

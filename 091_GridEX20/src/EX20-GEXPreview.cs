@@ -108,7 +108,7 @@ namespace GridEX20
     [Guid("0F7FCEA9-A94B-447A-93FA-37EA81C92698")]
     [ComImport]
     [TypeLibType(TypeLibTypeFlags.FLicensed | TypeLibTypeFlags.FControl)]
-    public class GEXPreviewClass : _GEXPreview, GEXPreview, __GEXPreview_Event, IObjectSafetyTLB.IObjectSafety
+    public partial class GEXPreviewClass : _GEXPreview, GEXPreview, __GEXPreview_Event, IObjectSafetyTLB.IObjectSafety
     {
         /// <summary>
         /// Shares DispId 1610809370 with GEXPreview.NextPage, so both calls reach the same native

@@ -12,7 +12,7 @@ namespace GridEX20
     /// runtime license.
     /// </summary>
     [ComImport, Guid("C4CA0FBF-F03B-4CA6-95BB-0A8A22D036A6"), ComSourceInterfaces("GridEX20.__GridEX\0\0"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FLicensed | TypeLibTypeFlags.FControl)]
-    public class GridEXClass : _GridEX, GridEX, __GridEX_Event, IObjectSafety
+    public partial class GridEXClass : _GridEX, GridEX, __GridEX_Event, IObjectSafety
     {
         /// <summary>
         /// Every extern member is forwarded by the runtime to the COM object. The DispId must match

@@ -15,7 +15,7 @@ namespace CyvaTor
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [ClassInterface(ClassInterfaceType.None)]
     [ComSourceInterfaces("CyvaTor.__CCodeEngine\0\0")]
-    public class CCodeEngineClass : _CCodeEngine, CCodeEngine, __CCodeEngine_Event
+    public partial class CCodeEngineClass : _CCodeEngine, CCodeEngine, __CCodeEngine_Event
     {
         // Methods:
         [MethodImpl(MethodImplOptions.InternalCall)]

@@ -195,7 +195,7 @@ namespace CyvaTor {
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.GuidAttribute("3125943D-A218-446D-947F-33A8EB552653")]
     [System.Runtime.InteropServices.ComImportAttribute()]
-    public class CCodeWndHandlerClass : _CCodeWndHandler, CCodeWndHandler, __CCodeWndHandler_Event {
+    public partial class CCodeWndHandlerClass : _CCodeWndHandler, CCodeWndHandler, __CCodeWndHandler_Event {
         
         /// <summary>
         /// oDTE is passed by ref as an interface, so the callee may replace the caller's reference.

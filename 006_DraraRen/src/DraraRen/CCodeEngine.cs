@@ -17,7 +17,7 @@ namespace DraraRen
      ClassInterface(ClassInterfaceType.None)]
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [ComImport]
-    public class CCodeWndHandlerClass : _CCodeWndHandler, CCodeWndHandler, __CCodeWndHandler_Event {
+    public partial class CCodeWndHandlerClass : _CCodeWndHandler, CCodeWndHandler, __CCodeWndHandler_Event {
         /// <summary>
         /// The DTE2 reference is passed by ref, so the callee may write back a different object.
         /// </summary>
@@ -38,7 +38,7 @@ namespace DraraRen
      ClassInterface(ClassInterfaceType.None)]
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [ComImport]
-    public class CCodeEngineClass : _CCodeEngine, CCodeEngine, __CCodeEngine_Event {
+    public partial class CCodeEngineClass : _CCodeEngine, CCodeEngine, __CCodeEngine_Event {
         /// <summary>
         /// Takes two CAppSettings instances, one for HKCU and one for HKLM, plus an arbitrary
         /// IDispatch payload passed as object.

@@ -262,7 +262,7 @@ namespace DraraRen
 		void ShutdownHtmlHelp();
 
 		[DispId(1745027076)]
-		WelvoTra.VisualLogger VLogger
+		AxVisualLogger.VisualLogger VLogger
 		{
 			[MethodImpl(MethodImplOptions.InternalCall)]
 			[DispId(1745027076)]

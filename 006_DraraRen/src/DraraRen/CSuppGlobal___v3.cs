@@ -5,7 +5,7 @@ namespace DraraRen
     using System.Runtime.InteropServices;
     using System.Windows.Forms;
 
-    using WelvoTra;
+    using AxVisualLogger;
     using EnvDTE;
     using EnvDTE80;
     using DAO;
@@ -252,7 +252,7 @@ namespace DraraRen
         /// and hMainWnd (0x68030006).
         /// </summary>
         [DispId(1745027076)]
-        WelvoTra.VisualLogger VLogger {
+        AxVisualLogger.VisualLogger VLogger {
             [MethodImpl(MethodImplOptions.InternalCall)]
             [DispId(1745027076)]
             [return: MarshalAs(UnmanagedType.Interface)]

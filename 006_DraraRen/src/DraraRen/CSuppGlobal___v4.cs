@@ -260,7 +260,7 @@ namespace DraraRen {
         void ShutdownHtmlHelp();
 
         [DispId(1745027076)]
-        WelvoTra.VisualLogger VLogger {
+        AxVisualLogger.VisualLogger VLogger {
             [DispId(1745027076)]
             [return: MarshalAs(UnmanagedType.Interface)]
             [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]

@@ -7,6 +7,7 @@ namespace DraraRen
     using System.Runtime.CompilerServices;
     using System.Runtime.InteropServices;
 
+#if DRARAREN_CSUPPGLOBAL_COPY // the members of CSuppGlobal (SuppLibrary_TLB.cs), whose _CSuppGlobal is its coclass interface
     /// <summary>
     /// Interface for CSuppGlobal Ax COM object
     /// </summary>
@@ -296,6 +297,7 @@ namespace DraraRen
         [DispId(1610809422)]
         void UpdateFormVisuals([In, Out, MarshalAs(UnmanagedType.IDispatch)] ref object f, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string exceptions);
     }
+#endif
 
     /// <summary>
     /// Interface for cSysMetrics Ax COM object

@@ -135,7 +135,7 @@ namespace DraraRen
         /// </summary>
         [DispId(1610809357)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        void Init([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Filter, [Optional, DefaultParameterValue((short)1), In, Out] ref short DefaultFilter, [Optional, DefaultParameterValue(""), In, Out, MarshalAs(UnmanagedType.BStr)] ref string InitialDir, [Optional, DefaultParameterValue(""), In, Out, MarshalAs(UnmanagedType.BStr)] ref string FileName, [Optional, DefaultParameterValue(""), In, Out, MarshalAs(UnmanagedType.BStr)] ref string DialogTitle, [Optional, DefaultParameterValue(0), In, Out] ref int HWndOwner, [Optional, DefaultParameterValue(EFileOpenSaveFlags.OFN_EXPLORER | EFileOpenSaveFlags.OFN_LONGNAMES), In, Out] ref EFileOpenSaveFlags Flags);
+        void Init([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Filter, [Optional, DefaultParameterValue((short)1), In, Out] ref short DefaultFilter, [Optional, DefaultParameterValue(""), In, Out, MarshalAs(UnmanagedType.BStr)] ref string InitialDir, [Optional, DefaultParameterValue(""), In, Out, MarshalAs(UnmanagedType.BStr)] ref string FileName, [Optional, DefaultParameterValue(""), In, Out, MarshalAs(UnmanagedType.BStr)] ref string DialogTitle, [Optional, DefaultParameterValue(0), In, Out] ref int HWndOwner, [Optional, DefaultParameterValue(EFileOpenSaveFlags.eFileOpenSaveFlag_Explorer | EFileOpenSaveFlags.eFileOpenSaveFlag_LongNames), In, Out] ref EFileOpenSaveFlags Flags);
         [DispId(1745027084)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         void set_CenterDialog([In, Out] ref bool p0);

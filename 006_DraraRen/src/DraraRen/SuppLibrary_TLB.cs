@@ -98,7 +98,7 @@ namespace DraraRen
     [ComImport()]
     [TypeLibType(4304)]
     [Guid("1048E676-19EE-4E9D-85F5-A942BEC2A9E6")]
-    public interface CSuppGlobal
+    public partial interface CSuppGlobal
 
 
     {
@@ -453,7 +453,7 @@ namespace DraraRen
     [ClassInterface(ClassInterfaceType.None)]
 
     [TypeLibType(TypeLibTypeFlags.FAppObject | TypeLibTypeFlags.FCanCreate | TypeLibTypeFlags.FPreDeclId)]
-    public class CSuppGlobalClass : _CSuppGlobal, CSuppGlobal
+    public partial class CSuppGlobalClass : _CSuppGlobal, CSuppGlobal
     {
         /// <summary>
         /// These extern declarations must mirror CSuppGlobal member for member, including DispIds

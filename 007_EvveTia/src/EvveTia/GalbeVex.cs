@@ -65,7 +65,7 @@ namespace EvveTia
     [ComImport, ComSourceInterfaces("EvveTia.__CWindowHandler\0\0")]
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [ClassInterface(ClassInterfaceType.None), Guid("6B3BC71F-516A-46A3-A071-91F8878E1B06")]
-    public class CWindowHandlerClass : _CWindowHandler, CWindowHandler, __CWindowHandler_Event
+    public partial class CWindowHandlerClass : _CWindowHandler, CWindowHandler, __CWindowHandler_Event
     {
         /// <summary>
         /// These dispatch IDs must equal the ones on _CWindowHandler, or late-bound callers reach

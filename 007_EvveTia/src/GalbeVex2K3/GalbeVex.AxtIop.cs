@@ -11,7 +11,7 @@ namespace GalbeVex2K3
     /// receive its four callbacks.
     /// </summary>
     [ComImport, ClassInterface(ClassInterfaceType.None), Guid("95441573-01BF-4969-BB6F-39B5D334FCB5"), TypeLibType(2), ComSourceInterfaces("GalbeVex2K3.__CWindowHandler\0\0")]
-    public class CWindowHandlerClass : _CWindowHandler, CWindowHandler, __CWindowHandler_Event
+    public partial class CWindowHandlerClass : _CWindowHandler, CWindowHandler, __CWindowHandler_Event
     {
         /// <summary>
         /// DispIds must match the ones declared on _CWindowHandler, since calls are dispatched by

@@ -125,7 +125,7 @@ namespace PelvoRio
     [global::System.Runtime.InteropServices.GuidAttribute("0C606BD8-9E26-4E4A-A042-23870FA32E75")]
     [global::System.Runtime.InteropServices.ComSourceInterfaces("PelvoRio.__CWindowHandler\0\0")]
     [global::System.Runtime.InteropServices.ComImportAttribute()]
-    public class CWindowHandlerClass : global::PelvoRio._CWindowHandler, global::PelvoRio.CWindowHandler, global::PelvoRio.__CWindowHandler_Event
+    public partial class CWindowHandlerClass : global::PelvoRio._CWindowHandler, global::PelvoRio.CWindowHandler, global::PelvoRio.__CWindowHandler_Event
     {
         /// <summary>
         /// Method bodies are supplied by the runtime through COM; the DispIds repeat those of

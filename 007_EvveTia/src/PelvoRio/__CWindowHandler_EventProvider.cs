@@ -10,7 +10,7 @@ namespace PelvoRio
     /// Exposes the window events of a COM source as add/remove pairs. Each handler is backed by a
     /// sink helper advised on one shared connection point.
     /// </summary>
-    internal sealed class __CWindowHandler_EventProvider : __CWindowHandler_Event, IDisposable
+    internal sealed partial class __CWindowHandler_EventProvider : __CWindowHandler_Event, IDisposable
     {
 
         private void Init()

@@ -12,8 +12,8 @@ namespace ObneMex
         /// <summary>
         /// Must keep the same DispId as the setter below so both bind to one COM property.
         /// </summary>
-        [DispId(1745027216), MethodImpl(MethodImplOptions.InternalCall), SpecialName]
-        bool get_SyncSelection();
+        [DispId(1745027216)]
+        bool SyncSelection { [MethodImpl(MethodImplOptions.InternalCall)] get; }
         [DispId(1745027216), MethodImpl(MethodImplOptions.InternalCall), SpecialName]
         void set_SyncSelection([In, Out] ref bool p0);
         [DispId(1610809489)]

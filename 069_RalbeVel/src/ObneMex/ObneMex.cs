@@ -8,16 +8,14 @@ namespace ObneMex
     [global::System.Runtime.InteropServices.GuidAttribute("7CA166D6-AB94-428E-A2EF-441247BCCF31")]
     [global::System.Runtime.InteropServices.ClassInterfaceAttribute(((short)(0)))]
     [global::System.Runtime.InteropServices.ComSourceInterfacesAttribute(((string)("ObneMex.__CSolutionExplorer\0\0")))]
-    public class CSolutionExplorerClass : global::ObneMex._CSolutionExplorer, global::ObneMex.CSolutionExplorer, global::ObneMex.__CSolutionExplorer_Event
+    public partial class CSolutionExplorerClass : global::ObneMex._CSolutionExplorer, global::ObneMex.CSolutionExplorer, global::ObneMex.__CSolutionExplorer_Event
     {
         /// <summary>
         /// Getter and setter share one DispId because COM exposes them as a single property;
         /// changing either id alone would split the property and break late-bound callers.
         /// </summary>
-        [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        [global::System.Runtime.CompilerServices.SpecialNameAttribute()]
         [global::System.Runtime.InteropServices.DispIdAttribute(1745027216)]
-        public virtual extern bool get_SyncSelection();
+        public virtual extern bool SyncSelection { [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall)] get; }
         
         /// <summary>
         /// The new value travels by reference, so the caller's variable must be assignable and may
@@ -119,7 +117,7 @@ namespace ObneMex
     [global::System.Runtime.InteropServices.GuidAttribute("311C3987-974C-454A-9965-70AAEB6A4BFA")]
     [global::System.Runtime.InteropServices.ClassInterfaceAttribute(((short)(0)))]
     [global::System.Runtime.InteropServices.ComSourceInterfacesAttribute(((string)("ObneMex.__DocSolExplorer\0\0")))]
-    public class DocSolExplorerClass : global::ObneMex._DocSolExplorer, global::ObneMex.DocSolExplorer, global::ObneMex.__DocSolExplorer_Event, global::JalviTraTimer._ISubclass
+    public partial class DocSolExplorerClass : global::ObneMex._DocSolExplorer, global::ObneMex.DocSolExplorer, global::ObneMex.__DocSolExplorer_Event, global::JalviTraTimer._ISubclass
     {
         /// <summary>
         /// Pressed defaults to true when omitted, so a caller that only wants to hide or show a

@@ -13,14 +13,12 @@ namespace RalbeVel
     [ComSourceInterfacesAttribute("RalbeVel.__CSolutionExplorer\0\0")]
     [TypeLibTypeAttribute(((short)(2)))]
     [ComImport()]
-    public class CSolutionExplorerClass : _CSolutionExplorer, CSolutionExplorer, __CSolutionExplorer_Event
+    public partial class CSolutionExplorerClass : _CSolutionExplorer, CSolutionExplorer, __CSolutionExplorer_Event
     {
         // Summary:
         //     Representation of COM property 'SyncSelection'
-        [SpecialName]
         [DispIdAttribute(1745027108)]
-        [MethodImplAttribute(MethodImplOptions.InternalCall)]
-        public virtual extern   bool get_SyncSelection();
+        public virtual extern   bool SyncSelection { [MethodImplAttribute(MethodImplOptions.InternalCall)] get; }
 
         // Summary:
         //     Representation of COM property 'SyncSelection'

@@ -12,7 +12,7 @@ namespace RalbeVel
     [ClassInterfaceAttribute(ClassInterfaceType.None)]
     [ComSourceInterfacesAttribute("RalbeVel.__DocSolExplorer\0\0")]
     [ComImport()]
-    public class DocSolExplorerClass : _DocSolExplorer, DocSolExplorer, __DocSolExplorer_Event, JalviTraTimer._ISubclass
+    public partial class DocSolExplorerClass : _DocSolExplorer, DocSolExplorer, __DocSolExplorer_Event, JalviTraTimer._ISubclass
     {
 
         /// <summary>

@@ -19,10 +19,8 @@ namespace RalbeVel
         /// Getter and setter share DispId 1745027108 because they are the two halves of one COM
         /// property.
         /// </summary>
-        [SpecialName]
         [DispIdAttribute(1745027108)]
-        [MethodImplAttribute(MethodImplOptions.InternalCall)]
-        bool get_SyncSelection();
+        bool SyncSelection { [MethodImplAttribute(MethodImplOptions.InternalCall)] get; }
         
         /// <summary>
         /// The new value is taken by reference, so callers must pass a variable.

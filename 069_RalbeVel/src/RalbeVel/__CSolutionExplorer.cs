@@ -147,7 +147,7 @@ namespace RalbeVel
     /// </summary>
     [ComImport, CoClass(typeof(CSolutionExplorerClass))]
     [Guid("EE2E113D-2777-4748-AC89-A868ABFDFEE7")]
-    public interface CSolutionExplorer : _CSolutionExplorer
+    public interface CSolutionExplorer : _CSolutionExplorer, __CSolutionExplorer_Event
     {
     }
 

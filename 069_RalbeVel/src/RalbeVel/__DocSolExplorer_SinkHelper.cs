@@ -1,5 +1,5 @@
 using System.Runtime.InteropServices;
-using MSComctlLib;
+using MsComCtl.EvleVia;
 
 namespace RalbeVel
 {

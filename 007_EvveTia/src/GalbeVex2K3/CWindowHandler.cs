@@ -1,0 +1,75 @@
+namespace GalbeVex2K3
+{
+    using System.Runtime.CompilerServices;
+    using System.Runtime.InteropServices;
+
+    /// <summary>
+    /// The coclass interface that callers declare and create (New CWindowHandler): the default
+    /// interface _CWindowHandler joined with the events of __CWindowHandler.
+    /// </summary>
+    [ComImport, Guid("4E6BA15E-46C4-4146-8CB9-34CA9BEF6885"), CoClass(typeof(CWindowHandlerClass))]
+    public interface CWindowHandler : _CWindowHandler, __CWindowHandler_Event
+    {
+    }
+
+    /// <summary>
+    /// The managed events of the source interface __CWindowHandler; the runtime hands each
+    /// subscription to __CWindowHandler_EventProvider.
+    /// </summary>
+    [ComEventInterface(typeof(__CWindowHandler), typeof(__CWindowHandler_EventProvider))]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    public interface __CWindowHandler_Event
+    {
+        event __CWindowHandler_WindowActivatedEventHandler WindowActivated;
+        event __CWindowHandler_WindowClosingEventHandler WindowClosing;
+        event __CWindowHandler_WindowCreatedEventHandler WindowCreated;
+        event __CWindowHandler_WindowMovedEventHandler WindowMoved;
+    }
+
+    public partial class CWindowHandlerClass
+    {
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CWindowHandler_WindowActivatedEventHandler WindowActivated;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CWindowHandler_WindowClosingEventHandler WindowClosing;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CWindowHandler_WindowCreatedEventHandler WindowCreated;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CWindowHandler_WindowMovedEventHandler WindowMoved;
+    }
+
+    internal sealed partial class __CWindowHandler_EventProvider
+    {
+        event __CWindowHandler_WindowActivatedEventHandler __CWindowHandler_Event.WindowActivated { add { add_WindowActivated(value); } remove { remove_WindowActivated(value); } }
+        event __CWindowHandler_WindowClosingEventHandler __CWindowHandler_Event.WindowClosing { add { add_WindowClosing(value); } remove { remove_WindowClosing(value); } }
+        event __CWindowHandler_WindowCreatedEventHandler __CWindowHandler_Event.WindowCreated { add { add_WindowCreated(value); } remove { remove_WindowCreated(value); } }
+        event __CWindowHandler_WindowMovedEventHandler __CWindowHandler_Event.WindowMoved { add { add_WindowMoved(value); } remove { remove_WindowMoved(value); } }
+    }
+
+    internal sealed partial class __CWindowHandler_EventProvider
+    {
+        /// <summary>
+        /// The Finalize that Dispose runs: unadvises every sink still connected and lets the
+        /// connection point go, as removing the last handler does. It may run on the finalizer
+        /// thread, where an exception would end the process, so a failing Unadvise is dropped.
+        /// </summary>
+        ~__CWindowHandler_EventProvider()
+        {
+            lock (this)
+            {
+                if (m_ConnectionPoint == null)
+                    return;
+                try
+                {
+                    foreach (__CWindowHandler_SinkHelper sink in m_aEventSinkHelpers)
+                        m_ConnectionPoint.Unadvise(sink.m_dwCookie);
+                }
+                catch (System.Exception)
+                {
+                }
+                m_ConnectionPoint = null;
+                m_aEventSinkHelpers = null;
+            }
+        }
+    }
+}

@@ -1,0 +1,48 @@
+namespace PelvoRio
+{
+    using System.Runtime.CompilerServices;
+    using System.Runtime.InteropServices;
+
+    /// <summary>
+    /// The coclass interface that callers declare and create (New CWindowHandler): the default
+    /// interface _CWindowHandler joined with the events of __CWindowHandler.
+    /// </summary>
+    [ComImport, Guid("2E2D6E6F-9B44-4D90-8EC7-D4C6839EF068"), CoClass(typeof(CWindowHandlerClass))]
+    public interface CWindowHandler : _CWindowHandler, __CWindowHandler_Event
+    {
+    }
+
+    /// <summary>
+    /// The managed events of the source interface __CWindowHandler; the runtime hands each
+    /// subscription to __CWindowHandler_EventProvider.
+    /// </summary>
+    [ComEventInterface(typeof(__CWindowHandler), typeof(__CWindowHandler_EventProvider))]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    public interface __CWindowHandler_Event
+    {
+        event __CWindowHandler_WindowActivatedEventHandler WindowActivated;
+        event __CWindowHandler_WindowClosingEventHandler WindowClosing;
+        event __CWindowHandler_WindowCreatedEventHandler WindowCreated;
+        event __CWindowHandler_WindowMovedEventHandler WindowMoved;
+    }
+
+    public partial class CWindowHandlerClass
+    {
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CWindowHandler_WindowActivatedEventHandler WindowActivated;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CWindowHandler_WindowClosingEventHandler WindowClosing;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CWindowHandler_WindowCreatedEventHandler WindowCreated;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CWindowHandler_WindowMovedEventHandler WindowMoved;
+    }
+
+    internal sealed partial class __CWindowHandler_EventProvider
+    {
+        event __CWindowHandler_WindowActivatedEventHandler __CWindowHandler_Event.WindowActivated { add { add_WindowActivated(value); } remove { remove_WindowActivated(value); } }
+        event __CWindowHandler_WindowClosingEventHandler __CWindowHandler_Event.WindowClosing { add { add_WindowClosing(value); } remove { remove_WindowClosing(value); } }
+        event __CWindowHandler_WindowCreatedEventHandler __CWindowHandler_Event.WindowCreated { add { add_WindowCreated(value); } remove { remove_WindowCreated(value); } }
+        event __CWindowHandler_WindowMovedEventHandler __CWindowHandler_Event.WindowMoved { add { add_WindowMoved(value); } remove { remove_WindowMoved(value); } }
+    }
+}
