@@ -86,13 +86,23 @@ namespace DAO
             Connection.Open();
             if (script != null)
             {
-                using (var tr = Connection.BeginTransaction())
-                using (var cmd = Connection.CreateCommand())
+                try
                 {
-                    cmd.Transaction = tr;
-                    cmd.CommandText = script;
-                    cmd.ExecuteNonQuery();
-                    tr.Commit();
+                    using (var tr = Connection.BeginTransaction())
+                    using (var cmd = Connection.CreateCommand())
+                    {
+                        cmd.Transaction = tr;
+                        cmd.CommandText = script;
+                        cmd.ExecuteNonQuery();
+                        tr.Commit();
+                    }
+                }
+                catch (SqliteException ex)
+                {
+                    // The script stays as it was, and the open fails as Jet's does on a file it can't read.
+                    Connection.Dispose();
+                    File.WriteAllText(file, script);
+                    throw Jet.Error(3343, "Unrecognized database format '" + path + "'. " + ex.Message);
                 }
             }
         }

@@ -85,37 +85,48 @@ namespace DAO
             m_keys.Add(r.GetInt64(0));
         }
 
-        private DatabaseImpl Db { get { return m_db ?? throw Jet.Error(3420, "Object invalid or no longer set."); } }
+        /// <summary>The database, while both it and this recordset are open.</summary>
+        private DatabaseImpl Db
+        {
+            get
+            {
+                Check();
+                return m_db;
+            }
+        }
 
-        public Fields Fields { get { _ = Db; return m_fields; } }
+        public Fields Fields { get { Check(); return m_fields; } }
 
-        public bool EOF { get { _ = Db; return m_pos >= m_rows.Count; } }
+        public bool EOF { get { Check(); return m_pos >= m_rows.Count; } }
 
-        public bool BOF { get { _ = Db; return m_pos < 0 || m_rows.Count == 0; } }
+        public bool BOF { get { Check(); return m_pos < 0 || m_rows.Count == 0; } }
 
         public bool NoMatch { get; private set; }
 
-        public int RecordCount { get { _ = Db; return m_rows.Count; } }
+        public int RecordCount { get { Check(); return m_rows.Count; } }
 
         public string Index { get; set; }
 
         public void MoveFirst()
         {
-            if (Db.Open != null && m_rows.Count == 0) throw NoCurrentRecord();
+            Check();
+            if (m_rows.Count == 0) throw NoCurrentRecord();
             m_buffer = null;
             m_pos = 0;
         }
 
         public void MoveLast(int Options = 0)
         {
-            if (Db.Open != null && m_rows.Count == 0) throw NoCurrentRecord();
+            Check();
+            if (m_rows.Count == 0) throw NoCurrentRecord();
             m_buffer = null;
             m_pos = m_rows.Count - 1;
         }
 
         public void MoveNext()
         {
-            if (Db.Open != null && m_pos >= m_rows.Count) throw NoCurrentRecord();
+            Check();
+            if (m_pos >= m_rows.Count) throw NoCurrentRecord();
             m_buffer = null;
             m_pos++;
         }
@@ -316,11 +327,13 @@ namespace DAO
 
         private void Writable()
         {
-            if (Db.Open != null && m_table == null) throw Jet.Error(3027, "Cannot update. Database or object is read-only.");
+            Check();
+            if (m_table == null) throw Jet.Error(3027, "Cannot update. Database or object is read-only.");
         }
 
         internal object Get(int i)
         {
+            Check();
             if (m_buffer != null) return m_buffer[i];
             if (m_pos < 0 || m_pos >= m_rows.Count) throw NoCurrentRecord();
             return m_rows[m_pos][i];
@@ -335,8 +348,13 @@ namespace DAO
 
         public void Close()
         {
-            _ = Db;
+            Check();
             m_db = null;
+        }
+
+        private void Check()
+        {
+            if (m_db == null || m_db.Connection == null) throw Jet.Error(3420, "Object invalid or no longer set.");
         }
 
         private static Exception NoCurrentRecord()

@@ -9,7 +9,7 @@ namespace CyvaTor
 	[global::System.Runtime.InteropServices.GuidAttribute("471A7076-B5E8-42E2-BCCA-1DB96D2979E8")]
 	[global::System.Runtime.InteropServices.TypeLibTypeAttribute(global::System.Runtime.InteropServices.TypeLibTypeFlags.FAppObject | global::System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate | global::System.Runtime.InteropServices.TypeLibTypeFlags.FPreDeclId)]
 	[global::System.Runtime.InteropServices.ClassInterfaceAttribute(global::System.Runtime.InteropServices.ClassInterfaceType.None)]
-	public class CSuppGlobalClass : global::CyvaTor.CSuppGlobal, global::CyvaTor._CSuppGlobal
+	public partial class CSuppGlobalClass : global::CyvaTor.CSuppGlobal, global::CyvaTor._CSuppGlobal
 	{
 		
 		[global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]

@@ -9,7 +9,7 @@ namespace CyvaTor
     [ComImport]
     [Guid("2870C62B-A746-41C6-B247-48ED3AB6E972")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
-    public interface _CSuppGlobal
+    public partial interface _CSuppGlobal
     {
         /// <summary>
         /// Returns a short status code rather than a bool, so callers compare against the returned

@@ -32,7 +32,7 @@ namespace DraraRen {
      ClassInterface(ClassInterfaceType.None)]
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [ComImport]
-    public class CBrowseForFolderExClass : _CBrowseForFolderEx, CBrowseForFolderEx {
+    public partial class CBrowseForFolderExClass : _CBrowseForFolderEx, CBrowseForFolderEx {
         /// <summary>
         /// Optional parameters default to empty strings and a zero owner handle; Flags has no
         /// default value given here.

@@ -31,7 +31,7 @@ namespace DraraRen {
 	[ComImport,
 	 Guid("AC3CB906-242E-41E7-AE79-54306D977EF6"),
 	 TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
-	public interface _CBrowseForFolderEx {
+	public partial interface _CBrowseForFolderEx {
 		#pragma warning disable 465
 		/// <summary>
 		/// Every argument is passed by reference and is optional. C# 4 lets COM callers omit them,

@@ -11,7 +11,7 @@ namespace SolvaRen
   /// breaks the binding.
   /// </summary>
   [ComImport, Guid("372842B7-9AD7-4923-8A55-3E1825426EF8"), TypeLibType(TypeLibTypeFlags.FAppObject | TypeLibTypeFlags.FCanCreate | TypeLibTypeFlags.FPreDeclId), ClassInterface(ClassInterfaceType.None)]
-  public class CSuppGlobalClass : _CSuppGlobal, CSuppGlobal
+  public partial class CSuppGlobalClass : _CSuppGlobal, CSuppGlobal
   {
     [DispId(0x60030059)]
     public extern virtual short CreatePath([In, MarshalAs(UnmanagedType.BStr)] string completeDirectory);

@@ -12,7 +12,7 @@ namespace SolvaRen
     /// reach the wrong member or fail.
     /// </summary>
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable), ComImport, Guid("E1455418-3910-4655-BA91-33BEF83DD79A")]
-    public interface _CSuppGlobal
+    public partial interface _CSuppGlobal
     {
         /// <summary>
         /// Both the hMainWnd getter and setter share DispId 0x68030056, the property-get and

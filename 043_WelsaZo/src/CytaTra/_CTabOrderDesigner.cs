@@ -12,6 +12,11 @@ namespace CytaTra
     public interface _CTabOrderDesigner
     {
         /// <summary>
+        /// True after FinishedAdding when no control made it into the list.
+        /// </summary>
+        [DispId(0x60030000)]
+        bool HasNoControls { [MethodImpl(MethodImplOptions.InternalCall)] get; }
+        /// <summary>
         /// Every argument is passed by reference, so the component may write back into the caller's
         /// variables.
         /// </summary>

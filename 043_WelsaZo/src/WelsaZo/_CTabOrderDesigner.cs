@@ -17,6 +17,12 @@ namespace WelsaZo
     public interface _CTabOrderDesigner
     {
         /// <summary>
+        /// True after FinishedAdding when no control made it into the list.
+        /// </summary>
+        [DispId(1610809344)]
+        bool HasNoControls { [MethodImpl(MethodImplOptions.InternalCall)] get; }
+
+        /// <summary>
         /// Called once per control before FinishedAdding; every argument is ref, so the designer
         /// may write back into the caller's variables.
         /// </summary>

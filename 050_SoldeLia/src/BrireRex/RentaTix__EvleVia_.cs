@@ -314,7 +314,7 @@ namespace BrireRex
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("9439FFAF-8D87-4F57-BA70-F5F76375239E")]
     [ComImport()]
-    public class CPropertyTipsClass : _CPropertyTips, CPropertyTips, __CPropertyTips_Event
+    public partial class CPropertyTipsClass : _CPropertyTips, CPropertyTips, __CPropertyTips_Event
     {
         
         /// <summary>

@@ -205,7 +205,7 @@ namespace EvmeTia
 	[Guid("ACE0BE7A-4D03-4A45-BC28-46A9F1DD8571")]
 	[TypeLibType(TypeLibTypeFlags.FCanCreate)]
 	[ComSourceInterfaces("EvmeTia.__CPropertyTips\0\0")]
-	public class CPropertyTipsClass : _CPropertyTips, CPropertyTips, __CPropertyTips_Event
+	public partial class CPropertyTipsClass : _CPropertyTips, CPropertyTips, __CPropertyTips_Event
 	{
 		/// <summary>
 		/// These externs forward to the COM object. Their DispIds must match _CPropertyTips.

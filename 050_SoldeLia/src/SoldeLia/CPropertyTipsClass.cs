@@ -9,7 +9,7 @@ namespace SoldeLia
     /// FCanCreate allows creating it with new.
     /// </summary>
     [ComImport, ComSourceInterfaces("SoldeLia.__CPropertyTips\0\0"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate), Guid("D14D4AA6-5B76-4E0D-A4F6-754716F85E74")]
-    public class CPropertyTipsClass : _CPropertyTips, CPropertyTips, __CPropertyTips_Event
+    public partial class CPropertyTipsClass : _CPropertyTips, CPropertyTips, __CPropertyTips_Event
     {
         /// <summary>
         /// Bodies are supplied by the runtime through COM; the DispIds must match those in

@@ -69,7 +69,7 @@ namespace CyreDex{
     ///</summary>
     [ComImport, ComSourceInterfaces("CyreDex.__CCommandsSpy\0\0"), Guid("626390AD-8E1B-4E55-BEF0-D18B579F6317"), ClassInterface(ClassInterfaceType.None)]
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
-    public class CCommandsSpyClass : _CCommandsSpy, CCommandsSpy, __CCommandsSpy_Event {
+    public partial class CCommandsSpyClass : _CCommandsSpy, CCommandsSpy, __CCommandsSpy_Event {
         
         /// <summary>
         ///Dispatch interface _CCommandsSpy Member Init

@@ -13,7 +13,7 @@ namespace MideNor
     [global::System.Runtime.InteropServices.ClassInterface(global::System.Runtime.InteropServices.ClassInterfaceType.None)]
     [global::System.Runtime.InteropServices.TypeLibType(global::System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [global::System.Runtime.InteropServices.Guid("6F3C53F2-94AC-42A4-9928-ED2A8DCF7ADE")]
-    public class CCommandsSpyClass : _CCommandsSpy, CCommandsSpy, __CCommandsSpy_Event
+    public partial class CCommandsSpyClass : _CCommandsSpy, CCommandsSpy, __CCommandsSpy_Event
     {
         /// <summary>
         /// Dispatch id must equal the one on _CCommandsSpy, or late-bound calls reach the wrong

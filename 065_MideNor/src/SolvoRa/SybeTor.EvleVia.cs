@@ -51,7 +51,7 @@ namespace SolvoRa {
     [ClassInterface(((short)(0)))]
     [ComSourceInterfaces("SolvoRa.__CCommandsSpy\0\0")]
     [TypeLibType(((System.Int16)(2)))]
-    public class CCommandsSpyClass : _CCommandsSpy, CCommandsSpy, __CCommandsSpy_Event {
+    public partial class CCommandsSpyClass : _CCommandsSpy, CCommandsSpy, __CCommandsSpy_Event {
         
         /// <summary>
         /// The DispIds must match those on _CCommandsSpy. Late-bound callers dispatch by these

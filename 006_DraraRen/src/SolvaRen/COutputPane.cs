@@ -1,0 +1,31 @@
+namespace SolvaRen
+{
+    using System;
+    using System.Runtime.CompilerServices;
+    using System.Runtime.InteropServices;
+
+    using EnvDTE;
+
+    // The coclass of _COutputPane that the callers create. The CLSID is not in the files, so the class
+    // GUID is new.
+
+    [ComImport, Guid("EE14BB0E-5C05-47F6-99D7-C2C8C4D768E2"), CoClass(typeof(COutputPaneClass))]
+    public interface COutputPane : _COutputPane
+    {
+    }
+
+    [ComImport, Guid("EF2138D4-072E-497C-84AC-380687A9DC75"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate)]
+    public class COutputPaneClass : _COutputPane, COutputPane
+    {
+        [DispId(1610809357)]
+        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
+        [DispId(1610809358)]
+        public virtual extern void Activate();
+        [DispId(1610809359)]
+        public virtual extern void AddLine([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
+        [DispId(1610809360)]
+        public virtual extern void AddTitle([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
+        [DispId(1610809361)]
+        public virtual extern void AddSpace([In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
+    }
+}

@@ -1,0 +1,126 @@
+namespace CytaTra
+{
+    using System.Runtime.CompilerServices;
+    using System.Runtime.InteropServices;
+
+    /// <summary>
+    /// The coclass interface that callers declare and create (New CTabOrderDesigner): the default
+    /// interface _CTabOrderDesigner joined with the events of __CTabOrderDesigner.
+    /// </summary>
+    [ComImport, Guid("D3110413-910D-40E8-AC1D-9D431B711BC9"), CoClass(typeof(CTabOrderDesignerClass))]
+    public interface CTabOrderDesigner : _CTabOrderDesigner, __CTabOrderDesigner_Event
+    {
+    }
+
+    /// <summary>
+    /// The managed events of the source interface __CTabOrderDesigner; the runtime hands each
+    /// subscription to __CTabOrderDesigner_EventProvider.
+    /// </summary>
+    [ComEventInterface(typeof(__CTabOrderDesigner), typeof(__CTabOrderDesigner_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    public interface __CTabOrderDesigner_Event
+    {
+        event __CTabOrderDesigner_SelectControlEventHandler SelectControl;
+        event __CTabOrderDesigner_ReloadControlsEventHandler ReloadControls;
+        event __CTabOrderDesigner_ApplyOrderEventHandler ApplyOrder;
+    }
+
+    /// <summary>
+    /// The tab order designer's COM class; its GUID is this declaration's own, the DispIds repeat
+    /// those of _CTabOrderDesigner.
+    /// </summary>
+    [ComImport, Guid("D63C9500-131F-48D1-BC85-FA433AFB5ADF"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate), ComSourceInterfaces("CytaTra.__CTabOrderDesigner\0\0")]
+    public class CTabOrderDesignerClass : _CTabOrderDesigner, CTabOrderDesigner, __CTabOrderDesigner_Event
+    {
+        [DispId(0x60030000)]
+        public virtual extern bool HasNoControls { [MethodImpl(MethodImplOptions.InternalCall)] get; }
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
+        public virtual extern void AddItemToList([In, Out] ref bool TabStop, [In, Out] ref bool NoTabIndex, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string SignificantProperty, [In, Out] ref short Index, [In, Out] ref int Left, [In, Out] ref int Top);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
+        public virtual extern void FinishedAdding();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030003)]
+        public virtual extern void GetNewOrder([In, Out] ref short Position, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ControlName, [In, Out] ref short Index, [In, Out] ref bool TabStop);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030004)]
+        public virtual extern bool GetOption();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030005)]
+        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030006)]
+        public virtual extern short ListCount();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
+        public virtual extern void Shutdown();
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CTabOrderDesigner_SelectControlEventHandler SelectControl;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CTabOrderDesigner_ReloadControlsEventHandler ReloadControls;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CTabOrderDesigner_ApplyOrderEventHandler ApplyOrder;
+    }
+
+    /// <summary>
+    /// Receives the designer's event calls and forwards each to the delegate that is set; a sink
+    /// carries the delegate of one event only.
+    /// </summary>
+    [ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FHidden)]
+    public sealed class __CTabOrderDesigner_SinkHelper : __CTabOrderDesigner
+    {
+        public __CTabOrderDesigner_SelectControlEventHandler m_SelectControlDelegate;
+        public __CTabOrderDesigner_ReloadControlsEventHandler m_ReloadControlsDelegate;
+        public __CTabOrderDesigner_ApplyOrderEventHandler m_ApplyOrderDelegate;
+        public int m_dwCookie;
+
+        internal __CTabOrderDesigner_SinkHelper()
+        {
+        }
+
+        public void SelectControl(ref string Name)
+        {
+            if (m_SelectControlDelegate != null)
+            {
+                m_SelectControlDelegate(ref Name);
+            }
+        }
+
+        public void ReloadControls(ref bool OnlyWithTabStop, ref bool ShowLabels)
+        {
+            if (m_ReloadControlsDelegate != null)
+            {
+                m_ReloadControlsDelegate(ref OnlyWithTabStop, ref ShowLabels);
+            }
+        }
+
+        public void ApplyOrder()
+        {
+            if (m_ApplyOrderDelegate != null)
+            {
+                m_ApplyOrderDelegate();
+            }
+        }
+    }
+
+    /// <summary>
+    /// Advises one sink per handler on the __CTabOrderDesigner connection point.
+    /// </summary>
+    internal sealed class __CTabOrderDesigner_EventProvider : WelsaZo.ConnectionPointEventProvider, __CTabOrderDesigner_Event
+    {
+        public __CTabOrderDesigner_EventProvider(object container) : base(container, typeof(__CTabOrderDesigner).GUID)
+        {
+        }
+
+        public event __CTabOrderDesigner_SelectControlEventHandler SelectControl
+        {
+            add { Advise(new __CTabOrderDesigner_SinkHelper { m_SelectControlDelegate = value }, value); }
+            remove { Unadvise(value); }
+        }
+
+        public event __CTabOrderDesigner_ReloadControlsEventHandler ReloadControls
+        {
+            add { Advise(new __CTabOrderDesigner_SinkHelper { m_ReloadControlsDelegate = value }, value); }
+            remove { Unadvise(value); }
+        }
+
+        public event __CTabOrderDesigner_ApplyOrderEventHandler ApplyOrder
+        {
+            add { Advise(new __CTabOrderDesigner_SinkHelper { m_ApplyOrderDelegate = value }, value); }
+            remove { Unadvise(value); }
+        }
+    }
+}

@@ -1,0 +1,105 @@
+namespace WelsaZo
+{
+    using System.Runtime.CompilerServices;
+    using System.Runtime.InteropServices;
+
+    /// <summary>
+    /// The coclass interface that callers declare and create (New CTabOrderDesigner): the default
+    /// interface _CTabOrderDesigner joined with the events of __CTabOrderDesigner.
+    /// </summary>
+    [ComImport, Guid("AA200EAC-0E54-4EEE-95F7-0A8CB37A90A3"), CoClass(typeof(CTabOrderDesignerClass))]
+    public interface CTabOrderDesigner : _CTabOrderDesigner, __CTabOrderDesigner_Event
+    {
+    }
+
+    /// <summary>
+    /// The managed events of the source interface __CTabOrderDesigner; the runtime hands each
+    /// subscription to __CTabOrderDesigner_EventProvider.
+    /// </summary>
+    [ComEventInterface(typeof(__CTabOrderDesigner), typeof(__CTabOrderDesigner_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    public interface __CTabOrderDesigner_Event
+    {
+        event __CTabOrderDesigner_SelectControlEventHandler SelectControl;
+        event __CTabOrderDesigner_ReloadControlsEventHandler ReloadControls;
+        event __CTabOrderDesigner_ApplyOrderEventHandler ApplyOrder;
+    }
+
+    /// <summary>
+    /// The tab order designer's COM class; its GUID is this declaration's own, the DispIds repeat
+    /// those of _CTabOrderDesigner.
+    /// </summary>
+    [ComImport, Guid("33127E62-EBD7-4187-9B4F-007279A273EC"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate), ComSourceInterfaces("WelsaZo.__CTabOrderDesigner\0\0")]
+    public class CTabOrderDesignerClass : _CTabOrderDesigner, CTabOrderDesigner, __CTabOrderDesigner_Event
+    {
+        [DispId(0x60030000)]
+        public virtual extern bool HasNoControls { [MethodImpl(MethodImplOptions.InternalCall)] get; }
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
+        public virtual extern void AddItemToList([In, Out] ref bool TabStop, [In, Out] ref bool NoTabIndex, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string SignificantProperty, [In, Out] ref short Index, [In, Out] ref int Left, [In, Out] ref int Top);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
+        public virtual extern void FinishedAdding();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030003)]
+        public virtual extern void GetNewOrder([In, Out] ref short Position, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ControlName, [In, Out] ref short Index, [In, Out] ref bool TabStop);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030004)]
+        public virtual extern bool GetOption();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030005)]
+        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 oDTE, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030006)]
+        public virtual extern short ListCount();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
+        public virtual extern void Shutdown();
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CTabOrderDesigner_SelectControlEventHandler SelectControl;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CTabOrderDesigner_ReloadControlsEventHandler ReloadControls;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CTabOrderDesigner_ApplyOrderEventHandler ApplyOrder;
+    }
+
+    /// <summary>
+    /// Receives the designer's event calls and forwards each to the delegate that is set; a sink
+    /// carries the delegate of one event only.
+    /// </summary>
+    [ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FHidden)]
+    public sealed class __CTabOrderDesigner_SinkHelper : __CTabOrderDesigner
+    {
+        public __CTabOrderDesigner_SelectControlEventHandler m_SelectControlDelegate;
+        public __CTabOrderDesigner_ReloadControlsEventHandler m_ReloadControlsDelegate;
+        public __CTabOrderDesigner_ApplyOrderEventHandler m_ApplyOrderDelegate;
+        public int m_dwCookie;
+
+        internal __CTabOrderDesigner_SinkHelper()
+        {
+        }
+
+        public void SelectControl(ref string Name)
+        {
+            if (m_SelectControlDelegate != null)
+            {
+                m_SelectControlDelegate(ref Name);
+            }
+        }
+
+        public void ReloadControls(ref bool OnlyWithTabStop, ref bool ShowLabels)
+        {
+            if (m_ReloadControlsDelegate != null)
+            {
+                m_ReloadControlsDelegate(ref OnlyWithTabStop, ref ShowLabels);
+            }
+        }
+
+        public void ApplyOrder()
+        {
+            if (m_ApplyOrderDelegate != null)
+            {
+                m_ApplyOrderDelegate();
+            }
+        }
+    }
+
+    internal sealed partial class __CTabOrderDesigner_EventProvider
+    {
+        event __CTabOrderDesigner_SelectControlEventHandler __CTabOrderDesigner_Event.SelectControl { add { add_SelectControl(value); } remove { remove_SelectControl(value); } }
+        event __CTabOrderDesigner_ReloadControlsEventHandler __CTabOrderDesigner_Event.ReloadControls { add { add_ReloadControls(value); } remove { remove_ReloadControls(value); } }
+        event __CTabOrderDesigner_ApplyOrderEventHandler __CTabOrderDesigner_Event.ApplyOrder { add { add_ApplyOrder(value); } remove { remove_ApplyOrder(value); } }
+    }
+}

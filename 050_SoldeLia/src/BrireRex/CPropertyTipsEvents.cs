@@ -1,0 +1,33 @@
+namespace BrireRex
+{
+    using System.Runtime.CompilerServices;
+    using System.Runtime.InteropServices;
+
+    /// <summary>
+    /// The coclass interface of the property tips window (New CPropertyTips): the default interface
+    /// _CPropertyTips joined with the events of __CPropertyTips.
+    /// </summary>
+    [ComImport, Guid("B3AE29A9-293E-446F-A212-A93BD57AEBDF"), CoClass(typeof(CPropertyTipsClass))]
+    public interface CPropertyTips : _CPropertyTips, __CPropertyTips_Event
+    {
+    }
+
+    /// <summary>
+    /// The managed events of the source interface __CPropertyTips; the runtime hands each
+    /// subscription to __CPropertyTips_EventProvider.
+    /// </summary>
+    [ComEventInterface(typeof(__CPropertyTips), typeof(__CPropertyTips_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    public interface __CPropertyTips_Event
+    {
+        event __CPropertyTips_OnTimerEventHandler OnTimer;
+        event __CPropertyTips_CloseOnTimerEventHandler CloseOnTimer;
+    }
+
+    public partial class CPropertyTipsClass
+    {
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CPropertyTips_OnTimerEventHandler OnTimer;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CPropertyTips_CloseOnTimerEventHandler CloseOnTimer;
+    }
+}

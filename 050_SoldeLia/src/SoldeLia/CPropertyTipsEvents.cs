@@ -1,0 +1,33 @@
+namespace SoldeLia
+{
+    using System.Runtime.CompilerServices;
+    using System.Runtime.InteropServices;
+
+    /// <summary>
+    /// The coclass interface of the property tips window (New CPropertyTips): the default interface
+    /// _CPropertyTips joined with the events of __CPropertyTips.
+    /// </summary>
+    [ComImport, Guid("69E22E77-44B8-4E9A-AA84-1B2BD3E1CB4B"), CoClass(typeof(CPropertyTipsClass))]
+    public interface CPropertyTips : _CPropertyTips, __CPropertyTips_Event
+    {
+    }
+
+    /// <summary>
+    /// The managed events of the source interface __CPropertyTips; the runtime hands each
+    /// subscription to __CPropertyTips_EventProvider.
+    /// </summary>
+    [ComEventInterface(typeof(__CPropertyTips), typeof(__CPropertyTips_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    public interface __CPropertyTips_Event
+    {
+        event __CPropertyTips_OnTimerEventHandler OnTimer;
+        event __CPropertyTips_CloseOnTimerEventHandler CloseOnTimer;
+    }
+
+    public partial class CPropertyTipsClass
+    {
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CPropertyTips_OnTimerEventHandler OnTimer;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CPropertyTips_CloseOnTimerEventHandler CloseOnTimer;
+    }
+}

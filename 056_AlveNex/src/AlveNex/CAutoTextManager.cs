@@ -1,0 +1,44 @@
+namespace AlveNex
+{
+    using System;
+    using System.Runtime.CompilerServices;
+    using System.Runtime.InteropServices;
+
+    /// <summary>
+    /// Dual default interface of the auto text manager: Init with the environment, settings and
+    /// databases, then Show opens the manager dialog and ParseUDParameters fills the user defined
+    /// parameters of an entry's text. Declared from its callers (the Various parts' AutoText and
+    /// the VS 2003 connector); the GUIDs are this declaration's own.
+    /// </summary>
+    [ComImport, Guid("EFE7C686-D478-4EB0-AF1C-9DA96867C05E"), TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
+    public interface _CAutoTextManager
+    {
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
+        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
+        void Show();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        string ParseUDParameters([In, Out] ref int MacroID, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText);
+    }
+
+    /// <summary>
+    /// The coclass interface that callers declare (Dim x As CAutoTextManager).
+    /// </summary>
+    [ComImport, Guid("EFE7C686-D478-4EB0-AF1C-9DA96867C05E"), CoClass(typeof(CAutoTextManagerClass))]
+    public interface CAutoTextManager : _CAutoTextManager
+    {
+    }
+
+    [ComImport, Guid("A4F25F80-D1BF-4AD6-932B-036373A3DCAD"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate)]
+    public class CAutoTextManagerClass : _CAutoTextManager, CAutoTextManager
+    {
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
+        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
+        public virtual extern void Show();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        public virtual extern string ParseUDParameters([In, Out] ref int MacroID, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText);
+    }
+}

@@ -1,0 +1,44 @@
+namespace BelveTor
+{
+    using System;
+    using System.Runtime.CompilerServices;
+    using System.Runtime.InteropServices;
+
+    /// <summary>
+    /// Dual default interface of the auto text manager: Init with the environment, settings and
+    /// databases, then Show opens the manager dialog and ParseUDParameters fills the user defined
+    /// parameters of an entry's text. Declared from its callers (the Various parts' AutoText and
+    /// the VS 2003 connector); the GUIDs are this declaration's own.
+    /// </summary>
+    [ComImport, Guid("647D80C9-1466-4AE2-89B6-E8208A2934C1"), TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
+    public interface _CAutoTextManager
+    {
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
+        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
+        void Show();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        string ParseUDParameters([In, Out] ref int MacroID, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText);
+    }
+
+    /// <summary>
+    /// The coclass interface that callers declare (Dim x As CAutoTextManager).
+    /// </summary>
+    [ComImport, Guid("647D80C9-1466-4AE2-89B6-E8208A2934C1"), CoClass(typeof(CAutoTextManagerClass))]
+    public interface CAutoTextManager : _CAutoTextManager
+    {
+    }
+
+    [ComImport, Guid("7A4E1348-4A2F-4490-870B-2098D613AB20"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate)]
+    public class CAutoTextManagerClass : _CAutoTextManager, CAutoTextManager
+    {
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
+        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
+        public virtual extern void Show();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        public virtual extern string ParseUDParameters([In, Out] ref int MacroID, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText);
+    }
+}
