@@ -46,56 +46,12 @@ namespace CyvaTor
     }
 
     /// <summary>
-    /// Default interface of CCodeEngineClass, written from the members that class declares (the same
-    /// DispIds and marshalling); its IID is not in the files, so the GUID is new.
+    /// Default interface of CCodeEngineClass: the engine interface that CCodeEngine___v0 to ___v5
+    /// declare (the same members, Suspended with them), under the name the class and its callers use.
     /// </summary>
-    [ComImport, Guid("880C485B-8CA9-4248-841C-BFB0D5740934")]
-    [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
-    public interface _CCodeEngine
+    [ComImport, Guid("FCC0BDC5-5E14-467F-B703-E478CA09AB4C")]
+    public interface _CCodeEngine : CCodeEngine___v5
     {
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809344)]
-        void Init([In] [MarshalAs(UnmanagedType.Interface)] EnvDTE.DTE oDTE, [In] [MarshalAs(UnmanagedType.Interface)] EnvDTE.AddIn oAddin, [In] [MarshalAs(UnmanagedType.Interface)] CAppSettings oAppHKCU, [In] [MarshalAs(UnmanagedType.Interface)] CAppSettings oAppHKLM, [In] [MarshalAs(UnmanagedType.IDispatch)] object oData);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809345)]
-        void Shutdown();
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809349)]
-        [return: MarshalAs(UnmanagedType.Interface)]
-        EnvDTE.CodeElement GetCodeElementFromLine([In] [MarshalAs(UnmanagedType.Interface)] EnvDTE.TextDocument tdX, [In] int iLine);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809353)]
-        void GetMemberInformation([In] [MarshalAs(UnmanagedType.Interface)] EnvDTE.TextDocument tdX, [In] int iLine, [In] [Out] [MarshalAs(UnmanagedType.BStr)] ref string MemberName, [In] [Out] [MarshalAs(UnmanagedType.BStr)] ref string MemberScope, [In] [Out] [MarshalAs(UnmanagedType.BStr)] ref string MemberType, [In] [Out] [MarshalAs(UnmanagedType.BStr)] ref string MemberReturnType);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809354)]
-        [return: MarshalAs(UnmanagedType.Interface)]
-        EnvDTE.CodeElement GetCodeElementFromLineAndType([In] [MarshalAs(UnmanagedType.Interface)] EnvDTE.TextDocument tdX, [In] int iLine, [In] [Out] ref short depth);
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809355)]
-        void OptionsChanged();
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809359)]
-        [return: MarshalAs(UnmanagedType.Interface)]
-        CCodeEl GetElementObjectFromLine([In] [MarshalAs(UnmanagedType.Interface)] EnvDTE.TextDocument tdX, [In] int iLine);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809370)]
-        [return: MarshalAs(UnmanagedType.Interface)]
-        CCodeEls GetCodeElementCollection([In] [MarshalAs(UnmanagedType.Interface)] EnvDTE.Document docX, [In] [Out] [MarshalAs(UnmanagedType.BStr)] ref string Language);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809371)]
-        void Refresh([In] [MarshalAs(UnmanagedType.Interface)] EnvDTE.Document oDocument);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809383)]
-        void Clear([In] [MarshalAs(UnmanagedType.Interface)] EnvDTE.Document oDocument);
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809384)]
-        void ClearAll();
     }
 
     /// <summary>
@@ -374,7 +330,7 @@ namespace CyvaTor
     {
     }
 
-    [ComImport, Guid("880C485B-8CA9-4248-841C-BFB0D5740934"), CoClass(typeof(CCodeEngineClass))]
+    [ComImport, Guid("FCC0BDC5-5E14-467F-B703-E478CA09AB4C"), CoClass(typeof(CCodeEngineClass))]
     public interface CCodeEngine : _CCodeEngine, __CCodeEngine_Event
     {
     }
@@ -476,6 +432,9 @@ namespace CyvaTor
 
     public partial class CCodeEngineClass
     {
+        [DispId(1745027100)]
+        public virtual extern bool Suspended { [MethodImpl(MethodImplOptions.InternalCall)] get; [MethodImpl(MethodImplOptions.InternalCall)] [param: In] set; }
+
         [method: MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern event __CCodeEngine_ElementAddedEventHandler ElementAdded;
         [method: MethodImpl(MethodImplOptions.InternalCall)]

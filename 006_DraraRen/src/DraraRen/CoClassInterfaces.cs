@@ -239,8 +239,21 @@ namespace DraraRen
         event __CCodeEngine_ElementRemovedEventHandler ElementRemoved;
     }
 
+    /// <summary>
+    /// Suspended, which the callers set around bulk edits, as the engine interface of the same
+    /// library declares it (CyvaTor.CCodeEngine___v0 to ___v5).
+    /// </summary>
+    public partial interface _CCodeEngine
+    {
+        [DispId(1745027100)]
+        bool Suspended { [MethodImpl(MethodImplOptions.InternalCall)] get; [MethodImpl(MethodImplOptions.InternalCall)] [param: In] set; }
+    }
+
     public partial class CCodeEngineClass
     {
+        [DispId(1745027100)]
+        public virtual extern bool Suspended { [MethodImpl(MethodImplOptions.InternalCall)] get; [MethodImpl(MethodImplOptions.InternalCall)] [param: In] set; }
+
         [method: MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern event __CCodeEngine_DocumentRefreshedEventHandler DocumentRefreshed;
         [method: MethodImpl(MethodImplOptions.InternalCall)]
@@ -257,32 +270,7 @@ namespace DraraRen
         event __CCodeEngine_ElementAddedEventHandler __CCodeEngine_Event.ElementAdded { add { add_ElementAdded(value); } remove { remove_ElementAdded(value); } }
         event __CCodeEngine_ElementChangedEventHandler __CCodeEngine_Event.ElementChanged { add { add_ElementChanged(value); } remove { remove_ElementChanged(value); } }
         event __CCodeEngine_ElementRemovedEventHandler __CCodeEngine_Event.ElementRemoved { add { add_ElementRemoved(value); } remove { remove_ElementRemoved(value); } }
-    }
 
-    [ComEventInterface(typeof(__CCodeWndHandler), typeof(__CCodeWndHandler_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
-    public interface __CCodeWndHandler_Event
-    {
-        event __CCodeWndHandler_CodeWindowMessageEventHandler CodeWindowMessage;
-        event __CCodeWndHandler_CodeWindowMessageExEventHandler CodeWindowMessageEx;
-    }
-
-    public partial class CCodeWndHandlerClass
-    {
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CCodeWndHandler_CodeWindowMessageEventHandler CodeWindowMessage;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CCodeWndHandler_CodeWindowMessageExEventHandler CodeWindowMessageEx;
-    }
-
-    internal sealed partial class __CCodeWndHandler_EventProvider
-    {
-        event __CCodeWndHandler_CodeWindowMessageEventHandler __CCodeWndHandler_Event.CodeWindowMessage { add { add_CodeWindowMessage(value); } remove { remove_CodeWindowMessage(value); } }
-        event __CCodeWndHandler_CodeWindowMessageExEventHandler __CCodeWndHandler_Event.CodeWindowMessageEx { add { add_CodeWindowMessageEx(value); } remove { remove_CodeWindowMessageEx(value); } }
-    }
-
-    internal sealed partial class __CCodeEngine_EventProvider
-    {
         /// <summary>
         /// The Finalize that Dispose runs: unadvises every sink still connected and lets the
         /// connection point go, as removing the last handler does. It may run on the finalizer
@@ -309,8 +297,27 @@ namespace DraraRen
         }
     }
 
+    [ComEventInterface(typeof(__CCodeWndHandler), typeof(__CCodeWndHandler_EventProvider))]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    public interface __CCodeWndHandler_Event
+    {
+        event __CCodeWndHandler_CodeWindowMessageEventHandler CodeWindowMessage;
+        event __CCodeWndHandler_CodeWindowMessageExEventHandler CodeWindowMessageEx;
+    }
+
+    public partial class CCodeWndHandlerClass
+    {
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CCodeWndHandler_CodeWindowMessageEventHandler CodeWindowMessage;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CCodeWndHandler_CodeWindowMessageExEventHandler CodeWindowMessageEx;
+    }
+
     internal sealed partial class __CCodeWndHandler_EventProvider
     {
+        event __CCodeWndHandler_CodeWindowMessageEventHandler __CCodeWndHandler_Event.CodeWindowMessage { add { add_CodeWindowMessage(value); } remove { remove_CodeWindowMessage(value); } }
+        event __CCodeWndHandler_CodeWindowMessageExEventHandler __CCodeWndHandler_Event.CodeWindowMessageEx { add { add_CodeWindowMessageEx(value); } remove { remove_CodeWindowMessageEx(value); } }
+
         /// <summary>
         /// The Finalize that Dispose runs: unadvises every sink still connected and lets the
         /// connection point go, as removing the last handler does. It may run on the finalizer

@@ -145,7 +145,7 @@ namespace DraraRen {
 	[ComImport,
 	 Guid("6EC0C754-EFC2-425F-B143-60ACB92A3ADA"),
 	 TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
-	public interface _CCodeEngine {
+	public partial interface _CCodeEngine {
 		#pragma warning disable 465
 		/// <summary>
 		/// The two CAppSettings arguments are separate objects for the current-user and

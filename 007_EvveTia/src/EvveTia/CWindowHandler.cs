@@ -44,10 +44,7 @@ namespace EvveTia
         event __CWindowHandler_WindowClosingEventHandler __CWindowHandler_Event.WindowClosing { add { add_WindowClosing(value); } remove { remove_WindowClosing(value); } }
         event __CWindowHandler_WindowCreatedEventHandler __CWindowHandler_Event.WindowCreated { add { add_WindowCreated(value); } remove { remove_WindowCreated(value); } }
         event __CWindowHandler_WindowMovedEventHandler __CWindowHandler_Event.WindowMoved { add { add_WindowMoved(value); } remove { remove_WindowMoved(value); } }
-    }
 
-    internal sealed partial class __CWindowHandler_EventProvider
-    {
         /// <summary>
         /// The Finalize that Dispose runs: unadvises every sink still connected and lets the
         /// connection point go, as removing the last handler does. It may run on the finalizer
