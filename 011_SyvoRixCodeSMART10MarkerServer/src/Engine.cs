@@ -75,32 +75,32 @@ namespace SyvoRix.CodeSMART10.MarkerServer
 			switch (markerType)
 			{
 				case CsMarkerType.CsMarkerTypeFindAndReplace:
-					_markerKind = MarkerKind.FindAndReplace;
+					_markerKind = MarkerKind.markerExtFind1;
 					break;
 				case CsMarkerType.CsMarkerTypeFindAndReplace2:
-					_markerKind = MarkerKind.FindAndReplace2;
+					_markerKind = MarkerKind.markerExtFind2;
 					break;
 				case CsMarkerType.CsMarkerTypeFindReferences:
-					_markerKind = MarkerKind.FindReferences;
+					_markerKind = MarkerKind.markerFindRefs;
 					break;
 				case CsMarkerType.CsMarkerTypeCA_DeadCode:
 				case CsMarkerType.CsMarkerTypeCA_CodeComplexity:
 				case CsMarkerType.CsMarkerTypeCA_CodingStandards:
 				case CsMarkerType.CsMarkerTypeCA_PotentialProblems:
 				case CsMarkerType.CsMarkerTypeCA_SpeedOptimizations:
-					_markerKind = MarkerKind.CodeAnalysis;
+					_markerKind = MarkerKind.markerCodeAnalyzer;
 					break;
 				case CsMarkerType.CsMarkerTypeSpellingChecker:
-					_markerKind = MarkerKind.SpellingChkr;
+					_markerKind = MarkerKind.markerSpellingChecker;
 					break;
 				case CsMarkerType.CsMarkerTypeReviewStrings:
-					_markerKind = MarkerKind.ReviewString;
+					_markerKind = MarkerKind.markerReviewStrings;
 					break;
 				case CsMarkerType.CsMarkerTypeAutoText:
-					_markerKind = MarkerKind.AutoText;
+					_markerKind = MarkerKind.markerAutoText;
 					break;
                 case CsMarkerType.CsMarkerTypeFindBookmarks:
-                    _markerKind = MarkerKind.FindBookmarks;
+                    _markerKind = MarkerKind.markerFindBookmarks;
 				    break;
 			}
 

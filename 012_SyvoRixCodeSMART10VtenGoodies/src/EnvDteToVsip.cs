@@ -11,7 +11,7 @@ using Microsoft.VisualStudio.Shell.Interop;
 using Microsoft.VisualStudio.Shell;
 using Microsoft.VisualStudio.Editor;
 using Microsoft.VisualStudio.OLE.Interop;
-using UIHierarchyElement = EnvDTE.UIHierarchyElement;
+using Microsoft.VisualStudio;
 using TextDocument = EnvDTE.TextDocument;
 using System.Linq;
 using DraraRen;
@@ -66,6 +66,23 @@ namespace SyvoRix.CodeSMART10.VtenGoodies
         }
 
         public Boolean Initialized { get; set; }
+
+        /// <summary>
+        /// Takes the IDE and the user settings store, and watches window closing to keep the
+        /// text view cache current.
+        /// </summary>
+        public void Init(DTE2 dte, CAppSettings oAppSettings_HKCU)
+        {
+            _dte = dte;
+            _oAppSettings_HKCU = oAppSettings_HKCU;
+            _sysServiceProvider = new ServiceProvider((Microsoft.VisualStudio.OLE.Interop.IServiceProvider)dte);
+            _cache = new Dictionary<int, IVsTextView>();
+
+            windowEventsSink = new CWindowHandler();
+            windowEventsSink.Init(ref dte);
+            windowEventsSink.WindowClosing += windowEventsSink_WindowClosing;
+            this.Initialized = true;
+        }
         #endregion
 
         /// <summary>
@@ -204,7 +221,7 @@ namespace SyvoRix.CodeSMART10.VtenGoodies
 
             try
             {
-                Windows windows = textDocument.Parent.Windows;
+                EnvDTE.Windows windows = textDocument.Parent.Windows;
                 //Get the only window or the first non-designer window
                 if (windows.Count == 1)
                 {

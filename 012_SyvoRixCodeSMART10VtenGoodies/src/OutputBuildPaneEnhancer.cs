@@ -18,6 +18,18 @@ namespace SyvoRix.CodeSMART10.VtenGoodies
         private BuildEvents                _buildEvents      = null;
 
         /// <summary>
+        /// Writes to the "Build" pane of the Output window and follows the IDE's build events.
+        /// </summary>
+        public OutputBuildPaneEnhancer(EnvDTE80.DTE2 dte)
+        {
+            _buildPane = dte.ToolWindows.OutputWindow.OutputWindowPanes.Item("Build");
+            _buildEvents = dte.Events.BuildEvents;
+            _buildEvents.OnBuildBegin += BuildEvents_OnBuildBegin;
+            _buildEvents.OnBuildDone += BuildEvents_OnBuildDone;
+            _buildEvents.OnBuildProjConfigDone += BuildEvents_OnBuildProjConfigDone;
+        }
+
+        /// <summary>
         /// Handler for the pre-build event.
         /// </summary>
         private void BuildEvents_OnBuildBegin(vsBuildScope Scope, vsBuildAction Action)

@@ -1,5 +1,6 @@
 using System.Collections.Generic;
 using System.Diagnostics;
+using StackFrame = System.Diagnostics.StackFrame;
 using EnvDTE;
 using Microsoft.VisualStudio.Shell.Interop;
 using Microsoft.VisualStudio.TextManager.Interop;

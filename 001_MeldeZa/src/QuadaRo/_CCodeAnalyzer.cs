@@ -4,6 +4,7 @@ using EnvDTE80;
 using DraraRen;
 using DAO;
 using SyvoRix.CodeSMART10.MarkerServer;
+using Engine = SyvoRix.CodeSMART10.MarkerServer.Engine;
 
 namespace QuadaRo {
     /// <summary>

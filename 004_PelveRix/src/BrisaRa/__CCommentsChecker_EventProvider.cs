@@ -163,7 +163,7 @@ namespace BrisaRa {
         }
         
         public void Dispose() {
-            Finalize();
+            Cleanup();
             global::System.GC.SuppressFinalize(this);
         }
     }

@@ -48,7 +48,7 @@ namespace GarveRix {
    /// Turns adding and removing a FindMenuPopupAsked handler into Advise and Unadvise on the COM
    /// object's connection point, with one sink helper per handler.
    /// </summary>
-   internal sealed class __CRevStr_EventProvider : __CRevStr_Event, System.IDisposable
+   internal sealed partial class __CRevStr_EventProvider : __CRevStr_Event, System.IDisposable
       {
          private System.Runtime.InteropServices.UCOMIConnectionPointContainer m_ConnectionPointContainer;
          private System.Collections.ArrayList m_aEventSinkHelpers;
@@ -128,7 +128,7 @@ namespace GarveRix {
          // IDisposable.Dispose()
          // Basically redirects to Object.Finalize()
          public void Dispose ( ) {
-            Finalize();
+            Cleanup();
             System.GC.SuppressFinalize ( this );
          }
 
@@ -168,7 +168,7 @@ namespace GarveRix {
    /// Provider for the comments-checker events. The same rules apply: Init on first use, one helper
    /// per handler, and a reset when the last one is removed.
    /// </summary>
-   internal sealed class __CCommentsChecker_EventProvider : __CCommentsChecker_Event, System.IDisposable
+   internal sealed partial class __CCommentsChecker_EventProvider : __CCommentsChecker_Event, System.IDisposable
       {
          private System.Runtime.InteropServices.UCOMIConnectionPointContainer m_ConnectionPointContainer;
          private System.Collections.ArrayList m_aEventSinkHelpers;
@@ -231,7 +231,7 @@ namespace GarveRix {
          // IDisposable.Dispose()
          // Basically redirects to Object.Finalize()
          public void Dispose ( ) {
-            Finalize();
+            Cleanup();
             System.GC.SuppressFinalize ( this );
          }
 
@@ -267,7 +267,7 @@ namespace GarveRix {
    /// Provider for the browser events. Each handler gets its own advised helper, and the last
    /// removal resets the connection.
    /// </summary>
-   internal sealed class __CBrowser_EventProvider : __CBrowser_Event, System.IDisposable
+   internal sealed partial class __CBrowser_EventProvider : __CBrowser_Event, System.IDisposable
       {
          private System.Runtime.InteropServices.UCOMIConnectionPointContainer m_ConnectionPointContainer;
          private System.Collections.ArrayList m_aEventSinkHelpers;
@@ -327,7 +327,7 @@ namespace GarveRix {
          // IDisposable.Dispose()
          // Basically redirects to Object.Finalize()
          public void Dispose ( ) {
-            Finalize();
+            Cleanup();
             System.GC.SuppressFinalize ( this );
          }
 
@@ -439,7 +439,7 @@ namespace GarveRix {
    /// one sink list, so the count-and-reset logic in each remove method covers sinks of every event
    /// type.
    /// </summary>
-   internal sealed class __DocCrossRefs_EventProvider : __DocCrossRefs_Event, System.IDisposable
+   internal sealed partial class __DocCrossRefs_EventProvider : __DocCrossRefs_Event, System.IDisposable
       {
          private System.Runtime.InteropServices.UCOMIConnectionPointContainer m_ConnectionPointContainer;
          private System.Collections.ArrayList m_aEventSinkHelpers;
@@ -757,7 +757,7 @@ namespace GarveRix {
          // IDisposable.Dispose()
          // Basically redirects to Object.Finalize()
          public void Dispose ( ) {
-            Finalize();
+            Cleanup();
             System.GC.SuppressFinalize ( this );
          }
 

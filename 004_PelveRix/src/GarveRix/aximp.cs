@@ -13,7 +13,7 @@ namespace GarveRix
     [ComImport, TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("AFEEF1E0-3A58-4F1B-83C2-47EC6DB0D9DA")]
     [ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("GarveRix.__CBrowser\0\0")]
-    public class CBrowserClass : _CBrowser, CBrowser, __CBrowser_Event
+    public partial class CBrowserClass : _CBrowser, CBrowser, __CBrowser_Event
     {
         /// <summary>
         /// Extern InternalCall members have no managed body; the runtime sends each call to the COM
@@ -43,19 +43,14 @@ namespace GarveRix
         /// The getter and setter share DispId 0x68030002 because they form one COM property
         /// (propget/propput). They must keep the same ID.
         /// </summary>
-        [SpecialName, MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002)]
-        [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern CodeElement get_LastCodeElement();
-        [SpecialName, MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002)]
-        public virtual extern void set_LastCodeElement([In, Out, MarshalAs(UnmanagedType.Interface)] ref CodeElement p0);
+        [DispId(0x68030002)]
+        public virtual extern CodeElement LastCodeElement { [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002)] [return: MarshalAs(UnmanagedType.Interface)] get; [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002)] [param: MarshalAs(UnmanagedType.Interface)] set; }
         /// <summary>
         /// LastSearchedScope is the property at 0x68030001. Its value has the same short type as
         /// ASearchedScope in BrowseRefs.
         /// </summary>
-        [SpecialName, MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030001)]
-        public virtual extern short get_LastSearchedScope();
-        [SpecialName, MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030001)]
-        public virtual extern void set_LastSearchedScope([In, Out] ref short p0);
+        [DispId(0x68030001)]
+        public virtual extern short LastSearchedScope { [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030001)] get; [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030001)] set; }
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030019)]
         public virtual extern void LoadAllInComboHistory();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030020)]
@@ -68,7 +63,7 @@ namespace GarveRix
     /// </summary>
     [ComImport, TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [ClassInterface(ClassInterfaceType.None), Guid("4F43266B-95BA-416C-AC06-DC18BE819ECE"), ComSourceInterfaces("GarveRix.__CCommentsChecker\0\0")]
-    public class CCommentsCheckerClass : _CCommentsChecker, CCommentsChecker, __CCommentsChecker_Event
+    public partial class CCommentsCheckerClass : _CCommentsChecker, CCommentsChecker, __CCommentsChecker_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
         public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In, Out] ref bool EmptyGrid);
@@ -95,7 +90,7 @@ namespace GarveRix
     /// </summary>
     [ComImport, TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("GarveRix.__CRevStr\0\0"), Guid("F95B5706-44BF-4642-AB97-F3678F224F62")]
-    public class CRevStrClass : _CRevStr, CRevStr, __CRevStr_Event
+    public partial class CRevStrClass : _CRevStr, CRevStr, __CRevStr_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
         public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In, Out] ref bool EmptyGrid);
@@ -122,7 +117,7 @@ namespace GarveRix
     /// </summary>
     [ComImport]
     [Guid("56347DC1-9EDC-4839-A06F-11C308E7B9C1"), ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("GarveRix.__DocCrossRefs\0\0")]
-    public class DocCrossRefsClass : _DocCrossRefs, DocCrossRefs, __DocCrossRefs_Event
+    public partial class DocCrossRefsClass : _DocCrossRefs, DocCrossRefs, __DocCrossRefs_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030019)]
         public virtual extern void ChangeGroupByBoxVisible();
@@ -186,15 +181,10 @@ namespace GarveRix
         Window WindowObject();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030011)]
         void BrowseRefs([In, Out, MarshalAs(UnmanagedType.Interface), Optional, IDispatchConstant] ref CodeElement ACodeElement, [In, Out, Optional, DefaultParameterValue((short) (-1))] ref short ASearchedScope, [In, Out, Optional, MarshalAs(UnmanagedType.BStr), DefaultParameterValue("")] ref string AName, [In, Out, Optional, DefaultParameterValue((int) (-1))] ref int AFindID, [In, Out, Optional, DefaultParameterValue(false)] ref bool bUnattended);
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002), SpecialName]
-        [return: MarshalAs(UnmanagedType.Interface)]
-        CodeElement get_LastCodeElement();
-        [MethodImpl(MethodImplOptions.InternalCall), SpecialName, DispId(0x68030002)]
-        void set_LastCodeElement([In, Out, MarshalAs(UnmanagedType.Interface)] ref CodeElement p0);
-        [DispId(0x68030001), SpecialName, MethodImpl(MethodImplOptions.InternalCall)]
-        short get_LastSearchedScope();
-        [DispId(0x68030001), SpecialName, MethodImpl(MethodImplOptions.InternalCall)]
-        void set_LastSearchedScope([In, Out] ref short p0);
+        [DispId(0x68030002)]
+        CodeElement LastCodeElement { [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002)] [return: MarshalAs(UnmanagedType.Interface)] get; [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002)] [param: MarshalAs(UnmanagedType.Interface)] set; }
+        [DispId(0x68030001)]
+        short LastSearchedScope { [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030001)] get; [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030001)] set; }
         [DispId(0x60030019), MethodImpl(MethodImplOptions.InternalCall)]
         void LoadAllInComboHistory();
         [DispId(0x60030020), MethodImpl(MethodImplOptions.InternalCall)]

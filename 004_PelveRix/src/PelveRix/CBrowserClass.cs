@@ -10,7 +10,7 @@ namespace PelveRix
     /// its type library exactly or late-bound callers hit the wrong method.
     /// </summary>
     [ComImport, Guid("088F305A-82BE-4DE2-B49D-D4F3F8805732"), TypeLibType(TypeLibTypeFlags.FCanCreate), ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("PelveRix.__CBrowser\0\0")]
-    public class CBrowserClass : _CBrowser, CBrowser, __CBrowser_Event
+    public partial class CBrowserClass : _CBrowser, CBrowser, __CBrowser_Event
     {
         /// <summary>
         /// All arguments are passed by reference with In and Out, so the COM side may replace any

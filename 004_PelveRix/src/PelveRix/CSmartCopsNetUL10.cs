@@ -141,7 +141,7 @@ namespace PelveRix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.Guid("DCEA0DB8-1803-4306-9FF4-DF25147A99D5")]
     [System.Runtime.InteropServices.ComImport()]
-    public class CCommentsCheckerClass : _CCommentsChecker, CCommentsChecker, __CCommentsChecker_Event
+    public partial class CCommentsCheckerClass : _CCommentsChecker, CCommentsChecker, __CCommentsChecker_Event
     {
         /// <summary>
         /// This Init has no marker-server argument, unlike the other two tools; in-out bool
@@ -233,7 +233,7 @@ namespace PelveRix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.Guid("627EAD67-57A2-4212-AECF-C7F19A7CAAAC")]
     [System.Runtime.InteropServices.ComImport()]
-    public class CRevStrClass : _CRevStr, CRevStr, __CRevStr_Event
+    public partial class CRevStrClass : _CRevStr, CRevStr, __CRevStr_Event
     {
         /// <summary>
         /// The last argument hands over the marker engine used to highlight strings; it is typed to

@@ -12,7 +12,7 @@ namespace PelveRix
     /// </summary>
     [Guid("ECFC3C12-C424-4E57-82DC-0A6C5FB500A6"), ComSourceInterfaces("PelveRix.__DocCrossRefs\0\0"), ClassInterface(ClassInterfaceType.None)]
     [ComImport]
-    public class DocCrossRefsClass : _DocCrossRefs, DocCrossRefs, __DocCrossRefs_Event
+    public partial class DocCrossRefsClass : _DocCrossRefs, DocCrossRefs, __DocCrossRefs_Event
     {
         /// <summary>
         /// InternalCall externs have no managed body; the runtime forwards each call to the COM

@@ -71,27 +71,14 @@ namespace PelveRix
         /// The getter and setter share one DispId because together they form a single COM property.
         /// Giving them different DispIds would split that property in two.
         /// </summary>
-        [SpecialName]
         [DispId(1745027074)]
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [return: MarshalAs(UnmanagedType.Interface)]
-        EnvDTE.CodeElement get_LastCodeElement();
-        [SpecialName]
-        [DispId(1745027074)]
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        void set_LastCodeElement([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement p0);
+        EnvDTE.CodeElement LastCodeElement { [MethodImpl(MethodImplOptions.InternalCall), DispId(1745027074)] [return: MarshalAs(UnmanagedType.Interface)] get; [MethodImpl(MethodImplOptions.InternalCall), DispId(1745027074)] [param: MarshalAs(UnmanagedType.Interface)] set; }
         /// <summary>
         /// The last searched scope is a 16-bit value, matching the short scope argument of
         /// BrowseRefs.
         /// </summary>
-        [SpecialName]
         [DispId(1745027073)]
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        short get_LastSearchedScope();
-        [SpecialName]
-        [DispId(1745027073)]
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        void set_LastSearchedScope([In] [Out] ref short p0);
+        short LastSearchedScope { [MethodImpl(MethodImplOptions.InternalCall), DispId(1745027073)] get; [MethodImpl(MethodImplOptions.InternalCall), DispId(1745027073)] set; }
         /// <summary>
         /// DispIds in this interface are not contiguous. Each value must match the native type
         /// library exactly, because late-bound calls go by DispId rather than by position.

@@ -10,7 +10,7 @@ namespace ZalviTra
     /// members.
     /// </summary>
     [ComImport, ClassInterface(ClassInterfaceType.None), Guid("781CF133-6FB4-412D-AD1E-3BD1F06FA756"), ComSourceInterfaces("ZalviTra.__DocSpChecker\0\0")]
-    public class DocSpCheckerClass : _DocSpChecker, DocSpChecker, __DocSpChecker_Event
+    public partial class DocSpCheckerClass : _DocSpChecker, DocSpChecker, __DocSpChecker_Event
     {
         /// <summary>
         /// DispIds here must match those in _DocSpChecker exactly, since calls are routed by id; a

@@ -8,7 +8,7 @@ namespace ZenteNia
     /// they are declared here.
     /// </summary>
     [ComImport, TypeLibType(TypeLibTypeFlags.FCanCreate), Guid("D7ADC623-918A-4509-BCA3-B46B89F7596C"), ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("ZenteNia.__CSpChecker\0\0")]
-    public class CSpCheckerClass : _CSpChecker, CSpChecker, __CSpChecker_Event
+    public partial class CSpCheckerClass : _CSpChecker, CSpChecker, __CSpChecker_Event
     {
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(0x60010009)]

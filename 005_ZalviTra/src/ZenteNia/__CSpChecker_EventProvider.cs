@@ -9,7 +9,7 @@ namespace ZenteNia
   /// Supplies events support to a .NET client application for ActiveX controls that support connection points.
   /// </summary>
   [ClassInterface(ClassInterfaceType.None)]
-  internal sealed class __CSpChecker_EventProvider : __CSpChecker_Event, System.IDisposable
+  internal sealed partial class __CSpChecker_EventProvider : __CSpChecker_Event, System.IDisposable
   {
     /// <summary>
     /// Held weakly, so this provider does not keep the checker control alive. Init reads Target

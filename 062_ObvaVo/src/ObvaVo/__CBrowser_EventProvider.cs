@@ -170,7 +170,7 @@ using System.Threading;
 
    public void Dispose()
    {
-      Finalize();
+      Cleanup();
       GC.SuppressFinalize(this);
    }
 

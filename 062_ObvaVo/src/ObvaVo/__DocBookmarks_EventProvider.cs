@@ -614,7 +614,7 @@ using System.Threading;
 
    public void Dispose()
    {
-      Finalize();
+      Cleanup();
       GC.SuppressFinalize(this);
    }
 

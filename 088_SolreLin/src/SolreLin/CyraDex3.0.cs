@@ -166,7 +166,7 @@ namespace SolreLin
     [System.Runtime.InteropServices.TypeLibTypeAttribute(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfacesAttribute("SolreLin.__CXMLAnalyzer\0\0")]
-    public class CXMLAnalyzerClass : SolreLin._CXMLAnalyzer, SolreLin.CXMLAnalyzer, SolreLin.__CXMLAnalyzer_Event
+    public partial class CXMLAnalyzerClass : SolreLin._CXMLAnalyzer, SolreLin.CXMLAnalyzer, SolreLin.__CXMLAnalyzer_Event
     {
         /// <summary>
         /// Declaration only: the body is supplied by the COM runtime and dispatched through the

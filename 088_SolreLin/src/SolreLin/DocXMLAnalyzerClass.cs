@@ -13,7 +13,7 @@ namespace SolreLin
     [Guid("8769C1CF-3FDE-4BFE-B697-2DEAF9B81D78")]
     [ComSourceInterfaces("SolreLin.__DocXMLAnalyzer")]
     [ClassInterface(ClassInterfaceType.None)]
-    public class DocXMLAnalyzerClass : _DocXMLAnalyzer, DocXMLAnalyzer, __DocXMLAnalyzer_Event
+    public partial class DocXMLAnalyzerClass : _DocXMLAnalyzer, DocXMLAnalyzer, __DocXMLAnalyzer_Event
     {
 		//Methodes
 		[MethodImpl(MethodImplOptions.InternalCall), DispId(1610809369)]

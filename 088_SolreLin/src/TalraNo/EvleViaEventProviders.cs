@@ -12,7 +12,7 @@ namespace TalraNo
     /// </summary>
     [global::System.Diagnostics.DebuggerStepThrough()]
     [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Runtime.InteropServices", "4.0.0.0")]
-    internal sealed class __CXmlAnalyzer_EventProvider : __CXmlAnalyzer_Event, System.IDisposable
+    internal sealed partial class __CXmlAnalyzer_EventProvider : __CXmlAnalyzer_Event, System.IDisposable
     {
         
         /// <summary>
@@ -210,7 +210,7 @@ namespace TalraNo
     /// </summary>
     [global::System.Diagnostics.DebuggerStepThrough()]
     [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Runtime.InteropServices", "4.0.0.0")]
-    internal sealed class __DocXMLAnalyzer_EventProvider : __DocXMLAnalyzer_Event, System.IDisposable
+    internal sealed partial class __DocXMLAnalyzer_EventProvider : __DocXMLAnalyzer_Event, System.IDisposable
     {
         
         private System.WeakReference m_wkConnectionPointContainer;

@@ -79,7 +79,7 @@ namespace TalraNo
 	[TypeLibType(TypeLibTypeFlags.FCanCreate)]
 	[ComSourceInterfaces("TalraNo.__CXmlAnalyzer\0\0")]
 	[ClassInterface(ClassInterfaceType.None)]
-	public class CXmlAnalyzerClass : _CXmlAnalyzer, CXmlAnalyzer, __CXmlAnalyzer_Event
+	public partial class CXmlAnalyzerClass : _CXmlAnalyzer, CXmlAnalyzer, __CXmlAnalyzer_Event
 	{
 		/// <summary>
 		/// Every member is extern with InternalCall, so the runtime routes calls through COM
@@ -329,7 +329,7 @@ namespace TalraNo
 	[Guid("2A47EA03-636F-44B5-B614-2F1621DD83BB")]
 	[ClassInterface(ClassInterfaceType.None)]
 	[ComSourceInterfaces("TalraNo.__DocXMLAnalyzer\0\0")]
-	public class DocXMLAnalyzerClass : _DocXMLAnalyzer, DocXMLAnalyzer, __DocXMLAnalyzer_Event
+	public partial class DocXMLAnalyzerClass : _DocXMLAnalyzer, DocXMLAnalyzer, __DocXMLAnalyzer_Event
 	{
 		/// <summary>
 		/// DispIds here must stay identical to those in DocXMLAnalyzer___v0 and ___v1, or
