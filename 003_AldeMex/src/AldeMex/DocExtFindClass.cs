@@ -12,7 +12,7 @@ namespace AldeMex
     [ComSourceInterfaces("AldeMex.__DocExtFind\0\0")]
     [Guid("2E23F778-8935-436E-929D-0E7CE4320B1F")]
     [ClassInterface(ClassInterfaceType.None)]
-    public class DocExtFindClass : _DocExtFind, DocExtFind, __DocExtFind_Event
+    public partial class DocExtFindClass : _DocExtFind, DocExtFind, __DocExtFind_Event
     {
         /// <summary>
         /// Omitting the argument sends pane 1, whereas the other class defaults to 0 or -1.

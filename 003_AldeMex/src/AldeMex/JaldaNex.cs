@@ -9,35 +9,27 @@ namespace AldeMex
 {
     // This interface corresponds to dispatch methods of the CExtFind.CExtFind class.
     [Guid("9A6CEA41-A7DE-4CA2-B0C3-0BFFFF25F41C")]
+    [ComEventInterface(typeof(__CExtFind), typeof(__CExtFind_EventProvider))]
     [ComVisible(false)]
-    internal interface __CExtFind_Event
+    public interface __CExtFind_Event
     {
         /// <summary>
-        /// Each add/remove pair shares one DispId, one per event.
+        /// One DispId per event.
         /// </summary>
         [DispId(1610744000)]
-        void add_FindMenuPopupAsked(__CExtFind_FindMenuPopupAskedEventHandler pHandler);
-
-        [DispId(1610744000)]
-        void remove_FindMenuPopupAsked(__CExtFind_FindMenuPopupAskedEventHandler pHandler);
+        event __CExtFind_FindMenuPopupAskedEventHandler FindMenuPopupAsked;
 
         [DispId(1610744001)]
-        void add_SelectInCode(__CExtFind_SelectInCodeEventHandler pHandler);
-
-        [DispId(1610744001)]
-        void remove_SelectInCode(__CExtFind_SelectInCodeEventHandler pHandler);
+        event __CExtFind_SelectInCodeEventHandler SelectInCode;
 
         [DispId(1610744002)]
-        void add_OperationCompleted(__CExtFind_OperationCompletedEventHandler pHandler);
-
-        [DispId(1610744002)]
-        void remove_OperationCompleted(__CExtFind_OperationCompletedEventHandler pHandler);
+        event __CExtFind_OperationCompletedEventHandler OperationCompleted;
     }
 
     // Class handling the events provided by the CExtFind.CExtFind class.
     [PermissionSet(SecurityAction.InheritanceDemand, Name = "FullTrust")]
     [PermissionSet(SecurityAction.LinkDemand, Name = "FullTrust")]
-    internal sealed class __CExtFind_EventProvider : __CExtFind_Event, IDisposable
+    internal sealed partial class __CExtFind_EventProvider : __CExtFind_Event, IDisposable
     {
         /// <summary>
         /// Called under the lock, only while m_ConnectionPoint is null. Each later add reuses the

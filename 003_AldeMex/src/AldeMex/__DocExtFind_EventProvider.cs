@@ -746,7 +746,7 @@ namespace AldeMex
        /// </summary>
        public void Dispose()
        {
-           Finalize();
+           Cleanup();
            GC.SuppressFinalize(this);
        }
 	}

@@ -131,7 +131,7 @@ namespace AldeMex
     [ComSourceInterfaces("AldeMex.__CExtFind\0\0")]
     [ClassInterface(ClassInterfaceType.None)]
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
-    public class CExtFindClass : _CExtFind, CExtFind, __CExtFind_Event
+    public partial class CExtFindClass : _CExtFind, CExtFind, __CExtFind_Event
     {
         /// <summary>
         /// The DispIds in this class must mirror those on the interface members of the same name.

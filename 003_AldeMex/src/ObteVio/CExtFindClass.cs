@@ -13,7 +13,7 @@
         [ComSourceInterfaces("ObteVio.__CExtFind\0\0")]
         [Guid("EE6160D7-B70E-4059-A312-3A99DCEC07B7")]
         [ClassInterface(ClassInterfaceType.None)]
-        public class CExtFindClass : _CExtFind, CExtFind, __CExtFind_Event
+        public partial class CExtFindClass : _CExtFind, CExtFind, __CExtFind_Event
         {
             /// <summary>
             /// All arguments are passed by reference because the server's interface declares them

@@ -11,7 +11,7 @@ namespace RenviMex
   [TypeLibType(TypeLibTypeFlags.FCanCreate)]
   [Guid("964DC2BB-A29A-43BD-B4C4-0ED2CBB3942D")]
   [ComImport]
-  public class CExtFindClass : _CExtFind, CExtFind, __CExtFind_Event
+  public partial class CExtFindClass : _CExtFind, CExtFind, __CExtFind_Event
   {
 
     /// <summary>
@@ -79,7 +79,7 @@ namespace RenviMex
   [ClassInterface(ClassInterfaceType.None)]
   [Guid("FCDA1241-2392-4619-857E-EC1D8BCDD257")]
   [ComImport]
-  public class DocExtFindClass : _DocExtFind, DocExtFind, __DocExtFind_Event
+  public partial class DocExtFindClass : _DocExtFind, DocExtFind, __DocExtFind_Event
   {
 
     [DispId(1610809386)]
