@@ -23,6 +23,19 @@ namespace SyvoRix.CodeSMART2008_2K5.CvaServer
         private IVsTextView _lastVsTextView = null;
 
         /// <summary>
+        /// Takes the IDE, and watches window closing to keep the text view cache current.
+        /// </summary>
+        public TextDocumentAssist(DTE dte)
+        {
+            _sysServiceProvider = new ServiceProvider((Microsoft.VisualStudio.OLE.Interop.IServiceProvider)dte);
+            _vsTextManager = (IVsTextManager)_sysServiceProvider.GetService(typeof(SVsTextManager));
+            _cache = new Dictionary<int, IVsTextView>();
+            windowEventsSink = new PelvoRio.CWindowHandler();
+            windowEventsSink.Init(ref dte);
+            windowEventsSink.WindowClosing += windowEventsSink_WindowClosing;
+        }
+
+        /// <summary>
         /// Executed when some window is being closed.
         /// </summary>
         /// <param name="window"></param>

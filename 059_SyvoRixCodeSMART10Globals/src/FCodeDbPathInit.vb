@@ -165,7 +165,7 @@ Public Class FCodeDbPathInit
           Else
             .DialogTitle = "CodeSMART - Select the location of the new Personal.mdb file"
           End If
-          .Flags = EBrowseForFolderFlags.bfCreateNewFolderButton
+          .Flags = EBrowseForFolderFlags.eBrowseForFolderFlag_UseNewUI
           If .Browse Then m_sDbPath = .SelectedPath.Trim
         End With
         If m_sDbPath.Trim.Length > 0 Then

@@ -156,7 +156,7 @@ Public Class FormRestore
                     ' Only sizable forms take a stored size; fixed-border forms keep their
                     ' designed size.
                     Select Case FormObject.FormBorderStyle
-                        Case Windows.Forms.FormBorderStyle.Sizable, Windows.Forms.FormBorderStyle.SizableToolWindow
+                        Case System.Windows.Forms.FormBorderStyle.Sizable, System.Windows.Forms.FormBorderStyle.SizableToolWindow
                             r.Width = AppSet.GetSetting(sKeyPath, "Width", FormObject.Width)
                             r.Height = AppSet.GetSetting(sKeyPath, "Height", FormObject.Height)
                         Case Else
@@ -177,7 +177,7 @@ Public Class FormRestore
 
                 Else
                     Select Case FormObject.FormBorderStyle
-                        Case Windows.Forms.FormBorderStyle.Sizable, Windows.Forms.FormBorderStyle.SizableToolWindow
+                        Case System.Windows.Forms.FormBorderStyle.Sizable, System.Windows.Forms.FormBorderStyle.SizableToolWindow
                             r.Width = AppSet.GetSetting(sKeyPath, "Width", FormObject.Width)
                             r.Height = AppSet.GetSetting(sKeyPath, "Height", FormObject.Height)
                         Case Else
@@ -206,7 +206,7 @@ Public Class FormRestore
                                 Try
                                     Dim hWnd As Integer = m_oDteMain.MainWindow.HWnd
                                     Dim mon As New CMultiMonitorsClass
-                                    Dim moncont As CMultiMonitor = mon.MonitorForWindow(hWnd)
+                                    Dim moncont As CMultiMonitor = mon.get_MonitorForWindow(hWnd)
                                     r.X = moncont.Left + (moncont.Width - r.Width) / 2
                                     r.Y = moncont.Top + (moncont.Height - r.Height) / 2
                                 Catch

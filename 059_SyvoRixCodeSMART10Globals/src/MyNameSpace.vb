@@ -10,6 +10,7 @@ Public Enum ELanguageType
     eltVBasic = 2
     eltCSharp = 4
     eltCPP = 5
+    eltBoth = eltVBasic Or eltCSharp
 End Enum
 
 Public Module GlobalTypes

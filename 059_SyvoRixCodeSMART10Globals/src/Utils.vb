@@ -890,11 +890,11 @@ Public Class Utils
     Private Shared Function GetLangSupp(ByVal SupportedLanguages As ELanguageType) As DraraRen.EDocLanguage
         Select Case SupportedLanguages
             Case ELanguageType.eltVBasic
-                Return DraraRen.EDocLanguage.LangBasic
+                Return DraraRen.EDocLanguage.dlVb
             Case ELanguageType.eltCSharp
-                Return DraraRen.EDocLanguage.LangCSharp
+                Return DraraRen.EDocLanguage.dlCsharp
             Case ELanguageType.eltBoth
-                Return DraraRen.EDocLanguage.LangBoth
+                Return DraraRen.EDocLanguage.dlVbOrCsharp
             Case Else
                 Return DraraRen.EDocLanguage.LangNone
         End Select

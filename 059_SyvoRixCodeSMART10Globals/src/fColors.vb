@@ -108,7 +108,7 @@ Public Class FColors
 
         m_oFormRestore = New FormRestore(m_oAppSettings_HKCU, m_dteMain)
 
-        AutoScaleMode = Windows.Forms.AutoScaleMode.None
+        AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
 
         m_oFormRestore.GetPosition(Me)
     End Sub

@@ -61,7 +61,18 @@ namespace SyvoRix.CodeSMART10.SpChecker
             }
             set
             {
+                // The component's events reach this object's handlers, as with WithEvents.
+                if (_m_oSpCheckerCOM != null)
+                {
+                    _m_oSpCheckerCOM.SelectInCode -= m_oSpCheckerCOM_SelectInCode;
+                    _m_oSpCheckerCOM.SpellMenuPopupAsked -= oSpCheckerCOM_SpellMenuPopupAsked;
+                }
                 _m_oSpCheckerCOM = value;
+                if (_m_oSpCheckerCOM != null)
+                {
+                    _m_oSpCheckerCOM.SelectInCode += m_oSpCheckerCOM_SelectInCode;
+                    _m_oSpCheckerCOM.SpellMenuPopupAsked += oSpCheckerCOM_SpellMenuPopupAsked;
+                }
             }
         }
 
@@ -80,7 +91,7 @@ namespace SyvoRix.CodeSMART10.SpChecker
 
             // The marker engine is initialised for spelling marks before any checking component
             // can receive it.
-            markerServer.Init(DteObject, CsMarkerType.csmSpellingCheck);
+            markerServer.Init(DteObject, CsMarkerType.CsMarkerTypeSpellingChecker);
         }
 
 		/// <summary>
@@ -234,7 +245,7 @@ namespace SyvoRix.CodeSMART10.SpChecker
                     // already created component.
                     try
                     {
-                        m_wndSpell.SetTabPicture(Globals.CommandbarGlobals.GetResourceBitmap(Globals.EResImage.BluePlusOverWindow, m_dteMain));
+                        m_wndSpell.SetTabPicture(Globals.CommandbarGlobals.GetResourceBitmap(Globals.EResImage.eciSpellingChecker, m_dteMain));
                     }
                     catch (Exception ex)
                     {

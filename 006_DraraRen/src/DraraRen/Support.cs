@@ -183,6 +183,7 @@ namespace DraraRen {
         dlCpp = 2,
         dlVbOrCsharp = 3,
         dlVBOrCsharpOrCpp = 4,
+        LangNone = -1,
     }
 
  

@@ -191,6 +191,11 @@ namespace DraraRen
 		public virtual	extern CMultiMonitor get_Monitor([In] int Index);
 
 		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(0x6003000C)]
+		[return: MarshalAs(UnmanagedType.Interface)]
+		public virtual	extern CMultiMonitor MonitorForPoint([In] int x, [In] int y);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x6003000B)]
 		public virtual	extern void Refresh();
 	}
