@@ -827,6 +827,25 @@ Public Partial Class CbrButtonInitializer
   End Function
 
   ''' <summary>
+  ''' Makes the hidden toolbar that the face copier adds its temporary buttons to, first removing
+  ''' one left over under the same name.
+  ''' </summary>
+  Private Shared Sub CreateFakeToolbar(ByVal dteMain As EnvDTE.DTE, ByVal addInMain As EnvDTE.AddIn)
+    Try
+      oFakeToolbar = CType(dteMain.CommandBars, VsCommandBars.CommandBars).Item("Fake - by CodeSMART")
+      DestroyFakeToolbar()
+    Catch ex As Exception
+      oFakeToolbar = Nothing
+    End Try
+    Try
+      oFakeToolbar = CType(dteMain.CommandBars, VsCommandBars.CommandBars).Add("Fake - by CodeSMART", VsCommandBars.MsoBarPosition.msoBarTop)
+      oFakeToolbar.Visible = False
+      oFakeToolbar.Protection = VsCommandBars.MsoBarProtection.msoBarNoCustomize Or VsCommandBars.MsoBarProtection.msoBarNoChangeVisible
+    Catch ex As Exception
+    End Try
+  End Sub
+
+  ''' <summary>
   ''' Deletes each control and then the toolbar. Errors are swallowed, so oFakeToolbar stays set if
   ''' one occurs before it is cleared.
   ''' </summary>

@@ -269,4 +269,16 @@ Public Class CmbUtils
 		Return NewPopupMenu
 	End Function
 
+	''' <summary>
+	''' Returns the command bar of this exact name; a missing one is made as a popup bar when
+	''' CreateIfMissing is set, else Nothing is returned.
+	''' </summary>
+	Public Shared Function GetCommandbar(ByVal oDTE As EnvDTE.DTE, ByVal Name As String, ByVal CreateIfMissing As Boolean) As CommandBar
+		For Each CmbX As CommandBar In CType(oDTE.CommandBars, CommandBars)
+			If CmbX.Name.Equals(Name) Then Return CmbX
+		Next
+		If Not CreateIfMissing Then Return Nothing
+		Return CType(oDTE.Commands.AddCommandBar(Name, EnvDTE.vsCommandBarType.vsCommandBarTypePopup, Nothing, 1), CommandBar)
+	End Function
+
 End Class

@@ -124,13 +124,13 @@ Partial Public Class FCodeDbPathInit
                 If m_bUseTeam Then
                     'Save the new path.
                     m_oAppSettings_HKCU.SaveSetting( _
-                        "Databases", "TeamDbPath", m_sDbPath)
+                        "Databases", "TeamDbPath", CObj(m_sDbPath))
                     m_oAppSettings_HKCU.SaveSetting( _
                         "Databases", "TeamDbPathSetByUser", "Yes")
                 Else
                     'Save the new path.
                     m_oAppSettings_HKCU.SaveSetting( _
-                        "Databases", "PersonalDbPath", m_sDbPath)
+                        "Databases", "PersonalDbPath", CObj(m_sDbPath))
                     m_oAppSettings_HKCU.SaveSetting( _
                         "Databases", "PersonalDbPathSetByUser", "Yes")
                 End If
@@ -291,7 +291,7 @@ Partial Public Class FCodeDbPathInit
                         .DialogTitle = "CodeSMART - Select the location of the new Personal.mdb file"
                     End If
                     ' This lets the user make a new folder for the database in the browser.
-                    .Flags = CyvaTor.EBrowseForFolderFlags.bffAllowCreateFolder
+                    .Flags = CyvaTor.EBrowseForFolderFlags.eBrowseForFolderFlag_UseNewUI
                     If .Browse() Then
                         m_sDbPath = .SelectedPath.Trim
                     End If

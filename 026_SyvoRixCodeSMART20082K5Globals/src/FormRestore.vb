@@ -156,7 +156,7 @@ Public Class FormRestore
                     ' If this fails, the count stays 0 and the single-monitor path is used.
                     ' With more than one monitor, nTop becomes 1, so AlwaysCenter defaults to
                     ' true until it is stored.
-                    nMonitorCount = vObjSysMetrics.GetMetric(ESysMetric.SM_CMONITORS)
+                    nMonitorCount = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_Monitors)
                 Catch
                 End Try
 
@@ -165,31 +165,31 @@ Public Class FormRestore
 
                 ' get the left of the virtual screen
                 Try
-                    vScreenLeft = vObjSysMetrics.GetMetric(ESysMetric.SM_XVIRTUALSCREEN)
+                    vScreenLeft = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_VirtualScreenLeft)
                 Catch
                     vScreenLeft = 0
                 End Try
 
                 ' get the top of the virtual screen
                 Try
-                    vScreenTop = vObjSysMetrics.GetMetric(ESysMetric.SM_YVIRTUALSCREEN)
+                    vScreenTop = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_VirtualScreenTop)
                 Catch
                     vScreenTop = 0
                 End Try
 
                 ' get the height of the virtual screen
                 Try
-                    vScreenHeight = vObjSysMetrics.GetMetric(ESysMetric.SM_CYVIRTUALSCREEN)
+                    vScreenHeight = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_VirtualScreenHeight)
                 Catch
                     ' Falls back to the primary screen size; the left and top fall back to 0.
-                    vScreenHeight = vObjSysMetrics.GetMetric(ESysMetric.SM_CYSCREEN)
+                    vScreenHeight = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_ScreenHeight)
                 End Try
 
                 ' get the width of the virtual screen
                 Try
-                    vScreenWidth = vObjSysMetrics.GetMetric(ESysMetric.SM_CXVIRTUALSCREEN)
+                    vScreenWidth = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_VirtualScreenWidth)
                 Catch
-                    vScreenWidth = vObjSysMetrics.GetMetric(ESysMetric.SM_CXSCREEN)
+                    vScreenWidth = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_ScreenWidth)
                 End Try
 
                 ' get our setting from the registry
@@ -292,7 +292,7 @@ Public Class FormRestore
                                     vObjMultiMons = New CMultiMonitors
 
                                     ' get the monitor that contains the main window
-                                    vObjMon = vObjMultiMons.MonitorForWindow(vWindowHandle)
+                                    vObjMon = vObjMultiMons.get_MonitorForWindow(vWindowHandle)
 
                                     ' center the form based on the found screen
                                     rect.X = CInt(vObjMon.Left + ((vObjMon.Width - rect.Width) / 2))
@@ -308,11 +308,11 @@ Public Class FormRestore
                         Else
 
                             ' get the metrics in the regular method
-                            vOffsetY = vObjSysMetrics.GetMetric(ESysMetric.SM_CYMAXIMIZED)
+                            vOffsetY = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_MaximizedWindowHeight)
                             ' Centers relative to 0,0 on the maximized size, not the virtual
                             ' screen. Example: a width of 1936 and a form width of 800 give X
                             ' = 568.
-                            vOffsetX = vObjSysMetrics.GetMetric(ESysMetric.SM_CXMAXIMIZED)
+                            vOffsetX = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_MaximizedWindowWidth)
 
                             ' center the form based on the screens metrics
                             rect.X = CInt(((vOffsetX - rect.Width) / 2))

@@ -710,9 +710,9 @@ Public Class Utils
 
   Private Shared Function GetLangSupp(ByVal SupportedLanguages As ELanguageType) As CyvaTor.EDocLanguage
     Select Case SupportedLanguages
-      Case ELanguageType.eltVBasic : Return CyvaTor.EDocLanguage.eLanvbBasic
-      Case ELanguageType.eltCSharp : Return CyvaTor.EDocLanguage.eLanvsCSharp
-      Case ELanguageType.eltVbNetCBoth : Return CyvaTor.EDocLanguage.eLanAll
+      Case ELanguageType.eltVBasic : Return CyvaTor.EDocLanguage.dlVb
+      Case ELanguageType.eltCSharp : Return CyvaTor.EDocLanguage.dlCsharp
+      Case ELanguageType.eltVbNetCBoth : Return CyvaTor.EDocLanguage.dlVbOrCsharp
       Case Else : Return CyvaTor.EDocLanguage.eLanOther
     End Select
   End Function

@@ -181,7 +181,8 @@ Public Class SyvoRixCodeSMART10GlobalsTests
 
     <Fact>
     Public Sub PersonalDatabaseIsMadeFromItsTemplateAndOpensThroughDao()
-        Dim sTemplates As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "DAO"))
+        ' The templates ship beside the add-in (the Globals part copies them to its output).
+        Dim sTemplates As String = AppDomain.CurrentDomain.BaseDirectory
         Dim sDest As String = Path.Combine(Path.GetTempPath(), "cs10db_" & Guid.NewGuid().ToString("N"))
 
         Assert.False(Utils.CreateDatabaseFromDtd(False, "", sDest))

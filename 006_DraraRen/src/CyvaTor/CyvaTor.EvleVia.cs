@@ -127,6 +127,11 @@ namespace CyvaTor {
         [return: MarshalAs(UnmanagedType.Interface)]
         public virtual extern CMultiMonitor get_Monitor([In] int Index);
 
+        [DispId(1610809356)]
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        public virtual extern CMultiMonitor MonitorForPoint([In] int x, [In] int y);
+
         /// <summary>
         /// Monitor lookups can be refreshed on demand through this call.
         /// </summary>

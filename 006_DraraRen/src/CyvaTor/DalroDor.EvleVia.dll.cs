@@ -440,6 +440,11 @@ namespace CyvaTor
 		///Enumerated value dlVBOrCsharpOrCpp.
 		///</summary>
 		dlVBOrCsharpOrCpp = 4,
+		
+		/// <summary>
+		///Neither VB nor C#: the filter the 2K5 Globals pass for other languages.
+		///</summary>
+		eLanOther = -1,
 	}
 	#endif
 	
