@@ -19,10 +19,11 @@ namespace ZenteNia
 
     /// <summary>
     /// The managed events of the source interfaces; the runtime hands each subscription to the
-    /// event provider named here.
+    /// event provider named here. Mono has no event providers: it calls the component's own
+    /// implementation of this interface, found by the Guid.
     /// </summary>
     [ComEventInterface(typeof(__CSpChecker), typeof(__CSpChecker_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("07C027E9-C44A-492D-9410-106420D85007")]
     public interface __CSpChecker_Event
     {
         event __CSpChecker_CorrectionEndedEventHandler CorrectionEnded;

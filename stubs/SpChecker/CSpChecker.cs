@@ -1,0 +1,177 @@
+// Stand-in for the spelling checker COM component (ZenteNia.CSpCheckerClass), which can't be had; ComStandIns
+// (stubs/ole32) creates it for `new CSpCheckerClass()`. It checks the words of the active document's comments
+// and string literals against words.txt, beside this assembly (one word a line, any case), keeps the words it
+// doesn't know as its results, marks them through the marker engine it is handed, and raises SelectInCode for
+// the result that BrowseInCode asks for. It has no window and no results grid: WindowObject answers null, and
+// the grid's own commands (grouping, sorting, printing, layout files) do nothing.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Runtime.InteropServices;
+using EnvDTE;
+using SyvoRix.CodeSMART10.MarkerServer;
+using ZenteNia;
+
+namespace SpCheckerStandIn
+{
+    [Guid("D7ADC623-918A-4509-BCA3-B46B89F7596C"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CSpChecker : _CSpChecker, __CSpChecker_Event
+    {
+        private const int BrowseInCode = 0x1, NewSearch = 0x2, Refresh = 0x3, Clear = 0x4;
+
+        private sealed class Misspelling
+        {
+            public TextDocument Document;
+            public int Line, Column;
+            public string Word;
+        }
+
+        private EnvDTE80.DTE2 dte;
+        private Engine markerServer;
+        private HashSet<string> dictionary;
+        private bool highlight = true;
+        private readonly List<Misspelling> results = new List<Misspelling>();
+
+        public event __CSpChecker_CorrectionEndedEventHandler CorrectionEnded;
+        public event __CSpChecker_SpellActionEventHandler SpellAction;
+        public event __CSpChecker_SpellMenuPopupAskedEventHandler SpellMenuPopupAsked;
+        public event __CSpChecker_SelectInCodeEventHandler SelectInCode;
+
+        public void Init(ref EnvDTE80.DTE2 oDTE, ref AddIn oAddIn, ref DraraRen.CAppSettings AppSettingsObject_HKCU, ref DraraRen.CAppSettings AppSettingsObject_HKLM, ref DAO.Workspace csWorkspace, ref bool EmptyGrid, ref Engine markerServer)
+        {
+            dte = oDTE;
+            this.markerServer = markerServer;
+            string file = Path.Combine(Path.GetDirectoryName(typeof(CSpChecker).Assembly.Location), "words.txt");
+            dictionary = new HashSet<string>(File.ReadAllLines(file).Select(w => w.Trim()).Where(w => w.Length > 0), StringComparer.OrdinalIgnoreCase);
+        }
+
+        public void ExecuteCommand(ref int CommandID)
+        {
+            switch (CommandID)
+            {
+                case NewSearch:
+                case Refresh:
+                    bool noMsgBox = true;
+                    DoSpellingCheck(ref noMsgBox);
+                    break;
+                case BrowseInCode:
+                    if (results.Count > 0 && SelectInCode != null)
+                        SelectInCode(results[0].Line);
+                    break;
+                case Clear:
+                    foreach (TextDocument document in results.Select(r => r.Document).Distinct().ToList())
+                        markerServer.ClearMarkers(document);
+                    results.Clear();
+                    break;
+            }
+        }
+
+        /// <summary>Checks the active document; its earlier results are replaced.</summary>
+        public void DoSpellingCheck(ref bool NoMsgBox)
+        {
+            results.Clear();
+            TextDocument document = ActiveTextDocument();
+            if (document == null)
+                return;
+            string[] lines = document.StartPoint.CreateEditPoint().GetText(document.EndPoint).Split('\n');
+            for (int line = 0; line < lines.Length; line++)
+            {
+                foreach (KeyValuePair<int, string> word in WordsToCheck(lines[line].TrimEnd('\r')))
+                {
+                    if (!dictionary.Contains(word.Value))
+                        results.Add(new Misspelling { Document = document, Line = line + 1, Column = word.Key + 1, Word = word.Value });
+                }
+            }
+        }
+
+        /// <summary>The words (by their 0-based column) of a line's string literals and of its comment, which
+        /// starts at // or ' outside a string. Words with a capital after the first letter are names, not
+        /// words, and are left alone.</summary>
+        private static IEnumerable<KeyValuePair<int, string>> WordsToCheck(string text)
+        {
+            bool inString = false, inComment = false;
+            int start = -1;
+            for (int i = 0; i <= text.Length; i++)
+            {
+                char c = i < text.Length ? text[i] : ' ';
+                if (char.IsLetter(c))
+                {
+                    if (start < 0)
+                        start = i;
+                    continue;
+                }
+                if (start >= 0 && (inString || inComment))
+                {
+                    string word = text.Substring(start, i - start);
+                    if (!word.Skip(1).Any(char.IsUpper))
+                        yield return new KeyValuePair<int, string>(start, word);
+                }
+                start = -1;
+                if (inComment)
+                    continue;
+                if (c == '"')
+                    inString = !inString;
+                else if (!inString && (c == '\'' || (c == '/' && i + 1 < text.Length && text[i + 1] == '/')))
+                    inComment = true;
+            }
+        }
+
+        private TextDocument ActiveTextDocument()
+        {
+            Document document = dte.ActiveDocument;
+            return document == null ? null : (TextDocument)document.Object("TextDocument");
+        }
+
+        public void ResetHighlightSettings(ref bool bMarkersSpellChecker)
+        {
+            highlight = bMarkersSpellChecker;
+            TextDocument document = ActiveTextDocument();
+            if (document == null)
+                return;
+            if (highlight)
+                MarkAllInTextDocument(ref document);
+            else
+                ClearMarkers(ref document);
+        }
+
+        public void ClearMarkers(ref TextDocument tdX)
+        {
+            markerServer.ClearMarkers(tdX);
+        }
+
+        public void MarkAllInActiveTextDocument()
+        {
+            TextDocument document = ActiveTextDocument();
+            if (document != null)
+                MarkAllInTextDocument(ref document);
+        }
+
+        public void MarkAllInTextDocument(ref TextDocument tdX)
+        {
+            if (!highlight)
+                return;
+            string path = tdX.Parent.FullName;
+            foreach (Misspelling result in results.Where(r => r.Document.Parent.FullName == path))
+                markerServer.Mark(tdX, result.Line, result.Column, result.Line, result.Column + result.Word.Length);
+        }
+
+        public void Show()
+        {
+        }
+
+        public void Shutdown()
+        {
+            results.Clear();
+        }
+
+        public Window WindowObject()
+        {
+            return null;
+        }
+
+        public void UpdateVisuals()
+        {
+        }
+    }
+}
