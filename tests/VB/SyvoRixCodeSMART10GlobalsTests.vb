@@ -182,7 +182,7 @@ Public Class SyvoRixCodeSMART10GlobalsTests
     <Fact>
     Public Sub PersonalDatabaseIsMadeFromItsTemplateAndOpensThroughDao()
         ' The templates ship beside the add-in (the Globals part copies them to its output).
-        Dim sTemplates As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim sTemplates As String = Path.GetDirectoryName(GetType(Utils).Assembly.Location)
         Dim sDest As String = Path.Combine(Path.GetTempPath(), "cs10db_" & Guid.NewGuid().ToString("N"))
 
         Assert.False(Utils.CreateDatabaseFromDtd(False, "", sDest))
