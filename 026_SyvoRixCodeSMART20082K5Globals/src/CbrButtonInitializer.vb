@@ -832,13 +832,13 @@ Public Partial Class CbrButtonInitializer
   ''' </summary>
   Private Shared Sub CreateFakeToolbar(ByVal dteMain As EnvDTE.DTE, ByVal addInMain As EnvDTE.AddIn)
     Try
-      oFakeToolbar = CType(dteMain.CommandBars, VsCommandBars.CommandBars).Item("Fake - by CodeSMART")
+      oFakeToolbar = CType(dteMain.CommandBars, VsCommandBars.CommandBars).Item("Face copier - by CodeSMART")
       DestroyFakeToolbar()
     Catch ex As Exception
       oFakeToolbar = Nothing
     End Try
     Try
-      oFakeToolbar = CType(dteMain.CommandBars, VsCommandBars.CommandBars).Add("Fake - by CodeSMART", VsCommandBars.MsoBarPosition.msoBarTop)
+      oFakeToolbar = CType(dteMain.CommandBars, VsCommandBars.CommandBars).Add("Face copier - by CodeSMART", VsCommandBars.MsoBarPosition.msoBarTop)
       oFakeToolbar.Visible = False
       oFakeToolbar.Protection = VsCommandBars.MsoBarProtection.msoBarNoCustomize Or VsCommandBars.MsoBarProtection.msoBarNoChangeVisible
     Catch ex As Exception

@@ -156,7 +156,7 @@ Public Class FormRestore
                     ' If this fails, the count stays 0 and the single-monitor path is used.
                     ' With more than one monitor, nTop becomes 1, so AlwaysCenter defaults to
                     ' true until it is stored.
-                    nMonitorCount = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_Monitors)
+                    nMonitorCount = vObjSysMetrics.GetMetric(ESysMetric.SM_CMONITORS)
                 Catch
                 End Try
 
@@ -165,31 +165,31 @@ Public Class FormRestore
 
                 ' get the left of the virtual screen
                 Try
-                    vScreenLeft = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_VirtualScreenLeft)
+                    vScreenLeft = vObjSysMetrics.GetMetric(ESysMetric.SM_XVIRTUALSCREEN)
                 Catch
                     vScreenLeft = 0
                 End Try
 
                 ' get the top of the virtual screen
                 Try
-                    vScreenTop = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_VirtualScreenTop)
+                    vScreenTop = vObjSysMetrics.GetMetric(ESysMetric.SM_YVIRTUALSCREEN)
                 Catch
                     vScreenTop = 0
                 End Try
 
                 ' get the height of the virtual screen
                 Try
-                    vScreenHeight = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_VirtualScreenHeight)
+                    vScreenHeight = vObjSysMetrics.GetMetric(ESysMetric.SM_CYVIRTUALSCREEN)
                 Catch
                     ' Falls back to the primary screen size; the left and top fall back to 0.
-                    vScreenHeight = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_ScreenHeight)
+                    vScreenHeight = vObjSysMetrics.GetMetric(ESysMetric.SM_CYSCREEN)
                 End Try
 
                 ' get the width of the virtual screen
                 Try
-                    vScreenWidth = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_VirtualScreenWidth)
+                    vScreenWidth = vObjSysMetrics.GetMetric(ESysMetric.SM_CXVIRTUALSCREEN)
                 Catch
-                    vScreenWidth = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_ScreenWidth)
+                    vScreenWidth = vObjSysMetrics.GetMetric(ESysMetric.SM_CXSCREEN)
                 End Try
 
                 ' get our setting from the registry
@@ -308,11 +308,11 @@ Public Class FormRestore
                         Else
 
                             ' get the metrics in the regular method
-                            vOffsetY = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_MaximizedWindowHeight)
+                            vOffsetY = vObjSysMetrics.GetMetric(ESysMetric.SM_CYMAXIMIZED)
                             ' Centers relative to 0,0 on the maximized size, not the virtual
                             ' screen. Example: a width of 1936 and a form width of 800 give X
                             ' = 568.
-                            vOffsetX = vObjSysMetrics.GetMetric(ESysMetric.eSysMetric_MaximizedWindowWidth)
+                            vOffsetX = vObjSysMetrics.GetMetric(ESysMetric.SM_CXMAXIMIZED)
 
                             ' center the form based on the screens metrics
                             rect.X = CInt(((vOffsetX - rect.Width) / 2))

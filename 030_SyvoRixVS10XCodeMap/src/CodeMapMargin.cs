@@ -58,10 +58,8 @@ namespace SyvoRix.VS10X.CodeMap
             _list.MouseDoubleClick += _OnListActivated;
             _list.KeyDown += (s, e) => { if (e.Key == Key.Enter) _OnListActivated(s, e); };
             _refreshTimer = new DispatcherTimer(TimeSpan.FromSeconds(2), DispatcherPriority.ApplicationIdle, (s, e) => { _refreshTimer.Stop(); Refresh(); }, Dispatcher.CurrentDispatcher);
-            _refreshTimer.Stop();
             _textView.TextBuffer.Changed += _OnBufferChanged;
             _textView.Properties["CodeMap877"] = this;
-            Support.RestartTimer(_refreshTimer);
         }
 
         internal static BasicOptionKind? GetOptionKind(string contentType)

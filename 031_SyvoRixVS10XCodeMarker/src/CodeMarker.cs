@@ -53,11 +53,6 @@ namespace SyvoRix.VS10X.CodeMarker
     /// </summary>
     public void HighlightSelection(HighlightColor color)
     {
-      if (color == HighlightColor.None)
-      {
-        UnhighlightSelection();
-        return;
-      }
       foreach (SnapshotSpan span in _textView.Selection.SelectedSpans.Where(s => !s.IsEmpty))
       {
         _RemoveOverlapping(span);

@@ -54,10 +54,8 @@ namespace SyvoRix.VS10X.EditorViewEnhancer
             _textView = textView;
             _optionsService = new DteAdapter(textView.TextBuffer).OptionsService;
             _refreshTimer = new DispatcherTimer(TimeSpan.FromSeconds(2), DispatcherPriority.ApplicationIdle, (s, e) => { _refreshTimer.Stop(); _Refresh(); }, Dispatcher.CurrentDispatcher);
-            _refreshTimer.Stop();
             _textView.TextBuffer.Changed += _OnBufferChanged;
             _textView.Closed += _OnClosed;
-            Support.RestartTimer(_refreshTimer);
         }
 
         private void _OnBufferChanged(object sender, TextContentChangedEventArgs e)

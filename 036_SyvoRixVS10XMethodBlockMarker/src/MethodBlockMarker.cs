@@ -93,11 +93,6 @@ namespace SyvoRix.VS10X.MethodBlockMarker
 
     public void MarkMethod(CodeElement2 ce, HighlightColor color)
     {
-      if (color == HighlightColor.None)
-      {
-        UnmarkMethod(ce);
-        return;
-      }
       SnapshotSpan? span = Support.GetCodeElementBodySpan(ce, _textView);
       if (span == null)
         return;

@@ -33,17 +33,11 @@ namespace ObvaVo
 
     internal sealed partial class __CBrowser_EventProvider
     {
-        ~__CBrowser_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The clean-up that Dispose runs: every sink still advised is unadvised and the
+        /// connection point is released.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {
@@ -112,17 +106,11 @@ namespace ObvaVo
 
     internal sealed partial class __DocBookmarks_EventProvider
     {
-        ~__DocBookmarks_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The clean-up that Dispose runs: every sink still advised is unadvised and the
+        /// connection point is released.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {
@@ -160,17 +148,11 @@ namespace SynoLia
         event __CBrowser_FindMenuPopupAskedEventHandler __CBrowser_Event.FindMenuPopupAsked { add { add_FindMenuPopupAsked(value); } remove { remove_FindMenuPopupAsked(value); } }
         event __CBrowser_SelectInCodeEventHandler __CBrowser_Event.SelectInCode { add { add_SelectInCode(value); } remove { remove_SelectInCode(value); } }
 
-        ~__CBrowser_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The clean-up that Dispose runs: every sink still advised is unadvised and the
+        /// connection point is released.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {
@@ -216,17 +198,11 @@ namespace SynoLia
         event __DocBookmarks_HighlightEventHandler __DocBookmarks_Event.Highlight { add { add_Highlight(value); } remove { remove_Highlight(value); } }
         event __DocBookmarks_ClearAllEventHandler __DocBookmarks_Event.ClearAll { add { add_ClearAll(value); } remove { remove_ClearAll(value); } }
 
-        ~__DocBookmarks_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The clean-up that Dispose runs: every sink still advised is unadvised and the
+        /// connection point is released.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {

@@ -348,7 +348,7 @@ namespace GridEX20
         #region IDisposable Members
         public void Dispose()
         {
-            Cleanup();
+            Finalize();
             // Keeps the finalizer from running for this object once Dispose has done its work.
             GC.SuppressFinalize(this);
         }

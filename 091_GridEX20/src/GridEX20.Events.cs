@@ -238,17 +238,11 @@ namespace GridEX20
         event __GridEX_NotInListEventHandler __GridEX_Event.NotInList { add { add_NotInList(value); } remove { remove_NotInList(value); } }
         event __GridEX_SelectionChangeEventHandler __GridEX_Event.SelectionChange { add { add_SelectionChange(value); } remove { remove_SelectionChange(value); } }
 
-        ~__GridEX_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The clean-up that Dispose runs: every sink still advised is unadvised and the
+        /// connection point is released.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {
@@ -298,17 +292,11 @@ namespace GridEX20
         event __GEXPreview_ZoomChangedEventHandler __GEXPreview_Event.ZoomChanged { add { add_ZoomChanged(value); } remove { remove_ZoomChanged(value); } }
         event __GEXPreview_PageChangedEventHandler __GEXPreview_Event.PageChanged { add { add_PageChanged(value); } remove { remove_PageChanged(value); } }
 
-        ~__GEXPreview_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The clean-up that Dispose runs: every sink still advised is unadvised and the
+        /// connection point is released.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {

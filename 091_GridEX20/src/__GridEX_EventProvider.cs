@@ -3181,7 +3181,7 @@ namespace GridEX20
         /// </summary>
         public void Dispose()
         {
-            Cleanup();
+            Finalize();
             // Stops the collector from finalizing this object a second time.
             GC.SuppressFinalize(this);
         }

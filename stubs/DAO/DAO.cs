@@ -28,9 +28,8 @@ namespace DAO
     }
 
     [ComVisible(true), Guid("5b7a0c2e-3f0d-4d8e-9a51-6a2f3c1d0e02")]
-    public interface Workspaces : IEnumerable
+    public interface Workspaces
     {
-        Workspace this[object Item] { get; }
         void Append(object Object);
     }
 
@@ -77,7 +76,7 @@ namespace DAO
     }
 
     [ComVisible(true), Guid("5b7a0c2e-3f0d-4d8e-9a51-6a2f3c1d0e06")]
-    public interface Fields : IEnumerable
+    public interface Fields
     {
         Field this[object Item] { get; }
         void Append(object Object);
@@ -116,9 +115,8 @@ namespace DAO
     }
 
     [ComVisible(true), Guid("5b7a0c2e-3f0d-4d8e-9a51-6a2f3c1d0e0a")]
-    public interface Indexes : IEnumerable
+    public interface Indexes
     {
-        Index this[object Item] { get; }
         void Append(object Object);
     }
 
@@ -131,14 +129,13 @@ namespace DAO
         bool Clustered { get; set; }
         bool Required { get; set; }
         bool IgnoreNulls { get; set; }
-        object Fields { get; set; }
+        object Fields { get; }
         Field CreateField(object Name = null, object Type = null, object Size = null);
     }
 
     [ComVisible(true), Guid("5b7a0c2e-3f0d-4d8e-9a51-6a2f3c1d0e0c")]
-    public interface IndexFields : IEnumerable
+    public interface IndexFields
     {
-        object this[object Item] { get; }
         void Append(object Object);
     }
 
@@ -150,7 +147,7 @@ namespace DAO
     }
 
     [ComVisible(true), Guid("5b7a0c2e-3f0d-4d8e-9a51-6a2f3c1d0e0e")]
-    public interface Parameters : IEnumerable
+    public interface Parameters
     {
         Parameter this[object Item] { get; }
     }
@@ -162,7 +159,7 @@ namespace DAO
     }
 
     [ComVisible(true), Guid("5b7a0c2e-3f0d-4d8e-9a51-6a2f3c1d0e10")]
-    public interface Properties : IEnumerable
+    public interface Properties
     {
         Property this[object Item] { get; }
         void Append(object Object);

@@ -34,21 +34,7 @@ namespace DAO
     {
         private readonly List<WorkspaceImpl> m_items = new List<WorkspaceImpl>();
 
-        public Workspace this[object Item]
-        {
-            get
-            {
-                if (Item is string s)
-                {
-                    return m_items.Find(w => string.Equals(w.Name, s, StringComparison.OrdinalIgnoreCase)) ?? throw Jet.Error(3265, "Item not found in this collection.");
-                }
-                return m_items[Convert.ToInt32(Item)];
-            }
-        }
-
         public void Append(object Object) { m_items.Add((WorkspaceImpl)Object); }
-
-        public IEnumerator GetEnumerator() { return m_items.GetEnumerator(); }
     }
 
     public class WorkspaceImpl : Workspace
@@ -248,8 +234,6 @@ namespace DAO
                 return Items[Convert.ToInt32(Item)];
             }
         }
-
-        public IEnumerator GetEnumerator() { return Items.GetEnumerator(); }
     }
 
     public class ParameterImpl : Parameter
@@ -296,18 +280,6 @@ namespace DAO
                 catch (SqliteException) { throw Jet.Error(3367, "Cannot append. An object with that name already exists in the collection."); }
             }
             prop.Database = m_db;
-        }
-
-        public IEnumerator GetEnumerator()
-        {
-            var items = new List<Property>();
-            if (m_db.ObjectType(DatabaseImpl.PropertiesTable) == null) return items.GetEnumerator();
-            using (var cmd = m_db.Command("SELECT Name, Value FROM " + DatabaseImpl.PropertiesTable))
-            using (var r = cmd.ExecuteReader())
-            {
-                while (r.Read()) items.Add(new PropertyImpl(m_db, r.GetString(0), r.GetValue(1)));
-            }
-            return items.GetEnumerator();
         }
     }
 

@@ -403,8 +403,6 @@ namespace DAO
             m_table.AddField(field);
             Items.Add(field);
         }
-
-        public IEnumerator GetEnumerator() { return Items.GetEnumerator(); }
     }
 
     public class FieldImpl : Field

@@ -135,23 +135,12 @@ namespace DAO
 
         internal IndexesImpl(TableDefImpl table) { m_table = table; }
 
-        public Index this[object Item]
-        {
-            get
-            {
-                if (Item is string s) return Items.Find(i => string.Equals(i.Name, s, StringComparison.OrdinalIgnoreCase)) ?? throw Jet.Error(3265, "Item not found in this collection.");
-                return Items[Convert.ToInt32(Item)];
-            }
-        }
-
         public void Append(object Object)
         {
             var index = (IndexImpl)Object;
             m_table.AddIndex(index);
             Items.Add(index);
         }
-
-        public IEnumerator GetEnumerator() { return Items.GetEnumerator(); }
     }
 
     public class IndexImpl : Index
@@ -170,7 +159,6 @@ namespace DAO
         public object Fields
         {
             get { return FieldList; }
-            set { throw Jet.Error(3219, "Invalid operation."); }
         }
 
         public Field CreateField(object Name = null, object Type = null, object Size = null)
@@ -183,17 +171,6 @@ namespace DAO
     {
         internal readonly List<FieldImpl> Items = new List<FieldImpl>();
 
-        public object this[object Item]
-        {
-            get
-            {
-                if (Item is string s) return Items.Find(f => string.Equals(f.Name, s, StringComparison.OrdinalIgnoreCase)) ?? throw Jet.Error(3265, "Item not found in this collection.");
-                return Items[Convert.ToInt32(Item)];
-            }
-        }
-
         public void Append(object Object) { Items.Add((FieldImpl)Object); }
-
-        public IEnumerator GetEnumerator() { return Items.GetEnumerator(); }
     }
 }

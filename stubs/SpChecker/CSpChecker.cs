@@ -33,8 +33,6 @@ namespace SpCheckerStandIn
         private bool highlight = true;
         private readonly List<Misspelling> results = new List<Misspelling>();
 
-        public event __CSpChecker_CorrectionEndedEventHandler CorrectionEnded;
-        public event __CSpChecker_SpellActionEventHandler SpellAction;
         public event __CSpChecker_SpellMenuPopupAskedEventHandler SpellMenuPopupAsked;
         public event __CSpChecker_SelectInCodeEventHandler SelectInCode;
 
@@ -74,10 +72,11 @@ namespace SpCheckerStandIn
             TextDocument document = ActiveTextDocument();
             if (document == null)
                 return;
+            bool basic = document.Language == "Basic";
             string[] lines = document.StartPoint.CreateEditPoint().GetText(document.EndPoint).Split('\n');
             for (int line = 0; line < lines.Length; line++)
             {
-                foreach (KeyValuePair<int, string> word in WordsToCheck(lines[line].TrimEnd('\r')))
+                foreach (KeyValuePair<int, string> word in WordsToCheck(lines[line].TrimEnd('\r'), basic))
                 {
                     if (!dictionary.Contains(word.Value))
                         results.Add(new Misspelling { Document = document, Line = line + 1, Column = word.Key + 1, Word = word.Value });
@@ -86,9 +85,9 @@ namespace SpCheckerStandIn
         }
 
         /// <summary>The words (by their 0-based column) of a line's string literals and of its comment, which
-        /// starts at // or ' outside a string. Words with a capital after the first letter are names, not
-        /// words, and are left alone.</summary>
-        private static IEnumerable<KeyValuePair<int, string>> WordsToCheck(string text)
+        /// starts outside a string at // (C#) or at ' (Visual Basic; in C# it opens a character). Words with a
+        /// capital after the first letter are names, not words, and are left alone.</summary>
+        private static IEnumerable<KeyValuePair<int, string>> WordsToCheck(string text, bool basic)
         {
             bool inString = false, inComment = false;
             int start = -1;
@@ -112,7 +111,7 @@ namespace SpCheckerStandIn
                     continue;
                 if (c == '"')
                     inString = !inString;
-                else if (!inString && (c == '\'' || (c == '/' && i + 1 < text.Length && text[i + 1] == '/')))
+                else if (!inString && ((basic && c == '\'') || (c == '/' && i + 1 < text.Length && text[i + 1] == '/')))
                     inComment = true;
             }
         }

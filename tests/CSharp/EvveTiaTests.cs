@@ -6,8 +6,8 @@ using Xunit;
 namespace SyvoRix.Tests
 {
     /// <summary>
-    /// The window events of the window handler (007): a handler added through the event interface
-    /// is advised on the source's connection point and gets that event only, with its arguments.
+    /// The window events of the window handler (007) that the add-ins handle: a handler added through
+    /// the event interface is advised on the source's connection point and gets that event only.
     /// </summary>
     public class EvveTiaTests
     {
@@ -16,42 +16,27 @@ namespace SyvoRix.Tests
         {
             var source = new ConnectionPointSource();
             var events = (EvveTia.__CWindowHandler_Event)ConnectionPointSource.Provider(typeof(EvveTia.CWindowHandlerClass), "EvveTia.__CWindowHandler_EventProvider", source);
-            var moved = new List<int>();
-            int closed = 0;
-            EvveTia.__CWindowHandler_WindowMovedEventHandler onMoved = (w, top, left, width, height) => moved.AddRange(new[] { top, left, width, height });
-            events.WindowMoved += onMoved;
+            int activated = 0, closed = 0;
+            EvveTia.__CWindowHandler_WindowActivatedEventHandler onActivated = (gotFocus, lostFocus) => activated++;
+            events.WindowActivated += onActivated;
             events.WindowClosing += w => closed++;
             Assert.Equal(typeof(EvveTia.__CWindowHandler).GUID, source.Asked);
 
             foreach (EvveTia.__CWindowHandler sink in source.Sinks.Values)
-                sink.WindowMoved(null, 1, 2, 3, 4);
-            Assert.Equal(new[] { 1, 2, 3, 4 }, moved);
+                sink.WindowActivated(null, null);
+            Assert.Equal(1, activated);
             Assert.Equal(0, closed);
 
             // Removing one handler unadvises its sink alone; the other stays connected.
-            events.WindowMoved -= onMoved;
+            events.WindowActivated -= onActivated;
             Assert.Single(source.Sinks);
             foreach (EvveTia.__CWindowHandler sink in source.Sinks.Values)
             {
-                sink.WindowMoved(null, 5, 6, 7, 8);
+                sink.WindowActivated(null, null);
                 sink.WindowClosing(null);
             }
-            Assert.Equal(4, moved.Count);
+            Assert.Equal(1, activated);
             Assert.Equal(1, closed);
-        }
-
-        [Fact]
-        public void DisposeUnadvisesEverySinkStillConnected()
-        {
-            var source = new ConnectionPointSource();
-            var provider = ConnectionPointSource.Provider(typeof(GalbeVex2K3.CWindowHandlerClass), "GalbeVex2K3.__CWindowHandler_EventProvider", source);
-            var events = (GalbeVex2K3.__CWindowHandler_Event)provider;
-            events.WindowActivated += (a, b) => { };
-            events.WindowCreated += w => { };
-            Assert.Equal(2, source.Sinks.Count);
-
-            ((IDisposable)provider).Dispose();
-            Assert.Empty(source.Sinks);
         }
     }
 

@@ -17,7 +17,7 @@ namespace SyvoRix.Tests
             TextPoint end = EditorFake.Of<TextPoint>(new Dictionary<string, Func<object[], object>>());
             EditPoint edit = EditorFake.Of<EditPoint>(new Dictionary<string, Func<object[], object>> { { "GetText", a => text() } });
             TextPoint start = EditorFake.Of<TextPoint>(new Dictionary<string, Func<object[], object>> { { "CreateEditPoint", a => edit } });
-            TextDocument textDocument = EditorFake.Of<TextDocument>(new Dictionary<string, Func<object[], object>> { { "get_StartPoint", a => start }, { "get_EndPoint", a => end } });
+            TextDocument textDocument = EditorFake.Of<TextDocument>(new Dictionary<string, Func<object[], object>> { { "get_StartPoint", a => start }, { "get_EndPoint", a => end }, { "get_Language", a => "CSharp" } });
             Document document = EditorFake.Of<Document>(new Dictionary<string, Func<object[], object>> { { "Object", a => textDocument } });
             return EditorFake.Of<EnvDTE80.DTE2>(new Dictionary<string, Func<object[], object>> { { "get_ActiveDocument", a => document } });
         }
@@ -26,7 +26,8 @@ namespace SyvoRix.Tests
         public void SpellingCheckFindsTheWrongWordAndBrowsesToItsLine()
         {
             ComStandIns.ComStandIns.Register();
-            string text = "int total = 0;\r\n// Returns the total of the tems in the list\r\nstring s = \"Done\";\r\n";
+            // In C# a quote opens a character, not a comment: nothing on the first line is checked.
+            string text = "char c = 'x'; int total = 0;\r\n// Returns the total of the tems in the list\r\nstring s = \"Done\";\r\n";
             var checker = new SpellingChecker(IdeWithActiveDocument(() => text), null, null, null, null);
             int browsed = 0;
             checker.SelectInCode += line => browsed = line;

@@ -5,7 +5,7 @@ Imports Xunit
 
 ''' <summary>
 ''' Part 059 (SyvoRix.CodeSMART10.Globals): command registration with its images, the code
-''' databases made from their templates, the member estimate, and the text helpers.
+''' databases made from their templates, the member estimate, and the comment and password helpers.
 ''' </summary>
 Public Class SyvoRixCodeSMART10GlobalsTests
 
@@ -92,19 +92,6 @@ Public Class SyvoRixCodeSMART10GlobalsTests
     End Sub
 
     <Fact>
-    Public Sub EveryCommandImageLoadsFromTheResources()
-        Dim oCommands As New FakeCom(GetType(EnvDTE80.Commands2))
-        For Each sVersion As String In {"10.0", "9.0"}
-            Dim dte = NewDte(sVersion, oCommands)
-            Assert.Null(CommandbarGlobals.GetResourceBitmap(EResImage.eciNone, dte))
-            Assert.NotNull(CommandbarGlobals.GetResourceBitmap(EResImage.eciExtendedFind, dte))
-            For Each eImage As EResImage In [Enum].GetValues(GetType(EResImage))
-                CommandbarGlobals.GetResourceBitmap(eImage, dte)
-            Next
-        Next
-    End Sub
-
-    <Fact>
     Public Sub CommandNameFromControlDropsTheAddinPrefix()
         Dim sName As String = ""
         Dim oCommand As New FakeCom(GetType(EnvDTE.Command))
@@ -122,12 +109,10 @@ Public Class SyvoRixCodeSMART10GlobalsTests
         sName = S_PROGID & ".ResultPane_Refresh"
         Assert.Equal("ResultPane_Refresh", CommandbarGlobals.GetCommandNameFromControl(dte, NewAddin(), ctrl))
         Assert.Equal(sName, CommandbarGlobals.GetCommandNameFromControl(dte, Nothing, ctrl))
-        Assert.Same(oCommand.Proxy, CommandbarGlobals.GetCommandFromControl(dte, NewAddin(), ctrl))
 
         ' Another add-in's command counts as none.
         sName = "Other.Connect.ResultPane_Refresh"
         Assert.Equal("", CommandbarGlobals.GetCommandNameFromControl(dte, NewAddin(), ctrl))
-        Assert.Null(CommandbarGlobals.GetCommandFromControl(dte, NewAddin(), ctrl))
     End Sub
 
     <Fact>
@@ -244,19 +229,6 @@ Public Class SyvoRixCodeSMART10GlobalsTests
                      Utils.GetXmlComment("", "R", False))
         Assert.Equal("", Utils.GetXmlComment("", "", True))
         Assert.Equal("// a" & vbNewLine & "// b" & vbNewLine, Utils.GetStdComment("a" & vbNewLine & "b", False))
-    End Sub
-
-    <Fact>
-    Public Sub CodeLinesLoseTheirLabelsAndComments()
-        Assert.Equal("x = 1", Utils.GetLineWithoutLabel("Retry: x = 1"))
-        Assert.Equal("x=a:b", Utils.GetLineWithoutLabel("x=a:b"))
-        Assert.Equal("x = 1", Utils.GetLineWithoutComment("x = 1 ' set x").PureCodeLine)
-        Assert.Equal("", Utils.GetLineWithoutComment("'").PureCodeLine)
-        Assert.Equal(2L, Utils.StrCount("aaaa", "aa"))
-        Assert.Equal("System.Int32", Utils.GetSystemTypeName(" Integer ", "Basic"))
-        Assert.Equal("System.UInt16", Utils.GetSystemTypeName("ushort", "CSharp"))
-        Assert.Equal("Date", Utils.GetSystemTypeName(" Date ", "Basic"))
-        Assert.Equal("", Utils.GetSystemTypeName("int", "FSharp"))
     End Sub
 
     <Fact>

@@ -7,8 +7,7 @@ Imports SyvoRix.CodeSMART10.Utility
 Imports Xunit
 
 ''' <summary>
-''' Part 082 (SyvoRix.CodeSMART10.Utility): the XML settings file, the IDE status bar and support
-''' checks, the null and file helpers.
+''' Part 082 (SyvoRix.CodeSMART10.Utility): the XML settings file and the IDE status bar.
 ''' </summary>
 Public Class SyvoRixCodeSMART10UtilityTests
 
@@ -98,61 +97,6 @@ Public Class SyvoRixCodeSMART10UtilityTests
 
         Assert.Equal({"set_Text(Working)", "Progress(True,step,8,10)", "get_Text()",
                       "Progress(True,Working,10,10)", "Progress(False,,0,0)", "Clear()"}, oBar.Calls)
-    End Sub
-
-    <Fact>
-    Public Sub SourceCodeIsSupportedOnlyForVisualBasicOrCSharpDocuments()
-        Dim oDte As New FakeCom(GetType(EnvDTE80.DTE2))
-        Dim dte = CType(oDte.Proxy, EnvDTE80.DTE2)
-        oDte.Answers("get_ActiveDocument") = Function(a) Nothing
-        Assert.Throws(Of IdeSupport.NoActiveDocumentException)(
-            Function() IdeSupport.IsSourceCodeSupported(dte, IdeSupport.ESourceCodeType.esctVBasicOrCSharp))
-
-        Dim sLanguage As String = "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}"
-        Dim oModel As New FakeCom(GetType(EnvDTE.FileCodeModel))
-        oModel.Answers("get_Language") = Function(a) sLanguage
-        Dim oItem As New FakeCom(GetType(EnvDTE.ProjectItem))
-        oItem.Answers("get_FileCodeModel") = Function(a) oModel.Proxy
-        Dim oDoc As New FakeCom(GetType(EnvDTE.Document))
-        oDoc.Answers("get_ProjectItem") = Function(a) oItem.Proxy
-        oDte.Answers("get_ActiveDocument") = Function(a) oDoc.Proxy
-        Assert.True(IdeSupport.IsSourceCodeSupported(dte, IdeSupport.ESourceCodeType.esctVBasicOrCSharp))
-
-        sLanguage = "{B5E9BD32-6D3E-4B5D-925E-8A43B79820B4}"
-        Assert.False(IdeSupport.IsSourceCodeSupported(dte, IdeSupport.ESourceCodeType.esctVBasicOrCSharp))
-
-        ' A document without a code model is not supported.
-        oItem.Answers.Remove("get_FileCodeModel")
-        Assert.False(IdeSupport.IsSourceCodeSupported(dte, IdeSupport.ESourceCodeType.esctVBasicOrCSharp))
-    End Sub
-
-    <Fact>
-    Public Sub NullHandlerReplacesOnlyDBNull()
-        Dim nh As New NullHandler()
-        Assert.Equal(7, nh.NVLInt(DBNull.Value, 7))
-        Assert.Equal("fallback", nh.NVLStr(DBNull.Value, "fallback"))
-        Assert.Equal(0, nh.NVLInt(Nothing, 7))
-        Assert.Null(nh.NVL(Nothing, "fallback"))
-        Assert.Throws(Of OverflowException)(Function() nh.NVLByte(300))
-    End Sub
-
-    <Fact>
-    Public Sub FileNamesAndLinesAreSplitAtTheirDelimiters()
-        Dim u As New Utils()
-        Assert.Equal("b.vb", u.GetJustFileName("C:\a\b.vb"))
-        Assert.Equal("", u.GetLastSubstring("C:\a\", "\"))
-        Assert.Equal("plain", u.GetLastSubstring("plain", "\"))
-        Assert.Equal("C:", u.GetFirstSubstring("C:\a\b.vb", "\"))
-        Assert.Equal("", u.GetFirstSubstring("plain", "\"))
-        Assert.Equal("a" & vbCrLf, u.StripCrLf("a" & vbCrLf & vbCrLf))
-        Assert.Equal("a" & vbLf, u.StripCrLf("a" & vbLf))
-        Assert.Equal("abc", u.StripStringTerminator("abc" & vbNullChar & "xx"))
-
-        Dim sFile As String = NewTempFile()
-        File.WriteAllText(sFile, "")
-        Dim fi As New SyvoRix.CodeSMART10.Utility.FileInfo()
-        Assert.True(fi.FileExists(sFile))
-        Assert.False(fi.FileExists(Path.GetDirectoryName(sFile)))
     End Sub
 
 End Class

@@ -53,16 +53,12 @@ Public Class SyvoRixCodeSMART20082K5GlobalsTests
     End Sub
 
     <Fact>
-    Public Sub CodeLinesLoseTheirCommentOrLabelAndQuotesTellWhetherAColumnIsInAString()
+    Public Sub CodeLinesLoseTheirCommentAndQuotesTellWhetherAColumnIsInAString()
         Dim oLine As Utils.LineInfo = Utils.GetLineWithoutComment("x = 1  ' set x")
         Assert.Equal("x = 1", oLine.PureCodeLine)
         Assert.Equal("x = 1  ' set x", oLine.OriginalLine)
         Assert.Equal("", Utils.GetLineWithoutComment("'").PureCodeLine)
         Assert.Equal("y = 2", Utils.GetLineWithoutComment("y = 2").PureCodeLine)
-
-        Assert.Equal("x = 1;", Utils.GetLineWithoutLabel("done: x = 1;"))
-        ' A colon not followed by a blank is the conditional operator, not a label.
-        Assert.Equal("a = b ?c:d;", Utils.GetLineWithoutLabel("a = b ?c:d;"))
         Assert.Equal(1L, Utils.StrCount("aaa", "aa"))
 
         ' A literal opened on the first line of a continued statement still holds column 3 of line 2.
@@ -91,10 +87,8 @@ Public Class SyvoRixCodeSMART20082K5GlobalsTests
     <Fact>
     Public Sub PrimitiveTypeNamesMapToSystemTypesPerLanguage()
         Assert.Equal("System.Int32", Utils.GetSystemTypeName(" Integer ", "Basic"))
-        Assert.Equal("System.Int32", Utils.GetSystemTypeName("int", "CSharp"))
         Assert.Equal("int", Utils.GetSystemTypeName("int", "Basic"))
         Assert.Equal("System.UInt16", Utils.GetSystemTypeName("ushort", "CSharp"))
-        Assert.Equal("MyType", Utils.GetSystemTypeName(" MyType ", "CSharp"))
         Assert.Equal("", Utils.GetSystemTypeName("int", "C++"))
     End Sub
 

@@ -67,48 +67,18 @@ namespace LordaRex
     public delegate void __DocCodeAnalyzer_ClearAllEventHandler();
 
     /// <summary>
-    /// The managed events of the source interfaces; the runtime hands each subscription to the
-    /// event provider named here.
+    /// The event interfaces that the event providers name. No caller subscribes, so they declare no
+    /// events.
     /// </summary>
     [ComEventInterface(typeof(__CCodeAnalyzer), typeof(__CCodeAnalyzer_EventProvider))]
     [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
     public interface __CCodeAnalyzer_Event
     {
-        event __CCodeAnalyzer_MenuPopupAskedEventHandler MenuPopupAsked;
-        event __CCodeAnalyzer_OperationAskedEventHandler OperationAsked;
-        event __CCodeAnalyzer_BrowseInCodeAskedEventHandler BrowseInCodeAsked;
     }
 
     [ComEventInterface(typeof(__DocCodeAnalyzer), typeof(__DocCodeAnalyzer_EventProvider))]
     [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
     public interface __DocCodeAnalyzer_Event
     {
-        event __DocCodeAnalyzer_FindMenuPopupAskedEventHandler FindMenuPopupAsked;
-        event __DocCodeAnalyzer_FindSelectInCodeEventHandler FindSelectInCode;
-        event __DocCodeAnalyzer_NewFindCAEventHandler NewFindCA;
-        event __DocCodeAnalyzer_RefreshEventHandler Refresh;
-        event __DocCodeAnalyzer_CollapseAllEventHandler CollapseAll;
-        event __DocCodeAnalyzer_ExpandAllEventHandler ExpandAll;
-        event __DocCodeAnalyzer_HighlightEventHandler Highlight;
-        event __DocCodeAnalyzer_ClearAllEventHandler ClearAll;
-    }
-
-    internal sealed partial class __CCodeAnalyzer_EventProvider
-    {
-        event __CCodeAnalyzer_MenuPopupAskedEventHandler __CCodeAnalyzer_Event.MenuPopupAsked { add { add_MenuPopupAsked(value); } remove { remove_MenuPopupAsked(value); } }
-        event __CCodeAnalyzer_OperationAskedEventHandler __CCodeAnalyzer_Event.OperationAsked { add { add_OperationAsked(value); } remove { remove_OperationAsked(value); } }
-        event __CCodeAnalyzer_BrowseInCodeAskedEventHandler __CCodeAnalyzer_Event.BrowseInCodeAsked { add { add_BrowseInCodeAsked(value); } remove { remove_BrowseInCodeAsked(value); } }
-    }
-
-    internal sealed partial class __DocCodeAnalyzer_EventProvider
-    {
-        event __DocCodeAnalyzer_FindMenuPopupAskedEventHandler __DocCodeAnalyzer_Event.FindMenuPopupAsked { add { add_FindMenuPopupAsked(value); } remove { remove_FindMenuPopupAsked(value); } }
-        event __DocCodeAnalyzer_FindSelectInCodeEventHandler __DocCodeAnalyzer_Event.FindSelectInCode { add { add_FindSelectInCode(value); } remove { remove_FindSelectInCode(value); } }
-        event __DocCodeAnalyzer_NewFindCAEventHandler __DocCodeAnalyzer_Event.NewFindCA { add { add_NewFindCA(value); } remove { remove_NewFindCA(value); } }
-        event __DocCodeAnalyzer_RefreshEventHandler __DocCodeAnalyzer_Event.Refresh { add { add_Refresh(value); } remove { remove_Refresh(value); } }
-        event __DocCodeAnalyzer_CollapseAllEventHandler __DocCodeAnalyzer_Event.CollapseAll { add { add_CollapseAll(value); } remove { remove_CollapseAll(value); } }
-        event __DocCodeAnalyzer_ExpandAllEventHandler __DocCodeAnalyzer_Event.ExpandAll { add { add_ExpandAll(value); } remove { remove_ExpandAll(value); } }
-        event __DocCodeAnalyzer_HighlightEventHandler __DocCodeAnalyzer_Event.Highlight { add { add_Highlight(value); } remove { remove_Highlight(value); } }
-        event __DocCodeAnalyzer_ClearAllEventHandler __DocCodeAnalyzer_Event.ClearAll { add { add_ClearAll(value); } remove { remove_ClearAll(value); } }
     }
 }

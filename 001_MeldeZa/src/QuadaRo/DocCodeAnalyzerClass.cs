@@ -10,7 +10,7 @@ namespace QuadaRo
     /// ComSourceInterfaces.
     /// </summary>
     [ComImport, Guid("E9F9E9E2-4223-47BD-85D7-E36C971AA9BF"), ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("QuadaRo.__DocCodeAnalyzer\0\0")]
-    public partial class DocCodeAnalyzerClass : _DocCodeAnalyzer, DocCodeAnalyzer, __DocCodeAnalyzer_Event
+    public class DocCodeAnalyzerClass : _DocCodeAnalyzer, DocCodeAnalyzer, __DocCodeAnalyzer_Event
     {
         /// <summary>
         /// DispIds must match the type library exactly, since late-bound callers dispatch by number

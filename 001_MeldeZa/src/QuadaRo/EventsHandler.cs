@@ -10,7 +10,7 @@ namespace QuadaRo
     /// Implements the analyzer's event interface as explicit add_/remove_ methods. All events share
     /// one connection point, and each subscription gets its own sink helper.
     /// </summary>
-    internal sealed partial class __CCodeAnalyzer_EventProvider : __CCodeAnalyzer_Event, IDisposable
+    internal sealed class __CCodeAnalyzer_EventProvider : __CCodeAnalyzer_Event, IDisposable
     {
         /// <summary>
         /// Held weakly so that the provider does not keep the source object alive. Init reads
@@ -265,7 +265,7 @@ namespace QuadaRo
     /// Same scheme as the analyzer provider, but for the document events. All of its events share
     /// one connection point and one helper list.
     /// </summary>
-    internal sealed partial class __DocCodeAnalyzer_EventProvider : __DocCodeAnalyzer_Event, IDisposable
+    internal sealed class __DocCodeAnalyzer_EventProvider : __DocCodeAnalyzer_Event, IDisposable
     {
         /// <summary>
         /// Weak for the same reason as in the analyzer provider: subscribing does not keep the

@@ -109,7 +109,7 @@ namespace EvriVel{
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfacesAttribute("EvriVel.__DocDesignerAnalyzer\0\0")]
     [System.Runtime.InteropServices.ComImportAttribute()]
-    public partial class DocDesignerAnalyzerClass : _DocDesignerAnalyzer, DocDesignerAnalyzer, __DocDesignerAnalyzer_Event {
+    public class DocDesignerAnalyzerClass : _DocDesignerAnalyzer, DocDesignerAnalyzer, __DocDesignerAnalyzer_Event {
         
         /// <summary>
         /// Every member repeats the DispId of the matching interface member. The two lists have to

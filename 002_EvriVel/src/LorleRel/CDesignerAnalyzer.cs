@@ -73,23 +73,12 @@ namespace LorleRel
     [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
     public interface __CDesignerAnalyzer_Event
     {
-        event __CDesignerAnalyzer_MenuPopupAskedEventHandler MenuPopupAsked;
-        event __CDesignerAnalyzer_OperationAskedEventHandler OperationAsked;
-        event __CDesignerAnalyzer_BrowseInCodeAskedEventHandler BrowseInCodeAsked;
-        event __CDesignerAnalyzer_BrowseInCodeDiffSizeEventHandler BrowseInCodeDiffSize;
     }
 
     [ComEventInterface(typeof(__DocDesignerAnalyzer), typeof(__DocDesignerAnalyzer_EventProvider))]
     [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
     public interface __DocDesignerAnalyzer_Event
     {
-        event __DocDesignerAnalyzer_FindMenuPopupAskedEventHandler FindMenuPopupAsked;
-        event __DocDesignerAnalyzer_FindSelectInCodeEventHandler FindSelectInCode;
-        event __DocDesignerAnalyzer_NewFindDAEventHandler NewFindDA;
-        event __DocDesignerAnalyzer_RefreshEventHandler Refresh;
-        event __DocDesignerAnalyzer_CollapseAllEventHandler CollapseAll;
-        event __DocDesignerAnalyzer_ExpandAllEventHandler ExpandAll;
-        event __DocDesignerAnalyzer_ClearAllEventHandler ClearAll;
     }
 
     /// <summary>
@@ -201,24 +190,10 @@ namespace LorleRel
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x6003000A)]
         public virtual extern void ProblemFound([In, MarshalAs(UnmanagedType.BStr)] string ProjectName, [In, MarshalAs(UnmanagedType.BStr)] string ProjectItemName, [In, MarshalAs(UnmanagedType.BStr)] string ProjectItemPath, [In, MarshalAs(UnmanagedType.BStr)] string Category, [In, MarshalAs(UnmanagedType.BStr)] string Text, [In, MarshalAs(UnmanagedType.BStr)] string Severity, [In, MarshalAs(UnmanagedType.BStr)] string ControlName);
-
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CDesignerAnalyzer_MenuPopupAskedEventHandler MenuPopupAsked;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CDesignerAnalyzer_OperationAskedEventHandler OperationAsked;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CDesignerAnalyzer_BrowseInCodeAskedEventHandler BrowseInCodeAsked;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CDesignerAnalyzer_BrowseInCodeDiffSizeEventHandler BrowseInCodeDiffSize;
     }
 
     internal sealed partial class __CDesignerAnalyzer_EventProvider
     {
-        event __CDesignerAnalyzer_MenuPopupAskedEventHandler __CDesignerAnalyzer_Event.MenuPopupAsked { add { add_MenuPopupAsked(value); } remove { remove_MenuPopupAsked(value); } }
-        event __CDesignerAnalyzer_OperationAskedEventHandler __CDesignerAnalyzer_Event.OperationAsked { add { add_OperationAsked(value); } remove { remove_OperationAsked(value); } }
-        event __CDesignerAnalyzer_BrowseInCodeAskedEventHandler __CDesignerAnalyzer_Event.BrowseInCodeAsked { add { add_BrowseInCodeAsked(value); } remove { remove_BrowseInCodeAsked(value); } }
-        event __CDesignerAnalyzer_BrowseInCodeDiffSizeEventHandler __CDesignerAnalyzer_Event.BrowseInCodeDiffSize { add { add_BrowseInCodeDiffSize(value); } remove { remove_BrowseInCodeDiffSize(value); } }
-
         /// <summary>
         /// Unadvises every sink still connected and lets the connection point go, as removing the
         /// last handler does; Dispose calls it.
@@ -239,14 +214,6 @@ namespace LorleRel
 
     internal sealed partial class __DocDesignerAnalyzer_EventProvider
     {
-        event __DocDesignerAnalyzer_FindMenuPopupAskedEventHandler __DocDesignerAnalyzer_Event.FindMenuPopupAsked { add { add_FindMenuPopupAsked(value); } remove { remove_FindMenuPopupAsked(value); } }
-        event __DocDesignerAnalyzer_FindSelectInCodeEventHandler __DocDesignerAnalyzer_Event.FindSelectInCode { add { add_FindSelectInCode(value); } remove { remove_FindSelectInCode(value); } }
-        event __DocDesignerAnalyzer_NewFindDAEventHandler __DocDesignerAnalyzer_Event.NewFindDA { add { add_NewFindDA(value); } remove { remove_NewFindDA(value); } }
-        event __DocDesignerAnalyzer_RefreshEventHandler __DocDesignerAnalyzer_Event.Refresh { add { add_Refresh(value); } remove { remove_Refresh(value); } }
-        event __DocDesignerAnalyzer_CollapseAllEventHandler __DocDesignerAnalyzer_Event.CollapseAll { add { add_CollapseAll(value); } remove { remove_CollapseAll(value); } }
-        event __DocDesignerAnalyzer_ExpandAllEventHandler __DocDesignerAnalyzer_Event.ExpandAll { add { add_ExpandAll(value); } remove { remove_ExpandAll(value); } }
-        event __DocDesignerAnalyzer_ClearAllEventHandler __DocDesignerAnalyzer_Event.ClearAll { add { add_ClearAll(value); } remove { remove_ClearAll(value); } }
-
         /// <summary>
         /// Unadvises every sink still connected and lets the connection point go, as removing the
         /// last handler does; Dispose calls it.

@@ -77,17 +77,11 @@ namespace AldeMex
         event __DocExtFind_FindTextEventHandler __DocExtFind_Event.FindText { add { add_FindText(value); } remove { remove_FindText(value); } }
         event __DocExtFind_HighlightEventHandler __DocExtFind_Event.Highlight { add { add_Highlight(value); } remove { remove_Highlight(value); } }
 
-        ~__DocExtFind_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The cleanup that Dispose calls: unadvises every sink still connected and releases the
+        /// connection point.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {

@@ -746,7 +746,7 @@ namespace AldeMex
        /// </summary>
        public void Dispose()
        {
-           Cleanup();
+           Finalize();
            GC.SuppressFinalize(this);
        }
 	}

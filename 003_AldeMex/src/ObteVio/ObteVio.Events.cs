@@ -130,17 +130,11 @@ namespace ObteVio
         event __CExtFind_SelectInCodeEventHandler __CExtFind_Event.SelectInCode { add { add_SelectInCode(value); } remove { remove_SelectInCode(value); } }
         event __CExtFind_OperationCompletedEventHandler __CExtFind_Event.OperationCompleted { add { add_OperationCompleted(value); } remove { remove_OperationCompleted(value); } }
 
-        ~__CExtFind_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The cleanup that Dispose calls: unadvises every sink still connected and releases the
+        /// connection point.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {

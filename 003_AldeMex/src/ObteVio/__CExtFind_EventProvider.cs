@@ -216,7 +216,7 @@ namespace ObteVio
 		{
 			// Runs the finalization cleanup now, then suppresses the finalizer so it does not run
 			// again.
-			Cleanup();
+			Finalize();
 			GC.SuppressFinalize(this);
 		}
 	}

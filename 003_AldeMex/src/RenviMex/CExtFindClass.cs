@@ -79,7 +79,7 @@ namespace RenviMex
   [ClassInterface(ClassInterfaceType.None)]
   [Guid("FCDA1241-2392-4619-857E-EC1D8BCDD257")]
   [ComImport]
-  public partial class DocExtFindClass : _DocExtFind, DocExtFind, __DocExtFind_Event
+  public class DocExtFindClass : _DocExtFind, DocExtFind, __DocExtFind_Event
   {
 
     [DispId(1610809386)]

@@ -1,5 +1,5 @@
-// The coclass interfaces and the managed events of __CExtFind and __DocExtFind, which CExtFindClass
-// and DocExtFindClass implement; these files hold no event provider for them.
+// The coclass interfaces, the managed events of __CExtFind, which CExtFindClass implements (these
+// files hold no event provider for them), and the event interface that DocExtFindClass names.
 namespace RenviMex
 {
     using System.Runtime.CompilerServices;
@@ -21,41 +21,16 @@ namespace RenviMex
     }
 
     /// <summary>
-    /// The managed events of the source interface __DocExtFind.
+    /// The event interface of __DocExtFind that DocExtFindClass names; no file subscribes to its
+    /// events, so it declares none.
     /// </summary>
     [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
     public interface __DocExtFind_Event
     {
-        event __DocExtFind_FindMenuPopupAskedEventHandler FindMenuPopupAsked;
-        event __DocExtFind_FindNewAskedEventHandler FindNewAsked;
-        event __DocExtFind_FindSelectInCodeEventHandler FindSelectInCode;
-        event __DocExtFind_NewFindEventHandler NewFind;
-        event __DocExtFind_RefreshEventHandler Refresh;
-        event __DocExtFind_CollapseAllEventHandler CollapseAll;
-        event __DocExtFind_ExpandAllEventHandler ExpandAll;
-        event __DocExtFind_ClearAllEventHandler ClearAll;
-        event __DocExtFind_HistorySearchEventHandler HistorySearch;
-        event __DocExtFind_HistoryReplaceEventHandler HistoryReplace;
-        event __DocExtFind_FindTextEventHandler FindText;
     }
 
     public partial class CExtFindClass
     {
         [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __CExtFind_FindMenuPopupAskedEventHandler FindMenuPopupAsked;
-    }
-
-    public partial class DocExtFindClass
-    {
-        [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __DocExtFind_FindMenuPopupAskedEventHandler FindMenuPopupAsked;
-        [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __DocExtFind_FindNewAskedEventHandler FindNewAsked;
-        [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __DocExtFind_FindSelectInCodeEventHandler FindSelectInCode;
-        [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __DocExtFind_NewFindEventHandler NewFind;
-        [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __DocExtFind_RefreshEventHandler Refresh;
-        [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __DocExtFind_CollapseAllEventHandler CollapseAll;
-        [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __DocExtFind_ExpandAllEventHandler ExpandAll;
-        [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __DocExtFind_ClearAllEventHandler ClearAll;
-        [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __DocExtFind_HistorySearchEventHandler HistorySearch;
-        [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __DocExtFind_HistoryReplaceEventHandler HistoryReplace;
-        [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __DocExtFind_FindTextEventHandler FindText;
     }
 }

@@ -58,17 +58,11 @@ namespace BrisaRa
         event __CBrowser_FindMenuPopupAskedEventHandler __CBrowser_Event.FindMenuPopupAsked { add { add_FindMenuPopupAsked(value); } remove { remove_FindMenuPopupAsked(value); } }
         event __CBrowser_SelectInCodeEventHandler __CBrowser_Event.SelectInCode { add { add_SelectInCode(value); } remove { remove_SelectInCode(value); } }
 
-        ~__CBrowser_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The cleanup that Dispose calls: unadvises every sink still connected and releases the
+        /// connection point.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {
@@ -135,17 +129,11 @@ namespace BrisaRa
         event __CCommentsChecker_FindMenuPopupAskedEventHandler __CCommentsChecker_Event.FindMenuPopupAsked { add { add_FindMenuPopupAsked(value); } remove { remove_FindMenuPopupAsked(value); } }
         event __CCommentsChecker_SelectInCodeEventHandler __CCommentsChecker_Event.SelectInCode { add { add_SelectInCode(value); } remove { remove_SelectInCode(value); } }
 
-        ~__CCommentsChecker_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The cleanup that Dispose calls: unadvises every sink still connected and releases the
+        /// connection point.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {

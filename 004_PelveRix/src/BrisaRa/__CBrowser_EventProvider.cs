@@ -163,7 +163,7 @@ namespace BrisaRa {
         }
         
         public void Dispose() {
-            Cleanup();
+            Finalize();
             global::System.GC.SuppressFinalize(this);
         }
     }

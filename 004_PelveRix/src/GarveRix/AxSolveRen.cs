@@ -128,7 +128,7 @@ namespace GarveRix {
          // IDisposable.Dispose()
          // Basically redirects to Object.Finalize()
          public void Dispose ( ) {
-            Cleanup();
+            Finalize();
             System.GC.SuppressFinalize ( this );
          }
 
@@ -231,7 +231,7 @@ namespace GarveRix {
          // IDisposable.Dispose()
          // Basically redirects to Object.Finalize()
          public void Dispose ( ) {
-            Cleanup();
+            Finalize();
             System.GC.SuppressFinalize ( this );
          }
 
@@ -327,7 +327,7 @@ namespace GarveRix {
          // IDisposable.Dispose()
          // Basically redirects to Object.Finalize()
          public void Dispose ( ) {
-            Cleanup();
+            Finalize();
             System.GC.SuppressFinalize ( this );
          }
 
@@ -757,7 +757,7 @@ namespace GarveRix {
          // IDisposable.Dispose()
          // Basically redirects to Object.Finalize()
          public void Dispose ( ) {
-            Cleanup();
+            Finalize();
             System.GC.SuppressFinalize ( this );
          }
 

@@ -43,8 +43,11 @@ namespace GarveRix
         /// The getter and setter share DispId 0x68030002 because they form one COM property
         /// (propget/propput). They must keep the same ID.
         /// </summary>
-        [DispId(0x68030002)]
-        public virtual extern CodeElement LastCodeElement { [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002)] [return: MarshalAs(UnmanagedType.Interface)] get; [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002)] [param: MarshalAs(UnmanagedType.Interface)] set; }
+        [SpecialName, MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002)]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        public virtual extern CodeElement get_LastCodeElement();
+        [SpecialName, MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002)]
+        public virtual extern void set_LastCodeElement([In, Out, MarshalAs(UnmanagedType.Interface)] ref CodeElement p0);
         /// <summary>
         /// LastSearchedScope is the property at 0x68030001. Its value has the same short type as
         /// ASearchedScope in BrowseRefs.
@@ -181,8 +184,11 @@ namespace GarveRix
         Window WindowObject();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030011)]
         void BrowseRefs([In, Out, MarshalAs(UnmanagedType.Interface), Optional, IDispatchConstant] ref CodeElement ACodeElement, [In, Out, Optional, DefaultParameterValue((short) (-1))] ref short ASearchedScope, [In, Out, Optional, MarshalAs(UnmanagedType.BStr), DefaultParameterValue("")] ref string AName, [In, Out, Optional, DefaultParameterValue((int) (-1))] ref int AFindID, [In, Out, Optional, DefaultParameterValue(false)] ref bool bUnattended);
-        [DispId(0x68030002)]
-        CodeElement LastCodeElement { [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002)] [return: MarshalAs(UnmanagedType.Interface)] get; [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002)] [param: MarshalAs(UnmanagedType.Interface)] set; }
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030002), SpecialName]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        CodeElement get_LastCodeElement();
+        [MethodImpl(MethodImplOptions.InternalCall), SpecialName, DispId(0x68030002)]
+        void set_LastCodeElement([In, Out, MarshalAs(UnmanagedType.Interface)] ref CodeElement p0);
         [DispId(0x68030001)]
         short LastSearchedScope { [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030001)] get; [MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030001)] set; }
         [DispId(0x60030019), MethodImpl(MethodImplOptions.InternalCall)]

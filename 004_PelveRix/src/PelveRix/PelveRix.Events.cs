@@ -42,17 +42,11 @@ namespace PelveRix
         event __CBrowser_FindMenuPopupAskedEventHandler __CBrowser_Event.FindMenuPopupAsked { add { add_FindMenuPopupAsked(value); } remove { remove_FindMenuPopupAsked(value); } }
         event __CBrowser_SelectInCodeEventHandler __CBrowser_Event.SelectInCode { add { add_SelectInCode(value); } remove { remove_SelectInCode(value); } }
 
-        ~__CBrowser_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The cleanup that Dispose calls: unadvises every sink still connected and releases the
+        /// connection point.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {
@@ -90,17 +84,11 @@ namespace PelveRix
         event __CCommentsChecker_FindMenuPopupAskedEventHandler __CCommentsChecker_Event.FindMenuPopupAsked { add { add_FindMenuPopupAsked(value); } remove { remove_FindMenuPopupAsked(value); } }
         event __CCommentsChecker_SelectInCodeEventHandler __CCommentsChecker_Event.SelectInCode { add { add_SelectInCode(value); } remove { remove_SelectInCode(value); } }
 
-        ~__CCommentsChecker_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The cleanup that Dispose calls: unadvises every sink still connected and releases the
+        /// connection point.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {
@@ -138,17 +126,11 @@ namespace PelveRix
         event __CRevStr_FindMenuPopupAskedEventHandler __CRevStr_Event.FindMenuPopupAsked { add { add_FindMenuPopupAsked(value); } remove { remove_FindMenuPopupAsked(value); } }
         event __CRevStr_SelectInCodeEventHandler __CRevStr_Event.SelectInCode { add { add_SelectInCode(value); } remove { remove_SelectInCode(value); } }
 
-        ~__CRevStr_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The cleanup that Dispose calls: unadvises every sink still connected and releases the
+        /// connection point.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {
@@ -210,17 +192,11 @@ namespace PelveRix
         event __DocCrossRefs_HighlightEventHandler __DocCrossRefs_Event.Highlight { add { add_Highlight(value); } remove { remove_Highlight(value); } }
         event __DocCrossRefs_ClearAllEventHandler __DocCrossRefs_Event.ClearAll { add { add_ClearAll(value); } remove { remove_ClearAll(value); } }
 
-        ~__DocCrossRefs_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The cleanup that Dispose calls: unadvises every sink still connected and releases the
+        /// connection point.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {

@@ -152,7 +152,7 @@ namespace PelveRix
         public void Dispose()
         {
             // Runs Finalize now, then suppresses it so finalization does not repeat.
-            Cleanup();
+            Finalize();
             System.GC.SuppressFinalize(this);
         }
     }

@@ -154,7 +154,7 @@ namespace PelveRix
         public void Dispose()
         {
             // Invokes Finalize directly, then suppresses the finalizer so it does not run again.
-            Cleanup();
+            Finalize();
             System.GC.SuppressFinalize(this);
         }
     }

@@ -157,7 +157,7 @@ namespace PelveRix
         {
             // Calls Finalize directly, then suppresses the finalizer so it does not run a second
             // time.
-            Cleanup();
+            Finalize();
             System.GC.SuppressFinalize(this);
         }
     }

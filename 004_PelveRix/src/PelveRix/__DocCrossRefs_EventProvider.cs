@@ -30,7 +30,7 @@ namespace PelveRix
         {
            // Cleanup runs through Finalize. Suppressing finalization afterwards keeps the GC from
            // running it a second time.
-           this.Cleanup();
+           this.Finalize();
            System.GC.SuppressFinalize(this);
         }
 

@@ -10,7 +10,7 @@ namespace CalreZo
     /// named in ComSourceInterfaces.
     /// </summary>
     [ComImport, ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("CalreZo.__CSpChecker\0\0"), Guid("217EB5A9-162D-412D-AD6B-C04858DEA067"), TypeLibType(TypeLibTypeFlags.FCanCreate)]
-    public partial class CSpCheckerClass : _CSpChecker, CSpChecker, __CSpChecker_Event
+    public class CSpCheckerClass : _CSpChecker, CSpChecker, __CSpChecker_Event
     {
         /// <summary>
         /// The DispId values must match those on _CSpChecker exactly, because late-bound callers

@@ -1,7 +1,6 @@
 namespace CalreZo
 {
     using GridEX20;
-    using System.Runtime.CompilerServices;
     using System.Runtime.InteropServices;
 
     /// <summary>
@@ -19,83 +18,19 @@ namespace CalreZo
     }
 
     /// <summary>
-    /// The managed events of the source interfaces; the runtime hands each subscription to the
-    /// event provider named here.
+    /// The event interfaces that the coclass interfaces and the event providers name. No caller
+    /// subscribes, so they declare no events.
     /// </summary>
     [ComEventInterface(typeof(__CSpChecker), typeof(__CSpChecker_EventProvider))]
     [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
     public interface __CSpChecker_Event
     {
-        event __CSpChecker_CorrectionEndedEventHandler CorrectionEnded;
-        event __CSpChecker_SpellActionEventHandler SpellAction;
-        event __CSpChecker_SpellMenuPopupAskedEventHandler SpellMenuPopupAsked;
-        event __CSpChecker_SelectInCodeEventHandler SelectInCode;
     }
 
     [ComEventInterface(typeof(__DocSpChecker), typeof(__DocSpChecker_EventProvider))]
     [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
     public interface __DocSpChecker_Event
     {
-        event __DocSpChecker_SpellMenuPopupAskedEventHandler SpellMenuPopupAsked;
-        event __DocSpChecker_SpellNewAskedEventHandler SpellNewAsked;
-        event __DocSpChecker_NewFindSpellEventHandler NewFindSpell;
-        event __DocSpChecker_RefreshEventHandler Refresh;
-        event __DocSpChecker_CollapseAllEventHandler CollapseAll;
-        event __DocSpChecker_ExpandAllEventHandler ExpandAll;
-        event __DocSpChecker_HighlightEventHandler Highlight;
-        event __DocSpChecker_ClearAllEventHandler ClearAll;
-    }
-
-    public partial class CSpCheckerClass
-    {
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CSpChecker_CorrectionEndedEventHandler CorrectionEnded;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CSpChecker_SpellActionEventHandler SpellAction;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CSpChecker_SpellMenuPopupAskedEventHandler SpellMenuPopupAsked;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CSpChecker_SelectInCodeEventHandler SelectInCode;
-    }
-
-    public partial class DocSpCheckerClass
-    {
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __DocSpChecker_SpellMenuPopupAskedEventHandler SpellMenuPopupAsked;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __DocSpChecker_SpellNewAskedEventHandler SpellNewAsked;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __DocSpChecker_NewFindSpellEventHandler NewFindSpell;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __DocSpChecker_RefreshEventHandler Refresh;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __DocSpChecker_CollapseAllEventHandler CollapseAll;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __DocSpChecker_ExpandAllEventHandler ExpandAll;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __DocSpChecker_HighlightEventHandler Highlight;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __DocSpChecker_ClearAllEventHandler ClearAll;
-    }
-
-    internal sealed partial class __CSpChecker_EventProvider
-    {
-        event __CSpChecker_CorrectionEndedEventHandler __CSpChecker_Event.CorrectionEnded { add { add_CorrectionEnded(value); } remove { remove_CorrectionEnded(value); } }
-        event __CSpChecker_SpellActionEventHandler __CSpChecker_Event.SpellAction { add { add_SpellAction(value); } remove { remove_SpellAction(value); } }
-        event __CSpChecker_SpellMenuPopupAskedEventHandler __CSpChecker_Event.SpellMenuPopupAsked { add { add_SpellMenuPopupAsked(value); } remove { remove_SpellMenuPopupAsked(value); } }
-        event __CSpChecker_SelectInCodeEventHandler __CSpChecker_Event.SelectInCode { add { add_SelectInCode(value); } remove { remove_SelectInCode(value); } }
-    }
-
-    internal sealed partial class __DocSpChecker_EventProvider
-    {
-        event __DocSpChecker_SpellMenuPopupAskedEventHandler __DocSpChecker_Event.SpellMenuPopupAsked { add { add_SpellMenuPopupAsked(value); } remove { remove_SpellMenuPopupAsked(value); } }
-        event __DocSpChecker_SpellNewAskedEventHandler __DocSpChecker_Event.SpellNewAsked { add { add_SpellNewAsked(value); } remove { remove_SpellNewAsked(value); } }
-        event __DocSpChecker_NewFindSpellEventHandler __DocSpChecker_Event.NewFindSpell { add { add_NewFindSpell(value); } remove { remove_NewFindSpell(value); } }
-        event __DocSpChecker_RefreshEventHandler __DocSpChecker_Event.Refresh { add { add_Refresh(value); } remove { remove_Refresh(value); } }
-        event __DocSpChecker_CollapseAllEventHandler __DocSpChecker_Event.CollapseAll { add { add_CollapseAll(value); } remove { remove_CollapseAll(value); } }
-        event __DocSpChecker_ExpandAllEventHandler __DocSpChecker_Event.ExpandAll { add { add_ExpandAll(value); } remove { remove_ExpandAll(value); } }
-        event __DocSpChecker_HighlightEventHandler __DocSpChecker_Event.Highlight { add { add_Highlight(value); } remove { remove_Highlight(value); } }
-        event __DocSpChecker_ClearAllEventHandler __DocSpChecker_Event.ClearAll { add { add_ClearAll(value); } remove { remove_ClearAll(value); } }
     }
 
     /// <summary>

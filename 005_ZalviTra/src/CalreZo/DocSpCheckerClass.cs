@@ -9,7 +9,7 @@ namespace CalreZo
     /// its type library attributes.
     /// </summary>
     [ComImport, ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("CalreZo.__DocSpChecker\0\0"), Guid("799BD4C8-9631-4365-8F40-69EDBA8B1E5E")]
-    public partial class DocSpCheckerClass : _DocSpChecker, DocSpChecker, __DocSpChecker_Event
+    public class DocSpCheckerClass : _DocSpChecker, DocSpChecker, __DocSpChecker_Event
     {
         /// <summary>
         /// DispIds in this class must stay identical to those on _DocSpChecker, since dispatch goes

@@ -7,7 +7,7 @@ namespace ZenteNia
     /// DispId must stay as the type library defines it.
     /// </summary>
     [ComImport, ComSourceInterfaces("ZenteNia.__DocSpChecker\0\0"), Guid("3FE07D6E-C63A-45ED-8903-9625984B920C"), ClassInterface(ClassInterfaceType.None)]
-    public partial class DocSpCheckerClass : _DocSpChecker, DocSpChecker, __DocSpChecker_Event
+    public class DocSpCheckerClass : _DocSpChecker, DocSpChecker, __DocSpChecker_Event
     {
         [DispId(0x60010018)]
         public extern virtual void Grid_GroupBy();

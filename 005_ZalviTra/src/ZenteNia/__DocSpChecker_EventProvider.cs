@@ -9,7 +9,7 @@ namespace ZenteNia
   /// Supplies events support to a .NET client application for ActiveX controls that support connection points.
   /// </summary>
   [ClassInterface(ClassInterfaceType.None)]
-  internal sealed partial class __DocSpChecker_EventProvider : __DocSpChecker_Event, System.IDisposable
+  internal sealed class __DocSpChecker_EventProvider : __DocSpChecker_Event, System.IDisposable
   {
     /// <summary>
     /// A weak reference, so the document checker control is not kept alive by this provider. Init

@@ -4,18 +4,14 @@ namespace CyvaTor
     using System.Runtime.CompilerServices;
     using System.Runtime.InteropServices;
 
-    // The parameter parser of this edition's support library, with the members DraraRen._CParamParser
-    // declares for the same library (this edition passes EnvDTE.DTE). The IIDs and CLSID are not in
-    // the files, so the GUIDs are new.
+    // The parameter parser of this edition's support library, with the members its callers use, as
+    // DraraRen._CParamParser declares them for the same library (this edition passes EnvDTE.DTE). The
+    // IIDs and CLSID are not in the files, so the GUIDs are new.
 
     [ComImport, Guid("BF35850C-538F-41EE-A8C1-D2F85948C751")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CParamParser
     {
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
-        void GetActiveMemberNameAndType([In, Out, MarshalAs(UnmanagedType.BStr)] ref string MemberName, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string MemberType);
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
-        void GetActiveMemberInfo([In, Out, MarshalAs(UnmanagedType.BStr)] ref string MemberName, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string MemberType, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ReturnType, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Scope);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030004)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string GetClassName();
@@ -34,9 +30,6 @@ namespace CyvaTor
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030009)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string GetMemberName([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000a)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        string GetMemberType([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000b)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string GetProjectName();
@@ -56,12 +49,6 @@ namespace CyvaTor
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030011)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string ParseInDocument([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument TextDoc, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030016)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        string GetMemberReturnType([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030019)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        string GetMemberScope([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
     }
 
     [ComImport, Guid("BF35850C-538F-41EE-A8C1-D2F85948C751"), CoClass(typeof(CParamParserClass))]
@@ -72,10 +59,6 @@ namespace CyvaTor
     [ComImport, Guid("B6AE8AAB-33E1-461A-8D4F-EB3F6C82E22A"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate)]
     public class CParamParserClass : _CParamParser, CParamParser
     {
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
-        public virtual extern void GetActiveMemberNameAndType([In, Out, MarshalAs(UnmanagedType.BStr)] ref string MemberName, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string MemberType);
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
-        public virtual extern void GetActiveMemberInfo([In, Out, MarshalAs(UnmanagedType.BStr)] ref string MemberName, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string MemberType, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ReturnType, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Scope);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030004)]
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string GetClassName();
@@ -94,9 +77,6 @@ namespace CyvaTor
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030009)]
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string GetMemberName([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000a)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string GetMemberType([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000b)]
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string GetProjectName();
@@ -116,11 +96,5 @@ namespace CyvaTor
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030011)]
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string ParseInDocument([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument TextDoc, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030016)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string GetMemberReturnType([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030019)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string GetMemberScope([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
     }
 }

@@ -123,29 +123,23 @@ namespace CyvaTor
     }
 
     /// <summary>
-    /// Default interface of CDlgOpenHelpClass, written from the members that class declares (the same
-    /// DispIds and marshalling); its IID is not in the files, so the GUID is new.
+    /// Default interface of CDlgOpenHelpClass; its callers use none of its members. Its IID is not
+    /// in the files, so the GUID is new.
     /// </summary>
     [ComImport, Guid("CEEC4F75-15BE-421C-95AF-955360D23830")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CDlgOpenHelp
     {
-        [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        [System.Runtime.InteropServices.DispIdAttribute(1610809347)]
-        void ShowHelp();
     }
 
     /// <summary>
-    /// Default interface of CDlgSaveAsClass, written from the members that class declares (the same
-    /// DispIds and marshalling); its IID is not in the files, so the GUID is new.
+    /// Default interface of CDlgSaveAsClass; its callers use none of its members. Its IID is not
+    /// in the files, so the GUID is new.
     /// </summary>
     [ComImport, Guid("84D26C64-E9C1-4F80-977A-EDFA78D1E899")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CDlgSaveAs
     {
-        [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        [System.Runtime.InteropServices.DispIdAttribute(1610809357)]
-        void ShowSave();
     }
 
     /// <summary>
@@ -182,29 +176,13 @@ namespace CyvaTor
     }
 
     /// <summary>
-    /// Default interface of CEnvironmentClass, written from the members that class declares (the same
-    /// DispIds and marshalling); its IID is not in the files, so the GUID is new.
+    /// Default interface of CEnvironmentClass; its callers use none of its members. Its IID is not
+    /// in the files, so the GUID is new.
     /// </summary>
     [ComImport, Guid("3B477954-A069-4DC4-8673-8AD09716B072")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CEnvironment
     {
-        [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        [System.Runtime.InteropServices.DispIdAttribute(1610809348)]
-        bool GetOSVersion();
-
-        [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        [System.Runtime.InteropServices.DispIdAttribute(1610809349)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        string OS();
-
-        [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        [System.Runtime.InteropServices.DispIdAttribute(1610809350)]
-        bool IsWin64Architecture();
-
-        [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        [System.Runtime.InteropServices.DispIdAttribute(1610809351)]
-        int IsAdministrator();
     }
 
     /// <summary>

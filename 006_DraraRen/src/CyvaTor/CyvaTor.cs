@@ -386,18 +386,18 @@ namespace CyvaTor
         CMultiMonitor get_Monitor([System.Runtime.InteropServices.In] int Index);
 
         /// <summary>
+        /// Refresh is declared after both getters, and its slot position follows from that order.
+        /// </summary>
+        [System.Runtime.InteropServices.DispId(1610809355)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
+        void Refresh();
+
+        /// <summary>
         /// The monitor that holds the screen point (x, y); the DispId is new, no file gives it.
         /// </summary>
         [System.Runtime.InteropServices.DispId(1610809356)]
         [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         CMultiMonitor MonitorForPoint([System.Runtime.InteropServices.In] int x, [System.Runtime.InteropServices.In] int y);
-
-        /// <summary>
-        /// Refresh is declared after both getters, and its slot position follows from that order.
-        /// </summary>
-        [System.Runtime.InteropServices.DispId(1610809355)]
-        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        void Refresh();
     }
 }

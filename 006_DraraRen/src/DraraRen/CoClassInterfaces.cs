@@ -5,88 +5,16 @@ namespace DraraRen
     using System.Runtime.InteropServices;
 
     /// <summary>
-    /// Default interface of CProjectItemClass, written from the members that class declares (the same
-    /// DispIds and marshalling); its IID is not in the files, so the GUID is new.
+    /// Default interface of CProjectItemClass, with the one member its callers use, as that class
+    /// declares it (the same DispId and marshalling); its IID is not in the files, so the GUID is new.
     /// </summary>
     [ComImport, Guid("7D43650D-2815-4996-BB1B-389051AFC701")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CProjectItem
     {
         [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809344)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        string Name([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809345)]
-        bool CanScanChildren([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809346)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        string Extension([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809347)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        string SubType([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809348)]
-        bool IsDependentFile([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809349)]
-        bool IsLicencesLicxFile([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809350)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        string FullExtension([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX, [In][Out][Optional][DefaultParameterValue(true)] ref bool OnlyForWebSiteProjectItems);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809351)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        string RelativePath([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem oPI, [In][Out][Optional][DefaultParameterValue("\\")][MarshalAs(UnmanagedType.BStr)] ref string S_SEP);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809353)]
-        bool IsMyProjectFolder([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809354)]
-        bool IsMyProjectBranch([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809355)]
-        bool CanAccessProjectItem([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809356)]
-        [return: MarshalAs(UnmanagedType.Interface)]
-        EnvDTE.FileCodeModel FileCodeModel([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX, [In][Out][Optional][DefaultParameterValue(true)] ref bool TestAspxDatasetSituation);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809357)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        string Kind([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(1610809359)]
         bool IsExceptedProjectItem([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX, [In][Out][MarshalAs(UnmanagedType.Interface)] ref CAppSettings oApp);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809360)]
-        void LoadWebSiteFileRelations();
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809362)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        string ParentExtensionOfWebSiteFile([In][Out][MarshalAs(UnmanagedType.BStr)] ref string sFileExtension);
-
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [DispId(1610809363)]
-        bool IsIncludedInProject([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
     }
 
     [ComImport, Guid("D3B9D377-F2FD-4A8F-9472-2FCD0F87D42E"), CoClass(typeof(CBrowseForFolderClass))]

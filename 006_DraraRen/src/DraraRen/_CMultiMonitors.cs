@@ -21,16 +21,16 @@ namespace DraraRen
         [return: MarshalAs(UnmanagedType.Interface)]
         CMultiMonitor get_Monitor([In] int Index);
         /// <summary>
+        /// Refresh is a separate call, so results from get_Monitor reflect the last refresh.
+        /// </summary>
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001000b)]
+        void Refresh();
+        /// <summary>
         /// The monitor that holds the screen point (x, y); called by the Globals' form placement.
         /// The DispId is new: no file gives this member's.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6003000C)]
         [return: MarshalAs(UnmanagedType.Interface)]
         CMultiMonitor MonitorForPoint([In] int x, [In] int y);
-        /// <summary>
-        /// Refresh is a separate call, so results from get_Monitor reflect the last refresh.
-        /// </summary>
-        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001000b)]
-        void Refresh();
     }
 }

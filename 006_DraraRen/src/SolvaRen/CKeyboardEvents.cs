@@ -8,27 +8,20 @@ namespace SolvaRen
 
     // The system keyboard hook of this edition's support library: creating a CKeyboardEventsClass
     // installs it, releasing it removes it, and its key events reach the handlers through the event
-    // provider and sink below; the events are those DraraRen.__CKeyboardEvents declares for the same
-    // library. The IIDs and CLSID are not in the files, so the GUIDs are new.
+    // provider and sink below; the events are the two its callers handle, KeyDownEx and KeyUpEx, as
+    // DraraRen.__CKeyboardEvents declares them for the same library. The IIDs and CLSID are not in
+    // the files, so the GUIDs are new.
 
     [ComImport, Guid("BE5EB3EF-D50D-4919-86B6-3739423C4009"), InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface __CKeyboardEvents
     {
-        [DispId(1), PreserveSig]
-        void KeyDown([In, Out] ref int KeyCode, [In, Out] ref short Shift);
-        [DispId(2), PreserveSig]
-        void KeyUp([In, Out] ref int KeyCode, [In, Out] ref short Shift);
         [DispId(3), PreserveSig]
         void KeyDownEx([In, Out] ref short KeyCode, [In, Out] ref short Shift);
         [DispId(4), PreserveSig]
         void KeyUpEx([In, Out] ref short KeyCode, [In, Out] ref short Shift);
     }
 
-    [ComVisible(false)]
-    public delegate void __CKeyboardEvents_KeyDownEventHandler([In, Out] ref int KeyCode, [In, Out] ref short Shift);
-    [ComVisible(false)]
-    public delegate void __CKeyboardEvents_KeyUpEventHandler([In, Out] ref int KeyCode, [In, Out] ref short Shift);
     [ComVisible(false)]
     public delegate void __CKeyboardEvents_KeyDownExEventHandler([In, Out] ref short KeyCode, [In, Out] ref short Shift);
     [ComVisible(false)]
@@ -49,8 +42,6 @@ namespace SolvaRen
     [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
     public interface __CKeyboardEvents_Event
     {
-        event __CKeyboardEvents_KeyDownEventHandler KeyDown;
-        event __CKeyboardEvents_KeyUpEventHandler KeyUp;
         event __CKeyboardEvents_KeyDownExEventHandler KeyDownEx;
         event __CKeyboardEvents_KeyUpExEventHandler KeyUpEx;
     }
@@ -60,10 +51,6 @@ namespace SolvaRen
     public class CKeyboardEventsClass : _CKeyboardEvents, CKeyboardEvents, __CKeyboardEvents_Event
     {
         [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CKeyboardEvents_KeyDownEventHandler KeyDown;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CKeyboardEvents_KeyUpEventHandler KeyUp;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern event __CKeyboardEvents_KeyDownExEventHandler KeyDownEx;
         [method: MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern event __CKeyboardEvents_KeyUpExEventHandler KeyUpEx;
@@ -72,26 +59,12 @@ namespace SolvaRen
     [TypeLibType(TypeLibTypeFlags.FHidden), ClassInterface(ClassInterfaceType.None)]
     public sealed class __CKeyboardEvents_SinkHelper : __CKeyboardEvents
     {
-        public __CKeyboardEvents_KeyDownEventHandler m_KeyDownDelegate;
-        public __CKeyboardEvents_KeyUpEventHandler m_KeyUpDelegate;
         public __CKeyboardEvents_KeyDownExEventHandler m_KeyDownExDelegate;
         public __CKeyboardEvents_KeyUpExEventHandler m_KeyUpExDelegate;
         public int m_dwCookie;
 
         internal __CKeyboardEvents_SinkHelper()
         {
-        }
-
-        public void KeyDown(ref int KeyCode, ref short Shift)
-        {
-            if (m_KeyDownDelegate != null)
-                m_KeyDownDelegate(ref KeyCode, ref Shift);
-        }
-
-        public void KeyUp(ref int KeyCode, ref short Shift)
-        {
-            if (m_KeyUpDelegate != null)
-                m_KeyUpDelegate(ref KeyCode, ref Shift);
         }
 
         public void KeyDownEx(ref short KeyCode, ref short Shift)
@@ -121,18 +94,6 @@ namespace SolvaRen
         public __CKeyboardEvents_EventProvider(object ConnectionPointContainerObject)
         {
             m_ConnectionPointContainer = (IConnectionPointContainer)ConnectionPointContainerObject;
-        }
-
-        event __CKeyboardEvents_KeyDownEventHandler __CKeyboardEvents_Event.KeyDown
-        {
-            add { Add(new __CKeyboardEvents_SinkHelper { m_KeyDownDelegate = value }); }
-            remove { Remove(sink => value.Equals(sink.m_KeyDownDelegate)); }
-        }
-
-        event __CKeyboardEvents_KeyUpEventHandler __CKeyboardEvents_Event.KeyUp
-        {
-            add { Add(new __CKeyboardEvents_SinkHelper { m_KeyUpDelegate = value }); }
-            remove { Remove(sink => value.Equals(sink.m_KeyUpDelegate)); }
         }
 
         event __CKeyboardEvents_KeyDownExEventHandler __CKeyboardEvents_Event.KeyDownEx

@@ -17,15 +17,15 @@ namespace SolvaRen
     [ComImport, Guid("EF2138D4-072E-497C-84AC-380687A9DC75"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate)]
     public class COutputPaneClass : _COutputPane, COutputPane
     {
-        [DispId(1610809357)]
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809357)]
         public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
-        [DispId(1610809358)]
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809358)]
         public virtual extern void Activate();
-        [DispId(1610809359)]
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809359)]
         public virtual extern void AddLine([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
-        [DispId(1610809360)]
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809360)]
         public virtual extern void AddTitle([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
-        [DispId(1610809361)]
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809361)]
         public virtual extern void AddSpace([In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
     }
 }

@@ -38,27 +38,23 @@ namespace SolvaRen
     }
 
     /// <summary>
-    /// Default interface of CDlgOpenHelpClass, written from the members that class declares (the same
-    /// DispIds and marshalling); its IID is not in the files, so the GUID is new.
+    /// Default interface of CDlgOpenHelpClass; its callers use none of its members. Its IID is not
+    /// in the files, so the GUID is new.
     /// </summary>
     [ComImport, Guid("810147E4-B56C-42B7-8CE8-609D45E4F186")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CDlgOpenHelp
     {
-        [DispId(0x6003000B), MethodImpl(MethodImplOptions.InternalCall)]
-        void ShowHelp();
     }
 
     /// <summary>
-    /// Default interface of CDlgSaveAsClass, written from the members that class declares (the same
-    /// DispIds and marshalling); its IID is not in the files, so the GUID is new.
+    /// Default interface of CDlgSaveAsClass; its callers use none of its members. Its IID is not
+    /// in the files, so the GUID is new.
     /// </summary>
     [ComImport, Guid("1664B658-48BF-4713-B273-659046CBE4CE")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CDlgSaveAs
     {
-        [DispId(0x60030029), MethodImpl(MethodImplOptions.InternalCall)]
-        void ShowSave();
     }
 
     /// <summary>
@@ -85,148 +81,63 @@ namespace SolvaRen
     }
 
     /// <summary>
-    /// Default interface of CEnvironmentClass, written from the members that class declares (the same
-    /// DispIds and marshalling); its IID is not in the files, so the GUID is new.
+    /// Default interface of CEnvironmentClass; its callers use none of its members. Its IID is not
+    /// in the files, so the GUID is new.
     /// </summary>
     [ComImport, Guid("D62C1F78-14FF-4648-9815-BEDF4096414D")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CEnvironment
     {
-        [DispId(0x60030010), MethodImpl(MethodImplOptions.InternalCall)]
-        bool GetOSVersion();
-        [return: MarshalAs(UnmanagedType.BStr)]
-        [DispId(0x60030011), MethodImpl(MethodImplOptions.InternalCall)]
-        string OS();
-
-        [DispId(0x60030012), MethodImpl(MethodImplOptions.InternalCall)]
-        int IsAdministrator();
-        [DispId(0x60030013), MethodImpl(MethodImplOptions.InternalCall)]
-        bool IsWin64Architecture();
     }
 
     /// <summary>
-    /// Default interface of CFileClass, written from the members that class declares (the same
-    /// DispIds and marshalling); its IID is not in the files, so the GUID is new.
+    /// Default interface of CFileClass; its callers use none of its members. Its IID is not
+    /// in the files, so the GUID is new.
     /// </summary>
     [ComImport, Guid("BC1618ED-BC8D-4B68-9786-640FA1BDC918")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CFile
     {
-        [DispId(0x60030028), MethodImpl(MethodImplOptions.InternalCall)]
-        void Copy([In, Out, MarshalAs(UnmanagedType.BStr)] ref string NewFileName);
-
-        [return: MarshalAs(UnmanagedType.BStr)]
-        [MethodImpl(MethodImplOptions.InternalCall), SpecialName, DispId(0x68030025)]
-        string get_Contents();
-        [DispId(0x60030027), MethodImpl(MethodImplOptions.InternalCall)]
-        void Init([In, Out, MarshalAs(UnmanagedType.BStr)] ref string PathFileName);
-        [SpecialName, MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030025)]
-        void set_Contents([In, Out, MarshalAs(UnmanagedType.BStr)] ref string p0);
-
-        [SpecialName, MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030021)]
-        void set_PathFileName([In, Out, MarshalAs(UnmanagedType.BStr)] ref string p0);
-        [return: MarshalAs(UnmanagedType.BStr)]
-        [MethodImpl(MethodImplOptions.InternalCall), SpecialName, DispId(0x68030021)]
-        string get_PathFileName();
-        [DispId(0x60030029), MethodImpl(MethodImplOptions.InternalCall)]
-        void Delete();
-        [DispId(0x6003002A), MethodImpl(MethodImplOptions.InternalCall)]
-        bool Exists();
-        [DispId(0x6003002B), MethodImpl(MethodImplOptions.InternalCall)]
-        bool IdenticalWith([In, Out, MarshalAs(UnmanagedType.BStr)] ref string ReferenceFileName);
-        [DispId(0x6003002C), MethodImpl(MethodImplOptions.InternalCall)]
-        void Move([In, Out, MarshalAs(UnmanagedType.BStr)] ref string NewFileName);
     }
 
     /// <summary>
-    /// Default interface of CFileInfoClass, written from the members that class declares (the same
-    /// DispIds and marshalling); its IID is not in the files, so the GUID is new.
+    /// Default interface of CFileInfoClass; its callers use none of its members. Its IID is not
+    /// in the files, so the GUID is new.
     /// </summary>
     [ComImport, Guid("FB0ABF04-7F68-4BFF-9CFE-E466195D8DF5")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CFileInfo
     {
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030006)]
-        bool FileExists([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sSource);
-
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
-        short IsFileReadOnly([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sSource);
-
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030008)]
-        bool GetFileAttributes([In, Out, MarshalAs(UnmanagedType.BStr)] ref string FileName, [In, Out] ref EFileAttributes Attributes);
     }
 
     /// <summary>
-    /// Default interface of CFileOpenSaveDialogClass, written from the members that class declares (the same
-    /// DispIds and marshalling); its IID is not in the files, so the GUID is new.
+    /// Default interface of CFileOpenSaveDialogClass; its callers use none of its members. Its IID is not
+    /// in the files, so the GUID is new.
     /// </summary>
     [ComImport, Guid("434F1ADB-2D3F-433E-B916-DC34274A5C27")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CFileOpenSaveDialog
     {
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003002D)]
-        void Init([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Filter, [In, Out, Optional, DefaultParameterValue((short)1)] ref short DefaultFilter, [In, Out, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string InitialDir, [In, Out, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string FileName, [In, Out, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string DialogTitle, [In, Out, Optional, DefaultParameterValue(0)] ref int HWndOwner, [In, Out, Optional, DefaultParameterValue(EFileOpenSaveFlags.eFileOpenSaveFlag_Explorer | EFileOpenSaveFlags.eFileOpenSaveFlag_LongNames)] ref EFileOpenSaveFlags Flags);
-        [SpecialName, MethodImpl(MethodImplOptions.InternalCall), DispId(0x6803002C)]
-        void set_CenterDialog([In, Out] ref bool p0);
-        [SpecialName, MethodImpl(MethodImplOptions.InternalCall), DispId(0x6803002C)]
-        bool get_CenterDialog();
-        [return: MarshalAs(UnmanagedType.BStr)]
-        [DispId(0x6003002E), MethodImpl(MethodImplOptions.InternalCall)]
-        string GetNextFileName([In, Out, Optional, DefaultParameterValue((short)1)] ref short Index);
-
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003002F)]
-        bool Show([In, Out] ref EDialogType DialogType);
     }
 
     /// <summary>
-    /// Default interface of CFileVersionClass, written from the members that class declares (the same
-    /// DispIds and marshalling); its IID is not in the files, so the GUID is new.
+    /// Default interface of CFileVersionClass; its callers use none of its members. Its IID is not
+    /// in the files, so the GUID is new.
     /// </summary>
     [ComImport, Guid("2043EC97-C0DC-4142-B0D9-5CD1552474BC")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CFileVersion
     {
-        [return: MarshalAs(UnmanagedType.BStr)]
-        [DispId(0x68030018), SpecialName, MethodImpl(MethodImplOptions.InternalCall)]
-        string get_FileName();
-        [DispId(0x6003001C), MethodImpl(MethodImplOptions.InternalCall)]
-        void Init([In, Out, MarshalAs(UnmanagedType.BStr)] ref string FileName);
-        [SpecialName, MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030018)]
-        void set_FileName([In, Out, MarshalAs(UnmanagedType.BStr)] ref string p0);
-
-        [DispId(0x6003001D), MethodImpl(MethodImplOptions.InternalCall)]
-        ECompareResult Compare([In, Out, MarshalAs(UnmanagedType.BStr)] ref string BaseVersionAsText, [Optional, DefaultParameterValue(ECompareType.eCompareType_FileVer), In, Out] ref ECompareType CompareType);
     }
 
     /// <summary>
-    /// Default interface of CFormRestoreClass, written from the members that class declares (the same
-    /// DispIds and marshalling); its IID is not in the files, so the GUID is new.
+    /// Default interface of CFormRestoreClass; its callers use none of its members. Its IID is not
+    /// in the files, so the GUID is new.
     /// </summary>
     [ComImport, Guid("0D5B8E04-BD59-403B-9467-CB1080617CD5")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CFormRestore
     {
-        [return: MarshalAs(UnmanagedType.Struct)]
-        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030012)]
-        object Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref CAppSettings AppSettings, [Optional, DefaultParameterValue(true), In, Out] ref bool CenteredByDefault);
-        [return: MarshalAs(UnmanagedType.Interface)]
-        [SpecialName, MethodImpl(MethodImplOptions.InternalCall), DispId(0x68030011)]
-        CAppSettings get_AppSettings();
-        [MethodImpl(MethodImplOptions.InternalCall), SpecialName, DispId(0x68030010)]
-        bool get_CenteredByDefault();
-        [SpecialName, MethodImpl(MethodImplOptions.InternalCall), DispId(0x6803000E)]
-        bool get_NeverStartMinimized();
-
-        [DispId(0x60030013), MethodImpl(MethodImplOptions.InternalCall)]
-        void GetPosition([In, Out, MarshalAs(UnmanagedType.IDispatch)] ref object FormObject);
-        [DispId(0x60030014), MethodImpl(MethodImplOptions.InternalCall)]
-        void SavePosition([MarshalAs(UnmanagedType.IDispatch), Out, In] ref object FormObject);
-        [MethodImpl(MethodImplOptions.InternalCall), SpecialName, DispId(0x68030011)]
-        void set_AppSettings([In, Out, MarshalAs(UnmanagedType.Interface)] ref CAppSettings p0);
-        [MethodImpl(MethodImplOptions.InternalCall), SpecialName, DispId(0x68030010)]
-        void set_CenteredByDefault([Out, In] ref bool p0);
-        [SpecialName, DispId(0x6803000E), MethodImpl(MethodImplOptions.InternalCall)]
-        void set_NeverStartMinimized([Out, In] ref bool p0);
     }
 
     [ComImport, Guid("BD37E620-F1FA-40B8-9D84-FAE52658680F"), CoClass(typeof(CDTESupportClass))]

@@ -22,8 +22,6 @@ namespace GalbeVex2K3
     {
         event __CWindowHandler_WindowActivatedEventHandler WindowActivated;
         event __CWindowHandler_WindowClosingEventHandler WindowClosing;
-        event __CWindowHandler_WindowCreatedEventHandler WindowCreated;
-        event __CWindowHandler_WindowMovedEventHandler WindowMoved;
     }
 
     public partial class CWindowHandlerClass
@@ -32,18 +30,12 @@ namespace GalbeVex2K3
         public virtual extern event __CWindowHandler_WindowActivatedEventHandler WindowActivated;
         [method: MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern event __CWindowHandler_WindowClosingEventHandler WindowClosing;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CWindowHandler_WindowCreatedEventHandler WindowCreated;
-        [method: MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern event __CWindowHandler_WindowMovedEventHandler WindowMoved;
     }
 
     internal sealed partial class __CWindowHandler_EventProvider
     {
         event __CWindowHandler_WindowActivatedEventHandler __CWindowHandler_Event.WindowActivated { add { add_WindowActivated(value); } remove { remove_WindowActivated(value); } }
         event __CWindowHandler_WindowClosingEventHandler __CWindowHandler_Event.WindowClosing { add { add_WindowClosing(value); } remove { remove_WindowClosing(value); } }
-        event __CWindowHandler_WindowCreatedEventHandler __CWindowHandler_Event.WindowCreated { add { add_WindowCreated(value); } remove { remove_WindowCreated(value); } }
-        event __CWindowHandler_WindowMovedEventHandler __CWindowHandler_Event.WindowMoved { add { add_WindowMoved(value); } remove { remove_WindowMoved(value); } }
 
         /// <summary>
         /// The Finalize that Dispose runs: unadvises every sink still connected and lets the

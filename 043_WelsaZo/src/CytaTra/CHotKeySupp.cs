@@ -67,7 +67,6 @@ namespace CytaTra
     public sealed class __CHotKeySupp_SinkHelper : __CHotKeySupp
     {
         public __CHotKeySupp_ChangeCaptionEventHandler m_ChangeCaptionDelegate;
-        public int m_dwCookie;
 
         internal __CHotKeySupp_SinkHelper()
         {

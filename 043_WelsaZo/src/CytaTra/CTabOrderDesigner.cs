@@ -65,7 +65,6 @@ namespace CytaTra
         public __CTabOrderDesigner_SelectControlEventHandler m_SelectControlDelegate;
         public __CTabOrderDesigner_ReloadControlsEventHandler m_ReloadControlsDelegate;
         public __CTabOrderDesigner_ApplyOrderEventHandler m_ApplyOrderDelegate;
-        public int m_dwCookie;
 
         internal __CTabOrderDesigner_SinkHelper()
         {

@@ -63,7 +63,6 @@ namespace RenvaRel
         public __CTabOrderDesigner_SelectControlEventHandler m_SelectControlDelegate;
         public __CTabOrderDesigner_ReloadControlsEventHandler m_ReloadControlsDelegate;
         public __CTabOrderDesigner_ApplyOrderEventHandler m_ApplyOrderDelegate;
-        public int m_dwCookie;
 
         internal __CTabOrderDesigner_SinkHelper()
         {

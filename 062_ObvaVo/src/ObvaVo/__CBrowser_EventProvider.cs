@@ -170,7 +170,7 @@ using System.Threading;
 
    public void Dispose()
    {
-      Cleanup();
+      Finalize();
       GC.SuppressFinalize(this);
    }
 

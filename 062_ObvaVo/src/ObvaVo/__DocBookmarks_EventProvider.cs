@@ -614,7 +614,7 @@ using System.Threading;
 
    public void Dispose()
    {
-      Cleanup();
+      Finalize();
       GC.SuppressFinalize(this);
    }
 

@@ -80,7 +80,7 @@ namespace SynoLia
         {
             // Runs the release path now. SuppressFinalize then stops the garbage collector from
             // running it a second time.
-            this.Cleanup();
+            this.Finalize();
             GC.SuppressFinalize(this);
         }
 
@@ -342,7 +342,7 @@ namespace SynoLia
 
         public void Dispose()
         {
-            this.Cleanup();
+            this.Finalize();
             GC.SuppressFinalize(this);
         }
 

@@ -31,8 +31,6 @@ namespace RalbeVel
 	[TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
 	public interface __CSolutionExplorer_Event
 	{
-		event __CSolutionExplorer_PopupAskedEventHandler PopupAsked;
-		event __CSolutionExplorer_AddItemToWorkbenchEventHandler AddItemToWorkbench;
 		event __CSolutionExplorer_InsertCustomAttrClassEventHandler InsertCustomAttrClass;
 		event __CSolutionExplorer_InsertCustomExcClassEventHandler InsertCustomExcClass;
 		event __CSolutionExplorer_ImplementInterfaceEventHandler ImplementInterface;
@@ -47,10 +45,6 @@ namespace RalbeVel
 
 	public partial class CSolutionExplorerClass
 	{
-		[method: MethodImpl(MethodImplOptions.InternalCall)]
-		public virtual extern event __CSolutionExplorer_PopupAskedEventHandler PopupAsked;
-		[method: MethodImpl(MethodImplOptions.InternalCall)]
-		public virtual extern event __CSolutionExplorer_AddItemToWorkbenchEventHandler AddItemToWorkbench;
 		[method: MethodImpl(MethodImplOptions.InternalCall)]
 		public virtual extern event __CSolutionExplorer_InsertCustomAttrClassEventHandler InsertCustomAttrClass;
 		[method: MethodImpl(MethodImplOptions.InternalCall)]
@@ -75,8 +69,6 @@ namespace RalbeVel
 
 	internal sealed partial class __CSolutionExplorer_EventProvider
 	{
-		event __CSolutionExplorer_PopupAskedEventHandler __CSolutionExplorer_Event.PopupAsked { add { add_PopupAsked(value); } remove { remove_PopupAsked(value); } }
-		event __CSolutionExplorer_AddItemToWorkbenchEventHandler __CSolutionExplorer_Event.AddItemToWorkbench { add { add_AddItemToWorkbench(value); } remove { remove_AddItemToWorkbench(value); } }
 		event __CSolutionExplorer_InsertCustomAttrClassEventHandler __CSolutionExplorer_Event.InsertCustomAttrClass { add { add_InsertCustomAttrClass(value); } remove { remove_InsertCustomAttrClass(value); } }
 		event __CSolutionExplorer_InsertCustomExcClassEventHandler __CSolutionExplorer_Event.InsertCustomExcClass { add { add_InsertCustomExcClass(value); } remove { remove_InsertCustomExcClass(value); } }
 		event __CSolutionExplorer_ImplementInterfaceEventHandler __CSolutionExplorer_Event.ImplementInterface { add { add_ImplementInterface(value); } remove { remove_ImplementInterface(value); } }

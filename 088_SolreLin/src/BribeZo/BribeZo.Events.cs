@@ -20,6 +20,8 @@ namespace BribeZo
         [DispId(1610809353)]
         [return: MarshalAs(UnmanagedType.Interface)]
         EnvDTE.Window WindowObject();
+        [DispId(1610809354)]
+        void Find();
     }
 
     [ComImport, Guid("D3D20D4D-3217-4144-9DD6-B5751A239097"), CoClass(typeof(CXmlAnalyzerClass))]
@@ -39,6 +41,8 @@ namespace BribeZo
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809353)]
         [return: MarshalAs(UnmanagedType.Interface)]
         public virtual extern EnvDTE.Window WindowObject();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809354)]
+        public virtual extern void Find();
         [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __CXmlAnalyzer_FindMenuPopupAskedEventHandler FindMenuPopupAsked;
         [method: MethodImpl(MethodImplOptions.InternalCall)] public virtual extern event __CXmlAnalyzer_SelectInCodeEventHandler SelectInCode;
     }
@@ -95,17 +99,11 @@ namespace BribeZo
         event __CXmlAnalyzer_FindMenuPopupAskedEventHandler __CXmlAnalyzer_Event.FindMenuPopupAsked { add { add_FindMenuPopupAsked(value); } remove { remove_FindMenuPopupAsked(value); } }
         event __CXmlAnalyzer_SelectInCodeEventHandler __CXmlAnalyzer_Event.SelectInCode { add { add_SelectInCode(value); } remove { remove_SelectInCode(value); } }
 
-        ~__CXmlAnalyzer_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The clean-up that Dispose runs: every sink still advised is unadvised and the
+        /// connection point is released.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {
@@ -244,17 +242,11 @@ namespace BribeZo
         event __DocXMLAnalyzer_ExpandAllEventHandler __DocXMLAnalyzer_Event.ExpandAll { add { add_ExpandAll(value); } remove { remove_ExpandAll(value); } }
         event __DocXMLAnalyzer_ClearAllEventHandler __DocXMLAnalyzer_Event.ClearAll { add { add_ClearAll(value); } remove { remove_ClearAll(value); } }
 
-        ~__DocXMLAnalyzer_EventProvider()
-        {
-            // The source may already be gone when the collector runs this.
-            try { Cleanup(); } catch (System.Exception) { }
-        }
-
         /// <summary>
-        /// The cleanup of the finalizer and of Dispose: unadvises every sink still connected and
-        /// releases the connection point.
+        /// The clean-up that Dispose runs: every sink still advised is unadvised and the
+        /// connection point is released.
         /// </summary>
-        private void Cleanup()
+        private new void Finalize()
         {
             lock (this)
             {

@@ -395,7 +395,7 @@ namespace BribeZo
         /// </summary>
         public void Dispose()
         {
-            Cleanup();
+            Finalize();
             System.GC.SuppressFinalize(this);
         }
     }
@@ -533,7 +533,7 @@ namespace BribeZo
         /// </summary>
         public void Dispose()
         {
-            Cleanup();
+            Finalize();
             System.GC.SuppressFinalize(this);
         }
     }
