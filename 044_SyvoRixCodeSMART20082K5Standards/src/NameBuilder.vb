@@ -45,6 +45,6 @@ Public Class NameBuilder
 
 
     Public Function ConformsToStandards(ByVal Name As String, ByVal AnElementKind As ElementKind) As Boolean
-        Return m_ComNameBuilder.ConformsToStandards(AnElementKind)
+        Return m_ComNameBuilder.ConformsToStandards(Name, AnElementKind)
     End Function
 End Class
