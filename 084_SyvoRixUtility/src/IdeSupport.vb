@@ -33,7 +33,7 @@ Public Class IdeSupport
     Private sAppName As String = ""
 
     '** API to read a window's attributes
-    Private Declare Function GetWindowLong Lib "user32" Alias "GetWindowLongA" (ByVal hwnd As Integer, ByVal nIndex As Integer) As Integer
+    Private Declare Function GetWindowLong Lib "user32" Alias "GetWindowLongA" (ByVal hwnd As IntPtr, ByVal nIndex As Integer) As Integer
 
     Public Sub New(ByVal DteObject As DTE, ByVal AppName As String)
         Debug.Assert(Not DteObject Is Nothing)
