@@ -14,10 +14,11 @@ namespace GalbeVex2K3
 
     /// <summary>
     /// The managed events of the source interface __CWindowHandler; the runtime hands each
-    /// subscription to __CWindowHandler_EventProvider.
+    /// subscription to __CWindowHandler_EventProvider. Mono has no event providers: it calls the
+    /// component's own implementation of this interface, found by the Guid.
     /// </summary>
     [ComEventInterface(typeof(__CWindowHandler), typeof(__CWindowHandler_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("5FF71FB5-4446-429D-9DBB-F7D6DD7D99E5")]
     public interface __CWindowHandler_Event
     {
         event __CWindowHandler_WindowActivatedEventHandler WindowActivated;

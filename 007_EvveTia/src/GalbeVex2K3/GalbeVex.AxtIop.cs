@@ -18,7 +18,7 @@ namespace GalbeVex2K3
         /// id.
         /// </summary>
         [DispId(0x60030000), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030001)]
         public virtual extern void Shutdown();
     }
@@ -31,7 +31,7 @@ namespace GalbeVex2K3
         /// automation object in the caller's variable.
         /// </summary>
         [DispId(0x60030000), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030001)]
         void Shutdown();
     }
