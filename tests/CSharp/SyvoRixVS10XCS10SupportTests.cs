@@ -121,5 +121,16 @@ namespace SyvoRix.Tests
             Assert.Equal(new[] { "clear CodeAnalyzer" }, scrollMap.Calls);
             Assert.Equal(new[] { new Span(0, 10) }, changes);
         }
+
+        [Fact]
+        public void AMarkerForAShellViewWithoutAnEditorViewIsOnlyLogged()
+        {
+            // The view gives no editor view (it is no IVsUserData): adding and clearing markers there
+            // are logged through OutputDebugString, and the marker job goes on.
+            var service = new MarkerSpansControllerService();
+            var vsTextView = EditorFake.Of<Microsoft.VisualStudio.TextManager.Interop.IVsTextView>(new Dictionary<string, Func<object[], object>>());
+            service.AddMarker(MarkerKind.markerSpellingChecker, vsTextView, 0, 0, 0, 3);
+            service.ClearMarkersOfAKind(MarkerKind.markerSpellingChecker, vsTextView);
+        }
     }
 }
