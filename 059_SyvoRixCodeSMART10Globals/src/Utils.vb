@@ -31,7 +31,8 @@ Public Class Utils
     Private Declare Sub ApiOutputDebugString Lib "kernel32" Alias "OutputDebugStringA" (ByVal lpOutputString As String)
     Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Long)
     Private Declare Function GetAsyncKeyState Lib "user32.dll" (ByVal nVirtKey As Integer) As Short
-    Private Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As Integer, ByVal hWnd2 As Integer, ByVal lpsz1 As String, ByVal lpsz2 As String) As Integer
+    ' Mono can't hand over Nothing for a ByVal String of a Declare; as LPStr it goes as a null pointer.
+    Private Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As Integer, ByVal hWnd2 As Integer, ByVal lpsz1 As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpsz2 As String) As Integer
     Private Declare Function IsWindowVisible Lib "user32" (ByVal hwnd As Integer) As Integer
 
     Private Shared m_wsWorkspace As DAO.Workspace

@@ -239,4 +239,10 @@ Public Class SyvoRixCodeSMART10GlobalsTests
         Assert.Equal("", Utils.DecryptData("not base64!", "12345678", "abcdefgh"))
     End Sub
 
+    <Fact>
+    Public Sub NoCompletionListIsVisibleWhereNoIdeWindowExists()
+        ' The auto-text and preview jobs act only while IntelliSense's completion list is hidden.
+        Assert.False(Utils.IsIntelliTypeVisible())
+    End Sub
+
 End Class

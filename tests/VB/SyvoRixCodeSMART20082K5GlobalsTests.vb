@@ -109,4 +109,10 @@ Public Class SyvoRixCodeSMART20082K5GlobalsTests
         Assert.False(File.Exists(Path.Combine(sDest, "Personal.mdb")))
     End Sub
 
+    <Fact>
+    Public Sub NoCompletionListIsVisibleWhereNoIdeWindowExists()
+        ' The auto-text and preview jobs act only while IntelliSense's completion list is hidden.
+        Assert.False(Utils.IsIntelliTypeVisible())
+    End Sub
+
 End Class
