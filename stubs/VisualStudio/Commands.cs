@@ -1,0 +1,555 @@
+// Stand-in for Visual Studio's commands (EnvDTE.Commands, Command), its add-ins (EnvDTE.AddIn, AddIns) and its
+// command bars (Microsoft.VisualStudio.CommandBars: CommandBars, CommandBar, CommandBarControls,
+// CommandBarButton, CommandBarPopup). What an add-in makes is kept and can be listed; executing an add-in's command
+// asks the add-in's IDTCommandTarget (QueryStatus, then Exec), as Visual Studio does.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Linq;
+using EnvDTE;
+using Microsoft.VisualStudio.CommandBars;
+
+namespace VisualStudioStandIn
+{
+    public sealed class AddIn : ComObject
+    {
+        private readonly StandInIde ide;
+
+        internal AddIn(StandInIde ide, string progId, object connect) : base(typeof(EnvDTE.AddIn), typeof(EnvDTE.AddIn))
+        {
+            this.ide = ide;
+            ProgID = progId;
+            Object = connect;
+            Guid = System.Guid.NewGuid().ToString("B").ToUpperInvariant();
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public string ProgID { get; }
+
+        public string Name
+        {
+            get { return ProgID; }
+        }
+
+        public string Description { get; set; } = "";
+
+        /// <summary>The add-in's command set Guid, which its commands carry.</summary>
+        public string Guid { get; }
+
+        public object Object { get; set; }
+
+        public bool Connected { get; set; } = true;
+
+        public string SatelliteDllPath
+        {
+            get { return ""; }
+        }
+
+        public AddIns Collection
+        {
+            get { return ide.AddIns; }
+        }
+    }
+
+    public sealed class AddIns : ComObject
+    {
+        private readonly StandInIde ide;
+        internal readonly List<AddIn> List = new List<AddIn>();
+
+        internal AddIns(StandInIde ide) : base(typeof(EnvDTE.AddIns), typeof(EnvDTE.AddIns))
+        {
+            this.ide = ide;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public int Count
+        {
+            get { return List.Count; }
+        }
+
+        public AddIn Item(object index)
+        {
+            if (index is string name)
+                return List.FirstOrDefault(a => a.ProgID == name) ?? throw new ArgumentException(name);
+            return List[Convert.ToInt32(index) - 1];
+        }
+
+        public IEnumerator GetEnumerator()
+        {
+            return List.Select(a => a.Proxy).ToList().GetEnumerator();
+        }
+    }
+
+    public sealed class Command : ComObject
+    {
+        private readonly StandInIde ide;
+
+        internal Command(StandInIde ide, AddIn addIn, string name, string buttonText, string tooltip, object bitmap, int id)
+            : base(typeof(EnvDTE.Command), typeof(EnvDTE.Command))
+        {
+            this.ide = ide;
+            AddIn = addIn;
+            Name = addIn == null ? name : addIn.ProgID + "." + name;
+            ButtonText = buttonText;
+            Tooltip = tooltip;
+            Bitmap = bitmap;
+            Guid = addIn?.Guid ?? "{5EFC7975-14BC-11CF-9B2B-00AA00573819}";
+            ID = id;
+        }
+
+        internal AddIn AddIn { get; }
+
+        public string ButtonText { get; }
+
+        public string Tooltip { get; }
+
+        /// <summary>The image it was made with (an image or an icon number).</summary>
+        public object Bitmap { get; }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public string Name { get; }
+
+        public string LocalizedName
+        {
+            get { return Name; }
+        }
+
+        public string Guid { get; }
+
+        public int ID { get; }
+
+        public object Bindings { get; set; } = new object[0];
+
+        public bool IsAvailable
+        {
+            get { return (ide.QueryStatus(this) & vsCommandStatus.vsCommandStatusEnabled) != 0; }
+        }
+
+        public Commands Collection
+        {
+            get { return ide.Commands; }
+        }
+
+        /// <summary>Adds a button for this command to the bar at the 1-based position.</summary>
+        public CommandBarControl AddControl(object owner, int position)
+        {
+            CommandBarControl button = ((CommandBar)Of(owner)).Controls.Add(MsoControlType.msoControlButton, position);
+            button.Command = this;
+            button.Caption = ButtonText;
+            button.TooltipText = Tooltip;
+            return button;
+        }
+
+        public void Delete()
+        {
+            ide.Commands.List.Remove(this);
+            foreach (CommandBarControl control in ide.CommandBars.AllControls.Where(c => c.Command == this).ToList())
+                control.Delete(false);
+        }
+    }
+
+    public sealed class Commands : ComObject
+    {
+        private readonly StandInIde ide;
+        internal readonly List<Command> List = new List<Command>();
+
+        internal Commands(StandInIde ide) : base(typeof(EnvDTE80.Commands2), typeof(EnvDTE.Commands), typeof(EnvDTE80.Commands2))
+        {
+            this.ide = ide;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public object Parent
+        {
+            get { return ide.Proxy; }
+        }
+
+        public int Count
+        {
+            get { return List.Count; }
+        }
+
+        /// <summary>By full name, by Guid and ID, or by 1-based position; one that doesn't exist throws.</summary>
+        public Command Item(object index, int id)
+        {
+            Command command = index is string name
+                ? List.FirstOrDefault(c => string.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase) || (c.Guid == name && c.ID == id))
+                : List.ElementAtOrDefault(Convert.ToInt32(index) - 1);
+            return command ?? throw new ArgumentException("The command is not found: " + index);
+        }
+
+        public IEnumerator GetEnumerator()
+        {
+            return List.Select(c => c.Proxy).ToList().GetEnumerator();
+        }
+
+        private Command Add(object addInInstance, string name, string buttonText, string tooltip, object bitmap)
+        {
+            var addIn = (AddIn)Of(addInInstance);
+            if (List.Any(c => c.Name == addIn.ProgID + "." + name))
+                throw new ArgumentException("The command exists already: " + name);
+            var command = new Command(ide, addIn, name, buttonText, tooltip, bitmap, List.Count + 1);
+            List.Add(command);
+            return command;
+        }
+
+        public Command AddNamedCommand(object addInInstance, string name, string buttonText, string tooltip, bool msoButton, int bitmap, ref object[] contextUIGUIDs, int vsCommandDisabledFlagsValue)
+        {
+            return Add(addInInstance, name, buttonText, tooltip, bitmap);
+        }
+
+        public Command AddNamedCommand2(object addInInstance, string name, string buttonText, string tooltip, bool msoButton, object bitmap, ref object[] contextUIGUIDs, int vsCommandStatusValue, int commandStyleFlags, EnvDTE80.vsCommandControlType controlType)
+        {
+            return Add(addInInstance, name, buttonText, tooltip, bitmap);
+        }
+
+        /// <summary>The Guid and ID of a control's command; empty and 0 for a control without one.</summary>
+        public void CommandInfo(object commandBarControl, ref string guid, ref int id)
+        {
+            Command command = ((CommandBarControl)Of(commandBarControl)).Command;
+            guid = command?.Guid ?? "";
+            id = command?.ID ?? 0;
+        }
+
+        public void Raise(string guid, int id, ref object customIn, ref object customOut)
+        {
+            ide.Execute(Item(guid, id), customIn);
+        }
+
+        /// <summary>A popup bar in the parent bar (vsCommandBarTypePopup), else a new toolbar or menu.</summary>
+        public object AddCommandBar(string name, vsCommandBarType type, object commandBarParent, int position)
+        {
+            var parent = (CommandBar)Of(commandBarParent);
+            if (type == vsCommandBarType.vsCommandBarTypePopup && parent != null)
+            {
+                CommandBarControl popup = parent.Controls.Add(MsoControlType.msoControlPopup, position);
+                popup.Caption = name;
+                popup.CommandBar.Name = name;
+                return popup.CommandBar;
+            }
+            return ide.CommandBars.Add(name);
+        }
+
+        public void RemoveCommandBar(object commandBar)
+        {
+            ((CommandBar)Of(commandBar)).Delete();
+        }
+
+        public void UpdateCommandUI(bool performImmediately)
+        {
+        }
+    }
+
+    public sealed class CommandBars : ComObject
+    {
+        private readonly StandInIde ide;
+        internal readonly List<CommandBar> List = new List<CommandBar>();
+
+        internal CommandBars(StandInIde ide, IEnumerable<string> builtIn)
+            : base(typeof(Microsoft.VisualStudio.CommandBars.CommandBars), typeof(Microsoft.VisualStudio.CommandBars.CommandBars))
+        {
+            this.ide = ide;
+            foreach (string name in builtIn)
+                Add(name);
+        }
+
+        internal StandInIde Ide
+        {
+            get { return ide; }
+        }
+
+        public object Application
+        {
+            get { return ide.Proxy; }
+        }
+
+        public object Parent
+        {
+            get { return ide.Proxy; }
+        }
+
+        public int Count
+        {
+            get { return List.Count; }
+        }
+
+        public CommandBar ActiveMenuBar
+        {
+            get { return List[0]; }
+        }
+
+        /// <summary>Every control of every bar, those of popups included.</summary>
+        internal IEnumerable<CommandBarControl> AllControls
+        {
+            get { return List.SelectMany(b => b.Controls.All); }
+        }
+
+        public CommandBar get_Item(object index)
+        {
+            if (index is string name)
+                return List.FirstOrDefault(b => b.Name == name) ?? AllControls.Select(c => c.CommandBar).FirstOrDefault(b => b?.Name == name)
+                    ?? throw new ArgumentException("The command bar is not found: " + name);
+            return List[Convert.ToInt32(index) - 1];
+        }
+
+        public CommandBar Add(object name, object position, object menuBar, object temporary)
+        {
+            return Add(name as string ?? "");
+        }
+
+        internal CommandBar Add(string name)
+        {
+            var bar = new CommandBar(this, null, name);
+            List.Add(bar);
+            return bar;
+        }
+
+        public IEnumerator GetEnumerator()
+        {
+            return List.Select(b => b.Proxy).ToList().GetEnumerator();
+        }
+    }
+
+    public sealed class CommandBar : ComObject
+    {
+        private readonly CommandBars bars;
+
+        internal CommandBar(CommandBars bars, CommandBarControl popup, string name)
+            : base(typeof(Microsoft.VisualStudio.CommandBars.CommandBar), typeof(Microsoft.VisualStudio.CommandBars.CommandBar))
+        {
+            this.bars = bars;
+            Popup = popup;
+            Name = name;
+            Controls = new CommandBarControls(bars, this);
+        }
+
+        /// <summary>The popup control that opens this bar; null for a toolbar or menu.</summary>
+        internal CommandBarControl Popup { get; }
+
+        public string Name { get; set; }
+
+        public string NameLocal
+        {
+            get { return Name; }
+        }
+
+        public CommandBarControls Controls { get; }
+
+        public bool Visible { get; set; } = true;
+
+        public bool Enabled { get; set; } = true;
+
+        public MsoBarPosition Position { get; set; } = MsoBarPosition.msoBarTop;
+
+        public int RowIndex { get; set; }
+
+        public int Left { get; set; }
+
+        public int Top { get; set; }
+
+        public int Width { get; set; }
+
+        public int Height { get; set; }
+
+        public MsoBarType Type
+        {
+            get { return Popup != null ? MsoBarType.msoBarTypePopup : MsoBarType.msoBarTypeNormal; }
+        }
+
+        public object Parent
+        {
+            get { return Popup != null ? Popup.Parent : (object)bars.Ide.Proxy; }
+        }
+
+        public object Application
+        {
+            get { return bars.Ide.Proxy; }
+        }
+
+        /// <summary>How often the bar was shown as a context menu.</summary>
+        public int PopupsShown { get; private set; }
+
+        public void ShowPopup(object x, object y)
+        {
+            PopupsShown++;
+        }
+
+        public CommandBarControl FindControl(object type, object id, object tag, object visible, object recursive)
+        {
+            return Controls.All.FirstOrDefault(c => (tag is string t ? c.Tag == t : true) && (id is int i ? c.Id == i : true));
+        }
+
+        public void Delete()
+        {
+            if (Popup != null)
+                Popup.Delete(false);
+            else
+                bars.List.Remove(this);
+        }
+    }
+
+    public sealed class CommandBarControls : ComObject
+    {
+        private readonly CommandBars bars;
+        private readonly CommandBar bar;
+        internal readonly List<CommandBarControl> List = new List<CommandBarControl>();
+
+        internal CommandBarControls(CommandBars bars, CommandBar bar)
+            : base(typeof(Microsoft.VisualStudio.CommandBars.CommandBarControls), typeof(Microsoft.VisualStudio.CommandBars.CommandBarControls))
+        {
+            this.bars = bars;
+            this.bar = bar;
+        }
+
+        public CommandBar Parent
+        {
+            get { return bar; }
+        }
+
+        public int Count
+        {
+            get { return List.Count; }
+        }
+
+        internal IEnumerable<CommandBarControl> All
+        {
+            get { return List.SelectMany(c => new[] { c }.Concat(c.CommandBar?.Controls.All ?? Enumerable.Empty<CommandBarControl>())); }
+        }
+
+        /// <summary>By 1-based position or by caption; one that doesn't exist throws.</summary>
+        public CommandBarControl get_Item(object index)
+        {
+            if (index is string caption)
+                return List.FirstOrDefault(c => c.Caption == caption || c.Caption.Replace("&", "") == caption.Replace("&", ""))
+                    ?? throw new ArgumentException("The control is not found: " + caption);
+            return List[Convert.ToInt32(index) - 1];
+        }
+
+        /// <summary>Adds a button or a popup before the 1-based position (at the end when it is missing).</summary>
+        public CommandBarControl Add(object type, object id, object parameter, object before, object temporary)
+        {
+            return Add(type is MsoControlType t ? t : type is int i ? (MsoControlType)i : MsoControlType.msoControlButton, before is int b ? b : 0);
+        }
+
+        internal CommandBarControl Add(MsoControlType type, int before)
+        {
+            var control = new CommandBarControl(bars, bar, type);
+            List.Insert(before >= 1 && before <= List.Count ? before - 1 : List.Count, control);
+            return control;
+        }
+
+        public IEnumerator GetEnumerator()
+        {
+            return List.Select(c => c.Proxy).ToList().GetEnumerator();
+        }
+    }
+
+    public sealed class CommandBarControl : ComObject
+    {
+        private readonly CommandBars bars;
+
+        internal CommandBarControl(CommandBars bars, CommandBar parent, MsoControlType type)
+            : base(type == MsoControlType.msoControlPopup ? typeof(CommandBarPopup) : typeof(CommandBarButton),
+                   type == MsoControlType.msoControlPopup ? typeof(CommandBarPopup) : typeof(CommandBarButton))
+        {
+            this.bars = bars;
+            Parent = parent;
+            Type = type;
+            if (type == MsoControlType.msoControlPopup)
+                CommandBar = new CommandBar(bars, this, "");
+        }
+
+        /// <summary>The command that the control runs, if any.</summary>
+        internal Command Command { get; set; }
+
+        public CommandBar Parent { get; }
+
+        public MsoControlType Type { get; }
+
+        /// <summary>A popup's own bar.</summary>
+        public CommandBar CommandBar { get; }
+
+        public CommandBarControls Controls
+        {
+            get { return CommandBar?.Controls; }
+        }
+
+        public string Caption { get; set; } = "";
+
+        public string TooltipText { get; set; } = "";
+
+        public string DescriptionText { get; set; } = "";
+
+        public string Tag { get; set; } = "";
+
+        public string OnAction { get; set; } = "";
+
+        public string ShortcutText { get; set; } = "";
+
+        public bool Visible { get; set; } = true;
+
+        public bool Enabled { get; set; } = true;
+
+        public bool BeginGroup { get; set; }
+
+        public MsoButtonStyle Style { get; set; } = MsoButtonStyle.msoButtonAutomatic;
+
+        public MsoButtonState State { get; set; } = MsoButtonState.msoButtonUp;
+
+        public int FaceId { get; set; }
+
+        public object Picture { get; set; }
+
+        public object Mask { get; set; }
+
+        public int Priority { get; set; }
+
+        public int Width { get; set; }
+
+        public int Id
+        {
+            get { return Command?.ID ?? 1; }
+        }
+
+        public int Index
+        {
+            get { return Parent.Controls.List.IndexOf(this) + 1; }
+        }
+
+        public event _CommandBarButtonEvents_ClickEventHandler Click;
+
+        /// <summary>As a click: the Click handlers, then the control's command.</summary>
+        public void Execute()
+        {
+            bool cancel = false;
+            Click?.Invoke((CommandBarButton)Proxy, ref cancel);
+            if (!cancel && Command != null)
+                bars.Ide.Execute(Command, null);
+        }
+
+        public void Delete(object temporary)
+        {
+            Parent.Controls.List.Remove(this);
+        }
+
+        public void SetFocus()
+        {
+        }
+    }
+}

@@ -1,0 +1,373 @@
+// Stand-in for the Visual Studio IDE (EnvDTE80.DTE2), the host that loads the add-ins: a plain IDE over real
+// files on disk that lets the add-ins' code run and be tried, with only the members that code calls. Open makes
+// it over a folder, a solution, a project or one source file; the add-in gets Dte. The host program and the tests
+// drive it as a user would (open a document, move the caret, select, run a command) and read what it shows.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using EnvDTE;
+
+namespace VisualStudioStandIn
+{
+    public sealed class StandInIde : ComObject
+    {
+        private readonly List<Window> windows = new List<Window>();
+        private readonly Dictionary<string, Document> otherDocuments = new Dictionary<string, Document>();
+        private readonly Dictionary<string, Properties> optionsPages = new Dictionary<string, Properties>();
+        private Document activeDocument;
+        private Window activeWindow;
+
+        private StandInIde(string path) : base(typeof(EnvDTE80.DTE2), typeof(EnvDTE.DTE), typeof(EnvDTE80.DTE2))
+        {
+            Documents = new Documents(this);
+            Windows = new Windows(this, windows);
+            MainWindow = new Window(this, null, null, "Microsoft Visual Studio");
+            windows.Add(MainWindow);
+            activeWindow = MainWindow;
+            StatusBar = new StatusBar(this);
+            ToolWindows = new ToolWindows(this);
+            Commands = new Commands(this);
+            CommandBars = new CommandBars(this, new[] { "MenuBar", "Standard", "Code Window", "Tools", "Solution", "Solution Folder", "Project", "Item" });
+            AddIns = new AddIns(this);
+            Events = new Events(this);
+            ItemOperations = new ItemOperations(this);
+            Solution = new Solution(this, Path.GetFullPath(path));
+        }
+
+        /// <summary>
+        /// Opens the IDE over a folder, a .sln, a .csproj or .vbproj, or one .vb or .cs file, which is then the
+        /// active document.
+        /// </summary>
+        public static StandInIde Open(string path)
+        {
+            var ide = new StandInIde(path);
+            ide.Events.SolutionEvents.RaiseOpened();
+            if (File.Exists(path) && !path.EndsWith("proj", StringComparison.OrdinalIgnoreCase) && !path.EndsWith(".sln", StringComparison.OrdinalIgnoreCase))
+                ide.OpenDocument(path);
+            return ide;
+        }
+
+        public EnvDTE80.DTE2 Dte
+        {
+            get { return (EnvDTE80.DTE2)Proxy; }
+        }
+
+        /// <summary>Opens the file (if it isn't open) and activates it, raising the events.</summary>
+        public EnvDTE.Document OpenDocument(string file)
+        {
+            return (EnvDTE.Document)Open(DocumentOf(file), true).Proxy;
+        }
+
+        /// <summary>Puts the caret (1-based line and column) into the active document.</summary>
+        public void MoveTo(int line, int column)
+        {
+            activeDocument.Selection.MoveToLineAndOffset(line, column, false);
+        }
+
+        public void Select(int startLine, int startColumn, int endLine, int endColumn)
+        {
+            activeDocument.Selection.MoveToLineAndOffset(startLine, startColumn, false);
+            activeDocument.Selection.MoveToLineAndOffset(endLine, endColumn, true);
+        }
+
+        /// <summary>Types the text at the caret, over the selection, as the keyboard would.</summary>
+        public void Type(string text)
+        {
+            activeDocument.Selection.Insert(text, (int)vsInsertFlags.vsInsertFlagsCollapseToEnd);
+        }
+
+        /// <summary>The active document's current text.</summary>
+        public string ActiveText
+        {
+            get { return activeDocument?.TextDocument.Buffer.Text; }
+        }
+
+        /// <summary>Makes an add-in known to the IDE; its commands run through the connect object's IDTCommandTarget.</summary>
+        public EnvDTE.AddIn AddAddIn(string progId, object connect)
+        {
+            var addIn = new AddIn(this, progId, connect);
+            AddIns.List.Add(addIn);
+            return (EnvDTE.AddIn)addIn.Proxy;
+        }
+
+        /// <summary>The tool windows that CreateToolWindow2 made: Caption, Object (the hosted control), Form.</summary>
+        public IEnumerable<Window> ToolWindowsMade
+        {
+            get { return windows.Where(w => w.Form != null); }
+        }
+
+        /// <summary>The full names of the commands made.</summary>
+        public IEnumerable<string> CommandNames
+        {
+            get { return Commands.List.Select(c => c.Name); }
+        }
+
+        /// <summary>The names of all command bars, the popups' bars included.</summary>
+        public IEnumerable<string> CommandBarNames
+        {
+            get { return CommandBars.List.Select(b => b.Name).Concat(CommandBars.AllControls.Where(c => c.CommandBar != null).Select(c => c.CommandBar.Name)); }
+        }
+
+        /// <summary>The controls of a bar (by name), in their order.</summary>
+        public IEnumerable<CommandBarControl> Controls(string commandBar)
+        {
+            return CommandBars.get_Item(commandBar).Controls.List;
+        }
+
+        /// <summary>The text written to an output window pane.</summary>
+        public string OutputText(string pane)
+        {
+            return ToolWindows.Item(pane).Text.ToString();
+        }
+
+        /// <summary>The names of the IDE's own commands that were executed (the stand-in runs none of them).</summary>
+        public List<string> ExecutedCommands { get; } = new List<string>();
+
+        /// <summary>A Tools/Options page, as get_Properties reads it; its values can be set here.</summary>
+        public Dictionary<string, object> OptionsPage(string category, string page)
+        {
+            string key = category + "\\" + page;
+            if (!optionsPages.ContainsKey(key))
+                optionsPages[key] = new Properties(this, Proxy, new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase));
+            return optionsPages[key].Values;
+        }
+
+        // DTE
+
+        // As the DTE property (a method, since Dte stands beside it and VB doesn't tell the two apart).
+        public object get_DTE()
+        {
+            return Proxy;
+        }
+
+        public object Application
+        {
+            get { return Proxy; }
+        }
+
+        public string Name
+        {
+            get { return "Microsoft Visual Studio"; }
+        }
+
+        public string FullName
+        {
+            get { return Path.Combine(Path.GetDirectoryName(typeof(StandInIde).Assembly.Location), "devenv.exe"); }
+        }
+
+        public string Version { get; set; } = "10.0";
+
+        public string RegistryRoot { get; set; } = @"Software\Microsoft\VisualStudio\10.0";
+
+        public string Edition
+        {
+            get { return "Professional"; }
+        }
+
+        public int LocaleID
+        {
+            get { return 1033; }
+        }
+
+        public vsIDEMode Mode
+        {
+            get { return vsIDEMode.vsIDEModeDesign; }
+        }
+
+        public bool SuppressUI { get; set; }
+
+        public bool UserControl { get; set; } = true;
+
+        public Solution Solution { get; }
+
+        public Documents Documents { get; }
+
+        public Windows Windows { get; }
+
+        public Window MainWindow { get; }
+
+        public StatusBar StatusBar { get; }
+
+        public ToolWindows ToolWindows { get; }
+
+        public Commands Commands { get; }
+
+        public CommandBars CommandBars { get; }
+
+        public AddIns AddIns { get; }
+
+        public Events Events { get; }
+
+        public ItemOperations ItemOperations { get; }
+
+        public Document ActiveDocument
+        {
+            get { return activeDocument; }
+        }
+
+        public Window ActiveWindow
+        {
+            get { return activeWindow; }
+        }
+
+        public Properties get_Properties(string category, string page)
+        {
+            OptionsPage(category, page);
+            return optionsPages[category + "\\" + page];
+        }
+
+        /// <summary>Runs an add-in's command by its full name; the IDE's own commands are only recorded.</summary>
+        public void ExecuteCommand(string commandName, string commandArgs)
+        {
+            Command command = Commands.List.FirstOrDefault(c => string.Equals(c.Name, commandName, StringComparison.OrdinalIgnoreCase));
+            if (command != null)
+            {
+                Execute(command, commandArgs);
+                return;
+            }
+            if (!Events.CommandEvents.RaiseBeforeExecute("{5EFC7975-14BC-11CF-9B2B-00AA00573819}", 0, commandArgs))
+                ExecutedCommands.Add(commandName);
+            Events.CommandEvents.RaiseAfterExecute("{5EFC7975-14BC-11CF-9B2B-00AA00573819}", 0, commandArgs);
+        }
+
+        public Document OpenFile(string viewKind, string fileName)
+        {
+            return Open(DocumentOf(fileName), true);
+        }
+
+        public bool get_IsOpenFile(string viewKind, string fileName)
+        {
+            return Documents.List.Any(d => d.FullName == Path.GetFullPath(fileName));
+        }
+
+        public void Quit()
+        {
+            Events.DTEEvents.RaiseOnBeginShutdown();
+        }
+
+        // The work behind the objects.
+
+        internal vsCommandStatus QueryStatus(Command command)
+        {
+            var target = command.AddIn?.Object as IDTCommandTarget;
+            if (target == null)
+                return vsCommandStatus.vsCommandStatusSupported | vsCommandStatus.vsCommandStatusEnabled;
+            vsCommandStatus status = vsCommandStatus.vsCommandStatusUnsupported;
+            object text = null;
+            target.QueryStatus(command.Name, vsCommandStatusTextWanted.vsCommandStatusTextWantedNone, ref status, ref text);
+            return status;
+        }
+
+        /// <summary>Runs a command through its add-in (QueryStatus, then Exec); false where it didn't run.</summary>
+        internal bool Execute(Command command, object customIn)
+        {
+            if (Events.CommandEvents.RaiseBeforeExecute(command.Guid, command.ID, customIn))
+                return false;
+            bool handled = false;
+            var target = command.AddIn?.Object as IDTCommandTarget;
+            if (target != null && (QueryStatus(command) & vsCommandStatus.vsCommandStatusEnabled) != 0)
+            {
+                object variantOut = null;
+                target.Exec(command.Name, vsCommandExecOption.vsCommandExecOptionDoDefault, ref customIn, ref variantOut, ref handled);
+            }
+            Events.CommandEvents.RaiseAfterExecute(command.Guid, command.ID, customIn);
+            return handled;
+        }
+
+        /// <summary>The document of a file: its project item's, or one outside the solution.</summary>
+        internal Document DocumentOf(string file)
+        {
+            file = Path.GetFullPath(file);
+            ProjectItem item = Solution.AllItems.FirstOrDefault(i => i.File == file);
+            if (item != null)
+                return item.TextDocument;
+            if (!otherDocuments.ContainsKey(file))
+                otherDocuments[file] = new Document(this, file, null);
+            return otherDocuments[file];
+        }
+
+        internal Document Open(Document document, bool activate)
+        {
+            if (!Documents.List.Contains(document))
+            {
+                Events.DocumentEvents.RaiseDocumentOpening(document.FullName);
+                Documents.List.Add(document);
+                windows.Add(document.Window);
+                Events.WindowEvents.RaiseWindowCreated(document.Window);
+                Events.DocumentEvents.RaiseDocumentOpened(document);
+            }
+            if (activate)
+                Activate(document);
+            return document;
+        }
+
+        internal void Activate(Document document)
+        {
+            Open(document, false);
+            activeDocument = document;
+            ActivateWindow(document.Window);
+        }
+
+        internal void ActivateWindow(Window window)
+        {
+            if (window.Form != null)
+                window.Form.Show();
+            if (window == activeWindow)
+                return;
+            Window lost = activeWindow;
+            activeWindow = window;
+            Events.WindowEvents.RaiseWindowActivated(window, lost);
+        }
+
+        internal void Close(Document document)
+        {
+            Events.DocumentEvents.RaiseDocumentClosing(document);
+            Events.WindowEvents.RaiseWindowClosing(document.Window);
+            Documents.List.Remove(document);
+            windows.Remove(document.Window);
+            if (activeDocument == document)
+            {
+                activeDocument = null;
+                activeWindow = MainWindow;
+                if (Documents.List.Count > 0)
+                    Activate(Documents.List.Last());
+            }
+        }
+
+        internal void RaiseSelectionChange()
+        {
+            Events.SelectionEvents.RaiseOnChange();
+        }
+
+        internal void RaiseLineChanged(Document document, int first, int last)
+        {
+            Events.TextEditorEvents.RaiseLineChanged(document, first, last);
+        }
+    }
+
+    public sealed class ItemOperations : ComObject
+    {
+        private readonly StandInIde ide;
+
+        internal ItemOperations(StandInIde ide) : base(typeof(EnvDTE.ItemOperations), typeof(EnvDTE.ItemOperations))
+        {
+            this.ide = ide;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public Window OpenFile(string fileName, string viewKind)
+        {
+            return ide.Open(ide.DocumentOf(fileName), true).Window;
+        }
+
+        public bool IsFileOpen(string fileName, string viewKind)
+        {
+            return ide.get_IsOpenFile(viewKind, fileName);
+        }
+    }
+}
