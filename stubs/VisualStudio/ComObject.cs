@@ -1,7 +1,10 @@
 // Stand-in for the COM objects of Visual Studio's automation model (EnvDTE and the command bars). Each object of
 // the stand-in IDE is a ComObject; its Proxy (a RealProxy's transparent proxy) is what the add-ins get. The proxy
 // casts to the interfaces the object stands for and answers a call by the object's public member of the same
-// name (get_X, set_X, add_X, a method); a member the object doesn't have throws NotImplementedException.
+// name (get_X, set_X, add_X, a method; a named property such as get_X(arg) by a method X(arg)); a member the
+// object doesn't have throws NotImplementedException. The proxy's type is the object's own class, so that VB's
+// late binding (which reads GetType(), under Mono the last interface a proxy of an interface was cast to) finds
+// the members.
 using System;
 using System.Linq;
 using System.Reflection;
@@ -11,7 +14,7 @@ using System.Runtime.Remoting.Proxies;
 
 namespace VisualStudioStandIn
 {
-    public abstract class ComObject
+    public abstract class ComObject : MarshalByRefObject
     {
         private readonly Type[] interfaces;
         private object proxy;
@@ -25,7 +28,7 @@ namespace VisualStudioStandIn
         /// <summary>What the add-ins hold: casts to the interfaces and calls this object.</summary>
         public object Proxy
         {
-            get { return proxy ?? (proxy = new ComProxy(this, interfaces[0]).GetTransparentProxy()); }
+            get { return proxy ?? (proxy = new ComProxy(this, GetType()).GetTransparentProxy()); }
         }
 
         /// <summary>The stand-in object behind a proxy, or null.</summary>
@@ -54,7 +57,7 @@ namespace VisualStudioStandIn
 
             public bool CanCastTo(Type fromType, object o)
             {
-                return Target.interfaces.Any(fromType.IsAssignableFrom);
+                return Target.interfaces.Any(fromType.IsAssignableFrom) || fromType.IsInstanceOfType(Target);
             }
 
             public override IMessage Invoke(IMessage msg)
@@ -86,9 +89,10 @@ namespace VisualStudioStandIn
             // arguments (optional ones of the interface) are dropped, ref arguments are handed back.
             private object Call(string name, object[] args)
             {
-                MethodInfo method = Target.GetType().GetMethods(BindingFlags.Public | BindingFlags.Instance)
-                    .Where(m => m.Name == name && m.GetParameters().Length <= args.Length)
-                    .OrderByDescending(m => m.GetParameters().Length).FirstOrDefault();
+                MethodInfo[] methods = Target.GetType().GetMethods(BindingFlags.Public | BindingFlags.Instance);
+                MethodInfo method = methods.Where(m => m.Name == name && m.GetParameters().Length <= args.Length)
+                    .Concat(methods.Where(m => name.StartsWith("get_") && m.Name == name.Substring(4) && !m.IsSpecialName && m.GetParameters().Length <= args.Length))
+                    .OrderByDescending(m => m.Name == name).ThenByDescending(m => m.GetParameters().Length).FirstOrDefault();
                 if (method == null)
                     throw new NotImplementedException(Target.interfaces[0].Name + "." + name);
                 ParameterInfo[] parameters = method.GetParameters();

@@ -300,7 +300,7 @@ namespace VisualStudioStandIn
             get { return List.SelectMany(b => b.Controls.All); }
         }
 
-        public CommandBar get_Item(object index)
+        public CommandBar Item(object index)
         {
             if (index is string name)
                 return List.FirstOrDefault(b => b.Name == name) ?? AllControls.Select(c => c.CommandBar).FirstOrDefault(b => b?.Name == name)
@@ -433,7 +433,7 @@ namespace VisualStudioStandIn
         }
 
         /// <summary>By 1-based position or by caption; one that doesn't exist throws.</summary>
-        public CommandBarControl get_Item(object index)
+        public CommandBarControl Item(object index)
         {
             if (index is string caption)
                 return List.FirstOrDefault(c => c.Caption == caption || c.Caption.Replace("&", "") == caption.Replace("&", ""))

@@ -109,7 +109,7 @@ namespace VisualStudioStandIn
             return new EditPoint(document, Index);
         }
 
-        public object get_CodeElement(vsCMElement scope)
+        public object CodeElement(vsCMElement scope)
         {
             return document.Document.CodeModel?.ElementAt(Index, scope);
         }

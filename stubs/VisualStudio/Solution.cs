@@ -306,7 +306,7 @@ namespace VisualStudioStandIn
             get { return 1; }
         }
 
-        public string get_FileNames(short index)
+        public string FileNames(short index)
         {
             return File;
         }
@@ -327,7 +327,7 @@ namespace VisualStudioStandIn
             get { return ide.Documents.List.Contains(document) ? document : null; }
         }
 
-        public bool get_IsOpen(string viewKind)
+        public bool IsOpen(string viewKind)
         {
             return Document != null;
         }
@@ -342,7 +342,7 @@ namespace VisualStudioStandIn
             document?.Save(fileName);
         }
 
-        public object FileCodeModel
+        public FileCodeModel FileCodeModel
         {
             get { return TextDocument?.CodeModel?.FileCodeModel; }
         }

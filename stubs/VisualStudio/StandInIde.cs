@@ -112,7 +112,7 @@ namespace VisualStudioStandIn
         /// <summary>The controls of a bar (by name), in their order.</summary>
         public IEnumerable<CommandBarControl> Controls(string commandBar)
         {
-            return CommandBars.get_Item(commandBar).Controls.List;
+            return CommandBars.Item(commandBar).Controls.List;
         }
 
         /// <summary>The text written to an output window pane.</summary>
@@ -211,7 +211,7 @@ namespace VisualStudioStandIn
             get { return activeWindow; }
         }
 
-        public Properties get_Properties(string category, string page)
+        public Properties Properties(string category, string page)
         {
             OptionsPage(category, page);
             return optionsPages[category + "\\" + page];
@@ -236,7 +236,7 @@ namespace VisualStudioStandIn
             return Open(DocumentOf(fileName), true);
         }
 
-        public bool get_IsOpenFile(string viewKind, string fileName)
+        public bool IsOpenFile(string viewKind, string fileName)
         {
             return Documents.List.Any(d => d.FullName == Path.GetFullPath(fileName));
         }
@@ -367,7 +367,7 @@ namespace VisualStudioStandIn
 
         public bool IsFileOpen(string fileName, string viewKind)
         {
-            return ide.get_IsOpenFile(viewKind, fileName);
+            return ide.IsOpenFile(viewKind, fileName);
         }
     }
 }
