@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using EnvDTE;
+using StandInIde = VisualStudioStandIn.StandInIde;
 using SyvoRix.CodeSMART10.MarkerServer;
 using Xunit;
 
@@ -13,24 +14,20 @@ namespace SyvoRix.Tests
     /// </summary>
     public class SyvoRixCodeSMART10MarkerServerTests
     {
-        private static TextDocument Doc(string fullName)
-        {
-            var document = EditorFake.Of<Document>(new Dictionary<string, Func<object[], object>> { { "get_FullName", a => fullName } });
-            return EditorFake.Of<TextDocument>(new Dictionary<string, Func<object[], object>> { { "get_Parent", a => document } });
-        }
-
         [Fact]
         public void ProcessedDocumentsAreKnownByTheirPath()
         {
+            StandInIde ide = StandInIde.Open(IdeFiles.Folder(("A.cs", "class A { }"), ("B.cs", "class B { }"), ("a.cs", "class a { }")));
+            TextDocument Doc(string name) => (TextDocument)ide.Dte.Solution.FindProjectItem(name).Open().Document.Object("TextDocument");
             var engine = new Engine();
-            engine.Init(EditorFake.Of<EnvDTE80.DTE2>(new Dictionary<string, Func<object[], object>>()), CsMarkerType.CsMarkerTypeSpellingChecker);
+            engine.Init(ide.Dte, CsMarkerType.CsMarkerTypeSpellingChecker);
 
-            engine.SetTextDocumentProcessed(Doc("/src/A.cs"));
-            engine.SetTextDocumentProcessed(Doc("/src/A.cs"));
-            Assert.True(engine.GetTextDocumentProcessed(Doc("/src/A.cs")));
-            Assert.False(engine.GetTextDocumentProcessed(Doc("/src/B.cs")));
+            engine.SetTextDocumentProcessed(Doc("A.cs"));
+            engine.SetTextDocumentProcessed(Doc("A.cs"));
+            Assert.True(engine.GetTextDocumentProcessed(Doc("A.cs")));
+            Assert.False(engine.GetTextDocumentProcessed(Doc("B.cs")));
             // Paths compare case-sensitively, and a document whose path can't be read counts as unprocessed.
-            Assert.False(engine.GetTextDocumentProcessed(Doc("/SRC/a.cs")));
+            Assert.False(engine.GetTextDocumentProcessed(Doc("a.cs")));
             Assert.False(engine.GetTextDocumentProcessed(EditorFake.Of<TextDocument>(new Dictionary<string, Func<object[], object>>())));
         }
     }

@@ -1,6 +1,5 @@
-using System;
-using System.Collections.Generic;
-using EnvDTE;
+using System.IO;
+using StandInIde = VisualStudioStandIn.StandInIde;
 using SyvoRix.CodeSMART10.SpChecker;
 using Xunit;
 
@@ -12,23 +11,14 @@ namespace SyvoRix.Tests
     /// </summary>
     public class SyvoRixCodeSMART10SpCheckerTests
     {
-        private static EnvDTE80.DTE2 IdeWithActiveDocument(Func<string> text)
-        {
-            TextPoint end = EditorFake.Of<TextPoint>(new Dictionary<string, Func<object[], object>>());
-            EditPoint edit = EditorFake.Of<EditPoint>(new Dictionary<string, Func<object[], object>> { { "GetText", a => text() } });
-            TextPoint start = EditorFake.Of<TextPoint>(new Dictionary<string, Func<object[], object>> { { "CreateEditPoint", a => edit } });
-            TextDocument textDocument = EditorFake.Of<TextDocument>(new Dictionary<string, Func<object[], object>> { { "get_StartPoint", a => start }, { "get_EndPoint", a => end }, { "get_Language", a => "CSharp" } });
-            Document document = EditorFake.Of<Document>(new Dictionary<string, Func<object[], object>> { { "Object", a => textDocument } });
-            return EditorFake.Of<EnvDTE80.DTE2>(new Dictionary<string, Func<object[], object>> { { "get_ActiveDocument", a => document } });
-        }
-
         [Fact]
         public void SpellingCheckFindsTheWrongWordAndBrowsesToItsLine()
         {
             ComStandIns.ComStandIns.Register();
             // In C# a quote opens a character, not a comment: nothing on the first line is checked.
-            string text = "char c = 'x'; int total = 0;\r\n// Returns the total of the tems in the list\r\nstring s = \"Done\";\r\n";
-            var checker = new SpellingChecker(IdeWithActiveDocument(() => text), null, null, null, null);
+            string folder = IdeFiles.Folder(("Totals.cs", "char c = 'x'; int total = 0;\r\n// Returns the total of the tems in the list\r\nstring s = \"Done\";\r\n"));
+            StandInIde ide = StandInIde.Open(Path.Combine(folder, "Totals.cs"));
+            var checker = new SpellingChecker(ide.Dte, null, null, null, null);
             int browsed = 0;
             checker.SelectInCode += line => browsed = line;
 
@@ -38,7 +28,8 @@ namespace SyvoRix.Tests
             Assert.Equal(2, browsed);
 
             // Mended, a new search finds nothing to browse to.
-            text = text.Replace("tems", "items");
+            ide.Select(2, 29, 2, 33);
+            ide.Type("items");
             browsed = 0;
             Assert.True(checker.HandleCommand("SpellingChecker"));
             checker.HandleCommand("ResultPane_BrowseInCode");

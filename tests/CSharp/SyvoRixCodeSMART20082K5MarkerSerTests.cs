@@ -1,6 +1,5 @@
-using System;
-using System.Collections.Generic;
 using EnvDTE;
+using StandInIde = VisualStudioStandIn.StandInIde;
 using SyvoRix.CodeSMART2008_2K5.MarkerServer;
 using Xunit;
 
@@ -13,28 +12,24 @@ namespace SyvoRix.Tests
     /// </summary>
     public class SyvoRixCodeSMART20082K5MarkerSerTests
     {
-        private static TextDocument Doc(string fullName)
-        {
-            var document = EditorFake.Of<Document>(new Dictionary<string, Func<object[], object>> { { "get_FullName", a => fullName } });
-            return EditorFake.Of<TextDocument>(new Dictionary<string, Func<object[], object>> { { "get_Parent", a => document } });
-        }
-
         [Fact]
         public void DocumentsStayProcessedUntilTheirMarkersAreCleared()
         {
+            StandInIde ide = StandInIde.Open(IdeFiles.Folder(("A.cs", "class A { }"), ("B.cs", "class B { }"), ("a.cs", "class a { }")));
+            TextDocument Doc(string name) => (TextDocument)ide.Dte.Solution.FindProjectItem(name).Open().Document.Object("TextDocument");
             var engine = new Engine();
-            engine.Init(EditorFake.Of<DTE>(new Dictionary<string, Func<object[], object>>()), null, CsMarkerType.CsMarkerTypeFindReferences);
-            TextDocument a = Doc("/src/A.cs");
+            engine.Init(ide.Dte, null, CsMarkerType.CsMarkerTypeFindReferences);
+            TextDocument a = Doc("A.cs");
             engine.SetTextDocumentProcessed(a);
-            engine.SetTextDocumentProcessed(Doc("/src/B.cs"));
-            Assert.True(engine.GetTextDocumentProcessed(Doc("/src/A.cs")));
-            Assert.False(engine.GetTextDocumentProcessed(Doc("/SRC/a.cs")));
+            engine.SetTextDocumentProcessed(Doc("B.cs"));
+            Assert.True(engine.GetTextDocumentProcessed(Doc("A.cs")));
+            Assert.False(engine.GetTextDocumentProcessed(Doc("a.cs")));
 
             engine.ClearMarkers(a);
             Assert.False(engine.GetTextDocumentProcessed(a));
-            Assert.True(engine.GetTextDocumentProcessed(Doc("/src/B.cs")));
+            Assert.True(engine.GetTextDocumentProcessed(Doc("B.cs")));
             engine.ClearAllMarkers();
-            Assert.False(engine.GetTextDocumentProcessed(Doc("/src/B.cs")));
+            Assert.False(engine.GetTextDocumentProcessed(Doc("B.cs")));
         }
     }
 }
