@@ -175,6 +175,17 @@ namespace VisualStudioStandIn
             Kind = KindOf(node) ?? vsCMElement.vsCMElementOther;
         }
 
+        // The accessor of a property that declares none (a VB auto-implemented or a C# expression-bodied one).
+        private CodeElement(CodeModel model, SyntaxNode node, vsCMFunction accessor) : base(Interfaces(vsCMElement.vsCMElementFunction))
+        {
+            this.model = model;
+            this.node = node;
+            Kind = vsCMElement.vsCMElementFunction;
+            this.accessor = accessor;
+        }
+
+        private readonly vsCMFunction? accessor;
+
         private static Type[] Interfaces(vsCMElement kind)
         {
             var types = new List<Type>();
@@ -442,6 +453,8 @@ namespace VisualStudioStandIn
         {
             get
             {
+                if (accessor != null)
+                    return accessor.Value;
                 switch (node)
                 {
                     case Cs.ConstructorDeclarationSyntax _: case Vb.ConstructorBlockSyntax _: case Vb.SubNewStatementSyntax _: return vsCMFunction.vsCMFunctionConstructor;
@@ -620,10 +633,8 @@ namespace VisualStudioStandIn
             if (accessor != null)
                 return model.Element(accessor);
             // A VB auto-implemented property reads and writes unless it says otherwise.
-            if (node is Vb.PropertyStatementSyntax && !Has(getter ? "WriteOnly" : "ReadOnly"))
-                return this;
-            if (node is Cs.PropertyDeclarationSyntax p && p.ExpressionBody != null && getter)
-                return this;
+            if (accessor == null && (node is Vb.PropertyStatementSyntax && !Has(getter ? "WriteOnly" : "ReadOnly") || node is Cs.PropertyDeclarationSyntax p && p.ExpressionBody != null && getter))
+                return new CodeElement(model, node, getter ? vsCMFunction.vsCMFunctionPropertyGet : vsCMFunction.vsCMFunctionPropertySet);
             return null;
         }
 

@@ -86,7 +86,8 @@ namespace VisualStudioStandIn
             }
 
             // The public member of the same name with the most parameters that the call fills; the call's further
-            // arguments (optional ones of the interface) are dropped, ref arguments are handed back.
+            // arguments (optional ones of the interface) are dropped, a missing one is null, ref arguments are
+            // handed back.
             private object Call(string name, object[] args)
             {
                 MethodInfo[] methods = Target.GetType().GetMethods(BindingFlags.Public | BindingFlags.Instance);
@@ -101,7 +102,7 @@ namespace VisualStudioStandIn
                 {
                     ComObject target = Of(args[i]);
                     Type type = parameters[i].ParameterType.IsByRef ? parameters[i].ParameterType.GetElementType() : parameters[i].ParameterType;
-                    values[i] = target != null && type.IsInstanceOfType(target) ? target : args[i];
+                    values[i] = target != null && type.IsInstanceOfType(target) ? target : args[i] == Missing.Value ? null : args[i];
                 }
                 object result = method.Invoke(Target, values);
                 for (int i = 0; i < values.Length; i++)

@@ -1,6 +1,8 @@
 Imports System.IO
 Imports Microsoft.VisualStudio.CommandBars
 Imports SyvoRix.CodeSMART10.Globals
+Imports StandInIde = VisualStudioStandIn.StandInIde
+Imports ComObject = VisualStudioStandIn.ComObject
 Imports Xunit
 
 ''' <summary>
@@ -11,75 +13,47 @@ Public Class SyvoRixCodeSMART10GlobalsTests
 
     Private Const S_PROGID As String = "AxtCS10.Connect"
 
-    Private Shared Function NewDte(ByVal sVersion As String, ByVal oCommands As FakeCom) As EnvDTE80.DTE2
-        Dim oDte As New FakeCom(GetType(EnvDTE80.DTE2))
-        oDte.Answers("get_Version") = Function(a) sVersion
-        oDte.Answers("get_Commands") = Function(a) oCommands.Proxy
-        Return CType(oDte.Proxy, EnvDTE80.DTE2)
-    End Function
-
-    Private Shared Function NewAddin() As EnvDTE.AddIn
-        Dim oAddin As New FakeCom(GetType(EnvDTE.AddIn))
-        oAddin.Answers("get_ProgID") = Function(a) S_PROGID
-        Return CType(oAddin.Proxy, EnvDTE.AddIn)
+    Private Shared Function NewIde() As StandInIde
+        Return StandInIde.Open(IdeFolder("A.vb", "Module A" & vbCrLf & "End Module" & vbCrLf))
     End Function
 
     <Fact>
     Public Sub AddCommandRegistersANewCommandWithItsImageAndShortcut()
-        Dim oNewCommand As New FakeCom(GetType(EnvDTE.Command))
-        Dim oCommands As New FakeCom(GetType(EnvDTE80.Commands2))
-        Dim oBitmap As Object = Nothing
-        oCommands.Answers("Item") = Function(a) Nothing
-        oCommands.Answers("AddNamedCommand2") = Function(a)
-                                                     oBitmap = a(5)
-                                                     Return oNewCommand.Proxy
-                                                 End Function
+        Dim ide As StandInIde = NewIde()
+        Dim oAddin As EnvDTE.AddIn = ide.AddAddIn(S_PROGID, Nothing)
 
-        Dim cmd = CommandbarGlobals.AddCommand(NewDte("10.0", oCommands), NewAddin(), "Options", "&Options...", "Options", EResImage.eciOptions, "Ctrl+Shift+O")
+        Dim cmd = CommandbarGlobals.AddCommand(ide.Dte, oAddin, "Options", "&Options...", "Options", EResImage.eciOptions, "Ctrl+Shift+O")
 
-        Assert.Same(oNewCommand.Proxy, cmd)
-        Assert.Equal("Item(AxtCS10.Connect.Options,-1)", oCommands.Calls(0))
-        Assert.StartsWith("AddNamedCommand2(", oCommands.Calls(1))
-        Assert.IsType(Of Bitmap)(oBitmap)
-        Assert.Equal({"set_Bindings(Global::Ctrl+Shift+O)"}, oNewCommand.Calls)
+        Assert.Equal({S_PROGID & ".Options"}, ide.CommandNames)
+        Assert.IsType(Of Bitmap)(DirectCast(ComObject.Of(cmd), VisualStudioStandIn.Command).Bitmap)
+        Assert.Equal("Global::Ctrl+Shift+O", cmd.Bindings)
 
         ' A command that exists already is returned as it is.
-        Dim oExisting As New FakeCom(GetType(EnvDTE.Command))
-        oCommands.Answers("Item") = Function(a) oExisting.Proxy
-        oCommands.Calls.Clear()
-        Assert.Same(oExisting.Proxy, CommandbarGlobals.AddCommand(NewDte("10.0", oCommands), NewAddin(), "Options", "&Options...", "Options", EResImage.eciOptions, "Ctrl+Shift+O"))
-        Assert.Equal(1, oCommands.Calls.Count)
-        Assert.Empty(oExisting.Calls)
+        Assert.Same(cmd, CommandbarGlobals.AddCommand(ide.Dte, oAddin, "Options", "&Other...", "Other", EResImage.eciOptions, "Ctrl+O"))
+        Assert.Equal("Global::Ctrl+Shift+O", cmd.Bindings)
+        Assert.Single(ide.CommandNames)
     End Sub
 
     <Fact>
     Public Sub AddButtonReplacesTheButtonOfTheSameCaptionAndShutdownRemovesIt()
-        Dim oOld As New FakeCom(GetType(CommandBarButton))
-        Dim oNew As New FakeCom(GetType(CommandBarButton))
-        Dim oControls As New FakeCom(GetType(CommandBarControls))
-        oControls.Answers("get_Count") = Function(a) 3
-        oControls.Answers("get_Item") = Function(a) If(a(0).Equals("&Options..."), oOld.Proxy, Nothing)
-        Dim oBar As New FakeCom(GetType(CommandBar))
-        oBar.Answers("get_Controls") = Function(a) oControls.Proxy
-        Dim oCommand As New FakeCom(GetType(EnvDTE.Command))
-        Dim iPosition As Integer
-        oCommand.Answers("AddControl") = Function(a)
-                                              iPosition = CInt(a(1))
-                                              Return oNew.Proxy
-                                          End Function
-        Dim oCommands As New FakeCom(GetType(EnvDTE80.Commands2))
-        oCommands.Answers("Item") = Function(a) oCommand.Proxy
+        Dim ide As StandInIde = NewIde()
+        Dim oAddin As EnvDTE.AddIn = ide.AddAddIn(S_PROGID, Nothing)
+        Dim oBar As CommandBar = CType(ide.Dte.CommandBars, CommandBars)("Tools")
+        For Each sCaption As String In {"A", "&Options...", "B"}
+            oBar.Controls.Add(MsoControlType.msoControlButton).Caption = sCaption
+        Next
 
-        Dim btn = CommandbarGlobals.AddButton(NewDte("10.0", oCommands), NewAddin(), CType(oBar.Proxy, CommandBar),
-                                              "Options", "&Options...", "Options tip", EResImage.eciOptions, True)
+        Dim btn = CommandbarGlobals.AddButton(ide.Dte, oAddin, oBar, "Options", "&Options...", "Options tip", EResImage.eciOptions, True)
 
-        Assert.Same(oNew.Proxy, btn)
-        Assert.Equal({"Delete(System.Reflection.Missing)"}, oOld.Calls)
-        Assert.Equal(4, iPosition)
-        Assert.Equal({"set_Caption(&Options...)", "set_TooltipText(Options tip)", "set_Style(msoButtonIconAndCaption)", "set_BeginGroup(True)"}, oNew.Calls)
+        Assert.Equal({"A", "B", "&Options..."}, ide.Controls("Tools").Select(Function(c) c.Caption))
+        Assert.Same(btn, oBar.Controls.Item(3))
+        Assert.Equal("Options tip", btn.TooltipText)
+        Assert.Equal(MsoButtonStyle.msoButtonIconAndCaption, btn.Style)
+        Assert.True(btn.BeginGroup)
+        Assert.Equal(S_PROGID & ".Options", CommandbarGlobals.GetCommandNameFromControl(ide.Dte, Nothing, btn))
 
         CommandBarObjectsHolder.DeleteAllFromUI()
-        Assert.Equal("Delete(System.Reflection.Missing)", oNew.Calls.Last())
+        Assert.Equal({"A", "B"}, ide.Controls("Tools").Select(Function(c) c.Caption))
     End Sub
 
     <Fact>
@@ -93,75 +67,38 @@ Public Class SyvoRixCodeSMART10GlobalsTests
 
     <Fact>
     Public Sub CommandNameFromControlDropsTheAddinPrefix()
-        Dim sName As String = ""
-        Dim oCommand As New FakeCom(GetType(EnvDTE.Command))
-        oCommand.Answers("get_Name") = Function(a) sName
-        Dim oCommands As New FakeCom(GetType(EnvDTE80.Commands2))
-        oCommands.Answers("CommandInfo") = Function(a)
-                                                a(1) = "{guid}"
-                                                a(2) = 7
-                                                Return Nothing
-                                            End Function
-        oCommands.Answers("Item") = Function(a) If(a(0).Equals("{guid}") AndAlso a(1).Equals(7), oCommand.Proxy, Nothing)
-        Dim dte = NewDte("10.0", oCommands)
-        Dim ctrl = CType(New FakeCom(GetType(Microsoft.VisualStudio.CommandBars.CommandBarControl)).Proxy, Microsoft.VisualStudio.CommandBars.CommandBarControl)
+        Dim ide As StandInIde = NewIde()
+        Dim oAddin As EnvDTE.AddIn = ide.AddAddIn(S_PROGID, Nothing)
+        Dim oOther As EnvDTE.AddIn = ide.AddAddIn("Other.Connect", Nothing)
+        Dim oBar As CommandBar = CType(ide.Dte.CommandBars, CommandBars)("Tools")
+        Dim ctrl = CommandbarGlobals.AddButton(ide.Dte, oAddin, oBar, "ResultPane_Refresh", "Refresh", "", EResImage.eciOptions)
+        Dim ctrlOther = CommandbarGlobals.AddButton(ide.Dte, oOther, oBar, "ResultPane_Refresh", "Other", "", EResImage.eciOptions)
 
-        sName = S_PROGID & ".ResultPane_Refresh"
-        Assert.Equal("ResultPane_Refresh", CommandbarGlobals.GetCommandNameFromControl(dte, NewAddin(), ctrl))
-        Assert.Equal(sName, CommandbarGlobals.GetCommandNameFromControl(dte, Nothing, ctrl))
-
-        ' Another add-in's command counts as none.
-        sName = "Other.Connect.ResultPane_Refresh"
-        Assert.Equal("", CommandbarGlobals.GetCommandNameFromControl(dte, NewAddin(), ctrl))
+        Assert.Equal("ResultPane_Refresh", CommandbarGlobals.GetCommandNameFromControl(ide.Dte, oAddin, ctrl))
+        Assert.Equal(S_PROGID & ".ResultPane_Refresh", CommandbarGlobals.GetCommandNameFromControl(ide.Dte, Nothing, ctrl))
+        ' Another add-in's command counts as none, as does a control without a command.
+        Assert.Equal("", CommandbarGlobals.GetCommandNameFromControl(ide.Dte, oAddin, ctrlOther))
+        Assert.Equal("", CommandbarGlobals.GetCommandNameFromControl(ide.Dte, oAddin, oBar.Controls.Add(MsoControlType.msoControlButton)))
     End Sub
 
     <Fact>
     Public Sub ResultPaneMenuShowsTheCommandsOfItsPaneAndEnablesThemByState()
-        Dim asNames() As String = {"FindAndReplace1", "FindAndReplace2", "ResultPane_Clear", "ResultPane_BrowseInCode", "ResultPane_OpenAll", "ResultPane_GroupByField"}
-        Dim aControls As New List(Of FakeCom)
-        For Each sName As String In asNames
-            Dim oCtrl As New FakeCom(GetType(CommandBarControl))
-            oCtrl.TypeName = sName
-            aControls.Add(oCtrl)
+        Dim ide As StandInIde = NewIde()
+        Dim oAddin As EnvDTE.AddIn = ide.AddAddIn(S_PROGID, Nothing)
+        Dim oMenu As CommandBar = CommandbarGlobals.GetCommandbar(ide.Dte, "CodeSMART Result Pane Menu", EnvDTE.vsCommandBarType.vsCommandBarTypePopup, True)
+        Dim aControls As New List(Of CommandBarButton)
+        For Each sName As String In {"FindAndReplace1", "FindAndReplace2", "ResultPane_Clear", "ResultPane_BrowseInCode", "ResultPane_OpenAll", "ResultPane_GroupByField"}
+            aControls.Add(CommandbarGlobals.AddButton(ide.Dte, oAddin, oMenu, sName, sName, sName, EResImage.eciOptions))
         Next
-        Dim oControls As New FakeCom(GetType(CommandBarControls))
-        oControls.Answers("GetEnumerator") = Function(a) aControls.ConvertAll(Function(c) c.Proxy).GetEnumerator()
-        Dim oBar As New FakeCom(GetType(CommandBar))
-        oBar.Answers("get_Controls") = Function(a) oControls.Proxy
-        Dim oBars As New FakeCom(GetType(CommandBars))
-        oBars.Answers("get_Item") = Function(a) If(a(0).Equals("CodeSMART Result Pane Menu"), oBar.Proxy, Nothing)
 
-        Dim oCommands As New FakeCom(GetType(EnvDTE80.Commands2))
-        oCommands.Answers("CommandInfo") = Function(a)
-                                                a(1) = aControls.Find(Function(c) c.Proxy Is a(0)).TypeName
-                                                Return Nothing
-                                            End Function
-        oCommands.Answers("Item") = Function(a)
-                                         Dim oCmd As New FakeCom(GetType(EnvDTE.Command))
-                                         oCmd.Answers("get_Name") = Function(b) S_PROGID & "." & CStr(a(0))
-                                         Return oCmd.Proxy
-                                     End Function
-        Dim oProjects As New FakeCom(GetType(EnvDTE.Projects))
-        oProjects.Answers("get_Count") = Function(a) 1
-        Dim oSolution As New FakeCom(GetType(EnvDTE.Solution))
-        oSolution.Answers("get_Projects") = Function(a) oProjects.Proxy
-        Dim oDte As New FakeCom(GetType(EnvDTE80.DTE2))
-        oDte.Answers("get_Commands") = Function(a) oCommands.Proxy
-        oDte.Answers("get_CommandBars") = Function(a) oBars.Proxy
-        oDte.Answers("get_Solution") = Function(a) oSolution.Proxy
-        Dim dte = CType(oDte.Proxy, EnvDTE80.DTE2)
+        ResultPanes.SetNewButtonsVisibility(ide.Dte, oAddin, "FindAndReplace1")
+        ResultPanes.ShowPopup(ide.Dte, oAddin, 0, True, False, 0, False, True, "Column1")
 
-        ResultPanes.SetNewButtonsVisibility(dte, NewAddin(), "FindAndReplace1")
-        ResultPanes.ShowPopup(dte, NewAddin(), 0, True, False, 0, False, True, "Column1")
-
-        Assert.Contains("set_Visible(True)", aControls(0).Calls)
-        Assert.Equal("set_Visible(False)", aControls(1).Calls(0))
-        Assert.Contains("set_Enabled(False)", aControls(2).Calls)
-        Assert.Contains("set_Enabled(False)", aControls(3).Calls)
-        Assert.Equal({"set_Visible(True)", "set_Visible(True)", "set_Enabled(False)"}, aControls(4).Calls)
-        Assert.Equal({"set_Visible(True)", "set_Caption(&Group By This Field)", "set_Enabled(True)"}, aControls(5).Calls)
+        Assert.Equal({True, False, True, True, True, True}, aControls.Select(Function(c) c.Visible))
+        Assert.Equal({True, True, False, False, False, True}, aControls.Select(Function(c) c.Enabled))
+        Assert.Equal("&Group By This Field", aControls(5).Caption)
         Assert.Equal("Column1", ResultPanes.GroupByFieldTag)
-        Assert.Equal("ShowPopup(System.Reflection.Missing,System.Reflection.Missing)", oBar.Calls.Last())
+        Assert.Equal(1, DirectCast(ComObject.Of(oMenu), VisualStudioStandIn.CommandBar).PopupsShown)
     End Sub
 
     <Fact>
@@ -184,42 +121,22 @@ Public Class SyvoRixCodeSMART10GlobalsTests
 
     <Fact>
     Public Sub EstimateCountsFunctionsAndPropertyAccessorsOfVisualBasicAndCSharpCode()
-        Const VB As String = "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}"
-        Dim fnVB = CodeEl(EnvDTE.vsCMElement.vsCMElementFunction, VB)
-        Dim propRW = CodeEl(EnvDTE.vsCMElement.vsCMElementProperty, VB)
-        propRW.Answers("get_Getter") = Function(a) fnVB.Proxy
-        propRW.Answers("get_Setter") = Function(a) fnVB.Proxy
-        Dim propRO = CodeEl(EnvDTE.vsCMElement.vsCMElementProperty, VB)
-        propRO.Answers("get_Getter") = Function(a) fnVB.Proxy
-        Dim nested = CodeEl(EnvDTE.vsCMElement.vsCMElementClass, VB, fnVB)
-        Dim cls = CodeEl(EnvDTE.vsCMElement.vsCMElementClass, VB, fnVB, propRW, propRO,
-                         CodeEl(EnvDTE.vsCMElement.vsCMElementVariable, VB), nested)
-        Dim fnCpp = CodeEl(EnvDTE.vsCMElement.vsCMElementFunction, "{B5E9BD32-6D3E-4B5D-925E-8A43B79820B4}")
+        Dim ide As StandInIde = StandInIde.Open(IdeFolder(
+            "Shapes.vb", "Public Class Shapes" & vbCrLf &
+                         "    Public Function Area() As Integer" & vbCrLf & "        Return 0" & vbCrLf & "    End Function" & vbCrLf &
+                         "    Public Property Name As String" & vbCrLf &
+                         "    Public ReadOnly Property Size As Integer" & vbCrLf & "        Get" & vbCrLf & "            Return 1" & vbCrLf & "        End Get" & vbCrLf & "    End Property" & vbCrLf &
+                         "    Private m_count As Integer" & vbCrLf &
+                         "    Public Class Inner" & vbCrLf & "        Public Sub Draw()" & vbCrLf & "        End Sub" & vbCrLf & "    End Class" & vbCrLf &
+                         "End Class" & vbCrLf,
+            "Sub/Circle.cs", "namespace N { struct Circle { public int R { get; set; } int r; public Circle(int r) { this.r = r; } } }"))
+        Dim oItems As EnvDTE.ProjectItems = ide.Dte.Solution.Item(1).ProjectItems
 
-        Dim oModel As New FakeCom(GetType(EnvDTE.FileCodeModel))
-        oModel.Answers("get_CodeElements") = Function(a) Elements(cls, fnCpp).Proxy
-        Dim oItem As New FakeCom(GetType(EnvDTE.ProjectItem))
-        oItem.Answers("get_FileCodeModel") = Function(a) oModel.Proxy
-
-        Assert.Equal(5, New Estimate().EstimateMembers(CType(oItem.Proxy, EnvDTE.ProjectItem)))
-        ' An item without a code model counts zero.
-        Assert.Equal(0, New Estimate().EstimateMembers(CType(New FakeCom(GetType(EnvDTE.ProjectItem)).Proxy, EnvDTE.ProjectItem)))
+        Assert.Equal(5, New Estimate().EstimateMembers(oItems.Item("Shapes.vb")))
+        Assert.Equal(3, New Estimate().EstimateMembers(oItems.Item("Sub").ProjectItems.Item("Circle.cs")))
+        ' An item without a code model (a folder) counts zero.
+        Assert.Equal(0, New Estimate().EstimateMembers(oItems.Item("Sub")))
     End Sub
-
-    Private Shared Function CodeEl(ByVal eKind As EnvDTE.vsCMElement, ByVal sLanguage As String, ByVal ParamArray aMembers() As FakeCom) As FakeCom
-        Dim oEl As New FakeCom(GetType(EnvDTE.CodeElement))
-        oEl.Answers("get_Kind") = Function(a) eKind
-        oEl.Answers("get_Language") = Function(a) sLanguage
-        oEl.Answers("get_Members") = Function(a) Elements(aMembers).Proxy
-        Return oEl
-    End Function
-
-    Private Shared Function Elements(ByVal ParamArray aItems() As FakeCom) As FakeCom
-        Dim oEls As New FakeCom(GetType(EnvDTE.CodeElements))
-        oEls.Answers("get_Count") = Function(a) aItems.Length
-        oEls.Answers("Item") = Function(a) aItems(CInt(a(0)) - 1).Proxy
-        Return oEls
-    End Function
 
     <Fact>
     Public Sub CommentsArePrefixedLineByLine()

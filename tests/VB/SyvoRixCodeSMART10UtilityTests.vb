@@ -1,9 +1,8 @@
 Imports System.IO
-Imports System.Runtime.Remoting.Messaging
-Imports System.Runtime.Remoting
-Imports System.Runtime.Remoting.Proxies
 Imports System.Xml
 Imports SyvoRix.CodeSMART10.Utility
+Imports StandInIde = VisualStudioStandIn.StandInIde
+Imports ComObject = VisualStudioStandIn.ComObject
 Imports Xunit
 
 ''' <summary>
@@ -82,66 +81,23 @@ Public Class SyvoRixCodeSMART10UtilityTests
 
     <Fact>
     Public Sub StatusBarProgressDropsStepsBeyondTheMaximum()
-        Dim oBar As New FakeCom(GetType(EnvDTE.StatusBar))
-        oBar.Answers("get_Text") = Function(a) "Working"
-        Dim oDte As New FakeCom(GetType(EnvDTE80.DTE2))
-        oDte.Answers("get_StatusBar") = Function(a) oBar.Proxy
+        Dim ide As StandInIde = StandInIde.Open(IdeFolder("A.vb", "Module A" & vbCrLf & "End Module" & vbCrLf))
 
         Dim sb As New IdeStatusBar()
-        sb.Init(CType(oDte.Proxy, EnvDTE80.DTE2), 10, "Working")
+        sb.Init(ide.Dte, 10, "Working")
+        Assert.Equal("Working", ide.StatusBar.Text)
         sb.Increment(8, "step")
+        Assert.Equal(Tuple.Create("step", 8, 10), ide.StatusBar.ShownProgress)
         sb.Increment(3, "too far")
+        Assert.Equal(Tuple.Create("step", 8, 10), ide.StatusBar.ShownProgress)
+        ' Without a label of its own the step shows the status text.
         sb.IncrementOnly(2)
+        Assert.Equal(Tuple.Create("Working", 10, 10), ide.StatusBar.ShownProgress)
         sb.Clear()
+        Assert.Null(ide.StatusBar.ShownProgress)
+        Assert.Equal("", ide.StatusBar.Text)
         sb.Increment(1, "after clear")
-
-        Assert.Equal({"set_Text(Working)", "Progress(True,step,8,10)", "get_Text()",
-                      "Progress(True,Working,10,10)", "Progress(False,,0,0)", "Clear()"}, oBar.Calls)
+        Assert.Null(ide.StatusBar.ShownProgress)
     End Sub
-
-End Class
-
-''' <summary>
-''' Test double for an EnvDTE interface: answers the members named in Answers, records every call
-''' as Name(args), and throws NotImplementedException for the rest.
-''' </summary>
-Friend Class FakeCom
-    Inherits RealProxy
-    Implements IRemotingTypeInfo
-
-    Public ReadOnly Answers As New Dictionary(Of String, Func(Of Object(), Object))
-    Public ReadOnly Calls As New List(Of String)
-    Public ReadOnly Proxy As Object
-
-    Public Sub New(ByVal t As Type)
-        MyBase.New(t)
-        Proxy = GetTransparentProxy()
-    End Sub
-
-    ' One double stands for all the interfaces of an element (CodeElement, CodeClass, ...).
-    Public Function CanCastTo(ByVal fromType As Type, ByVal o As Object) As Boolean Implements IRemotingTypeInfo.CanCastTo
-        Return fromType.IsInterface
-    End Function
-
-    Public Property TypeName As String Implements IRemotingTypeInfo.TypeName
-
-    Public Overrides Function Invoke(ByVal msg As IMessage) As IMessage
-        Dim mc = DirectCast(msg, IMethodCallMessage)
-        If mc.MethodBase.DeclaringType Is GetType(Object) Then
-            Dim oRet As Object = If(mc.MethodName = "Equals", CObj(mc.Args(0) Is Proxy), If(mc.MethodName = "GetHashCode", CObj(GetHashCode()), GetProxiedType().Name))
-            Return New ReturnMessage(oRet, Nothing, 0, mc.LogicalCallContext, mc)
-        End If
-        Calls.Add(mc.MethodName & "(" & String.Join(",", mc.InArgs) & ")")
-        Dim f As Func(Of Object(), Object) = Nothing
-        If Answers.TryGetValue(mc.MethodName, f) Then
-            Dim args() As Object = mc.Args
-            Dim ret As Object = f(args)
-            Return New ReturnMessage(ret, args, args.Length, mc.LogicalCallContext, mc)
-        End If
-        If mc.MethodName.StartsWith("get_") Then
-            Return New ReturnMessage(New NotImplementedException(mc.MethodName), mc)
-        End If
-        Return New ReturnMessage(Nothing, Nothing, 0, mc.LogicalCallContext, mc)
-    End Function
 
 End Class

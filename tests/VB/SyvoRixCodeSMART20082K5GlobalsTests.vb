@@ -1,5 +1,8 @@
 Imports System.IO
 Imports SyvoRix.CodeSMART2008_2K5.Globals
+Imports Microsoft.VisualStudio.CommandBars
+Imports StandInIde = VisualStudioStandIn.StandInIde
+Imports ComObject = VisualStudioStandIn.ComObject
 Imports Xunit
 
 ''' <summary>
@@ -12,44 +15,22 @@ Public Class SyvoRixCodeSMART20082K5GlobalsTests
 
     <Fact>
     Public Sub ResultPaneMenuShowsOnlyTheCurrentPanesCommandsAndSharedOnes()
-        Dim asCommands() As String = {PROG_ID & ".FindTypeRefs", PROG_ID & ".ResultPane_Clear",
-                                      PROG_ID & ".XmlAnalyzer", "Other.Connect.Tool"}
-        Dim lControls As New List(Of FakeCom)
-        For Each sName As String In asCommands
-            lControls.Add(New FakeCom(GetType(Microsoft.VisualStudio.CommandBars.CommandBarControl)))
+        Dim ide As StandInIde = StandInIde.Open(IdeFolder("A.vb", "Module A" & vbCrLf & "End Module" & vbCrLf))
+        Dim oAddin As EnvDTE.AddIn = ide.AddAddIn(PROG_ID, Nothing)
+        Dim oOther As EnvDTE.AddIn = ide.AddAddIn("Other.Connect", Nothing)
+        Dim oMenu As CommandBar = CmbUtils.GetCommandbar(ide.Dte, CMB_MENU_RESULT_PANE, True)
+        Dim lControls As New List(Of CommandBarButton)
+        For Each sName As String In {"FindTypeRefs", "ResultPane_Clear", "XmlAnalyzer", "Tool"}
+            Dim oOwner As EnvDTE.AddIn = If(sName = "Tool", oOther, oAddin)
+            CbrButtonInitializer.AddCustomCommand(ide.Dte, oOwner, sName, sName, sName, 0, "")
+            lControls.Add(CmbUtils.AddButton(ide.Dte, oOwner, oMenu, sName, sName, sName, EResImage.eciNone))
         Next
-        Dim oControls As New FakeCom(GetType(Microsoft.VisualStudio.CommandBars.CommandBarControls))
-        oControls.Answers("GetEnumerator") = Function(a) lControls.Select(Function(c) c.Proxy).ToList().GetEnumerator()
-        Dim oMenu As New FakeCom(GetType(Microsoft.VisualStudio.CommandBars.CommandBar))
-        oMenu.Answers("get_Name") = Function(a) CMB_MENU_RESULT_PANE
-        oMenu.Answers("get_Controls") = Function(a) oControls.Proxy
-        Dim oOther As New FakeCom(GetType(Microsoft.VisualStudio.CommandBars.CommandBar))
-        oOther.Answers("get_Name") = Function(a) "Standard"
-        Dim oBars As New FakeCom(GetType(Microsoft.VisualStudio.CommandBars.CommandBars))
-        oBars.Answers("GetEnumerator") = Function(a) New List(Of Object) From {oOther.Proxy, oMenu.Proxy}.GetEnumerator()
+        lControls.ForEach(Sub(c) c.Visible = False)
 
-        ' CommandInfo hands back the control's command as its Guid; Item(Guid, Id) finds it by name.
-        Dim oCommands As New FakeCom(GetType(EnvDTE.Commands))
-        oCommands.Answers("CommandInfo") = Function(a)
-                                               a(1) = asCommands(lControls.FindIndex(Function(c) c.Proxy Is a(0)))
-                                               Return Nothing
-                                           End Function
-        oCommands.Answers("Item") = Function(a)
-                                        Dim oCmd As New FakeCom(GetType(EnvDTE.Command))
-                                        oCmd.Answers("get_Name") = Function(b) a(0)
-                                        Return oCmd.Proxy
-                                    End Function
-        Dim oDte As New FakeCom(GetType(EnvDTE.DTE))
-        oDte.Answers("get_CommandBars") = Function(a) oBars.Proxy
-        oDte.Answers("get_Commands") = Function(a) oCommands.Proxy
-        Dim oAddin As New FakeCom(GetType(EnvDTE.AddIn))
-        oAddin.Answers("get_ProgID") = Function(a) PROG_ID
-
-        ResultPanes.SetNewButtonsVisibility(CType(oDte.Proxy, EnvDTE.DTE), CType(oAddin.Proxy, EnvDTE.AddIn), "FindTypeRefs")
+        ResultPanes.SetNewButtonsVisibility(ide.Dte, oAddin, "FindTypeRefs")
 
         Assert.Equal("FindTypeRefs", ResultPanes.CurrentPane)
-        Assert.Equal({"set_Visible(True)", "set_Visible(True)", "set_Visible(False)", "set_Visible(True)"},
-                     lControls.Select(Function(c) c.Calls.Single()))
+        Assert.Equal({True, True, False, True}, lControls.Select(Function(c) c.Visible))
     End Sub
 
     <Fact>
@@ -62,10 +43,9 @@ Public Class SyvoRixCodeSMART20082K5GlobalsTests
         Assert.Equal(1L, Utils.StrCount("aaa", "aa"))
 
         ' A literal opened on the first line of a continued statement still holds column 3 of line 2.
-        Dim asLines() As String = {"s = ""one _", "two"" & x", "t = ""a"" & y"}
-        Dim oEp As New FakeCom(GetType(EnvDTE.EditPoint))
-        oEp.Answers("GetLines") = Function(a) String.Join(vbCrLf, asLines.Skip(CInt(a(0)) - 1).Take(CInt(a(1)) - CInt(a(0))))
-        Dim ep = CType(oEp.Proxy, EnvDTE.EditPoint)
+        Dim sFolder As String = IdeFolder("Lines.vb", "s = ""one _" & vbCrLf & "two"" & x" & vbCrLf & "t = ""a"" & y" & vbCrLf)
+        Dim ide As StandInIde = StandInIde.Open(Path.Combine(sFolder, "Lines.vb"))
+        Dim ep As EnvDTE.EditPoint = CType(ide.Dte.ActiveDocument.Object("TextDocument"), EnvDTE.TextDocument).StartPoint.CreateEditPoint()
         Assert.True(Utils.IsInString(ep, 2, 2))
         Assert.False(Utils.IsInString(ep, 2, 8))
         Assert.False(Utils.IsInString(ep, 3, 8))
