@@ -115,6 +115,15 @@ namespace VisualStudioStandIn
             get { return List.SelectMany(p => p.ProjectItems.All); }
         }
 
+        /// <summary>Closes the documents and the projects, raising the solution's events.</summary>
+        public void Close(bool saveFirst)
+        {
+            ide.Events.SolutionEvents.RaiseBeforeClosing();
+            ide.Documents.CloseAll(saveFirst ? vsSaveChanges.vsSaveChangesYes : vsSaveChanges.vsSaveChangesNo);
+            List.Clear();
+            ide.Events.SolutionEvents.RaiseAfterClosing();
+        }
+
         public ProjectItem FindProjectItem(string fileName)
         {
             return AllItems.FirstOrDefault(i => i.File != null && (i.File == fileName || Path.GetFileName(i.File) == fileName));

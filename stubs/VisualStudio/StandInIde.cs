@@ -329,9 +329,10 @@ namespace VisualStudioStandIn
             if (activeDocument == document)
             {
                 activeDocument = null;
-                activeWindow = MainWindow;
                 if (Documents.List.Count > 0)
                     Activate(Documents.List.Last());
+                else
+                    ActivateWindow(MainWindow);
             }
         }
 
