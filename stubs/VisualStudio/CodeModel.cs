@@ -120,6 +120,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class CodeElements : ComObject
     {
         private readonly CodeModel model;

@@ -55,6 +55,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class AddIns : ComObject
     {
         private readonly StandInIde ide;
@@ -160,6 +161,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Commands : ComObject
     {
         private readonly StandInIde ide;
@@ -256,6 +258,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class CommandBars : ComObject
     {
         private readonly StandInIde ide;
@@ -404,6 +407,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class CommandBarControls : ComObject
     {
         private readonly CommandBars bars;

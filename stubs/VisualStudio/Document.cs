@@ -135,6 +135,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Documents : ComObject
     {
         private readonly StandInIde ide;

@@ -11,6 +11,7 @@ using EnvDTE;
 
 namespace VisualStudioStandIn
 {
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Solution : ComObject
     {
         private readonly StandInIde ide;
@@ -202,6 +203,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class ProjectItems : ComObject
     {
         private readonly StandInIde ide;
@@ -358,6 +360,7 @@ namespace VisualStudioStandIn
     }
 
     /// <summary>Stand-in for EnvDTE.Properties: named values, read and set through Item(name).Value.</summary>
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Properties : ComObject
     {
         private readonly StandInIde ide;

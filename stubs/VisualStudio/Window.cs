@@ -145,6 +145,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Windows : ComObject
     {
         private readonly StandInIde ide;
@@ -242,6 +243,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class ToolWindows : ComObject
     {
         internal ToolWindows(StandInIde ide) : base(typeof(EnvDTE80.ToolWindows), typeof(EnvDTE80.ToolWindows), typeof(EnvDTE.OutputWindow), typeof(OutputWindowPanes))
