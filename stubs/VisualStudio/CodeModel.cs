@@ -76,6 +76,40 @@ namespace VisualStudioStandIn
             }
         }
 
+        /// <summary>
+        /// The indent level of the code that starts at the index, as the editor's smart indent gives it: one a
+        /// brace or a VB block that holds it, and one a C# statement under if, else or a loop without braces and a
+        /// statement of a case.
+        /// </summary>
+        internal int Depth(int index)
+        {
+            SyntaxToken token = Root.FindToken(index);
+            int depth = 0;
+            foreach (SyntaxNode node in token.Parent.AncestorsAndSelf())
+            {
+                if (IsBasic)
+                {
+                    SyntaxNode first = node.ChildNodes().FirstOrDefault(), last = node.ChildNodes().LastOrDefault();
+                    bool counts = node.GetType().Name.EndsWith("BlockSyntax") && !first.Span.Contains(token.SpanStart)
+                        && !(last is Vb.EndBlockStatementSyntax || last is Vb.LoopStatementSyntax || last is Vb.NextStatementSyntax) | !last.Span.Contains(token.SpanStart)
+                        && !node.ChildNodes().Any(c => (c is Vb.ElseIfBlockSyntax || c is Vb.ElseBlockSyntax || c is Vb.CatchBlockSyntax || c is Vb.FinallyBlockSyntax) && c.Span.Contains(token.SpanStart));
+                    if (counts)
+                        depth++;
+                    continue;
+                }
+                SyntaxToken open = node.ChildTokens().FirstOrDefault(t => t.Text == "{");
+                if (open.Text == "{" && open.SpanStart < token.SpanStart && node.ChildTokens().LastOrDefault(t => t.Text == "}") != token)
+                    depth++;
+                if (node is Cs.SwitchSectionSyntax section && section.Statements.Count > 0 && token.SpanStart >= section.Statements[0].SpanStart)
+                    depth++;
+                if (node is Cs.StatementSyntax && !(node is Cs.BlockSyntax) && !(node is Cs.IfStatementSyntax && node.Parent is Cs.ElseClauseSyntax)
+                    && (node.Parent is Cs.IfStatementSyntax || node.Parent is Cs.ElseClauseSyntax || node.Parent is Cs.WhileStatementSyntax || node.Parent is Cs.ForStatementSyntax
+                        || node.Parent is Cs.CommonForEachStatementSyntax || node.Parent is Cs.DoStatementSyntax || node.Parent is Cs.UsingStatementSyntax || node.Parent is Cs.LockStatementSyntax))
+                    depth++;
+            }
+            return depth;
+        }
+
         /// <summary>The innermost element of the kind that holds the index; null where none does.</summary>
         public CodeElement ElementAt(int index, vsCMElement scope)
         {
@@ -140,7 +174,7 @@ namespace VisualStudioStandIn
 
         public object DTE
         {
-            get { return model.Document.Ide.Proxy; }
+            get { return model?.Document.Ide.Proxy; }
         }
 
         public object Parent { get; }

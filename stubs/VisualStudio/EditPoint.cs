@@ -237,6 +237,20 @@ namespace VisualStudioStandIn
             });
         }
 
+        /// <summary>Indents the lines from here to the point as the code's nesting asks (blank lines stay).</summary>
+        public void SmartFormat(EditPoint point)
+        {
+            ForLines(point, (line, start) =>
+            {
+                int end = start;
+                while (end < Buffer.LineEnd(line) && (Buffer.Text[end] == ' ' || Buffer.Text[end] == '\t'))
+                    end++;
+                CodeModel model = document.Document.CodeModel;
+                if (end < Buffer.LineEnd(line) && model != null)
+                    Buffer.Replace(start, end, new string(' ', model.Depth(end) * document.IndentSize));
+            });
+        }
+
         private void ForLines(EditPoint point, Action<int, int> action)
         {
             int first = Line, last = point == null ? Line : point.Line;

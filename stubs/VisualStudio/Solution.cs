@@ -201,6 +201,48 @@ namespace VisualStudioStandIn
         {
             get { return null; }
         }
+
+        public ProjectCodeModel CodeModel
+        {
+            get { return new ProjectCodeModel(ide, this); }
+        }
+    }
+
+    /// <summary>Stand-in for EnvDTE.CodeModel: the project's language and the code elements of all its files.</summary>
+    public sealed class ProjectCodeModel : ComObject
+    {
+        private readonly StandInIde ide;
+        private readonly Project project;
+
+        internal ProjectCodeModel(StandInIde ide, Project project) : base(typeof(EnvDTE.CodeModel), typeof(EnvDTE.CodeModel), typeof(EnvDTE80.CodeModel2))
+        {
+            this.ide = ide;
+            this.project = project;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public Project Parent
+        {
+            get { return project; }
+        }
+
+        public string Language
+        {
+            get { return project.Kind == "{F184B08F-C81C-45F6-A57F-5ABD9991F28F}" ? CodeModel.Basic : CodeModel.CSharp; }
+        }
+
+        public CodeElements CodeElements
+        {
+            get
+            {
+                List<CodeElement> all = project.ProjectItems.All.Select(i => i.FileCodeModel).Where(m => m != null).SelectMany(m => m.CodeElements.List).ToList();
+                return new CodeElements(null, this, all);
+            }
+        }
     }
 
     [System.Reflection.DefaultMember("Item")]
@@ -351,6 +393,11 @@ namespace VisualStudioStandIn
         public void Save(string fileName)
         {
             document?.Save(fileName);
+        }
+
+        public Project SubProject
+        {
+            get { return null; }
         }
 
         public FileCodeModel FileCodeModel

@@ -32,6 +32,7 @@ namespace VisualStudioStandIn
             AddIns = new AddIns(this);
             Events = new Events(this);
             ItemOperations = new ItemOperations(this);
+            UndoContext = new UndoContext(this);
             Solution = new Solution(this, Path.GetFullPath(path));
         }
 
@@ -211,6 +212,18 @@ namespace VisualStudioStandIn
             get { return activeWindow; }
         }
 
+        public UndoContext UndoContext { get; }
+
+        /// <summary>The active document's project, else the first one, as Solution Explorer would select it.</summary>
+        public object ActiveSolutionProjects
+        {
+            get
+            {
+                Project project = activeDocument?.ProjectItem?.ContainingProject ?? Solution.List.FirstOrDefault();
+                return project == null ? new object[0] : new[] { project.Proxy };
+            }
+        }
+
         public Properties Properties(string category, string page)
         {
             OptionsPage(category, page);
@@ -369,6 +382,57 @@ namespace VisualStudioStandIn
         public bool IsFileOpen(string fileName, string viewKind)
         {
             return ide.IsOpenFile(viewKind, fileName);
+        }
+    }
+
+    /// <summary>
+    /// Stand-in for EnvDTE.UndoContext: the edits made while it is open are one step; SetAborted undoes them
+    /// (the open documents get back the text they had when it was opened).
+    /// </summary>
+    public sealed class UndoContext : ComObject
+    {
+        private readonly StandInIde ide;
+        private Dictionary<Document, string> texts;
+
+        internal UndoContext(StandInIde ide) : base(typeof(EnvDTE.UndoContext), typeof(EnvDTE.UndoContext))
+        {
+            this.ide = ide;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public bool IsOpen
+        {
+            get { return texts != null; }
+        }
+
+        public bool IsStrict { get; private set; }
+
+        public bool IsAborted { get; private set; }
+
+        public void Open(string name, bool strict)
+        {
+            if (IsOpen)
+                throw new InvalidOperationException("An undo context is open already.");
+            texts = ide.Documents.List.ToDictionary(d => d, d => d.TextDocument.Buffer.Text);
+            IsStrict = strict;
+            IsAborted = false;
+        }
+
+        public void Close()
+        {
+            texts = null;
+        }
+
+        public void SetAborted()
+        {
+            foreach (var text in texts ?? new Dictionary<Document, string>())
+                text.Key.TextDocument.Buffer.Replace(0, text.Key.TextDocument.Buffer.Text.Length, text.Value);
+            IsAborted = true;
+            texts = null;
         }
     }
 }

@@ -353,6 +353,11 @@ namespace VisualStudioStandIn
             TopPoint.Indent(BottomPoint, count);
         }
 
+        public void SmartFormat()
+        {
+            TopPoint.SmartFormat(BottomPoint);
+        }
+
         public void Unindent(int count)
         {
             TopPoint.Unindent(BottomPoint, count);
