@@ -34,6 +34,14 @@ namespace VisualStudioStandIn
             ItemOperations = new ItemOperations(this);
             UndoContext = new UndoContext(this);
             Solution = new Solution(this, Path.GetFullPath(path));
+            // The Tools/Options values that the add-ins read, as a new installation has them.
+            OptionsPage("FontsAndColors", "TextEditor")["FontFamily"] = "Consolas";
+            OptionsPage("FontsAndColors", "TextEditor")["FontSize"] = (short)10;
+            OptionsPage("FontsAndColors", "TextEditor")["FontCharacterSet"] = (byte)1;
+            OptionsPage("FontsAndColors", "Dialogs and Tool Windows")["FontFamily"] = "Segoe UI";
+            OptionsPage("FontsAndColors", "Dialogs and Tool Windows")["FontSize"] = (short)9;
+            OptionsPage("FontsAndColors", "Dialogs and Tool Windows")["FontCharacterSet"] = (byte)1;
+            OptionsPage("Environment", "Keyboard")["Scheme"] = "(Default)";
         }
 
         /// <summary>
