@@ -28,7 +28,7 @@ namespace VisualStudioStandIn
             StatusBar = new StatusBar(this);
             ToolWindows = new ToolWindows(this);
             Commands = new Commands(this);
-            CommandBars = new CommandBars(this, new[] { "MenuBar", "Standard", "Code Window", "Tools", "Solution", "Solution Folder", "Project", "Item" });
+            CommandBars = new CommandBars(this, new[] { "MenuBar", "Standard", "Code Window", "Selection", "Tools", "Solution", "Solution Folder", "Project", "Item" });
             AddIns = new AddIns(this);
             Events = new Events(this);
             ItemOperations = new ItemOperations(this);

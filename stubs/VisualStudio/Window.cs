@@ -83,10 +83,17 @@ namespace VisualStudioStandIn
             }
         }
 
+        /// <summary>A tool window's form; for the main window a form made when its handle is first asked for.</summary>
         public int HWnd
         {
-            get { return Form != null ? Form.Handle.ToInt32() : 0; }
+            get
+            {
+                if (Form == null && Document == null && mainForm == null)
+                    mainForm = new Form { Text = Caption, ShowInTaskbar = false };
+                return (Form ?? mainForm)?.Handle.ToInt32() ?? 0;
+            }
         }
+        private Form mainForm;
 
         public int Left { get { return Form?.Left ?? 0; } set { if (Form != null) Form.Left = value; } }
 
