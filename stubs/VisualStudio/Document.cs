@@ -36,6 +36,9 @@ namespace VisualStudioStandIn
 
         public string FullName { get; }
 
+        /// <summary>The form designer's window, once ProjectItem.Open(vsViewKindDesigner) has opened it.</summary>
+        internal Window DesignerWindow { get; set; }
+
         public string Name
         {
             get { return System.IO.Path.GetFileName(FullName); }

@@ -387,7 +387,8 @@ namespace VisualStudioStandIn
 
         public Window Open(string viewKind)
         {
-            return ide.Open(TextDocument, false).Window;
+            Document opened = ide.Open(TextDocument, false);
+            return viewKind == EnvDTE.Constants.vsViewKindDesigner ? ide.OpenDesigner(opened) : opened.Window;
         }
 
         public void Save(string fileName)

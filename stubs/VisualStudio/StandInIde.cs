@@ -341,6 +341,30 @@ namespace VisualStudioStandIn
             Events.WindowEvents.RaiseWindowActivated(window, lost);
         }
 
+        /// <summary>Opens a document's form designer: a window whose Object is the IDesignerHost of a design surface.</summary>
+        internal Window OpenDesigner(Document document)
+        {
+            if (document.DesignerWindow == null)
+            {
+                var surface = new System.ComponentModel.Design.DesignSurface(typeof(System.Windows.Forms.Form));
+                document.DesignerWindow = new Window(this, document, surface.GetService(typeof(System.ComponentModel.Design.IDesignerHost)), document.Name + " [Design]");
+                windows.Add(document.DesignerWindow);
+                Events.WindowEvents.RaiseWindowCreated(document.DesignerWindow);
+            }
+            ActivateWindow(document.DesignerWindow);
+            return document.DesignerWindow;
+        }
+
+        internal void CloseDesigner(Document document)
+        {
+            Window designer = document.DesignerWindow;
+            Events.WindowEvents.RaiseWindowClosing(designer);
+            windows.Remove(designer);
+            document.DesignerWindow = null;
+            if (activeWindow == designer)
+                ActivateWindow(activeDocument?.Window ?? MainWindow);
+        }
+
         internal void Close(Document document)
         {
             Events.DocumentEvents.RaiseDocumentClosing(document);

@@ -16,14 +16,15 @@ namespace VisualStudioStandIn
     {
         private readonly StandInIde ide;
 
-        internal Window(StandInIde ide, Document document, Control control, string caption)
+        /// <summary>A document's window (content null), its designer (an IDesignerHost), or a tool window hosting a control.</summary>
+        internal Window(StandInIde ide, Document document, object content, string caption)
             : base(typeof(EnvDTE80.Window2), typeof(EnvDTE.Window), typeof(EnvDTE80.Window2))
         {
             this.ide = ide;
             Document = document;
-            Object = control;
+            Object = content;
             Caption = caption;
-            if (control != null)
+            if (content is Control control)
             {
                 Form = new Form { Text = caption, ShowInTaskbar = false };
                 control.Dock = DockStyle.Fill;
@@ -46,7 +47,7 @@ namespace VisualStudioStandIn
 
         public Document Document { get; }
 
-        /// <summary>A tool window's control.</summary>
+        /// <summary>A tool window's control, or a designer window's IDesignerHost.</summary>
         public object Object { get; }
 
         public string ObjectKind { get; internal set; }
@@ -145,7 +146,9 @@ namespace VisualStudioStandIn
 
         public void Close(vsSaveChanges save)
         {
-            if (Document != null)
+            if (Document != null && Document.DesignerWindow == this)
+                ide.CloseDesigner(Document);
+            else if (Document != null)
                 Document.Close(save);
             else
                 Visible = false;

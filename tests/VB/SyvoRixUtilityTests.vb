@@ -1,8 +1,8 @@
-Imports System.ComponentModel.Design
 Imports System.IO
 Imports System.Xml
 Imports EnvDTE
 Imports SyvoRix.Utility
+Imports StandInIde = VisualStudioStandIn.StandInIde
 Imports Xunit
 
 ''' <summary>
@@ -57,77 +57,57 @@ Public Class SyvoRixUtilityTests
     <Fact>
     Public Sub WindowHandlerFollowsTheLastEditorWindow()
         ComStandIns.ComStandIns.Register()
-        Dim oActivated As New List(Of _dispWindowEvents_WindowActivatedEventHandler)
-        Dim oClosing As New List(Of _dispWindowEvents_WindowClosingEventHandler)
-        Dim oWindowEvents As New FakeCom(GetType(WindowEvents))
-        oWindowEvents.Answers("add_WindowActivated") = Function(a) Add(oActivated, a(0))
-        oWindowEvents.Answers("remove_WindowActivated") = Function(a) oActivated.Remove(CType(a(0), _dispWindowEvents_WindowActivatedEventHandler))
-        oWindowEvents.Answers("add_WindowClosing") = Function(a) Add(oClosing, a(0))
-        oWindowEvents.Answers("remove_WindowClosing") = Function(a) oClosing.Remove(CType(a(0), _dispWindowEvents_WindowClosingEventHandler))
-        Dim oEvents As New FakeCom(GetType(Events))
-        oEvents.Answers("get_WindowEvents") = Function(a) oWindowEvents.Proxy
-        Dim wndCode As Window = NewWindow(vsWindowType.vsWindowTypeDocument, False)
-        Dim wndForm As Window = NewWindow(vsWindowType.vsWindowTypeDocument, True)
-        Dim wndTool As Window = NewWindow(vsWindowType.vsWindowTypeToolWindow, False)
-        Dim wndActive As Window = wndCode
-        Dim oDte As New FakeCom(GetType(DTE))
-        oDte.Answers("get_Events") = Function(a) oEvents.Proxy
-        oDte.Answers("get_ActiveWindow") = Function(a) wndActive
+        Dim sFolder As String = IdeFolder("A.vb", "Module A" & vbCrLf & "End Module" & vbCrLf, "F.vb", "Public Class F" & vbCrLf & "End Class" & vbCrLf)
+        Dim ide As StandInIde = StandInIde.Open(sFolder)
+        ide.OpenDocument(Path.Combine(sFolder, "A.vb"))
+        Dim wndCode As Window = ide.Dte.ActiveWindow
 
         Dim oHandler As New WindowHandler()
-        oHandler.Init(CType(oDte.Proxy, DTE))
+        oHandler.Init(ide.Dte)
         Assert.Equal(ActiveEditorWindowTypeEnum.wtTextDocument, oHandler.ActiveEditorWindowType())
 
-        For Each d In oActivated.ToArray() : d(wndForm, wndCode) : Next
+        Dim oForm As ProjectItem = ide.Dte.Solution.FindProjectItem(Path.Combine(sFolder, "F.vb"))
+        Dim wndForm As Window = oForm.Open(EnvDTE.Constants.vsViewKindDesigner)
         Assert.Equal(ActiveEditorWindowTypeEnum.wtDesigner, oHandler.ActiveEditorWindowType())
         ' A tool window taking the focus changes neither the last editor nor the active window.
-        For Each d In oActivated.ToArray() : d(wndTool, wndForm) : Next
+        Dim oControl As Object = Nothing
+        Dim wndTool As Window = CType(ide.Dte.Windows, EnvDTE80.Windows2).CreateToolWindow2(Nothing, GetType(UserControl).Assembly.Location, GetType(UserControl).FullName, "Tool", Guid.NewGuid().ToString("B"), oControl)
+        wndTool.Activate()
         Assert.Equal(ActiveEditorWindowTypeEnum.wtDesigner, oHandler.ActiveEditorWindowType())
         Assert.True(oHandler.IsActiveWindowADesignerWindow())
 
-        ' The designer closes: the IDE is asked again, and only a tool window is left.
-        wndActive = wndTool
-        For Each d In oClosing.ToArray() : d(wndForm) : Next
+        ' The designer closes: the IDE is asked again, and only a tool window is active.
+        wndForm.Close(vsSaveChanges.vsSaveChangesNo)
         Assert.Equal(ActiveEditorWindowTypeEnum.wtNone, oHandler.ActiveEditorWindowType())
         Assert.False(oHandler.IsActiveWindowADesignerWindow())
 
         ' The handler made by that rescan hears the events; after Shutdown none arrive.
-        For Each d In oActivated.ToArray() : d(wndCode, wndTool) : Next
+        wndCode.Activate()
         Assert.Equal(ActiveEditorWindowTypeEnum.wtTextDocument, oHandler.ActiveEditorWindowType())
         oHandler.Shutdown()
-        For Each d In oActivated.ToArray() : d(wndForm, wndCode) : Next
+        oForm.Open(EnvDTE.Constants.vsViewKindDesigner)
         Assert.Equal(ActiveEditorWindowTypeEnum.wtTextDocument, oHandler.ActiveEditorWindowType())
     End Sub
 
-    Private Shared Function Add(Of T)(ByVal oList As List(Of T), ByVal oHandler As Object) As Object
-        oList.Add(CType(oHandler, T))
-        Return Nothing
-    End Function
-
-    Private Shared Function NewWindow(ByVal eType As vsWindowType, ByVal bDesigner As Boolean) As Window
-        Dim oWindow As New FakeCom(GetType(Window))
-        oWindow.Answers("get_Type") = Function(a) eType
-        oWindow.Answers("get_Object") = Function(a) If(bDesigner, New FakeCom(GetType(IDesignerHost)).Proxy, New Object)
-        Return CType(oWindow.Proxy, Window)
-    End Function
-
     <Fact>
     Public Sub StatusBarProgressStopsAtTheMaximumAndKeepsTheShownText()
-        Dim oBar As New FakeCom(GetType(StatusBar))
-        oBar.Answers("get_Text") = Function(a) ""
-        Dim oDte As New FakeCom(GetType(DTE))
-        oDte.Answers("get_StatusBar") = Function(a) oBar.Proxy
+        Dim ide As StandInIde = StandInIde.Open(IdeFolder("A.vb", "Module A" & vbCrLf & "End Module" & vbCrLf))
 
         Dim oStatus As New IdeStatusBar()
-        oStatus.Init(CType(oDte.Proxy, DTE), 10, "Building")
+        oStatus.Init(ide.Dte, 10, "Building")
+        Assert.Equal("Building", ide.StatusBar.Text)
         oStatus.Increment(8, "step")
+        Assert.Equal(Tuple.Create("step", 8, 10), ide.StatusBar.ShownProgress)
         oStatus.Increment(3, "too far")
+        Assert.Equal(Tuple.Create("step", 8, 10), ide.StatusBar.ShownProgress)
+        ' Without a label of its own the step shows the status text, and an empty one a blank.
+        ide.StatusBar.Text = ""
         oStatus.IncrementOnly(2)
+        Assert.Equal(Tuple.Create(" ", 10, 10), ide.StatusBar.ShownProgress)
         oStatus.Clear()
+        Assert.Null(ide.StatusBar.ShownProgress)
         oStatus.IncrementOnly(1)
-
-        Assert.Equal({"set_Text(Building)", "Progress(True,step,8,10)", "get_Text()",
-                      "Progress(True, ,10,10)", "Progress(False,,0,0)", "Clear()"}, oBar.Calls)
+        Assert.Null(ide.StatusBar.ShownProgress)
     End Sub
 
 End Class
