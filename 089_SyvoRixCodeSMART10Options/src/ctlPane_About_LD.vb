@@ -193,7 +193,7 @@ Friend Class ctlPane_About_LD
     End Try
     ' Analyze calls back into oConnect and runs even if GetInformation failed, so oConnect must
     ' stay alive until after it.
-    Dim oProcess As WebUpdate.Process = New WebUpdate.Process(AddressOf oConnect.GetUpdateInformation, g_dteMain)
+    Dim oProcess As WebUpdate.Process = New WebUpdate.Process(oConnect.GetUpdateInformation, g_dteMain)
     Try
       oProcess.Analyze()
     Catch ex As Exception

@@ -354,7 +354,7 @@ Friend Class ctlPane_General_CodeDB
       ' below.
       oPath.HWndOwner = Me.ParentForm.Handle.ToInt32
       oPath.DialogTitle = "Please select below the location of the 'Personal.mdb' database"
-      oPath.Flags = DraraRen.EBrowseForFolderFlags.svcNewUiStyle
+      oPath.Flags = DraraRen.EBrowseForFolderFlags.eBrowseForFolderFlag_UseNewUI
       If oPath.Browse() Then
 
         sPath = oPath.SelectedPath.Trim
@@ -390,7 +390,7 @@ Friend Class ctlPane_General_CodeDB
       oPath.HWndOwner = Me.ParentForm.Handle.ToInt32
       oPath.DialogTitle = "Please select below the location of the 'Team.mdb' database"
 
-      oPath.Flags = DraraRen.EBrowseForFolderFlags.svcNewUiStyle
+      oPath.Flags = DraraRen.EBrowseForFolderFlags.eBrowseForFolderFlag_UseNewUI
       If oPath.Browse() Then
 
         sPath = oPath.SelectedPath

@@ -186,7 +186,7 @@ Private Sub llbOffLinePath_Click(ByVal sender As System.Object, ByVal e As Syste
             ' This needs a parent form. Without one, the exception goes to the Catch below.
             .HWndOwner = Me.ParentForm.Handle.ToInt32()
             .DialogTitle = "Please select below the location of the offline databases"
-            .Flags = EBrowseForFolderFlags.BIF_RETURNONLYFSDIRS
+            .Flags = EBrowseForFolderFlags.eBrowseForFolderFlag_ReturnOnlyFSDirs
             If .Browse Then
                 sPath = .SelectedPath.Trim()
                 If sPath.Length > 0 Then

@@ -122,7 +122,7 @@ Partial Class ctlPane_General_Update
         End Try
 
         Dim oProcess As Process
-        oProcess = New Process(AddressOf oServer.GetUpdateInformation, g_dteMain)
+        oProcess = New Process(oServer.GetUpdateInformation, g_dteMain)
 
         Try
             oProcess.Analyze()

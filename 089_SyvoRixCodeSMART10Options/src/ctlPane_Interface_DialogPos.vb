@@ -36,7 +36,7 @@ Friend Class ctlPane_Interface_DialogPos
         ' If the monitor count cannot be read, this counts as one monitor.
         iTmp = 1
         Try
-            iTmp = oSMetrics.GetMetric(ESysMetric.ESM_CMONITORS)
+            iTmp = oSMetrics.GetMetric(ESysMetric.eSysMetric_Monitors)
         Catch ex As Exception
         End Try
         ' Multi-monitor systems pass 1 for AlwaysCenter, single-monitor systems pass 0.

@@ -126,7 +126,7 @@ Friend Class ctlPane_Naming_Standards
             Dim manager As New Standards.StandardsManager(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, GlobalTypes.g_oAppSettings_HKCU, GlobalTypes.g_oAppSettings_HKLM, GlobalTypes.g_oDbServer, GlobalTypes.g_oWorkspace)
             manager.ShowManager()
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception when opening the 'Naming Standards Manager' dialog.", ex)
+            Globals.Utils.ExceptionMessage("Exception when opening the 'Naming Standards Manager' dialog.", ex)
         End Try
     End Sub
 

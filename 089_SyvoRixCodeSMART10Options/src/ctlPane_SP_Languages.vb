@@ -303,7 +303,7 @@ Friend Class ctlPane_SP_Languages
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         Try
-            Process.Start("IExplore.exe", "http://www.vendor.example/CsExtDict.exe")
+            System.Diagnostics.Process.Start("IExplore.exe", "http://www.vendor.example/CsExtDict.exe")
         Catch ex As Exception
             SyvoRix.CodeSMART10.Globals.Utils.ExceptionMessage("Exception while accessing the SyvoRix home page.", ex)
 
@@ -317,7 +317,7 @@ Friend Class ctlPane_SP_Languages
     Private Sub cmbLang_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbLang.Click
         If (cmbLang.Text = MORE_DICT) Then
             Try
-                Process.Start("IExplore.exe", "http://www.vendor.example/CsExtDict.exe")
+                System.Diagnostics.Process.Start("IExplore.exe", "http://www.vendor.example/CsExtDict.exe")
             Catch ex As Exception
                 SyvoRix.CodeSMART10.Globals.Utils.ExceptionMessage("Exception while accessing the SyvoRix home page.", ex)
 
@@ -338,7 +338,7 @@ Friend Class ctlPane_SP_Languages
     Private Sub cmbLang_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbLang.SelectedIndexChanged
         If (cmbLang.Text = MORE_DICT) Then
             Try
-                Process.Start("IExplore.exe", "http://www.vendor.example/CsExtDict.exe")
+                System.Diagnostics.Process.Start("IExplore.exe", "http://www.vendor.example/CsExtDict.exe")
             Catch ex As Exception
                 SyvoRix.CodeSMART10.Globals.Utils.ExceptionMessage("Exception while accessing the SyvoRix home page.", ex)
 

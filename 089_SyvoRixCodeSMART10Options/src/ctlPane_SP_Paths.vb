@@ -73,7 +73,7 @@ Friend Class ctlPane_SP_Paths
                 .InitialPath = lblMainDic.Text
                 .HWndOwner = l_hWnd
                 .DialogTitle = "Please select below the location of the main dictionary file(s)"
-                .Flags = EBrowseForFolderFlags.dlgNewStyle
+                .Flags = EBrowseForFolderFlags.eBrowseForFolderFlag_UseNewUI
                 ' A cancelled dialog or an empty selection leaves the current path unchanged.
                 If .Browse Then
                     sTempPath = .SelectedPath
@@ -104,7 +104,7 @@ Friend Class ctlPane_SP_Paths
                 .InitialPath = lblCustDic.Text
                 .HWndOwner = l_hWnd
                 .DialogTitle = "Please select below the location of the custom dictionary file"
-                .Flags = EBrowseForFolderFlags.dlgNewStyle
+                .Flags = EBrowseForFolderFlags.eBrowseForFolderFlag_UseNewUI
                 ' Same rules as the main dictionary: cancel or empty selection keeps the old path.
                 If .Browse Then
                     sTempPath = .SelectedPath
