@@ -93,12 +93,12 @@ namespace DraraRen
     }
 
     /// <summary>
-    /// The interface CSuppGlobal.
+    /// The interface _CSuppGlobal.
     /// </summary>
     [ComImport()]
     [TypeLibType(4304)]
     [Guid("1048E676-19EE-4E9D-85F5-A942BEC2A9E6")]
-    public partial interface CSuppGlobal
+    public partial interface _CSuppGlobal
 
 
     {
@@ -750,14 +750,15 @@ namespace DraraRen
     }
 
     /// <summary>
-    /// The CoClass attribute maps new _CSuppGlobal() to CSuppGlobalClass. The TypeLibType flags
-    /// match those on CSuppGlobal.
+    /// The CoClass attribute maps new CSuppGlobal() to CSuppGlobalClass. The TypeLibType flags
+    /// match those on _CSuppGlobal, the interface it stands for (Mono calls a coclass interface's
+    /// members through the first interface it inherits).
     /// </summary>
     [ComImport()]
     [CoClass(typeof(CSuppGlobalClass))]
     [TypeLibType(4304)]
     [Guid("176666F3-CE13-4D47-B468-8A05C0F18897")]
-    public interface _CSuppGlobal : CSuppGlobal
+    public interface CSuppGlobal : _CSuppGlobal
     {
     }
 }
