@@ -24,7 +24,7 @@ Public Class SyvoRixCodeSMART10OptionsTests
         m_oHKLM = NewSettings(ESettingsRoot.eSettingsRoot_HKeyLocalMachine)
         ' What the add-in has stored by the time its Options command runs: its folder and the offline databases'.
         m_oHKCU.SaveSetting("Settings", "AppPath", m_sFolder & "\")
-        m_oHKCU.SaveSetting("Databases", "OfflineDbPath", m_sFolder & "\")
+        m_oHKCU.SaveSetting("Databases\Offline", "OfflineDbPath", m_sFolder & "\")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -45,10 +45,10 @@ Public Class SyvoRixCodeSMART10OptionsTests
     ''' Runs the Options command's steps (Init, the evaluation setting, GetOptions); once the dialog shows, Act
     ''' works on it. A dialog that Act leaves open is closed, so the modal loop always ends.
     ''' </summary>
-    Private Function RunOptions(ByVal Act As Action(Of Form)) As Boolean
+    Private Function RunOptions(ByVal Act As Action(Of Form), Optional ByVal oDbServer As SyvoRix.CodeSMART10.Globals.DbServer = Nothing, Optional ByVal oWorkspace As DAO.Workspace = Nothing) As Boolean
         Dim oIde = VisualStudioStandIn.StandInIde.Open(m_sFolder)
         Dim oOptions As New COptions
-        oOptions.Init(oIde.Dte, Nothing, m_oHKCU, m_oHKLM, Nothing, Nothing)
+        oOptions.Init(oIde.Dte, Nothing, m_oHKCU, m_oHKLM, oDbServer, oWorkspace)
         m_oHKCU.SaveSetting("Settings", "LastOutputPanePos", m_oHKLM.LastApiError)
 
         Dim oTimer As New Timer With {.Interval = 50}
@@ -84,5 +84,93 @@ Public Class SyvoRixCodeSMART10OptionsTests
         Assert.True(bOK)
         Assert.Equal("400", m_oHKCU.GetSetting("PropertyTips", "Delay", ""))
     End Sub
+
+    <Fact>
+    Public Sub ADelayOutOfItsRangeIsNotSaved()
+        Dim bOK = RunOptions(Sub(f)
+                                 Find(Of TextBox)(f, "txtDelay").Text = "5000"
+                                 Find(Of TextBox)(f, "txtAutoClose").Text = "30"
+                                 Find(Of Button)(f, "cmdOK").PerformClick()
+                             End Sub)
+
+        Assert.True(bOK)
+        Assert.Equal("none", m_oHKCU.GetSetting("PropertyTips", "Delay", "none"))
+        Assert.Equal("30", m_oHKCU.GetSetting("PropertyTips", "CloseInterval", "none"))
+    End Sub
+
+    <Fact>
+    Public Sub TheDialogOpensOnTheLicencePaneThenOnTheLastPaneShownAndCancelSavesNoOption()
+        Dim sShown As String = ""
+        Dim sEvaluation As String = ""
+        Dim bOK = RunOptions(Sub(f)
+                                 sShown = VisiblePane(f)
+                                 sEvaluation = Find(Of Label)(f, "lblEvaluationVersion").Text
+                                 Dim tv = Find(Of TreeView)(f, "tv")
+                                 tv.SelectedNode = tv.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).Single(Function(n) CStr(n.Tag) = "ctlPane_Tips_Delay")
+                                 Find(Of TextBox)(f, "txtDelay").Text = "400"
+                                 Find(Of Button)(f, "cmdCancel").PerformClick()
+                             End Sub)
+
+        Assert.False(bOK)
+        Assert.Equal("ctlpane_about_ld1", sShown)
+        ' The evaluation check stays in force: no licence stands behind these settings.
+        Assert.Equal("EVALUATION VERSION - EXPIRED", sEvaluation)
+        Assert.Equal("none", m_oHKCU.GetSetting("PropertyTips", "Delay", "none"))
+
+        RunOptions(Sub(f) sShown = VisiblePane(f))
+        Assert.Equal("ctlpane_tips_delay1", sShown)
+    End Sub
+
+    <Fact>
+    Public Sub TheSearchBoxShowsTheMatchingCategoriesAndTheirFirstPane()
+        Dim aFound As String() = Nothing
+        Dim sShown As String = ""
+        Dim bTreeBack As Boolean, bNoPane As Boolean
+        RunOptions(Sub(f)
+                       Find(Of TextBox)(f, "txtSearch").Text = "behav"
+                       Dim tvwSearch = Find(Of TreeView)(f, "tvwSearch")
+                       aFound = tvwSearch.Nodes.Cast(Of TreeNode).SelectMany(Function(n) {n.Text.Trim}.Concat(n.Nodes.Cast(Of TreeNode).Select(Function(c) "  " & c.Text))).ToArray()
+                       ' The category found first is selected: it has no pane of its own.
+                       bNoPane = Not Find(Of Panel)(f, "pnlControls").Visible
+                       tvwSearch.SelectedNode = tvwSearch.Nodes(0).Nodes(0)
+                       sShown = VisiblePane(f)
+                       Find(Of TextBox)(f, "txtSearch").Text = ""
+                       bTreeBack = Find(Of Control)(f, "ctlOptionsSelector1").Visible AndAlso Not tvwSearch.Visible
+                   End Sub)
+
+        Assert.Equal({"Property Tips", "  Behavior"}, aFound)
+        Assert.True(bNoPane)
+        Assert.Equal("ctlpane_tips_delay1", sShown)
+        Assert.True(bTreeBack)
+    End Sub
+
+    <Fact>
+    Public Sub TheDatabasesPaneChecksEachFolderForItsDatabaseAndAddsTheMissingLanguage()
+        Dim sPersonal As String = Path.Combine(m_sFolder, "Personal")
+        Dim sTemplates As String = Path.GetDirectoryName(GetType(SyvoRix.CodeSMART10.Globals.Utils).Assembly.Location)
+        Assert.True(SyvoRix.CodeSMART10.Globals.Utils.CreateDatabaseFromDtd(False, sTemplates, sPersonal))
+        m_oHKCU.SaveSetting("Databases", "PersonalDbPath", sPersonal)
+        m_oHKCU.SaveSetting("Databases", "TeamDbPath", m_sFolder)
+        Dim oWorkspace As DAO.Workspace = New DAO.DBEngine().CreateWorkspace("CodeSMART", "admin", "")
+        Dim oDbServer As New SyvoRix.CodeSMART10.Globals.DbServer
+        oDbServer.gDbCode = oWorkspace.OpenDatabase(Path.Combine(sPersonal, "Personal.mdb"))
+
+        Dim sPersonalStatus As String = "", sTeamStatus As String = ""
+        RunOptions(Sub(f)
+                       sPersonalStatus = Find(Of Label)(f, "lblPersonalDBStatus").Text
+                       sTeamStatus = Find(Of Label)(f, "lblTeamDBStatus").Text
+                   End Sub, oDbServer, oWorkspace)
+
+        Assert.Equal("Status: This folder contains a 'Personal.mdb' file.", sPersonalStatus)
+        Assert.Equal("Status: This folder does not contain a 'Team.mdb' file.", sTeamStatus)
+        Dim oRst = oDbServer.gDbCode.OpenRecordset("SELECT LangType FROM Languages WHERE Name = 'Visual C++'")
+        Assert.Equal(3, CInt(oRst.Fields("LangType").Value))
+        oRst.Close()
+        oDbServer.Release()
+    End Sub
+
+    Private Shared Function VisiblePane(ByVal oForm As Form) As String
+        Return Find(Of Panel)(oForm, "pnlControls").Controls.Cast(Of Control).Single(Function(c) c.Visible).Name.ToLower()
+    End Function
 
 End Class
