@@ -55,6 +55,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class AddIns : ComObject
     {
         private readonly StandInIde ide;
@@ -160,6 +161,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Commands : ComObject
     {
         private readonly StandInIde ide;
@@ -256,6 +258,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class CommandBars : ComObject
     {
         private readonly StandInIde ide;
@@ -300,7 +303,7 @@ namespace VisualStudioStandIn
             get { return List.SelectMany(b => b.Controls.All); }
         }
 
-        public CommandBar get_Item(object index)
+        public CommandBar Item(object index)
         {
             if (index is string name)
                 return List.FirstOrDefault(b => b.Name == name) ?? AllControls.Select(c => c.CommandBar).FirstOrDefault(b => b?.Name == name)
@@ -404,6 +407,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class CommandBarControls : ComObject
     {
         private readonly CommandBars bars;
@@ -433,7 +437,7 @@ namespace VisualStudioStandIn
         }
 
         /// <summary>By 1-based position or by caption; one that doesn't exist throws.</summary>
-        public CommandBarControl get_Item(object index)
+        public CommandBarControl Item(object index)
         {
             if (index is string caption)
                 return List.FirstOrDefault(c => c.Caption == caption || c.Caption.Replace("&", "") == caption.Replace("&", ""))

@@ -109,7 +109,7 @@ namespace VisualStudioStandIn
             return new EditPoint(document, Index);
         }
 
-        public object get_CodeElement(vsCMElement scope)
+        public object CodeElement(vsCMElement scope)
         {
             return document.Document.CodeModel?.ElementAt(Index, scope);
         }
@@ -234,6 +234,20 @@ namespace VisualStudioStandIn
                 while (end < Buffer.LineEnd(line) && end - start < document.IndentSize * count && (Buffer.Text[end] == ' ' || Buffer.Text[end] == '\t'))
                     end++;
                 Buffer.Replace(start, end, "");
+            });
+        }
+
+        /// <summary>Indents the lines from here to the point as the code's nesting asks (blank lines stay).</summary>
+        public void SmartFormat(EditPoint point)
+        {
+            ForLines(point, (line, start) =>
+            {
+                int end = start;
+                while (end < Buffer.LineEnd(line) && (Buffer.Text[end] == ' ' || Buffer.Text[end] == '\t'))
+                    end++;
+                CodeModel model = document.Document.CodeModel;
+                if (end < Buffer.LineEnd(line) && model != null)
+                    Buffer.Replace(start, end, new string(' ', model.Depth(end) * document.IndentSize));
             });
         }
 

@@ -11,6 +11,7 @@ using EnvDTE;
 
 namespace VisualStudioStandIn
 {
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Solution : ComObject
     {
         private readonly StandInIde ide;
@@ -115,6 +116,15 @@ namespace VisualStudioStandIn
             get { return List.SelectMany(p => p.ProjectItems.All); }
         }
 
+        /// <summary>Closes the documents and the projects, raising the solution's events.</summary>
+        public void Close(bool saveFirst)
+        {
+            ide.Events.SolutionEvents.RaiseBeforeClosing();
+            ide.Documents.CloseAll(saveFirst ? vsSaveChanges.vsSaveChangesYes : vsSaveChanges.vsSaveChangesNo);
+            List.Clear();
+            ide.Events.SolutionEvents.RaiseAfterClosing();
+        }
+
         public ProjectItem FindProjectItem(string fileName)
         {
             return AllItems.FirstOrDefault(i => i.File != null && (i.File == fileName || Path.GetFileName(i.File) == fileName));
@@ -191,8 +201,51 @@ namespace VisualStudioStandIn
         {
             get { return null; }
         }
+
+        public ProjectCodeModel CodeModel
+        {
+            get { return new ProjectCodeModel(ide, this); }
+        }
     }
 
+    /// <summary>Stand-in for EnvDTE.CodeModel: the project's language and the code elements of all its files.</summary>
+    public sealed class ProjectCodeModel : ComObject
+    {
+        private readonly StandInIde ide;
+        private readonly Project project;
+
+        internal ProjectCodeModel(StandInIde ide, Project project) : base(typeof(EnvDTE.CodeModel), typeof(EnvDTE.CodeModel), typeof(EnvDTE80.CodeModel2))
+        {
+            this.ide = ide;
+            this.project = project;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public Project Parent
+        {
+            get { return project; }
+        }
+
+        public string Language
+        {
+            get { return project.Kind == "{F184B08F-C81C-45F6-A57F-5ABD9991F28F}" ? CodeModel.Basic : CodeModel.CSharp; }
+        }
+
+        public CodeElements CodeElements
+        {
+            get
+            {
+                List<CodeElement> all = project.ProjectItems.All.Select(i => i.FileCodeModel).Where(m => m != null).SelectMany(m => m.CodeElements.List).ToList();
+                return new CodeElements(null, this, all);
+            }
+        }
+    }
+
+    [System.Reflection.DefaultMember("Item")]
     public sealed class ProjectItems : ComObject
     {
         private readonly StandInIde ide;
@@ -306,7 +359,7 @@ namespace VisualStudioStandIn
             get { return 1; }
         }
 
-        public string get_FileNames(short index)
+        public string FileNames(short index)
         {
             return File;
         }
@@ -327,7 +380,7 @@ namespace VisualStudioStandIn
             get { return ide.Documents.List.Contains(document) ? document : null; }
         }
 
-        public bool get_IsOpen(string viewKind)
+        public bool IsOpen(string viewKind)
         {
             return Document != null;
         }
@@ -342,13 +395,19 @@ namespace VisualStudioStandIn
             document?.Save(fileName);
         }
 
-        public object FileCodeModel
+        public Project SubProject
+        {
+            get { return null; }
+        }
+
+        public FileCodeModel FileCodeModel
         {
             get { return TextDocument?.CodeModel?.FileCodeModel; }
         }
     }
 
     /// <summary>Stand-in for EnvDTE.Properties: named values, read and set through Item(name).Value.</summary>
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Properties : ComObject
     {
         private readonly StandInIde ide;

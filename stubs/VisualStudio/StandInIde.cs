@@ -28,11 +28,20 @@ namespace VisualStudioStandIn
             StatusBar = new StatusBar(this);
             ToolWindows = new ToolWindows(this);
             Commands = new Commands(this);
-            CommandBars = new CommandBars(this, new[] { "MenuBar", "Standard", "Code Window", "Tools", "Solution", "Solution Folder", "Project", "Item" });
+            CommandBars = new CommandBars(this, new[] { "MenuBar", "Standard", "Code Window", "Selection", "Tools", "Solution", "Solution Folder", "Project", "Item" });
             AddIns = new AddIns(this);
             Events = new Events(this);
             ItemOperations = new ItemOperations(this);
+            UndoContext = new UndoContext(this);
             Solution = new Solution(this, Path.GetFullPath(path));
+            // The Tools/Options values that the add-ins read, as a new installation has them.
+            OptionsPage("FontsAndColors", "TextEditor")["FontFamily"] = "Consolas";
+            OptionsPage("FontsAndColors", "TextEditor")["FontSize"] = (short)10;
+            OptionsPage("FontsAndColors", "TextEditor")["FontCharacterSet"] = (byte)1;
+            OptionsPage("FontsAndColors", "Dialogs and Tool Windows")["FontFamily"] = "Segoe UI";
+            OptionsPage("FontsAndColors", "Dialogs and Tool Windows")["FontSize"] = (short)9;
+            OptionsPage("FontsAndColors", "Dialogs and Tool Windows")["FontCharacterSet"] = (byte)1;
+            OptionsPage("Environment", "Keyboard")["Scheme"] = "(Default)";
         }
 
         /// <summary>
@@ -112,7 +121,7 @@ namespace VisualStudioStandIn
         /// <summary>The controls of a bar (by name), in their order.</summary>
         public IEnumerable<CommandBarControl> Controls(string commandBar)
         {
-            return CommandBars.get_Item(commandBar).Controls.List;
+            return CommandBars.Item(commandBar).Controls.List;
         }
 
         /// <summary>The text written to an output window pane.</summary>
@@ -211,7 +220,19 @@ namespace VisualStudioStandIn
             get { return activeWindow; }
         }
 
-        public Properties get_Properties(string category, string page)
+        public UndoContext UndoContext { get; }
+
+        /// <summary>The active document's project, else the first one, as Solution Explorer would select it.</summary>
+        public object ActiveSolutionProjects
+        {
+            get
+            {
+                Project project = activeDocument?.ProjectItem?.ContainingProject ?? Solution.List.FirstOrDefault();
+                return project == null ? new object[0] : new[] { project.Proxy };
+            }
+        }
+
+        public Properties Properties(string category, string page)
         {
             OptionsPage(category, page);
             return optionsPages[category + "\\" + page];
@@ -236,7 +257,7 @@ namespace VisualStudioStandIn
             return Open(DocumentOf(fileName), true);
         }
 
-        public bool get_IsOpenFile(string viewKind, string fileName)
+        public bool IsOpenFile(string viewKind, string fileName)
         {
             return Documents.List.Any(d => d.FullName == Path.GetFullPath(fileName));
         }
@@ -329,9 +350,10 @@ namespace VisualStudioStandIn
             if (activeDocument == document)
             {
                 activeDocument = null;
-                activeWindow = MainWindow;
                 if (Documents.List.Count > 0)
                     Activate(Documents.List.Last());
+                else
+                    ActivateWindow(MainWindow);
             }
         }
 
@@ -367,7 +389,58 @@ namespace VisualStudioStandIn
 
         public bool IsFileOpen(string fileName, string viewKind)
         {
-            return ide.get_IsOpenFile(viewKind, fileName);
+            return ide.IsOpenFile(viewKind, fileName);
+        }
+    }
+
+    /// <summary>
+    /// Stand-in for EnvDTE.UndoContext: the edits made while it is open are one step; SetAborted undoes them
+    /// (the open documents get back the text they had when it was opened).
+    /// </summary>
+    public sealed class UndoContext : ComObject
+    {
+        private readonly StandInIde ide;
+        private Dictionary<Document, string> texts;
+
+        internal UndoContext(StandInIde ide) : base(typeof(EnvDTE.UndoContext), typeof(EnvDTE.UndoContext))
+        {
+            this.ide = ide;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public bool IsOpen
+        {
+            get { return texts != null; }
+        }
+
+        public bool IsStrict { get; private set; }
+
+        public bool IsAborted { get; private set; }
+
+        public void Open(string name, bool strict)
+        {
+            if (IsOpen)
+                throw new InvalidOperationException("An undo context is open already.");
+            texts = ide.Documents.List.ToDictionary(d => d, d => d.TextDocument.Buffer.Text);
+            IsStrict = strict;
+            IsAborted = false;
+        }
+
+        public void Close()
+        {
+            texts = null;
+        }
+
+        public void SetAborted()
+        {
+            foreach (var text in texts ?? new Dictionary<Document, string>())
+                text.Key.TextDocument.Buffer.Replace(0, text.Key.TextDocument.Buffer.Text.Length, text.Value);
+            IsAborted = true;
+            texts = null;
         }
     }
 }
