@@ -93,7 +93,7 @@ namespace SyvoRix.CodeSMART10.WebUpdate
                         var frm = new NewVersion();
                         
                         if (TestForUpdate() == 1)
-                              frm.ShowMinorReleaseInfo(LocalMinorVersion.Trim().Substring(2), ThisProductLatestVer.Trim().Substring(2), ThisProductLastUpdateWhatsNewURL, ThisProductTrialSKURL);
+                              frm.ShowMinorReleaseInfo(LocalMinorVersion.Trim().Substring(LocalMinorVersion.Trim().IndexOf('.') + 1), ThisProductLatestVer.Trim().Substring(ThisProductLatestVer.Trim().IndexOf('.') + 1), ThisProductLastUpdateWhatsNewURL, ThisProductTrialSKURL);
                         else
                               frm.ShowMajorReleaseInfo(NewProductName, NewProductWhatsNewURL, NewProductTrialSKURL);
                         

@@ -84,13 +84,13 @@ namespace VisualStudioStandIn
         }
 
         /// <summary>A tool window's form; for the main window a form made when its handle is first asked for.</summary>
-        public int HWnd
+        public IntPtr HWnd
         {
             get
             {
                 if (Form == null && Document == null && mainForm == null)
                     mainForm = new Form { Text = Caption, ShowInTaskbar = false };
-                return (Form ?? mainForm)?.Handle.ToInt32() ?? 0;
+                return (Form ?? mainForm)?.Handle ?? IntPtr.Zero;
             }
         }
         private Form mainForm;

@@ -43,19 +43,27 @@ Public Class SyvoRixCodeSMART10OptionsTests
 
     ''' <summary>
     ''' Runs the Options command's steps (Init, the evaluation setting, GetOptions); once the dialog shows, Act
-    ''' works on it. A dialog that Act leaves open is closed, so the modal loop always ends.
+    ''' works on it.
     ''' </summary>
-    Private Function RunOptions(ByVal Act As Action(Of Form), Optional ByVal oDbServer As SyvoRix.CodeSMART10.Globals.DbServer = Nothing, Optional ByVal oWorkspace As DAO.Workspace = Nothing) As Boolean
+    Private Function RunOptions(ByVal Act As Action(Of Form), Optional ByVal oDbServer As SyvoRix.CodeSMART10.Globals.DbServer = Nothing, Optional ByVal oWorkspace As DAO.Workspace = Nothing, Optional ByVal oOptions As COptions = Nothing) As Boolean
         Dim oIde = VisualStudioStandIn.StandInIde.Open(m_sFolder)
-        Dim oOptions As New COptions
+        If oOptions Is Nothing Then oOptions = New COptions
         oOptions.Init(oIde.Dte, Nothing, m_oHKCU, m_oHKLM, oDbServer, oWorkspace)
         m_oHKCU.SaveSetting("Settings", "LastOutputPanePos", m_oHKLM.LastApiError)
+        WhenShown("FOptions", Act)
+        Return oOptions.GetOptions()
+    End Function
 
+    ''' <summary>
+    ''' Once a window of that name shows (in the modal loop of the dialog that opens it), Act works on it; a
+    ''' window that Act leaves open is closed, so the modal loop always ends.
+    ''' </summary>
+    Private Shared Sub WhenShown(ByVal sClass As String, ByVal Act As Action(Of Form))
         Dim oTimer As New Timer With {.Interval = 50}
         AddHandler oTimer.Tick, Sub()
-                                    Dim oForm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = "FOptions" AndAlso f.Visible)
+                                    Dim oForm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = sClass AndAlso f.Visible)
                                     If oForm Is Nothing Then Return
-                                    oTimer.Stop()
+                                    oTimer.Dispose()
                                     Try
                                         Act(oForm)
                                     Finally
@@ -63,12 +71,7 @@ Public Class SyvoRixCodeSMART10OptionsTests
                                     End Try
                                 End Sub
         oTimer.Start()
-        Try
-            Return oOptions.GetOptions()
-        Finally
-            oTimer.Dispose()
-        End Try
-    End Function
+    End Sub
 
     Private Shared Function Find(Of T As Control)(ByVal oForm As Form, ByVal sName As String) As T
         Return CType(oForm.Controls.Find(sName, True).Single(), T)
@@ -83,6 +86,38 @@ Public Class SyvoRixCodeSMART10OptionsTests
 
         Assert.True(bOK)
         Assert.Equal("400", m_oHKCU.GetSetting("PropertyTips", "Delay", ""))
+    End Sub
+
+    <Fact>
+    Public Sub CheckNowShowsTheNewerBuildOnTheUpdateServer()
+        File.WriteAllText(Path.Combine(m_sFolder, "CS12.upd"), "Version=10.2|Date=2026-12-01|WhatsNew=|Trial=|NewProduct=<None>|NewWhatsNew=|NewTrial=")
+        Using oServer As New WebUpdateServer.UpdateServer(m_sFolder)
+            ' The proxy settings of the Web Update pane lead to the update server on this machine.
+            m_oHKCU.SaveSetting("VS2013\Proxy", "ConfigurationType", 0)
+            m_oHKCU.SaveSetting("VS2013\Proxy", "Address", "http://127.0.0.1")
+            m_oHKCU.SaveSetting("VS2013\Proxy", "Port", oServer.Port.ToString())
+            Dim sShown As String = ""
+            RunOptions(Sub(f)
+                           ShowPane(f, "ctlPane_General_Update")
+                           WhenShown("NewVersion", Sub(d) sShown = d.Controls.OfType(Of Label).First().Text)
+                           Find(Of Button)(f, "btnCheckNow").PerformClick()
+                       End Sub)
+
+            Assert.Equal("A new release of CodeSMART is available: build 2 (you have build 1).", sShown)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheCodeAnalyzerPaneAsksTheAddInForTheCodeAnalyzerOptions()
+        Dim oOptions As New COptions
+        Dim iAsked As Integer
+        AddHandler oOptions.ShowCAOptions, Sub() iAsked += 1
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_CA_Settings")
+                       Find(Of Control)(f, "ctlPane_CA_Settings1").Controls.Find("btnCustomize", True).Cast(Of Button).Single().PerformClick()
+                   End Sub, oOptions:=oOptions)
+
+        Assert.Equal(1, iAsked)
     End Sub
 
     <Fact>
@@ -105,8 +140,7 @@ Public Class SyvoRixCodeSMART10OptionsTests
         Dim bOK = RunOptions(Sub(f)
                                  sShown = VisiblePane(f)
                                  sEvaluation = Find(Of Label)(f, "lblEvaluationVersion").Text
-                                 Dim tv = Find(Of TreeView)(f, "tv")
-                                 tv.SelectedNode = tv.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).Single(Function(n) CStr(n.Tag) = "ctlPane_Tips_Delay")
+                                 ShowPane(f, "ctlPane_Tips_Delay")
                                  Find(Of TextBox)(f, "txtDelay").Text = "400"
                                  Find(Of Button)(f, "cmdCancel").PerformClick()
                              End Sub)
@@ -167,6 +201,12 @@ Public Class SyvoRixCodeSMART10OptionsTests
         Assert.Equal(3, CInt(oRst.Fields("LangType").Value))
         oRst.Close()
         oDbServer.Release()
+    End Sub
+
+    ''' <summary>Selects the pane in the categories tree, as a click on it does.</summary>
+    Private Shared Sub ShowPane(ByVal oForm As Form, ByVal sTag As String)
+        Dim tv = Find(Of TreeView)(oForm, "tv")
+        tv.SelectedNode = tv.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).Single(Function(n) CStr(n.Tag) = sTag)
     End Sub
 
     Private Shared Function VisiblePane(ByVal oForm As Form) As String
