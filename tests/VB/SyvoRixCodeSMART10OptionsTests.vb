@@ -55,7 +55,7 @@ Public Class SyvoRixCodeSMART10OptionsTests
     End Function
 
     ''' <summary>
-    ''' Once a window of that name shows (in the modal loop of the dialog that opens it), Act works on it; a
+    ''' Once a window of that class shows (in the modal loop of the dialog that opens it), Act works on it; a
     ''' window that Act leaves open is closed, so the modal loop always ends.
     ''' </summary>
     Private Shared Sub WhenShown(ByVal sClass As String, ByVal Act As Action(Of Form))
@@ -80,6 +80,7 @@ Public Class SyvoRixCodeSMART10OptionsTests
     <Fact>
     Public Sub AChangedOptionIsSavedOnOK()
         Dim bOK = RunOptions(Sub(f)
+                                 ShowPane(f, "ctlPane_Tips_Delay")
                                  Find(Of TextBox)(f, "txtDelay").Text = "400"
                                  Find(Of Button)(f, "cmdOK").PerformClick()
                              End Sub)
@@ -156,7 +157,7 @@ Public Class SyvoRixCodeSMART10OptionsTests
     End Sub
 
     <Fact>
-    Public Sub TheSearchBoxShowsTheMatchingCategoriesAndTheirFirstPane()
+    Public Sub TheSearchBoxShowsTheMatchingCategoriesAndOpensTheChosenPane()
         Dim aFound As String() = Nothing
         Dim sShown As String = ""
         Dim bTreeBack As Boolean, bNoPane As Boolean
