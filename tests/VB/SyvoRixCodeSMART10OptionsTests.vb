@@ -135,6 +135,20 @@ Public Class SyvoRixCodeSMART10OptionsTests
     End Sub
 
     <Fact>
+    Public Sub ThePropertyTipsListTakesTheNewNamesOfOlderEntriesAndSavesOnlyTheUncheckedOnes()
+        m_oHKCU.SaveSetting("PropertyTips", "Properties", "(Type);Name;Left;Top")
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_Tips_Properties")
+                       Find(Of CheckedListBox)(f, "clbProperties").SetItemChecked(1, False)
+                       Find(Of Button)(f, "cmdOK").PerformClick()
+                   End Sub)
+
+        Assert.Equal("(Type);Name;Location.X;Location.Y", m_oHKCU.GetSetting("PropertyTips", "Properties", ""))
+        Assert.Equal(0, CInt(m_oHKCU.GetSetting("PropertyTips", "Name", 1)))
+        Assert.Equal("none", m_oHKCU.GetSetting("PropertyTips", "Location.X", "none"))
+    End Sub
+
+    <Fact>
     Public Sub TheDialogOpensOnTheLicencePaneThenOnTheLastPaneShownAndCancelSavesNoOption()
         Dim sShown As String = ""
         Dim sEvaluation As String = ""
