@@ -16,8 +16,9 @@ for dll in tests/CSharp/bin/Debug/SyvoRix.Tests.dll tests/VB/bin/Debug/SyvoRix.V
   xml="out/$(basename "$dll" .dll).xml"
   rm -f "$xml"
   # Mono finds the COM stand-ins' libole32.so (stubs/ole32) beside the tests. No test AppDomain: Mono's
-  # unload of one can hang for good when it aborts the timer thread mid-sort (seen in CI).
-  LD_LIBRARY_PATH="$PWD/$(dirname "$dll")" timeout 1200 xvfb-run -a mono "$console" "$dll" -noshadow -appdomains denied -xml "$xml" || status=1
+  # unload of one can hang for good when it aborts the timer thread mid-sort (seen in CI). No parallel test
+  # collections: Mono's WinForms hangs when two tests drive windows at once.
+  LD_LIBRARY_PATH="$PWD/$(dirname "$dll")" timeout 1200 xvfb-run -a mono "$console" "$dll" -noshadow -appdomains denied -parallel none -xml "$xml" || status=1
   if [ -f "$xml" ]; then
     read -r t f e s < <(python3 - "$xml" <<'PY'
 import sys, xml.etree.ElementTree as ET
