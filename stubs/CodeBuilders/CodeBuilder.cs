@@ -124,7 +124,8 @@ namespace CodeBuildersStandIn
 
         /// <summary>
         /// The line with its assignment's two sides switched; a line without one (a declaration, a comparison, a
-        /// compound assignment, a literal or a computed value) is left as it is. A C# statement's end and a comment stay at the end.
+        /// compound assignment, a literal or a computed value) is left as it is. A C# statement's end and a comment
+        /// stay at the end.
         /// </summary>
         private string Switch(string line)
         {
