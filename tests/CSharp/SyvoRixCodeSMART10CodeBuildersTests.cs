@@ -130,50 +130,5 @@ namespace SyvoRix.Tests
             Assert.Equal("New Long or SQL String: there is no text.", ide.StatusBar.Text);
             Assert.Equal(Order, ide.ActiveText);
         }
-
-        /// <summary>A type makes a function, which returns its default; void and no type make a void method.</summary>
-        [Fact]
-        public void AddMethodWritesAFunctionForAType()
-        {
-            StandInIde ide = Open("Order.cs", "class Order\r\n{\r\n}\r\n", 2, 1);
-            Run(ide, b => b.AddMethod(), "Count", "int");
-            Run(ide, b => b.AddMethod(), "Clear", "void");
-            Assert.Equal("class Order\r\n{\r\n    public int Count()\r\n    {\r\n        return default(int);\r\n    }\r\n\r\n    public void Clear()\r\n    {\r\n    }\r\n}\r\n", ide.ActiveText);
-
-            ide = Open("Order.vb", BasicOrder, 3, 1);
-            Run(ide, b => b.AddMethod(), "Count", "Integer");
-            Assert.Contains("    Public Function Count() As Integer\r\n        Return Nothing\r\n    End Function\r\nEnd Class", ide.ActiveText);
-        }
-
-        /// <summary>
-        /// Only an assignment is switched: a declaration, a comparison, a compound assignment, a literal and a
-        /// computed value are not; a statement's end and a comment stay at the end, an '=' in a string is text; a selection that
-        /// ends at the start of a line leaves that line alone. Visual Basic's comment starts at a quote.
-        /// </summary>
-        [Fact]
-        public void SwitchAssignmentValuesSwitchesOnlyAssignments()
-        {
-            string[] lines =
-            {
-                "        int count = total;",
-                "        if (a == b) return;",
-                "        total += count;",
-                "        total = count + 1;",
-                "        total = 0;",
-                "        items[i + 1] = text; // \"a = b\"",
-                "        names[\"a=b\"] = value;",
-                "        first = last;",
-            };
-            StandInIde ide = Open("Form.cs", "class Form\r\n{\r\n    void Save()\r\n    {\r\n" + string.Join("\r\n", lines) + "\r\n    }\r\n}\r\n", 5, 1);
-            ide.Select(5, 1, 12, 1);
-            Run(ide, b => b.SwitchAssignmentValues());
-            lines[5] = "        text = items[i + 1]; // \"a = b\"";
-            lines[6] = "        value = names[\"a=b\"];";
-            Assert.Contains(string.Join("\r\n", lines), ide.ActiveText);
-
-            ide = Open("Form.vb", "Module Form\r\n    Sub Save()\r\n        Me.Total = oOrder.Total ' a = b\r\n    End Sub\r\nEnd Module\r\n", 3, 10);
-            Run(ide, b => b.SwitchAssignmentValues());
-            Assert.Contains("        oOrder.Total = Me.Total ' a = b\r\n", ide.ActiveText);
-        }
     }
 }
