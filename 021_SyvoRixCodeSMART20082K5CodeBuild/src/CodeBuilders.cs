@@ -146,7 +146,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeBuilders
             }
             catch (Exception Err)
             {
-                SyvoRix.CodeSMART2008_2K5.Globals.Utils.ExceptionMessage("Exception while processing the Switch Assignment Values command.", Err);
+                SyvoRix.CodeSMART2008_2K5.Globals.Utils.ExceptionMessage("Exception while processing the New Long or SQL String command.", Err);
             }
         }
 
