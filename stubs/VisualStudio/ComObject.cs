@@ -9,8 +9,10 @@ using System;
 using System.Linq;
 using System.Reflection;
 using System.Runtime.Remoting;
+using System.Runtime.Remoting.Activation;
 using System.Runtime.Remoting.Messaging;
 using System.Runtime.Remoting.Proxies;
+using System.Runtime.Remoting.Services;
 
 namespace VisualStudioStandIn
 {
@@ -62,6 +64,9 @@ namespace VisualStudioStandIn
 
             public override IMessage Invoke(IMessage msg)
             {
+                // The constructor of an automation server class whose ProxyAttribute handed out this proxy.
+                if (msg is IConstructionCallMessage construction)
+                    return EnterpriseServicesHelper.CreateConstructionReturnMessage(construction, (MarshalByRefObject)GetTransparentProxy());
                 var call = (IMethodCallMessage)msg;
                 object[] args = call.Args;
                 try

@@ -57,6 +57,9 @@ namespace VisualStudioStandIn
             return ide;
         }
 
+        /// <summary>The IDE that CreateObject("VisualStudio.DTE.&lt;version&gt;") hands out (AutomationServers.cs).</summary>
+        public static StandInIde Running { get; set; }
+
         public EnvDTE80.DTE2 Dte
         {
             get { return (EnvDTE80.DTE2)Proxy; }
