@@ -82,12 +82,15 @@ Module Start
         End Select
 
 
-        ' Checked case-insensitively, but m_sArgs(2) keeps the text as typed.
+        ' Checked case-insensitively.
         If Not (m_sArgs(2).ToLower.Equals("/repair") _
             Or m_sArgs(2).ToLower.Equals("/remove")) Then
             ShowHelp("You can enter only 'repair' or 'remove' as second parameter.")
             Return False
         End If
+        ' Stored in lowercase because Process compares this slot with case-sensitive Equals
+        ' against "/repair".
+        m_sArgs(2) = m_sArgs(2).ToLower
 
         Return True
     End Function

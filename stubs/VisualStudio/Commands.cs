@@ -496,6 +496,12 @@ namespace VisualStudioStandIn
 
         public string Caption { get; set; } = "";
 
+        /// <summary>The name that accessibility tools read: the caption without its access key mark.</summary>
+        public string accName
+        {
+            get { return Caption.Replace("&", ""); }
+        }
+
         public string TooltipText { get; set; } = "";
 
         public string DescriptionText { get; set; } = "";

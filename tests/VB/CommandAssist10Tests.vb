@@ -108,7 +108,8 @@ Public Class CommandAssist10Tests
         Assert.Equal({"AxtCS10.Connect.XmlComment", "AxtCS10.Connect.FindReferences", "Other.Connect.Tool"}, m_oIde.CommandNames)
         Assert.Equal({"FindReferences", "XmlComment"}, ControlCaptions("CodeSMART"))
 
-        RunCommandAssist(Nothing, "/devenv10", "/repair")
+        ' The switches are read in any case.
+        RunCommandAssist(Nothing, "/DevEnv10", "/Repair")
 
         Assert.Equal({"Other.Connect.Tool"}, m_oIde.CommandNames)
         Assert.Empty(ControlCaptions("CodeSMART"))
