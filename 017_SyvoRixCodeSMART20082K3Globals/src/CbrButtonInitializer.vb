@@ -479,7 +479,7 @@ Public Class CbrButtonInitializer
         Return oCBB
     End Function
 
-    Public Shared Sub InitCommandBarButtonEx(ByVal dteMain As DTE, ByVal addInMain As AddIn, ByVal ParentObject As Microsoft.Office.Core.CommandBar, ByRef MainObject As CommandBarButton, ByRef EventObject As CommandBarEvents, _
+    Public Shared Sub InitCommandBarButtonEx(ByVal dteMain As DTE, ByVal addInMain As AddIn, ByVal ParentObject As Microsoft.VisualStudio.CommandBars.CommandBar, ByRef MainObject As CommandBarButton, ByRef EventObject As CommandBarEvents, _
     ByVal sCaption As String, ByVal sTTText As String, _
     ByVal ImageIndex As EResImage, _
     ByVal CbbStyle As MsoButtonStyle, _
@@ -526,7 +526,7 @@ Public Class CbrButtonInitializer
     ''' This is the same as the CommandBar overload except for the parent type and the name shown in
     ''' the error message.
     ''' </summary>
-    Public Shared Sub InitCommandBarButtonEx(ByVal dteMain As DTE, ByVal addInMain As AddIn, ByVal ParentObject As Microsoft.Office.Core.CommandBarPopup, ByRef MainObject As CommandBarButton, ByRef EventObject As CommandBarEvents, _
+    Public Shared Sub InitCommandBarButtonEx(ByVal dteMain As DTE, ByVal addInMain As AddIn, ByVal ParentObject As Microsoft.VisualStudio.CommandBars.CommandBarPopup, ByRef MainObject As CommandBarButton, ByRef EventObject As CommandBarEvents, _
     ByVal sCaption As String, ByVal sTTText As String, _
     ByVal ImageIndex As EResImage, _
     ByVal CbbStyle As MsoButtonStyle, _

@@ -38,7 +38,7 @@ AddNewPopup:
       Dim Pos As Integer = Position
       ' Zero means append after the last control.
       If Pos = 0 Then Pos = ParentCommandbar.Controls.Count + 1
-      AddMenu = CType(oDTE.Commands.AddCommandBar(PopupName, vsCommandBarType.vsCommandBarTypeMenu, ParentCommandbar, Pos), Microsoft.Office.Core.CommandBar)
+      AddMenu = CType(oDTE.Commands.AddCommandBar(PopupName, vsCommandBarType.vsCommandBarTypeMenu, ParentCommandbar, Pos), Microsoft.VisualStudio.CommandBars.CommandBar)
       For Each Iter In ParentCommandbar.Controls
         ' Here the caption must match PopupName exactly, ampersands included. BeginGroup is set
         ' only on a newly created popup.
@@ -204,7 +204,7 @@ AddNewPopup:
 
     ' If no bar has this exact name, a popup bar is created under it.
     If GetCommandbar Is Nothing Then
-      GetCommandbar = CType(oDTE.Commands.AddCommandBar(Name, vsCommandBarType.vsCommandBarTypePopup, Nothing, 1), Microsoft.Office.Core.CommandBar)
+      GetCommandbar = CType(oDTE.Commands.AddCommandBar(Name, vsCommandBarType.vsCommandBarTypePopup, Nothing, 1), Microsoft.VisualStudio.CommandBars.CommandBar)
     End If
   End Function
 

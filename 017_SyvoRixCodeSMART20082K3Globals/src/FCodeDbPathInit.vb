@@ -108,10 +108,10 @@ Public Class FCodeDbPathInit
             If Not (rdbOffline.Checked) Then
                 'allow the user to use this path from now on
                 If m_bUseTeam Then
-                    m_oAppSettings_HKCU.SaveSetting("Databases", "TeamDbPath", m_sDbPath)
+                    m_oAppSettings_HKCU.SaveSetting("Databases", "TeamDbPath", CObj(m_sDbPath))
                     m_oAppSettings_HKCU.SaveSetting("Databases", "TeamDbPathSetByUser", "Yes")
                 Else
-                    m_oAppSettings_HKCU.SaveSetting("Databases", "PersonalDbPath", m_sDbPath)
+                    m_oAppSettings_HKCU.SaveSetting("Databases", "PersonalDbPath", CObj(m_sDbPath))
                     m_oAppSettings_HKCU.SaveSetting("Databases", "PersonalDbPathSetByUser", "Yes")
                 End If
             End If
@@ -238,7 +238,7 @@ Public Class FCodeDbPathInit
                     Else
                         .DialogTitle = "CodeSMART - Select the location of the new Personal.mdb file"
                     End If
-                    .Flags = SolvaRen.EBrowseForFolderFlags.eBIF_RETURNONLYFSDIRS
+                    .Flags = SolvaRen.EBrowseForFolderFlags.eBrowseForFolderFlag_ReturnOnlyFSDirs
                     If .Browse Then
                         m_sDbPath = .SelectedPath.Trim
                     End If

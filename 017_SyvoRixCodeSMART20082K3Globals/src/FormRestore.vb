@@ -204,7 +204,7 @@ Public Sub GetPosition(FormObject As System.Windows.Forms.Form)
                   iFileCodeModelHandle = m_oDteMain.MainWindow.HWnd
 
                   cMultiMonitors = New CMultiMonitors
-                  oMonitor = cMultiMonitors.MonitorForWindow(iFileCodeModelHandle)
+                  oMonitor = cMultiMonitors.get_MonitorForWindow(iFileCodeModelHandle)
                   rectRestore.X = oMonitor.Left + (oMonitor.Width - rectRestore.Width) / 2&
                   rectRestore.Y = oMonitor.Top + (oMonitor.Height - rectRestore.Height) / 2&
                 Catch

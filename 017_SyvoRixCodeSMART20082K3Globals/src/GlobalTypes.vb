@@ -51,6 +51,6 @@ Public Module GlobalTypes
     Public Const S_EMBRACE_REMOVED_BY = "Embrace Comment <Removed by... at... on...>"
 
 
-    Public oFakeToolbar As Microsoft.Office.Core.CommandBar
+    Public oFakeToolbar As Microsoft.VisualStudio.CommandBars.CommandBar
 
 End Module

@@ -188,6 +188,13 @@ namespace SolvaRen
 
     [DispId(1610809379)]
     void Refresh();
+
+    /// <summary>
+    /// The monitor that holds the screen point (x, y); the DispId is new, no file gives it.
+    /// </summary>
+    [DispId(1610809380)]
+    [return: MarshalAs(UnmanagedType.Interface)]
+    CMultiMonitor MonitorForPoint([In] int x, [In] int y);
   }
 
   [Guid("8D6F87FC-D005-4069-9109-AF9A0196468A")]

@@ -34,5 +34,10 @@ namespace SolvaRen {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(1610809379)]
         public virtual extern void Refresh();
+
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(1610809380)]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        public virtual extern CMultiMonitor MonitorForPoint([In] int x, [In] int y);
     }
 }

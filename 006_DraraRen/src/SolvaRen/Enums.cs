@@ -31,6 +31,15 @@ namespace SolvaRen
 
     public enum ESysMetric
     {
+        SM_CYMAXIMIZED = 0x3e,
+        SM_CXMAXIMIZED = 0x3d,
+        SM_CMONITORS = 80,
+        SM_CYSCREEN = 1,
+        SM_CXSCREEN = 0,
+        SM_CYVIRTUALSCREEN = 0x4f,
+        SM_XVIRTUALSCREEN = 0x4c,
+        SM_YVIRTUALSCREEN = 0x4d,
+        SM_CXVIRTUALSCREEN = 0x4e,
     }
 
     public enum FontType
