@@ -147,6 +147,7 @@ namespace VisualStudioStandIn
         {
             CommandBarControl button = ((CommandBar)Of(owner)).Controls.Add(MsoControlType.msoControlButton, position);
             button.Command = this;
+            button.Face = Bitmap;
             button.Caption = ButtonText;
             button.TooltipText = Tooltip;
             return button;
@@ -514,6 +515,29 @@ namespace VisualStudioStandIn
 
         public int FaceId { get; set; }
 
+        /// <summary>The button's image: its command's bitmap, or the face that PasteFace put on it.</summary>
+        public object Face { get; internal set; }
+
+        /// <summary>The events object that get_CommandBarEvents hands out for this control.</summary>
+        internal CommandBarEvents Events { get; } = new CommandBarEvents();
+
+        /// <summary>The accessible name: the caption without its accelerator marks.</summary>
+        public string accName(object varChild)
+        {
+            return Caption.Replace("&", "");
+        }
+
+        /// <summary>Copies the button's image to the IDE's clipboard; a control without one throws.</summary>
+        public void CopyFace()
+        {
+            bars.Ide.CopiedFace = Face ?? throw new InvalidOperationException("The control has no face to copy.");
+        }
+
+        public void PasteFace()
+        {
+            Face = bars.Ide.CopiedFace ?? throw new InvalidOperationException("No face was copied.");
+        }
+
         public object Picture { get; set; }
 
         public object Mask { get; set; }
@@ -539,6 +563,7 @@ namespace VisualStudioStandIn
         {
             bool cancel = false;
             Click?.Invoke((CommandBarButton)Proxy, ref cancel);
+            Events.RaiseClick(Proxy, ref cancel);
             if (!cancel && Command != null)
                 bars.Ide.Execute(Command, null);
         }

@@ -52,6 +52,27 @@ namespace VisualStudioStandIn
         {
             return CommandEvents;
         }
+
+        /// <summary>The events of one command bar control: Click, raised when the control is executed.</summary>
+        public CommandBarEvents get_CommandBarEvents(object commandBarControl)
+        {
+            return ((CommandBarControl)Of(commandBarControl)).Events;
+        }
+    }
+
+    public sealed class CommandBarEvents : ComObject
+    {
+        internal CommandBarEvents() : base(typeof(EnvDTE.CommandBarEvents), typeof(EnvDTE.CommandBarEvents))
+        {
+        }
+
+        public event _dispCommandBarControlEvents_ClickEventHandler Click;
+
+        internal void RaiseClick(object control, ref bool cancel)
+        {
+            bool handled = false;
+            Click?.Invoke(control, ref handled, ref cancel);
+        }
     }
 
     public sealed class DocumentEvents : ComObject

@@ -121,6 +121,9 @@ namespace VisualStudioStandIn
             return ToolWindows.Item(pane).Text.ToString();
         }
 
+        /// <summary>The button image that a command bar control's CopyFace put on the clipboard.</summary>
+        internal object CopiedFace { get; set; }
+
         /// <summary>The names of the IDE's own commands that were executed (the stand-in runs none of them).</summary>
         public List<string> ExecutedCommands { get; } = new List<string>();
 
