@@ -22,7 +22,7 @@ namespace SuppGlobalStandIn
 
         public void ProcessError(ref string sErrDesc, ref string sLocation, ref int iLine, ref bool bNoMsgBox)
         {
-            string text = sErrDesc + (sLocation.Length > 0 ? Environment.NewLine + "Location: " + sLocation + (iLine > 0 ? ", line " + iLine : "") : "");
+            string text = sErrDesc + (!string.IsNullOrEmpty(sLocation) ? Environment.NewLine + "Location: " + sLocation + (iLine > 0 ? ", line " + iLine : "") : "");
             Directory.CreateDirectory(MyCsDocsFolder);
             File.AppendAllText(MyCsDocsFolder + "Errors.log", DateTime.Now.ToString("s") + " " + text + Environment.NewLine);
             if (!bNoMsgBox)

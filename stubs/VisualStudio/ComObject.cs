@@ -101,7 +101,9 @@ namespace VisualStudioStandIn
                 {
                     ComObject target = Of(args[i]);
                     Type type = parameters[i].ParameterType.IsByRef ? parameters[i].ParameterType.GetElementType() : parameters[i].ParameterType;
-                    values[i] = target != null && type.IsInstanceOfType(target) ? target : args[i];
+                    // An optional argument left out (Type.Missing) reaches a stand-in parameter without a default as null.
+                    values[i] = target != null && type.IsInstanceOfType(target) ? target
+                        : args[i] == Missing.Value && !parameters[i].HasDefaultValue ? null : args[i];
                 }
                 object result = method.Invoke(Target, values);
                 for (int i = 0; i < values.Length; i++)

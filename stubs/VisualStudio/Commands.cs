@@ -130,7 +130,14 @@ namespace VisualStudioStandIn
 
         public int ID { get; }
 
-        public object Bindings { get; set; } = new object[0];
+        private object bindings = new object[0];
+
+        /// <summary>The shortcuts ("Scope::Keys"); one given as a string reads back as an array, as in Visual Studio.</summary>
+        public object Bindings
+        {
+            get { return bindings; }
+            set { bindings = value is string binding ? new object[] { binding } : value; }
+        }
 
         public bool IsAvailable
         {
@@ -233,11 +240,11 @@ namespace VisualStudioStandIn
             ide.Execute(Item(guid, id), customIn);
         }
 
-        /// <summary>A popup bar in the parent bar (vsCommandBarTypePopup), else a new toolbar or menu.</summary>
+        /// <summary>A popup or menu bar in the parent bar (a popup control there), else a new toolbar or menu.</summary>
         public object AddCommandBar(string name, vsCommandBarType type, object commandBarParent, int position)
         {
             var parent = (CommandBar)Of(commandBarParent);
-            if (type == vsCommandBarType.vsCommandBarTypePopup && parent != null)
+            if (type != vsCommandBarType.vsCommandBarTypeToolbar && parent != null)
             {
                 CommandBarControl popup = parent.Controls.Add(MsoControlType.msoControlPopup, position);
                 popup.Caption = name;

@@ -89,8 +89,9 @@ namespace SolvaRen
     /// <summary>
     /// Only sErrDesc is required. sLocation defaults to "", iLine to 0, and bNoMsgBox to false.
     /// </summary>
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x6003006e)]
-    public extern virtual void ProcessError([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sErrDesc, [In, Out, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string sLocation, [In, Out, Optional, DefaultParameterValue(0)] ref int iLine, [In, Out, Optional, DefaultParameterValue(false)] ref bool bNoMsgBox);
+    public extern virtual void ProcessError([MarshalAs(UnmanagedType.BStr)] ref string sErrDesc, [Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string sLocation, [Optional, DefaultParameterValue(0)] ref int iLine, [Optional, DefaultParameterValue(false)] ref bool bNoMsgBox);
     [DispId(0x6003006f)]
     public extern virtual void SetWindowOntop([In, Out] ref int hWindow);
     [DispId(0x60030070)]

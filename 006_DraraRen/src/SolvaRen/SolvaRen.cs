@@ -74,7 +74,7 @@ namespace SolvaRen
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6003006d)]
         bool IsInType([In, Out, MarshalAs(UnmanagedType.Interface)] ref Document docX, [Optional, In, Out, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref VirtualPoint vpX);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6003006e)]
-        void ProcessError([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sErrDesc, [Optional, In, Out, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string sLocation, [Optional, In, Out, DefaultParameterValue(0)] ref int iLine, [Optional, In, Out, DefaultParameterValue(false)] ref bool bNoMsgBox);
+        void ProcessError([MarshalAs(UnmanagedType.BStr)] ref string sErrDesc, [Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string sLocation, [Optional, DefaultParameterValue(0)] ref int iLine, [Optional, DefaultParameterValue(false)] ref bool bNoMsgBox);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6003006f)]
         void SetWindowOntop([In, Out] ref int hWindow);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030070)]
