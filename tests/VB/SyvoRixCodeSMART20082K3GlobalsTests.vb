@@ -205,4 +205,57 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
         Assert.Empty(CType(dte.Commands.Item(PROG_ID & ".FindBookmarks", -1).Bindings, Object()))
     End Sub
 
+    <Fact>
+    Public Sub EstimateCountsEachFunctionAndPropertyAccessorOfACodeFile()
+        Dim sFile As String = Path.Combine(NewFolder(), "Sample.vb")
+        File.WriteAllLines(sFile, {"Namespace N", "Public Class C", "Private m_i As Integer", "Public Sub A()", "End Sub",
+                                   "Public Property P() As Integer", "Get", "Return m_i", "End Get", "Set(ByVal v As Integer)", "End Set", "End Property",
+                                   "Public ReadOnly Property Q() As Integer", "Get", "Return 1", "End Get", "End Property", "End Class",
+                                   "Public Structure S", "Public Function F() As Integer", "Return 0", "End Function", "End Structure", "End Namespace",
+                                   "Module M", "Sub G()", "End Sub", "End Module"})
+        Dim oIde As StandInIde = StandInIde.Open(sFile)
+
+        ' A, P's two accessors, Q's getter, F and G; the field counts nothing.
+        Assert.Equal(6, New Estimate().EstimateMembers(oIde.Dte.Solution.FindProjectItem(sFile)))
+    End Sub
+
+    <Fact>
+    Public Sub AToolWindowComesBackWhereItWasSavedUntilOneSavedOffTheScreenCentresThemAll()
+        Dim dValues As New Dictionary(Of String, Object)
+        Dim oRestore As New FormRestore(NewSettings(dValues), Nothing)
+        Dim oMax As Size = SystemInformation.PrimaryMonitorMaximizedWindowSize
+        Using fSaved As New Form With {.Name = "FTool", .FormBorderStyle = FormBorderStyle.SizableToolWindow, .Bounds = New Rectangle(30, 40, 300, 200)}
+            oRestore.SavePosition(fSaved)
+        End Using
+        Using fDialog As New Form With {.Name = "FDialog", .Bounds = New Rectangle(50, 60, 300, 200)}
+            oRestore.SavePosition(fDialog)
+        End Using
+
+        Using fTool As New Form With {.Name = "FTool", .FormBorderStyle = FormBorderStyle.SizableToolWindow, .Size = New Size(100, 100)}
+            oRestore.GetPosition(fTool)
+            Assert.Equal(New Rectangle(30, 40, 300, 200), fTool.Bounds)
+        End Using
+        ' Other forms keep their designed size; one never saved is centred in the maximized window.
+        Using fDialog As New Form With {.Name = "FDialog", .Size = New Size(150, 100)}
+            oRestore.GetPosition(fDialog)
+            Assert.Equal(New Rectangle(50, 60, 150, 100), fDialog.Bounds)
+        End Using
+        Using fNew As New Form With {.Name = "FNew", .Size = New Size(150, 100)}
+            oRestore.GetPosition(fNew)
+            Assert.Equal(New Point((oMax.Width - 150) \ 2, (oMax.Height - 100) \ 2), fNew.Location)
+        End Using
+
+        ' A window saved beyond the screen is centred, and from then on every window is.
+        dValues(oRestore.KeyName & "\FTool\Left") = -20000
+        Using fTool As New Form With {.Name = "FTool", .FormBorderStyle = FormBorderStyle.SizableToolWindow}
+            oRestore.GetPosition(fTool)
+            Assert.Equal(New Point((oMax.Width - 300) \ 2, (oMax.Height - 200) \ 2), fTool.Location)
+        End Using
+        Assert.Equal(1, dValues("Settings\AlwaysCenter"))
+        Using fDialog As New Form With {.Name = "FDialog", .Size = New Size(150, 100)}
+            oRestore.GetPosition(fDialog)
+            Assert.Equal(New Point((oMax.Width - 150) \ 2, (oMax.Height - 100) \ 2), fDialog.Location)
+        End Using
+    End Sub
+
 End Class

@@ -15,6 +15,7 @@ namespace SolvaRen
     /// nIndex is passed by ref, so the native side may change the caller's variable.
     /// </summary>
     [DispId(0x60030002)]
+    [MethodImpl(MethodImplOptions.InternalCall)]
     public extern virtual int GetMetric([In, Out] ref ESysMetric nIndex);
   }
 }
