@@ -258,4 +258,94 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub CommandsGetTheShortcutsStoredInTheSettings()
+        Dim oIde As StandInIde = StandInIde.Open(NewFolder())
+        Dim dte As EnvDTE.DTE = CType(oIde.Dte, EnvDTE.DTE)
+        Dim addin As EnvDTE.AddIn = oIde.AddAddIn(PROG_ID, Nothing)
+        ' Find and Replace changed by the user to Ctrl+Alt+F6; Find locally to a key that can't be shown.
+        Dim dValues As New Dictionary(Of String, Object) From {{"Keyboard Shortcuts\S2", &H75 + &H6 * 256}, {"Keyboard Shortcuts\S12", &HBA + &H2 * 256}}
+        Dim oKeys As New KeyboardShortcuts(dte, addin, NewSettings(dValues))
+        oKeys.LoadShortcuts()
+        CmbUtils.KBObject = oKeys
+        Try
+            CmbUtils.AddCommand(dte, addin, CodeSMARTCommands.CodeExplorer, "Code &Explorer", "", EResImage.eciCodeExplorer,
+                                oKeys.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CodeExplorer))
+            CmbUtils.AddCommand(dte, addin, CodeSMARTCommands.FindAndReplace, "Find and Replace", "", EResImage.eciNone,
+                                oKeys.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.FindAndReplace))
+        Finally
+            CmbUtils.KBObject = Nothing
+        End Try
+
+        Assert.Equal({"Global::Ctrl+Q"}, CType(dte.Commands.Item(PROG_ID & ".CodeExplorer", -1).Bindings, Object()))
+        Assert.Equal({"Global::Ctrl+Alt+F6"}, CType(dte.Commands.Item(PROG_ID & ".FindAndReplace", -1).Bindings, Object()))
+        Assert.Equal("Ctrl+Shift+9", oKeys.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer9))
+        Assert.Equal(KeyboardShortcuts.CommandsWithShortcuts.CodeExplorer, oKeys.IsCsKeyboardShortcut(CShort(&H51), CShort(2)))
+        ' The key that can't be shown gives no shortcut, and from then on it names no command.
+        Assert.Equal(KeyboardShortcuts.CommandsWithShortcuts.FindLocally, oKeys.IsCsKeyboardShortcut(CShort(&HBA), CShort(2)))
+        Assert.Equal("", oKeys.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.FindLocally))
+        Assert.Equal(KeyboardShortcuts.CommandsWithShortcuts.None, oKeys.IsCsKeyboardShortcut(CShort(&HBA), CShort(2)))
+        Assert.Equal("", oKeys.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.None))
+    End Sub
+
+    <Fact>
+    Public Sub ResultPaneMenuShowsThePanesOwnCommandsAndEnablesThemByItsRows()
+        Dim oIde As StandInIde = StandInIde.Open(NewFolder())
+        Dim dte As EnvDTE.DTE = CType(oIde.Dte, EnvDTE.DTE)
+        Dim addin As EnvDTE.AddIn = oIde.AddAddIn(PROG_ID, Nothing)
+        Dim bar As Microsoft.VisualStudio.CommandBars.CommandBar = CmbUtils.GetCommandbar(dte, CMB_MENU_RESULT_PANE)
+        For Each sName As String In {CodeSMARTCommands.FindReferencesPane, CodeSMARTCommands.FindReplace1Pane, CodeSMARTCommands.ResultPane_Clear,
+                                     CodeSMARTCommands.ResultPane_BrowseInCode, CodeSMARTCommands.ResultPane_GroupByField, CodeSMARTCommands.ResultPane_OpenAll}
+            CmbUtils.AddCommand(dte, addin, sName, sName, "", EResImage.eciNone)
+            CmbUtils.AddButton(dte, addin, bar, sName, sName, "", EResImage.eciNone)
+        Next
+        Dim aButtons As CommandBarControl() = oIde.Controls(CMB_MENU_RESULT_PANE).ToArray()
+
+        ResultPanes.SetNewButtonsVisibility(dte, addin, CodeSMARTCommands.FindReferencesPane)
+        ResultPanes.ShowPopup(dte, addin, 0, True, False, 3, False, True, "Column2")
+
+        Assert.Equal({True, False, True, True, True, False}, aButtons.Select(Function(c) c.Visible))
+        Assert.Equal({True, True, True, False, True, True}, aButtons.Select(Function(c) c.Enabled))
+        Assert.Equal("&Group By This Field", aButtons(4).Caption)
+        Assert.Equal("Column2", ResultPanes.GroupByFieldTag)
+        Assert.Equal(1, oIde.CommandBars.Item(CMB_MENU_RESULT_PANE).PopupsShown)
+
+        ' In the Find and Replace pane, on an empty grid hit outside any field, with a row selected.
+        ResultPanes.SetNewButtonsVisibility(dte, addin, CodeSMARTCommands.FindReplace1Pane)
+        ResultPanes.ShowPopup(dte, addin, 0, True, False, 0, True, True, "")
+        Assert.Equal({False, True, True, True, True, False}, aButtons.Select(Function(c) c.Visible))
+        Assert.Equal({True, True, False, True, False, False}, aButtons.Select(Function(c) c.Enabled))
+    End Sub
+
+    Private Class TypedComboBox
+        Inherits ComboBox
+        Public Sub Type(ByVal sText As String, ByVal eKey As Keys)
+            OnKeyDown(New KeyEventArgs(eKey))
+            Text = sText
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub SmartComboBoxKeepsItsLatestEntriesInTheSettingsAndCompletesWhatIsTyped()
+        Dim dValues As New Dictionary(Of String, Object) From {{"Inherits\Hist0", "System.Exception"}, {"Inherits\Hist1", ""}, {"Inherits\Hist2", "ApplicationException"}}
+        Using oBox As New TypedComboBox()
+            Dim oSmart As New SmartComboBox(oBox, True, True, NewSettings(dValues), "Inherits", 4)
+            oSmart.Load()
+            Assert.Equal({"System.Exception", "ApplicationException"}, oBox.Items.Cast(Of String)())
+
+            oBox.Type("system.exception", Keys.S)
+            oSmart.AddCurrentItem()
+            oSmart.Save()
+            Assert.Equal({"ApplicationException", "System.Exception", "", ""},
+                         {dValues("Inherits\Hist0"), dValues("Inherits\Hist1"), dValues("Inherits\Hist2"), dValues("Inherits\Hist3")})
+
+            ' Typing completes to the first entry that starts so; after Back nothing is completed.
+            oBox.Type("App", Keys.P)
+            Assert.Equal("ApplicationException", oBox.Text)
+            oBox.Type("Sys", Keys.Back)
+            Assert.Equal("Sys", oBox.Text)
+        End Using
+        Assert.Throws(Of SmartComboBox.SmartComboBoxException)(Sub() Call New SmartComboBox(New ComboBox(), False, True).Save())
+    End Sub
+
 End Class
