@@ -253,7 +253,7 @@ Public Class FCodeDbPathInit
                         sAppPath = Me.GetType().Assembly.Location
                         sAppPath = sAppPath.Substring(0, sAppPath.LastIndexOf("\"))
                     End If
-                    If Utils.CreateDatabaseFromDtd(m_bUseTeam, CStr(m_oAppSettings_HKCU.GetSetting("Settings", "AppPath", "")), m_sDbPath) Then
+                    If Utils.CreateDatabaseFromDtd(m_bUseTeam, sAppPath, m_sDbPath) Then
                         ' Closes only when the database was created, so a failed creation leaves
                         ' the user in the dialog.
                         Me.Hide()

@@ -51,11 +51,11 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
     End Function
 
     ''' <summary>Runs the action on the first shown form of type T, from a timer of the modal loop that shows it.</summary>
-    Private Shared Sub WhenShown(Of T As Form)(ByVal oAct As Action(Of T))
+    Private Shared Sub WhenShown(Of T As Form)(ByVal oAct As Action(Of T), Optional ByVal fIs As Func(Of Form, Boolean) = Nothing)
         Dim oTimer As New Timer With {.Interval = 200}
         AddHandler oTimer.Tick, Sub()
                                     For Each f As Form In Application.OpenForms
-                                        If TypeOf f Is T AndAlso f.Visible Then
+                                        If TypeOf f Is T AndAlso f.Visible AndAlso (fIs Is Nothing OrElse fIs(f)) Then
                                             oTimer.Stop()
                                             oAct(CType(f, T))
                                             Exit For
@@ -346,6 +346,32 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
             Assert.Equal("Sys", oBox.Text)
         End Using
         Assert.Throws(Of SmartComboBox.SmartComboBoxException)(Sub() Call New SmartComboBox(New ComboBox(), False, True).Save())
+    End Sub
+
+    <Fact>
+    Public Sub AMissingPersonalDatabaseIsCreatedFromItsTemplateInTheFolderChosen()
+        Dim sDir As String = NewFolder()
+        Dim dValues As New Dictionary(Of String, Object) From {{"Databases\PersonalDbPath", sDir & "\"}, {"Databases\TeamDbPath", sDir & "\"},
+                                                               {"Settings\AppPath", Path.GetDirectoryName(GetType(Utils).Assembly.Location)}}
+        Assert.True(Utils.CreateDatabaseFromDtd(True, CStr(dValues("Settings\AppPath")), sDir))
+        Dim sTitle As String = ""
+        ' The folder dialog (Windows Forms' own) starts in the folder where the database was looked for.
+        WhenShown(Of Form)(Sub(f)
+                               sTitle = String.Join("|", f.Controls.Cast(Of Control)().Select(Function(c) c.Text))
+                               CType(f.AcceptButton, Button).PerformClick()
+                           End Sub, Function(f) f.GetType().Assembly Is GetType(Form).Assembly)
+        WhenShown(Of FCodeDbPathInit)(Sub(f)
+                                          CType(f.Controls.Find("rdbCreate", True)(0), RadioButton).Checked = True
+                                          CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                      End Sub)
+
+        Dim oServer As DbServer = NewDbServer(dValues)
+        Assert.True(oServer.InsureDbOpened())
+
+        Assert.Contains("CodeSMART - Select the location of the new Personal.mdb file", sTitle)
+        Assert.Equal({"Visual Basic", "Visual C#", "Visual C++"}, Names(oServer.gDbCode))
+        Assert.Equal(sDir & "\", dValues("Databases\PersonalDbPath"))
+        oServer.Release()
     End Sub
 
 End Class
