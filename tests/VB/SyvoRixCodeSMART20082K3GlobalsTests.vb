@@ -193,7 +193,7 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
     End Sub
 
     <Fact>
-    Public Sub ACustomCommandGetsItsDefaultShortcutOnlyWhenMade()
+    Public Sub ACustomCommandIsBoundToItsDefaultShortcut()
         Dim oIde As StandInIde = StandInIde.Open(NewFolder())
         Dim dte As EnvDTE.DTE = CType(oIde.Dte, EnvDTE.DTE)
         Dim addin As EnvDTE.AddIn = oIde.AddAddIn(PROG_ID, Nothing)
