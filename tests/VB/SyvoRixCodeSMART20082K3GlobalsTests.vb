@@ -374,4 +374,28 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
         oServer.Release()
     End Sub
 
+    <Fact>
+    Public Sub AnotherInstancesClipboardLockIsWaitedForAndNeverTakenAway()
+        Dim oIde As StandInIde = StandInIde.Open(NewFolder())
+        Dim dte As EnvDTE.DTE = CType(oIde.Dte, EnvDTE.DTE)
+        Dim addin As EnvDTE.AddIn = oIde.AddAddIn(PROG_ID, Nothing)
+        Dim dValues As New Dictionary(Of String, Object) From {{"Settings\CL", 12345}, {"Settings\CLActive", "Yes"}}
+        CbrButtonInitializer.CommandbarFaceCopierEngine_Init(dte, addin, NewSettings(dValues))
+        Dim bar As Microsoft.VisualStudio.CommandBars.CommandBar = CmbUtils.GetCommandbar(dte, CMB_TBR_CODE_EDIT_TOOLS)
+        Dim btn As Microsoft.VisualStudio.CommandBars.CommandBarButton = Nothing
+        Dim events As EnvDTE.CommandBarEvents = Nothing
+        CbrButtonInitializer.InitCommandBarButtonEx(dte, addin, bar, btn, events, "Bookmarks", "", EResImage.eciFindBookmarks,
+                                                   Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon, False)
+
+        CbrButtonInitializer.CommandbarFaceCopierEngine_Process()
+        CbrButtonInitializer.CommandbarFaceCopierEngine_ForceFullStop()
+
+        Assert.StartsWith("Clipboard locked", oIde.Dte.StatusBar.Text)
+        Assert.Null(oIde.Controls(CMB_TBR_CODE_EDIT_TOOLS).Single().Face)
+        Assert.Empty(oIde.CommandNames)
+        ' The holder's heartbeat is asked for again; its lock stays.
+        Assert.Equal("?", dValues("Settings\CLActive"))
+        Assert.Equal(12345, dValues("Settings\CL"))
+    End Sub
+
 End Class
