@@ -5,8 +5,10 @@ Imports Xunit
 
 ''' <summary>
 ''' Part 017 (SyvoRix.CodeSMART2008_2K3.Globals, the VS 2003 edition's base): the code databases made from their
-''' templates and opened through CodeAutomation and DbServer, and the commands, bars and buttons that the command bar
-''' helpers make on the stand-in IDE, their images copied by the face copier.
+''' templates and opened through CodeAutomation and DbServer (and the dialog for a missing one), the commands, bars,
+''' buttons and shortcuts that the command bar helpers make on the stand-in IDE, their images copied by the face
+''' copier, the result pane menu, the member estimate, form positions and the smart combo box. The add-in's settings
+''' are a FakeCom over a dictionary ("Section\Key" to value).
 ''' </summary>
 Public Class SyvoRixCodeSMART20082K3GlobalsTests
 
@@ -22,7 +24,6 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
         Return sDir
     End Function
 
-    ''' <summary>The add-in's HKCU settings branch: "Section\Key" to value.</summary>
     Private Shared Function NewSettings(ByVal dValues As Dictionary(Of String, Object)) As SolvaRen.CAppSettings
         Dim oSettings As New FakeCom(GetType(SolvaRen.CAppSettings))
         oSettings.Answers("GetSetting") = Function(a) If(dValues.ContainsKey(a(0) & "\" & a(1)), dValues(a(0) & "\" & a(1)), a(2))
