@@ -2,9 +2,9 @@ Imports System.Runtime.CompilerServices
 Imports System.Runtime.InteropServices
 
 ' Interop declaration of the CNameBuilder class of the product's naming standards COM library
-' AxCsNamingStandardsNet2K5, which is not in the repository: only the members that NameBuilder and
-' StandardsManager call. The files name no IIDs or CLSIDs, so the GUIDs are new; the element and
-' class kinds reach the component as their numbers.
+' AxCsNamingStandardsNet2K5, which is not in the repository: only the members that NameBuilder,
+' StandardsManager and the advanced code builders call. The files name no IIDs or CLSIDs, so the
+' GUIDs are new; the element and class kinds reach the component as their numbers.
 Namespace Global.AxCsNamingStandardsNet2K5
 
     <ComImport(), Guid("EBA8BA7C-C03A-4839-9858-EB92DCC29FE1"), _
@@ -16,6 +16,7 @@ Namespace Global.AxCsNamingStandardsNet2K5
         Function GetStdClassName(ByVal SignificantText As String, ByVal AClassKind As Integer) As String
         Function ConformsToStandards(ByVal Name As String, ByVal AnElementKind As Integer) As Boolean
         Sub Customize()
+        Function GetStdArgumentName(ByVal ArgumentName As String, ByVal ArgumentTypeFullName As String, ByVal CurrentLanguage As CyvaTor.EFileType) As String
     End Interface
 
     <ComImport(), Guid("EBA8BA7C-C03A-4839-9858-EB92DCC29FE1"), CoClass(GetType(CNameBuilderClass))> _
@@ -50,6 +51,10 @@ Namespace Global.AxCsNamingStandardsNet2K5
         <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
         Public Overridable Sub Customize() Implements _CNameBuilder.Customize
         End Sub
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Function GetStdArgumentName(ByVal ArgumentName As String, ByVal ArgumentTypeFullName As String, ByVal CurrentLanguage As CyvaTor.EFileType) As String Implements _CNameBuilder.GetStdArgumentName
+        End Function
     End Class
 
 End Namespace

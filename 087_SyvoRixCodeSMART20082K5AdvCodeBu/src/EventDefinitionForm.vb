@@ -89,7 +89,7 @@ Friend Class EventDefinitionForm
         m_oSupp.InitHtmlHelp()
 
         m_iTimes = iTimes
-        m_eLanguageType = ELanguageType.LanguageCS
+        m_eLanguageType = ELanguageType.eltCSharp
 
         ' The name builder is a shared field that the nested generator also reads. It must be
         ' initialised here before GetCode runs, and every later Init replaces it.
@@ -213,7 +213,7 @@ Friend Class EventDefinitionForm
                 lstArgs.Items.Add(sType & " : " & sName)
             End If
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while adding an argument.", ex)
+            Globals.Utils.ExceptionMessage("Exception while adding an argument.", ex)
         Finally
             frmAddFields = Nothing
         End Try
@@ -314,7 +314,7 @@ Friend Class EventDefinitionForm
         Try
             m_oSupp.htmlhelp.ShowTopic("htm/AdvCodeBuilders_CSharpEventDef.htm")
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while looking for help.", ex)
+            Globals.Utils.ExceptionMessage("Exception while looking for help.", ex)
         End Try
 
     End Sub
@@ -349,7 +349,7 @@ Friend Class EventDefinitionForm
                 lstArgs.Items(iIndex) = sType & " : " & sName
             End If
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while renaming argument.", ex)
+            Globals.Utils.ExceptionMessage("Exception while renaming argument.", ex)
         Finally
             frmRename = Nothing
         End Try
@@ -510,7 +510,7 @@ Friend Class EventDefinitionForm
         Try
             m_oNS.Customize()
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception when opening the 'Naming Standards Manager' dialog.", ex)
+            Globals.Utils.ExceptionMessage("Exception when opening the 'Naming Standards Manager' dialog.", ex)
         End Try
 
     End Sub
@@ -794,7 +794,7 @@ Friend Class EventDefinitionForm
             If EncloseInRegion Then
                 sCode = ApplyRegion(sCode, _
                                     "'" & Me.sEventName & "' event definition code", _
-                                    ELanguageType.LanguageCS, Me.sCSIndent)
+                                    ELanguageType.eltCSharp, Me.sCSIndent)
             End If
 
             ' The block always ends with an extra line break, so whatever follows the inserted
@@ -858,7 +858,7 @@ Friend Class EventDefinitionForm
                     Try
                         sVarName = m_oNS.GetStdArgumentName(sSearchString(0).Trim(), _
                                                             sSearchString(1).Trim(), _
-                                                            CyvaTor.EFileType.FCPPFILE)
+                                                            CyvaTor.EFileType.EFile_CRelated)
                     Catch ex As Exception
                         sVarName = sSearchString(0).Trim & sSearchString(1).Trim
                     Finally
@@ -895,7 +895,7 @@ Friend Class EventDefinitionForm
                     Try
                         sArgName = m_oNS.GetStdArgumentName(sSearchString(0).Trim(), _
                                                             sSearchString(1).Trim(), _
-                                                            CyvaTor.EFileType.FCPPFILE)
+                                                            CyvaTor.EFileType.EFile_CRelated)
                     Catch ex As Exception
                         sArgName = sSearchString(0).Trim & sSearchString(1).Trim
                     Finally

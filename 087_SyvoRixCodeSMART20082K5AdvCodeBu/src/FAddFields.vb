@@ -35,7 +35,7 @@ Friend Class FAddFields
     Public Function GetData(ByVal eeLanguageType As Globals.ELanguageType, ByRef sName As String, ByRef sType As String) As Boolean
 
         Select Case eeLanguageType
-            Case Globals.ELanguageType.eVBNET
+            Case Globals.ELanguageType.eltVBasic
                 With cmbDataType.Items
                     .Clear()
                     .Add("Boolean")
@@ -52,7 +52,7 @@ Friend Class FAddFields
                     cmbDataType.SelectedIndex = .IndexOf("Object")
                 End With
 
-            Case Globals.ELanguageType.eCSharp
+            Case Globals.ELanguageType.eltCSharp
                 With cmbDataType.Items
                     .Clear()
                     .Add("bool")
@@ -73,7 +73,7 @@ Friend Class FAddFields
                     cmbDataType.SelectedIndex = .IndexOf("object")
                 End With
 
-            Case Globals.ELanguageType.eOther
+            Case Globals.ELanguageType.eltOther
 
         End Select
 

@@ -276,10 +276,10 @@ Friend Class FCommonObjOps
         ' Add language-specific data to the form
         Select Case eeLanguageType
 
-            Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eVB6
+            Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltVBasic
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
 
-            Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eCSharp
+            Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltCSharp
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
 
         End Select
@@ -339,7 +339,7 @@ Friend Class FCommonObjOps
 
             Select Case m_eLanguageType
 
-                Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eVB6
+                Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltVBasic
 
                     ' ckbOverrideEquals.Checked is passed twice, as OverrideEquals and as
                     ' OverrideHash, so Equals and GetHashCode are always generated together, as
@@ -358,7 +358,7 @@ Friend Class FCommonObjOps
                     objGenerateVBCode.Shutdown()
                     objGenerateVBCode = Nothing
 
-                Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eCSharp
+                Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltCSharp
 
                     ' The C# generator also receives the type name and the indent it uses when
                     ' wrapping the text in a region.
@@ -378,7 +378,7 @@ Friend Class FCommonObjOps
 
                 ' SQL documents get no generated text. Both edit points stay Nothing below, so
                 ' nothing is inserted or formatted.
-                Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eSQL
+                Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltOther
 
                     strGeneratedCode = ""
 
@@ -391,7 +391,7 @@ Friend Class FCommonObjOps
 
             Select Case m_eLanguageType
 
-                Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eCSharp
+                Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltCSharp
 
                     ' The end point of the body lies on the closing line, and StartOfLine moves
                     ' the copy to column 1 of that line. The text therefore goes in just above the
@@ -405,7 +405,7 @@ Friend Class FCommonObjOps
                     outPoint.StartOfLine()
                     outPoint.Insert(strGeneratedCode)
                     '----------------
-                Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eVB6
+                Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltVBasic
 
                     ' VB needs an explicit Implements line for the generated "Implements
                     ' ICloneable.Clone". C# gets the interface through AddInterfaceCS inside
@@ -425,7 +425,7 @@ Friend Class FCommonObjOps
                     outPoint.StartOfLine()
                     outPoint.Insert(strGeneratedCode)
                     '----------------
-                Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eSQL
+                Case SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltOther
                     ' do nothing here
 
             End Select
@@ -1092,7 +1092,7 @@ Friend Class FCommonObjOps
 
             If EncloseInRegion Then
                 ' sCSIndent keeps the region lines aligned with the type's members.
-                GetCode = Globals_Local.ApplyRegion(GetCode, "Common object operations", SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eCSharp, sCSIndent)
+                GetCode = Globals_Local.ApplyRegion(GetCode, "Common object operations", SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltCSharp, sCSIndent)
             End If
 
             If bClone AndAlso Not Globals_Local.TypeHasInterface(mm_Codetype, "ICloneable", True, True) Then
@@ -1533,7 +1533,7 @@ Friend Class FCommonObjOps
 
             If EncloseInRegion Then
                 ' The VB region is written with no indent.
-                GetCode = Globals_Local.ApplyRegion(GetCode, "Common object operations", SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eVB6, "")
+                GetCode = Globals_Local.ApplyRegion(GetCode, "Common object operations", SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltVBasic, "")
             End If
 
             GetCode &= Environment.NewLine

@@ -138,9 +138,9 @@ Friend Class FCustomAttribute
         m_eLanguageType = eeLanguageType
         ' The region checkbox caption follows the target language's directive spelling.
         Select Case eeLanguageType
-            Case ELanguageType.LANGUAGE_VB
+            Case ELanguageType.eltVBasic
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
-            Case ELanguageType.LANGUAGE_CS
+            Case ELanguageType.eltCSharp
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
         End Select
         ShowDialog()
@@ -161,7 +161,7 @@ Friend Class FCustomAttribute
         Dim lLine As Integer
 
         Select Case eeLanguageType
-            Case ELanguageType.LANGUAGE_VB
+            Case ELanguageType.eltVBasic
                 ' Inherited is emitted as True only while its checkbox is enabled. An
                 ' unchecked-target state emits Inherited:=False regardless of the box.
                 Dim x As New CGenerateVBCode(txtClassName.Text, _
@@ -174,7 +174,7 @@ Friend Class FCustomAttribute
                 cLinesOfCode = x.GetCode(chkEncloseTheInsertedTextInARegion.Checked, _
                                          chkGenerateComments.Checked, _
                                          GetAttributesCodeForComment)
-            Case ELanguageType.LANGUAGE_CS
+            Case ELanguageType.eltCSharp
                 ' Only the C# generator receives an indent; it is used for the region lines.
                 Dim x As New CGenerateCSCode(txtClassName.Text, _
                                              cklbTarget, _
@@ -188,7 +188,7 @@ Friend Class FCustomAttribute
                                          chkGenerateComments.Checked, _
                                          GetAttributesCodeForComment)
             ' C++ produces no text, but the undo context below is still opened and closed.
-            Case ELanguageType.LANGUAGE_CPP
+            Case ELanguageType.eltOther
                 cLinesOfCode = ""
         End Select
 
@@ -216,17 +216,17 @@ Friend Class FCustomAttribute
             ' Both languages insert at the start of the target line. oEdPStart is left at the end
             ' of the inserted text.
             Select Case m_eLanguageType
-                Case ELanguageType.LANGUAGE_CS
+                Case ELanguageType.eltCSharp
                     oEdPStart.StartOfLine()
 
                     oEdPStart.Insert(cLinesOfCode)
 
-                Case ELanguageType.LANGUAGE_VB
+                Case ELanguageType.eltVBasic
                     oEdPStart.StartOfLine()
 
                     oEdPStart.Insert(cLinesOfCode)
 
-                Case ELanguageType.LANGUAGE_CPP
+                Case ELanguageType.eltOther
 
             End Select
 
@@ -614,7 +614,7 @@ FormatErrorHandler:
                      GetBodyCode(GenerateXmlComments)
 
             If EncloseInRegion Then
-                cPart = ApplyRegion(cPart, "'" & sClassName & "' custom attribute class", ELanguageType.LANGUAGE_VB, "") & Environment.NewLine
+                cPart = ApplyRegion(cPart, "'" & sClassName & "' custom attribute class", ELanguageType.eltVBasic, "") & Environment.NewLine
             Else
                 cPart &= Environment.NewLine
             End If
@@ -746,7 +746,7 @@ FormatErrorHandler:
 
             If EncloseInRegion Then
                 ' sCSIndent is used only for the region lines around the class.
-                cPart = ApplyRegion(cPart, "'" & sClassName & "' custom attribute class", ELanguageType.LANGUAGE_CS, sCSIndent) & Environment.NewLine
+                cPart = ApplyRegion(cPart, "'" & sClassName & "' custom attribute class", ELanguageType.eltCSharp, sCSIndent) & Environment.NewLine
             Else
                 cPart &= Environment.NewLine
             End If

@@ -238,7 +238,7 @@ Partial Friend Class FCustomException
                 End With
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
 
-            Case ELanguageType.eLTVB
+            Case ELanguageType.eltVBasic
                 With cmbModifiers.Items
                     .Clear()
                     .Add("Private")
@@ -253,7 +253,7 @@ Partial Friend Class FCustomException
                 End With
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
 
-            Case ELanguageType.eLTManagedCPP
+            Case ELanguageType.eltOther
         End Select
 
 
@@ -267,7 +267,7 @@ Partial Friend Class FCustomException
 
             ' For eLTManagedCPP the code stays empty, so the insertion below adds no text.
             Select Case eeLanguageType
-                Case ELanguageType.eLTVB  '===============================================================
+                Case ELanguageType.eltVBasic  '===============================================================
 
                     Dim oCode As CGenerateVbCode = New CGenerateVbCode(cmbModifiers.Text, txtClassName.Text, _
                             cmbInherits.Text, chkMessage.Checked, txtMessage.Text, chkFields.Checked, _
@@ -284,7 +284,7 @@ Partial Friend Class FCustomException
                             lstFields, chkSerialization.Checked, sCSIndent)
                     sCode = oCode.GetCode(chkEncloseTheInsertedTextInARegion.Checked, chkGenerateComments.Checked, GetAdditionalFieldsForComment)
 
-                Case ELanguageType.eLTManagedCPP '===================================================================
+                Case ELanguageType.eltOther '===================================================================
                     sCode = ""
 
             End Select
@@ -343,11 +343,11 @@ Partial Friend Class FCustomException
                         oEP2.StartOfLine()
                         oEP2.Insert(sCode)
 
-                    Case ELanguageType.eLTVB '-> Visual Basic
+                    Case ELanguageType.eltVBasic '-> Visual Basic
                         oEP2.StartOfLine()
                         oEP2.Insert(sCode)
 
-                    Case ELanguageType.eLTManagedCPP
+                    Case ELanguageType.eltOther
                 End Select
 
                 'Smart format; then update undo context
@@ -662,7 +662,7 @@ Partial Friend Class FCustomException
             With m_oAppSettings_HKCU
                 Try
                     Select Case m_eLanguageType
-                        Case ELanguageType.eLTVB
+                        Case ELanguageType.eltVBasic
                             ' Stored under a key per language because the two modifier lists hold
                             ' different texts. An index saved for one list is never read back for
                             ' the other.
@@ -1088,7 +1088,7 @@ Partial Friend Class FCustomException
 
             If EncloseInRegion Then
                 ' Example region label: "'MyCustomException' custom exception class".
-                sCode = Globals_Local.ApplyRegion(sCode, "'" & sClassName & "' custom exception class", ELanguageType.eLTVB, "") & _
+                sCode = Globals_Local.ApplyRegion(sCode, "'" & sClassName & "' custom exception class", ELanguageType.eltVBasic, "") & _
                         System.Environment.NewLine
             Else
                 sCode &= System.Environment.NewLine
@@ -1217,7 +1217,7 @@ Partial Friend Class FCustomException
                 sVar = ""
                 Try  'Never fails, but better be safe...
                     sVar = m_oNS.GetStdVariableName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.eFTVb)
+                                        Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.EFile_Basic)
                 Catch ex As Exception
                     ' Fallback when the naming standard call throws: the field "Code" becomes
                     ' "m_Code".
@@ -1246,7 +1246,7 @@ Partial Friend Class FCustomException
                 sVarName = ""
                 Try  'Never fails, but better be safe...
                     sVarName = m_oNS.GetStdVariableName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.eFTVb)
+                                        Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.EFile_Basic)
                 Catch ex As Exception
                     sVarName = "m_" & aData(0)
 
@@ -1295,7 +1295,7 @@ Partial Friend Class FCustomException
                     sVar = ""
                     Try  'Never fails, but better be safe...
                         sVar = m_oNS.GetStdVariableName(aData(0).Trim, _
-                                            Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.eFTVb)
+                                            Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.EFile_Basic)
                     Catch ex As Exception
                         sVar = "m_" & aData(0)
 
@@ -1353,7 +1353,7 @@ Partial Friend Class FCustomException
                     sVar = ""
                     Try  'Never fails, but better be safe...
                         sVar = m_oNS.GetStdVariableName(aData(0).Trim, _
-                                            Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.eFTVb)
+                                            Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.EFile_Basic)
                     Catch ex As Exception
                         sVar = "m_" & aData(0)
 
@@ -1429,7 +1429,7 @@ Partial Friend Class FCustomException
                 sVar = ""
                 Try  'Never fails, but better be safe...
                     sVar = m_oNS.GetStdArgumentName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "Basic"), EFileType.eFTVb)
+                                        Utils.GetSystemTypeName(aData(1), "Basic"), EFileType.EFile_Basic)
                 Catch ex As Exception
                     ' The fallback argument name is name plus type, e.g. "Code : Integer" gives
                     ' "CodeInteger". The Finally applies the same rule when the standard name
@@ -1474,11 +1474,11 @@ Partial Friend Class FCustomException
                 sVarName = "" : sVar = ""
                 Try  'Never fails, but better be safe...
                     sVarName = m_oNS.GetStdVariableName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.eFTVb)
+                                        Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.EFile_Basic)
                     ' Both names come from one Try. If either call throws, both take their
                     ' fallback values.
                     sVar = m_oNS.GetStdArgumentName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "Basic"), EFileType.eFTVb)
+                                        Utils.GetSystemTypeName(aData(1), "Basic"), EFileType.EFile_Basic)
                 Catch ex As Exception
                     sVarName = "m_" & aData(0)
                     sVar = aData(0).Trim & aData(1).Trim
@@ -1523,7 +1523,7 @@ Partial Friend Class FCustomException
                 sVar = ""
                 Try  'Never fails, but better be safe...
                     sVar = m_oNS.GetStdArgumentName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "Basic"), EFileType.eFTVb)
+                                        Utils.GetSystemTypeName(aData(1), "Basic"), EFileType.EFile_Basic)
                 Catch ex As Exception
                     sVar = aData(0).Trim & aData(1).Trim
 
@@ -1557,9 +1557,9 @@ Partial Friend Class FCustomException
                 sVarName = "" : sVar = ""
                 Try  'Never fails, but better be safe...
                     sVarName = m_oNS.GetStdVariableName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.eFTVb)
+                                        Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.EFile_Basic)
                     sVar = m_oNS.GetStdArgumentName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "Basic"), EFileType.eFTVb)
+                                        Utils.GetSystemTypeName(aData(1), "Basic"), EFileType.EFile_Basic)
                 Catch ex As Exception
                     sVarName = "m_" & aData(0)
                     sVar = aData(0).Trim & aData(1).Trim
@@ -1827,7 +1827,7 @@ Partial Friend Class FCustomException
                 sVar = ""
                 Try  'Never fails, but better be safe...
                     sVar = m_oNS.GetStdVariableName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.eFTCs)
+                                        Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.EFile_CSharp)
                 Catch ex As Exception
                     ' Fallback when the naming standard call throws: the field "code" becomes
                     ' "m_code".
@@ -1855,7 +1855,7 @@ Partial Friend Class FCustomException
                 sVarName = ""
                 Try  'Never fails, but better be safe...
                     sVarName = m_oNS.GetStdVariableName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.eFTCs)
+                                        Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.EFile_CSharp)
                 Catch ex As Exception
                     sVarName = "m_" & aData(0).Trim
 
@@ -1907,7 +1907,7 @@ Partial Friend Class FCustomException
                     sVar = ""
                     Try  'Never fails, but better be safe...
                         sVar = m_oNS.GetStdVariableName(aData(0).Trim, _
-                                            Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.eFTCs)
+                                            Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.EFile_CSharp)
                     Catch ex As Exception
                         sVar = "m_" & aData(0).Trim
 
@@ -1958,7 +1958,7 @@ Partial Friend Class FCustomException
                     sVar = ""
                     Try  'Never fails, but better be safe...
                         sVar = m_oNS.GetStdVariableName(aData(0).Trim, _
-                                            Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.eFTCs)
+                                            Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.EFile_CSharp)
                     Catch ex As Exception
                         sVar = "m_" & aData(0).Trim
 
@@ -2035,7 +2035,7 @@ Partial Friend Class FCustomException
                 sVar = ""
                 Try  'Never fails, but better be safe...
                     sVar = m_oNS.GetStdArgumentName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "CSharp"), EFileType.eFTCs)
+                                        Utils.GetSystemTypeName(aData(1), "CSharp"), EFileType.EFile_CSharp)
                 Catch ex As Exception
                     ' The fallback argument name is name plus type, e.g. "Code : int" gives
                     ' "Codeint". The Finally applies the same rule when the standard name equals
@@ -2072,11 +2072,11 @@ Partial Friend Class FCustomException
                 sVarName = "" : sVar = ""
                 Try  'Never fails, but better be safe...
                     sVarName = m_oNS.GetStdVariableName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.eFTCs)
+                                        Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.EFile_CSharp)
                     ' Both names come from one Try. If either call throws, both take their
                     ' fallback values.
                     sVar = m_oNS.GetStdArgumentName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "CSharp"), EFileType.eFTCs)
+                                        Utils.GetSystemTypeName(aData(1), "CSharp"), EFileType.EFile_CSharp)
                 Catch ex As Exception
                     sVarName = "m_" & aData(0).Trim
                     sVar = aData(0).Trim & aData(1).Trim
@@ -2118,7 +2118,7 @@ Partial Friend Class FCustomException
                 sVar = ""
                 Try  'Never fails, but better be safe...
                     sVar = m_oNS.GetStdArgumentName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "CSharp"), EFileType.eFTCs)
+                                        Utils.GetSystemTypeName(aData(1), "CSharp"), EFileType.EFile_CSharp)
                 Catch ex As Exception
                     sVar = aData(0).Trim & aData(1).Trim
 
@@ -2145,9 +2145,9 @@ Partial Friend Class FCustomException
                 sVarName = "" : sVar = ""
                 Try  'Never fails, but better be safe...
                     sVarName = m_oNS.GetStdVariableName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.eFTCs)
+                                        Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.EFile_CSharp)
                     sVar = m_oNS.GetStdArgumentName(aData(0).Trim, _
-                                        Utils.GetSystemTypeName(aData(1), "CSharp"), EFileType.eFTCs)
+                                        Utils.GetSystemTypeName(aData(1), "CSharp"), EFileType.EFile_CSharp)
                 Catch ex As Exception
                     sVarName = "m_" & aData(0).Trim
                     sVar = aData(0).Trim & aData(1).Trim

@@ -143,7 +143,7 @@ Friend Class FCustomFormatter
         m_eLanguageType = eeLanguageType
 
         Select Case m_eLanguageType
-            Case ELanguageType.VisualBasic
+            Case ELanguageType.eltVBasic
 
                 'set up modifier list
                 With Me.cmbModifier.Items
@@ -235,7 +235,7 @@ Friend Class FCustomFormatter
                 'update checkbox labels
                 Me.chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
 
-            Case ELanguageType.CSharp
+            Case ELanguageType.eltCSharp
                 'set up modifier list
                 With Me.cmbModifier.Items
                     .Clear()
@@ -332,7 +332,7 @@ Friend Class FCustomFormatter
                 Me.chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
 
             ' The lists stay empty for VisualBasic6, and no code is produced after the dialog.
-            Case ELanguageType.VisualBasic6
+            Case ELanguageType.eltOther
                 'unsupported
 
         End Select
@@ -355,16 +355,16 @@ Friend Class FCustomFormatter
         'generate code
         Dim sCode As String = ""
         Select Case eeLanguageType
-            Case ELanguageType.VisualBasic
+            Case ELanguageType.eltVBasic
                 Dim oGV As New CGenerateVBCode(Me.cmbModifier.Text, Me.txtClassName.Text, Me.lstTypes.Items)
                 sCode = oGV.GetCode(Me.chkEncloseTheInsertedTextInARegion.Checked, Me.chkGenerateComments.Checked, GetDataTypeForComment())
 
-            Case ELanguageType.CSharp
+            Case ELanguageType.eltCSharp
                 ' The indent is computed from the container found in Init.
                 Dim oGC As New CGenerateCSCode(Me.cmbModifier.Text, Me.txtClassName.Text, Me.lstTypes.Items, GetCSIndent(Me.m_CodeType, Me.m_CodeNamespace))
                 sCode = oGC.GetCode(Me.chkEncloseTheInsertedTextInARegion.Checked, Me.chkGenerateComments.Checked, GetDataTypeForComment())
 
-            Case ELanguageType.VisualBasic6
+            Case ELanguageType.eltOther
                 sCode = ""
         End Select
 
@@ -397,15 +397,15 @@ Friend Class FCustomFormatter
             epEditPtNew = epEditPtRestore.CreateEditPoint 'create insertion point
 
             Select Case m_eLanguageType
-                Case ELanguageType.CSharp
+                Case ELanguageType.eltCSharp
                     epEditPtNew.StartOfLine()
                     epEditPtNew.Insert(sCode)
 
-                Case ELanguageType.VisualBasic
+                Case ELanguageType.eltVBasic
                     epEditPtNew.StartOfLine()
                     epEditPtNew.Insert(sCode)
 
-                Case ELanguageType.VisualBasic6
+                Case ELanguageType.eltOther
                     'unsupported
 
             End Select
@@ -484,14 +484,14 @@ Friend Class FCustomFormatter
             'check for duplicates
             For iCtr = 0 To lstTypes.Items.Count - 1
                 'standard format string also available in VB since we used the same .NET methods
-                If Me.m_eLanguageType = ELanguageType.VisualBasic Then
+                If Me.m_eLanguageType = ELanguageType.eltVBasic Then
                     ' Duplicates are detected ignoring case and surrounding spaces, so "string" is
                     ' not added next to "String".
                     If CType(lstTypes.Items(iCtr), String).Trim.ToLower.Equals(lstAvailableTypes.Text.Trim.ToLower) Then
                         Exit Sub
                     End If
                 End If
-                If Me.m_eLanguageType = ELanguageType.CSharp Then
+                If Me.m_eLanguageType = ELanguageType.eltCSharp Then
                     If CType(lstTypes.Items(iCtr), String).Trim.ToLower.Equals(lstAvailableTypes.Text.Trim.ToLower) Then
                         Exit Sub
                     End If
@@ -673,11 +673,11 @@ Friend Class FCustomFormatter
             Try
                 With Me.m_oAppSettings_HKCU
                     Select Case Me.m_eLanguageType
-                        Case ELanguageType.VisualBasic
+                        Case ELanguageType.eltVBasic
                             ' Saves the index that is read back in GenerateCode. For VisualBasic6
                             ' no modifier is saved.
                             .SaveSetting(S_REG_KEY, "VBModifier", Me.cmbModifier.SelectedIndex)
-                        Case ELanguageType.CSharp
+                        Case ELanguageType.eltCSharp
                             .SaveSetting(S_REG_KEY, "CSModifier", Me.cmbModifier.SelectedIndex)
                     End Select
                     ' IIf yields 1 or 0, the same values used as defaults when the settings are
@@ -1056,7 +1056,7 @@ Friend Class FCustomFormatter
             ' Both branches end with one extra newline, so the inserted text always finishes on a
             ' blank line.
             If EncloseInRegion = True Then
-                s = ApplyRegion(s, "'" & sClassName & "' custom formatter class", ELanguageType.CSharp, sCSIndent) & _
+                s = ApplyRegion(s, "'" & sClassName & "' custom formatter class", ELanguageType.eltCSharp, sCSIndent) & _
                     Environment.NewLine
             Else
                 s &= Environment.NewLine
@@ -1151,7 +1151,7 @@ Friend Class FCustomFormatter
                     Environment.NewLine & _
                     "End Class" & Environment.NewLine
             If EncloseInRegion = True Then
-                s = ApplyRegion(s, "'" & sClassName & "' custom formatter class", ELanguageType.VisualBasic, "") & _
+                s = ApplyRegion(s, "'" & sClassName & "' custom formatter class", ELanguageType.eltVBasic, "") & _
                     Environment.NewLine
             Else
                 s &= Environment.NewLine

@@ -60,7 +60,7 @@ Friend Class FObjectSerialization
 
             If EncloseInRegion = True Then
                 ' VB regions take no indent, so the indent argument is empty.
-                sTemp = ApplyRegion(sTemp, "Object serialization/deserialization", ELanguageType.eLanguage_vb, "")
+                sTemp = ApplyRegion(sTemp, "Object serialization/deserialization", ELanguageType.eltVBasic, "")
             End If
 
             ' The text is inserted at the start of the closing line, so this final newline
@@ -187,7 +187,7 @@ Friend Class FObjectSerialization
 
             If EncloseInRegion = True Then
                 ' The region indent is the only use of sCSIndent.
-                sTemp = ApplyRegion(sTemp, "Object serialization/deserialization", ELanguageType.eLanguage_cs, sCSIndent)
+                sTemp = ApplyRegion(sTemp, "Object serialization/deserialization", ELanguageType.eltCSharp, sCSIndent)
             End If
 
             'Ensures the Serializable attribute has been applied in the type.
@@ -409,10 +409,10 @@ Friend Class FObjectSerialization
         cmdInsert.Enabled = AtLeastOneChecked()
 
         Select Case eeLanguageType
-            Case ELanguageType.eLanguage_vb
+            Case ELanguageType.eltVBasic
                 ' The wording of the region option follows each language's directive spelling.
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
-            Case ELanguageType.eLanguage_cs
+            Case ELanguageType.eltCSharp
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
         End Select
 
@@ -432,18 +432,18 @@ Friend Class FObjectSerialization
             Dim sCode As String = ""
 
             Select Case eeLanguageType
-                Case ELanguageType.eLanguage_vb
+                Case ELanguageType.eltVBasic
                     ' The generators read cklbFields after the dialog has closed. The form is
                     ' not disposed here, so the checked items are still available.
                     Dim oVB As New FObjectSerialization.CGenerateVBCode(m_CodeType, cklbFields, ckbSerialization.Checked, ckbDeserialization.Checked)
                     sCode = oVB.GetCode(chkEncloseTheInsertedTextInARegion.Checked, chkGenerateComments.Checked)
 
-                Case ELanguageType.eLanguage_cs
+                Case ELanguageType.eltCSharp
                     ' GetCSIndent supplies the indent that the C# region directives use.
                     Dim oCS As New FObjectSerialization.CGenerateCSCode(m_CodeType, cklbFields, ckbSerialization.Checked, ckbDeserialization.Checked, GetCSIndent(m_CodeType, Nothing))
                     sCode = oCS.GetCode(chkEncloseTheInsertedTextInARegion.Checked, chkGenerateComments.Checked)
 
-                Case ELanguageType.eLanguage_unknown
+                Case ELanguageType.eltUnknown
                     'Do nothing
                     sCode = ""
             End Select
@@ -453,7 +453,7 @@ Friend Class FObjectSerialization
             Dim iLine As Integer
 
             Select Case m_eLanguageType
-                Case ELanguageType.eLanguage_cs
+                Case ELanguageType.eltCSharp
                     ' Inserting at the start of the line that holds the body end point puts
                     ' the code just before the closing brace.
                     epStart = m_CodeType.GetEndPoint(EnvDTE.vsCMPart.vsCMPartBody).CreateEditPoint()
@@ -462,7 +462,7 @@ Friend Class FObjectSerialization
                     epEnd.StartOfLine()
                     epEnd.Insert(sCode)
 
-                Case ELanguageType.eLanguage_vb
+                Case ELanguageType.eltVBasic
 
                     ' VB requires Implements statements ahead of the type's other members, so
                     ' the line goes at the position VBGetFirstBodyLine returns.
@@ -483,7 +483,7 @@ Friend Class FObjectSerialization
                     epEnd.StartOfLine()
                     epEnd.Insert(sCode)
 
-                Case ELanguageType.eLanguage_unknown
+                Case ELanguageType.eltUnknown
                     'Do nothing
             End Select
 

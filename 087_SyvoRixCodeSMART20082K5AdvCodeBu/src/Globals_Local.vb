@@ -42,7 +42,7 @@ Friend Module Globals_Local
 
         ' The element at the caret, searched down to attribute depth. Nothing means the caret is
         ' outside any code element.
-        sRv = CSuppX.CEFP(docX, CType(Nothing, TextPoint), CEFP_MaxDepth.cCD_Attribute)
+        sRv = CSuppX.CEFP(docX, CType(Nothing, TextPoint), CEFP_MaxDepth.depthFields)
 
         If Not (sRv Is Nothing) Then
             ' A delegate cannot hold inserted code, so its parent type is tested instead.
@@ -121,10 +121,10 @@ Friend Module Globals_Local
         ApplyRegion = ""
         Select Case eeLanguageType
             ' The VB region name is quoted, while the C# one is not.
-            Case ELanguageType.eeVB
+            Case ELanguageType.eltVBasic
                 ApplyRegion = vbCrLf & "#Region " & """" & sRegionName & """" & vbCrLf _
                 & sCode & vbCrLf & "#End Region '(" & sRegionName & ")" & vbCrLf
-            Case ELanguageType.eeCS
+            Case ELanguageType.eltCSharp
                 ApplyRegion = vbCrLf & "#region " & sRegionName & vbCrLf _
                 & sCode & vbCrLf & "#endregion //(" & sRegionName & ")" & vbCrLf
         End Select

@@ -116,9 +116,9 @@ Partial Friend Class ImplementInterface
         m_eLanguageType = eeLanguageType
 
         Select Case eeLanguageType
-            Case Is = SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.VBasic
+            Case Is = SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltVBasic
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
-            Case Is = SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.CSharp
+            Case Is = SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltCSharp
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
         End Select
 
@@ -152,7 +152,7 @@ Partial Friend Class ImplementInterface
             sInterfaceName = IIf(bAddSuffix, m_Type.Name + "_", "")
 
             Select Case m_eLanguageType
-                Case CodeSMART2008_2K5.Globals.ELanguageType.VBasic
+                Case CodeSMART2008_2K5.Globals.ELanguageType.eltVBasic
                     Try
                         ' True marks the top-level call. Only that call reports an interface
                         ' already present and formats the document.
@@ -160,7 +160,7 @@ Partial Friend Class ImplementInterface
                     Catch ex As Exception
                         CodeSMART2008_2K5.Globals.Utils.ExceptionMessage("Exception while implementing interface.", ex)
                     End Try
-                Case CodeSMART2008_2K5.Globals.ELanguageType.CSharp
+                Case CodeSMART2008_2K5.Globals.ELanguageType.eltCSharp
                     Try
                         GenerateCode_ImplIntfCS(m_Type, m_CodeType, sInterfaceName, chkEncloseTheInsertedTextInARegion.Checked, True)
                     Catch ex As Exception
@@ -1399,7 +1399,7 @@ Partial Friend Class ImplementInterface
                         ByVal sInterfaceName As String _
         ) As MemberData
             ' A property listed among the type's default members is declared Default.
-            Dim mia() As MemberInfo = piX.ReflectedType.GetDefaultMembers
+            Dim mia() As System.Reflection.MemberInfo = piX.ReflectedType.GetDefaultMembers
             Dim x As Integer = 0
             Dim offset As Integer
             Dim sDefaultPrefix As String = ""
@@ -1766,7 +1766,7 @@ Partial Friend Class ImplementInterface
 
         Public Function GetPropertyBody( _
                         ByVal piX As PropertyInfo, ByVal sInterfaceName As String) As MemberData
-            Dim mi_Defaults() As MemberInfo = piX.ReflectedType.GetDefaultMembers
+            Dim mi_Defaults() As System.Reflection.MemberInfo = piX.ReflectedType.GetDefaultMembers
             Dim mi As MethodInfo
             Dim piA() As ParameterInfo
             Dim piGS As MethodInfo

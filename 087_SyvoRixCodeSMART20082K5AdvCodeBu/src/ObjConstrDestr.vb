@@ -90,7 +90,7 @@ Friend Class ObjConstrDestr
                       GetDisposeCode(GenerateXmlComments)
             ' VB regions get no indent string, while the C# generator passes the type's indent.
             If EncloseInRegion = True Then sResult = Globals_Local.ApplyRegion(sResult, "Object construction/destruction", _
-                                                                               ELanguageType.VB, "")
+                                                                               ELanguageType.eltVBasic, "")
             ' The block already ends in a line break, so this extra break leaves a blank line
             ' before the type's closing line.
             sResult &= vbNewLine
@@ -200,7 +200,7 @@ Friend Class ObjConstrDestr
                       GetFinalizeCode(GenerateXmlComments) & _
                       GetDisposeCode(GenerateXmlComments)
             If EncloseInRegion = True Then sResult = Globals_Local.ApplyRegion(sResult, "Object construction/destruction", _
-                                                                               ELanguageType.CSharp, sCSIndent)
+                                                                               ELanguageType.eltCSharp, sCSIndent)
             sResult &= vbNewLine
             Return sResult
 
@@ -330,9 +330,9 @@ Friend Class ObjConstrDestr
         Select Case eeLanguageType
             ' Only the label changes here; the region syntax itself comes from ApplyRegion for the
             ' chosen language.
-            Case ELanguageType.VB : chkEncloseTheInsertedTextInARegion.Text = _
+            Case ELanguageType.eltVBasic : chkEncloseTheInsertedTextInARegion.Text = _
                     "&Enclose generated code between #Region / #End Region"
-            Case ELanguageType.CSharp : chkEncloseTheInsertedTextInARegion.Text = _
+            Case ELanguageType.eltCSharp : chkEncloseTheInsertedTextInARegion.Text = _
                     "&Enclose generated code between #region / #endregion"
         End Select
         ShowDialog()
@@ -344,17 +344,17 @@ Friend Class ObjConstrDestr
         'Generate the code for the requested language
         sCode = ""
         Select Case eeLanguageType
-            Case ELanguageType.VB
+            Case ELanguageType.eltVBasic
                 ' The count is at most 99 because of the control's range, so CInt cannot overflow.
                 o = New CGenerateVBCode(ckbConstructor.Checked, ckbBase.Checked, CInt(dmnNumber.Value), _
                                         ckbFinalize.Checked, ckbDispose.Checked)
                 sCode = o.GetCode(chkEncloseTheInsertedTextInARegion.Checked, chkGenerateComments.Checked)
-            Case ELanguageType.CSharp
+            Case ELanguageType.eltCSharp
                 c = New CGenerateCSCode(m_CodeType.Name, ckbConstructor.Checked, ckbBase.Checked, _
                                         CInt(dmnNumber.Value), ckbFinalize.Checked, ckbDispose.Checked, _
                                         Globals_Local.GetCSIndent(m_CodeType, Nothing))
                 sCode = c.GetCode(chkEncloseTheInsertedTextInARegion.Checked, chkGenerateComments.Checked)
-            Case ELanguageType.Cpp
+            Case ELanguageType.eltOther
                 sCode = ""
         End Select
 
@@ -373,7 +373,7 @@ Friend Class ObjConstrDestr
             'Insert the code
             Select Case m_eLanguageType
 
-                Case ELanguageType.CSharp
+                Case ELanguageType.eltCSharp
 
                     ' The cast to CodeClass assumes the active type is a class. Init has already
                     ' rejected enums, modules and structs.
@@ -390,7 +390,7 @@ Friend Class ObjConstrDestr
                     ep.StartOfLine()
                     ep.Insert(sCode)
 
-                Case ELanguageType.VB
+                Case ELanguageType.eltVBasic
 
                     If ckbDispose.Checked = True AndAlso Globals_Local.TypeHasInterface(m_CodeType, "IDisposable", True, False) = False Then
                         ' The Implements line goes at column 1 of the first body line, ahead of
@@ -410,7 +410,7 @@ Friend Class ObjConstrDestr
 
                 ' For C++ nothing is inserted and ep1 stays Nothing, so the formatting step throws
                 ' and the Catch ends the method. The undo context is still closed.
-                Case ELanguageType.Cpp
+                Case ELanguageType.eltOther
 
             End Select
 

@@ -32,7 +32,7 @@ Partial Class TypeMemberOverride
             ''' A method counts as overridable when it is virtual, an instance member and not
             ''' sealed (IsFinal). Properties and events are judged by their accessor methods.
             ''' </summary>
-            Public Shared Function CanBeOverriden(ByVal mmX As MemberInfo) As Boolean
+            Public Shared Function CanBeOverriden(ByVal mmX As System.Reflection.MemberInfo) As Boolean
                 Dim bRet As Boolean = False
 
                 Select Case mmX.MemberType
@@ -117,14 +117,14 @@ Partial Class TypeMemberOverride
                 Return bRet
             End Function
 
-            Public Shared Function HasOverloads(ByVal oMember As MemberInfo, ByVal tpBase As Type) As Boolean
+            Public Shared Function HasOverloads(ByVal oMember As System.Reflection.MemberInfo, ByVal tpBase As Type) As Boolean
                 Dim bRet As Boolean = False
                 Dim oM As MethodInfo
 
                 ' Exit Function returns the function's default value, False, not bRet. So
                 ' other languages, non-methods and a failed cast all report no overloads.
                 Try
-                    If mm_LangType <> ELanguageType.VisualBasic Then
+                    If mm_LangType <> ELanguageType.eltVBasic Then
                         Exit Function
                     End If
 
@@ -156,7 +156,7 @@ Partial Class TypeMemberOverride
                                              tpBase)
                 If fmInfos.GetLength(0) > 0 Then
                     Dim iZ As Integer
-                    Dim mI As MemberInfo
+                    Dim mI As System.Reflection.MemberInfo
                     Dim oM2 As MethodInfo
 
                     For iZ = 0 To fmInfos.GetLength(0) - 1
@@ -209,7 +209,7 @@ Partial Class TypeMemberOverride
                 End If
 
                 Dim Member As CBaseMember
-                Dim MemberInfo As MemberInfo
+                Dim MemberInfo As System.Reflection.MemberInfo
                 Dim bmDic As Hashtable
                 Dim iZ As Integer
 
@@ -250,7 +250,7 @@ Partial Class TypeMemberOverride
                 End If
             End Function
 
-            Public Shared Function GetControlLetter(ByVal mmX As MemberInfo) As String
+            Public Shared Function GetControlLetter(ByVal mmX As System.Reflection.MemberInfo) As String
                 Select Case mmX.MemberType
                     Case MemberTypes.Method
                         Return "m"
@@ -272,7 +272,7 @@ Partial Class TypeMemberOverride
             ''' parent key, joined by "___". A property Text declared on Control under parent
             ''' key "P" gives GetName's result followed by "___Text___Control___P".
             ''' </summary>
-            Public Shared Function GetKey(ByVal mmX As MemberInfo, ByVal ParentKey As String) As String
+            Public Shared Function GetKey(ByVal mmX As System.Reflection.MemberInfo, ByVal ParentKey As String) As String
                 Dim sPars As String = ""
                 Select Case mmX.MemberType
                     ' Methods use their parameter types, so overloads get distinct keys.
@@ -306,7 +306,7 @@ Partial Class TypeMemberOverride
 
             End Function
 
-            Public Shared Function GetText(ByVal mmX As MemberInfo) As String
+            Public Shared Function GetText(ByVal mmX As System.Reflection.MemberInfo) As String
 
                 Dim sText As String = ""
                 sText = GetName(mmX)

@@ -13,7 +13,6 @@ Partial Friend Class StronglyTypedCollection
 	Inherits Form
 
 	Private Const S_REG_KEY As String = "AdvancedCodeBuilders\CollectionClass"	'HKCU
-	Private Const S_ASK_PARENT As String = "You cannot insert a collection class into a method." & ControlChars.CrLf & "Do you want to insert it at the end of the method's parent?"
 	Private Const S_SUFFIX As String = "Collection"
 
 #Region " Init() "
@@ -100,15 +99,14 @@ Partial Friend Class StronglyTypedCollection
 			m_bReadOnly = False
 			m_line = 1 'For safety
 			If Not m_tdX Is Nothing Then
-				' The two language flags are added together so that either a VB or a C#
-				' document is accepted.
-				m_bDocumentOK = objApp.IsDocLangOK(m_tdX.Parent, (CyvaTor.EDocLanguage.docLangVBNET + CyvaTor.EDocLanguage.docLangCSharp), False)
+				' Either a VB or a C# document is accepted.
+				m_bDocumentOK = objApp.IsDocLangOK(m_tdX.Parent, CyvaTor.EDocLanguage.dlVbOrCsharp, False)
 				If m_bDocumentOK Then
 					'Do not allow modification of read-only files:
 					m_bReadOnly = Not objGlobal.CanModifySingleDocument(m_tdX.Parent, False)
 					If Not m_bReadOnly Then
 						Try
-							CS = objGlobal.CEFP(m_DteMain.ActiveDocument, Nothing, CyvaTor.CEFP_MaxDepth.cefpMaxDepthAll)
+							CS = objGlobal.CEFP(m_DteMain.ActiveDocument, Nothing, CyvaTor.CEFP_MaxDepth.depthFields)
 						Catch
 							CS = Nothing
 						End Try

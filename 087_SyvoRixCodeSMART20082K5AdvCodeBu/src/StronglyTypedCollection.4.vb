@@ -24,9 +24,9 @@ Partial Friend Class StronglyTypedCollection
         ' The modifier is saved under a per-language key, so VB and C# choices do not overwrite
         ' each other. Any other language type saves no modifier.
         Select Case m_eLanguageType
-            Case ELanguageType.VBNet
+            Case ELanguageType.eltVBasic
                 oSettings.SaveSetting(S_REG_KEY, "VBModifier", CObj(cmbModifiers.SelectedIndex))
-            Case ELanguageType.CSharp
+            Case ELanguageType.eltCSharp
                 oSettings.SaveSetting(S_REG_KEY, "CSModifier", CObj(cmbModifiers.SelectedIndex))
         End Select
 
@@ -608,7 +608,7 @@ End Class
                 ' The region is applied before the new-file wrapping. Imports and Namespace
                 ' therefore stay outside the region.
                 If m_EncloseInRegion Then
-                    sRetVal = Globals_Local.ApplyRegion(sRetVal, "'" & m_CollectionName & "' strongly typed collection class", ELanguageType.VBNet, "") & Environment.NewLine
+                    sRetVal = Globals_Local.ApplyRegion(sRetVal, "'" & m_CollectionName & "' strongly typed collection class", ELanguageType.eltVBasic, "") & Environment.NewLine
                 Else
                     sRetVal &= Environment.NewLine
                 End If

@@ -200,7 +200,7 @@ Partial Friend Class StronglyTypedCollection
             GetStdParamName = sOut
 
             If (Not m_oStdNames Is Nothing) Then
-                sOut = m_oStdNames.GetStdArgumentName(Name, TypeName, CyvaTor.EFileType.icVBaseClassFile)
+                sOut = m_oStdNames.GetStdArgumentName(Name, TypeName, CyvaTor.EFileType.EFile_Basic)
             End If
 
             If (sOut.Trim.Length > 0) Then
@@ -219,7 +219,7 @@ Partial Friend Class StronglyTypedCollection
             GetStdVariableName = sOut
 
             If (Not m_oStdNames Is Nothing) Then
-                sOut = m_oStdNames.GetStdVariableName(Name, TypeName, iLast, CyvaTor.EFileType.icVBaseClassFile)
+                sOut = m_oStdNames.GetStdVariableName(Name, TypeName, iLast, CyvaTor.EFileType.EFile_Basic)
             End If
 
             If (sOut.Trim.Length > 0) Then
@@ -375,7 +375,7 @@ Partial Friend Class StronglyTypedCollection
                 ' The region is applied before the namespace wrapping below, so the namespace
                 ' encloses the region. Swapping these steps would pull the "using System;" line
                 ' and the namespace block inside the region.
-                sOut = Globals_Local.ApplyRegion(sOut, "'" & m_CollectionName & "' strongly typed collection class", SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.icCS) & Environment.NewLine
+                sOut = Globals_Local.ApplyRegion(sOut, "'" & m_CollectionName & "' strongly typed collection class", SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltCSharp) & Environment.NewLine
             Else
                 sOut &= Environment.NewLine
             End If

@@ -622,7 +622,7 @@ Partial Friend Class StronglyTypedCollection
 
             ' m_oStdNames may be Nothing. In that case the given name is used as is.
             If m_oStdNames IsNot Nothing Then
-                sName = m_oStdNames.GetStdArgumentName(Name, TypeName, CyvaTor.EFileType.eftCSharp)
+                sName = m_oStdNames.GetStdArgumentName(Name, TypeName, CyvaTor.EFileType.EFile_CSharp)
             End If
 
             ' The standard name is used only when it is non-blank. If it is blank or whitespace,
@@ -641,7 +641,7 @@ Partial Friend Class StronglyTypedCollection
 
             ' m_oStdNames may be Nothing. In that case the given name is used as is.
             If m_oStdNames IsNot Nothing Then
-                sName = m_oStdNames.GetStdVariableName(Name, TypeName, 0, CyvaTor.EFileType.eftCSharp)
+                sName = m_oStdNames.GetStdVariableName(Name, TypeName, 0, CyvaTor.EFileType.EFile_CSharp)
             End If
 
             ' The standard name is used only when it is non-blank. If it is blank or whitespace,

@@ -91,6 +91,8 @@ Partial Friend Class StronglyTypedCollection
     Private m_iTimes As Integer
 
     Private sDelayedHint As String
+    Private m_LastX As Integer
+    Private m_LastY As Integer
 
     Private sHinttxtCollectionName As String
     Private sHinttxtBaseName As String

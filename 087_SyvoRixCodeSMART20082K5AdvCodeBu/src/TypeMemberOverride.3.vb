@@ -86,7 +86,7 @@ Partial Friend Class TypeMemberOverride
         lblLabel1.Left = lst.Left + 11
 
         With chkEncloseTheInsertedTextInARegion
-            If m_eLanguageType = ELanguageType.eVB Then
+            If m_eLanguageType = ELanguageType.eltVBasic Then
                 .Text = "&Enclose generated code between #Region / #End Region"
             Else
                 .Text = "&Enclose generated code between #region / #endregion"
@@ -391,7 +391,7 @@ Partial Friend Class TypeMemberOverride
             ' ItemCheck fires before the item's Checked property changes. The pending state of
             ' this item is therefore passed in, and MarkNode uses it instead of the stale
             ' Checked value.
-            MarkNode(nodX, e.Index, e.NewValue = Windows.Forms.CheckState.Checked)
+            MarkNode(nodX, e.Index, e.NewValue = System.Windows.Forms.CheckState.Checked)
 
             sBase = CStr(tvw.SelectedNode.Tag)
             ' The override key is the base node tag, a newline, then the item tag without its
@@ -405,7 +405,7 @@ Partial Friend Class TypeMemberOverride
                 Exit Sub
             End If
 
-            If e.NewValue = Windows.Forms.CheckState.Checked Then
+            If e.NewValue = System.Windows.Forms.CheckState.Checked Then
                 m_GenCode.AddToOverrideList(sBase & Environment.NewLine & sMethProp)
             Else
                 m_GenCode.DeleteFromOverrideList(sBase & Environment.NewLine & sMethProp)
@@ -896,7 +896,7 @@ Partial Friend Class TypeMemberOverride
             End Try
 
             If bClass Then
-                LoadBaseAndInterfaces(mm_Class, Nothing)
+                LoadBaseAndInterfaces(CType(mm_Class, CodeElement), Nothing)
             Else
                 Dim oType As System.Type = System.Type.GetType("System.Object")
                 Dim nodTemp As System.Windows.Forms.TreeNode = Nothing

@@ -284,7 +284,7 @@ Partial Friend Class TypeMemberOverride
             ElseIf colCol.Count = 0 Then
                 ' In VB a class with no listed base still gets System.Object as a node, but False
                 ' is still returned.
-                If mm_LangType = ELanguageType.VB Then
+                If mm_LangType = ELanguageType.eltVBasic Then
                     Dim tpObject As System.Type = System.Type.GetType("System.Object")
                     'the underlying object is an object
                     If nodCodeEl Is Nothing Then

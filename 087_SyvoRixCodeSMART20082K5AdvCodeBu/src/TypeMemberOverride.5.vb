@@ -28,7 +28,7 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 				sBody = GetBodyString(ceX, sRetType, mm_LangType)
 				sName = ceX.Name
 
-				If LangType = ELanguageType.LANG_VB Then
+				If LangType = ELanguageType.eltVBasic Then
 					Select Case ceX.Kind
 						Case vsCMElement.vsCMElementFunction, vsCMElement.vsCMElementEventsDeclaration
 							' The return-type string always ends with a space, so it is trimmed
@@ -301,7 +301,7 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 				bReturn = False
 				Try
 					' Overloads is only emitted for VB, so other languages always return False.
-					If mm_LangType <> ELanguageType.LANG_VB Then
+					If mm_LangType <> ELanguageType.eltVBasic Then
 						Return False
 					End If
 				Catch
@@ -378,9 +378,9 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 				If Not ceOwner Is Nothing Then
 					If ceX.Kind = vsCMElement.vsCMElementProperty Then
 						' The last argument selects VB comment syntax.
-						sXML = Globals.Utils.GetXmlComment("Overrides the corresponding property from the " & ceOwner.Name & " base type.", "", LangType = ELanguageType.LANG_VB)
+						sXML = Globals.Utils.GetXmlComment("Overrides the corresponding property from the " & ceOwner.Name & " base type.", "", LangType = ELanguageType.eltVBasic)
 					Else
-						sXML = Globals.Utils.GetXmlComment("Overrides the corresponding method from the " & ceOwner.Name & " base type.", "", LangType = ELanguageType.LANG_VB)
+						sXML = Globals.Utils.GetXmlComment("Overrides the corresponding method from the " & ceOwner.Name & " base type.", "", LangType = ELanguageType.eltVBasic)
 					End If
 				End If
 				Return sXML
@@ -394,7 +394,7 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 					Case EnvDTE.vsCMElement.vsCMElementProperty : Access = CType(ceX, CodeProperty).Access
 				End Select
 				Select Case LangType
-					Case ELanguageType.LANG_VB
+					Case ELanguageType.eltVBasic
 						' Private and other access levels yield an empty string.
 						Select Case Access
 							Case EnvDTE.vsCMAccess.vsCMAccessPublic : sAccess = "Public "
@@ -402,7 +402,7 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 							Case EnvDTE.vsCMAccess.vsCMAccessProject : sAccess = "Friend "
 							Case EnvDTE.vsCMAccess.vsCMAccessProjectOrProtected : sAccess = "Protected Friend "
 						End Select
-					Case ELanguageType.LANG_CS
+					Case ELanguageType.eltCSharp
 						Select Case Access
 							Case EnvDTE.vsCMAccess.vsCMAccessPublic : sAccess = "public "
 							Case EnvDTE.vsCMAccess.vsCMAccessProtected : sAccess = "protected "
@@ -416,7 +416,7 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 				Dim sModifier As String = ""
 				sModifier = ""
 				Select Case LangType
-					Case ELanguageType.LANG_VB
+					Case ELanguageType.eltVBasic
 						' Overridable members get Overrides, plus Overloads when same-named
 						' members exist; all others get Shadows. Each modifier ends with a space.
 						If bCanBeOverriden Then
@@ -428,7 +428,7 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 							sModifier = "Shadows "
 						End If
 
-					Case ELanguageType.LANG_CS
+					Case ELanguageType.eltCSharp
 						' C# has no overloads keyword, so only override or new is written.
 						If bCanBeOverriden Then
 							sModifier = "override "
@@ -456,7 +456,7 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 				If sType.IndexOf(" "c) > 0 Then
 					sType = sType.Substring(0, sType.IndexOf(" "))
 				End If
-				If LangType = Globals.ELanguageType.LANG_VB Then
+				If LangType = Globals.ELanguageType.eltVBasic Then
 					sType = GetVBType(sType)
 				Else
 					sType = GetCSType(sType)
@@ -542,7 +542,7 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 								' An empty list such as "()" splits into one empty name; this
 								' check drops it, so a parameterless member yields "".
 								If sNames(i).Trim().Length > 0 Then
-									If LangType = ELanguageType.LANG_VB Then
+									If LangType = ELanguageType.eltVBasic Then
 										sParams = sParams & sDEFNAMES(i) & ", "
 									Else
 										sParams = sParams & sDEFNAMES(i) & ", "

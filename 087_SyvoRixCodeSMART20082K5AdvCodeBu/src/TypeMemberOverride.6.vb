@@ -93,7 +93,7 @@ Partial Class TypeMemberOverride
 
                 ' Only the length of sDefaultVal matters below: empty selects the plain call,
                 ' anything else the retVal form.
-                If LangType = ELanguageType.VisualBasic Then
+                If LangType = ELanguageType.eltVBasic Then
                     If sDefaultVal.Length > 0 Then
                         ' IIf evaluates both arms, so GetParamsString_Simple runs even for a
                         ' property. IIf returns Object, hence ToString.
@@ -249,7 +249,7 @@ Partial Class TypeMemberOverride
                                 ' A VB call passes ByRef arguments without a keyword, while C#
                                 ' requires ref or out at the call site, so only C# inspects
                                 ' the parameter text.
-                                If LangType = ELanguageType.VisualBasic Then
+                                If LangType = ELanguageType.eltVBasic Then
                                     sX &= saTypes(iParam) & ", "
                                 Else
                                     ' This indexes saParamTexts by the same position as the
@@ -292,10 +292,10 @@ Partial Class TypeMemberOverride
                 ' Without the naming-standards object, Name is returned unchanged.
                 If Not m_oStdNames Is Nothing Then
                     ' For any language other than VB or C#, Lang keeps its default value.
-                    If LangType = ELanguageType.VisualBasic Then
-                        Lang = EFileType.VBCode
-                    ElseIf LangType = ELanguageType.CSharp Then
-                        Lang = EFileType.CSCode
+                    If LangType = ELanguageType.eltVBasic Then
+                        Lang = EFileType.EFile_Basic
+                    ElseIf LangType = ELanguageType.eltCSharp Then
+                        Lang = EFileType.EFile_CSharp
                     End If
 
                     sNameNew = m_oStdNames.GetStdVariableName(Name, TypeName, , Lang)

@@ -34,7 +34,7 @@ Partial Friend Class TypeMemberOverride
                 strReturnType = GetReturnTypeString(mmI, LangType) & " "
                 strBody = GetBodyString(mmI, LangType)
 
-                If LangType = ELanguageType.VBNET Then
+                If LangType = ELanguageType.eltVBasic Then
 
                     ' Only methods, events and properties are handled. Any other member type, and
                     ' a property that can neither read nor write, leaves the result empty.
@@ -221,18 +221,18 @@ Partial Friend Class TypeMemberOverride
                 If mmX.MemberType = MemberTypes.Property Then
                     GetTheXMLComment = Globals.Utils.GetXmlComment( _
                                         "Overrides the corresponding property from the " & tyCurr.FullName & " base type.", _
-                                        "", LangType = Globals.ELanguageType.VBNET)
+                                        "", LangType = Globals.ELanguageType.eltVBasic)
                 Else
                     GetTheXMLComment = Globals.Utils.GetXmlComment( _
                                         "Overrides the corresponding method from the " & tyCurr.FullName & " base type.", _
-                                        "", LangType = Globals.ELanguageType.VBNET)
+                                        "", LangType = Globals.ELanguageType.eltVBasic)
                 End If
             End Function
 
             Private Shared Function GetAccessString(ByVal mmX As MemberInfo, ByVal LangType As Globals.ELanguageType) As String
                 Dim oEventInfo As EventInfo
                 Dim oMethodInfo As MethodInfo = Nothing
-                If LangType = ELanguageType.VBNET Then
+                If LangType = ELanguageType.eltVBasic Then
                     Select Case mmX.MemberType
                         Case MemberTypes.Method
                             Dim oMethodInfo_ As MethodInfo = DirectCast(mmX, MethodInfo)
@@ -353,7 +353,7 @@ Partial Friend Class TypeMemberOverride
             Private Shared Function GetModifierString(ByVal oMember As CBaseMember, ByVal LangType As Globals.ELanguageType) As String
                 Dim mmI As MemberInfo = oMember.AsMemberInfo
                 Dim sTemp As String = ""
-                If LangType = ELanguageType.VBNET Then
+                If LangType = ELanguageType.eltVBasic Then
                     Select Case mmI.MemberType
                         Case MemberTypes.Method
                             Dim oMethodInfo As MethodInfo = DirectCast(mmI, MethodInfo)
@@ -434,7 +434,7 @@ Partial Friend Class TypeMemberOverride
 
                 For Each oParm In oParams
                     sParamType = TypeName(oParm.ParameterType.FullName)
-                    If LangType = ELanguageType.VBNET Then
+                    If LangType = ELanguageType.eltVBasic Then
                         If oParm.IsOut Then
                             sParams &= "ByRef "
                         End If
@@ -487,7 +487,7 @@ Partial Friend Class TypeMemberOverride
                 Select Case mmX.MemberType
                     Case MemberTypes.Method
                         With DirectCast(mmX, MethodInfo)
-                            If LangType = ELanguageType.VBNET Then
+                            If LangType = ELanguageType.eltVBasic Then
                                 sType = GetVBType(.ReturnType)
                             Else
                                 sType = TypeName(.ReturnType.FullName)
@@ -495,7 +495,7 @@ Partial Friend Class TypeMemberOverride
                         End With
                     Case MemberTypes.Property
                         With DirectCast(mmX, PropertyInfo)
-                            If LangType = ELanguageType.VBNET Then
+                            If LangType = ELanguageType.eltVBasic Then
                                 sType = GetVBType(.PropertyType)
                             Else
                                 sType = TypeName(.PropertyType.FullName)
@@ -504,7 +504,7 @@ Partial Friend Class TypeMemberOverride
                     ' Events have no return type of their own. They map to Sub or void so the stub
                     ' is written as a procedure.
                     Case MemberTypes.Event
-                        If LangType = ELanguageType.VBNET Then
+                        If LangType = ELanguageType.eltVBasic Then
                             sType = "Sub"
                         Else
                             sType = "void"

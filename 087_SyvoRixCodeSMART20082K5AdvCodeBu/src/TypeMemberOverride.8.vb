@@ -85,7 +85,7 @@ Partial Friend Class TypeMemberOverride
                 sRetVal = ""
                 sRetVal = "retVal"
 
-                If LangType = ELanguageType.eVisualBasic Then
+                If LangType = ELanguageType.eltVBasic Then
 
                     ' Only whether sDefault is empty is read below. An empty value means a void
                     ' member, which is called with no assignment.
@@ -188,7 +188,7 @@ Partial Friend Class TypeMemberOverride
                     Else
 
                         For Each prmX In prmAry
-                            If LangType = ELanguageType.eVisualBasic Then
+                            If LangType = ELanguageType.eltVBasic Then
                                 sTemp &= prmX.Name & ", "
                             Else
                                 '------------------------------
@@ -261,13 +261,13 @@ Partial Friend Class TypeMemberOverride
                 ' "System.String&" becomes "ByRef System.String" in VB and "ref System.String" in
                 ' C#.
                 If sReturn.EndsWith("&") Then
-                    If mm_LangType = ELanguageType.eVisualBasic Then
+                    If mm_LangType = ELanguageType.eltVBasic Then
                         sReturn = "ByRef " & sReturn.Substring(0, sReturn.Length - 1)
                     Else
                         sReturn = "ref " & sReturn.Substring(0, sReturn.Length - 1)
                     End If
                 Else
-                    If mm_LangType = ELanguageType.eVisualBasic Then
+                    If mm_LangType = ELanguageType.eltVBasic Then
                         If sReturn.StartsWith("ref ") Or sReturn.StartsWith("out ") Then
                             ' Substring(4) drops the four-character "ref " or "out " prefix.
                             sReturn = "ByRef " & sReturn.Substring(4)
@@ -279,7 +279,7 @@ Partial Friend Class TypeMemberOverride
                 '------------------------------
                 '   A bit of code to fix typical c# brackets to VB () instead of []
                 '------------------------------
-                If mm_LangType = ELanguageType.eVisualBasic Then
+                If mm_LangType = ELanguageType.eltVBasic Then
                     ' This runs after the "&" is stripped, so "System.Int32[]&" ends as "ByRef
                     ' System.Int32()".
                     sReturn = sReturn.Replace("[]", "()")
@@ -295,7 +295,7 @@ Partial Friend Class TypeMemberOverride
                 sReturn = sReturn.Replace("+", ".")
                 ' This reads the shared mm_LangType, not a caller's LangType argument, so both
                 ' must agree for consistent output.
-                If TypeMemberOverride.CGenerateCode.mm_LangType = ELanguageType.eVisualBasic Then
+                If TypeMemberOverride.CGenerateCode.mm_LangType = ELanguageType.eltVBasic Then
                     sReturn = sReturn.Replace("System.Void", "Sub")
                 Else
                     sReturn = sReturn.Replace("System.Void", "void")

@@ -3,8 +3,10 @@
 // standards.txt, beside this assembly (a control type's full name and its prefix a line, in any case). Init reads
 // them; GetStdControlName puts the prefix of the control's type before the significant text, whose first letter
 // it capitalises, and leaves the text of a type without a prefix as it is. Customize opens a plain window of the
-// prefixes, whose OK saves them to standards.txt. The variable, class and conformance standards are reached by
-// no job of the standards part and throw NotImplementedException.
+// prefixes, whose OK saves them to standards.txt. The same file gives the prefixes of data types: a variable's or an
+// argument's standard name is its type's prefix before the capitalised name, and a variable at class level
+// (VarPosition 1) begins with "m_"; a name whose type has no prefix stays as it is. The class and conformance
+// standards are reached by no job and throw NotImplementedException.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -69,7 +71,13 @@ namespace NamingStandardsStandIn
 
         public string GetStdVariableName(string VariableName, string VariableTypeFullName, short VarPosition, CyvaTor.EFileType CurrentLanguage)
         {
-            throw new NotImplementedException();
+            string name = GetStdControlName(VariableName, VariableTypeFullName, CurrentLanguage);
+            return VarPosition == 1 ? "m_" + name : name;
+        }
+
+        public string GetStdArgumentName(string ArgumentName, string ArgumentTypeFullName, CyvaTor.EFileType CurrentLanguage)
+        {
+            return GetStdControlName(ArgumentName, ArgumentTypeFullName, CurrentLanguage);
         }
 
         public string GetStdClassName(string SignificantText, int AClassKind)

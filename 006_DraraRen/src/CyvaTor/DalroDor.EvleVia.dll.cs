@@ -262,6 +262,9 @@ namespace CyvaTor
 		[global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
 		[global::System.Runtime.InteropServices.DispIdAttribute(1610809351)]
 		public virtual extern void CloseContext();
+		
+		[global::System.Runtime.InteropServices.DispIdAttribute(1610809352)]
+		public virtual extern bool IsOpen { [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall)] get; }
 	}
 	
 	#if !(EXCLUDE_STRUCTS)

@@ -12,6 +12,9 @@ namespace CyvaTor
 
     public enum EFileType
     {
+        EFile_Basic = 1,
+        EFile_CSharp = 2,
+        EFile_CRelated = 4,
     }
 
     public enum EMsgResponse

@@ -30,5 +30,8 @@ namespace CyvaTor
 
         [DispId(1610809351)]
         void CloseContext();
+
+        [DispId(1610809352)]
+        bool IsOpen { get; }
     }
 }
