@@ -43,7 +43,7 @@ Public Class AdvCodeBuildersEngine
 			' Code is generated only when Init returns True. On False the method ends without
 			' a message.
 			If (oDlg.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, m_iTimes)) Then
-				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVBasic))
+				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVbNetCBoth))
 			End If
 			oDlg = Nothing
 		Catch oEx As SyvoRixException
@@ -57,7 +57,7 @@ Public Class AdvCodeBuildersEngine
 		Try
 			Dim oDlg As New FCustomAttribute
 			If (oDlg.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, m_iTimes)) Then
-				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVBasic))
+				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVbNetCBoth))
 			End If
 			oDlg = Nothing
 		Catch oEx As SyvoRixException
@@ -71,7 +71,7 @@ Public Class AdvCodeBuildersEngine
 		Try
 			Dim oDlg As New FCustomFormatter
 			If (oDlg.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, m_iTimes)) Then
-				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVBasic))
+				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVbNetCBoth))
 			End If
 			oDlg = Nothing
 		Catch oEx As SyvoRixException
@@ -124,7 +124,7 @@ Public Class AdvCodeBuildersEngine
 		Try
 			Dim oDlg As New FCommonObjOps
 			If (oDlg.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, m_iTimes)) Then
-				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVBasic))
+				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVbNetCBoth))
 			End If
 			oDlg = Nothing
 		Catch oEx As SyvoRixException
@@ -144,7 +144,7 @@ Public Class AdvCodeBuildersEngine
 			oNameBuilder.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer.gDbCode, m_oDbServer.gDbTeam, m_Workspace)
 			oDlg = New TypeMemberOverride
 			If (oDlg.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, oNameBuilder, m_iTimes)) Then
-				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVBasic))
+				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVbNetCBoth))
 			End If
 			oDlg = Nothing
 			oNameBuilder = Nothing
@@ -159,7 +159,7 @@ Public Class AdvCodeBuildersEngine
 		Try
 			Dim oDlg As New FObjectSerialization
 			If (oDlg.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, m_iTimes)) Then
-				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVBasic))
+				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVbNetCBoth))
 			End If
 			oDlg = Nothing
 		Catch oEx As SyvoRixException
@@ -173,7 +173,7 @@ Public Class AdvCodeBuildersEngine
 		Try
 			Dim oDlg As New ImplementInterface
 			If (oDlg.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, m_iTimes)) Then
-				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVBasic))
+				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVbNetCBoth))
 			End If
 			oDlg = Nothing
 		Catch oEx As SyvoRixException
@@ -187,7 +187,7 @@ Public Class AdvCodeBuildersEngine
 		Try
 			Dim oDlg As New ObjConstrDestr
 			If (oDlg.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, m_iTimes)) Then
-				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVBasic))
+				oDlg.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVbNetCBoth))
 			End If
 			oDlg = Nothing
 		Catch oEx As SyvoRixException

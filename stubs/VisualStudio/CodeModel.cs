@@ -702,8 +702,24 @@ namespace VisualStudioStandIn
             }
         }
 
+        // The same element in the document's current text (the one of its kind and full name at the same place in
+        // their order): Visual Studio's elements follow the edits made after they were read, and so do their points.
+        private CodeElement Current
+        {
+            get
+            {
+                CodeModel now = model.Document.CodeModel;
+                if (now == null || now == model)
+                    return this;
+                int ordinal = model.Root.DescendantNodes().Where(n => KindOf(n) == Kind).Select(model.Element).Where(e => e.FullName == FullName).ToList().IndexOf(this);
+                return now.Root.DescendantNodes().Where(n => KindOf(n) == Kind).Select(now.Element).Where(e => e.FullName == FullName).ElementAtOrDefault(ordinal) ?? this;
+            }
+        }
+
         public EditPoint GetStartPoint(vsCMPart part)
         {
+            if (Current != this)
+                return Current.GetStartPoint(part);
             switch (part)
             {
                 case vsCMPart.vsCMPartName: return Point(NameToken.SpanStart);
@@ -716,6 +732,8 @@ namespace VisualStudioStandIn
 
         public EditPoint GetEndPoint(vsCMPart part)
         {
+            if (Current != this)
+                return Current.GetEndPoint(part);
             switch (part)
             {
                 case vsCMPart.vsCMPartName: return Point(NameToken.Span.End);

@@ -226,6 +226,11 @@ namespace VisualStudioStandIn
             ForLines(point, (line, start) => Buffer.Replace(start, start, new string(' ', document.IndentSize * count)));
         }
 
+        /// <summary>The IDE's language formatting isn't rebuilt: the text between the points keeps its indentation.</summary>
+        public void SmartFormat(EditPoint point)
+        {
+        }
+
         public void Unindent(EditPoint point, int count)
         {
             ForLines(point, (line, start) =>

@@ -32,6 +32,7 @@ namespace VisualStudioStandIn
             AddIns = new AddIns(this);
             Events = new Events(this);
             ItemOperations = new ItemOperations(this);
+            UndoContext = new UndoContext(this);
             Solution = new Solution(this, Path.GetFullPath(path));
         }
 
@@ -201,6 +202,8 @@ namespace VisualStudioStandIn
 
         public ItemOperations ItemOperations { get; }
 
+        public UndoContext UndoContext { get; }
+
         public Document ActiveDocument
         {
             get { return activeDocument; }
@@ -368,6 +371,48 @@ namespace VisualStudioStandIn
         public bool IsFileOpen(string fileName, string viewKind)
         {
             return ide.IsOpenFile(viewKind, fileName);
+        }
+    }
+
+    /// <summary>The IDE's undo grouping: one context open at a time, as Visual Studio allows; the stand-in keeps no undo history.</summary>
+    public sealed class UndoContext : ComObject
+    {
+        private readonly StandInIde ide;
+
+        internal UndoContext(StandInIde ide) : base(typeof(EnvDTE.UndoContext), typeof(EnvDTE.UndoContext))
+        {
+            this.ide = ide;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public bool IsOpen { get; private set; }
+
+        public bool IsAborted { get; private set; }
+
+        public bool IsStrict { get; private set; }
+
+        public void Open(string name, bool strict)
+        {
+            if (IsOpen)
+                throw new System.Runtime.InteropServices.COMException("An undo context is already open.");
+            IsOpen = true;
+            IsStrict = strict;
+            IsAborted = false;
+        }
+
+        public void Close()
+        {
+            IsOpen = false;
+        }
+
+        public void SetAborted()
+        {
+            IsAborted = true;
+            IsOpen = false;
         }
     }
 }

@@ -85,7 +85,7 @@ namespace CyvaTor
 
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1610809345)]
-        bool IsDocLangOK([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document oDocument, [Optional, In, Out, DefaultParameterValue(EDocLanguage.dlVBOrCsharpOrCpp)] ref EDocLanguage DocLanguage, [In, Out, Optional, DefaultParameterValue(false)] ref bool ShowMsgBox);
+        bool IsDocLangOK([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document oDocument, [Optional, In, Out, DefaultParameterValue(EDocLanguage.dlVBOrCsharpOrCpp)] ref EDocLanguage DocLanguage, [In, Out, Optional, DefaultParameterValue(false)] ref bool ShowMsgBox);
 
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1610809346)]

@@ -253,7 +253,7 @@ namespace CyvaTor {
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1610809345)]
-        public virtual extern bool IsDocLangOK([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document oDocument, [Optional, In, Out, DefaultParameterValue(EDocLanguage.dlVBOrCsharpOrCpp)] ref EDocLanguage DocLanguage, [In, Out, Optional, DefaultParameterValue(false)] ref bool ShowMsgBox);
+        public virtual extern bool IsDocLangOK([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document oDocument, [Optional, In, Out, DefaultParameterValue(EDocLanguage.dlVBOrCsharpOrCpp)] ref EDocLanguage DocLanguage, [In, Out, Optional, DefaultParameterValue(false)] ref bool ShowMsgBox);
         
         /// <summary>
         /// The defaults are the same as IsProjLangOK's. The result comes back as a BSTR and is

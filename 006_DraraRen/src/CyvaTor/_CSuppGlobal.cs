@@ -26,7 +26,7 @@ namespace CyvaTor
         /// come back altered; DisplayMessage defaults to true when omitted.
         /// </summary>
         [DispId(1610809352)]
-        bool CanModifySingleDocument([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In] [Out] [Optional] [DefaultParameterValue(true)] ref bool DisplayMessage);
+        bool CanModifySingleDocument([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In] [Out] [Optional] [DefaultParameterValue(true)] ref bool DisplayMessage);
 
         /// <summary>
         /// When tpX is omitted the IDispatchConstant marshals a missing dispatch value in its
@@ -34,7 +34,7 @@ namespace CyvaTor
         /// </summary>
         [DispId(1610809353)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        EnvDTE.CodeElement CEFP([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In] [Out] [Optional] [MarshalAs(UnmanagedType.Interface)] [IDispatchConstant] ref EnvDTE.TextPoint tpX, [In] [Out] [Optional] [DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
+        EnvDTE.CodeElement CEFP([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [Optional] [MarshalAs(UnmanagedType.Interface)] [IDispatchConstant] ref EnvDTE.TextPoint tpX, [In] [Out] [Optional] [DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
 
         [DispId(1610809354)]
         void DebugLog([In] [Out] [MarshalAs(UnmanagedType.BStr)] ref string EventDescription);

@@ -14,7 +14,7 @@ namespace CyvaTor
         /// Takes the main DTE object that the undo grouping works against.
         /// </summary>
         [DispId(1610809348)]
-        void Init([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE dteMain);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE dteMain);
 
         /// <summary>
         /// Strict defaults to false when omitted.

@@ -1,0 +1,224 @@
+// Stand-in for the 2K5 edition's support library (the COM classes CyvaTor.CSuppGlobalClass, CDTESupportClass,
+// CUndoContextClass and CAppSettingsClass), which can't be had; ComStandIns (stubs/ole32) creates them for
+// `New CSuppGlobal` and the like. Only the members that the advanced code builders call do work: the code
+// element at a point (CEFP, from the IDE's code model), whether a document can be changed and is in a language
+// asked for, the undo context (over the IDE's UndoContext), the settings store (a registry branch) and the
+// error report. The help viewer isn't rebuilt: InitHtmlHelp has nothing to prepare. The other members throw NotImplementedException.
+using System;
+using System.Linq;
+using System.Runtime.InteropServices;
+using System.Windows.Forms;
+using CyvaTor;
+using EnvDTE;
+using Microsoft.Win32;
+
+namespace SuppLibrary2K5StandIn
+{
+    [Guid("471A7076-B5E8-42E2-BCCA-1DB96D2979E8"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CSuppGlobal : _CSuppGlobal
+    {
+        // The element kinds that each depth reaches, the deepest first; the innermost element found is the answer.
+        private static readonly vsCMElement[] Namespaces = { vsCMElement.vsCMElementNamespace };
+        private static readonly vsCMElement[] Classes = { vsCMElement.vsCMElementClass, vsCMElement.vsCMElementModule };
+        private static readonly vsCMElement[] Types = { vsCMElement.vsCMElementClass, vsCMElement.vsCMElementModule, vsCMElement.vsCMElementStruct, vsCMElement.vsCMElementInterface, vsCMElement.vsCMElementEnum, vsCMElement.vsCMElementDelegate };
+        private static readonly vsCMElement[] Methods = { vsCMElement.vsCMElementFunction, vsCMElement.vsCMElementProperty };
+        private static readonly vsCMElement[] Fields = { vsCMElement.vsCMElementVariable, vsCMElement.vsCMElementEvent };
+
+        public bool CanModifySingleDocument(ref Document docX, ref bool DisplayMessage)
+        {
+            if (docX != null && !docX.ReadOnly)
+                return true;
+            if (DisplayMessage)
+                MessageBox.Show("The document is read-only and cannot be modified.", "CodeSMART");
+            return false;
+        }
+
+        /// <summary>The innermost code element at the point (the caret where none is given) down to the depth.</summary>
+        public CodeElement CEFP(ref Document docX, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth)
+        {
+            TextPoint point = tpX ?? ((TextDocument)docX.Object("TextDocument")).Selection.ActivePoint;
+            vsCMElement[] kinds = Namespaces
+                .Concat(MaxDepth >= CEFP_MaxDepth.depthClasses ? Classes : new vsCMElement[0])
+                .Concat(MaxDepth >= CEFP_MaxDepth.depthTypes ? Types : new vsCMElement[0])
+                .Concat(MaxDepth >= CEFP_MaxDepth.depthMethods ? Methods : new vsCMElement[0])
+                .Concat(MaxDepth >= CEFP_MaxDepth.depthFields ? Fields : new vsCMElement[0]).ToArray();
+            CodeElement found = null;
+            foreach (vsCMElement kind in kinds)
+            {
+                CodeElement element = point.get_CodeElement(kind);
+                if (element != null && (found == null || element.StartPoint.AbsoluteCharOffset > found.StartPoint.AbsoluteCharOffset))
+                    found = element;
+            }
+            return found;
+        }
+
+        public void InitHtmlHelp()
+        {
+        }
+
+        /// <summary>Reports an error: on the error output, and in a message box unless bNoMsgBox.</summary>
+        public void ProcessError(ref string sErrDesc, ref string sLocation, ref int iLine, ref bool bNoMsgBox)
+        {
+            string text = sErrDesc + (string.IsNullOrEmpty(sLocation) ? "" : Environment.NewLine + sLocation + (iLine > 0 ? ", line " + iLine : ""));
+            Console.Error.WriteLine(text);
+            if (!bNoMsgBox)
+                MessageBox.Show(text, "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Error);
+        }
+
+        public short CreatePath(string completeDirectory) => throw new NotImplementedException();
+        public bool AreGraphicsVisible() => throw new NotImplementedException();
+        public void DebugLog(ref string EventDescription) => throw new NotImplementedException();
+        public string DoHL(ref string Text) => throw new NotImplementedException();
+        public void DrawGrip(ref int ClientHwnd, ref int ClientHDC) => throw new NotImplementedException();
+        public int EstimateProjectItems(ref ProjectItems piXs) => throw new NotImplementedException();
+        public int EstimateSolutionItems(ref DTE DTEObject) => throw new NotImplementedException();
+        public void FillScopeCombo(ref object ComboBoxObject, ref DTE DTEObject, ref bool AllOpenDocuments, ref bool FilterByActiveProjectLang, ref bool CurrentMember, ref bool CurrentClass) => throw new NotImplementedException();
+        public ScopeCombo GetScopeFromCombo(ref object ComboBoxObject) => throw new NotImplementedException();
+        public int get_hMainWnd() => throw new NotImplementedException();
+        public void set_hMainWnd(ref int p0) => throw new NotImplementedException();
+        public void InitSuppLibrary(ref CyvaTor.CAppSettings AppSettings_HKCU) => throw new NotImplementedException();
+        public bool InsureDocumentIsModifiable(DTE DTEObject, Document docX) => throw new NotImplementedException();
+        public bool InsureFileIsModifiable(ref DTE DTEObject, ref string FileName) => throw new NotImplementedException();
+        public bool IsGrayColor() => throw new NotImplementedException();
+        public bool IsInClass(ref Document docX, ref VirtualPoint vpX) => throw new NotImplementedException();
+        public bool IsInInterface(ref Document docX, ref VirtualPoint vpX) => throw new NotImplementedException();
+        public bool IsInMethod(ref Document docX, ref VirtualPoint vpX) => throw new NotImplementedException();
+        public bool IsInNamespace(ref Document docX, ref VirtualPoint vpX) => throw new NotImplementedException();
+        public bool IsInType(ref Document docX, ref VirtualPoint vpX) => throw new NotImplementedException();
+        public void SetWindowOntop(ref int hWindow) => throw new NotImplementedException();
+        public void ShutdownHtmlHelp() => throw new NotImplementedException();
+        public CodeElement CEFP_FirstBelow(ref Document docX, ref bool IsEnclosing_Out, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth) => throw new NotImplementedException();
+        public string GetStatusName(ref ProjectItem piX) => throw new NotImplementedException();
+        public string GetGridVisibleColumns(ref object oGrid) => throw new NotImplementedException();
+        public short GetStdAsciiCode(ref short HookedKeyCode) => throw new NotImplementedException();
+        public void ShowWarningT(ref string DetailText, ref short T) => throw new NotImplementedException();
+        public void ShowWarning(ref string DetailText) => throw new NotImplementedException();
+        public string get_FileVersion() => throw new NotImplementedException();
+        public void set_FileVersion(ref string p0) => throw new NotImplementedException();
+        public string get_VSVersion() => throw new NotImplementedException();
+        public void set_VSVersion(ref string p0) => throw new NotImplementedException();
+        public string get_VSEdition() => throw new NotImplementedException();
+        public void set_VSEdition(ref string p0) => throw new NotImplementedException();
+        public string AppDataFolder => throw new NotImplementedException();
+        public string MyCsDocsFolder => throw new NotImplementedException();
+        public CHtmlHelp htmlhelp => throw new NotImplementedException();
+        public AxVisualLogger.VisualLogger VLogger => throw new NotImplementedException();
+        public string STANDARD_SCC_MESSAGE => throw new NotImplementedException();
+    }
+
+    [Guid("D3D3E985-F73B-4CE2-B0AB-46B05B253AFB"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CDTESupport : _CDTESupport
+    {
+        /// <summary>The code model language of the document when it is among the languages asked for, else "".</summary>
+        public string DocumentLanguage(Document docX, ref EDocLanguage DocLanguage, ref bool ShowMsgBox)
+        {
+            return IsDocLangOK(ref docX, ref DocLanguage, ref ShowMsgBox) ? LanguageOf(docX) : "";
+        }
+
+        public bool IsDocLangOK(ref Document oDocument, ref EDocLanguage DocLanguage, ref bool ShowMsgBox)
+        {
+            string language = LanguageOf(oDocument);
+            bool vb = language == CodeModelLanguageConstants.vsCMLanguageVB, cs = language == CodeModelLanguageConstants.vsCMLanguageCSharp;
+            bool cpp = language == CodeModelLanguageConstants.vsCMLanguageVC;
+            bool ok;
+            switch (DocLanguage)
+            {
+                case EDocLanguage.dlVb: ok = vb; break;
+                case EDocLanguage.dlCsharp: ok = cs; break;
+                case EDocLanguage.dlCpp: ok = cpp; break;
+                case EDocLanguage.dlVbOrCsharp: ok = vb || cs; break;
+                case EDocLanguage.dlVBOrCsharpOrCpp: ok = vb || cs || cpp; break;
+                default: ok = oDocument != null && !vb && !cs; break;
+            }
+            if (!ok && ShowMsgBox)
+                MessageBox.Show("This tool cannot work with the language of the active document.", "CodeSMART");
+            return ok;
+        }
+
+        private static string LanguageOf(Document document)
+        {
+            switch (document?.Language)
+            {
+                case "Basic": return CodeModelLanguageConstants.vsCMLanguageVB;
+                case "CSharp": return CodeModelLanguageConstants.vsCMLanguageCSharp;
+                case "C/C++": return CodeModelLanguageConstants.vsCMLanguageVC;
+                default: return "";
+            }
+        }
+
+        public bool IsProjLangOK(ref Project oProject, ref EDocLanguage DocLanguage, ref bool ShowMsgBox) => throw new NotImplementedException();
+        public string LangLineCommentPrefix(ref Document oDocument) => throw new NotImplementedException();
+        public EFileType FileType(Document doc) => throw new NotImplementedException();
+        public MemberInfo GetMemberInfo(ref TextDocument tdX, ref EditPoint epX) => throw new NotImplementedException();
+        public MemberInfo GetCurrentMemberInfo(ref DTE dteX) => throw new NotImplementedException();
+        public ClassInfo GetCurrentClassInfo(ref DTE dteX) => throw new NotImplementedException();
+        public ClassInfo GetClassInfo(ref TextDocument tdX, ref EditPoint epX) => throw new NotImplementedException();
+        public int MemberCount(int Scope, ref DTE dteX) => throw new NotImplementedException();
+    }
+
+    [Guid("813FB121-C08F-49C3-8854-87173BCC2567"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CUndoContext : _CUndoContext
+    {
+        private DTE dte;
+
+        public bool IsOpen { get; private set; }
+
+        public void Init(ref DTE dteMain)
+        {
+            dte = dteMain;
+        }
+
+        public void OpenContext(ref string Name, ref bool Strict)
+        {
+            dte.UndoContext.Open(Name, Strict);
+            IsOpen = true;
+        }
+
+        public void SetAborted()
+        {
+            dte.UndoContext.SetAborted();
+            IsOpen = false;
+        }
+
+        public void CloseContext()
+        {
+            if (IsOpen)
+                dte.UndoContext.Close();
+            IsOpen = false;
+        }
+    }
+
+    /// <summary>The settings under HKEY_CURRENT_USER\MainBranch\CompanyName\AppName\Section.</summary>
+    [Guid("60300ECA-54CC-4EB1-8C01-31A01D21DE0E"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CAppSettings : _CAppSettings
+    {
+        public ESettingsRoot RootKey { get; set; }
+        public string MainBranch { get; set; } = "Software";
+        public string CompanyName { get; set; } = "";
+        public string AppName { get; set; } = "";
+        public int LastApiError => throw new NotImplementedException();
+
+        public void Init(ref string CompanyName, ref string AppName)
+        {
+            this.CompanyName = CompanyName;
+            this.AppName = AppName;
+        }
+
+        private string Branch(string Section)
+        {
+            return string.Join("\\", new[] { MainBranch, CompanyName, AppName, Section }.Where(p => !string.IsNullOrEmpty(p)));
+        }
+
+        public object GetSetting(ref string Section, ref string Key, ref object Default)
+        {
+            using (RegistryKey key = Registry.CurrentUser.OpenSubKey(Branch(Section)))
+                return key?.GetValue(Key) ?? Default;
+        }
+
+        public void SaveSetting(ref string Section, ref string Key, ref object Setting)
+        {
+            using (RegistryKey key = Registry.CurrentUser.CreateSubKey(Branch(Section)))
+                key.SetValue(Key, Setting is bool ? Setting.ToString() : Setting ?? "");
+        }
+    }
+}

@@ -1,0 +1,104 @@
+Imports System.IO
+Imports SyvoRix.CodeSMART2008_2K5.AdvCodeBuilders
+Imports SyvoRix.CodeSMART2008_2K5.Globals
+Imports VisualStudioStandIn
+Imports Xunit
+
+''' <summary>
+''' Part 087 (SyvoRix.CodeSMART2008_2K5.AdvCodeBuilders): the advanced code builders, started as the add-in's
+''' command bar starts them (AdvCodeBuildersEngine), on a source file in the stand-in IDE. Each builder's window
+''' is filled and confirmed as a user would; the test reads the code it wrote into the document.
+''' </summary>
+Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
+    Implements IDisposable
+
+    Private ReadOnly m_sFolder As String = Path.Combine(Path.GetTempPath(), "cs2k5acb_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_oWorkspace As DAO.Workspace
+    Private ReadOnly m_oDbServer As New DbServer
+    Private ReadOnly m_oSettings As CyvaTor.CAppSettings
+    ''' <summary>The texts of the message boxes shown (and closed) while a builder ran.</summary>
+    Private ReadOnly m_asMessages As New List(Of String)
+
+    Public Sub New()
+        ComStandIns.ComStandIns.Register()
+        Dim sTemplates As String = Path.GetDirectoryName(GetType(Utils).Assembly.Location)
+        Utils.CreateDatabaseFromDtd(False, sTemplates, m_sFolder)
+        Utils.CreateDatabaseFromDtd(True, sTemplates, m_sFolder)
+        m_oWorkspace = New DAO.DBEngine().CreateWorkspace("CodeSMART", "admin", "")
+        m_oDbServer.gDbCode = m_oWorkspace.OpenDatabase(Path.Combine(m_sFolder, "Personal.mdb"))
+        m_oDbServer.gDbTeam = m_oWorkspace.OpenDatabase(Path.Combine(m_sFolder, "Team.mdb"))
+        ' A settings branch of its own, so no choice saved by another run sets the windows' options.
+        m_oSettings = New CyvaTor.CAppSettings
+        m_oSettings.Init("SyvoRix Tests", Path.GetFileName(m_sFolder))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\SyvoRix Tests\" & Path.GetFileName(m_sFolder), False)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the source in the IDE with the caret at the marker "|" (taken out), runs the builder's command with a
+    ''' timer that fills its window (found by its type name) and confirms it, and gives back the document's text.
+    ''' </summary>
+    Private Function RunBuilder(ByVal sFileName As String, ByVal sSource As String, ByVal sWindow As String, _
+                                ByVal oFill As Action(Of Form), ByVal oCommand As Action(Of AdvCodeBuildersEngine)) As String
+        Dim sFile As String = Path.Combine(m_sFolder, sFileName)
+        Dim asLines() As String = sSource.Replace(vbCrLf, vbLf).Split(CChar(vbLf))
+        Dim iLine As Integer = Array.FindIndex(asLines, Function(l) l.Contains("|"))
+        Dim iColumn As Integer = asLines(iLine).IndexOf("|"c) + 1
+        File.WriteAllText(sFile, sSource.Replace("|", ""))
+        Dim oIde As StandInIde = StandInIde.Open(sFile)
+        oIde.MoveTo(iLine + 1, iColumn)
+        Dim tmr As New Timer With {.Interval = 50}
+        Dim bFilled As Boolean = False
+        AddHandler tmr.Tick, Sub()
+                                 For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                     If frm.GetType().Name = "MessageBoxForm" Then
+                                         m_asMessages.Add(CStr(frm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)))
+                                         frm.Close()
+                                     ElseIf frm.GetType().Name = sWindow AndAlso frm.Visible AndAlso Not bFilled Then
+                                         bFilled = True
+                                         oFill(frm)
+                                     End If
+                                 Next
+                             End Sub
+        tmr.Start()
+        Try
+            Dim oEngine As New AdvCodeBuildersEngine
+            oEngine.Init(CType(oIde.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, m_oDbServer, m_oWorkspace, Nothing, 0)
+            oCommand(oEngine)
+            oEngine.Shutdown()
+        Finally
+            tmr.Dispose()
+        End Try
+        Return oIde.ActiveText
+    End Function
+
+    ''' <summary>The code lines of a text, trimmed, without blank and comment lines.</summary>
+    Private Shared Function CodeLines(ByVal sText As String) As String()
+        Return sText.Split({vbCrLf, vbLf}, StringSplitOptions.None).Select(Function(l) l.Trim()) _
+            .Where(Function(l) l.Length > 0 AndAlso Not l.StartsWith("'") AndAlso Not l.StartsWith("//")).ToArray()
+    End Function
+
+    Private Shared Function Find(Of T As Control)(ByVal frm As Form, ByVal sName As String) As T
+        Return CType(frm.Controls.Find(sName, True)(0), T)
+    End Function
+
+    <Fact>
+    Public Sub ObjectConstructionWritesTheConstructorFinalizerAndDispose()
+        Dim sText As String = RunBuilder("Customer.vb", _
+            "Public Class Customer" & vbCrLf & "    Private m_sName As String|" & vbCrLf & "End Class" & vbCrLf, _
+            "ObjConstrDestr", _
+            Sub(frm)
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementObjectConstruction())
+        Assert.Equal({"Public Class Customer", "Implements System.IDisposable", "Private m_sName As String", _
+                      "Public Sub New()", "MyBase.New()", "End Sub", _
+                      "Protected Overrides Sub Finalize()", "End Sub", _
+                      "Public Sub Dispose() _", "Implements IDisposable.Dispose", "System.GC.SuppressFinalize(Me)", "End Sub", _
+                      "End Class"}, CodeLines(sText))
+    End Sub
+
+End Class
