@@ -15,7 +15,7 @@ using Microsoft.Win32;
 namespace SuppLibrary2K5StandIn
 {
     [Guid("471A7076-B5E8-42E2-BCCA-1DB96D2979E8"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CSuppGlobal : _CSuppGlobal
+    public sealed class CSuppGlobal : CyvaTor.CSuppGlobal
     {
         // The element kinds that each depth reaches, the deepest first; the innermost element found is the answer.
         private static readonly vsCMElement[] Namespaces = { vsCMElement.vsCMElementNamespace };
@@ -107,7 +107,7 @@ namespace SuppLibrary2K5StandIn
     }
 
     [Guid("D3D3E985-F73B-4CE2-B0AB-46B05B253AFB"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CDTESupport : _CDTESupport
+    public sealed class CDTESupport : CyvaTor.CDTESupport
     {
         /// <summary>The code model language of the document when it is among the languages asked for, else "".</summary>
         public string DocumentLanguage(Document docX, ref EDocLanguage DocLanguage, ref bool ShowMsgBox)
@@ -157,7 +157,7 @@ namespace SuppLibrary2K5StandIn
     }
 
     [Guid("813FB121-C08F-49C3-8854-87173BCC2567"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CUndoContext : _CUndoContext
+    public sealed class CUndoContext : CyvaTor.CUndoContext
     {
         private DTE dte;
 
@@ -190,7 +190,7 @@ namespace SuppLibrary2K5StandIn
 
     /// <summary>The settings under HKEY_CURRENT_USER\MainBranch\CompanyName\AppName\Section.</summary>
     [Guid("60300ECA-54CC-4EB1-8C01-31A01D21DE0E"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CAppSettings : _CAppSettings
+    public sealed class CAppSettings : CyvaTor.CAppSettings
     {
         public ESettingsRoot RootKey { get; set; }
         public string MainBranch { get; set; } = "Software";

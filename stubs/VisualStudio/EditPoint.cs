@@ -99,7 +99,7 @@ namespace VisualStudioStandIn
             return Index > point.Index;
         }
 
-        public bool TryToShow(vsPaneShowHow how, object pointOrCount)
+        public bool TryToShow(vsPaneShowHow how, object pointOrCount = null)
         {
             return true;
         }

@@ -191,6 +191,35 @@ namespace VisualStudioStandIn
         {
             get { return null; }
         }
+
+        public ProjectCodeModel CodeModel
+        {
+            get { return new ProjectCodeModel(ide, this); }
+        }
+    }
+
+    /// <summary>A project's code model (EnvDTE.CodeModel): its language.</summary>
+    public sealed class ProjectCodeModel : ComObject
+    {
+        private readonly StandInIde ide;
+
+        internal ProjectCodeModel(StandInIde ide, Project project) : base(typeof(EnvDTE.CodeModel), typeof(EnvDTE.CodeModel))
+        {
+            this.ide = ide;
+            Parent = project;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public Project Parent { get; }
+
+        public string Language
+        {
+            get { return Parent.FullName.EndsWith(".vbproj", StringComparison.OrdinalIgnoreCase) ? CodeModel.Basic : CodeModel.CSharp; }
+        }
     }
 
     public sealed class ProjectItems : ComObject

@@ -214,6 +214,16 @@ namespace VisualStudioStandIn
             get { return activeWindow; }
         }
 
+        /// <summary>The projects selected in the Solution Explorer: the stand-in selects the active document's.</summary>
+        public object ActiveSolutionProjects
+        {
+            get
+            {
+                Project project = activeDocument?.ProjectItem?.ContainingProject;
+                return project == null ? new object[0] : new[] { project.Proxy };
+            }
+        }
+
         public Properties Properties(string category, string page)
         {
             OptionsPage(category, page);

@@ -47,7 +47,11 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
         Dim iLine As Integer = Array.FindIndex(asLines, Function(l) l.Contains("|"))
         Dim iColumn As Integer = asLines(iLine).IndexOf("|"c) + 1
         File.WriteAllText(sFile, sSource.Replace("|", ""))
-        Dim oIde As StandInIde = StandInIde.Open(sFile)
+        ' The file is the one source of a project of its language.
+        Dim sProject As String = Path.Combine(m_sFolder, "Shop" & If(sFileName.EndsWith(".vb"), ".vbproj", ".csproj"))
+        File.WriteAllText(sProject, "<Project Sdk=""Microsoft.NET.Sdk""><ItemGroup><Compile Include=""" & sFileName & """ /></ItemGroup></Project>")
+        Dim oIde As StandInIde = StandInIde.Open(sProject)
+        oIde.OpenDocument(sFile)
         oIde.MoveTo(iLine + 1, iColumn)
         Dim tmr As New Timer With {.Interval = 50}
         Dim bFilled As Boolean = False
@@ -99,6 +103,26 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
                       "Protected Overrides Sub Finalize()", "End Sub", _
                       "Public Sub Dispose() _", "Implements IDisposable.Dispose", "System.GC.SuppressFinalize(Me)", "End Sub", _
                       "End Class"}, CodeLines(sText))
+    End Sub
+
+    <Fact>
+    Public Sub StronglyTypedCollectionIsWrittenIntoTheClass()
+        Dim sText As String = RunBuilder("Shop.vb", _
+            "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf, _
+            "StronglyTypedCollection", _
+            Sub(frm)
+                Find(Of TextBox)(frm, "txtBaseName").Text = "Order"
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.InsertCollectionClass())
+        ' The collection of Order items (named from it) goes in at the end of the class at the caret.
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Equal({"Public Class Shop", "Private m_iCount As Integer", "#Region ""'OrderCollection' strongly typed collection class""", _
+                      "Public Class OrderCollection", "Inherits System.Collections.CollectionBase"}, asLines.Take(5))
+        Assert.Contains("Public Function Add(ByVal value As Order) As Integer", asLines)
+        Assert.Contains("Default Public Property Item(ByVal index As Integer) As Order", asLines)
+        Assert.Contains("Public Class OrderEnumerator", asLines)
+        Assert.Equal({"End Class", "End Class", "#End Region '('OrderCollection' strongly typed collection class)", "End Class"}, asLines.Skip(asLines.Length - 4))
     End Sub
 
 End Class

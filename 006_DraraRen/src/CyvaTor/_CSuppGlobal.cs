@@ -122,7 +122,7 @@ namespace CyvaTor
         /// bNoMsgBox to false.
         /// </summary>
         [DispId(1610809371)]
-        void ProcessError([In] [Out] [MarshalAs(UnmanagedType.BStr)] ref string sErrDesc, [In] [Out] [Optional] [DefaultParameterValue("")] [MarshalAs(UnmanagedType.BStr)] ref string sLocation, [In] [Out] [Optional] [DefaultParameterValue(0)] ref int iLine, [In] [Out] [Optional] [DefaultParameterValue(false)] ref bool bNoMsgBox);
+        void ProcessError([In] [MarshalAs(UnmanagedType.BStr)] ref string sErrDesc, [In] [Optional] [DefaultParameterValue("")] [MarshalAs(UnmanagedType.BStr)] ref string sLocation, [In] [Out] [Optional] [DefaultParameterValue(0)] ref int iLine, [In] [Out] [Optional] [DefaultParameterValue(false)] ref bool bNoMsgBox);
 
         [DispId(1610809372)]
         void SetWindowOntop([In] [Out] ref int hWindow);
