@@ -125,4 +125,28 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
         Assert.Equal({"End Class", "End Class", "#End Region '('OrderCollection' strongly typed collection class)", "End Class"}, asLines.Skip(asLines.Length - 4))
     End Sub
 
+    <Fact>
+    Public Sub MemberOverrideWritesTheChosenOverride()
+        Dim asShown As New List(Of String)
+        Dim sText As String = RunBuilder("Shop.vb", _
+            "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf, _
+            "TypeMemberOverride", _
+            Sub(frm)
+                Dim tvw As TreeView = Find(Of TreeView)(frm, "tvw")
+                tvw.SelectedNode = tvw.Nodes(0)
+                Dim lst As ListView = Find(Of ListView)(frm, "lst")
+                asShown.AddRange(lst.Items.Cast(Of ListViewItem)().Select(Function(i) tvw.Nodes(0).Text & ":" & i.Text))
+                lst.Items.Cast(Of ListViewItem)().First(Function(i) i.Text.StartsWith("ToString")).Checked = True
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "btnInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementMemberOverride())
+        ' A class without a base derives from Object, whose overridable members are listed; the checked one is
+        ' overridden, calling the base.
+        Assert.Equal({"Object:Equals(System.Object)", "Object:Finalize()", "Object:GetHashCode()", "Object:ToString()"}, asShown)
+        Assert.Equal({"Public Class Shop", "Private m_iCount As Integer", _
+                      "Public Overrides Function ToString() As System.String", "Dim retVal As System.String", _
+                      "retVal = MyBase.ToString()", "Return retVal", "End Function", "End Class"}, CodeLines(sText))
+    End Sub
+
 End Class
