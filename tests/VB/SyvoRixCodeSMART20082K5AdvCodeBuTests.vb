@@ -42,6 +42,12 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
     ''' </summary>
     Private Function RunBuilder(ByVal sFileName As String, ByVal sSource As String, ByVal sWindow As String, _
                                 ByVal oFill As Action(Of Form), ByVal oCommand As Action(Of AdvCodeBuildersEngine)) As String
+        Return RunBuilder(sFileName, sSource, New Dictionary(Of String, Action(Of Form)) From {{sWindow, oFill}}, oCommand)
+    End Function
+
+    ''' <summary>As above, with a fill for each window (by its type name) that the builder opens.</summary>
+    Private Function RunBuilder(ByVal sFileName As String, ByVal sSource As String, _
+                                ByVal oFills As Dictionary(Of String, Action(Of Form)), ByVal oCommand As Action(Of AdvCodeBuildersEngine)) As String
         Dim sFile As String = Path.Combine(m_sFolder, sFileName)
         Dim asLines() As String = sSource.Replace(vbCrLf, vbLf).Split(CChar(vbLf))
         Dim iLine As Integer = Array.FindIndex(asLines, Function(l) l.Contains("|"))
@@ -54,15 +60,15 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
         oIde.OpenDocument(sFile)
         oIde.MoveTo(iLine + 1, iColumn)
         Dim tmr As New Timer With {.Interval = 50}
-        Dim bFilled As Boolean = False
+        Dim oFilled As New HashSet(Of String)
         AddHandler tmr.Tick, Sub()
                                  For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                      If frm.GetType().Name = "MessageBoxForm" Then
                                          m_asMessages.Add(CStr(frm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)))
                                          frm.Close()
-                                     ElseIf frm.GetType().Name = sWindow AndAlso frm.Visible AndAlso Not bFilled Then
-                                         bFilled = True
-                                         oFill(frm)
+                                     ElseIf oFills.ContainsKey(frm.GetType().Name) AndAlso frm.Visible AndAlso oFilled.Add(frm.GetType().Name) Then
+                                         ' Posted, so this tick ends and the timer goes on through the window's own modal loops.
+                                         frm.BeginInvoke(oFills(frm.GetType().Name), frm)
                                      End If
                                  Next
                              End Sub
@@ -147,6 +153,36 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
         Assert.Equal({"Public Class Shop", "Private m_iCount As Integer", _
                       "Public Overrides Function ToString() As System.String", "Dim retVal As System.String", _
                       "retVal = MyBase.ToString()", "Return retVal", "End Function", "End Class"}, CodeLines(sText))
+    End Sub
+
+    <Fact>
+    Public Sub CustomExceptionGetsTheAddedField()
+        Dim sText As String = RunBuilder("Shop.vb", _
+            "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf, _
+            New Dictionary(Of String, Action(Of Form)) From { _
+                {"FCustomException", Sub(frm)
+                                         Find(Of TextBox)(frm, "txtClassName").Text = "OrderException"
+                                         Find(Of CheckBox)(frm, "chkFields").Checked = True
+                                         Find(Of Button)(frm, "cmdAdd").PerformClick()
+                                         Find(Of CheckBox)(frm, "chkSerialization").Checked = False
+                                         Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                                         Find(Of Button)(frm, "btnInsert").PerformClick()
+                                     End Sub}, _
+                {"FAddFields", Sub(frm)
+                                   Find(Of TextBox)(frm, "txtName").Text = "OrderId"
+                                   Find(Of ComboBox)(frm, "cmbDataType").SelectedItem = "Integer"
+                                   Find(Of Button)(frm, "cmdOK").PerformClick()
+                               End Sub}}, _
+            Sub(oEngine) oEngine.InsertCustomExceptionClass())
+        ' The field gets the naming standard's class-level name (m_, the type's prefix), its constructor argument
+        ' the argument standard's name, and a read-only property of its own name.
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Equal({"Public Class Shop", "Private m_iCount As Integer", "<Serializable()> _", "Public Class OrderException", _
+                      "Inherits System.ApplicationException", "Private m_iOrderId As  Integer", "ReadOnly Property OrderId() As Integer", _
+                      "Get", "Return m_iOrderId", "End Get", "End Property"}, asLines.Take(11))
+        Assert.Contains("Public Sub New(ByVal Message as String, ByVal iOrderId As  Integer)", asLines)
+        Assert.Equal(2, asLines.Count(Function(l) l = "m_iOrderId = iOrderId"))
+        Assert.Equal({"End Class", "End Class"}, asLines.Skip(asLines.Length - 2))
     End Sub
 
 End Class
