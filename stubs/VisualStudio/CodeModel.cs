@@ -598,6 +598,36 @@ namespace VisualStudioStandIn
             get { return new CodeElements(model, this, BaseNames(false).Select(n => new CodeElement(model, node) { BaseName = n }).ToList()); }
         }
 
+        /// <summary>
+        /// Writes the interface into the type's declaration: at the end of a C# base list (or as one after the name), or
+        /// as a VB Implements line after the header's Inherits and Implements lines.
+        /// </summary>
+        public CodeElement AddImplementedInterface(object @base, object position = null)
+        {
+            if (Current != this)
+                return Current.AddImplementedInterface(@base, position);
+            string name = @base is CodeElement element ? element.FullName : Convert.ToString(@base);
+            TextBuffer text = model.Document.TextDocument.Buffer;
+            switch (node)
+            {
+                case Cs.TypeDeclarationSyntax t when t.BaseList != null:
+                    text.Replace(t.BaseList.Span.End, t.BaseList.Span.End, ", " + name);
+                    break;
+                case Cs.TypeDeclarationSyntax t:
+                    int end = t.TypeParameterList?.Span.End ?? t.Identifier.Span.End;
+                    text.Replace(end, end, " : " + name);
+                    break;
+                case Vb.TypeBlockSyntax b:
+                    SyntaxNode last = b.Implements.LastOrDefault() ?? b.Inherits.LastOrDefault() ?? (SyntaxNode)b.BlockStatement;
+                    int start = text.LineStart(text.LineOf(last.Span.End) + 1);
+                    text.Replace(start, start, "Implements " + name + "\r\n");
+                    break;
+                default:
+                    throw new System.Runtime.InteropServices.COMException("The element implements no interfaces.");
+            }
+            return null;
+        }
+
         // A base type named in a declaration: an element that answers its name only.
         private string BaseName;
 

@@ -185,4 +185,44 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
         Assert.Equal({"End Class", "End Class"}, asLines.Skip(asLines.Length - 2))
     End Sub
 
+    <Fact>
+    Public Sub MistakesAreToldAndLeaveTheDocumentAsItWas()
+        ' The caret outside every class: no window opens.
+        Dim sSource As String = "Imports System" & vbCrLf & "|" & vbCrLf & "Public Class Shop" & vbCrLf & "End Class" & vbCrLf
+        Dim bShown As Boolean = False
+        Dim sText As String = RunBuilder("Shop.vb", sSource, "ObjConstrDestr", Sub(frm) bShown = True, _
+                                         Sub(oEngine) oEngine.ImplementObjectConstruction())
+        Assert.False(bShown)
+        Assert.Equal(sSource.Replace("|", ""), sText)
+        Assert.Equal({"Cannot insert the requested code here. Not a valid insertion location."}, m_asMessages)
+        ' A collection name with a space: the window stays open until closed.
+        m_asMessages.Clear()
+        sSource = "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf
+        sText = RunBuilder("Shop.vb", sSource, "StronglyTypedCollection", _
+                           Sub(frm)
+                               Find(Of TextBox)(frm, "txtBaseName").Text = "Sales Order"
+                               Find(Of Button)(frm, "cmdInsert").PerformClick()
+                               bShown = frm.Visible
+                               Find(Of Button)(frm, "cmdClose").PerformClick()
+                           End Sub, _
+                           Sub(oEngine) oEngine.InsertCollectionClass())
+        Assert.True(bShown)
+        Assert.Equal(sSource.Replace("|", ""), sText)
+        Assert.Equal({"Invalid name."}, m_asMessages)
+    End Sub
+
+    <Fact>
+    Public Sub ObjectConstructionInCSharpUsesItsSyntax()
+        Dim sText As String = RunBuilder("Customer.cs", _
+            "namespace Shop" & vbCrLf & "{" & vbCrLf & "    public class Customer" & vbCrLf & "    {" & vbCrLf & "        private string name;|" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, _
+            "ObjConstrDestr", _
+            Sub(frm) Find(Of Button)(frm, "cmdInsert").PerformClick(), _
+            Sub(oEngine) oEngine.ImplementObjectConstruction())
+        ' The class implements IDisposable in its base list; the members go in a C# region, named after the class.
+        Assert.Equal({"namespace Shop", "{", "public class Customer : IDisposable", "{", "private string name;", _
+                      "#region Object construction/destruction", "public Customer() : base()", "{", "}", "~Customer()", "{", "}", _
+                      "public void Dispose()", "{", "System.GC.SuppressFinalize(this);", "}", _
+                      "#endregion //(Object construction/destruction)", "}", "}"}, CodeLines(sText))
+    End Sub
+
 End Class
