@@ -26,6 +26,8 @@ namespace ComStandIns
         [DllImport("libdl.so.2")]
         private static extern IntPtr dlsym(IntPtr library, string name);
 
+        // Synchronized: threads that register at once (tests of several classes) return once the handler is in place.
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         public static void Register()
         {
             if (handler != null)
@@ -43,7 +45,7 @@ namespace ComStandIns
         {
             return assemblies
                 .SelectMany(a => { try { return a.GetTypes(); } catch (ReflectionTypeLoadException e) { return e.Types.Where(t => t != null).ToArray(); } })
-                .FirstOrDefault(t => t.IsClass && !t.IsImport && !t.IsAbstract && t.IsDefined(typeof(GuidAttribute), false) && t.GUID == clsid);
+                .FirstOrDefault(t => { try { return t.IsClass && !t.IsImport && !t.IsAbstract && t.IsDefined(typeof(GuidAttribute), false) && t.GUID == clsid; } catch (FileNotFoundException) { return false; } });
         }
 
         private static Assembly Load(string file)
@@ -58,6 +60,8 @@ namespace ComStandIns
             }
         }
 
+        // Synchronized: a creation on another thread that loads the assemblies beside this one can't hide them from both searches.
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         private static int Create(ref Guid clsid, ref Guid iid, out IntPtr ppv)
         {
             ppv = IntPtr.Zero;

@@ -33,6 +33,9 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The builders drop their windows undisposed; they are finalized here, while the graphics library is up.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\SyvoRix Tests\" & Path.GetFileName(m_sFolder), False)
     End Sub
 
