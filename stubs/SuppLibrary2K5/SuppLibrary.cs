@@ -33,6 +33,13 @@ namespace SuppLibrary2K5StandIn
             return false;
         }
 
+        /// <summary>There is no source control to check the document out from: it can be changed unless it is read-only.</summary>
+        public bool InsureDocumentIsModifiable(DTE DTEObject, Document docX)
+        {
+            bool displayMessage = true;
+            return CanModifySingleDocument(ref docX, ref displayMessage);
+        }
+
         /// <summary>The innermost code element at the point (the caret where none is given) down to the depth.</summary>
         public CodeElement CEFP(ref Document docX, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth)
         {
@@ -77,7 +84,6 @@ namespace SuppLibrary2K5StandIn
         public int get_hMainWnd() => throw new NotImplementedException();
         public void set_hMainWnd(ref int p0) => throw new NotImplementedException();
         public void InitSuppLibrary(ref CyvaTor.CAppSettings AppSettings_HKCU) => throw new NotImplementedException();
-        public bool InsureDocumentIsModifiable(DTE DTEObject, Document docX) => throw new NotImplementedException();
         public bool InsureFileIsModifiable(ref DTE DTEObject, ref string FileName) => throw new NotImplementedException();
         public bool IsGrayColor() => throw new NotImplementedException();
         public bool IsInClass(ref Document docX, ref VirtualPoint vpX) => throw new NotImplementedException();

@@ -598,6 +598,19 @@ namespace VisualStudioStandIn
             get { return new CodeElements(model, this, BaseNames(false).Select(n => new CodeElement(model, node) { BaseName = n }).ToList()); }
         }
 
+        /// <summary>Writes the attribute on a line of its own above the declaration, with the declaration's indent.</summary>
+        public CodeElement AddAttribute(string name, string value, object position = null)
+        {
+            if (Current != this)
+                return Current.AddAttribute(name, value, position);
+            TextBuffer text = model.Document.TextDocument.Buffer;
+            int start = text.LineStart(text.LineOf(node.SpanStart));
+            string indent = text.Text.Substring(start, node.SpanStart - start);
+            string attribute = model.IsBasic ? "<" + name + "(" + value + ")> _" : "[" + name + (value.Length > 0 ? "(" + value + ")" : "") + "]";
+            text.Replace(start, start, indent + attribute + "\r\n");
+            return null;
+        }
+
         /// <summary>
         /// Writes the interface into the type's declaration: at the end of a C# base list (or as one after the name), or
         /// as a VB Implements line after the header's Inherits and Implements lines.

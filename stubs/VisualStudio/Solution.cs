@@ -196,6 +196,92 @@ namespace VisualStudioStandIn
         {
             get { return new ProjectCodeModel(ide, this); }
         }
+
+        /// <summary>The C# or VB project's own object (VSLangProj.VSProject).</summary>
+        public VSProject Object
+        {
+            get { return new VSProject(ide, this); }
+        }
+    }
+
+    /// <summary>A C# or VB project's object: its assembly references, the Reference items of its file.</summary>
+    public sealed class VSProject : ComObject
+    {
+        private readonly StandInIde ide;
+
+        internal VSProject(StandInIde ide, Project project) : base(typeof(VSLangProj.VSProject), typeof(VSLangProj.VSProject))
+        {
+            this.ide = ide;
+            Project = project;
+            string folder = Path.GetDirectoryName(project.FullName);
+            References = new References(ide, File.Exists(project.FullName)
+                ? XDocument.Load(project.FullName).Descendants().Where(e => e.Name.LocalName == "Reference" && e.Attribute("Include") != null)
+                    .Select(e => new Reference(ide, (string)e.Attribute("Include"), e.Elements().Where(h => h.Name.LocalName == "HintPath")
+                        .Select(h => Path.GetFullPath(Path.Combine(folder, h.Value.Replace('\\', Path.DirectorySeparatorChar)))).FirstOrDefault() ?? "")).ToList()
+                : new List<Reference>());
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public Project Project { get; }
+
+        public References References { get; }
+    }
+
+    public sealed class References : ComObject
+    {
+        private readonly StandInIde ide;
+        private readonly List<Reference> list;
+
+        internal References(StandInIde ide, List<Reference> list) : base(typeof(VSLangProj.References), typeof(VSLangProj.References))
+        {
+            this.ide = ide;
+            this.list = list;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public int Count
+        {
+            get { return list.Count; }
+        }
+
+        public IEnumerator GetEnumerator()
+        {
+            return list.Select(r => r.Proxy).ToList().GetEnumerator();
+        }
+    }
+
+    public sealed class Reference : ComObject
+    {
+        private readonly StandInIde ide;
+
+        internal Reference(StandInIde ide, string name, string path) : base(typeof(VSLangProj.Reference), typeof(VSLangProj.Reference))
+        {
+            this.ide = ide;
+            Name = name.Split(',')[0].Trim();
+            Path = path;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public string Name { get; }
+
+        public string Path { get; }
+
+        public VSLangProj.prjReferenceType Type
+        {
+            get { return VSLangProj.prjReferenceType.prjReferenceTypeAssembly; }
+        }
     }
 
     /// <summary>A project's code model (EnvDTE.CodeModel): its language.</summary>

@@ -228,4 +228,83 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
                       "#endregion //(Object construction/destruction)", "}", "}"}, CodeLines(sText))
     End Sub
 
+    <Fact>
+    Public Sub CommonObjectOperationsCompareHashAndCloneTheFields()
+        Dim sText As String = RunBuilder("Shop.vb", _
+            "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf, _
+            "FCommonObjOps", _
+            Sub(frm)
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementCommonObjectOps())
+        ' By default Equals (with = and <>) compares each field, the hash is the fields', and the deep clone goes
+        ' through serialization, which makes the class serializable.
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Equal({"<Serializable()> _", "Public Class Shop", "Implements System.ICloneable", "Private m_iCount As Integer", _
+                      "Public Overloads Overrides Function Equals (ByVal objectToCompareWith as Object) as Boolean"}, asLines.Take(5))
+        Assert.Contains("Dim stronglytypedToCompareWith As Shop = DirectCast(objectToCompareWith, Shop)", asLines)
+        Assert.Contains("If Not (Me.m_iCount.Equals(stronglytypedToCompareWith.m_iCount)) Then Return False", asLines)
+        Assert.Contains("Public Shared Operator = (item1 As Shop, item2 As Shop) As Boolean", asLines)
+        Assert.Contains("Public Shared Operator <> (item1 As Shop, item2 As Shop) As Boolean", asLines)
+        Assert.Contains("Return m_iCount.GetHashCode()", asLines)
+        Assert.Contains("Public Function Clone() as Object Implements ICloneable.Clone", asLines)
+        Assert.Equal("End Class", asLines.Last())
+    End Sub
+
+    <Fact>
+    Public Sub ObjectSerializationWritesEachField()
+        Dim sText As String = RunBuilder("Shop.vb", _
+            "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf, _
+            "FObjectSerialization", _
+            Sub(frm)
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementObjectSerialization())
+        Assert.Equal({"<Serializable()> _", "Public Class Shop", "Implements System.Runtime.Serialization.ISerializable", "Private m_iCount As Integer", _
+                      "Public Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, _", _
+                      "ByVal context as System.Runtime.Serialization.StreamingContext) _", _
+                      "Implements System.Runtime.Serialization.ISerializable.GetObjectData", _
+                      "info.AddValue(""m_iCount"", m_iCount)", "End Sub", _
+                      "Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, _", _
+                      "ByVal context as System.Runtime.Serialization.StreamingContext)", _
+                      "m_iCount = CType(Info.GetValue(""m_iCount"", GetType(Integer)), Integer)", "End Sub", "End Class"}, CodeLines(sText))
+    End Sub
+
+    <Fact>
+    Public Sub CustomAttributeClassIsWrittenIntoTheClass()
+        Dim sText As String = RunBuilder("Shop.vb", _
+            "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf, _
+            "FCustomAttribute", _
+            Sub(frm)
+                Find(Of TextBox)(frm, "txtClassName").Text = "Audited"
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.InsertCustomAttributeClass())
+        Assert.Equal({"Public Class Shop", "Private m_iCount As Integer", _
+                      "<AttributeUsage(AttributeTargets.All, AllowMultiple:=True, Inherited:=True)> _", "Public Class Audited", _
+                      "Inherits System.Attribute", "Public Sub New()", "End Sub", "End Class", "End Class"}, CodeLines(sText))
+    End Sub
+
+    <Fact>
+    Public Sub ImplementInterfaceWritesTheChosenInterfacesMembers()
+        Dim sText As String = RunBuilder("Shop.vb", _
+            "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf, _
+            "ImplementInterface", _
+            Sub(frm)
+                Dim cmb As ComboBox = Find(Of ComboBox)(frm, "cmbInterfaces")
+                cmb.SelectedItem = cmb.Items.Cast(Of Object)().First(Function(i) i.ToString() = "IComparable (System)")
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdOK").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementInterface())
+        ' The interfaces offered are those of the project's references and the core library.
+        Assert.Equal({"Public Class Shop", "Implements System.IComparable", "Private m_iCount As Integer", _
+                      "Public Function IComparable_CompareTo(ByVal obj As Object) As Integer _", _
+                      "Implements System.IComparable.CompareTo", "Dim retValue As Integer", "retValue = 0", "Return retValue", _
+                      "End Function", "End Class"}, CodeLines(sText))
+    End Sub
+
 End Class
