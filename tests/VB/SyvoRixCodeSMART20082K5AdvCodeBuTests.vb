@@ -307,4 +307,47 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
                       "End Function", "End Class"}, CodeLines(sText))
     End Sub
 
+    <Fact>
+    Public Sub CustomFormatterFormatsTheChosenTypes()
+        Dim sText As String = RunBuilder("Shop.vb", _
+            "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf, _
+            "FCustomFormatter", _
+            Sub(frm)
+                Find(Of TextBox)(frm, "txtClassName").Text = "ShopFormatter"
+                Dim lst As ListBox = Find(Of ListBox)(frm, "lstAvailableTypes")
+                lst.SelectedIndex = lst.Items.IndexOf("Integer")
+                Find(Of Button)(frm, "btnAdd").PerformClick()
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.InsertCustomFormatterClass())
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Equal({"Public Class Shop", "Private m_iCount As Integer"}, asLines.Take(2))
+        Assert.Equal({"Public Class ShopFormatter", "Implements IFormatProvider, ICustomFormatter"}, _
+                     asLines.SkipWhile(Function(l) l <> "Public Class ShopFormatter").Take(2))
+        Assert.Contains("If (arg.GetType() is GetType(Integer)) Then", asLines)
+        Assert.Equal({"End Function", "End Class", "End Class"}, asLines.Skip(asLines.Length - 3))
+    End Sub
+
+    <Fact>
+    Public Sub EventDefinitionWritesTheEventAndItsRaiser()
+        Dim sText As String = RunBuilder("Customer.cs", _
+            "namespace Shop" & vbCrLf & "{" & vbCrLf & "    public class Customer" & vbCrLf & "    {" & vbCrLf & "        private string name;|" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, _
+            "EventDefinitionForm", _
+            Sub(frm)
+                Find(Of TextBox)(frm, "txtEventName").Text = "Renamed"
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementCSharpEventDefinition())
+        Assert.Equal({"namespace Shop", "{", "public class Customer", "{", "private string name;", _
+                      "private EventHandler <System.EventArgs> RenamedEventHandlerDelegate;", _
+                      "public event EventHandler <System.EventArgs> Renamed", "{", "add", "{", _
+                      "RenamedEventHandlerDelegate = (EventHandler <System.EventArgs>) Delegate.Combine(RenamedEventHandlerDelegate, value);", "}", _
+                      "remove", "{", _
+                      "RenamedEventHandlerDelegate = (EventHandler <System.EventArgs>) Delegate.Remove(RenamedEventHandlerDelegate, value);", "}", "}", _
+                      "protected virtual void OnRenamed(System.EventArgs e)", "{", "if (RenamedEventHandlerDelegate != null)", "{", _
+                      "RenamedEventHandlerDelegate(this, e);", "}", "}", "}", "}"}, CodeLines(sText))
+    End Sub
+
 End Class
