@@ -198,20 +198,35 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
         Assert.False(bShown)
         Assert.Equal(sSource.Replace("|", ""), sText)
         Assert.Equal({"Cannot insert the requested code here. Not a valid insertion location."}, m_asMessages)
-        ' A collection name with a space: the window stays open until closed.
+        ' An attribute class without a name can't be inserted; with a space in its name it is refused and the window
+        ' stays open until cancelled.
         m_asMessages.Clear()
         sSource = "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf
+        Dim abStates As New List(Of Boolean)
+        sText = RunBuilder("Shop.vb", sSource, "FCustomAttribute", _
+                           Sub(frm)
+                               Find(Of TextBox)(frm, "txtClassName").Text = ""
+                               abStates.Add(Find(Of Button)(frm, "cmdInsert").Enabled)
+                               Find(Of TextBox)(frm, "txtClassName").Text = "Audit Log"
+                               Find(Of Button)(frm, "cmdInsert").PerformClick()
+                               abStates.Add(frm.Visible)
+                               Find(Of Button)(frm, "cmdCancel").PerformClick()
+                           End Sub, _
+                           Sub(oEngine) oEngine.InsertCustomAttributeClass())
+        Assert.Equal({False, True}, abStates)
+        Assert.Equal(sSource.Replace("|", ""), sText)
+        Assert.Equal({"Invalid name."}, m_asMessages)
+        ' A collection named as its items can't be inserted.
         sText = RunBuilder("Shop.vb", sSource, "StronglyTypedCollection", _
                            Sub(frm)
-                               Find(Of TextBox)(frm, "txtBaseName").Text = "Sales Order"
-                               Find(Of Button)(frm, "cmdInsert").PerformClick()
-                               bShown = frm.Visible
+                               Find(Of TextBox)(frm, "txtBaseName").Text = "Order"
+                               Find(Of TextBox)(frm, "txtCollectionName").Text = " order "
+                               bShown = Find(Of Button)(frm, "cmdInsert").Enabled
                                Find(Of Button)(frm, "cmdClose").PerformClick()
                            End Sub, _
                            Sub(oEngine) oEngine.InsertCollectionClass())
-        Assert.True(bShown)
+        Assert.False(bShown)
         Assert.Equal(sSource.Replace("|", ""), sText)
-        Assert.Equal({"Invalid name."}, m_asMessages)
     End Sub
 
     <Fact>
@@ -348,6 +363,33 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
                       "RenamedEventHandlerDelegate = (EventHandler <System.EventArgs>) Delegate.Remove(RenamedEventHandlerDelegate, value);", "}", "}", _
                       "protected virtual void OnRenamed(System.EventArgs e)", "{", "if (RenamedEventHandlerDelegate != null)", "{", _
                       "RenamedEventHandlerDelegate(this, e);", "}", "}", "}", "}"}, CodeLines(sText))
+    End Sub
+
+    <Fact>
+    Public Sub ChoicesMadeOnInsertAreTheNextRunsDefaults()
+        Dim sSource As String = "Public Class Customer" & vbCrLf & "    Private m_sName As String|" & vbCrLf & "End Class" & vbCrLf
+        Dim sText As String = RunBuilder("Customer.vb", sSource, "ObjConstrDestr", _
+            Sub(frm)
+                Find(Of NumericUpDown)(frm, "dmnNumber").Value = 2
+                Find(Of CheckBox)(frm, "ckbFinalize").Checked = False
+                Find(Of CheckBox)(frm, "ckbDispose").Checked = False
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementObjectConstruction())
+        Assert.Equal({"Public Class Customer", "Private m_sName As String", "Public Sub New()", "MyBase.New()", "End Sub", _
+                      "Public Sub New()", "MyBase.New()", "End Sub", "End Class"}, CodeLines(sText))
+        ' Cancel keeps the document and the saved choices as they were.
+        Dim asShown As New List(Of String)
+        sText = RunBuilder("Customer.vb", sSource, "ObjConstrDestr", _
+            Sub(frm)
+                asShown.Add(CStr(Find(Of NumericUpDown)(frm, "dmnNumber").Value))
+                asShown.AddRange({"ckbFinalize", "ckbDispose", "chkEncloseTheInsertedTextInARegion", "ckbBase"}.Select(Function(s) s & "=" & Find(Of CheckBox)(frm, s).Checked))
+                Find(Of Button)(frm, "cmdCancel").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementObjectConstruction())
+        Assert.Equal({"2", "ckbFinalize=False", "ckbDispose=False", "chkEncloseTheInsertedTextInARegion=False", "ckbBase=True"}, asShown)
+        Assert.Equal(sSource.Replace("|", ""), sText)
     End Sub
 
 End Class
