@@ -76,6 +76,40 @@ namespace VisualStudioStandIn
             }
         }
 
+        /// <summary>
+        /// The indent level of the code that starts at the index, as the editor's smart indent gives it: one a
+        /// brace or a VB block that holds it, and one a C# statement under if, else or a loop without braces and a
+        /// statement of a case.
+        /// </summary>
+        internal int Depth(int index)
+        {
+            SyntaxToken token = Root.FindToken(index);
+            int depth = 0;
+            foreach (SyntaxNode node in token.Parent.AncestorsAndSelf())
+            {
+                if (IsBasic)
+                {
+                    SyntaxNode first = node.ChildNodes().FirstOrDefault(), last = node.ChildNodes().LastOrDefault();
+                    bool counts = node.GetType().Name.EndsWith("BlockSyntax") && !first.Span.Contains(token.SpanStart)
+                        && !(last is Vb.EndBlockStatementSyntax || last is Vb.LoopStatementSyntax || last is Vb.NextStatementSyntax) | !last.Span.Contains(token.SpanStart)
+                        && !node.ChildNodes().Any(c => (c is Vb.ElseIfBlockSyntax || c is Vb.ElseBlockSyntax || c is Vb.CatchBlockSyntax || c is Vb.FinallyBlockSyntax) && c.Span.Contains(token.SpanStart));
+                    if (counts)
+                        depth++;
+                    continue;
+                }
+                SyntaxToken open = node.ChildTokens().FirstOrDefault(t => t.Text == "{");
+                if (open.Text == "{" && open.SpanStart < token.SpanStart && node.ChildTokens().LastOrDefault(t => t.Text == "}") != token)
+                    depth++;
+                if (node is Cs.SwitchSectionSyntax section && section.Statements.Count > 0 && token.SpanStart >= section.Statements[0].SpanStart)
+                    depth++;
+                if (node is Cs.StatementSyntax && !(node is Cs.BlockSyntax) && !(node is Cs.IfStatementSyntax && node.Parent is Cs.ElseClauseSyntax)
+                    && (node.Parent is Cs.IfStatementSyntax || node.Parent is Cs.ElseClauseSyntax || node.Parent is Cs.WhileStatementSyntax || node.Parent is Cs.ForStatementSyntax
+                        || node.Parent is Cs.CommonForEachStatementSyntax || node.Parent is Cs.DoStatementSyntax || node.Parent is Cs.UsingStatementSyntax || node.Parent is Cs.LockStatementSyntax))
+                    depth++;
+            }
+            return depth;
+        }
+
         /// <summary>The innermost element of the kind that holds the index; null where none does.</summary>
         public CodeElement ElementAt(int index, vsCMElement scope)
         {
@@ -120,6 +154,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class CodeElements : ComObject
     {
         private readonly CodeModel model;
@@ -139,7 +174,7 @@ namespace VisualStudioStandIn
 
         public object DTE
         {
-            get { return model.Document.Ide.Proxy; }
+            get { return model?.Document.Ide.Proxy; }
         }
 
         public object Parent { get; }
@@ -174,6 +209,17 @@ namespace VisualStudioStandIn
             this.node = node;
             Kind = KindOf(node) ?? vsCMElement.vsCMElementOther;
         }
+
+        // The accessor of a property that declares none (a VB auto-implemented or a C# expression-bodied one).
+        private CodeElement(CodeModel model, SyntaxNode node, vsCMFunction accessor) : base(Interfaces(vsCMElement.vsCMElementFunction))
+        {
+            this.model = model;
+            this.node = node;
+            Kind = vsCMElement.vsCMElementFunction;
+            this.accessor = accessor;
+        }
+
+        private readonly vsCMFunction? accessor;
 
         private static Type[] Interfaces(vsCMElement kind)
         {
@@ -442,6 +488,8 @@ namespace VisualStudioStandIn
         {
             get
             {
+                if (accessor != null)
+                    return accessor.Value;
                 switch (node)
                 {
                     case Cs.ConstructorDeclarationSyntax _: case Vb.ConstructorBlockSyntax _: case Vb.SubNewStatementSyntax _: return vsCMFunction.vsCMFunctionConstructor;
@@ -607,7 +655,7 @@ namespace VisualStudioStandIn
             int start = text.LineStart(text.LineOf(node.SpanStart));
             string indent = text.Text.Substring(start, node.SpanStart - start);
             string attribute = model.IsBasic ? "<" + name + "(" + value + ")> _" : "[" + name + (value.Length > 0 ? "(" + value + ")" : "") + "]";
-            text.Replace(start, start, indent + attribute + "\r\n");
+            text.Replace(start, start, indent + attribute + NewLine);
             return null;
         }
 
@@ -633,12 +681,18 @@ namespace VisualStudioStandIn
                 case Vb.TypeBlockSyntax b:
                     SyntaxNode last = b.Implements.LastOrDefault() ?? b.Inherits.LastOrDefault() ?? (SyntaxNode)b.BlockStatement;
                     int start = text.LineStart(text.LineOf(last.Span.End) + 1);
-                    text.Replace(start, start, "Implements " + name + "\r\n");
+                    text.Replace(start, start, "Implements " + name + NewLine);
                     break;
                 default:
                     throw new System.Runtime.InteropServices.COMException("The element implements no interfaces.");
             }
             return null;
+        }
+
+        // The line break of the document's text.
+        private string NewLine
+        {
+            get { return model.Document.TextDocument.Buffer.Text.Contains("\r\n") ? "\r\n" : "\n"; }
         }
 
         // A base type named in a declaration: an element that answers its name only.
@@ -663,10 +717,8 @@ namespace VisualStudioStandIn
             if (accessor != null)
                 return model.Element(accessor);
             // A VB auto-implemented property reads and writes unless it says otherwise.
-            if (node is Vb.PropertyStatementSyntax && !Has(getter ? "WriteOnly" : "ReadOnly"))
-                return this;
-            if (node is Cs.PropertyDeclarationSyntax p && p.ExpressionBody != null && getter)
-                return this;
+            if (accessor == null && (node is Vb.PropertyStatementSyntax && !Has(getter ? "WriteOnly" : "ReadOnly") || node is Cs.PropertyDeclarationSyntax p && p.ExpressionBody != null && getter))
+                return new CodeElement(model, node, getter ? vsCMFunction.vsCMFunctionPropertyGet : vsCMFunction.vsCMFunctionPropertySet);
             return null;
         }
 

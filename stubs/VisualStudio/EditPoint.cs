@@ -226,11 +226,6 @@ namespace VisualStudioStandIn
             ForLines(point, (line, start) => Buffer.Replace(start, start, new string(' ', document.IndentSize * count)));
         }
 
-        /// <summary>The IDE's language formatting isn't rebuilt: the text between the points keeps its indentation.</summary>
-        public void SmartFormat(EditPoint point)
-        {
-        }
-
         public void Unindent(EditPoint point, int count)
         {
             ForLines(point, (line, start) =>
@@ -239,6 +234,20 @@ namespace VisualStudioStandIn
                 while (end < Buffer.LineEnd(line) && end - start < document.IndentSize * count && (Buffer.Text[end] == ' ' || Buffer.Text[end] == '\t'))
                     end++;
                 Buffer.Replace(start, end, "");
+            });
+        }
+
+        /// <summary>Indents the lines from here to the point as the code's nesting asks (blank lines stay).</summary>
+        public void SmartFormat(EditPoint point)
+        {
+            ForLines(point, (line, start) =>
+            {
+                int end = start;
+                while (end < Buffer.LineEnd(line) && (Buffer.Text[end] == ' ' || Buffer.Text[end] == '\t'))
+                    end++;
+                CodeModel model = document.Document.CodeModel;
+                if (end < Buffer.LineEnd(line) && model != null)
+                    Buffer.Replace(start, end, new string(' ', model.Depth(end) * document.IndentSize));
             });
         }
 

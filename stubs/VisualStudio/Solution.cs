@@ -11,6 +11,7 @@ using EnvDTE;
 
 namespace VisualStudioStandIn
 {
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Solution : ComObject
     {
         private readonly StandInIde ide;
@@ -113,6 +114,15 @@ namespace VisualStudioStandIn
         internal IEnumerable<ProjectItem> AllItems
         {
             get { return List.SelectMany(p => p.ProjectItems.All); }
+        }
+
+        /// <summary>Closes the documents and the projects, raising the solution's events.</summary>
+        public void Close(bool saveFirst)
+        {
+            ide.Events.SolutionEvents.RaiseBeforeClosing();
+            ide.Documents.CloseAll(saveFirst ? vsSaveChanges.vsSaveChangesYes : vsSaveChanges.vsSaveChangesNo);
+            List.Clear();
+            ide.Events.SolutionEvents.RaiseAfterClosing();
         }
 
         public ProjectItem FindProjectItem(string fileName)
@@ -284,15 +294,16 @@ namespace VisualStudioStandIn
         }
     }
 
-    /// <summary>A project's code model (EnvDTE.CodeModel): its language.</summary>
+    /// <summary>Stand-in for EnvDTE.CodeModel: the project's language and the code elements of all its files.</summary>
     public sealed class ProjectCodeModel : ComObject
     {
         private readonly StandInIde ide;
+        private readonly Project project;
 
-        internal ProjectCodeModel(StandInIde ide, Project project) : base(typeof(EnvDTE.CodeModel), typeof(EnvDTE.CodeModel))
+        internal ProjectCodeModel(StandInIde ide, Project project) : base(typeof(EnvDTE.CodeModel), typeof(EnvDTE.CodeModel), typeof(EnvDTE80.CodeModel2))
         {
             this.ide = ide;
-            Parent = project;
+            this.project = project;
         }
 
         public object DTE
@@ -300,14 +311,27 @@ namespace VisualStudioStandIn
             get { return ide.Proxy; }
         }
 
-        public Project Parent { get; }
+        public Project Parent
+        {
+            get { return project; }
+        }
 
         public string Language
         {
-            get { return Parent.FullName.EndsWith(".vbproj", StringComparison.OrdinalIgnoreCase) ? CodeModel.Basic : CodeModel.CSharp; }
+            get { return project.Kind == "{F184B08F-C81C-45F6-A57F-5ABD9991F28F}" ? CodeModel.Basic : CodeModel.CSharp; }
+        }
+
+        public CodeElements CodeElements
+        {
+            get
+            {
+                List<CodeElement> all = project.ProjectItems.All.Select(i => i.FileCodeModel).Where(m => m != null).SelectMany(m => m.CodeElements.List).ToList();
+                return new CodeElements(null, this, all);
+            }
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class ProjectItems : ComObject
     {
         private readonly StandInIde ide;
@@ -457,6 +481,11 @@ namespace VisualStudioStandIn
             document?.Save(fileName);
         }
 
+        public Project SubProject
+        {
+            get { return null; }
+        }
+
         public FileCodeModel FileCodeModel
         {
             get { return TextDocument?.CodeModel?.FileCodeModel; }
@@ -464,6 +493,7 @@ namespace VisualStudioStandIn
     }
 
     /// <summary>Stand-in for EnvDTE.Properties: named values, read and set through Item(name).Value.</summary>
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Properties : ComObject
     {
         private readonly StandInIde ide;

@@ -28,12 +28,20 @@ namespace VisualStudioStandIn
             StatusBar = new StatusBar(this);
             ToolWindows = new ToolWindows(this);
             Commands = new Commands(this);
-            CommandBars = new CommandBars(this, new[] { "MenuBar", "Standard", "Code Window", "Tools", "Solution", "Solution Folder", "Project", "Item" });
+            CommandBars = new CommandBars(this, new[] { "MenuBar", "Standard", "Code Window", "Selection", "Tools", "Solution", "Solution Folder", "Project", "Item" });
             AddIns = new AddIns(this);
             Events = new Events(this);
             ItemOperations = new ItemOperations(this);
             UndoContext = new UndoContext(this);
             Solution = new Solution(this, Path.GetFullPath(path));
+            // The Tools/Options values that the add-ins read, as a new installation has them.
+            OptionsPage("FontsAndColors", "TextEditor")["FontFamily"] = "Consolas";
+            OptionsPage("FontsAndColors", "TextEditor")["FontSize"] = (short)10;
+            OptionsPage("FontsAndColors", "TextEditor")["FontCharacterSet"] = (byte)1;
+            OptionsPage("FontsAndColors", "Dialogs and Tool Windows")["FontFamily"] = "Segoe UI";
+            OptionsPage("FontsAndColors", "Dialogs and Tool Windows")["FontSize"] = (short)9;
+            OptionsPage("FontsAndColors", "Dialogs and Tool Windows")["FontCharacterSet"] = (byte)1;
+            OptionsPage("Environment", "Keyboard")["Scheme"] = "(Default)";
         }
 
         /// <summary>
@@ -202,8 +210,6 @@ namespace VisualStudioStandIn
 
         public ItemOperations ItemOperations { get; }
 
-        public UndoContext UndoContext { get; }
-
         public Document ActiveDocument
         {
             get { return activeDocument; }
@@ -214,12 +220,14 @@ namespace VisualStudioStandIn
             get { return activeWindow; }
         }
 
-        /// <summary>The projects selected in the Solution Explorer: the stand-in selects the active document's.</summary>
+        public UndoContext UndoContext { get; }
+
+        /// <summary>The active document's project, else the first one, as Solution Explorer would select it.</summary>
         public object ActiveSolutionProjects
         {
             get
             {
-                Project project = activeDocument?.ProjectItem?.ContainingProject;
+                Project project = activeDocument?.ProjectItem?.ContainingProject ?? Solution.List.FirstOrDefault();
                 return project == null ? new object[0] : new[] { project.Proxy };
             }
         }
@@ -342,9 +350,10 @@ namespace VisualStudioStandIn
             if (activeDocument == document)
             {
                 activeDocument = null;
-                activeWindow = MainWindow;
                 if (Documents.List.Count > 0)
                     Activate(Documents.List.Last());
+                else
+                    ActivateWindow(MainWindow);
             }
         }
 
@@ -384,10 +393,14 @@ namespace VisualStudioStandIn
         }
     }
 
-    /// <summary>The IDE's undo grouping: one context open at a time, as Visual Studio allows; the stand-in keeps no undo history.</summary>
+    /// <summary>
+    /// Stand-in for EnvDTE.UndoContext: the edits made while it is open are one step; SetAborted undoes them
+    /// (the open documents get back the text they had when it was opened).
+    /// </summary>
     public sealed class UndoContext : ComObject
     {
         private readonly StandInIde ide;
+        private Dictionary<Document, string> texts;
 
         internal UndoContext(StandInIde ide) : base(typeof(EnvDTE.UndoContext), typeof(EnvDTE.UndoContext))
         {
@@ -399,30 +412,35 @@ namespace VisualStudioStandIn
             get { return ide.Proxy; }
         }
 
-        public bool IsOpen { get; private set; }
-
-        public bool IsAborted { get; private set; }
+        public bool IsOpen
+        {
+            get { return texts != null; }
+        }
 
         public bool IsStrict { get; private set; }
+
+        public bool IsAborted { get; private set; }
 
         public void Open(string name, bool strict)
         {
             if (IsOpen)
-                throw new System.Runtime.InteropServices.COMException("An undo context is already open.");
-            IsOpen = true;
+                throw new InvalidOperationException("An undo context is open already.");
+            texts = ide.Documents.List.ToDictionary(d => d, d => d.TextDocument.Buffer.Text);
             IsStrict = strict;
             IsAborted = false;
         }
 
         public void Close()
         {
-            IsOpen = false;
+            texts = null;
         }
 
         public void SetAborted()
         {
+            foreach (var text in texts ?? new Dictionary<Document, string>())
+                text.Key.TextDocument.Buffer.Replace(0, text.Key.TextDocument.Buffer.Text.Length, text.Value);
             IsAborted = true;
-            IsOpen = false;
+            texts = null;
         }
     }
 }

@@ -33,9 +33,6 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' The builders drop their windows undisposed; they are finalized here, while the graphics library is up.
-        GC.Collect()
-        GC.WaitForPendingFinalizers()
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\SyvoRix Tests\" & Path.GetFileName(m_sFolder), False)
     End Sub
 
@@ -64,12 +61,16 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
         oIde.MoveTo(iLine + 1, iColumn)
         Dim tmr As New Timer With {.Interval = 50}
         Dim oFilled As New HashSet(Of String)
+        Dim oWindows As New List(Of Form)
         AddHandler tmr.Tick, Sub()
                                  For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                      If frm.GetType().Name = "MessageBoxForm" Then
                                          m_asMessages.Add(CStr(frm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)))
                                          frm.Close()
-                                     ElseIf oFills.ContainsKey(frm.GetType().Name) AndAlso frm.Visible AndAlso oFilled.Add(frm.GetType().Name) Then
+                                     ElseIf Not oWindows.Contains(frm) Then
+                                         oWindows.Add(frm)
+                                     End If
+                                     If oFills.ContainsKey(frm.GetType().Name) AndAlso frm.Visible AndAlso oFilled.Add(frm.GetType().Name) Then
                                          ' Posted, so this tick ends and the timer goes on through the window's own modal loops.
                                          frm.BeginInvoke(oFills(frm.GetType().Name), frm)
                                      End If
@@ -83,6 +84,10 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
             oEngine.Shutdown()
         Finally
             tmr.Dispose()
+            ' The builders leave their windows undisposed: the ones that a window opened go first.
+            For Each frm As Form In Enumerable.Reverse(oWindows)
+                frm.Dispose()
+            Next
         End Try
         Return oIde.ActiveText
     End Function
