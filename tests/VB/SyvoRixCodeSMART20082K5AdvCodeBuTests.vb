@@ -397,4 +397,27 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
         Assert.Equal(sSource.Replace("|", ""), sText)
     End Sub
 
+    <Fact>
+    Public Sub StronglyTypedCollectionInCSharpOverADictionary()
+        Dim sText As String = RunBuilder("Customer.cs", _
+            "namespace Shop" & vbCrLf & "{" & vbCrLf & "    public class Customer" & vbCrLf & "    {" & vbCrLf & "        private string name;|" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, _
+            "StronglyTypedCollection", _
+            Sub(frm)
+                Find(Of TextBox)(frm, "txtBaseName").Text = "Order"
+                Find(Of ComboBox)(frm, "cmbBaseClass").SelectedIndex = 1
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.InsertCollectionClass())
+        ' The items are kept by key; the loop variable is named by the naming standards (the Int32 prefix).
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Equal({"public class OrderCollection : System.Collections.DictionaryBase", "{", "public OrderCollection()"}, _
+                     asLines.Skip(5).Take(3))
+        Assert.Contains("public Order this[object key]", asLines)
+        Assert.Contains("return ((Order) base.Dictionary[key]);", asLines)
+        Assert.Contains("for (int iCounter = 0; iCounter < values.Length; iCounter++)", asLines)
+        Assert.Contains("public class OrderEnumerator : System.Collections.IDictionaryEnumerator, System.Collections.IEnumerator", asLines)
+        Assert.Equal({"}", "}", "}", "}"}, asLines.Skip(asLines.Length - 4))
+    End Sub
+
 End Class
