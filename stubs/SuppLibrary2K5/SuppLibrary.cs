@@ -3,7 +3,8 @@
 // `New CSuppGlobal` and the like. Only the members that the advanced code builders call do work: the code
 // element at a point (CEFP, from the IDE's code model), whether a document can be changed and is in a language
 // asked for, the undo context (over the IDE's UndoContext), the settings store (a registry branch) and the
-// error report. The help viewer isn't rebuilt: InitHtmlHelp has nothing to prepare. The other members throw NotImplementedException.
+// error report. The help viewer isn't rebuilt: InitHtmlHelp has nothing to prepare. The other members throw
+// NotImplementedException.
 using System;
 using System.Linq;
 using System.Runtime.InteropServices;
@@ -17,7 +18,7 @@ namespace SuppLibrary2K5StandIn
     [Guid("471A7076-B5E8-42E2-BCCA-1DB96D2979E8"), ClassInterface(ClassInterfaceType.None)]
     public sealed class CSuppGlobal : CyvaTor.CSuppGlobal
     {
-        // The element kinds that each depth reaches, the deepest first; the innermost element found is the answer.
+        // The element kinds that each depth adds to the ones above it; the innermost element found is the answer.
         private static readonly vsCMElement[] Namespaces = { vsCMElement.vsCMElementNamespace };
         private static readonly vsCMElement[] Classes = { vsCMElement.vsCMElementClass, vsCMElement.vsCMElementModule };
         private static readonly vsCMElement[] Types = { vsCMElement.vsCMElementClass, vsCMElement.vsCMElementModule, vsCMElement.vsCMElementStruct, vsCMElement.vsCMElementInterface, vsCMElement.vsCMElementEnum, vsCMElement.vsCMElementDelegate };
