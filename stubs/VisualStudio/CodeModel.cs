@@ -646,6 +646,55 @@ namespace VisualStudioStandIn
             get { return new CodeElements(model, this, BaseNames(false).Select(n => new CodeElement(model, node) { BaseName = n }).ToList()); }
         }
 
+        /// <summary>Writes the attribute on a line of its own above the declaration, with the declaration's indent.</summary>
+        public CodeElement AddAttribute(string name, string value, object position = null)
+        {
+            if (Current != this)
+                return Current.AddAttribute(name, value, position);
+            TextBuffer text = model.Document.TextDocument.Buffer;
+            int start = text.LineStart(text.LineOf(node.SpanStart));
+            string indent = text.Text.Substring(start, node.SpanStart - start);
+            string attribute = model.IsBasic ? "<" + name + "(" + value + ")> _" : "[" + name + (value.Length > 0 ? "(" + value + ")" : "") + "]";
+            text.Replace(start, start, indent + attribute + NewLine);
+            return null;
+        }
+
+        /// <summary>
+        /// Writes the interface into the type's declaration: at the end of a C# base list (or as one after the name), or
+        /// as a VB Implements line after the header's Inherits and Implements lines.
+        /// </summary>
+        public CodeElement AddImplementedInterface(object @base, object position = null)
+        {
+            if (Current != this)
+                return Current.AddImplementedInterface(@base, position);
+            string name = @base is CodeElement element ? element.FullName : Convert.ToString(@base);
+            TextBuffer text = model.Document.TextDocument.Buffer;
+            switch (node)
+            {
+                case Cs.TypeDeclarationSyntax t when t.BaseList != null:
+                    text.Replace(t.BaseList.Span.End, t.BaseList.Span.End, ", " + name);
+                    break;
+                case Cs.TypeDeclarationSyntax t:
+                    int end = t.TypeParameterList?.Span.End ?? t.Identifier.Span.End;
+                    text.Replace(end, end, " : " + name);
+                    break;
+                case Vb.TypeBlockSyntax b:
+                    SyntaxNode last = b.Implements.LastOrDefault() ?? b.Inherits.LastOrDefault() ?? (SyntaxNode)b.BlockStatement;
+                    int start = text.LineStart(text.LineOf(last.Span.End) + 1);
+                    text.Replace(start, start, "Implements " + name + NewLine);
+                    break;
+                default:
+                    throw new System.Runtime.InteropServices.COMException("The element implements no interfaces.");
+            }
+            return null;
+        }
+
+        // The line break of the document's text.
+        private string NewLine
+        {
+            get { return model.Document.TextDocument.Buffer.Text.Contains("\r\n") ? "\r\n" : "\n"; }
+        }
+
         // A base type named in a declaration: an element that answers its name only.
         private string BaseName;
 
@@ -748,8 +797,24 @@ namespace VisualStudioStandIn
             }
         }
 
+        // The same element in the document's current text (the one of its kind and full name at the same place in
+        // their order): Visual Studio's elements follow the edits made after they were read, and so do their points.
+        private CodeElement Current
+        {
+            get
+            {
+                CodeModel now = model.Document.CodeModel;
+                if (now == null || now == model)
+                    return this;
+                int ordinal = model.Root.DescendantNodes().Where(n => KindOf(n) == Kind).Select(model.Element).Where(e => e.FullName == FullName).ToList().IndexOf(this);
+                return now.Root.DescendantNodes().Where(n => KindOf(n) == Kind).Select(now.Element).Where(e => e.FullName == FullName).ElementAtOrDefault(ordinal) ?? this;
+            }
+        }
+
         public EditPoint GetStartPoint(vsCMPart part)
         {
+            if (Current != this)
+                return Current.GetStartPoint(part);
             switch (part)
             {
                 case vsCMPart.vsCMPartName: return Point(NameToken.SpanStart);
@@ -762,6 +827,8 @@ namespace VisualStudioStandIn
 
         public EditPoint GetEndPoint(vsCMPart part)
         {
+            if (Current != this)
+                return Current.GetEndPoint(part);
             switch (part)
             {
                 case vsCMPart.vsCMPartName: return Point(NameToken.Span.End);
