@@ -1024,7 +1024,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                 if (sText.IndexOf("AddHandler") < 0) return;
 
                 Grammar.Parse(ceX);
-                System.Collections.ArrayList al = Grammar.FindAll("DelegateArgumentExpression");
+                List<int> al = Grammar.FindAll("DelegateArgumentExpression");
                 foreach (int iNodeDelegateArgumentExpression in al)
                 {
                     int iNodeQualRefExpression = Grammar.GetDirectChild(iNodeDelegateArgumentExpression, VB_SymbolID.QualRefExpression);
@@ -1067,7 +1067,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                 // Every identifier node is tried; a method counts as a handler only if the
                 // identifier sits directly under a compound assignment whose operator token is
                 // "+", as in "x.Click += Handler".
-                System.Collections.ArrayList al = Grammar.FindAll("identifier");
+                List<int> al = Grammar.FindAll("identifier");
                 foreach (int iNodeidentifier in al)
                 {
                     string sidentifier = Grammar.GetValue(iNodeidentifier);

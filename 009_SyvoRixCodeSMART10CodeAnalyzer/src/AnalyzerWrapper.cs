@@ -200,34 +200,34 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
             {
                 if (Options.DeadCode.Analyze == false) return false;
 
-                switch (((ProblemKind)problem.Kind))
+                switch (problem.Kind)
                 {
-                    case ProblemKind.pkDeadAPI:
+                    case (int)DeadCodeKind.API:
                         if (!Options.DeadCode.API) return false; break;
-                    case ProblemKind.pkDeadMethod:
+                    case (int)DeadCodeKind.Method:
                         if (!Options.DeadCode.Method) return false; break;
-                    case ProblemKind.pkDeadFunction:
-                    case ProblemKind.pkDeadSub:
+                    case (int)DeadCodeKind.LocalVar:
+                    case (int)DeadCodeKind.LocalConst:
                         if (!Options.DeadCode.Local) return false; break;
-                    case ProblemKind.pkDeadPublicField:
-                    case ProblemKind.pkDeadPrivateField:
+                    case (int)DeadCodeKind.Var:
+                    case (int)DeadCodeKind.Const:
                         if (!Options.DeadCode.TypeField) return false; break;
-                    case ProblemKind.pkDeadClass:
+                    case (int)DeadCodeKind.Class:
                         if (!Options.DeadCode.Class) return false; break;
-                    case ProblemKind.pkDeadDelegate:
+                    case (int)DeadCodeKind.Delegate:
                         if (!Options.DeadCode.Delegate) return false; break;
-                    case ProblemKind.pkDeadEnumItem:
-                    case ProblemKind.pkDeadEnumeration:
+                    case (int)DeadCodeKind.EnumItem:
+                    case (int)DeadCodeKind.Enum:
                         if (!Options.DeadCode.Enum) return false; break;
-                    case ProblemKind.pkDeadEvent:
+                    case (int)DeadCodeKind.Event:
                         if (!Options.DeadCode.Event) return false; break;
-                    case ProblemKind.pkDeadInterface:
+                    case (int)DeadCodeKind.Interface:
                         if (!Options.DeadCode.Interface) return false; break;
-                    case ProblemKind.pkDeadParameter:
+                    case (int)DeadCodeKind.Param:
                         if (!Options.DeadCode.Param) return false; break;
-                    case ProblemKind.pkDeadProperty:
+                    case (int)DeadCodeKind.Property:
                         if (!Options.DeadCode.Prop) return false; break;
-                    case ProblemKind.pkDeadStructure:
+                    case (int)DeadCodeKind.Struct:
                         if (!Options.DeadCode.Struct) return false; break;
                 }
             }
@@ -348,9 +348,9 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                 switch (o.Category)
                 {
                     case CategoryKind.DeadCode:
-                        switch ((ProblemKind)o.Kind)
+                        switch (o.Kind)
                         {
-                            case ProblemKind.pkDeadParameter:
+                            case (int)DeadCodeKind.Param:
                                 {
                                     // A parameter of a member that implements an interface cannot
                                     // be removed, even if it is unused.
@@ -360,8 +360,8 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                                     }
                                 }
                                 break;
-                            case ProblemKind.pkDeadInterface:
-                            case ProblemKind.pkDeadClass:
+                            case (int)DeadCodeKind.Interface:
+                            case (int)DeadCodeKind.Class:
                                 {
                                     if (inheritances.ContainsKey(o.CodeElement.FullName))
                                     {
@@ -369,7 +369,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                                     }
                                 }
                                 break;
-                            case ProblemKind.pkDeadMethod:
+                            case (int)DeadCodeKind.Method:
                                 {
                                     EnvDTE.ProjectItem pi = o.CodeElement.ProjectItem;
                                     string sPiName = pi.Name.ToLower();
@@ -383,7 +383,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                                         {
                                             if (_xamlGrammar == null)
                                             {
-                                                _xamlGrammar = new CGrammarClass();
+                                                _xamlGrammar = new CGrammar();
                                                 _xamlGrammar.Init();
                                                 _xamlGrammar.SetGrammar("XAML");
                                             }
@@ -440,9 +440,9 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     case CategoryKind.PotentialProblems:
                         if (implementors.ContainsKey(o.CodeElement.FullName))
                         {
-                            switch ((ProblemKind)o.Kind)
+                            switch (o.Kind)
                             {
-                                case ProblemKind.pkUnconditionalAssignment:
+                                case (int)ProblemKind.pkUnconditionalAssignment:
                                     o.CanBeReported = false;
                                     break;
                                 default:
@@ -453,12 +453,12 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     case CategoryKind.CodeComplexity:
                         if (implementors.ContainsKey(o.CodeElement.FullName))
                         {
-                            switch ((ProblemKind)o.Kind)
+                            switch (o.Kind)
                             {
-                                case ProblemKind.pkHighClassCoupling:
+                                case (int)ProblemKind.pkHighClassCoupling:
                                     o.CanBeReported = false;
                                     break;
-                                case ProblemKind.pkHighCyclomaticComplexity:
+                                case (int)CodeComplexityKind.CyclomaticComplexity:
                                     // The cast to MemberInfo assumes the implementor entry is a
                                     // MemberInfo. High complexity is excused only when the member
                                     // implements an interface.
@@ -474,12 +474,12 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     case CategoryKind.Standards:
                         if (implementors.ContainsKey(o.CodeElement.FullName))
                         {
-                            switch ((ProblemKind)o.Kind)
+                            switch (o.Kind)
                             {
-                                case ProblemKind.pkUnusedParameterizedCatchClause:
+                                case (int)ProblemKind.pkUnusedParameterizedCatchClause:
                                     o.CanBeReported = false;
                                     break;
-                                case ProblemKind.pkUseVerbatimStringLiteralInFilePath:
+                                case (int)ProblemKind.pkUseVerbatimStringLiteralInFilePath:
                                     o.CanBeReported = false;
                                     break;
                                 default:

@@ -5,6 +5,7 @@ using SyvoRix.CodeSMART10.MarkerServer;
 using EnvDTE;
 using EnvDTE80;
 using System.Windows.Forms;
+using Engine = SyvoRix.CodeSMART10.MarkerServer.Engine;
 
 namespace SyvoRix.CodeSMART10.CodeAnalyzer
 {
@@ -46,19 +47,19 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
             m_workspace = oWorkspace;
 
             this.markerServerCodeComplexity = new Engine();
-            this.markerServerCodeComplexity.Init(DteObject, CsMarkerType.CodeComplexityMarker);
+            this.markerServerCodeComplexity.Init(DteObject, CsMarkerType.CsMarkerTypeCA_CodeComplexity);
 
             this.markerServerCodingStandards = new Engine();
-            this.markerServerCodingStandards.Init(DteObject, CsMarkerType.CodingStandardsMarker);
+            this.markerServerCodingStandards.Init(DteObject, CsMarkerType.CsMarkerTypeCA_CodingStandards);
 
             this.markerServerDeadCode = new Engine();
-            this.markerServerDeadCode.Init(DteObject, CsMarkerType.DeadCodeMarker);
+            this.markerServerDeadCode.Init(DteObject, CsMarkerType.CsMarkerTypeCA_DeadCode);
 
             this.markerServerPotentialProblems = new Engine();
-            this.markerServerPotentialProblems.Init(DteObject, CsMarkerType.PotentialProblemsMarker);
+            this.markerServerPotentialProblems.Init(DteObject, CsMarkerType.CsMarkerTypeCA_PotentialProblems);
 
             this.markerServerSpeedOptimization = new Engine();
-            this.markerServerSpeedOptimization.Init(DteObject, CsMarkerType.SpeedOptimizationMarker);
+            this.markerServerSpeedOptimization.Init(DteObject, CsMarkerType.CsMarkerTypeCA_SpeedOptimizations);
         }
 
         /// <summary>
@@ -238,7 +239,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     // created above is kept.
                     try
                     {
-                        m_windowProblems.SetTabPicture(CommandbarGlobals.GetResourceBitmap(EResImage.CodeAnalyzer, Utils.DteMain));
+                        m_windowProblems.SetTabPicture(CommandbarGlobals.GetResourceBitmap(EResImage.eciCodeAnalyzer, Utils.DteMain));
                     }
                     catch (Exception ex)
                     {
@@ -548,6 +549,20 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
         private void m_analyzerCOM_BrowseInCodeAsked(ProjectItem oProjectItem, int iLine, int iCol)
         {
             BrowseInCode(oProjectItem, iLine, iCol);
+        }
+
+        private void ConnectToCOMEvents()
+        {
+            m_analyzerCOM.MenuPopupAsked += m_analyzerCOM_MenuPopupAsked;
+            m_analyzerCOM.OperationAsked += m_analyzerCOM_OperationAsked;
+            m_analyzerCOM.BrowseInCodeAsked += m_analyzerCOM_BrowseInCodeAsked;
+        }
+
+        private void DisconnectFromCOMEvents()
+        {
+            m_analyzerCOM.MenuPopupAsked -= m_analyzerCOM_MenuPopupAsked;
+            m_analyzerCOM.OperationAsked -= m_analyzerCOM_OperationAsked;
+            m_analyzerCOM.BrowseInCodeAsked -= m_analyzerCOM_BrowseInCodeAsked;
         }
 
         /// <summary>

@@ -47,7 +47,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                 {
                     if (iceItem.Name.ToLower().StartsWith(ceX.Name.ToLower()))
                     {
-                        Problem problem = new Problem(new LocalInfo(iceItem), CategoryKind.Standards, ProblemKind.pkEnumItemsPrefixedWithEnumName, iceItem.Name);
+                        Problem problem = new Problem(new LocalInfo(iceItem), CategoryKind.Standards, StandardsKind.EnumItemsPrefix, iceItem.Name);
                         m_problems.Add(problem);
                     }
                 }
@@ -56,7 +56,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 
                     if (iceItem.Name.StartsWith(ceX.Name))
                     {
-                        Problem problem = new Problem(new LocalInfo(iceItem), CategoryKind.Standards, ProblemKind.pkEnumItemsPrefixedWithEnumName, iceItem.Name);
+                        Problem problem = new Problem(new LocalInfo(iceItem), CategoryKind.Standards, StandardsKind.EnumItemsPrefix, iceItem.Name);
                         m_problems.Add(problem);
                     }
                 }

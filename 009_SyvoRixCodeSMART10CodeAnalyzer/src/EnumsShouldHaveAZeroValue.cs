@@ -67,7 +67,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
             // The highlight spans just the enum name on its start line.
             li.EndCol = li.Col + li.Name.Length;
 
-            m_problem = new Problem(li, CategoryKind.Standards, ProblemKind.pkNoEnumZeroValueItem, ceX.Name);
+            m_problem = new Problem(li, CategoryKind.Standards, StandardsKind.EnumsZeroValue, ceX.Name);
         }
 
         public Problem Problem

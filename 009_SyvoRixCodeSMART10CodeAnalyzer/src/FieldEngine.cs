@@ -125,7 +125,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 					codeVar.Type.TypeKind == EnvDTE.vsCMTypeRef.vsCMTypeRefObject)
 				{
 					// a code type, an array or an object
-					Problem prob = new Problem(new MemberInfo(element), CategoryKind.PotentialProblems, (int)PotentialProblem.StaticObjFields);
+					Problem prob = new Problem(new MemberInfo(element), CategoryKind.PotentialProblems, (int)PotentialProblemsKind.StaticObjectFields);
 					m_problems.Add(prob);
 				}
 			}
@@ -338,7 +338,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 				if (!mi.IsConstant)
 				{
 					// if class, report it
-					Problem prob = new Problem(new MemberInfo(mi), CategoryKind.PotentialProblems, (int)PotentialProblem.PublicFields);
+					Problem prob = new Problem(new MemberInfo(mi), CategoryKind.PotentialProblems, (int)PotentialProblemsKind.PublicFields);
 					m_problems.Add(prob);
 				}
 			}

@@ -224,7 +224,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     info.EndCol = info.Col + len;
                 }
 
-                Problem problem = new Problem(info, CategoryKind.Optimization, ProblemKind.pkIndependentTestInLoop, s);
+                Problem problem = new Problem(info, CategoryKind.Optimization, OptimizationKind.IndependentConditionInLoop, s);
                 m_problems.Add(problem);
             }
         }
@@ -360,7 +360,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     info.EndCol = info.Col + len;
                 }
 
-                Problem problem = new Problem(info, CategoryKind.Optimization, ProblemKind.pkIndependentTestInLoop, s);
+                Problem problem = new Problem(info, CategoryKind.Optimization, OptimizationKind.IndependentConditionInLoop, s);
                 m_problems.Add(problem);
             }
         }

@@ -407,7 +407,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     else
                         element.EndCol = element.Col + "system.gc.collect".Length;
 
-                    Problem problem = new Problem(element, CategoryKind.Optimization, OptimizationKind.GCCollectCall);
+                    Problem problem = new Problem(element, CategoryKind.Optimization, OptimizationKind.GCCollectCalls);
                     m_problems.Add(problem);
 
                 }   //if
@@ -499,7 +499,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                 // first matching property is reported, because of the break below.
                 if (component.Kind == vsCMElement.vsCMElementProperty && component.Name.ToLower().Equals(methodNamePlain))
                 {
-                    Problem problem = new Problem(new MemberInfo(typeinfo.CodType as CodeElement, ceX), CategoryKind.PotentialProblems, PotentialProblemKind.MethodPropertyConflict, component.Name);
+                    Problem problem = new Problem(new MemberInfo(typeinfo.CodType as CodeElement, ceX), CategoryKind.PotentialProblems, PotentialProblemsKind.MethodPropertyConflict, component.Name);
                     m_problems.Add(problem);
 
                     break;
@@ -917,7 +917,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 
             if (!hasAnyExprs)
             {
-                Problem problem = new Problem(new MemberInfo(m_memberInfo), CategoryKind.CodeComplexity, CodeComplexityKind.MethodNoFunctionality);
+                Problem problem = new Problem(new MemberInfo(m_memberInfo), CategoryKind.CodeComplexity, CodeComplexityKind.NoFunctionality);
                 m_possibleproblems.Add(problem);
             }
         }
@@ -1192,7 +1192,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 
                     if (iSymid == CSharp_SymbolID.IfStatement || iSymid == CSharp_SymbolID.ElseIfStatement)
                     {
-                        Problem problem = new Problem(new LocalInfo(ceX, iNode, DeadCodeKind.None), CategoryKind.DeadCode, DeadCodeItemType.IfConditionsWithTrueOrFalse, iSymid == CSharp_SymbolID.IfStatement ? "if" : "else if");      //used 'None' as module has no knowledge of the nature of this variable - 'True' or 'False'
+                        Problem problem = new Problem(new LocalInfo(ceX, iNode, DeadCodeKind.None), CategoryKind.DeadCode, DeadCodeKind.TrueFalseConditions, iSymid == CSharp_SymbolID.IfStatement ? "if" : "else if");      //used 'None' as module has no knowledge of the nature of this variable - 'True' or 'False'
                         m_problems.Add(problem);
                     }
                 }
@@ -1242,7 +1242,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     local.EndLine = local.Line;
                     local.EndCol = local.Col + Grammar.GetValue(local.NodeIndex).Length;
 
-                    Problem problem = new Problem(local, CategoryKind.PotentialProblems, PotentialProblemKind.IfConditionAssignment);
+                    Problem problem = new Problem(local, CategoryKind.PotentialProblems, PotentialProblemsKind.IfConditionAssignment);
 
                     m_problems.Add(problem);
                 }
@@ -1262,7 +1262,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 
             if (weight > Options.CodeComplexity.CyclomaticComplexityValue)
             {
-                Problem problem = new Problem(new MemberInfo(typeinfo.CodType as CodeElement, ceX), CategoryKind.CodeComplexity, CodeComplexityKind.MethodComplexity, weight.ToString());
+                Problem problem = new Problem(new MemberInfo(typeinfo.CodType as CodeElement, ceX), CategoryKind.CodeComplexity, CodeComplexityKind.CyclomaticComplexity, weight.ToString());
                 m_problems.Add(problem);
             }
         }
@@ -1299,7 +1299,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     iLV = local.NodeIndex;
 
                 string wholeSeq = Grammar.GetValue(iLV);
-                Problem problem = new Problem(local, CategoryKind.PotentialProblems, PotentialProblemKind.StringInitialization, wholeSeq);
+                Problem problem = new Problem(local, CategoryKind.PotentialProblems, PotentialProblemsKind.StringInitialization, wholeSeq);
                 m_problems.Add(problem);
             }
         }
@@ -1576,7 +1576,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 
             foreach (ParamInfo optional in parameters.FindAll(OptionalParamsPredicate))
             {
-                Problem problem = new Problem(optional, CategoryKind.PotentialProblems, PotentialProblemKind.OptionalParametersInPublics);
+                Problem problem = new Problem(optional, CategoryKind.PotentialProblems, PotentialProblemsKind.OptionalParametersInPublics);
                 m_possibleproblems.Add(problem);
             }
         }
@@ -1633,7 +1633,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 
             if (weight > Options.CodeComplexity.CyclomaticComplexityValue)
             {
-                Problem problem = new Problem(new MemberInfo(typeinfo.CodType as CodeElement, ceX), CategoryKind.CodeComplexity, CodeComplexityKind.MethodComplexity, weight.ToString());
+                Problem problem = new Problem(new MemberInfo(typeinfo.CodType as CodeElement, ceX), CategoryKind.CodeComplexity, CodeComplexityKind.CyclomaticComplexity, weight.ToString());
                 m_problems.Add(problem);
             }
         }
@@ -1658,7 +1658,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     iLD = local.NodeIndex;
 
                 string wholeSeq = Grammar.GetValue(iLD);
-                Problem problem = new Problem(local, CategoryKind.PotentialProblems, PotentialProblemKind.StringInitialization, wholeSeq);
+                Problem problem = new Problem(local, CategoryKind.PotentialProblems, PotentialProblemsKind.StringInitialization, wholeSeq);
                 m_problems.Add(problem);
             }
         }
@@ -1712,7 +1712,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     int iSymid = Grammar.GetNodeSymbolID(Grammar.GetParent(iNode));
                     if (iSymid == VB_SymbolID.IfThenStatement || iSymid == VB_SymbolID.ElseIfStatement)
                     {
-                        Problem problem = new Problem(new LocalInfo(ceX, iNode, DeadCodeKind.None), CategoryKind.DeadCode, DeadCodeItemType.IfConditionsWithTrueOrFalse, iSymid == VB_SymbolID.IfThenStatement ? "if" : "elseif");      //used 'None' as module has no knowledge of the nature of this variable - 'True' or 'False'
+                        Problem problem = new Problem(new LocalInfo(ceX, iNode, DeadCodeKind.None), CategoryKind.DeadCode, DeadCodeKind.TrueFalseConditions, iSymid == VB_SymbolID.IfThenStatement ? "if" : "elseif");      //used 'None' as module has no knowledge of the nature of this variable - 'True' or 'False'
                         m_problems.Add(problem);
                     }
                 }
@@ -1744,7 +1744,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     li.EndLine = li.Line;
                     li.EndCol = li.Col + "exit function".Length;
 
-                    Problem problem = new Problem(li, CategoryKind.PotentialProblems, PotentialProblemKind.ReturnInsteadExitFunction, statement);
+                    Problem problem = new Problem(li, CategoryKind.PotentialProblems, PotentialProblemsKind.ReturnInsteadExitFunction, statement);
                     m_problems.Add(problem);
                 }
             }
@@ -1934,7 +1934,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     // member.
                     if (local.Name.Equals(typeinfoMember.Name))
                     {
-                        Problem problem = new Problem(local, CategoryKind.PotentialProblems, PotentialProblemKind.LocalsHideTypeMembers, typeinfoMember.Name);
+                        Problem problem = new Problem(local, CategoryKind.PotentialProblems, PotentialProblemsKind.LocalsHideTypeMembers, typeinfoMember.Name);
                         m_problems.Add(problem);
 
                         foundInLocals = true;
@@ -1948,7 +1948,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     {
                         if (param.Name.Equals(typeinfoMember.Name))
                         {
-                            Problem problem = new Problem(param, CategoryKind.PotentialProblems, PotentialProblemKind.LocalsHideTypeMembers, typeinfoMember.Name);
+                            Problem problem = new Problem(param, CategoryKind.PotentialProblems, PotentialProblemsKind.LocalsHideTypeMembers, typeinfoMember.Name);
                             m_problems.Add(problem);
                             break;
                         }

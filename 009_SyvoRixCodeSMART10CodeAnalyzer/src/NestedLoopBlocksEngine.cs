@@ -62,7 +62,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 		{
 			List<BlockData> blocks = new List<BlockData>();
 			//collect all blocks in array
-			int[] blk_items;
+			List<int> blk_items;
 			// All matches are pooled into one list regardless of kind, so a For inside an If nests
 			// under the If.
 			blk_items = Grammar.FindAll("ForStatement");
@@ -163,7 +163,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 		{
 			List<BlockData> blocks = new List<BlockData>();
 			//collect all blocks in array
-			int[] blk_items;
+			List<int> blk_items;
 			blk_items = Grammar.FindAll("for_statement");
 			foreach(int i in blk_items)
 				blocks.Add(new BlockData(i, "for"));

@@ -49,7 +49,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     // Nested loops each report a construction that lies inside them, so one
                     // declaration can give several problems.
                     Problem problem = new Problem(new LocalInfo(ceX, foundnode, DeadCodeKind.None), CategoryKind.Optimization,
-                        CodeProblemID.ObjectConstructionInLoop);
+                        OptimizationKind.ObjectConstructionInLoop);
                     m_problems.Add(problem);
                 }
             }
@@ -93,7 +93,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                 foreach (int foundnode in foundNodes)
                 {
                     Problem problem = new Problem(new LocalInfo(ceX, foundnode, DeadCodeKind.None), CategoryKind.Optimization,
-                        CodeProblemID.ObjectConstructionInLoop);
+                        OptimizationKind.ObjectConstructionInLoop);
                     m_problems.Add(problem);
                 }
             }

@@ -26,7 +26,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 
 		public void Process(TypeInfo typeinfo, CodeElement ceX, List<UsageInfo> usages)
 		{
-			int[] items = Grammar.FindAll("RedimStatement");
+			List<int> items = Grammar.FindAll("RedimStatement");
 			foreach(int i in items)
 			{
 				bool isUsedInLoop = false;

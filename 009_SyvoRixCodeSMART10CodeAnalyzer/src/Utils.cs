@@ -483,6 +483,12 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 			m_canReport = category == CategoryKind.DeadCode ? !element.IsUsed : true;
 			m_additionalInfo = string.Empty;
 		}
+		public Problem(IElement element, CategoryKind category, Enum kind) : this(element, category, Convert.ToInt32(kind))
+		{
+		}
+		public Problem(IElement element, CategoryKind category, Enum kind, string info) : this(element, category, Convert.ToInt32(kind), info)
+		{
+		}
 		public Problem(IElement element, CategoryKind category, int kind, string info)
 		{
 			m_category = category;

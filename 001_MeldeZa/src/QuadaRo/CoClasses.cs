@@ -34,13 +34,18 @@ namespace QuadaRo
     }
 
     /// <summary>
-    /// The event interfaces that the coclass interfaces and the event providers name. No caller
-    /// subscribes, so they declare no events.
+    /// The event interfaces that the coclass interfaces and the event providers name. CodeAnalyzer
+    /// subscribes to the analyzer's events; Mono has no event providers, it calls the component's
+    /// own implementation of this interface, found by the Guid. No caller subscribes to the
+    /// document analyzer's events, so it declares none.
     /// </summary>
     [ComEventInterface(typeof(__CCodeAnalyzer), typeof(__CCodeAnalyzer_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("C77BEE5E-7C19-4B84-8880-C34D8731C5D4")]
     public interface __CCodeAnalyzer_Event
     {
+        event __CCodeAnalyzer_MenuPopupAskedEventHandler MenuPopupAsked;
+        event __CCodeAnalyzer_OperationAskedEventHandler OperationAsked;
+        event __CCodeAnalyzer_BrowseInCodeAskedEventHandler BrowseInCodeAsked;
     }
 
     [ComEventInterface(typeof(__DocCodeAnalyzer), typeof(__DocCodeAnalyzer_EventProvider))]
