@@ -2,10 +2,24 @@
 // ComStandIns (stubs/ole32) creates it for `new CEnvStatusBar()`. It shows its label and its progress (steps
 // done of the maximum) on the IDE's status bar.
 using System.Runtime.InteropServices;
-using DraraRen;
 
 namespace DraraRenStandIn
 {
+    /// <summary>
+    /// DraraRen._CEnvStatusBar as the component sees it. Mono hands a component null for a ref interface argument
+    /// declared [In, Out], as DraraRen's declaration has it; this one leaves the direction to the ref.
+    /// </summary>
+    [Guid("8FDBE0ED-C2A1-4ED8-BA58-A58699ECA225"), InterfaceType(ComInterfaceType.InterfaceIsDual)]
+    public interface _CEnvStatusBar
+    {
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, ref int Max, [MarshalAs(UnmanagedType.BStr)] ref string Label);
+        void InitSimple([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject);
+        void Increment(ref int Step, [MarshalAs(UnmanagedType.BStr)] ref string Label);
+        void IncrementOnly(ref int Step);
+        void SetText([MarshalAs(UnmanagedType.BStr)] ref string Text);
+        void Clear();
+    }
+
     [Guid("130CC02D-2297-49F6-8C0D-CC2C714CC74B"), ClassInterface(ClassInterfaceType.None)]
     public sealed class EnvStatusBar : _CEnvStatusBar
     {

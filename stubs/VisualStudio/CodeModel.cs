@@ -419,6 +419,27 @@ namespace VisualStudioStandIn
             get { return Has("abstract") || Has("MustInherit") || Has("MustOverride"); }
         }
 
+        public EnvDTE80.vsCMInheritanceKind InheritanceKind
+        {
+            get
+            {
+                if (Has("sealed") || Has("NotInheritable")) return EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindSealed;
+                if (Has("abstract") || Has("MustInherit")) return EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindAbstract;
+                return Has("new") || Has("Shadows") ? EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindNew : EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindNone;
+            }
+        }
+
+        public EnvDTE80.vsCMDataTypeKind DataTypeKind
+        {
+            get { return Has("partial") ? EnvDTE80.vsCMDataTypeKind.vsCMDataTypeKindPartial : EnvDTE80.vsCMDataTypeKind.vsCMDataTypeKindMain; }
+        }
+
+        /// <summary>A type's declarations: the stand-in knows the one in this file.</summary>
+        public CodeElements Parts
+        {
+            get { return new CodeElements(model, this, new List<CodeElement> { this }); }
+        }
+
         public bool MustImplement
         {
             get { return Has("abstract") || Has("MustOverride") || (Parent as CodeElement)?.Kind == vsCMElement.vsCMElementInterface; }
@@ -600,6 +621,23 @@ namespace VisualStudioStandIn
 
         // A base type named in a declaration: an element that answers its name only.
         private string BaseName;
+
+        // A type that a type reference names, as such an element (of a class declared nowhere).
+        internal CodeElement Named(string name)
+        {
+            return new CodeElement(model, Microsoft.CodeAnalysis.CSharp.SyntaxFactory.ClassDeclaration(name)) { BaseName = name };
+        }
+
+        public bool IsGeneric
+        {
+            get { return node.ChildNodes().Any(n => n is Cs.TypeParameterListSyntax) || Declaration.ChildNodes().Any(n => n is Vb.TypeParameterListSyntax); }
+        }
+
+        /// <summary>Whether the type that holds it has other members of its name.</summary>
+        public bool IsOverloaded
+        {
+            get { return Parent is CodeElement holder && holder.Members.List.Count(m => m.Name == Name) > 1; }
+        }
 
         public CodeElement Getter
         {
@@ -783,6 +821,12 @@ namespace VisualStudioStandIn
         }
 
         public string AsString { get; }
+
+        /// <summary>The type named: an element that answers its name only.</summary>
+        public CodeElement CodeType
+        {
+            get { return parent.Named(AsFullName); }
+        }
 
         public string AsFullName
         {

@@ -191,6 +191,12 @@ namespace VisualStudioStandIn
         {
             get { return null; }
         }
+
+        /// <summary>The language's own project model (VSLangProj's VSProject), which the stand-in has none of.</summary>
+        public object Object
+        {
+            get { return null; }
+        }
     }
 
     public sealed class ProjectItems : ComObject

@@ -43,7 +43,7 @@ namespace ComStandIns
         {
             return assemblies
                 .SelectMany(a => { try { return a.GetTypes(); } catch (ReflectionTypeLoadException e) { return e.Types.Where(t => t != null).ToArray(); } })
-                .FirstOrDefault(t => t.IsClass && !t.IsImport && !t.IsAbstract && t.IsDefined(typeof(GuidAttribute), false) && t.GUID == clsid);
+                .FirstOrDefault(t => { try { return t.IsClass && !t.IsImport && !t.IsAbstract && t.IsDefined(typeof(GuidAttribute), false) && t.GUID == clsid; } catch (FileNotFoundException) { return false; } });
         }
 
         private static Assembly Load(string file)

@@ -1,5 +1,6 @@
 namespace QuadaRo
 {
+    using System.Runtime.CompilerServices;
     using System.Runtime.InteropServices;
 
     /// <summary>
@@ -14,8 +15,14 @@ namespace QuadaRo
     }
 
     [ComImport, Guid("850C00CC-6797-45CD-B694-61842C7E18B8"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate)]
-    public class CCodeAnalyzerClass
+    public class CCodeAnalyzerClass : __CCodeAnalyzer_Event
     {
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CCodeAnalyzer_MenuPopupAskedEventHandler MenuPopupAsked;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CCodeAnalyzer_OperationAskedEventHandler OperationAsked;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CCodeAnalyzer_BrowseInCodeAskedEventHandler BrowseInCodeAsked;
     }
 
     [ComImport, Guid("5E48916E-7BF8-4B9F-93FE-B060097F6A1F"), CoClass(typeof(CGrammarClass))]
