@@ -28,8 +28,9 @@ namespace QuadaRoStandIn
             public readonly List<int> Children = new List<int>();
         }
 
-        private readonly Dictionary<string, int> symbols = new Dictionary<string, int>();
-        private readonly List<string> symbolNames = new List<string> { "" };
+        // A grammar's symbols keep their numbers: the analyzer reads them once a process.
+        private static readonly Dictionary<string, int> symbols = new Dictionary<string, int>();
+        private static readonly List<string> symbolNames = new List<string> { "" };
         private readonly List<Node> nodes = new List<Node> { null };
         private readonly Dictionary<int, Queue<int>> searches = new Dictionary<int, Queue<int>>();
         private int lastSearch;

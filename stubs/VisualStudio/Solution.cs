@@ -197,6 +197,27 @@ namespace VisualStudioStandIn
         {
             get { return null; }
         }
+
+        public ProjectCodeModel CodeModel
+        {
+            get { return new ProjectCodeModel(this); }
+        }
+    }
+
+    /// <summary>Stand-in for EnvDTE.CodeModel, a project's: its language.</summary>
+    public sealed class ProjectCodeModel : ComObject
+    {
+        private readonly Project project;
+
+        internal ProjectCodeModel(Project project) : base(typeof(EnvDTE.CodeModel), typeof(EnvDTE.CodeModel))
+        {
+            this.project = project;
+        }
+
+        public string Language
+        {
+            get { return project.Kind == "{F184B08F-C81C-45F6-A57F-5ABD9991F28F}" ? CodeModelLanguageConstants.vsCMLanguageVB : CodeModelLanguageConstants.vsCMLanguageCSharp; }
+        }
     }
 
     public sealed class ProjectItems : ComObject
@@ -297,6 +318,12 @@ namespace VisualStudioStandIn
         public Project ContainingProject
         {
             get { return Collection.ContainingProject; }
+        }
+
+        /// <summary>The project an item stands for (in a solution folder); the stand-in's items are files and folders.</summary>
+        public Project SubProject
+        {
+            get { return null; }
         }
 
         public Properties Properties { get; }

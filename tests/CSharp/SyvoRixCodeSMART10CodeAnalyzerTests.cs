@@ -41,13 +41,18 @@ namespace SyvoRix.Tests
         /// </summary>
         private static List<string> Analyze(string source, Settings settings = null)
         {
+            return Analyze(settings, ("Code.cs", source));
+        }
+
+        private static List<string> Analyze(Settings settings, params (string Name, string Text)[] files)
+        {
             ComStandIns.ComStandIns.Register();
-            string folder = IdeFiles.Folder(("Code.cs", source));
+            string folder = IdeFiles.Folder(files);
             string templates = Path.GetDirectoryName(typeof(SyvoRix.CodeSMART10.Globals.Utils).Assembly.Location);
             Assert.True(SyvoRix.CodeSMART10.Globals.Utils.CreateDatabaseFromDtd(true, templates, folder));
             DAO.Workspace workspace = new DAO.DBEngine().CreateWorkspace("CodeSMART", "admin", "");
             DAO.Database team = workspace.OpenDatabase(Path.Combine(folder, "Team.mdb"));
-            StandInIde ide = StandInIde.Open(Path.Combine(folder, "Code.cs"));
+            StandInIde ide = StandInIde.Open(files.Length == 1 ? Path.Combine(folder, files[0].Name) : folder);
             var analyzer = new CodeAnalyzer(ide.Dte, ide.AddAddIn("AxtCS10.Connect", null), settings ?? new Settings(), new Settings(), team, workspace);
             Assert.True(analyzer.HandleCommand("CodeAnalyzer"));
             var grid = (ListView)((Control)ide.ToolWindowsMade.Single(w => w.Caption == "Code Analyzer Problems").Object).Controls[0];
@@ -90,6 +95,53 @@ namespace SyvoRix.Tests
             Assert.Contains("Dead Code|7|20||Unused", rows);
             Assert.Contains(rows, r => r.StartsWith("Code Complexity|1|14|if|"));
             Assert.DoesNotContain(rows, r => r.StartsWith("Dead Code|") && r.EndsWith("|radius"));
+        }
+
+        [Fact]
+        public void SolutionAnalysisFindsAMistakeOfEachCategory()
+        {
+            string shapes = string.Join("\r\n",
+                "namespace Shapes",
+                "{",
+                "    public interface Shape",
+                "    {",
+                "        string Describe(int times);",
+                "    }",
+                "}");
+            string square = string.Join("\r\n",
+                "namespace Shapes",
+                "{",
+                "    public class Square : Shape",
+                "    {",
+                "        private int count;",
+                "        public string Describe(int times)",
+                "        {",
+                "            string text = \"\";",
+                "            for (int i = 0; i < times; i++)",
+                "            {",
+                "                text = text + \"square \";",
+                "            }",
+                "            foreach (char c in text)",
+                "            {",
+                "            }",
+                "            switch (times)",
+                "            {",
+                "                case 1:",
+                "                    text = \"one\";",
+                "                    break;",
+                "            }",
+                "            return text;",
+                "        }",
+                "    }",
+                "}");
+            var settings = new Settings();
+            settings.Values["CodeAnalyzer\\Scope"] = 4;
+            List<string> rows = Analyze(settings, ("Shapes.cs", shapes), ("Square.cs", square));
+            Assert.Contains(rows, r => r.StartsWith("Coding Standards|1|") && r.EndsWith("|Shape"));
+            Assert.Contains("Dead Code|4|5||count", rows);
+            Assert.Contains(rows, r => r.StartsWith("Code Complexity|1|13|foreach|"));
+            Assert.Contains(rows, r => r.StartsWith("Speed Optimization|0|11|"));
+            Assert.Contains(rows, r => r.StartsWith("Potential Problems|5|16|"));
         }
     }
 }
