@@ -36,9 +36,34 @@ namespace SyvoRix.Tests
         }
 
         /// <summary>
-        /// Opens the IDE over the one C# file, runs the analysis of the active document with the settings, and
-        /// answers the rows of the results window as "category|kind|line|information|name".
+        /// The IDE opened over the files (one file is the active document, more are a solution) and the analyzer
+        /// that the add-in makes, with the settings it hands in.
         /// </summary>
+        private sealed class Session
+        {
+            public readonly StandInIde Ide;
+            public readonly CodeAnalyzer Analyzer;
+
+            public Session(Settings settings, params (string Name, string Text)[] files)
+            {
+                ComStandIns.ComStandIns.Register();
+                string folder = IdeFiles.Folder(files);
+                string templates = Path.GetDirectoryName(typeof(SyvoRix.CodeSMART10.Globals.Utils).Assembly.Location);
+                Assert.True(SyvoRix.CodeSMART10.Globals.Utils.CreateDatabaseFromDtd(true, templates, folder));
+                DAO.Workspace workspace = new DAO.DBEngine().CreateWorkspace("CodeSMART", "admin", "");
+                DAO.Database team = workspace.OpenDatabase(Path.Combine(folder, "Team.mdb"));
+                Ide = StandInIde.Open(files.Length == 1 ? Path.Combine(folder, files[0].Name) : folder);
+                Analyzer = new CodeAnalyzer(Ide.Dte, Ide.AddAddIn("AxtCS10.Connect", null), settings ?? new Settings(), new Settings(), team, workspace);
+            }
+
+            /// <summary>The rows of the results window as "category|kind|line|information|name".</summary>
+            public List<string> Rows()
+            {
+                var grid = (ListView)((Control)Ide.ToolWindowsMade.Single(w => w.Caption == "Code Analyzer Problems").Object).Controls[0];
+                return grid.Items.Cast<ListViewItem>().Select(i => string.Join("|", i.SubItems[0].Text, i.SubItems[1].Text, i.SubItems[4].Text, i.SubItems[5].Text, i.SubItems[2].Text)).ToList();
+            }
+        }
+
         private static List<string> Analyze(string source, Settings settings = null)
         {
             return Analyze(settings, ("Code.cs", source));
@@ -46,19 +71,10 @@ namespace SyvoRix.Tests
 
         private static List<string> Analyze(Settings settings, params (string Name, string Text)[] files)
         {
-            ComStandIns.ComStandIns.Register();
-            string folder = IdeFiles.Folder(files);
-            string templates = Path.GetDirectoryName(typeof(SyvoRix.CodeSMART10.Globals.Utils).Assembly.Location);
-            Assert.True(SyvoRix.CodeSMART10.Globals.Utils.CreateDatabaseFromDtd(true, templates, folder));
-            DAO.Workspace workspace = new DAO.DBEngine().CreateWorkspace("CodeSMART", "admin", "");
-            DAO.Database team = workspace.OpenDatabase(Path.Combine(folder, "Team.mdb"));
-            StandInIde ide = StandInIde.Open(files.Length == 1 ? Path.Combine(folder, files[0].Name) : folder);
-            var analyzer = new CodeAnalyzer(ide.Dte, ide.AddAddIn("AxtCS10.Connect", null), settings ?? new Settings(), new Settings(), team, workspace);
-            Assert.True(analyzer.HandleCommand("CodeAnalyzer"));
-            var grid = (ListView)((Control)ide.ToolWindowsMade.Single(w => w.Caption == "Code Analyzer Problems").Object).Controls[0];
-            List<string> rows = grid.Items.Cast<ListViewItem>().Select(i => string.Join("|", i.SubItems[0].Text, i.SubItems[1].Text, i.SubItems[4].Text, i.SubItems[5].Text, i.SubItems[2].Text)).ToList();
-            analyzer.Shutdown();
-            team.Close();
+            var session = new Session(settings, files);
+            Assert.True(session.Analyzer.HandleCommand("CodeAnalyzer"));
+            List<string> rows = session.Rows();
+            session.Analyzer.Shutdown();
             return rows;
         }
 
@@ -142,6 +158,45 @@ namespace SyvoRix.Tests
             Assert.Contains(rows, r => r.StartsWith("Code Complexity|1|13|foreach|"));
             Assert.Contains(rows, r => r.StartsWith("Speed Optimization|0|11|"));
             Assert.Contains(rows, r => r.StartsWith("Potential Problems|5|16|"));
+        }
+
+        [Fact]
+        public void ResultsPaneBrowsesToAFindingRefreshesAndClears()
+        {
+            string source = string.Join("\r\n",
+                "class Counter",
+                "{",
+                "    private int total;",
+                "    public int Add(int value)",
+                "    {",
+                "        total += value;",
+                "        return total;",
+                "    }",
+                "    private int Twice()",
+                "    {",
+                "        return total * 2;",
+                "    }",
+                "}");
+            var session = new Session(null, ("Counter.cs", source));
+            int browsed = 0;
+            session.Analyzer.SelectInCode += (sender, e) => browsed = e.line;
+            Assert.True(session.Analyzer.HandleCommand("CodeAnalyzer"));
+            Assert.Equal(new[] { "Dead Code|7|9||Twice" }, session.Rows());
+
+            Assert.True(session.Analyzer.HandleCommand("ResultPane_BrowseInCode"));
+            Assert.Equal(9, browsed);
+
+            // Twice put to use, a refresh of the same document finds nothing; Clear empties the list.
+            session.Ide.MoveTo(7, 9);
+            session.Ide.Type("Twice();\r\n        ");
+            Assert.True(session.Analyzer.HandleCommand("ResultPane_Refresh"));
+            Assert.Empty(session.Rows());
+            session.Ide.MoveTo(1, 1);
+            session.Ide.Type("// Counts\r\n");
+            Assert.True(session.Analyzer.HandleCommand("CodeAnalyzer"));
+            Assert.True(session.Analyzer.HandleCommand("ResultPane_Clear"));
+            Assert.Empty(session.Rows());
+            session.Analyzer.Shutdown();
         }
     }
 }
