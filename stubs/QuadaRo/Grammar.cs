@@ -418,40 +418,56 @@ namespace QuadaRoStandIn
         }
 
         /// <summary>
-        /// A chain of names, member accesses, calls and indexers: QualRefExpression holds the QualRefFirstTerm, a
-        /// QualRefTerm for each member, and after a called or indexed term the part holding its argument_list.
+        /// A chain of names, member accesses, calls and indexers: QualRefExpression holds the QualRefFirstTerm and a
+        /// QualRefTerm for each member; a term holds its name and, when it is called or indexed, the part that holds
+        /// the argument_list.
         /// </summary>
         private void QualifiedReference(ExpressionSyntax expression, int parent)
         {
             Chain(expression, Add("QualRefExpression", expression.Span, parent));
         }
 
-        private void Chain(ExpressionSyntax expression, int reference)
+        private int Chain(ExpressionSyntax expression, int reference)
         {
             if (expression is MemberAccessExpressionSyntax)
             {
                 var access = (MemberAccessExpressionSyntax)expression;
                 Chain(access.Expression, reference);
-                Name(access.Name.Identifier, Add("QualRefTerm", access.Name.Span, reference));
+                int term = Add("QualRefTerm", access.Name.Span, reference);
+                Name(access.Name.Identifier, term);
+                return term;
             }
-            else if (expression is InvocationExpressionSyntax)
+            if (expression is InvocationExpressionSyntax || expression is ElementAccessExpressionSyntax)
             {
-                var invocation = (InvocationExpressionSyntax)expression;
-                Chain(invocation.Expression, reference);
-                Arguments(invocation.ArgumentList.Arguments, invocation.ArgumentList.Span, Add("invocation_part", invocation.ArgumentList.Span, reference));
+                var invocation = expression as InvocationExpressionSyntax;
+                var access = expression as ElementAccessExpressionSyntax;
+                int term = Chain(invocation != null ? invocation.Expression : access.Expression, reference);
+                BaseArgumentListSyntax arguments = invocation != null ? (BaseArgumentListSyntax)invocation.ArgumentList : access.ArgumentList;
+                Extend(term, arguments.Span.End);
+                Arguments(arguments.Arguments, arguments.Span, Add(invocation != null ? "invocation_part" : "element_access_part", arguments.Span, term));
+                return term;
             }
-            else if (expression is ElementAccessExpressionSyntax)
+            if (expression is SimpleNameSyntax)
             {
-                var access = (ElementAccessExpressionSyntax)expression;
-                Chain(access.Expression, reference);
-                Arguments(access.ArgumentList.Arguments, access.ArgumentList.Span, Add("element_access_part", access.ArgumentList.Span, reference));
+                int term = Add("QualRefFirstTerm", expression.Span, reference);
+                Name(((SimpleNameSyntax)expression).Identifier, term);
+                return term;
             }
-            else if (expression is SimpleNameSyntax)
-                Name(((SimpleNameSyntax)expression).Identifier, Add("QualRefFirstTerm", expression.Span, reference));
-            else if (expression is ThisExpressionSyntax || expression is BaseExpressionSyntax || expression is PredefinedTypeSyntax)
-                Add("QualRefFirstTerm", expression.Span, reference);
-            else
-                Expression(expression, Add("QualRefFirstTerm", expression.Span, reference));
+            if (expression is ThisExpressionSyntax || expression is BaseExpressionSyntax || expression is PredefinedTypeSyntax)
+                return Add("QualRefFirstTerm", expression.Span, reference);
+            int first = Add("QualRefFirstTerm", expression.Span, reference);
+            Expression(expression, first);
+            return first;
+        }
+
+        // Stretches a node to the given end.
+        private void Extend(int node, int end)
+        {
+            LinePositionSpan lines = text.Lines.GetLinePositionSpan(TextSpan.FromBounds(end, end));
+            TextSpan span = TextSpan.FromBounds(text.Lines[nodes[node].Line + firstLine - 2].Start + nodes[node].Col - 1, end);
+            nodes[node].Value = text.ToString(span);
+            nodes[node].EndLine = lines.End.Line + 2 - firstLine;
+            nodes[node].EndCol = lines.End.Character + 1;
         }
 
         private void Arguments(SeparatedSyntaxList<ArgumentSyntax> arguments, TextSpan span, int parent)

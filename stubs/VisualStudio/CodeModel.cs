@@ -611,12 +611,12 @@ namespace VisualStudioStandIn
 
         public CodeElements Bases
         {
-            get { return new CodeElements(model, this, BaseNames(true).Select(n => new CodeElement(model, node) { BaseName = n }).ToList()); }
+            get { return new CodeElements(model, this, BaseNames(true).Select(TypeNamed).ToList()); }
         }
 
         public CodeElements ImplementedInterfaces
         {
-            get { return new CodeElements(model, this, BaseNames(false).Select(n => new CodeElement(model, node) { BaseName = n }).ToList()); }
+            get { return new CodeElements(model, this, BaseNames(false).Select(TypeNamed).ToList()); }
         }
 
         // A base type named in a declaration: an element that answers its name only.
@@ -626,6 +626,14 @@ namespace VisualStudioStandIn
         internal CodeElement Named(string name)
         {
             return new CodeElement(model, Microsoft.CodeAnalysis.CSharp.SyntaxFactory.ClassDeclaration(name)) { BaseName = name };
+        }
+
+        // A base type: the type of that name declared in this file, else such an element.
+        private CodeElement TypeNamed(string name)
+        {
+            SyntaxNode declared = node.SyntaxTree.GetRoot().DescendantNodes()
+                .FirstOrDefault(n => (n is Cs.BaseTypeDeclarationSyntax || n is Vb.TypeBlockSyntax) && model.Element(n).Name == name.Split('.').Last());
+            return declared != null ? model.Element(declared) : Named(name);
         }
 
         public bool IsGeneric

@@ -198,5 +198,45 @@ namespace SyvoRix.Tests
             Assert.Empty(session.Rows());
             session.Analyzer.Shutdown();
         }
+
+        [Fact]
+        public void DeadCodeIsWhatNothingUsesSaveAnInterfacesParameters()
+        {
+            string source = string.Join("\r\n",
+                "namespace Shop",
+                "{",
+                "    public interface IPriced",
+                "    {",
+                "        decimal Price(int quantity);",
+                "    }",
+                "    public class Item : IPriced",
+                "    {",
+                "        private decimal unit;",
+                "        private decimal discount;",
+                "        public decimal Price(int quantity)",
+                "        {",
+                "            return this.unit;",
+                "        }",
+                "        private decimal Tax(decimal rate, int days)",
+                "        {",
+                "            return unit * rate;",
+                "        }",
+                "        private void Log()",
+                "        {",
+                "        }",
+                "        public decimal Total()",
+                "        {",
+                "            return Tax(2m, 0) + unit;",
+                "        }",
+                "    }",
+                "}");
+            List<string> dead = Analyze(source).Where(r => r.StartsWith("Dead Code|")).ToList();
+            Assert.Equal(new[] { "Dead Code|3|15||days", "Dead Code|4|10||discount", "Dead Code|7|19||Log" }, dead.OrderBy(r => r).ToArray());
+
+            // Turned off in the options, unused methods are not listed.
+            var settings = new Settings();
+            settings.Values["CodeAnalyzer\\DeadCode\\Method"] = 0;
+            Assert.DoesNotContain("Dead Code|7|19||Log", Analyze(source, settings));
+        }
     }
 }
