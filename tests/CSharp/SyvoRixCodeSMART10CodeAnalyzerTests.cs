@@ -238,5 +238,50 @@ namespace SyvoRix.Tests
             settings.Values["CodeAnalyzer\\DeadCode\\Method"] = 0;
             Assert.DoesNotContain("Dead Code|7|19||Log", Analyze(source, settings));
         }
+
+        [Fact]
+        public void ComplexityCountsEmptyBlocksConditionsAndNesting()
+        {
+            string source = string.Join("\r\n",
+                "class Meter",
+                "{",
+                "    private int level;",
+                "    public void Read(int a, int b)",
+                "    {",
+                "        if (a > 0)",
+                "        {",
+                "            level = a;",
+                "        }",
+                "        else",
+                "        {",
+                "        }",
+                "        while (level > b)",
+                "        {",
+                "        }",
+                "        try",
+                "        {",
+                "            level = b;",
+                "        }",
+                "        catch (System.Exception)",
+                "        {",
+                "        }",
+                "        finally",
+                "        {",
+                "        }",
+                "        if (a > 1 && a > 2 && a > 3 && b > 1 && b > 2 || b > 3)",
+                "            level = 0;",
+                "        if (a > 1 && a > 2 && a > 3 && b > 1 && b > 2)",
+                "            level = 1;",
+                "        for (int i = 0; i < a; i++)",
+                "            if (i > b)",
+                "                while (level < i)",
+                "                    if (level > 0)",
+                "                        if (level > 1)",
+                "                            level--;",
+                "    }",
+                "}");
+            List<string> rows = Analyze(source).Where(r => r.StartsWith("Code Complexity|")).Select(r => string.Join("|", r.Split('|').Take(4))).ToList();
+            Assert.Equal(new[] { "Code Complexity|1|10|else", "Code Complexity|1|13|while", "Code Complexity|1|23|finally", "Code Complexity|8|26|6:if", "Code Complexity|9|34|if:5" }, rows.OrderBy(r => r, StringComparer.Ordinal).ToArray());
+        }
     }
 }
