@@ -283,5 +283,49 @@ namespace SyvoRix.Tests
             List<string> rows = Analyze(source).Where(r => r.StartsWith("Code Complexity|")).Select(r => string.Join("|", r.Split('|').Take(4))).ToList();
             Assert.Equal(new[] { "Code Complexity|1|10|else", "Code Complexity|1|13|while", "Code Complexity|1|23|finally", "Code Complexity|8|26|6:if", "Code Complexity|9|34|if:5" }, rows.OrderBy(r => r, StringComparer.Ordinal).ToArray());
         }
+
+        [Fact]
+        public void StandardsCheckEnumsConstructorsAndShortNames()
+        {
+            string source = string.Join("\r\n",
+                "namespace Zoo",
+                "{",
+                "    public enum Animal",
+                "    {",
+                "        AnimalCat = 1,",
+                "        Dog",
+                "    }",
+                "    public enum Size",
+                "    {",
+                "        Large = -1,",
+                "        Small",
+                "    }",
+                "    public abstract class Keeper",
+                "    {",
+                "        public Keeper()",
+                "        {",
+                "        }",
+                "        public int Feed(int kg)",
+                "        {",
+                "            int n = kg * 2;",
+                "            for (int i = 0; i < n; i++)",
+                "            {",
+                "                kg++;",
+                "            }",
+                "            return n + kg;",
+                "        }",
+                "    }",
+                "}");
+            List<string> rows = Analyze(source).Where(r => r.StartsWith("Coding Standards|")).ToList();
+            // Animal has no zero value and an item named after it; Size reaches zero after -1.
+            Assert.Contains(rows, r => r.StartsWith("Coding Standards|12|") && r.EndsWith("|Animal"));
+            Assert.Contains("Coding Standards|4|5|AnimalCat|AnimalCat", rows);
+            Assert.DoesNotContain(rows, r => r.EndsWith("|Size") || r.EndsWith("|Large") || r.EndsWith("|Small"));
+            Assert.Contains("Coding Standards|9|15|Keeper|Keeper", rows);
+            // Short names of a parameter and a local; the typed for variable is let be.
+            Assert.Contains("Coding Standards|3|18||kg", rows);
+            Assert.Contains("Coding Standards|3|20||n", rows);
+            Assert.Equal(5, rows.Count);
+        }
     }
 }
