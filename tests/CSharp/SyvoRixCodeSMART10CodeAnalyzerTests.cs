@@ -327,5 +327,35 @@ namespace SyvoRix.Tests
             Assert.Contains("Coding Standards|3|20||n", rows);
             Assert.Equal(5, rows.Count);
         }
+
+        [Fact]
+        public void SpeedOptimizationsLookInsideLoops()
+        {
+            string source = string.Join("\r\n",
+                "class Report",
+                "{",
+                "    public string Build(string[] names)",
+                "    {",
+                "        string text = \"\";",
+                "        text = text + \"head\";",
+                "        foreach (string name in names)",
+                "        {",
+                "            text += name + \", \";",
+                "            System.Text.StringBuilder line = new System.Text.StringBuilder();",
+                "            line.Append(name);",
+                "        }",
+                "        System.GC.Collect();",
+                "        return text;",
+                "    }",
+                "}");
+            List<string> rows = Analyze(source).Where(r => r.StartsWith("Speed Optimization|")).ToList();
+            // By default only the joining inside the loop is listed, with the object made in it and the collection.
+            Assert.Equal(new[] { "Speed Optimization|0|9||text += name + \", \"", "Speed Optimization|3|10||line", "Speed Optimization|4|13||System.GC.Collect();" },
+                rows.OrderBy(r => r, StringComparer.Ordinal).ToArray());
+
+            var settings = new Settings();
+            settings.Values["CodeAnalyzer\\Optimization\\StringConcatenationReportInLoopOnly"] = 0;
+            Assert.Contains("Speed Optimization|0|6||text = text + \"head\"", Analyze(source, settings));
+        }
     }
 }
