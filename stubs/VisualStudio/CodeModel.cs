@@ -409,6 +409,11 @@ namespace VisualStudioStandIn
             get { return Has("static") || Has("shared") || Has("const") || node.Parent?.Parent is Vb.ModuleBlockSyntax; }
         }
 
+        public EnvDTE80.vsCMConstKind ConstKind
+        {
+            get { return Has("const") ? EnvDTE80.vsCMConstKind.vsCMConstKindConst : Has("readonly") ? EnvDTE80.vsCMConstKind.vsCMConstKindReadOnly : EnvDTE80.vsCMConstKind.vsCMConstKindNone; }
+        }
+
         public bool IsConstant
         {
             get { return Has("const") || Kind == vsCMElement.vsCMElementVariable && (node is Cs.EnumMemberDeclarationSyntax || node is Vb.EnumMemberDeclarationSyntax); }

@@ -357,5 +357,34 @@ namespace SyvoRix.Tests
             settings.Values["CodeAnalyzer\\Optimization\\StringConcatenationReportInLoopOnly"] = 0;
             Assert.Contains("Speed Optimization|0|6||text = text + \"head\"", Analyze(source, settings));
         }
+
+        [Fact]
+        public void PotentialProblemsInFieldsLocalsAndConditions()
+        {
+            string source = string.Join("\r\n",
+                "class Account",
+                "{",
+                "    public int Balance;",
+                "    public static readonly int Limit = 10;",
+                "    private bool open;",
+                "    public bool Close(bool force)",
+                "    {",
+                "        string reason = null;",
+                "        string note = \"\";",
+                "        int open = 1;",
+                "        bool done;",
+                "        if (done = force)",
+                "        {",
+                "            reason = \"forced\";",
+                "        }",
+                "        return done && open > Balance && reason != note && this.open;",
+                "    }",
+                "}");
+            List<string> rows = Analyze(source).Where(r => r.StartsWith("Potential Problems|")).ToList();
+            // The public field (not the static read-only one), the local that hides a field, the string
+            // initialised to null (not the one set to ""), the assignment as a condition.
+            Assert.Equal(new[] { "Potential Problems|1|3||Balance", "Potential Problems|2|10|open|open", "Potential Problems|3|8|string reason = null|reason", "Potential Problems|4|12||done = force" },
+                rows.OrderBy(r => r, StringComparer.Ordinal).ToArray());
+        }
     }
 }
