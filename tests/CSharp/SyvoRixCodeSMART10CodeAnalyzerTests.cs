@@ -386,5 +386,38 @@ namespace SyvoRix.Tests
             Assert.Equal(new[] { "Potential Problems|1|3||Balance", "Potential Problems|2|10|open|open", "Potential Problems|3|8|string reason = null|reason", "Potential Problems|4|12||done = force" },
                 rows.OrderBy(r => r, StringComparer.Ordinal).ToArray());
         }
+
+        [Fact]
+        public void MethodScopeAnalysesTheMethodAtTheCaretOnly()
+        {
+            // The project (named after the one file) and the namespace share a name, as the refresh data expect.
+            string source = string.Join("\r\n",
+                "namespace Gates",
+                "{",
+                "    class Gate",
+                "    {",
+                "        private bool open;",
+                "        public void Open(bool now)",
+                "        {",
+                "            if (now)",
+                "            {",
+                "            }",
+                "        }",
+                "        public void Close(bool now)",
+                "        {",
+                "            while (now)",
+                "            {",
+                "            }",
+                "        }",
+                "    }",
+                "}");
+            var settings = new Settings();
+            settings.Values["CodeAnalyzer\\Scope"] = 0;
+            var session = new Session(settings, ("Gates.cs", source));
+            session.Ide.MoveTo(14, 13);
+            Assert.True(session.Analyzer.HandleCommand("CodeAnalyzer"));
+            Assert.Equal(new[] { "Code Complexity|1|14|while" }, session.Rows().Select(r => string.Join("|", r.Split('|').Take(4))).ToArray());
+            session.Analyzer.Shutdown();
+        }
     }
 }
