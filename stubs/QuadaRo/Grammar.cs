@@ -4,7 +4,8 @@
 // grammar's symbols (statement, block, if_statement, local_variable_declaration, identifier ...), numbered in
 // document order (a node's descendants come between it and its next sibling), children counted from 1, lines
 // counted from the element's first line and columns as in the file. Punctuation and keywords are no nodes.
-// Only the C# grammar is provided: under the VB or XAML grammar, Parse and ParseText give an empty tree.
+// The VB grammar's tree is laid out the same way over Roslyn's VB parse (Statement, Block, BlockIfStatement,
+// VariableDeclarator, vbnet_token ...). The XAML grammar is not provided: ParseText gives an empty tree.
 using System.Collections.Generic;
 using System.Linq;
 using System.Runtime.InteropServices;
@@ -15,6 +16,8 @@ using Microsoft.CodeAnalysis.CSharp;
 using Microsoft.CodeAnalysis.CSharp.Syntax;
 using Microsoft.CodeAnalysis.Text;
 using QuadaRo;
+using Vb = Microsoft.CodeAnalysis.VisualBasic.Syntax;
+using VbKind = Microsoft.CodeAnalysis.VisualBasic.SyntaxKind;
 
 namespace QuadaRoStandIn
 {
@@ -51,19 +54,29 @@ namespace QuadaRoStandIn
         public int SetGrammar(string sLanguage)
         {
             language = sLanguage;
-            return language == CodeModelLanguageConstants.vsCMLanguageCSharp ? 0 : 1;
+            return language == CodeModelLanguageConstants.vsCMLanguageCSharp || language == CodeModelLanguageConstants.vsCMLanguageVB ? 0 : 1;
         }
 
         public int Parse(CodeElement ceX)
         {
             nodes.RemoveRange(1, nodes.Count - 1);
-            if (language != CodeModelLanguageConstants.vsCMLanguageCSharp)
+            bool basic = language == CodeModelLanguageConstants.vsCMLanguageVB;
+            if (!basic && language != CodeModelLanguageConstants.vsCMLanguageCSharp)
                 return 1;
             TextDocument document = (TextDocument)ceX.StartPoint.Parent;
-            SyntaxTree tree = CSharpSyntaxTree.ParseText(document.StartPoint.CreateEditPoint().GetText(document.EndPoint));
+            string source = document.StartPoint.CreateEditPoint().GetText(document.EndPoint);
+            SyntaxTree tree = basic ? Microsoft.CodeAnalysis.VisualBasic.VisualBasicSyntaxTree.ParseText(source) : CSharpSyntaxTree.ParseText(source);
             text = tree.GetText();
             firstLine = ceX.StartPoint.Line;
             int position = text.Lines[firstLine - 1].Start + ceX.StartPoint.LineCharOffset - 1;
+            if (basic)
+            {
+                var method = tree.GetRoot().DescendantNodes().OfType<Vb.MethodBlockBaseSyntax>().Where(n => n.Span.Contains(position)).LastOrDefault();
+                if (method == null)
+                    return 1;
+                VbBlock(method.Statements, Add(method.Kind().ToString(), method.Span, 0));
+                return 0;
+            }
             SyntaxNode member = tree.GetRoot().DescendantNodes()
                 .Where(n => (n is BaseMethodDeclarationSyntax || n is AccessorDeclarationSyntax || n is BasePropertyDeclarationSyntax) && n.Span.Contains(position))
                 .LastOrDefault();
@@ -496,6 +509,342 @@ namespace QuadaRoStandIn
                     Expression((ExpressionSyntax)child, node);
                 else
                     Other(child, node);
+            }
+        }
+
+        // The VB grammar: a Block holds a body's statements and is left out when there are none.
+        private void VbBlock(SyntaxList<Vb.StatementSyntax> statements, int parent)
+        {
+            if (statements.Count == 0)
+                return;
+            int node = Add("Block", TextSpan.FromBounds(statements.First().SpanStart, statements.Last().Span.End), parent);
+            foreach (Vb.StatementSyntax statement in statements)
+                VbStatement(statement, node);
+        }
+
+        private void VbStatement(Vb.StatementSyntax statement, int parent)
+        {
+            int node = Add("Statement", statement.Span, parent);
+            switch (statement)
+            {
+                case Vb.LocalDeclarationStatementSyntax declaration:
+                    int declarationNode = Add("LocalDeclarationStatement", statement.Span, node);
+                    Add("LocalModifier", declaration.Modifiers.Span, declarationNode);
+                    foreach (Vb.VariableDeclaratorSyntax declarator in declaration.Declarators)
+                        VbDeclarator(declarator, Add("LocalDeclarator", declarator.Span, declarationNode));
+                    break;
+                case Vb.ExpressionStatementSyntax expression:
+                    VbExpression(expression.Expression, Add("InvocationStatement", statement.Span, node));
+                    break;
+                case Vb.CallStatementSyntax call:
+                    VbExpression(call.Invocation, Add("InvocationStatement", statement.Span, node));
+                    break;
+                case Vb.AssignmentStatementSyntax assignment:
+                    VbAssignment(assignment, Add("AssignmentExpression", statement.Span, Add("AssignmentStatement", statement.Span, node)));
+                    break;
+                case Vb.MultiLineIfBlockSyntax block:
+                    int blockIf = Add("BlockIfStatement", statement.Span, node);
+                    int ifNode = Add("IfThenStatement", TextSpan.FromBounds(block.SpanStart, (block.ElseIfBlocks.Count > 0 ? (SyntaxNode)block.ElseIfBlocks[0] : (SyntaxNode)block.ElseBlock ?? block.EndIfStatement).SpanStart), blockIf);
+                    VbCondition(block.IfStatement.Condition, ifNode);
+                    VbBlock(block.Statements, ifNode);
+                    foreach (Vb.ElseIfBlockSyntax elseIf in block.ElseIfBlocks)
+                    {
+                        int elseIfNode = Add("ElseIfStatement", elseIf.Span, blockIf);
+                        VbCondition(elseIf.ElseIfStatement.Condition, elseIfNode);
+                        VbBlock(elseIf.Statements, elseIfNode);
+                    }
+                    if (block.ElseBlock != null)
+                        VbBlock(block.ElseBlock.Statements, Add("ElseStatement", block.ElseBlock.Span, blockIf));
+                    Add("EndIf", block.EndIfStatement.Span, blockIf);
+                    break;
+                case Vb.SingleLineIfStatementSyntax line:
+                    int lineIf = Add("LineIfThenStatement", statement.Span, node);
+                    VbCondition(line.Condition, lineIf);
+                    VbBlock(line.Statements, lineIf);
+                    if (line.ElseClause != null)
+                        VbBlock(line.ElseClause.Statements, Add("ElseStatement", line.ElseClause.Span, lineIf));
+                    break;
+                case Vb.ForBlockSyntax forBlock:
+                    int forNode = Add("ForStatement", statement.Span, node);
+                    VbControlVariable(forBlock.ForStatement.ControlVariable, forNode);
+                    VbExpression(forBlock.ForStatement.FromValue, forNode);
+                    VbExpression(forBlock.ForStatement.ToValue, forNode);
+                    VbBlock(forBlock.Statements, forNode);
+                    Add("EndFor", forBlock.NextStatement?.Span ?? new TextSpan(statement.Span.End, 0), forNode);
+                    break;
+                case Vb.ForEachBlockSyntax forEach:
+                    int forEachNode = Add("ForEachStatement", statement.Span, node);
+                    VbControlVariable(forEach.ForEachStatement.ControlVariable, forEachNode);
+                    VbExpression(forEach.ForEachStatement.Expression, forEachNode);
+                    VbBlock(forEach.Statements, forEachNode);
+                    Add("EndFor", forEach.NextStatement?.Span ?? new TextSpan(statement.Span.End, 0), forEachNode);
+                    break;
+                case Vb.WhileBlockSyntax whileBlock:
+                    int whileNode = Add("WhileStatement", statement.Span, node);
+                    VbCondition(whileBlock.WhileStatement.Condition, whileNode);
+                    VbBlock(whileBlock.Statements, whileNode);
+                    Add("EndWhile", whileBlock.EndWhileStatement.Span, whileNode);
+                    break;
+                case Vb.DoLoopBlockSyntax doBlock:
+                    Vb.WhileOrUntilClauseSyntax top = doBlock.DoStatement.WhileOrUntilClause, bottom = doBlock.LoopStatement.WhileOrUntilClause;
+                    int doNode = Add(top == null ? "DoLoopWhileUntilStatement" : top.IsKind(VbKind.WhileClause) ? "DoWhileLoopStatement" : "DoUntilLoopStatement", statement.Span, node);
+                    if (top != null)
+                        VbCondition(top.Condition, doNode);
+                    else
+                        Add("DoTag", doBlock.DoStatement.Span, doNode);
+                    VbBlock(doBlock.Statements, doNode);
+                    Add("EndLoop", doBlock.LoopStatement.LoopKeyword.Span, doNode);
+                    if (bottom != null)
+                        VbCondition(bottom.Condition, Add("LoopWhileUntilTag", bottom.Span, doNode));
+                    break;
+                case Vb.SelectBlockSyntax select:
+                    int selectNode = Add("SelectStatement", statement.Span, node);
+                    VbExpression(select.SelectStatement.Expression, selectNode);
+                    foreach (Vb.CaseBlockSyntax caseBlock in select.CaseBlocks)
+                    {
+                        if (caseBlock.IsKind(VbKind.CaseElseBlock))
+                            VbBlock(caseBlock.Statements, Add("CaseElseStatement", caseBlock.Span, selectNode));
+                        else
+                        {
+                            int caseNode = Add("CaseStatement", caseBlock.Span, selectNode);
+                            int clauses = Add("CaseClauses", caseBlock.CaseStatement.Cases.Span, caseNode);
+                            foreach (SyntaxNode value in caseBlock.CaseStatement.Cases.SelectMany(c => c.ChildNodes()).OfType<Vb.ExpressionSyntax>())
+                                VbExpression((Vb.ExpressionSyntax)value, clauses);
+                            VbBlock(caseBlock.Statements, caseNode);
+                        }
+                    }
+                    Add("EndSelect", select.EndSelectStatement.Span, selectNode);
+                    break;
+                case Vb.TryBlockSyntax tryBlock:
+                    int tryNode = Add("TryStatement", statement.Span, node);
+                    VbBlock(tryBlock.Statements, tryNode);
+                    foreach (Vb.CatchBlockSyntax catchBlock in tryBlock.CatchBlocks)
+                    {
+                        int catchNode = Add("CatchStatement", catchBlock.Span, tryNode);
+                        if (catchBlock.CatchStatement.IdentifierName != null)
+                            VbName(catchBlock.CatchStatement.IdentifierName.Identifier, Add("VariableName", catchBlock.CatchStatement.IdentifierName.Span, catchNode));
+                        VbBlock(catchBlock.Statements, catchNode);
+                    }
+                    if (tryBlock.FinallyBlock != null)
+                        VbBlock(tryBlock.FinallyBlock.Statements, Add("FinallyStatement", tryBlock.FinallyBlock.Span, tryNode));
+                    Add("EndTry", tryBlock.EndTryStatement.Span, tryNode);
+                    break;
+                case Vb.WithBlockSyntax withBlock:
+                    VbBodied("WithStatement", withBlock.WithStatement.Expression, withBlock.Statements, withBlock.EndWithStatement, statement, node);
+                    break;
+                case Vb.SyncLockBlockSyntax syncLock:
+                    VbBodied("SyncLockStatement", syncLock.SyncLockStatement.Expression, syncLock.Statements, syncLock.EndSyncLockStatement, statement, node);
+                    break;
+                case Vb.UsingBlockSyntax usingBlock:
+                    int usingNode = Add("UsingStatement", statement.Span, node);
+                    if (usingBlock.UsingStatement.Expression != null)
+                        VbExpression(usingBlock.UsingStatement.Expression, usingNode);
+                    foreach (Vb.VariableDeclaratorSyntax declarator in usingBlock.UsingStatement.Variables)
+                        VbDeclarator(declarator, usingNode);
+                    VbBlock(usingBlock.Statements, usingNode);
+                    Add("EndUsing", usingBlock.EndUsingStatement.Span, usingNode);
+                    break;
+                case Vb.ReturnStatementSyntax returnStatement:
+                    int returnNode = Add("ReturnStatement", statement.Span, Add("ControlFlowStatement", statement.Span, node));
+                    if (returnStatement.Expression != null)
+                        VbExpression(returnStatement.Expression, returnNode);
+                    break;
+                case Vb.ExitStatementSyntax exit:
+                    Add("ExitKind", exit.BlockKeyword.Span, Add("ExitStatement", statement.Span, Add("ControlFlowStatement", statement.Span, node)));
+                    break;
+                case Vb.ReDimStatementSyntax redim:
+                    int redimNode = Add("RedimStatement", statement.Span, node);
+                    foreach (Vb.RedimClauseSyntax clause in redim.Clauses)
+                        VbExpression(clause.Expression, redimNode);
+                    break;
+                default:
+                    VbOther(statement, node);
+                    break;
+            }
+        }
+
+        private void VbBodied(string symbol, Vb.ExpressionSyntax expression, SyntaxList<Vb.StatementSyntax> statements, SyntaxNode end, SyntaxNode statement, int parent)
+        {
+            int node = Add(symbol, statement.Span, parent);
+            VbExpression(expression, node);
+            VbBlock(statements, node);
+            Add("End" + symbol.Replace("Statement", ""), end.Span, node);
+        }
+
+        private void VbCondition(Vb.ExpressionSyntax condition, int parent)
+        {
+            VbExpression(condition, Add("BooleanExpression", condition.Span, parent));
+        }
+
+        // A declarator gives a VariableDeclarator for each of its names: the name, the type (or the New of As New),
+        // the initial value.
+        private void VbDeclarator(Vb.VariableDeclaratorSyntax declarator, int parent)
+        {
+            foreach (Vb.ModifiedIdentifierSyntax name in declarator.Names)
+            {
+                int node = Add("VariableDeclarator", declarator.Span, parent);
+                VbName(name.Identifier, Add("VariableName", name.Identifier.Span, Add("VariableIdentifier", name.Span, node)));
+                if (declarator.AsClause is Vb.SimpleAsClauseSyntax asType)
+                    VbType(asType.Type, node);
+                else if (declarator.AsClause is Vb.AsNewClauseSyntax asNew)
+                    VbOther(asNew.NewExpression, Add("NewTag", asNew.NewExpression.Span, node));
+                if (declarator.Initializer != null)
+                    VbExpression(declarator.Initializer.Value, Add("VariableInitializer", declarator.Initializer.Value.Span, node));
+            }
+        }
+
+        private void VbControlVariable(SyntaxNode variable, int parent)
+        {
+            if (variable is Vb.VariableDeclaratorSyntax declarator)
+            {
+                Vb.ModifiedIdentifierSyntax name = declarator.Names[0];
+                VbName(name.Identifier, Add("VariableName", name.Identifier.Span, Add("VariableIdentifier", name.Span, parent)));
+                if (declarator.AsClause is Vb.SimpleAsClauseSyntax asType)
+                    VbType(asType.Type, parent);
+            }
+            else
+                VbExpression((Vb.ExpressionSyntax)variable, parent);
+        }
+
+        private void VbName(SyntaxToken identifier, int parent)
+        {
+            Add("vbnet_token", identifier.Span, Add("Identifier", identifier.Span, parent));
+        }
+
+        private void VbType(Vb.TypeSyntax type, int parent)
+        {
+            int node = Add("TypeSpec", type.Span, parent);
+            foreach (Vb.SimpleNameSyntax name in type.DescendantNodesAndSelf().OfType<Vb.SimpleNameSyntax>())
+                VbName(name.Identifier, node);
+        }
+
+        // An assignment: a ConcatenationAssignment when it joins with & or + (its target, the SpecialOperator of a
+        // &= or +=, then each term), else a SimpleAssignment or ComplexAssignment of target and value.
+        private void VbAssignment(Vb.AssignmentStatementSyntax assignment, int parent)
+        {
+            var terms = new List<Vb.ExpressionSyntax>();
+            Vb.ExpressionSyntax value = assignment.Right;
+            while (value.IsKind(VbKind.ConcatenateExpression) || value.IsKind(VbKind.AddExpression))
+            {
+                terms.Insert(0, ((Vb.BinaryExpressionSyntax)value).Right);
+                value = ((Vb.BinaryExpressionSyntax)value).Left;
+            }
+            terms.Insert(0, value);
+            bool joinAssignment = assignment.IsKind(VbKind.ConcatenateAssignmentStatement) || assignment.IsKind(VbKind.AddAssignmentStatement);
+            if (joinAssignment || (assignment.IsKind(VbKind.SimpleAssignmentStatement) && terms.Count > 1))
+            {
+                int node = Add("ConcatenationAssignment", assignment.Span, parent);
+                VbExpression(assignment.Left, node);
+                if (joinAssignment)
+                    Add("SpecialOperator", assignment.OperatorToken.Span, node);
+                foreach (Vb.ExpressionSyntax term in terms)
+                {
+                    if (VbReference(term))
+                        VbChain(term, Add("QualRefExpression", term.Span, node));
+                    else
+                        VbExpression(term, Add("QualRefFirstTerm", term.Span, Add("QualRefExpression", term.Span, node)));
+                }
+            }
+            else
+            {
+                int node = Add(assignment.IsKind(VbKind.SimpleAssignmentStatement) ? "SimpleAssignment" : "ComplexAssignment", assignment.Span, parent);
+                VbExpression(assignment.Left, node);
+                VbExpression(assignment.Right, node);
+            }
+        }
+
+        private static bool VbReference(Vb.ExpressionSyntax expression)
+        {
+            return expression is Vb.SimpleNameSyntax || expression is Vb.MemberAccessExpressionSyntax || expression is Vb.InvocationExpressionSyntax || expression is Vb.MeExpressionSyntax || expression is Vb.MyBaseExpressionSyntax;
+        }
+
+        private void VbExpression(Vb.ExpressionSyntax expression, int parent)
+        {
+            if (VbReference(expression))
+                VbChain(expression, Add("QualRefExpression", expression.Span, parent));
+            else if (expression is Vb.LiteralExpressionSyntax)
+                Add(expression.IsKind(VbKind.StringLiteralExpression) ? "StringLiteral" : expression.Kind().ToString(), expression.Span, Add("Literal", expression.Span, parent));
+            else if (expression is Vb.ObjectCreationExpressionSyntax creation)
+            {
+                int node = Add("NewExpression", creation.Span, parent);
+                VbType(creation.Type, node);
+                if (creation.ArgumentList != null)
+                    VbArguments(creation.ArgumentList, node);
+            }
+            else if (expression is Vb.BinaryExpressionSyntax binary)
+            {
+                int node = Add(binary.Kind().ToString(), binary.Span, parent);
+                VbExpression(binary.Left, node);
+                string operatorSymbol = binary.IsKind(VbKind.OrElseExpression) || binary.IsKind(VbKind.OrExpression) ? "InclusiveOrOperator"
+                    : binary.IsKind(VbKind.ExclusiveOrExpression) ? "ExclusiveOrOperator"
+                    : binary.IsKind(VbKind.AndAlsoExpression) || binary.IsKind(VbKind.AndExpression) ? "ConditionalAndOperator"
+                    : binary.IsKind(VbKind.LikeExpression) ? "LikeOperator" : "Operator";
+                Add(operatorSymbol, binary.OperatorToken.Span, node);
+                VbExpression(binary.Right, node);
+            }
+            else
+                VbOther(expression, parent);
+        }
+
+        private int VbChain(Vb.ExpressionSyntax expression, int reference)
+        {
+            switch (expression)
+            {
+                case Vb.MemberAccessExpressionSyntax access:
+                    if (access.Expression == null)
+                    {
+                        int first = Add("QualRefFirstTerm", access.Name.Span, reference);
+                        VbName(access.Name.Identifier, first);
+                        return first;
+                    }
+                    VbChain(access.Expression, reference);
+                    int term = Add("QualRefTerm", access.Name.Span, reference);
+                    VbName(access.Name.Identifier, term);
+                    return term;
+                case Vb.InvocationExpressionSyntax invocation:
+                    int called = VbChain(invocation.Expression, reference);
+                    if (invocation.ArgumentList != null)
+                    {
+                        Extend(called, invocation.ArgumentList.Span.End);
+                        VbArguments(invocation.ArgumentList, Add("ArgumentsTag", invocation.ArgumentList.Span, called));
+                    }
+                    return called;
+                case Vb.SimpleNameSyntax name:
+                    int firstTerm = Add("QualRefFirstTerm", expression.Span, reference);
+                    VbName(name.Identifier, firstTerm);
+                    return firstTerm;
+            }
+            int other = Add("QualRefFirstTerm", expression.Span, reference);
+            if (!(expression is Vb.MeExpressionSyntax || expression is Vb.MyBaseExpressionSyntax))
+                VbExpression(expression, other);
+            return other;
+        }
+
+        private void VbArguments(Vb.ArgumentListSyntax arguments, int parent)
+        {
+            int node = Add("PositionalArgumentList", arguments.Span, Add("ArgumentList", arguments.Span, parent));
+            foreach (Vb.ArgumentSyntax argument in arguments.Arguments)
+            {
+                int argumentNode = Add("Argument", argument.Span, node);
+                Vb.ExpressionSyntax value = argument.ChildNodes().OfType<Vb.ExpressionSyntax>().LastOrDefault();
+                if (value != null)
+                    VbExpression(value, argumentNode);
+            }
+        }
+
+        private void VbOther(SyntaxNode syntax, int parent)
+        {
+            int node = Add(syntax.Kind().ToString(), syntax.Span, parent);
+            foreach (SyntaxNode child in syntax.ChildNodes())
+            {
+                if (child is Vb.StatementSyntax)
+                    VbStatement((Vb.StatementSyntax)child, node);
+                else if (child is Vb.TypeSyntax)
+                    VbType((Vb.TypeSyntax)child, node);
+                else if (child is Vb.ExpressionSyntax)
+                    VbExpression((Vb.ExpressionSyntax)child, node);
+                else
+                    VbOther(child, node);
             }
         }
 

@@ -409,6 +409,19 @@ namespace VisualStudioStandIn
             get { return Has("static") || Has("shared") || Has("const") || node.Parent?.Parent is Vb.ModuleBlockSyntax; }
         }
 
+        public EnvDTE80.vsCMParameterKind ParameterKind
+        {
+            get
+            {
+                var kind = EnvDTE80.vsCMParameterKind.vsCMParameterKindNone;
+                if (Has("Optional") || (node as Cs.ParameterSyntax)?.Default != null) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindOptional;
+                if (Has("ref") || Has("ByRef")) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindRef;
+                if (Has("out")) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindOut;
+                if (Has("params") || Has("ParamArray")) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindParamArray;
+                return kind;
+            }
+        }
+
         public EnvDTE80.vsCMConstKind ConstKind
         {
             get { return Has("const") ? EnvDTE80.vsCMConstKind.vsCMConstKindConst : Has("readonly") ? EnvDTE80.vsCMConstKind.vsCMConstKindReadOnly : EnvDTE80.vsCMConstKind.vsCMConstKindNone; }

@@ -419,5 +419,35 @@ namespace SyvoRix.Tests
             Assert.Equal(new[] { "Code Complexity|1|14|while" }, session.Rows().Select(r => string.Join("|", r.Split('|').Take(4))).ToArray());
             session.Analyzer.Shutdown();
         }
+
+        [Fact]
+        public void VisualBasicAnalysisListsItsOwnMistakesToo()
+        {
+            string source = string.Join("\r\n",
+                "Public Class Counter",
+                "    Private total As Integer",
+                "",
+                "    Public Function Add(ByVal value As Integer) As Integer",
+                "        If value < 0 Then",
+                "        End If",
+                "        total += value",
+                "        Dim items() As Integer",
+                "        For i As Integer = 1 To value",
+                "            ReDim items(i)",
+                "        Next",
+                "        If total > 100 Then",
+                "            Exit Function",
+                "        End If",
+                "        Return total",
+                "    End Function",
+                "",
+                "    Private Function Twice() As Integer",
+                "        Return total * 2",
+                "    End Function",
+                "End Class");
+            List<string> rows = Analyze(null, ("Counter.vb", source)).Select(r => string.Join("|", r.Split('|').Take(4))).ToList();
+            Assert.Equal(new[] { "Code Complexity|1|5|if", "Dead Code|7|18|", "Potential Problems|6|13|Exit Function", "Speed Optimization|9|10|ReDim items(i)" },
+                rows.OrderBy(r => r, StringComparer.Ordinal).ToArray());
+        }
     }
 }
