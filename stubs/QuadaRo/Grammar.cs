@@ -706,9 +706,14 @@ namespace QuadaRoStandIn
                 VbExpression((Vb.ExpressionSyntax)variable, parent);
         }
 
+        // A name's token, and the type character (as in name$) that follows it.
         private void VbName(SyntaxToken identifier, int parent)
         {
-            Add("vbnet_token", identifier.Span, Add("Identifier", identifier.Span, parent));
+            int node = Add("Identifier", identifier.Span, parent);
+            bool typed = identifier.Text.Length > 1 && "%&@!#$".IndexOf(identifier.Text[identifier.Text.Length - 1]) >= 0;
+            Add("vbnet_token", typed ? new TextSpan(identifier.SpanStart, identifier.Span.Length - 1) : identifier.Span, node);
+            if (typed)
+                Add("TypeCharacter", new TextSpan(identifier.Span.End - 1, 1), node);
         }
 
         private void VbType(Vb.TypeSyntax type, int parent)

@@ -449,5 +449,39 @@ namespace SyvoRix.Tests
             Assert.Equal(new[] { "Code Complexity|1|5|if", "Dead Code|7|18|", "Potential Problems|6|13|Exit Function", "Speed Optimization|9|10|ReDim items(i)" },
                 rows.OrderBy(r => r, StringComparer.Ordinal).ToArray());
         }
+
+        [Fact]
+        public void VisualBasicRulesOnLocalsWithBlocksAndOldFunctions()
+        {
+            string source = string.Join("\r\n",
+                "Public Class Label",
+                "    Public Caption As String",
+                "",
+                "    Public Function Format(ByVal name As String, Optional ByVal width As Integer = 10) As String",
+                "        Dim unused As Integer",
+                "        Dim code$",
+                "        Dim text As String = name",
+                "        With Me",
+                "            .Caption = text",
+                "        End With",
+                "        Do While text.Length < width",
+                "            text = text & \" \"",
+                "        Loop",
+                "        Select Case width",
+                "            Case 1",
+                "                text = Microsoft.VisualBasic.Left(text, 1)",
+                "        End Select",
+                "        code = Microsoft.VisualBasic.Replace(text, \" \", \"_\")",
+                "        Return code",
+                "    End Function",
+                "End Class");
+            List<string> rows = Analyze(null, ("Label.vb", source)).Select(r => string.Join("|", r.Split('|').Take(4))).ToList();
+            // The unused local (not code$, used under its name without the type character), the optional parameter
+            // of a public method, the public field, the With block for one use, the joining in the loop, the Select
+            // without Case Else, and the old VB functions (Replace also as a speed matter).
+            Assert.Equal(new[] { "Code Complexity|2|8|1", "Dead Code|1|5|", "Potential Problems|0|4|", "Potential Problems|11|16|Left", "Potential Problems|11|18|Replace",
+                "Potential Problems|1|2|", "Potential Problems|5|14|vb", "Speed Optimization|0|12|", "Speed Optimization|1|18|Replace" },
+                rows.OrderBy(r => r, StringComparer.Ordinal).ToArray());
+        }
     }
 }
