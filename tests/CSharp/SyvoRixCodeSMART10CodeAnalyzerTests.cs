@@ -483,5 +483,35 @@ namespace SyvoRix.Tests
                 "Potential Problems|1|2|", "Potential Problems|5|14|vb", "Speed Optimization|0|12|", "Speed Optimization|1|18|Replace" },
                 rows.OrderBy(r => r, StringComparer.Ordinal).ToArray());
         }
+
+        [Fact]
+        public void TypeRulesLookAtOverridesModifiersAndBases()
+        {
+            string source = string.Join("\r\n",
+                "namespace Kit",
+                "{",
+                "    public sealed class Box",
+                "    {",
+                "        protected virtual int Size()",
+                "        {",
+                "            return 1;",
+                "        }",
+                "    }",
+                "    public class Tag : System.Attribute",
+                "    {",
+                "    }",
+                "    public class Cache<T>",
+                "    {",
+                "        public static int Count()",
+                "        {",
+                "            return 0;",
+                "        }",
+                "    }",
+                "}");
+            // A protected virtual member of a sealed class, an attribute class without AttributeUsage, a static
+            // member of a generic class.
+            Assert.Equal(new[] { "Coding Standards|10|5|protected|Size", "Coding Standards|11|15||Count", "Potential Problems|10|12||Tag" },
+                Analyze(source).OrderBy(r => r, StringComparer.Ordinal).ToArray());
+        }
     }
 }
