@@ -11,6 +11,7 @@ using EnvDTE;
 
 namespace VisualStudioStandIn
 {
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Solution : ComObject
     {
         private readonly StandInIde ide;
@@ -115,6 +116,15 @@ namespace VisualStudioStandIn
             get { return List.SelectMany(p => p.ProjectItems.All); }
         }
 
+        /// <summary>Closes the documents and the projects, raising the solution's events.</summary>
+        public void Close(bool saveFirst)
+        {
+            ide.Events.SolutionEvents.RaiseBeforeClosing();
+            ide.Documents.CloseAll(saveFirst ? vsSaveChanges.vsSaveChangesYes : vsSaveChanges.vsSaveChangesNo);
+            List.Clear();
+            ide.Events.SolutionEvents.RaiseAfterClosing();
+        }
+
         public ProjectItem FindProjectItem(string fileName)
         {
             return AllItems.FirstOrDefault(i => i.File != null && (i.File == fileName || Path.GetFileName(i.File) == fileName));
@@ -200,26 +210,48 @@ namespace VisualStudioStandIn
 
         public ProjectCodeModel CodeModel
         {
-            get { return new ProjectCodeModel(this); }
+            get { return new ProjectCodeModel(ide, this); }
         }
     }
 
-    /// <summary>Stand-in for EnvDTE.CodeModel, a project's: its language.</summary>
+    /// <summary>Stand-in for EnvDTE.CodeModel: the project's language and the code elements of all its files.</summary>
     public sealed class ProjectCodeModel : ComObject
     {
+        private readonly StandInIde ide;
         private readonly Project project;
 
-        internal ProjectCodeModel(Project project) : base(typeof(EnvDTE.CodeModel), typeof(EnvDTE.CodeModel))
+        internal ProjectCodeModel(StandInIde ide, Project project) : base(typeof(EnvDTE.CodeModel), typeof(EnvDTE.CodeModel), typeof(EnvDTE80.CodeModel2))
         {
+            this.ide = ide;
             this.project = project;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public Project Parent
+        {
+            get { return project; }
         }
 
         public string Language
         {
-            get { return project.Kind == "{F184B08F-C81C-45F6-A57F-5ABD9991F28F}" ? CodeModelLanguageConstants.vsCMLanguageVB : CodeModelLanguageConstants.vsCMLanguageCSharp; }
+            get { return project.Kind == "{F184B08F-C81C-45F6-A57F-5ABD9991F28F}" ? CodeModel.Basic : CodeModel.CSharp; }
+        }
+
+        public CodeElements CodeElements
+        {
+            get
+            {
+                List<CodeElement> all = project.ProjectItems.All.Select(i => i.FileCodeModel).Where(m => m != null).SelectMany(m => m.CodeElements.List).ToList();
+                return new CodeElements(null, this, all);
+            }
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class ProjectItems : ComObject
     {
         private readonly StandInIde ide;
@@ -320,12 +352,6 @@ namespace VisualStudioStandIn
             get { return Collection.ContainingProject; }
         }
 
-        /// <summary>The project an item stands for (in a solution folder); the stand-in's items are files and folders.</summary>
-        public Project SubProject
-        {
-            get { return null; }
-        }
-
         public Properties Properties { get; }
 
         /// <summary>A physical file or a physical folder.</summary>
@@ -375,6 +401,11 @@ namespace VisualStudioStandIn
             document?.Save(fileName);
         }
 
+        public Project SubProject
+        {
+            get { return null; }
+        }
+
         public FileCodeModel FileCodeModel
         {
             get { return TextDocument?.CodeModel?.FileCodeModel; }
@@ -382,6 +413,7 @@ namespace VisualStudioStandIn
     }
 
     /// <summary>Stand-in for EnvDTE.Properties: named values, read and set through Item(name).Value.</summary>
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Properties : ComObject
     {
         private readonly StandInIde ide;

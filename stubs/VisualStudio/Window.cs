@@ -83,10 +83,17 @@ namespace VisualStudioStandIn
             }
         }
 
+        /// <summary>A tool window's form; for the main window a form made when its handle is first asked for.</summary>
         public int HWnd
         {
-            get { return Form != null ? Form.Handle.ToInt32() : 0; }
+            get
+            {
+                if (Form == null && Document == null && mainForm == null)
+                    mainForm = new Form { Text = Caption, ShowInTaskbar = false };
+                return (Form ?? mainForm)?.Handle.ToInt32() ?? 0;
+            }
         }
+        private Form mainForm;
 
         public int Left { get { return Form?.Left ?? 0; } set { if (Form != null) Form.Left = value; } }
 
@@ -145,6 +152,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Windows : ComObject
     {
         private readonly StandInIde ide;
@@ -242,6 +250,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class ToolWindows : ComObject
     {
         internal ToolWindows(StandInIde ide) : base(typeof(EnvDTE80.ToolWindows), typeof(EnvDTE80.ToolWindows), typeof(EnvDTE.OutputWindow), typeof(OutputWindowPanes))
