@@ -180,7 +180,11 @@ namespace SyvoRix.Tests
             var session = new Session(null, ("Counter.cs", source));
             int browsed = 0;
             session.Analyzer.SelectInCode += (sender, e) => browsed = e.line;
+            // Before any analysis there is nothing to refresh.
+            Assert.True(session.Analyzer.HandleCommand("ResultPane_Refresh"));
+            Assert.Empty(session.Rows());
             Assert.True(session.Analyzer.HandleCommand("CodeAnalyzer"));
+            Assert.True(session.Analyzer.IsVisible());
             Assert.Equal(new[] { "Dead Code|7|9||Twice" }, session.Rows());
 
             Assert.True(session.Analyzer.HandleCommand("ResultPane_BrowseInCode"));
@@ -196,6 +200,8 @@ namespace SyvoRix.Tests
             Assert.True(session.Analyzer.HandleCommand("CodeAnalyzer"));
             Assert.True(session.Analyzer.HandleCommand("ResultPane_Clear"));
             Assert.Empty(session.Rows());
+            Assert.True(session.Analyzer.HandleCommand("ResultPane_Hide"));
+            Assert.False(session.Analyzer.IsVisible());
             session.Analyzer.Shutdown();
         }
 
