@@ -234,6 +234,11 @@ namespace SyvoRix.Tests
                 "        {",
                 "            return Tax(2m, 0) + unit;",
                 "        }",
+                "        private int stock;",
+                "        public int Stock",
+                "        {",
+                "            get { return stock; }",
+                "        }",
                 "    }",
                 "}");
             List<string> dead = Analyze(source).Where(r => r.StartsWith("Dead Code|")).ToList();
