@@ -60,10 +60,10 @@ Public Class ExtendedFind
         ' There is one marker engine per pane (mtFirst, mtSecond). Both are created once and
         ' handed to every new CExtFind.
         markerServerOne = New MarkerServer.Engine
-        markerServerOne.Init(DteObject, MarkerServer.CsMarkerType.mtFirst)
+        markerServerOne.Init(DteObject, MarkerServer.CsMarkerType.CsMarkerTypeFindAndReplace)
 
         markerServerTwo = New MarkerServer.Engine
-        markerServerTwo.Init(DteObject, MarkerServer.CsMarkerType.mtSecond)
+        markerServerTwo.Init(DteObject, MarkerServer.CsMarkerType.CsMarkerTypeFindAndReplace2)
 
         m_wndEvents = New CWindowHandler
         m_wndEvents.Init(m_dteMain)
@@ -130,7 +130,7 @@ Public Class ExtendedFind
             m_wndFind1 = m_oExtFindCOM.WindowObject(1)
             If Not (m_wndFind1 Is Nothing) Then
                 Try
-                    m_wndFind1.SetTabPicture(CommandbarGlobals.GetResourceBitmap(eResImage.erFind1, m_dteMain))
+                    m_wndFind1.SetTabPicture(CommandbarGlobals.GetResourceBitmap(EResImage.eciExtendedFind1, m_dteMain))
                 Catch E As Exception
                     Utils.ExceptionMessage("Exception while setting the 'Extended Find and Replace 1' tab image.", E)
                 End Try
@@ -141,7 +141,7 @@ Public Class ExtendedFind
             m_wndFind2 = m_oExtFindCOM.WindowObject(2)
             If Not (m_wndFind2 Is Nothing) Then
                 Try
-                    m_wndFind2.SetTabPicture(CommandbarGlobals.GetResourceBitmap(eResImage.erFind2, m_dteMain))
+                    m_wndFind2.SetTabPicture(CommandbarGlobals.GetResourceBitmap(EResImage.eciExtendedFind2, m_dteMain))
                 Catch E As Exception
                     Utils.ExceptionMessage("Exception while setting the 'Extended Find and Replace 2' tab image.", E)
                 End Try
