@@ -237,7 +237,7 @@ namespace ExtFindStandIn
         public void ClearMarkers(ref TextDocument tdX)
         {
             foreach (Engine markerServer in markerServers)
-                markerServer.ClearMarkers(tdX);
+                Marking(markerServer.ClearMarkers, tdX);
         }
 
         private void Mark(ResultPane results, TextDocument document)
@@ -246,7 +246,7 @@ namespace ExtFindStandIn
                 return;
             string file = document.Parent.FullName;
             foreach (Match match in results.Matches.Where(m => string.Equals(m.File, file, StringComparison.OrdinalIgnoreCase)))
-                markerServers[results.Number - 1].Mark(document, match.Line, match.Column, match.Line, match.Column + match.Length);
+                Marking(d => markerServers[results.Number - 1].Mark(d, match.Line, match.Column, match.Line, match.Column + match.Length), document);
         }
 
         private void MarkOpenDocuments(ResultPane results)
@@ -265,7 +265,22 @@ namespace ExtFindStandIn
             {
                 TextDocument document = Search.OpenDocument(dte, file);
                 if (document != null)
-                    markerServers[results.Number - 1].ClearMarkers(document);
+                    Marking(markerServers[results.Number - 1].ClearMarkers, document);
+            }
+        }
+
+        /// <summary>
+        /// A marker engine's call. The engine draws in Visual Studio's WPF editor: under Mono, which has no WPF
+        /// (PresentationFramework), it fails, and the document stays unmarked.
+        /// </summary>
+        private static void Marking(Action<TextDocument> call, TextDocument document)
+        {
+            try
+            {
+                call(document);
+            }
+            catch (System.IO.FileNotFoundException)
+            {
             }
         }
 

@@ -22,7 +22,7 @@ public interface _CExtFind
 	/// </summary>
 	[MethodImpl(MethodImplOptions.InternalCall)]
 	[DispId(1610809351)]
-	void Init([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In][Out][MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [In][Out][MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [In][Out][MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In][Out] ref bool EmptyGrid, [In][Out][MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART10.MarkerServer.Engine markerServerOne, [In][Out][MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART10.MarkerServer.Engine markerServerTwo);
+	void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In][Out] ref bool EmptyGrid, [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART10.MarkerServer.Engine markerServerOne, [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART10.MarkerServer.Engine markerServerTwo);
 
 	/// <summary>
 	/// Omitted pane number defaults to 0 here, unlike the -1 default of ShowFindDialog.
@@ -78,11 +78,11 @@ public interface _CExtFind
 	/// </summary>
 	[MethodImpl(MethodImplOptions.InternalCall)]
 	[DispId(1610809361)]
-	void ClearMarkers([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+	void ClearMarkers([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
 
 	[MethodImpl(MethodImplOptions.InternalCall)]
 	[DispId(1610809368)]
-	void MarkAllInTextDocument([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+	void MarkAllInTextDocument([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
 
 	[MethodImpl(MethodImplOptions.InternalCall)]
 	[DispId(1610809369)]

@@ -145,20 +145,20 @@ namespace AldeMex
         [DispId(1610809351)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void Init(
-            [MarshalAs(UnmanagedType.Interface), In, Out] 
+            [MarshalAs(UnmanagedType.Interface)] 
             ref EnvDTE80.DTE2 DTEObject, 
-            [MarshalAs(UnmanagedType.Interface), In, Out] 
+            [MarshalAs(UnmanagedType.Interface)] 
             ref EnvDTE.AddIn AddInObject, 
-            [MarshalAs(UnmanagedType.Interface), In, Out] 
+            [MarshalAs(UnmanagedType.Interface)] 
             ref DraraRen.CAppSettings AppSettingsObject_HKCU, 
-            [MarshalAs(UnmanagedType.Interface), In, Out] 
+            [MarshalAs(UnmanagedType.Interface)] 
             ref DraraRen.CAppSettings AppSettingsObject_HKLM, 
-            [MarshalAs(UnmanagedType.Interface), In, Out] 
+            [MarshalAs(UnmanagedType.Interface)] 
             ref DAO.Workspace csWorkspace, 
             [In, Out] ref bool EmptyGrid,
-            [MarshalAs(UnmanagedType.Interface), In, Out] 
+            [MarshalAs(UnmanagedType.Interface)] 
             ref SyvoRix.CodeSMART10.MarkerServer.Engine markerServerOne,
-            [MarshalAs(UnmanagedType.Interface), In, Out] 
+            [MarshalAs(UnmanagedType.Interface)] 
             ref SyvoRix.CodeSMART10.MarkerServer.Engine markerServerTwo
         );
         [DispId(1610809352)]
@@ -198,13 +198,13 @@ namespace AldeMex
         [DispId(1610809361)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void ClearMarkers(
-            [MarshalAs(UnmanagedType.Interface), In, Out] 
+            [MarshalAs(UnmanagedType.Interface)] 
             ref EnvDTE.TextDocument tdX
         );
         [DispId(1610809368)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void MarkAllInTextDocument(
-            [MarshalAs(UnmanagedType.Interface), In, Out] 
+            [MarshalAs(UnmanagedType.Interface)] 
             ref EnvDTE.TextDocument tdX
         );
         [DispId(1610809369)]
