@@ -166,9 +166,9 @@ namespace ExtFindStandIn
                         dte.ItemOperations.OpenFile(file, Constants.vsViewKindTextView);
                     break;
                 default:
-                    if (CommandID > GroupByThisField && CommandID < RemoveGroup)
+                    if (CommandID >= GroupByThisField && CommandID < RemoveGroup)
                         results.GroupBy(CommandID - GroupByThisField);
-                    else if (CommandID > RemoveGroup)
+                    else if (CommandID >= RemoveGroup)
                         results.GroupBy(-1);
                     break;
             }

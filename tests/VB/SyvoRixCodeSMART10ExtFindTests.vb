@@ -119,4 +119,58 @@ Public Class SyvoRixCodeSMART10ExtFindTests
         Assert.Empty(Rows(1))
         Assert.Equal(INVOICE, FileText("Invoice.vb"))
     End Sub
+
+    <Fact>
+    Public Sub FindLocallyFindsTheWordAtTheCaretInTheDocumentOrTheSolution()
+        m_oIde.OpenDocument(Path.Combine(m_sFolder, "Invoice.vb"))
+        m_oIde.MoveTo(4, 18)
+
+        m_oExtFind.FindLocally(False, 2)
+        Assert.Equal({"Invoice.vb:4:16:Return Total"}, Rows(2))
+
+        ' The whole solution goes to the pane used last; Totals is another word.
+        m_oExtFind.FindLocally(True, 1)
+        Assert.Equal({"Invoice.vb:4:16:Return Total", "Order.vb:2:12:Public Total As Decimal"}, Rows(2))
+        Assert.Empty(Rows(1))
+    End Sub
+
+    <Fact>
+    Public Sub TheResultPaneCommandsBrowseClearAndGroupThePane()
+        Dim iLine As Integer
+        AddHandler m_oExtFind.SelectInCode, Sub(l) iLine = l
+        FindAndReplace("Decimal", "", 2, "btnFind")
+        Dim oList = Find(Of ListView)(CType(m_oIde.ToolWindowsMade.Last(Function(w) w.Caption.StartsWith("Find & Replace 1")).Object, Control), "lvwResults")
+
+        Assert.True(m_oExtFind.HandleCommand("ResultPane_BrowseInCode", 1))
+        Assert.Equal(3, iLine)
+        Assert.Equal("Decimal", m_oIde.Dte.ActiveDocument.Selection.Text)
+        Assert.EndsWith("Invoice.vb", m_oIde.Dte.ActiveDocument.FullName)
+
+        ' The tag of the field clicked: C and its number groups by it, any other letter ungroups.
+        SyvoRix.CodeSMART10.Globals.ResultPanes.GroupByFieldTag = "c0"
+        Assert.True(m_oExtFind.HandleCommand("ResultPane_GroupByField", 2))
+        Assert.Equal(2, oList.Groups.Count)
+        SyvoRix.CodeSMART10.Globals.ResultPanes.GroupByFieldTag = "R0"
+        m_oExtFind.HandleCommand("ResultPane_GroupByField", 2)
+        Assert.Empty(oList.Groups)
+
+        Assert.True(m_oExtFind.HandleCommand("ResultPane_Clear", 1))
+        Assert.Empty(Rows(1))
+        Assert.False(m_oExtFind.HandleCommand("ResultPane_Unknown", 1))
+    End Sub
+
+    <Fact>
+    Public Sub ThePaneActivatedLastIsShownAtTheNextStart()
+        m_oExtFind.ShowResults(2)
+        Assert.Equal(2, CInt(m_oHKCU.GetSetting("ExtendedFindReplace", "P2", 0)))
+        m_oExtFind.ShowResults(1)
+        m_oExtFind.ShowResults(2)
+        m_oExtFind.Shutdown()
+
+        Dim oNext As New ExtendedFind(m_oIde.Dte, Nothing, m_oHKCU, m_oHKLM, Nothing)
+        oNext.ShowLastUsedPane()
+        Assert.True(oNext.IsVisible(2))
+        Assert.False(oNext.IsVisible(1))
+        oNext.Shutdown()
+    End Sub
 End Class
