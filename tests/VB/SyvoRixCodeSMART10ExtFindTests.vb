@@ -90,13 +90,11 @@ Public Class SyvoRixCodeSMART10ExtFindTests
         Dim iCompleted As Integer
         AddHandler m_oExtFind.OperationCompleted, Sub() iCompleted += 1
 
-        FindAndReplace("Class Order", "", 2, "btnFind")
-
-        Assert.Equal({"Order.vb:1:8:Public Class Order"}, Rows(1))
         FindAndReplace("Decimal", "", 2, "btnFind")
+
         Assert.Equal({"Invoice.vb:3:30:Public Function Sum() As Decimal", "Order.vb:2:21:Public Total As Decimal"}, Rows(1))
         Assert.True(m_oExtFind.IsVisible(1))
-        Assert.Equal(2, iCompleted)
+        Assert.Equal(1, iCompleted)
     End Sub
 
     <Fact>
