@@ -202,12 +202,6 @@ namespace VisualStudioStandIn
             get { return null; }
         }
 
-        /// <summary>The language's own project model (VSLangProj's VSProject), which the stand-in has none of.</summary>
-        public object Object
-        {
-            get { return null; }
-        }
-
         public ProjectCodeModel CodeModel
         {
             get { return new ProjectCodeModel(ide, this); }
@@ -235,6 +229,10 @@ namespace VisualStudioStandIn
                     .Select(e => new Reference(ide, (string)e.Attribute("Include"), e.Elements().Where(h => h.Name.LocalName == "HintPath")
                         .Select(h => Path.GetFullPath(Path.Combine(folder, h.Value.Replace('\\', Path.DirectorySeparatorChar)))).FirstOrDefault() ?? "")).ToList()
                 : new List<Reference>());
+            Imports = new Imports(ide, File.Exists(project.FullName)
+                ? XDocument.Load(project.FullName).Descendants().Where(e => e.Name.LocalName == "Import" && e.Attribute("Include") != null)
+                    .Select(e => (string)e.Attribute("Include")).ToList()
+                : new List<string>());
         }
 
         public object DTE
@@ -245,6 +243,37 @@ namespace VisualStudioStandIn
         public Project Project { get; }
 
         public References References { get; }
+
+        /// <summary>A Visual Basic project's own imports, the Import items of its file.</summary>
+        public Imports Imports { get; }
+    }
+
+    [System.Reflection.DefaultMember("Item")]
+    public sealed class Imports : ComObject
+    {
+        private readonly StandInIde ide;
+        private readonly List<string> list;
+
+        internal Imports(StandInIde ide, List<string> list) : base(typeof(VSLangProj.Imports), typeof(VSLangProj.Imports))
+        {
+            this.ide = ide;
+            this.list = list;
+        }
+
+        public int Count
+        {
+            get { return list.Count; }
+        }
+
+        public string Item(int index)
+        {
+            return list[index - 1];
+        }
+
+        public IEnumerator GetEnumerator()
+        {
+            return list.GetEnumerator();
+        }
     }
 
     public sealed class References : ComObject

@@ -78,19 +78,26 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
         Return lNames
     End Function
 
-    ''' <summary>Runs the action on the first shown form of type T, from a timer of the modal loop that shows it.</summary>
+    ''' <summary>
+    ''' Runs the action on the first shown form of type T, on that form's own thread. A thread timer looks for it, so
+    ''' the search doesn't rest on which thread's message loop shows the form.
+    ''' </summary>
     Private Shared Sub WhenShown(Of T As Form)(ByVal oAct As Action(Of T), Optional ByVal fIs As Func(Of Form, Boolean) = Nothing)
-        Dim oTimer As New Timer With {.Interval = 200}
-        AddHandler oTimer.Tick, Sub()
-                                    For Each f As Form In Application.OpenForms
-                                        If TypeOf f Is T AndAlso f.Visible AndAlso (fIs Is Nothing OrElse fIs(f)) Then
-                                            oTimer.Stop()
-                                            oAct(CType(f, T))
-                                            Exit For
-                                        End If
-                                    Next
-                                End Sub
-        oTimer.Start()
+        Dim oTimer As System.Threading.Timer = Nothing
+        Dim bDone As Boolean = False
+        oTimer = New System.Threading.Timer(Sub(state)
+                                                SyncLock oAct
+                                                    If bDone Then Return
+                                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                                                        If TypeOf f Is T AndAlso f.IsHandleCreated AndAlso f.Visible AndAlso (fIs Is Nothing OrElse fIs(f)) Then
+                                                            bDone = True
+                                                            oTimer.Dispose()
+                                                            f.BeginInvoke(Sub() oAct(CType(f, T)))
+                                                            Exit For
+                                                        End If
+                                                    Next
+                                                End SyncLock
+                                            End Sub, Nothing, 200, 200)
     End Sub
 
     <Fact>
