@@ -79,7 +79,8 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
     End Function
 
     ''' <summary>
-    ''' Runs the action on the first shown form of type T, on that form's own thread. A thread timer looks for it, so
+    ''' Runs the action on the first modal form of type T shown (not a window an earlier test left open), on that
+    ''' form's own thread. A thread timer looks for it, so
     ''' the search doesn't rest on which thread's message loop shows the form.
     ''' </summary>
     Private Shared Sub WhenShown(Of T As Form)(ByVal oAct As Action(Of T), Optional ByVal fIs As Func(Of Form, Boolean) = Nothing)
@@ -89,7 +90,7 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
                                                 SyncLock oAct
                                                     If bDone Then Return
                                                     For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                                                        If TypeOf f Is T AndAlso f.IsHandleCreated AndAlso f.Visible AndAlso (fIs Is Nothing OrElse fIs(f)) Then
+                                                        If TypeOf f Is T AndAlso f.Modal AndAlso f.IsHandleCreated AndAlso f.Visible AndAlso (fIs Is Nothing OrElse fIs(f)) Then
                                                             bDone = True
                                                             oTimer.Dispose()
                                                             f.BeginInvoke(Sub() oAct(CType(f, T)))
