@@ -114,7 +114,7 @@ Public Class Process
         Dim iOldValue As Integer = 0
         Dim RegKeyAddin As Microsoft.Win32.RegistryKey
         Try
-            RegKeyAddin = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\VisualStudio\" & sRegVersionNumber & "\AddIns\CalrovelCs2008_2K5.Connect", True)
+            RegKeyAddin = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\VisualStudio\" & sRegVersionNumber & "\AddIns\AxtCs2008_2K5.Connect", True)
         Catch
             RegKeyAddin = Nothing
         End Try
@@ -189,8 +189,8 @@ Public Class Process
             ICounter += 1
             If (ICounter > vCnt) Then ICounter = vCnt
             ' Deleting this command ends the scan, so commands at lower indices are not examined.
-            If oCmd.Name = "CalrovelCs2008_2K5.Connect.Fake" Then oCmd.Delete() : Exit For
-            If oCmd.Name.StartsWith("CalrovelCs2008_2K5.Connect.") Then oCmd.Delete()
+            If oCmd.Name = "AxtCs2008_2K5.Connect.Fake" Then oCmd.Delete() : Exit For
+            If oCmd.Name.StartsWith("AxtCs2008_2K5.Connect.") Then oCmd.Delete()
         Next
 
         'Get rid of all toolbars! 

@@ -85,6 +85,8 @@ Module Start
             ShowHelp("Please enter only 'repair' or 'remove' as second parameter.")
             Return False
         End If
+        ' Stored in lowercase because Process compares this slot with case-sensitive Equals against "/repair".
+        m_sArgs(2) = m_sArgs(2).ToLower()
 
         Return True
 
