@@ -133,7 +133,7 @@ Public Class Process
         Try
             ' The add-in is disabled before the IDE starts, so the instance started below does not
             ' load it during cleanup.
-            oKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\VisualStudio\" & sRegVersionNumber & "\AddIns\PelsaRix2008_2K3.Connect", True)
+            oKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\VisualStudio\" & sRegVersionNumber & "\AddIns\AxtCs2008_2K3.Connect", True)
         Catch
             oKey = Nothing
         End Try
@@ -220,7 +220,7 @@ Public Class Process
             i += 1
             If i > CommandsToClean Then i = CommandsToClean
             ' Only commands whose names start with this prefix are deleted.
-            If objS.Name.StartsWith("PelsaRix200") Then objS.Delete()
+            If objS.Name.StartsWith("AxtCs2008_2K3.Connect.") Then objS.Delete()
         Next
 
         ' Sort out the commandbars
