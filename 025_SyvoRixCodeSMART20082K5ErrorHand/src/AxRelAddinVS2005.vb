@@ -33,19 +33,19 @@ Friend Class LocalUtils
         Dim bIsCommentLine As Boolean = False
 
         Select Case LanguageType
-            Case Globals.ELanguageType.eVisualBasic
+            Case Globals.ELanguageType.eltVBasic
                 ' Uses Or, so both tests always run. "REM" needs a trailing space to match,
                 ' which means a bare REM line with nothing after it is not a comment here.
                 ' Upper-casing makes "rem " match as well.
                 If Strings.Left(sLine.Trim(), 1).Equals("'") Or Strings.Left(sLine.Trim.ToUpper, 4).Equals("REM ") Then
                     bIsCommentLine = True
                 End If
-            Case Globals.ELanguageType.eCSharp
+            Case Globals.ELanguageType.eltCSharp
                 If Strings.Left(sLine.Trim(), 2).Equals("//") Then
                     bIsCommentLine = True
                 End If
             ' An invalid language always gives False.
-            Case Globals.ELanguageType.eInvalidLanguage
+            Case Globals.ELanguageType.eltUnknown
         End Select
 
         Return bIsCommentLine
@@ -101,7 +101,7 @@ Friend Class LocalUtils
         Return lTotalFiles
     End Function ' EstimateProjectItems
 
-    Public Shared Function GetFirstVbCodeLine(ByVal cfX As EnvDTE.CodeFunction, ByRef epX As EnvDTE.EditPoint) As Utils.LineInfo
+    Public Shared Function GetFirstVbCodeLine(ByVal cfX As EnvDTE.CodeFunction, ByRef epX As EnvDTE.EditPoint) As Globals.Utils.LineInfo
 
         Dim strLine As String = ""
         Dim strFirstLine As String = ""
@@ -121,7 +121,7 @@ Friend Class LocalUtils
 
         ' If no code line is found, PureCodeLine is empty and LineNumber is the body end line,
         ' while OriginalLine holds the last line read. epX is left on LineNumber either way.
-        Dim OLI As New Utils.LineInfo
+        Dim OLI As New Globals.Utils.LineInfo
 
         OLI.OriginalLine = strLine
         OLI.PureCodeLine = strFirstLine

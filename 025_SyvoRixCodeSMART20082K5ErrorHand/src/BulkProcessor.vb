@@ -135,7 +135,7 @@ Public Class BulkProcessor
         End Try
 
         Try
-            ceX = oSupport.CEFP(tdX.Parent, Nothing, CEFP_MaxDepth.etFunction)
+            ceX = oSupport.CEFP(tdX.Parent, Nothing, CEFP_MaxDepth.depthMethods)
         Catch
         End Try
 
@@ -194,7 +194,7 @@ Public Class BulkProcessor
         End Try
 
         Try
-            ceX = oSupport.CEFP(tdX.Parent, Nothing, CEFP_MaxDepth.etFunction)
+            ceX = oSupport.CEFP(tdX.Parent, Nothing, CEFP_MaxDepth.depthMethods)
         Catch
         End Try
 
@@ -255,9 +255,9 @@ Public Class BulkProcessor
         Dim oDteS As New CDTESupport
         ' The caret element is looked up only for a recognised language. It seeds the scheme
         ' name offered by the bulk dialog.
-        If oDteS.DocumentLanguage(m_DteMain.ActiveDocument, EDocLanguage.dlUndefined, False).Length > 0 Then
+        If oDteS.DocumentLanguage(m_DteMain.ActiveDocument, EDocLanguage.dlVBOrCsharpOrCpp, False).Length > 0 Then
             Dim oS As New CSuppGlobal
-            ceX = oS.CEFP(m_DteMain.ActiveDocument, Nothing, CEFP_MaxDepth.etFunction)
+            ceX = oS.CEFP(m_DteMain.ActiveDocument, Nothing, CEFP_MaxDepth.depthMethods)
             oS = Nothing
         End If
         oDteS = Nothing
@@ -364,7 +364,7 @@ Public Class BulkProcessor
                     If oTCHandler Is Nothing Then Exit Sub
 
                     oSupport = New CSuppGlobal
-                    ceX = oSupport.CEFP(m_DteMain.ActiveDocument, Nothing, CEFP_MaxDepth.etFunction)
+                    ceX = oSupport.CEFP(m_DteMain.ActiveDocument, Nothing, CEFP_MaxDepth.depthMethods)
                     oSupport = Nothing
 
                     If Not ceX Is Nothing Then
@@ -451,7 +451,7 @@ Public Class BulkProcessor
                     oSupport = New CSuppGlobal
                     ' CEFP is asked for the enclosing class here, not the member under the
                     ' caret.
-                    ceX = oSupport.CEFP(m_DteMain.ActiveDocument, Nothing, CEFP_MaxDepth.etClass)
+                    ceX = oSupport.CEFP(m_DteMain.ActiveDocument, Nothing, CEFP_MaxDepth.depthClasses)
                     oSupport = Nothing
 
                     If ceX Is Nothing Then Exit Sub
@@ -830,7 +830,7 @@ Public Class BulkProcessor
                     Case 0
 
                         oSupport = New CSuppGlobal
-                        ceX = oSupport.CEFP(m_DteMain.ActiveDocument, Nothing, CEFP_MaxDepth.etFunction)
+                        ceX = oSupport.CEFP(m_DteMain.ActiveDocument, Nothing, CEFP_MaxDepth.depthMethods)
                         oSupport = Nothing
 
                         If Not ceX Is Nothing Then
@@ -892,7 +892,7 @@ Public Class BulkProcessor
                         If tdX Is Nothing Then Exit Sub
 
                         oSupport = New CSuppGlobal
-                        ceX = oSupport.CEFP(m_DteMain.ActiveDocument, Nothing, CEFP_MaxDepth.etClass)
+                        ceX = oSupport.CEFP(m_DteMain.ActiveDocument, Nothing, CEFP_MaxDepth.depthClasses)
                         oSupport = Nothing
 
                         If ceX Is Nothing Then Exit Sub

@@ -49,15 +49,15 @@ Public Class TryCatchHandler
   Private Sub SetLangType(ByVal sLangName As String)
     Select Case sLangName
       Case "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}"
-        Me.m_LanguageType = ELanguageType.ltVBasic
+        Me.m_LanguageType = ELanguageType.eltVBasic
 
       Case "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}"
-        Me.m_LanguageType = ELanguageType.ltCSharp
+        Me.m_LanguageType = ELanguageType.eltCSharp
 
       ' Any other value, Nothing included, gives ltNone, under which GetScheme and
       ' GetDefaultScheme return the initial scheme.
       Case Else
-        Me.m_LanguageType = ELanguageType.ltNone
+        Me.m_LanguageType = ELanguageType.eltUnknown
 
     End Select
   End Sub
@@ -72,11 +72,11 @@ Public Class TryCatchHandler
 
     ' The default scheme is cached per language in GlobalConsts. The Read flag is set only when
     ' a Default row is found, so a missing default is queried again on every call.
-    If Me.m_LanguageType = ELanguageType.ltVBasic Then
+    If Me.m_LanguageType = ELanguageType.eltVBasic Then
       If GlobalConsts.VBDefaultSchemeRead Then
         Return GlobalConsts.VBDefaultScheme
       End If
-    ElseIf Me.m_LanguageType = ELanguageType.ltCSharp Then
+    ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
       If GlobalConsts.CSDefaultSchemeRead Then
         Return GlobalConsts.CSDefaultScheme
       End If
@@ -88,9 +88,9 @@ Public Class TryCatchHandler
       ' Assigning the result now makes every Exit Function below return the initial scheme.
       GetDefaultScheme = Result
 
-      If Me.m_LanguageType = ELanguageType.ltVBasic Then
+      If Me.m_LanguageType = ELanguageType.eltVBasic Then
         ActiveLanguageID = 1
-      ElseIf Me.m_LanguageType = ELanguageType.ltCSharp Then
+      ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
         ActiveLanguageID = 2
       Else
         Exit Function
@@ -144,11 +144,11 @@ Public Class TryCatchHandler
                   .Header = CStr(rsEHTemplates.Fields("Header").Value)
                   .Footer = CStr(rsEHTemplates.Fields("Footer").Value)
 
-                  If Me.m_LanguageType = ELanguageType.ltVBasic Then
+                  If Me.m_LanguageType = ELanguageType.eltVBasic Then
                     GlobalConsts.VBDefaultScheme = Result
                     GlobalConsts.VBDefaultSchemeRead = True
 
-                  ElseIf Me.m_LanguageType = ELanguageType.ltCSharp Then
+                  ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
                     GlobalConsts.CSDefaultScheme = Result
                     GlobalConsts.CSDefaultSchemeRead = True
                   End If
@@ -201,7 +201,7 @@ Public Class TryCatchHandler
 
     ' With no language set, as after the one-argument constructor, every call returns the
     ' initial scheme.
-    If Me.m_LanguageType = ELanguageType.ltNone Then
+    If Me.m_LanguageType = ELanguageType.eltUnknown Then
       Exit Function
     End If
 
@@ -214,9 +214,9 @@ Public Class TryCatchHandler
       ' "<Std>" in the code therefore matches a requested "Std" and nothing is inserted.
       If ExistingHandlerScheme.Name <> RequestedHandlerScheme.Name Then
         ' Insert the handler because the requested handler differs from the existing handler.
-        If Me.m_LanguageType = ELanguageType.ltVBasic Then
+        If Me.m_LanguageType = ELanguageType.eltVBasic Then
           InsertHandler(ceX, RequestedHandlerScheme.Name, "VB")
-        ElseIf Me.m_LanguageType = ELanguageType.ltCSharp Then
+        ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
           InsertHandler(ceX, RequestedHandlerScheme.Name, "CS")
         End If
       End If
@@ -283,10 +283,10 @@ Public Class TryCatchHandler
   Private Function GetScheme_GetHandlerFromCode(ByVal ceX As CodeElement, Optional ByVal CheckHandlerValidity As Boolean = True) As HandlerScheme
     ' Retrieve the handler scheme from the code.
 
-    If Me.m_LanguageType = ELanguageType.ltVBasic Then
+    If Me.m_LanguageType = ELanguageType.eltVBasic Then
       Return GetScheme_GetHandlerFromCode_VB(ceX, CheckHandlerValidity)
 
-    ElseIf Me.m_LanguageType = ELanguageType.ltCSharp Then
+    ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
       Return GetScheme_GetHandlerFromCode_CS(ceX, CheckHandlerValidity)
     End If
 
@@ -308,7 +308,7 @@ Public Class TryCatchHandler
 
       GetScheme_GetHandlerFromCode_VB = Result
 
-      epMain = Utils.GetStartPoint(ceX)
+      epMain = Globals.Utils.GetStartPoint(ceX)
       epMain.StartOfLine()
 
       bContinue = True
@@ -359,7 +359,7 @@ Public Class TryCatchHandler
 
       GetScheme_GetHandlerFromCode_CS = Result
 
-      epMain = Utils.GetStartPoint(ceX)
+      epMain = Globals.Utils.GetStartPoint(ceX)
       epMain.StartOfLine()
 
       bInComment = False
@@ -451,13 +451,13 @@ Public Class TryCatchHandler
           Exit Function
         End If
         cfX = DirectCast(ceX, CodeFunction)
-        epMain = Utils.GetStartPoint(cfX)
+        epMain = Globals.Utils.GetStartPoint(cfX)
 
-        If Me.m_LanguageType = ELanguageType.ltVBasic Then
+        If Me.m_LanguageType = ELanguageType.eltVBasic Then
           ' The signature runs from the element start to the body start, with " _" continuations
           ' joined and the text lowercased. For example, "Sub A() _", a line break, then
           ' "Handles B.Click" becomes "sub a() handles b.click".
-          sSub = epMain.GetLines(Utils.GetStartPoint(cfX).Line, cfX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartBody).Line)
+          sSub = epMain.GetLines(Globals.Utils.GetStartPoint(cfX).Line, cfX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartBody).Line)
           sSub = sSub.Replace(" _" & Environment.NewLine, " ").ToLower
 
           ' VB entry points are signatures containing " handles " or " implements ", plus
@@ -714,9 +714,9 @@ Public Class TryCatchHandler
 
       ResultedScheme = InvalidScheme
 
-      If Me.m_LanguageType = ELanguageType.ltVBasic Then
+      If Me.m_LanguageType = ELanguageType.eltVBasic Then
         ActiveLanguageID = 1
-      ElseIf Me.m_LanguageType = ELanguageType.ltCSharp Then
+      ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
         ActiveLanguageID = 2
       Else
         Exit Sub
@@ -799,7 +799,7 @@ Public Class TryCatchHandler
     IsHandlerLine = False
     Select Case Me.m_LanguageType
 
-      Case ELanguageType.ltVBasic
+      Case ELanguageType.eltVBasic
         ' The marker must start the trimmed line and match case exactly, with one space after
         ' the comment sign, so "'CSEH:" is not a marker. HandlerName is written only on a match
         ' and keeps the trimmed text after the colon with its brackets: "' CSEH: <Std>" gives
@@ -808,7 +808,7 @@ Public Class TryCatchHandler
           HandlerName = sMyLine.Substring("' CSEH:".Length, sMyLine.Length - "' CSEH:".Length).Trim
           IsHandlerLine = True
         End If
-      Case ELanguageType.ltCSharp
+      Case ELanguageType.eltCSharp
         If InStr(sMyLine, "// CSEH:", CompareMethod.Binary) = 1 Then
           HandlerName = sMyLine.Substring("// CSEH:".Length, sMyLine.Length - "// CSEH:".Length).Trim
           IsHandlerLine = True
@@ -826,14 +826,14 @@ Public Class TryCatchHandler
     RetVal = False
 
     If ceX.Kind = vsCMElement.vsCMElementFunction Then
-      If Me.m_LanguageType <> ELanguageType.ltNone Then
+      If Me.m_LanguageType <> ELanguageType.eltUnknown Then
         If IsInitializeComponentMethod(ceX) Then
           Exit Function
         End If
 
-        If Me.m_LanguageType = ELanguageType.ltVBasic Then
+        If Me.m_LanguageType = ELanguageType.eltVBasic Then
           RetVal = AreSettingsValid_VB(ceX)
-        ElseIf Me.m_LanguageType = ELanguageType.ltCSharp Then
+        ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
           RetVal = AreSettingsValid_CS(ceX)
         End If
       End If
@@ -887,9 +887,9 @@ Public Class TryCatchHandler
     sSub = ""
     AreSettingsValid_VB = False
 
-    epMain = Utils.GetStartPoint(cfX)
+    epMain = Globals.Utils.GetStartPoint(cfX)
 
-    sSub = epMain.GetLines(Utils.GetStartPoint(cfX).Line, cfX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartBody).Line)
+    sSub = epMain.GetLines(Globals.Utils.GetStartPoint(cfX).Line, cfX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartBody).Line)
     sSub = sSub.Replace(" _" & Environment.NewLine, " ").ToLower
 
     If (sSub.IndexOf(" handles ") >= 0) Or _
@@ -918,7 +918,7 @@ Public Class TryCatchHandler
       End If
     End If
 
-    sBody = epMain.GetLines(Utils.GetStartPoint(cfX).Line, cfX.EndPoint.Line)
+    sBody = epMain.GetLines(Globals.Utils.GetStartPoint(cfX).Line, cfX.EndPoint.Line)
 
     ' Bodies that already contain these On Error statements are rejected. The search is
     ' case-sensitive over the whole element text, comments and strings included.
@@ -939,7 +939,7 @@ Public Class TryCatchHandler
     sSub = ""
     AreSettingsValid_CS = False
 
-    epMain = Utils.GetStartPoint(cfX)
+    epMain = Globals.Utils.GetStartPoint(cfX)
 
     ' C# distinguishes only constructors and has no body check like the VB one.
     If cfX.FunctionKind = EnvDTE.vsCMFunction.vsCMFunctionConstructor Then
@@ -973,13 +973,13 @@ Public Class TryCatchHandler
     ' First set the language.
     Select Case sLanguage
       Case "VB"
-        Me.m_LanguageType = ELanguageType.ltVBasic
+        Me.m_LanguageType = ELanguageType.eltVBasic
 
       Case "CS"
-        Me.m_LanguageType = ELanguageType.ltCSharp
+        Me.m_LanguageType = ELanguageType.eltCSharp
 
       Case Else
-        Me.m_LanguageType = ELanguageType.ltNone
+        Me.m_LanguageType = ELanguageType.eltUnknown
 
     End Select
 
@@ -1012,7 +1012,7 @@ Public Class TryCatchHandler
       End If
 
       clsUtility = New CyvaTor.CSuppGlobal
-      ceX = clsUtility.CEFP(tdX, TextSel.ActivePoint, CyvaTor.CEFP_MaxDepth.CEFP_All)
+      ceX = clsUtility.CEFP(tdX, TextSel.ActivePoint, CyvaTor.CEFP_MaxDepth.depthFields)
 
       If ceX Is Nothing Then
         Exit Sub
@@ -1052,7 +1052,7 @@ Public Class TryCatchHandler
     ' Everything from here on, including removal of an older marker, forms one undo entry.
     undoContext.OpenContext("Insert '" & sHandler & "' exception handler in '" & ceX.Name() & "'", False)
 
-    epStart = Utils.GetStartPoint(ceX)
+    epStart = Globals.Utils.GetStartPoint(ceX)
     lInsertionLine = InsertHandler_GetInsertionLine(epStart, sLanguage)
     epStart.MoveToLineAndOffset(lInsertionLine, 1)
     epStart.StartOfLine()

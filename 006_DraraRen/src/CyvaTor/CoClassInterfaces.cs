@@ -152,7 +152,7 @@ namespace CyvaTor
     {
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1610809344)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out] ref int Max, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Label);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [Optional, DefaultParameterValue(0)] ref int Max, [Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string Label);
 
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1610809345)]
@@ -164,11 +164,11 @@ namespace CyvaTor
 
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1610809347)]
-        void IncrementOnly([In, Out] ref int Step);
+        void IncrementOnly(ref int Step);
 
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1610809348)]
-        void SetText([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Text);
+        void SetText([MarshalAs(UnmanagedType.BStr)] ref string Text);
 
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1610809349)]
@@ -247,7 +247,7 @@ namespace CyvaTor
     {
         [DispId(1610809346)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void Add([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem Item, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Key);
+        void Add([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem Item, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Key);
 
         [DispId(1610809347)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
@@ -262,6 +262,9 @@ namespace CyvaTor
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         void Clear();
 
+        [DispId(1610809345)]
+        int Count { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
+
         [DispId(-4)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.CustomMarshaler, MarshalType="System.Runtime.InteropServices.CustomMarshalers.EnumeratorToEnumVariantMarshaler, " +
@@ -271,7 +274,7 @@ namespace CyvaTor
 
         [DispId(1610809350)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void Show([In, Out, Optional, MarshalAs(UnmanagedType.BStr), DefaultParameterValue("")] ref string OperationName);
+        void Show([Optional, MarshalAs(UnmanagedType.BStr), DefaultParameterValue("")] ref string OperationName);
     }
 
     /// <summary>
@@ -284,7 +287,7 @@ namespace CyvaTor
     {
         [DispId(1610809345)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject);
 
         [DispId(1610809346)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
@@ -292,11 +295,11 @@ namespace CyvaTor
 
         [DispId(1610809347)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void AddLine([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
+        void AddLine([MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
 
         [DispId(1610809348)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void AddTitle([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
+        void AddTitle([MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
 
         [DispId(1610809349)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
@@ -451,5 +454,30 @@ namespace CyvaTor
     {
         event __CCodeWndHandler_CodeWindowMessageExEventHandler __CCodeWndHandler_Event.CodeWindowMessageEx { add { add_CodeWindowMessageEx(value); } remove { remove_CodeWindowMessageEx(value); } }
         event __CCodeWndHandler_CodeWindowMessageEventHandler __CCodeWndHandler_Event.CodeWindowMessage { add { add_CodeWindowMessage(value); } remove { remove_CodeWindowMessage(value); } }
+    }
+
+    /// <summary>
+    /// Default interface of CProjectItemClass, with the one member its callers use (the 2K5 bulk
+    /// processor); the files give no IID or CLSID, so the GUIDs are new.
+    /// </summary>
+    [ComImport, Guid("5E3A1C27-8D4B-4F0E-9B62-71C0A3D5E8F4")]
+    [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
+    public interface _CProjectItem
+    {
+        [DispId(1610809359)]
+        bool IsExceptedProjectItem([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX, [MarshalAs(UnmanagedType.Interface)] ref CAppSettings oApp);
+    }
+
+    [ComImport, Guid("5E3A1C27-8D4B-4F0E-9B62-71C0A3D5E8F4"), CoClass(typeof(CProjectItemClass))]
+    public interface CProjectItem : _CProjectItem
+    {
+    }
+
+    [ComImport, Guid("A4C62E19-0B7D-4D35-8E1F-96B2D7C3F05A"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate)]
+    public class CProjectItemClass : _CProjectItem, CProjectItem
+    {
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        [DispId(1610809359)]
+        public virtual extern bool IsExceptedProjectItem([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX, [MarshalAs(UnmanagedType.Interface)] ref CAppSettings oApp);
     }
 }

@@ -220,7 +220,7 @@ namespace CyvaTor {
         /// </summary>
         [DispId(1610809346)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void Add([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem Item, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Key);
+        public virtual extern void Add([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem Item, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Key);
 
         /// <summary>
         /// Index is a VARIANT, so either a key or a position can be passed, depending on what the
@@ -238,6 +238,9 @@ namespace CyvaTor {
         [DispId(1610809349)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern void Clear();
+
+        [DispId(1610809345)]
+        public virtual extern int Count { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
     
         /// <summary>
         /// DispId -4 is the COM DISPID_NEWENUM slot; the custom marshaler turns the returned
@@ -256,7 +259,7 @@ namespace CyvaTor {
         /// </summary>
         [DispId(1610809350)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void Show([In, Out, Optional, MarshalAs(UnmanagedType.BStr), DefaultParameterValue("")] ref string OperationName);
+        public virtual extern void Show([Optional, MarshalAs(UnmanagedType.BStr), DefaultParameterValue("")] ref string OperationName);
     }
 
     [Guid("029EEE8E-A0F6-4E71-AB19-3A76AAB64147")]
@@ -270,7 +273,7 @@ namespace CyvaTor {
         /// </summary>
         [DispId(1610809345)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject);
 
         [DispId(1610809346)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
@@ -282,11 +285,11 @@ namespace CyvaTor {
         /// </summary>
         [DispId(1610809347)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void AddLine([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
+        public virtual extern void AddLine([MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
 
         [DispId(1610809348)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void AddTitle([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
+        public virtual extern void AddTitle([MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
 
         [DispId(1610809349)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]

@@ -316,7 +316,7 @@ namespace CyvaTor {
         /// </summary>
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1610809344)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out] ref int Max, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Label);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [Optional, DefaultParameterValue(0)] ref int Max, [Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string Label);
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1610809345)]
@@ -331,11 +331,11 @@ namespace CyvaTor {
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1610809347)]
-        public virtual extern void IncrementOnly([In, Out] ref int Step);
+        public virtual extern void IncrementOnly(ref int Step);
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1610809348)]
-        public virtual extern void SetText([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Text);
+        public virtual extern void SetText([MarshalAs(UnmanagedType.BStr)] ref string Text);
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1610809349)]

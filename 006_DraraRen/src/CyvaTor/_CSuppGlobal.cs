@@ -159,7 +159,7 @@ namespace CyvaTor
         void ShowWarningT([In] [Out] [MarshalAs(UnmanagedType.BStr)] ref string DetailText, [In] [Out] ref short T);
 
         [DispId(1610809384)]
-        void ShowWarning([In] [Out] [MarshalAs(UnmanagedType.BStr)] ref string DetailText);
+        void ShowWarning([Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string DetailText);
 
         /// <summary>
         /// FileVersion, VSVersion and VSEdition are read and write string properties, each pairing
