@@ -1,10 +1,13 @@
 // Stand-in for the 2K5 edition's support library (the COM classes CyvaTor.CSuppGlobalClass, CDTESupportClass,
-// CUndoContextClass and CAppSettingsClass), which can't be had; ComStandIns (stubs/ole32) creates them for
-// `New CSuppGlobal` and the like. Only the members that the advanced code builders call do work: the code
-// element at a point (CEFP, from the IDE's code model), whether a document can be changed and is in a language
-// asked for, the undo context (over the IDE's UndoContext), the settings store (a registry branch) and the
-// error report. The help viewer isn't rebuilt: InitHtmlHelp has nothing to prepare. The other members throw
-// NotImplementedException.
+// CUndoContextClass, CAppSettingsClass, CEnvStatusBarClass, COutputPaneClass, COpenDocumentsClass,
+// CProjectItemClass and CParamParserClass), which can't be had; ComStandIns (stubs/ole32) creates them for
+// `New CSuppGlobal` and the like. Only the members that the advanced code builders and the error handling
+// (025) call do work: the code element at a point (CEFP, from the IDE's code model), whether a document can be
+// changed and is in a language asked for, the undo context (over the IDE's UndoContext), the settings store (a
+// registry branch, LastApiError its last error), the error report and the unregistered version's warning, the
+// status bar, the output pane, the list of documents opened by a run and the code template parameters. The
+// project item class is only created: which items a project-wide run leaves out is not known here. The help
+// viewer isn't rebuilt: InitHtmlHelp has nothing to prepare. The other members throw NotImplementedException.
 using System;
 using System.Linq;
 using System.Runtime.InteropServices;
@@ -95,11 +98,16 @@ namespace SuppLibrary2K5StandIn
         public void SetWindowOntop(ref int hWindow) => throw new NotImplementedException();
         public void ShutdownHtmlHelp() => throw new NotImplementedException();
         public CodeElement CEFP_FirstBelow(ref Document docX, ref bool IsEnclosing_Out, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth) => throw new NotImplementedException();
-        public string GetStatusName(ref ProjectItem piX) => throw new NotImplementedException();
+        /// <summary>The item's name as the status bar shows it: its project and its name.</summary>
+        public string GetStatusName(ref ProjectItem piX) => piX.ContainingProject?.Name + "\\" + piX.Name;
         public string GetGridVisibleColumns(ref object oGrid) => throw new NotImplementedException();
         public short GetStdAsciiCode(ref short HookedKeyCode) => throw new NotImplementedException();
         public void ShowWarningT(ref string DetailText, ref short T) => throw new NotImplementedException();
-        public void ShowWarning(ref string DetailText) => throw new NotImplementedException();
+        /// <summary>The product isn't registered: the warning that the feature is not available.</summary>
+        public void ShowWarning(ref string DetailText)
+        {
+            MessageBox.Show(("This feature is not available in the unregistered version. " + DetailText).Trim(), "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+        }
         public string get_FileVersion() => throw new NotImplementedException();
         public void set_FileVersion(ref string p0) => throw new NotImplementedException();
         public string get_VSVersion() => throw new NotImplementedException();
@@ -203,7 +211,8 @@ namespace SuppLibrary2K5StandIn
         public string MainBranch { get; set; } = "Software";
         public string CompanyName { get; set; } = "";
         public string AppName { get; set; } = "";
-        public int LastApiError => throw new NotImplementedException();
+        /// <summary>The Win32 error of the last registry call that failed since the last one that succeeded.</summary>
+        public int LastApiError { get; private set; }
 
         public void Init(ref string CompanyName, ref string AppName)
         {
@@ -218,14 +227,182 @@ namespace SuppLibrary2K5StandIn
 
         public object GetSetting(ref string Section, ref string Key, ref object Default)
         {
-            using (RegistryKey key = Registry.CurrentUser.OpenSubKey(Branch(Section)))
-                return key?.GetValue(Key) ?? Default;
+            string section = Section, name = Key;
+            return Call(() => { using (RegistryKey key = Registry.CurrentUser.OpenSubKey(Branch(section))) return key?.GetValue(name); }) ?? Default;
         }
 
         public void SaveSetting(ref string Section, ref string Key, ref object Setting)
         {
-            using (RegistryKey key = Registry.CurrentUser.CreateSubKey(Branch(Section)))
-                key.SetValue(Key, Setting is bool ? Setting.ToString() : Setting ?? "");
+            string section = Section, name = Key;
+            object setting = Setting;
+            Call(() => { using (RegistryKey key = Registry.CurrentUser.CreateSubKey(Branch(section))) key.SetValue(name, setting is bool ? setting.ToString() : setting ?? ""); return null; });
         }
+
+        private object Call(Func<object> registryCall)
+        {
+            try
+            {
+                object result = registryCall();
+                LastApiError = 0;
+                return result;
+            }
+            catch (Exception e) when (e is System.Security.SecurityException || e is UnauthorizedAccessException || e is System.IO.IOException)
+            {
+                LastApiError = e is System.IO.IOException ? Marshal.GetHRForException(e) & 0xFFFF : 5;
+                return null;
+            }
+        }
+    }
+
+    [Guid("EBE5D26A-E94F-46D1-9B9E-711ECC8ED76D"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CEnvStatusBar : CyvaTor.CEnvStatusBar
+    {
+        private DTE dte;
+        private int max, value;
+        private string label = "";
+
+        public void Init(ref DTE DTEObject, ref int Max, ref string Label)
+        {
+            dte = DTEObject;
+            max = Max;
+            value = 0;
+            label = Label ?? "";
+        }
+
+        public void InitSimple(ref DTE DTEObject)
+        {
+            int max = 0;
+            string label = "";
+            Init(ref DTEObject, ref max, ref label);
+        }
+
+        public void Increment(ref int Step, ref string Label)
+        {
+            label = Label ?? "";
+            IncrementOnly(ref Step);
+        }
+
+        /// <summary>Moves the progress on; with a maximum the status bar shows it.</summary>
+        public void IncrementOnly(ref int Step)
+        {
+            value += Step;
+            if (max > 0)
+                dte.StatusBar.Progress(true, label, Math.Min(value, max), max);
+        }
+
+        public void SetText(ref string Text)
+        {
+            dte.StatusBar.Text = Text;
+        }
+
+        public void Clear()
+        {
+            if (max > 0)
+                dte.StatusBar.Progress(false);
+            dte.StatusBar.Clear();
+        }
+    }
+
+    /// <summary>The CodeSMART pane of the IDE's output window.</summary>
+    [Guid("029EEE8E-A0F6-4E71-AB19-3A76AAB64147"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class COutputPane : CyvaTor.COutputPane
+    {
+        private OutputWindowPane pane;
+
+        public void Init(ref DTE DTEObject)
+        {
+            OutputWindow output = (OutputWindow)DTEObject.Windows.Item(Constants.vsWindowKindOutput).Object;
+            pane = output.OutputWindowPanes.Cast<OutputWindowPane>().FirstOrDefault(p => p.Name == "CodeSMART") ?? output.OutputWindowPanes.Add("CodeSMART");
+        }
+
+        public void Activate() => pane.Activate();
+
+        public void AddLine(ref string sText, ref bool DontActivate)
+        {
+            pane.OutputString(sText + Environment.NewLine);
+            if (!DontActivate)
+                pane.Activate();
+        }
+
+        public void AddTitle(ref string sText, ref bool DontActivate)
+        {
+            string line = new string('-', sText.Length);
+            pane.OutputString(sText + Environment.NewLine + line + Environment.NewLine);
+            if (!DontActivate)
+                pane.Activate();
+        }
+
+        public void AddSpace(ref bool DontActivate)
+        {
+            pane.OutputString(Environment.NewLine);
+        }
+    }
+
+    /// <summary>The documents that a run opened; Show brings them before the user.</summary>
+    [Guid("71FAE4C9-2644-4F71-BCE4-D7F035055167"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class COpenDocuments : CyvaTor.COpenDocuments
+    {
+        private readonly System.Collections.Generic.List<ProjectItem> items = new System.Collections.Generic.List<ProjectItem>();
+
+        public int Count => items.Count;
+
+        public void Add(ref ProjectItem Item, ref object Key)
+        {
+            items.Add(Item);
+        }
+
+        public void Show(ref string OperationName)
+        {
+            foreach (ProjectItem item in items)
+                item.Open(Constants.vsViewKindCode).Visible = true;
+        }
+
+        public void Remove(ref object Index) => throw new NotImplementedException();
+        public ProjectItem Item(ref object Index) => throw new NotImplementedException();
+        public void Clear() => throw new NotImplementedException();
+        public System.Collections.IEnumerator GetEnumerator() => items.GetEnumerator();
+    }
+
+    /// <summary>Created by every bulk run; whether an item is left out of a project-wide run is not known here.</summary>
+    [Guid("A4C62E19-0B7D-4D35-8E1F-96B2D7C3F05A"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CProjectItem : CyvaTor.CProjectItem
+    {
+        public bool IsExceptedProjectItem(ref ProjectItem piX, ref CyvaTor.CAppSettings oApp) => throw new NotImplementedException();
+    }
+
+    /// <summary>Fills a code template's parameters ({MemberName}, {ClassName}, ...) for a function.</summary>
+    [Guid("B6AE8AAB-33E1-461A-8D4F-EB3F6C82E22A"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CParamParser : CyvaTor.CParamParser
+    {
+        private DTE dte;
+
+        public void Init(ref DTE dteX)
+        {
+            dte = dteX;
+        }
+
+        public string ParseCodeFunction(ref string Code, ref CodeFunction cfX, ref bool bIgnorePrompt, ref bool bIgnoreCodeReposition)
+        {
+            CodeFunction function = cfX;
+            ProjectItem item = function.ProjectItem;
+            return (Code ?? "").Replace("{MemberName}", function.Name)
+                .Replace("{ClassName}", (function.Parent as CodeElement)?.Name ?? "")
+                .Replace("{DocumentName}", item?.Name ?? "")
+                .Replace("{ProjectName}", item?.ContainingProject?.Name ?? "")
+                .Replace("{UserName}", Environment.UserName)
+                .Replace("{ComputerName}", Environment.MachineName);
+        }
+
+        public string GetClassName() => throw new NotImplementedException();
+        public string GetComputerName() => throw new NotImplementedException();
+        public string GetCurrentDate() => throw new NotImplementedException();
+        public string GetCurrentTime() => throw new NotImplementedException();
+        public string GetDocumentName() => throw new NotImplementedException();
+        public string GetMemberName(ref CodeElement celX) => throw new NotImplementedException();
+        public string GetProjectName() => throw new NotImplementedException();
+        public string GetSolutionName() => throw new NotImplementedException();
+        public string GetUserName() => throw new NotImplementedException();
+        public void Init2(DTE dteX, CCodeEngine oCodeEngine) => throw new NotImplementedException();
+        public string ParseInDocument(ref string Code, ref TextDocument TextDoc, ref bool bIgnorePrompt, ref bool bIgnoreCodeReposition) => throw new NotImplementedException();
     }
 }

@@ -40,12 +40,12 @@ namespace CyvaTor
         [return: MarshalAs(UnmanagedType.BStr)]
         string GetUserName();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000e)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE dteX);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE dteX);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000f)]
         void Init2([In, MarshalAs(UnmanagedType.Interface)] EnvDTE.DTE dteX, [In, MarshalAs(UnmanagedType.Interface)] CCodeEngine oCodeEngine);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030010)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        string ParseCodeFunction([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
+        string ParseCodeFunction([MarshalAs(UnmanagedType.BStr)] ref string Code, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030011)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string ParseInDocument([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument TextDoc, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
@@ -87,12 +87,12 @@ namespace CyvaTor
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string GetUserName();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000e)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE dteX);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE dteX);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000f)]
         public virtual extern void Init2([In, MarshalAs(UnmanagedType.Interface)] EnvDTE.DTE dteX, [In, MarshalAs(UnmanagedType.Interface)] CCodeEngine oCodeEngine);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030010)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string ParseCodeFunction([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
+        public virtual extern string ParseCodeFunction([MarshalAs(UnmanagedType.BStr)] ref string Code, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030011)]
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string ParseInDocument([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument TextDoc, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);

@@ -1,0 +1,224 @@
+// Stand-in for the 2K5 edition's error handling COM component (AxCsEHNet2K5.CEHClass), which can't be had;
+// ComStandIns (stubs/ole32) creates it for `New CEH`. On the active document (VB or C#) it encloses the selected
+// lines in a 'Try...Catch' scheme of the team database's EHTemplates (the language's default one, or one chosen in
+// a plain window when asked), all of them in one block or each line in its own; it numbers the code lines of the
+// VB member at the caret (of every member of the document when the caret is in none), 10, 20, ... as labels at
+// the start of the line, and takes such numbers out again. An empty selection, a document in another language and
+// a database without a scheme change nothing and say why on the status bar. The bulk inserter's and remover's
+// windows, the custom code, tracing and the templates manager are reached by no tested job and throw
+// NotImplementedException.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Runtime.InteropServices;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Windows.Forms;
+using AxCsEHNet2K5;
+using EnvDTE;
+
+namespace EHNet2K5StandIn
+{
+    [Guid("7B1D4F62-93C8-4E1A-A6F3-2C58D0E4B917"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CEH : _CEH
+    {
+        // A line that takes no label: a block's other parts and ends, a directive, a comment, an attribute.
+        private static readonly Regex NoLabel = new Regex(@"^(case|else|elseif|catch|finally|end|next|loop|wend|#|'|rem\b|<)", RegexOptions.IgnoreCase);
+        private static readonly Regex LineNumber = new Regex(@"^\d+:?(?=\s|$)");
+
+        private DTE dte;
+        private DAO.Database dbTeam;
+
+        public void Init(DTE DteObject, AddIn AddinObject, CyvaTor.CAppSettings AppSettingsObject_HKCU, CyvaTor.CAppSettings AppSettingsObject_HKLM, DAO.Database DbCode, DAO.Database DbTeam)
+        {
+            dte = DteObject;
+            dbTeam = DbTeam;
+        }
+
+        public void Shutdown()
+        {
+            dte = null;
+            dbTeam = null;
+        }
+
+        public void EncloseSelectionInTryCatchEx(bool ShowDialog) => Enclose(ShowDialog, false);
+
+        public void EncloseEachLineInTryCatch(bool ShowDialog) => Enclose(ShowDialog, true);
+
+        private void Enclose(bool showDialog, bool eachLine)
+        {
+            TextSelection selection = dte.ActiveDocument?.Selection as TextSelection;
+            int language = LanguageId();
+            if (selection == null || language == 0)
+            {
+                dte.StatusBar.Text = "'Try...Catch' blocks can be inserted only in Visual Basic or C# code.";
+                return;
+            }
+            if (selection.IsEmpty)
+            {
+                dte.StatusBar.Text = "Select the code to enclose in 'Try...Catch' first.";
+                return;
+            }
+            List<string[]> schemes = Schemes(language);
+            string[] scheme = showDialog ? Choose(schemes) : schemes.FirstOrDefault(s => s[3] == "True") ?? schemes.FirstOrDefault();
+            if (scheme == null)
+            {
+                if (!showDialog)
+                    dte.StatusBar.Text = "There is no 'Try...Catch' scheme for this language.";
+                return;
+            }
+            int first = selection.TopPoint.Line, last = selection.BottomPoint.Line;
+            if (last > first && selection.BottomPoint.LineCharOffset == 1)
+                last--;
+            EditPoint start = selection.Parent.CreateEditPoint();
+            start.MoveToLineAndOffset(first, 1);
+            EditPoint end = start.CreateEditPoint();
+            end.MoveToLineAndOffset(last, 1);
+            end.EndOfLine();
+            string[] lines = start.GetText(end).Replace("\r\n", "\n").Split('\n');
+            string newLine = Environment.NewLine, header = scheme[1].Replace("\r\n", "\n").Replace("\n", newLine), footer = scheme[2].Replace("\r\n", "\n").Replace("\n", newLine);
+            var text = new StringBuilder();
+            if (eachLine)
+            {
+                foreach (string line in lines)
+                    text.Append(line.Trim().Length == 0 ? line + newLine : header + newLine + line + newLine + footer + newLine);
+            }
+            else
+                text.Append(header + newLine + string.Join(newLine, lines) + newLine + footer + newLine);
+            dte.UndoContext.Open("Enclose in 'Try...Catch'", false);
+            try
+            {
+                string result = text.ToString(0, text.Length - newLine.Length);
+                start.ReplaceText(end, result, (int)vsEPReplaceTextOptions.vsEPReplaceTextKeepMarkers);
+                start.MoveToLineAndOffset(first, 1);
+                EditPoint to = start.CreateEditPoint();
+                to.MoveToLineAndOffset(first + result.Split('\n').Length - 1, 1);
+                start.SmartFormat(to);
+            }
+            finally
+            {
+                dte.UndoContext.Close();
+            }
+        }
+
+        /// <summary>The team database's language number of the active document: 1 Visual Basic, 2 Visual C#, else 0.</summary>
+        private int LanguageId()
+        {
+            switch (dte.ActiveDocument?.Language)
+            {
+                case "Basic": return 1;
+                case "CSharp": return 2;
+                default: return 0;
+            }
+        }
+
+        /// <summary>The language's schemes: name, header, footer and whether it is the default.</summary>
+        private List<string[]> Schemes(int language)
+        {
+            var schemes = new List<string[]>();
+            DAO.Recordset rs = dbTeam.OpenRecordset("EHTemplates", DAO.RecordsetTypeEnum.dbOpenTable);
+            for (; !rs.EOF; rs.MoveNext())
+            {
+                if (Convert.ToInt32(rs.Fields["CategID"].Value) == language)
+                    schemes.Add(new[] { Convert.ToString(rs.Fields["Name"].Value), Convert.ToString(rs.Fields["Header"].Value), Convert.ToString(rs.Fields["Footer"].Value), Convert.ToBoolean(rs.Fields["Default"].Value).ToString() });
+            }
+            rs.Close();
+            return schemes;
+        }
+
+        /// <summary>A plain window that lists the schemes; OK gives the one chosen, Cancel none.</summary>
+        private static string[] Choose(List<string[]> schemes)
+        {
+            using (var form = new Form { Name = "FChooseScheme", Text = "Choose the 'Try...Catch' Scheme", Width = 320, Height = 240, FormBorderStyle = FormBorderStyle.FixedDialog, StartPosition = FormStartPosition.CenterScreen })
+            {
+                var list = new ListBox { Name = "lstSchemes", Dock = DockStyle.Top, Height = 150 };
+                list.Items.AddRange(schemes.Select(s => (object)s[0]).ToArray());
+                list.SelectedIndex = schemes.FindIndex(s => s[3] == "True");
+                var ok = new Button { Name = "cmdOK", Text = "OK", DialogResult = DialogResult.OK, Top = 165, Left = 130 };
+                var cancel = new Button { Name = "cmdCancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Top = 165, Left = 215 };
+                form.Controls.AddRange(new Control[] { list, ok, cancel });
+                form.AcceptButton = ok;
+                form.CancelButton = cancel;
+                return form.ShowDialog() == DialogResult.OK && list.SelectedIndex >= 0 ? schemes[list.SelectedIndex] : null;
+            }
+        }
+
+        public void InsertLNUnattended(int Unattended) => Number(true);
+
+        public void RemoveLNUnattended(int Unattended) => Number(false);
+
+        /// <summary>Numbers (or takes the numbers out of) the body lines of the VB member at the caret, else of every member.</summary>
+        private void Number(bool insert)
+        {
+            TextDocument document = dte.ActiveDocument?.Object("TextDocument") as TextDocument;
+            if (document == null || dte.ActiveDocument.Language != "Basic")
+            {
+                dte.StatusBar.Text = "Line numbers can be used only in Visual Basic code.";
+                return;
+            }
+            CodeElement atCaret = document.Selection.ActivePoint.get_CodeElement(vsCMElement.vsCMElementFunction);
+            var functions = new List<CodeFunction>();
+            if (atCaret != null)
+                functions.Add((CodeFunction)atCaret);
+            else
+                Collect(dte.ActiveDocument.ProjectItem.FileCodeModel.CodeElements, functions);
+            dte.UndoContext.Open(insert ? "Insert line numbers" : "Remove line numbers", false);
+            try
+            {
+                // From the last member up, so that no change moves a member still to be done.
+                foreach (CodeFunction function in functions.OrderByDescending(f => f.StartPoint.Line))
+                    NumberBody(function, insert);
+            }
+            finally
+            {
+                dte.UndoContext.Close();
+            }
+        }
+
+        private static void Collect(CodeElements elements, List<CodeFunction> functions)
+        {
+            foreach (CodeElement element in elements)
+            {
+                if (element.Kind == vsCMElement.vsCMElementFunction)
+                    functions.Add((CodeFunction)element);
+                else if (element.Kind == vsCMElement.vsCMElementProperty)
+                {
+                    foreach (CodeFunction accessor in new[] { ((CodeProperty)element).Getter, ((CodeProperty)element).Setter })
+                        if (accessor != null)
+                            functions.Add(accessor);
+                }
+                else if (element.Kind == vsCMElement.vsCMElementNamespace || element.Kind == vsCMElement.vsCMElementClass || element.Kind == vsCMElement.vsCMElementModule || element.Kind == vsCMElement.vsCMElementStruct)
+                    Collect(element.Children, functions);
+            }
+        }
+
+        private static void NumberBody(CodeFunction function, bool insert)
+        {
+            int first = function.GetStartPoint(vsCMPart.vsCMPartBody).Line, last = function.GetEndPoint(vsCMPart.vsCMPartBody).Line;
+            EditPoint point = function.GetStartPoint(vsCMPart.vsCMPartBody).CreateEditPoint();
+            int number = 0;
+            bool continued = false;
+            for (int line = first; line < last; line++)
+            {
+                point.MoveToLineAndOffset(line, 1);
+                string text = point.GetLines(line, line + 1), code = text.Trim();
+                if (insert)
+                {
+                    if (code.Length > 0 && !continued && !NoLabel.IsMatch(code) && !LineNumber.IsMatch(code))
+                        point.Insert((number += 10) + ":");
+                    continued = code.EndsWith(" _");
+                }
+                else if (LineNumber.IsMatch(text))
+                    point.Delete(LineNumber.Match(text).Length);
+            }
+        }
+
+        public TCBulkRet GetBulkInserterData(string SchemeName) => throw new NotImplementedException();
+        public TCBulkRet GetBulkRemoverData() => throw new NotImplementedException();
+        public void InsertCC(int Unattended, string NodeKey) => throw new NotImplementedException();
+        public void RemoveCC() => throw new NotImplementedException();
+        public void InsertTracing() => throw new NotImplementedException();
+        public void RemoveTracing() => throw new NotImplementedException();
+        public void ShowTryCatchManager() => throw new NotImplementedException();
+    }
+}
