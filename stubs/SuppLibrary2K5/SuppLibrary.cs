@@ -311,7 +311,7 @@ namespace SuppLibrary2K5StandIn
 
         public void Init(ref DTE DTEObject)
         {
-            OutputWindow output = (OutputWindow)DTEObject.Windows.Item(Constants.vsWindowKindOutput).Object;
+            OutputWindow output = ((EnvDTE80.DTE2)DTEObject).ToolWindows.OutputWindow;
             pane = output.OutputWindowPanes.Cast<OutputWindowPane>().FirstOrDefault(p => p.Name == "CodeSMART") ?? output.OutputWindowPanes.Add("CodeSMART");
         }
 

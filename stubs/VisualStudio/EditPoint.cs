@@ -302,8 +302,9 @@ namespace VisualStudioStandIn
         internal static Regex Pattern(string pattern, int options)
         {
             string expression = (options & (int)vsFindOptions.vsFindOptionsRegularExpression) != 0 ? pattern : Regex.Escape(pattern);
-            if ((options & (int)vsFindOptions.vsFindOptionsMatchWholeWord) != 0)
-                expression = @"(?<!\w)" + expression + @"(?!\w)";
+            // A whole word begins and ends at no word's middle: only an end that is a word character needs a non-word neighbour.
+            if ((options & (int)vsFindOptions.vsFindOptionsMatchWholeWord) != 0 && pattern.Length > 0)
+                expression = (Regex.IsMatch(pattern.Substring(0, 1), @"\w") ? @"(?<!\w)" : "") + expression + (Regex.IsMatch(pattern.Substring(pattern.Length - 1), @"\w") ? @"(?!\w)" : "");
             return new Regex(expression, (options & (int)vsFindOptions.vsFindOptionsMatchCase) != 0 ? RegexOptions.Multiline : RegexOptions.Multiline | RegexOptions.IgnoreCase);
         }
 

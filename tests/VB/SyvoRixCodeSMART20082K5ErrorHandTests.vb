@@ -124,7 +124,7 @@ Public Class SyvoRixCodeSMART20082K5ErrorHandTests
         Assert.Equal({"Public Class Shop", "    Public Sub Order(ByVal iCount As Integer)", _
                       "        '<EhHeader>", "        Try'</EhHeader>", _
                       "            Dim iTotal As Integer", "            iTotal = iCount * 2", _
-                      "            '<EhFooter>", "        Catch ex As Exception", "            MsgBox(ex.Message)", "        End Try'</EhFooter>", _
+                      "        '<EhFooter>", "        Catch ex As Exception", "            MsgBox(ex.Message)", "        End Try'</EhFooter>", _
                       "    End Sub", "End Class", ""}, Lines())
         BulkInScope("RemoveFromScope")
         Assert.Equal(VB_ORDER.Replace("|", ""), m_oIde.ActiveText)
