@@ -160,4 +160,89 @@ Public Class SyvoRixCodeSMART20082K5ErrorHandTests
         Assert.Equal(sSource.Replace("|", ""), m_oIde.ActiveText)
         Assert.Equal("Select the code to enclose in 'Try...Catch' first.", m_oIde.StatusBar.Text)
     End Sub
+    <Fact>
+    Public Sub CommandsBehindTheLicenceCheckOnlyWarnWhileItFails()
+        Open("Shop.vb", VB_ORDER.Replace("        iTotal = iCount * 2", "        [iTotal = iCount * 2]"))
+        ' The settings store's last call succeeded (LastApiError 0): the product is not registered.
+        Dim oEH As New ErrorHandling(Dte, Nothing, m_oSettings, m_oSettings, m_oDbServer, Nothing)
+        Run(Sub() oEH.EncloseSelectionInTryCatch(False))
+        Dim oBulk As New BulkProcessor(Dte, Nothing, m_oSettings, m_oSettings, m_oDbServer)
+        Run(Sub() oBulk.InsertUnattended())
+        Assert.Equal(VB_ORDER.Replace("|", ""), m_oIde.ActiveText)
+        Assert.Equal(2, m_asMessages.Count)
+        Assert.All(m_asMessages, Sub(s) Assert.StartsWith("This feature is not available in the unregistered version.", s))
+    End Sub
+
+    <Fact>
+    Public Sub HandlerMarkersChooseTheSchemeOrKeepTheBlockOut()
+        ' A scheme named by the marker above the member wins over the default one.
+        Dim rs As DAO.Recordset = m_oDbServer.gDbTeam.OpenRecordset("EHTemplates", DAO.RecordsetTypeEnum.dbOpenTable)
+        rs.AddNew()
+        rs.Fields("CategID").Value = 1
+        rs.Fields("Name").Value = "Logged"
+        rs.Fields("Header").Value = "Try"
+        rs.Fields("Footer").Value = "Catch ex As Exception" & vbCrLf & "Log(""{MemberName}"", ex)" & vbCrLf & "End Try"
+        rs.Fields("Default").Value = False
+        rs.Update()
+        rs.Close()
+        Open("Shop.vb", VB_ORDER.Replace("    Public Sub", "    ' CSEH: <Logged>" & vbCrLf & "    Public Sub"))
+        BulkInScope("InsertInScope")
+        Assert.Contains("            Log(""Order"", ex)", Lines())
+        ' "Skip" above the member, or above its class (the member has none of its own), keeps the block out.
+        For Each sSource As String In {VB_ORDER.Replace("    Public Sub", "    ' CSEH: <Skip>" & vbCrLf & "    Public Sub"), "' CSEH: <Skip>" & vbCrLf & VB_ORDER}
+            Open("Shop.vb", sSource)
+            BulkInScope("InsertInScope")
+            Assert.Equal(sSource.Replace("|", ""), m_oIde.ActiveText)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub InsertingAgainReplacesTheBlockOfTheMember()
+        Open("Shop.vb", VB_ORDER)
+        BulkInScope("InsertInScope")
+        Dim sOnce As String = m_oIde.ActiveText
+        BulkInScope("InsertInScope")
+        Assert.Equal(sOnce, m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub MembersTheSettingsOrAnOnErrorHandlerLeaveOutGetNoBlock()
+        ' Routines that are no entry points are left out; a routine that handles an event still gets its block.
+        m_oSettings.SaveSetting(TryCatchSettings.S_EH_REGKEY, "InsertInNonEntryPointRoutines", 0)
+        Open("Shop.vb", VB_ORDER)
+        BulkInScope("InsertInScope")
+        Assert.Equal(VB_ORDER.Replace("|", ""), m_oIde.ActiveText)
+        Open("Shop.vb", VB_ORDER.Replace("As Integer)", "As Integer) Handles Me.Ordered"))
+        BulkInScope("InsertInScope")
+        Assert.Contains("        Try'</EhHeader>", Lines())
+        ' A body with its own On Error handler is left out whatever the settings.
+        m_oSettings.SaveSetting(TryCatchSettings.S_EH_REGKEY, "InsertInNonEntryPointRoutines", 1)
+        Dim sSource As String = VB_ORDER.Replace("        Dim iTotal", "        On Error Resume Next" & vbCrLf & "        Dim iTotal")
+        Open("Shop.vb", sSource)
+        BulkInScope("InsertInScope")
+        Assert.Equal(sSource.Replace("|", ""), m_oIde.ActiveText)
+        Assert.Empty(m_asMessages)
+    End Sub
+
+    <Fact>
+    Public Sub CSharpMemberOnOneLineIsSplitAndGetsItsBlock()
+        Dim sSource As String = "public class Shop" & vbCrLf & "{" & vbCrLf & "    public void Order() { Save();| }" & vbCrLf & "    void Save() { }" & vbCrLf & "}" & vbCrLf
+        Open("Shop.cs", sSource)
+        BulkInScope("InsertInScope")
+        Dim asLines() As String = Lines().Select(Function(l) l.Trim()).Where(Function(l) l.Length > 0).ToArray()
+        Assert.Equal({"public class Shop", "{", "public void Order()", "{", "//<EhHeader>", "try", "{//</EhHeader>", "Save();", _
+                      "//<EhFooter>", "}", "catch (Exception ex)", "{", "MessageBox.Show(ex.Message);", "}//</EhFooter>", "}", _
+                      "void Save() { }", "}"}, asLines)
+        BulkInScope("RemoveFromScope")
+        Assert.DoesNotContain(Lines(), Function(l) l.Contains("Eh"))
+        Assert.Contains("Save();", Lines().Select(Function(l) l.Trim()))
+    End Sub
+
+    <Fact>
+    Public Sub HandlerMarkerIsWrittenAboveTheMemberInPlaceOfAnOldOne()
+        Open("Shop.vb", VB_ORDER.Replace("    Public Sub", "    ' CSEH: <Standard>" & vbCrLf & "    ' Orders the goods." & vbCrLf & "    Public Sub"))
+        Dim oHandler As New TryCatchHandler(Dte, m_oDbServer.gDbTeam, New TryCatchSettings())
+        Run(Sub() oHandler.InsertHandler(Nothing, "Logged", "VB"))
+        Assert.Equal({"Public Class Shop", "    ' CSEH: <Logged>", "    ' Orders the goods.", "    Public Sub Order(ByVal iCount As Integer)"}, Lines().Take(4))
+    End Sub
 End Class
