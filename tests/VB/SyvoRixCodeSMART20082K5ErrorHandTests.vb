@@ -90,10 +90,10 @@ Public Class SyvoRixCodeSMART20082K5ErrorHandTests
         End Try
     End Sub
 
-    ''' <summary>The bulk processor's member (0) scope, entered behind the licence check of its commands.</summary>
-    Private Sub BulkInScope(ByVal sMethod As String)
+    ''' <summary>A scope of the bulk processor (0 the member, 5 the class, 1 the file), entered behind the licence check of its commands.</summary>
+    Private Sub BulkInScope(ByVal sMethod As String, Optional ByVal iScope As Short = 0)
         Dim oBulk As New BulkProcessor(Dte, Nothing, m_oSettings, m_oSettings, m_oDbServer)
-        Run(Sub() GetType(BulkProcessor).GetMethod(sMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oBulk, {CShort(0)}))
+        Run(Sub() GetType(BulkProcessor).GetMethod(sMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oBulk, {iScope}))
     End Sub
 
     ''' <summary>The error handling component as ErrorHandling creates and starts it.</summary>
@@ -244,5 +244,16 @@ Public Class SyvoRixCodeSMART20082K5ErrorHandTests
         Dim oHandler As New TryCatchHandler(Dte, m_oDbServer.gDbTeam, New TryCatchSettings())
         Run(Sub() oHandler.InsertHandler(Nothing, "Logged", "VB"))
         Assert.Equal({"Public Class Shop", "    ' CSEH: <Logged>", "    ' Orders the goods.", "    Public Sub Order(ByVal iCount As Integer)"}, Lines().Take(4))
+    End Sub
+    <Fact>
+    Public Sub EveryMemberOfTheClassOrFileGetsItsBlockAndLosesItAgain()
+        Dim sSource As String = VB_ORDER.Replace("    End Sub" & vbCrLf, "    End Sub" & vbCrLf & vbCrLf & "    Public Function Total() As Integer" & vbCrLf & "        Return 2" & vbCrLf & "    End Function" & vbCrLf)
+        For Each iScope As Short In {5, 1}
+            Open("Shop.vb", sSource)
+            BulkInScope("InsertInScope", iScope)
+            Assert.Equal(2, Lines().Count(Function(l) l.Trim() = "Try'</EhHeader>"))
+            BulkInScope("RemoveFromScope", iScope)
+            Assert.Equal(sSource.Replace("|", ""), m_oIde.ActiveText)
+        Next
     End Sub
 End Class

@@ -140,7 +140,7 @@ namespace CyvaTor
 
         [DispId(1610809380)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        string GetStatusName([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
+        string GetStatusName([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
 
         [DispId(1610809381)]
         [return: MarshalAs(UnmanagedType.BStr)]
