@@ -4,9 +4,10 @@
 // a plain window when asked), all of them in one block or each line in its own; it numbers the code lines of the
 // VB member at the caret (of every member of the document when the caret is in none), 10, 20, ... as labels at
 // the start of the line, and takes such numbers out again. An empty selection, a document in another language and
-// a database without a scheme change nothing and say why on the status bar. The bulk inserter's and remover's
-// windows, the custom code, tracing and the templates manager are reached by no tested job and throw
-// NotImplementedException.
+// a database without a scheme change nothing and say why on the status bar. Plain windows stand for the bulk
+// inserter's and remover's (the scope, and the scheme to insert) and for the templates manager (the schemes of a
+// language: header, footer and default changed, schemes added, saved on OK). The custom code and tracing
+// subsystems are not rebuilt and throw NotImplementedException.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -213,12 +214,143 @@ namespace EHNet2K5StandIn
             }
         }
 
-        public TCBulkRet GetBulkInserterData(string SchemeName) => throw new NotImplementedException();
-        public TCBulkRet GetBulkRemoverData() => throw new NotImplementedException();
+        /// <summary>The bulk inserter's window: the scope and the scheme (of the active document's language) to insert.</summary>
+        public TCBulkRet GetBulkInserterData(string SchemeName) => BulkWindow("Insert 'Try...Catch' Member Blocks", Schemes(LanguageId()), SchemeName);
+
+        /// <summary>The bulk remover's window: the scope to remove the blocks from.</summary>
+        public TCBulkRet GetBulkRemoverData() => BulkWindow("Remove 'Try...Catch' Member Blocks", null, null);
+
+        // The scopes as the bulk processor numbers them.
+        private static readonly KeyValuePair<string, short>[] Scopes =
+        {
+            new KeyValuePair<string, short>("Current member", 0), new KeyValuePair<string, short>("Current class", 5),
+            new KeyValuePair<string, short>("Current document", 1), new KeyValuePair<string, short>("Current project", 3),
+            new KeyValuePair<string, short>("Entire solution", 4)
+        };
+
+        /// <summary>A plain window of the scopes (and the schemes, when given); Cancel gives the scope -1.</summary>
+        private TCBulkRet BulkWindow(string title, List<string[]> schemes, string schemeName)
+        {
+            var result = new TCBulkRet { Scope = -1, Scheme = "", Header = "", Footer = "" };
+            using (var form = new Form { Name = "FBulkTryCatch", Text = title, Width = 360, Height = schemes == null ? 230 : 360, FormBorderStyle = FormBorderStyle.FixedDialog, StartPosition = FormStartPosition.CenterScreen })
+            {
+                var scope = new ComboBox { Name = "cboScope", DropDownStyle = ComboBoxStyle.DropDownList, Top = 10, Left = 10, Width = 320 };
+                scope.Items.AddRange(Scopes.Select(p => (object)p.Key).ToArray());
+                scope.SelectedIndex = dte.ActiveDocument == null ? 3 : 0;
+                var list = new ListBox { Name = "lstSchemes", Top = 45, Left = 10, Width = 320, Height = 200, Visible = schemes != null };
+                if (schemes != null)
+                {
+                    list.Items.AddRange(schemes.Select(p => (object)p[0]).ToArray());
+                    int named = schemes.FindIndex(p => string.Equals(p[0], schemeName, StringComparison.OrdinalIgnoreCase));
+                    list.SelectedIndex = named >= 0 ? named : schemes.FindIndex(p => p[3] == "True");
+                }
+                int top = schemes == null ? 60 : 260;
+                var ok = new Button { Name = "cmdOK", Text = "OK", DialogResult = DialogResult.OK, Top = top, Left = 170 };
+                var cancel = new Button { Name = "cmdCancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Top = top, Left = 255 };
+                form.Controls.AddRange(new Control[] { scope, list, ok, cancel });
+                form.AcceptButton = ok;
+                form.CancelButton = cancel;
+                if (form.ShowDialog() != DialogResult.OK || (schemes != null && list.SelectedIndex < 0))
+                    return result;
+                result.Scope = Scopes[scope.SelectedIndex].Value;
+                if (schemes != null)
+                {
+                    string[] scheme = schemes[list.SelectedIndex];
+                    result.Scheme = scheme[0];
+                    result.Header = scheme[1];
+                    result.Footer = scheme[2];
+                }
+            }
+            return result;
+        }
+
+        /// <summary>
+        /// The templates manager: the schemes of a language, whose header, footer and default flag can be changed and to
+        /// which a scheme can be added; OK writes them to the team database.
+        /// </summary>
+        public void ShowTryCatchManager()
+        {
+            var schemes = new List<object[]>();
+            DAO.Recordset rs = dbTeam.OpenRecordset("EHTemplates", DAO.RecordsetTypeEnum.dbOpenTable);
+            for (; !rs.EOF; rs.MoveNext())
+                schemes.Add(new object[] { Convert.ToInt32(rs.Fields["CategID"].Value), Convert.ToString(rs.Fields["Name"].Value), Convert.ToString(rs.Fields["Header"].Value), Convert.ToString(rs.Fields["Footer"].Value), Convert.ToBoolean(rs.Fields["Default"].Value), false });
+            rs.Close();
+            int count = schemes.Count;
+            using (var form = new Form { Name = "FTryCatchTemplates", Text = "'Try...Catch' Templates Manager", Width = 520, Height = 420, FormBorderStyle = FormBorderStyle.FixedDialog, StartPosition = FormStartPosition.CenterScreen })
+            {
+                var language = new ComboBox { Name = "cboLanguage", DropDownStyle = ComboBoxStyle.DropDownList, Top = 10, Left = 10, Width = 150 };
+                language.Items.AddRange(new object[] { "Visual Basic", "Visual C#" });
+                var list = new ListBox { Name = "lstSchemes", Top = 45, Left = 10, Width = 150, Height = 280 };
+                var header = new TextBox { Name = "txtHeader", Multiline = true, Top = 10, Left = 175, Width = 320, Height = 130 };
+                var footer = new TextBox { Name = "txtFooter", Multiline = true, Top = 150, Left = 175, Width = 320, Height = 150 };
+                var isDefault = new CheckBox { Name = "chkDefault", Text = "Default scheme", Top = 305, Left = 175, Width = 150 };
+                var name = new TextBox { Name = "txtNewName", Top = 340, Left = 10, Width = 150 };
+                var add = new Button { Name = "cmdNew", Text = "New", Top = 338, Left = 175 };
+                var ok = new Button { Name = "cmdOK", Text = "OK", DialogResult = DialogResult.OK, Top = 338, Left = 335 };
+                var cancel = new Button { Name = "cmdCancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Top = 338, Left = 420 };
+                Func<List<object[]>> shown = () => schemes.Where(p => (int)p[0] == language.SelectedIndex + 1).ToList();
+                object[] current = null;
+                language.SelectedIndexChanged += (o, e) => { list.Items.Clear(); list.Items.AddRange(shown().Select(p => p[1]).ToArray()); list.SelectedIndex = list.Items.Count > 0 ? 0 : -1; };
+                list.SelectedIndexChanged += (o, e) =>
+                {
+                    current = list.SelectedIndex < 0 ? null : shown()[list.SelectedIndex];
+                    header.Text = current == null ? "" : (string)current[2];
+                    footer.Text = current == null ? "" : (string)current[3];
+                    isDefault.Checked = current != null && (bool)current[4];
+                };
+                header.TextChanged += (o, e) => { if (current != null) { current[2] = header.Text; current[5] = true; } };
+                footer.TextChanged += (o, e) => { if (current != null) { current[3] = footer.Text; current[5] = true; } };
+                isDefault.CheckedChanged += (o, e) =>
+                {
+                    if (current == null || (bool)current[4] == isDefault.Checked) return;
+                    // One default a language: the one checked takes it from the others.
+                    foreach (object[] p in shown().Where(p => isDefault.Checked && (bool)p[4]))
+                    {
+                        p[4] = false;
+                        p[5] = true;
+                    }
+                    current[4] = isDefault.Checked;
+                    current[5] = true;
+                };
+                add.Click += (o, e) =>
+                {
+                    string text = name.Text.Trim();
+                    if (text.Length == 0 || shown().Any(p => string.Equals((string)p[1], text, StringComparison.OrdinalIgnoreCase)))
+                        return;
+                    schemes.Add(new object[] { language.SelectedIndex + 1, text, "", "", false, true });
+                    list.Items.Add(text);
+                    list.SelectedIndex = list.Items.Count - 1;
+                };
+                form.Controls.AddRange(new Control[] { language, list, header, footer, isDefault, name, add, ok, cancel });
+                form.CancelButton = cancel;
+                language.SelectedIndex = LanguageId() == 2 ? 1 : 0;
+                if (form.ShowDialog() != DialogResult.OK)
+                    return;
+            }
+            rs = dbTeam.OpenRecordset("EHTemplates", DAO.RecordsetTypeEnum.dbOpenTable);
+            for (int i = 0; i < schemes.Count; i++, rs.MoveNext())
+            {
+                if (!(bool)schemes[i][5])
+                    continue;
+                if (i < count)
+                    rs.Edit();
+                else
+                {
+                    rs.AddNew();
+                    rs.Fields["CategID"].Value = schemes[i][0];
+                    rs.Fields["Name"].Value = schemes[i][1];
+                }
+                rs.Fields["Header"].Value = schemes[i][2];
+                rs.Fields["Footer"].Value = schemes[i][3];
+                rs.Fields["Default"].Value = schemes[i][4];
+                rs.Update();
+            }
+            rs.Close();
+        }
+
         public void InsertCC(int Unattended, string NodeKey) => throw new NotImplementedException();
         public void RemoveCC() => throw new NotImplementedException();
         public void InsertTracing() => throw new NotImplementedException();
         public void RemoveTracing() => throw new NotImplementedException();
-        public void ShowTryCatchManager() => throw new NotImplementedException();
     }
 }

@@ -140,6 +140,15 @@ Public Class SyvoRixCodeSMART20082K5ErrorHandTests
     End Sub
 
     <Fact>
+    Public Sub EachSelectedLineIsEnclosedInItsOwnTryCatch()
+        Open("Shop.vb", VB_ORDER.Replace("Integer|", "Integer").Replace("        Dim iTotal", "        [Dim iTotal").Replace("* 2", "* 2]"))
+        WithComponent(Sub(oEH) oEH.EncloseEachLineInTryCatch(False))
+        Assert.Equal({"        Try", "            Dim iTotal As Integer", "        Catch ex As Exception", "            MsgBox(ex.Message)", "        End Try", _
+                      "        Try", "            iTotal = iCount * 2", "        Catch ex As Exception", "            MsgBox(ex.Message)", "        End Try", _
+                      "    End Sub"}, Lines().Skip(2).Take(11))
+    End Sub
+
+    <Fact>
     Public Sub LineNumbersAreInsertedInTheMemberAndRemovedAgain()
         Open("Shop.vb", VB_ORDER)
         Dim oEH As New ErrorHandling(Dte, Nothing, m_oSettings, m_oSettings, m_oDbServer, Nothing)
@@ -255,5 +264,23 @@ Public Class SyvoRixCodeSMART20082K5ErrorHandTests
             BulkInScope("RemoveFromScope", iScope)
             Assert.Equal(sSource.Replace("|", ""), m_oIde.ActiveText)
         Next
+    End Sub
+    <Fact>
+    Public Sub TemplatesManagerSavesTheSchemeThatTheNextBlockUses()
+        Open("Shop.vb", VB_ORDER)
+        Dim tmr As New Timer With {.Interval = 50}
+        AddHandler tmr.Tick, Sub()
+                                 Dim frm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Name = "FTryCatchTemplates" AndAlso f.Visible)
+                                 If frm Is Nothing Then Return
+                                 tmr.Stop()
+                                 frm.Controls.Find("txtFooter", True)(0).Text = "Catch ex As Exception" & vbCrLf & "Log(ex)" & vbCrLf & "End Try"
+                                 CType(frm.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                             End Sub
+        tmr.Start()
+        Dim oEH As New ErrorHandling(Dte, Nothing, m_oSettings, m_oSettings, m_oDbServer, Nothing)
+        oEH.OpenTryCatchTemplatesManager()
+        tmr.Dispose()
+        BulkInScope("InsertInScope")
+        Assert.Contains("            Log(ex)", Lines())
     End Sub
 End Class
