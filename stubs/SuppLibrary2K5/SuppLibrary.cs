@@ -5,8 +5,9 @@
 // (025) call do work: the code element at a point (CEFP, from the IDE's code model), whether a document can be
 // changed and is in a language asked for, the undo context (over the IDE's UndoContext), the settings store (a
 // registry branch, LastApiError its last error), the error report and the unregistered version's warning, the
-// status bar, the output pane, the list of documents opened by a run and the code template parameters. The
-// project item class is only created: which items a project-wide run leaves out is not known here. The help
+// status bar, the output pane, the list of documents opened by a run and the code template parameters. A
+// project-wide run leaves out the items that could not be had (which other ones its settings leave out is not
+// known here). The help
 // viewer isn't rebuilt: InitHtmlHelp has nothing to prepare. The other members throw NotImplementedException.
 using System;
 using System.Linq;
@@ -363,11 +364,14 @@ namespace SuppLibrary2K5StandIn
         public System.Collections.IEnumerator GetEnumerator() => items.GetEnumerator();
     }
 
-    /// <summary>Created by every bulk run; whether an item is left out of a project-wide run is not known here.</summary>
+    /// <summary>
+    /// An item that could not be had (Nothing) is left out of a project-wide run; which other items the settings leave
+    /// out is not known here, so they all take part.
+    /// </summary>
     [Guid("A4C62E19-0B7D-4D35-8E1F-96B2D7C3F05A"), ClassInterface(ClassInterfaceType.None)]
     public sealed class CProjectItem : CyvaTor.CProjectItem
     {
-        public bool IsExceptedProjectItem(ref ProjectItem piX, ref CyvaTor.CAppSettings oApp) => throw new NotImplementedException();
+        public bool IsExceptedProjectItem(ref ProjectItem piX, ref CyvaTor.CAppSettings oApp) => piX == null;
     }
 
     /// <summary>Fills a code template's parameters ({MemberName}, {ClassName}, ...) for a function.</summary>

@@ -45,7 +45,7 @@ Public Class SyvoRixCodeSMART20082K5ErrorHandTests
     End Property
 
     ''' <summary>
-    ''' Opens the source as the one file of a project of its language, with the caret at "|" or the selection from
+    ''' Opens the source in a project of the folder's files of its language, with the caret at "|" or the selection from
     ''' "[" to "]" (the marks taken out).
     ''' </summary>
     Private Sub Open(ByVal sFileName As String, ByVal sSource As String)
@@ -61,7 +61,8 @@ Public Class SyvoRixCodeSMART20082K5ErrorHandTests
         Dim sFile As String = Path.Combine(m_sFolder, sFileName)
         File.WriteAllText(sFile, String.Join(vbCrLf, asLines))
         Dim sProject As String = Path.Combine(m_sFolder, "Shop" & If(sFileName.EndsWith(".vb"), ".vbproj", ".csproj"))
-        File.WriteAllText(sProject, "<Project Sdk=""Microsoft.NET.Sdk""><ItemGroup><Compile Include=""" & sFileName & """ /></ItemGroup></Project>")
+        File.WriteAllText(sProject, "<Project Sdk=""Microsoft.NET.Sdk""><ItemGroup>" & _
+                          String.Concat(Directory.GetFiles(m_sFolder, "*" & Path.GetExtension(sFileName)).Select(Function(f) "<Compile Include=""" & Path.GetFileName(f) & """ />")) & "</ItemGroup></Project>")
         m_oIde = StandInIde.Open(sProject)
         m_oIde.OpenDocument(sFile)
         If aiFrom IsNot Nothing Then
@@ -282,5 +283,16 @@ Public Class SyvoRixCodeSMART20082K5ErrorHandTests
         tmr.Dispose()
         BulkInScope("InsertInScope")
         Assert.Contains("            Log(ex)", Lines())
+    End Sub
+    <Fact>
+    Public Sub EveryFileOfTheProjectGetsItsBlocksAlsoWhenNotOpen()
+        File.WriteAllText(Path.Combine(m_sFolder, "Till.vb"), "Public Module Till" & vbCrLf & "    Sub Open()" & vbCrLf & "        Beep()" & vbCrLf & "    End Sub" & vbCrLf & "End Module" & vbCrLf)
+        Open("Shop.vb", VB_ORDER)
+        BulkInScope("InsertInScope", 3)
+        Assert.Contains("        Try'</EhHeader>", Lines())
+        Assert.Contains("Inserted try..catch member blocks in: Shop\Till.vb", m_oIde.OutputText("CodeSMART"))
+        ' The file that the run opened stays open with its changes, for the user to see.
+        m_oIde.OpenDocument(Path.Combine(m_sFolder, "Till.vb"))
+        Assert.Contains("        Try'</EhHeader>", Lines())
     End Sub
 End Class
