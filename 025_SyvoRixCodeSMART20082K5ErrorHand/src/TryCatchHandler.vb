@@ -54,7 +54,7 @@ Public Class TryCatchHandler
       Case "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}"
         Me.m_LanguageType = ELanguageType.eltCSharp
 
-      ' Any other value, Nothing included, gives ltNone, under which GetScheme and
+      ' Any other value, Nothing included, gives eltUnknown, under which GetScheme and
       ' GetDefaultScheme return the initial scheme.
       Case Else
         Me.m_LanguageType = ELanguageType.eltUnknown
