@@ -73,6 +73,8 @@ Public Class CommandAssist2K3Tests
         AddHandler oTimer.Tick, Sub()
                                     For Each oForm As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible).ToList()
                                         If oForm.GetType().Name <> "Form1" Then
+                                            ' Its message boxes are modal; a window an earlier test left open isn't.
+                                            If Not oForm.Modal Then Continue For
                                             m_oMessages.Add(oForm.Text)
                                             oForm.Close()
                                         ElseIf Act IsNot Nothing AndAlso Not bActed Then
