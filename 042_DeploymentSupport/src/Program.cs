@@ -126,6 +126,9 @@ namespace DeploymentSupport
             // This is the Startup folder of the account running setup, the reference both for
             // building other profiles' Startup paths and for spotting this user's own profile.
             m_sInteractiveUserStartupFolder = Environment.GetFolderPath(Environment.SpecialFolder.Startup);
+            // Mono has no Startup folder: it is read where Windows' shell keeps it, the user's registry.
+            if (m_sInteractiveUserStartupFolder.Length == 0)
+                m_sInteractiveUserStartupFolder = Conversions.ToString(Registry.CurrentUser.OpenSubKey(@"Software\Microsoft\Windows\CurrentVersion\Explorer\User Shell Folders")?.GetValue("Startup", "") ?? "");
         }
 
         public abstract void Go(bool bIsInstall);
@@ -351,7 +354,7 @@ namespace DeploymentSupport
                     // Only an exact path match counts, compared in lower case. The marker file
                     // shows that the add-in was set up for this account, which is what justifies
                     // writing the uninstall batch.
-                    if (file == sLocalAppFolder.ToLower() + "\\please_do_not_delete_10.0.txt")
+                    if (file == sLocalAppFolder.ToLower() + Path.DirectorySeparatorChar + "please_do_not_delete_10.0.txt")
                     {
                         bPleaseDoNotDeleteFileFound = true;
                     }
