@@ -123,6 +123,7 @@ namespace DeploymentSupport
             // coexist in one Startup folder.
             sFinalizeInstallFileName = string.Format("Finalize_CodeSMART_Install_{0}_DO_NOT_DELETE.bat", VsVer);
             sFinalizeUninstallFileName = string.Format("Finalize_CodeSMART_Uninstall_{0}_DO_NOT_DELETE.bat", VsVer);
+            sVsVersion = VsVer;
             // This is the Startup folder of the account running setup, the reference both for
             // building other profiles' Startup paths and for spotting this user's own profile.
             m_sInteractiveUserStartupFolder = Environment.GetFolderPath(Environment.SpecialFolder.Startup);
@@ -401,7 +402,7 @@ namespace DeploymentSupport
                 {
                     // The outer if has already tested this same flag, so this branch is always
                     // taken.
-                    sw.WriteLine("@\"" + sCommonAppFolder + "\\CommandAssist10_DO_NOT_DELETE.exe\" /devenv100 /remove");
+                    sw.WriteLine("@\"" + sCommonAppFolder + "\\CommandAssist10_DO_NOT_DELETE.exe\" /devenv" + sVsVersion + " /remove");
 
                     string[] extensions = 
                     {
@@ -480,6 +481,7 @@ namespace DeploymentSupport
         string sVsInstallPath;
         string sFinalizeUninstallFileName;
         string sFinalizeInstallFileName;
+        string sVsVersion;
     }
 
     public class ProcessWinXP : ProcessWindowsBase

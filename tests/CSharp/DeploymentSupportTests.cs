@@ -146,7 +146,7 @@ namespace SyvoRix.Tests
             Assert.False(Exists("A", INSTALL_BATCH));
             Assert.False(Exists("A", UNINSTALL_BATCH));
             string sBatch = File.ReadAllText(Path.Combine(StartupFolder("B"), UNINSTALL_BATCH));
-            Assert.Contains("CommandAssist10_DO_NOT_DELETE.exe\" /devenv100 /remove", sBatch);
+            Assert.Contains("CommandAssist10_DO_NOT_DELETE.exe\" /devenv10 /remove", sBatch);
             Assert.Contains("@\"C:\\VS10\\Common7\\IDE\\VSIXInstaller.exe\" /quiet /uninstall \"C:\\SyvoRix\\CodeSMART 10\\SyvoRix.VS10X.CodeMap.vsix\"", sBatch);
             Assert.False(Exists("Me", UNINSTALL_BATCH));
         }
