@@ -88,9 +88,10 @@ namespace SyvoRix.Tests
             return Path.Combine(sRoot, sUser, StartupRelative.Replace('\\', '/'));
         }
 
+        // As Windows gives it: XP's layout takes the part after its last backslash.
         private string AppDataFolder(string sUser)
         {
-            return Path.Combine(sRoot, sUser, AppDataRelative.Replace('\\', '/'));
+            return Path.Combine(sRoot, sUser) + "\\" + AppDataRelative;
         }
 
         private void Run(string sSwitch, string sApplicationData)
@@ -137,7 +138,7 @@ namespace SyvoRix.Tests
         public void UninstallDropsAnInstallNotYetRunAndWritesTheBatchWhereTheAddinWasSetUp()
         {
             File.WriteAllText(Path.Combine(StartupFolder("A"), INSTALL_BATCH), "");
-            string sMarkerFolder = Path.Combine(AppDataFolder("B"), "SyvoRix", "CodeSMART 10");
+            string sMarkerFolder = Path.Combine(sRoot, "B", AppDataRelative.Replace('\\', '/'), "SyvoRix", "CodeSMART 10");
             Directory.CreateDirectory(sMarkerFolder);
             File.WriteAllText(Path.Combine(sMarkerFolder, "PLEASE_DO_NOT_DELETE_10.0.txt"), "");
 
