@@ -1,5 +1,6 @@
 using System;
 using SyvoRix.CodeSMART10.Globals;
+using SharedGlobals = SyvoRix.CodeSMART10.Globals;
 using EnvDTE;
 using EnvDTE80;
 using DraraRen;
@@ -39,12 +40,12 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
         /// </summary>
         public CDesigner(DTE2 oDTE, AddIn AddinObject, CAppSettings oAppHKCU, CAppSettings oAppHKLM, DAO.Workspace oWorkspace, DAO.Database dbTeam)
         {
-            Globals.Globals.DteMain = oDTE;
-            Globals.Globals.oAppHKCU = oAppHKCU;
-            Globals.Globals.oAppHKLM = oAppHKLM;
-            Globals.Globals.addin = AddinObject;
-            Globals.Globals.workspace = oWorkspace;
-            Globals.Globals.dbTeam = dbTeam;
+            Globals.DteMain = oDTE;
+            Globals.oAppHKCU = oAppHKCU;
+            Globals.oAppHKLM = oAppHKLM;
+            Globals.addin = AddinObject;
+            Globals.workspace = oWorkspace;
+            Globals.dbTeam = dbTeam;
         }
 
         public void Clear()  
@@ -167,12 +168,12 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
             {
                 m_analyzerCOM = new CDesignerAnalyzerClass();
                 m_analyzerCOM.Init(
-                    Globals.Globals.DteMain,
-                    Globals.Globals.addin,
-                    Globals.Globals.oAppHKCU,
-                    Globals.Globals.oAppHKLM,
-                    Globals.Globals.workspace,
-                    Globals.Globals.dbTeam,
+                    Globals.DteMain,
+                    Globals.addin,
+                    Globals.oAppHKCU,
+                    Globals.oAppHKLM,
+                    Globals.workspace,
+                    Globals.dbTeam,
                     emptyGrid);
 
                 ConnectToCOMEvents();
@@ -182,7 +183,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                 {
                     try
                     {
-                        m_windowResults.SetTabPicture(Globals.CommandbarGlobals.GetResourceBitmap(Globals.EResImage.imgClientAnalysis, Globals.Globals.DteMain));
+                        m_windowResults.SetTabPicture(SharedGlobals.CommandbarGlobals.GetResourceBitmap(SharedGlobals.EResImage.eciDesignerAnalyzer, Globals.DteMain));
                     }
                     catch (System.Exception ex)
                     {
@@ -195,7 +196,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
             {
                 // On failure m_analyzerCOM may still be null, so callers test IsCreated or null
                 // before using it.
-                Globals.Utils.ExceptionMessage("Exception while creating the 'Designer Analyzer' objects.", ex);
+                SharedGlobals.Utils.ExceptionMessage("Exception while creating the 'Designer Analyzer' objects.", ex);
             }
         }
 
@@ -270,7 +271,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
             // Utils.CanRefresh.
             if (CommandID == (short)ECommands.NewSearch)
             {
-                if (!Globals.Utils.IsProjectOpen(Globals.Globals.DteMain, false))
+                if (!SharedGlobals.Utils.IsProjectOpen(Globals.DteMain, false))
                     return;
                 DoAnalysis(false);
             }
@@ -320,7 +321,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
             }
             catch (System.Exception ex)
             {
-                Globals.Utils.ExceptionMessage("Exception while analyzing designers.", ex);
+                SharedGlobals.Utils.ExceptionMessage("Exception while analyzing designers.", ex);
             }
             finally
             {
@@ -329,7 +330,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                 SaveAnalysisTeamOptions();
 
                 //Restore message in the footer of the main window
-                Globals.Globals.DteMain.StatusBar.Text = "Ready";
+                Globals.DteMain.StatusBar.Text = "Ready";
             }
         }
 
@@ -390,7 +391,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
 
         private void RefreshSolution()
         {
-            ProcessProjects(Globals.Globals.DteMain.Solution.Projects);
+            ProcessProjects(Globals.DteMain.Solution.Projects);
         }
 
         private void RefreshProject()
@@ -420,12 +421,12 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
         {
             try
             {
-                ResultPanes.SetNewButtonsVisibility(Globals.Globals.DteMain, Globals.Globals.addin, "DesignerAnalyzer");
-                ResultPanes.ShowPopup(Globals.Globals.DteMain, Globals.Globals.addin, 0, Docked, GroupByBoxVisible, RowCount, IsRowSelected, CanRefresh, HitExtraInfo);
+                ResultPanes.SetNewButtonsVisibility(Globals.DteMain, Globals.addin, "DesignerAnalyzer");
+                ResultPanes.ShowPopup(Globals.DteMain, Globals.addin, 0, Docked, GroupByBoxVisible, RowCount, IsRowSelected, CanRefresh, HitExtraInfo);
             }
             catch (System.Exception ex)
             {
-                Globals.Utils.ExceptionMessage("Exception while opening the 'Result Pane' popup menu.", ex);
+                SharedGlobals.Utils.ExceptionMessage("Exception while opening the 'Result Pane' popup menu.", ex);
             }
         }
 
@@ -776,7 +777,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
             // Reads the stored team values for this analyzer (OperationID 2) into Options.
             // PerformAnalysis calls this before each run, so shared values override the ones read
             // from the dialog.
-            rs = DAOWrapper.OpenRecordset(Globals.Globals.dbTeam, "SELECT * FROM AnalysisOptions WHERE OperationID = 2", DAO.RecordsetTypeEnum.dbOpenSnapshot);
+            rs = DAOWrapper.OpenRecordset(Globals.dbTeam, "SELECT * FROM AnalysisOptions WHERE OperationID = 2", DAO.RecordsetTypeEnum.dbOpenSnapshot);
 
             if (rs != null)
             {
@@ -809,13 +810,13 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
 
             // The table is created only the first time. When a table named AnalysisOptions already
             // exists, its layout is not checked.
-            foreach (DAO.TableDef tableDef in Globals.Globals.dbTeam.TableDefs)
+            foreach (DAO.TableDef tableDef in Globals.dbTeam.TableDefs)
             {
                 if (tableDef.Name.Equals("AnalysisOptions"))
                     return;
             }
             // At this point the table was not found, so create it!
-            td = DAOWrapper.CreateTableDef(Globals.Globals.dbTeam, "AnalysisOptions");
+            td = DAOWrapper.CreateTableDef(Globals.dbTeam, "AnalysisOptions");
             td.ValidationRule = "";
             td.ValidationText = "";
 
@@ -826,7 +827,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
             DAOWrapper.CreateField(td, "OptionID", DAO.DataTypeEnum.dbText, 255, (int)DAO.FieldAttributeEnum.dbVariableField, true);
             DAOWrapper.CreateField(td, "OptionValue", DAO.DataTypeEnum.dbText, 255, (int)DAO.FieldAttributeEnum.dbVariableField, true);
             DAOWrapper.CreateIndex(td, "ID", DAO.DataTypeEnum.dbLong, 4, false, true);
-            Globals.Globals.dbTeam.TableDefs.Append(td);
+            Globals.dbTeam.TableDefs.Append(td);
         }
 
         #region Process
@@ -934,7 +935,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
         {
             // Cancellation is polled once per designer. Setting the flag makes all callers above
             // unwind without processing further items.
-            if (Globals.Utils.IsOperationStopRequested())
+            if (SharedGlobals.Utils.IsOperationStopRequested())
             {
                 m_bOperationStopped = true;
                 return;
@@ -957,7 +958,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
             }
             catch (System.Exception ex)
             {
-                Globals.Utils.ExceptionMessage("Exception while preprocessing designer '" + projectItem.FileNames[1] + "'.", ex);
+                SharedGlobals.Utils.ExceptionMessage("Exception while preprocessing designer '" + projectItem.FileNames[1] + "'.", ex);
                 return;
             }
 
@@ -981,7 +982,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
                     if (m_oRuleSizableForms != null)
@@ -992,7 +993,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
 
@@ -1004,7 +1005,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
 
@@ -1016,7 +1017,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
 
@@ -1028,7 +1029,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
 
@@ -1040,7 +1041,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
 
@@ -1052,7 +1053,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
 
@@ -1064,7 +1065,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
 
@@ -1076,7 +1077,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
 
@@ -1088,7 +1089,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
 
@@ -1100,7 +1101,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
 
@@ -1112,7 +1113,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
 
@@ -1124,7 +1125,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
 
@@ -1136,7 +1137,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
 
@@ -1148,14 +1149,14 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         }
                         catch (System.Exception ex)
                         {
-                            Globals.Utils.ExceptionMessage(excMessage, ex);
+                            SharedGlobals.Utils.ExceptionMessage(excMessage, ex);
                         }
                     }
                 }
             }
             catch (System.Exception ex)
             {
-                Globals.Utils.ExceptionMessage("Exception while processing designer '" + projectItem.FileNames[1] + "'.", ex);
+                SharedGlobals.Utils.ExceptionMessage("Exception while processing designer '" + projectItem.FileNames[1] + "'.", ex);
             }
             finally
             {
@@ -1209,12 +1210,12 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
         {
             // The maximum counts all windows, not only designers, so the bar moves once per
             // window.
-            int iAllWindows = Globals.Globals.DteMain.Windows.Count;
+            int iAllWindows = Globals.DteMain.Windows.Count;
             InitStatusBar(iAllWindows, "Processing all open designers...");
 
             // Windows that are not designers are skipped. The progress text is wrapped in try
             // because ProjectItem can throw or be null for tool windows.
-            foreach (Window oWindowX in Globals.Globals.DteMain.Windows)
+            foreach (Window oWindowX in Globals.DteMain.Windows)
             {
                 try
                 {
@@ -1249,7 +1250,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
             int estimateItemCount = 0;
             // The estimate always walks the whole solution, whatever collection is passed in as
             // projects.
-            foreach (EnvDTE.Project project in Globals.Globals.DteMain.Solution.Projects)
+            foreach (EnvDTE.Project project in Globals.DteMain.Solution.Projects)
             {
                 if (CanProcessProject(project))
                     estimateItemCount += EstimateProject(project);
@@ -1282,15 +1283,15 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         // For this scope the active document is required. If there is no active
                         // document, this line throws and the exception is caught in
                         // PerformAnalysis.
-                        if (CanProcessProjectItem(Globals.Globals.DteMain.ActiveDocument.ProjectItem))
+                        if (CanProcessProjectItem(Globals.DteMain.ActiveDocument.ProjectItem))
                         {
-                            InitStatusBar(1, S_PROCESSING + Globals.Globals.DteMain.ActiveDocument.ProjectItem.Name + "...");
+                            InitStatusBar(1, S_PROCESSING + Globals.DteMain.ActiveDocument.ProjectItem.Name + "...");
 
-                            ProcessProjectItem(Globals.Globals.DteMain.ActiveDocument.ProjectItem);
+                            ProcessProjectItem(Globals.DteMain.ActiveDocument.ProjectItem);
 
                             try
                             {
-                                IncrementStatusBar(1, S_PROCESSING + Globals.Globals.DteMain.ActiveDocument.ProjectItem.Name + "...");
+                                IncrementStatusBar(1, S_PROCESSING + Globals.DteMain.ActiveDocument.ProjectItem.Name + "...");
                             }
                             catch { }
                             ShutdownStatusBar();
@@ -1310,14 +1311,14 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         bool bValidProject = false;
                         try
                         {
-                            prjX = Globals.Globals.DteMain.ActiveDocument.ProjectItem.ContainingProject;
+                            prjX = Globals.DteMain.ActiveDocument.ProjectItem.ContainingProject;
                         }
                         catch { }
                         // When the active document gives no project, the first project selected in
                         // Solution Explorer is used. An empty selection leaves nothing to analyze.
                         if (prjX == null)
                         {
-                            object[] oHolder = (object[])Globals.Globals.DteMain.ActiveSolutionProjects;
+                            object[] oHolder = (object[])Globals.DteMain.ActiveSolutionProjects;
                             if (oHolder.Length > 0)
                             {
                                 bValidProject = true;
@@ -1340,7 +1341,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                         EnvDTE.Project prjX = null;
                         // Only the first selected item is used. If nothing is selected, prjX stays
                         // null and CanProcessProject rejects it.
-                        object[] oHolder = (object[])Globals.Globals.DteMain.ActiveSolutionProjects;
+                        object[] oHolder = (object[])Globals.DteMain.ActiveSolutionProjects;
                         if (oHolder.Length > 0)
                             prjX = (EnvDTE.Project)oHolder.GetValue(0);
                         if (CanProcessProject(prjX))
@@ -1354,7 +1355,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
 
                 case EScope.EntireSolution:
                     {
-                        ProcessProjects(Globals.Globals.DteMain.Solution.Projects);
+                        ProcessProjects(Globals.DteMain.Solution.Projects);
                     }
                     break;
             }
@@ -1384,7 +1385,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
             // insert switch, so an option added here needs a new slot, a case in both switches,
             // and a larger array.
             bool[] bFound = new bool[14];
-            DAO.Recordset rs = DAOWrapper.OpenRecordset(Globals.Globals.dbTeam, "AnalysisOptions", DAO.RecordsetTypeEnum.dbOpenTable);
+            DAO.Recordset rs = DAOWrapper.OpenRecordset(Globals.dbTeam, "AnalysisOptions", DAO.RecordsetTypeEnum.dbOpenTable);
 
             for (int i = 0; i < 14; i++)
             {
@@ -1515,7 +1516,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
 
             // Second pass: append a row for every option that had no row in the first pass, so
             // each of the 14 options ends up stored once for OperationID 2.
-            rs = DAOWrapper.OpenRecordset(Globals.Globals.dbTeam, "AnalysisOptions", DAO.RecordsetTypeEnum.dbOpenTable);        // to add only
+            rs = DAOWrapper.OpenRecordset(Globals.dbTeam, "AnalysisOptions", DAO.RecordsetTypeEnum.dbOpenTable);        // to add only
 
             for (int i = 0; i < 14; i++)
             {
@@ -1602,7 +1603,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                 m_analyzerCOM = null;
             }
             Utils.ShutdownStaticObjects();
-            Globals.Globals.ShutdownStaticObjects();
+            Globals.ShutdownStaticObjects();
         }
 
 
@@ -1617,7 +1618,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
         private void InitStatusBar(int Max, string Label)
         {
             m_statusBar = new CEnvStatusBarClass();
-            m_statusBar.Init(ref Globals.Globals.DteMain, ref Max, ref Label);
+            m_statusBar.Init(ref Globals.DteMain, ref Max, ref Label);
         }
 
         private void IncrementStatusBar(int Step, string Label)

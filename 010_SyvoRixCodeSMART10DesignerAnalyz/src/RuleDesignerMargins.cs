@@ -118,13 +118,13 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
 			DraraRen.ESysMetric oMetrics;
 			
 			// system borders...PROD-2872
-			oMetrics = DraraRen.ESysMetric.MET_WIDTHSIZEFRAME; 
+			oMetrics = DraraRen.ESysMetric.eSysMetric_FrameWidth; 
 			// Frame and caption sizes are subtracted so that right and bottom gaps are measured
 			// inside the client area rather than the outer window size.
 			int dcxsize = oSystemMetrics.GetMetric(ref oMetrics);
-			oMetrics = DraraRen.ESysMetric.MET_HEIGHTSIZEFRAME;
+			oMetrics = DraraRen.ESysMetric.eSysMetric_FrameHeight;
 			int dcysize = oSystemMetrics.GetMetric(ref oMetrics);
-			oMetrics = DraraRen.ESysMetric.MET_WIDTHCAPTION;
+			oMetrics = DraraRen.ESysMetric.eSysMetric_CaptionHeight;
 			int captionExtra = oSystemMetrics.GetMetric(ref oMetrics);
 
 

@@ -121,7 +121,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                 // do not intercept these sorts of elements
                 // PROD-3802: isolated table
                 string sqlExTable = "SELECT * FROM EmptyExceptions WHERE VSVersion = '" + EscapeSql(SyvoRix.CodeSMART10.DesignerAnalyzer.Utils.GetVSVersion()) + "'";
-                rsResultset = DAOWrapper.OpenRecordset(SyvoRix.CodeSMART10.Globals.Globals.dbTeam, sqlExTable, RecordsetTypeEnum.dbOpenDynaset);
+                rsResultset = DAOWrapper.OpenRecordset(Globals.dbTeam, sqlExTable, RecordsetTypeEnum.dbOpenDynaset);
                 Type type = control.Component.GetType();
                 // Quotes are doubled so type and assembly names containing an apostrophe do not
                 // break the criteria string.

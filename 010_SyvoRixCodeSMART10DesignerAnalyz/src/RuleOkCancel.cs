@@ -98,7 +98,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
 			{
 				// Ampersands are removed and case is ignored, so "&OK" matches an OK caption of
 				// "ok".
-				string captionText = SyvoRix.CodeSMART10.Globals.Globals.ClearAmp(renula.Text.ToLower());
+				string captionText = Globals.ClearAmp(renula.Text.ToLower());
 				string componentName = renula.ComponentName;
 				// A caption equal to both configured captions is counted twice.
 				if (captionText.Equals(m_sOk.ToLower()))

@@ -14,9 +14,11 @@ namespace EvriVel
     public delegate void __DocDesignerAnalyzer_FindSelectInCodeEventHandler([In, Out, MarshalAs(UnmanagedType.IDispatch)] ref object GridExControl);
 
     [ComEventInterface(typeof(__CDesignerAnalyzer), typeof(__CDesignerAnalyzer_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("B3C5E2A4-6F1D-4E8B-9A27-5D0C8F3E71B6")]
     public interface __CDesignerAnalyzer_Event
     {
+        event __CDesignerAnalyzer_MenuPopupAskedEventHandler MenuPopupAsked;
+        event __CDesignerAnalyzer_BrowseInCodeAskedEventHandler BrowseInCodeAsked;
         event __CDesignerAnalyzer_OperationAskedEventHandler OperationAsked;
         event __CDesignerAnalyzer_BrowseInCodeDiffSizeEventHandler BrowseInCodeDiffSize;
     }
@@ -146,6 +148,10 @@ namespace EvriVel
         public virtual extern void UpdateVisuals();
 
         [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CDesignerAnalyzer_MenuPopupAskedEventHandler MenuPopupAsked;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CDesignerAnalyzer_BrowseInCodeAskedEventHandler BrowseInCodeAsked;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern event __CDesignerAnalyzer_OperationAskedEventHandler OperationAsked;
         [method: MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern event __CDesignerAnalyzer_BrowseInCodeDiffSizeEventHandler BrowseInCodeDiffSize;
@@ -158,6 +164,8 @@ namespace EvriVel
 
     internal sealed partial class __CDesignerAnalyzer_EventProvider
     {
+        event __CDesignerAnalyzer_MenuPopupAskedEventHandler __CDesignerAnalyzer_Event.MenuPopupAsked { add { add_MenuPopupAsked(value); } remove { remove_MenuPopupAsked(value); } }
+        event __CDesignerAnalyzer_BrowseInCodeAskedEventHandler __CDesignerAnalyzer_Event.BrowseInCodeAsked { add { add_BrowseInCodeAsked(value); } remove { remove_BrowseInCodeAsked(value); } }
         event __CDesignerAnalyzer_OperationAskedEventHandler __CDesignerAnalyzer_Event.OperationAsked { add { add_OperationAsked(value); } remove { remove_OperationAsked(value); } }
         event __CDesignerAnalyzer_BrowseInCodeDiffSizeEventHandler __CDesignerAnalyzer_Event.BrowseInCodeDiffSize { add { add_BrowseInCodeDiffSize(value); } remove { remove_BrowseInCodeDiffSize(value); } }
 
