@@ -39,6 +39,9 @@ namespace VisualStudioStandIn
         /// <summary>The form designer's window, once ProjectItem.Open(vsViewKindDesigner) has opened it.</summary>
         internal Window DesignerWindow { get; set; }
 
+        /// <summary>The form's design, kept when its designer closes, as the designer file keeps it.</summary>
+        internal object DesignerHost { get; set; }
+
         public string Name
         {
             get { return System.IO.Path.GetFileName(FullName); }

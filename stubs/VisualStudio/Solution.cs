@@ -410,7 +410,18 @@ namespace VisualStudioStandIn
             File = file;
             Name = name;
             ProjectItems = new ProjectItems(ide, collection.ContainingProject, this);
-            Properties = new Properties(ide, this, new Dictionary<string, object> { { "FullPath", file }, { "FileName", name } });
+            Properties = new Properties(ide, this, new Dictionary<string, object> { { "FullPath", file }, { "FileName", name }, { "SubType", SubTypeOf(collection.ContainingProject, file) } });
+        }
+
+        /// <summary>The item's SubType (Form, UserControl, Code...) from its Compile element in the project file; Code where none is given.</summary>
+        private static string SubTypeOf(Project project, string file)
+        {
+            if (file == null || project == null || !System.IO.File.Exists(project.FullName))
+                return "Code";
+            string folder = Path.GetDirectoryName(project.FullName);
+            XElement compile = XDocument.Load(project.FullName).Descendants().FirstOrDefault(e => e.Name.LocalName == "Compile" && e.Attribute("Include") != null
+                && Path.GetFullPath(Path.Combine(folder, ((string)e.Attribute("Include")).Replace('\\', Path.DirectorySeparatorChar))) == file);
+            return (string)compile?.Elements().FirstOrDefault(e => e.Name.LocalName == "SubType") ?? "Code";
         }
 
         /// <summary>The item's file; null for a folder.</summary>

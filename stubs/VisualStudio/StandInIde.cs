@@ -349,8 +349,9 @@ namespace VisualStudioStandIn
         {
             if (document.DesignerWindow == null)
             {
-                var surface = new System.ComponentModel.Design.DesignSurface(typeof(System.Windows.Forms.Form));
-                document.DesignerWindow = new Window(this, document, surface.GetService(typeof(System.ComponentModel.Design.IDesignerHost)), document.Name + " [Design]");
+                if (document.DesignerHost == null)
+                    document.DesignerHost = new System.ComponentModel.Design.DesignSurface(typeof(System.Windows.Forms.Form)).GetService(typeof(System.ComponentModel.Design.IDesignerHost));
+                document.DesignerWindow = new Window(this, document, document.DesignerHost, document.Name + " [Design]");
                 windows.Add(document.DesignerWindow);
                 Events.WindowEvents.RaiseWindowCreated(document.DesignerWindow);
             }

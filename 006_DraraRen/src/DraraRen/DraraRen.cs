@@ -21,7 +21,7 @@ namespace DraraRen
         /// </summary>
         [DispId(1610809344)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out] ref int Max, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Label);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out] ref int Max, [MarshalAs(UnmanagedType.BStr)] ref string Label);
         /// <summary>
         /// InitSimple takes only the DTE2 object and no maximum or label, for callers that only use
         /// SetText and Clear.
@@ -35,7 +35,7 @@ namespace DraraRen
         /// </summary>
         [DispId(1610809346)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        void Increment([In, Out] ref int Step, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Label);
+        void Increment([In, Out] ref int Step, [MarshalAs(UnmanagedType.BStr)] ref string Label);
         [DispId(1610809347)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         void IncrementOnly([In, Out] ref int Step);

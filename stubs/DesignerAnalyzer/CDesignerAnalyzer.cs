@@ -1,0 +1,223 @@
+// Stand-in for the designer analyzer COM component of CodeSMART 10 (EvriVel.CDesignerAnalyzerClass), which can't be
+// had; ComStandIns (stubs/ole32) creates it for `new CDesignerAnalyzerClass()`. Its results pane is a tool window
+// listing the problems that ProblemFound reports (ResultsPane); GetOption is a plain options window (OptionsWindow)
+// that saves the scope and the rules switched on to the settings section that the analyzer reads. Browse in code
+// (the command or a double click on a row) asks the add-in, through BrowseInCodeAsked, to show the row's control;
+// a right click asks for the pane's menu through MenuPopupAsked. Grouping, fields, printing and files are the
+// component's grid features, which throw NotImplementedException here.
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Runtime.InteropServices;
+using System.Windows.Forms;
+using EvriVel;
+
+namespace DesignerAnalyzerStandIn
+{
+    [Guid("5D38EBD9-F11F-4B72-9CDA-6DBDBAED903E"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CDesignerAnalyzer : _CDesignerAnalyzer, __CDesignerAnalyzer_Event
+    {
+        private const short BrowseInCode = 1, NewSearch = 3, Clear = 5, Sort = 12, Hide = 13;
+
+        private EnvDTE80.DTE2 dte;
+        private DraraRen.CAppSettings settings;
+        private EnvDTE.Window window;
+        private ResultsPane pane;
+
+        public event __CDesignerAnalyzer_MenuPopupAskedEventHandler MenuPopupAsked;
+        public event __CDesignerAnalyzer_BrowseInCodeAskedEventHandler BrowseInCodeAsked;
+        public event __CDesignerAnalyzer_OperationAskedEventHandler OperationAsked;
+        public event __CDesignerAnalyzer_BrowseInCodeDiffSizeEventHandler BrowseInCodeDiffSize;
+
+        public void Init(EnvDTE80.DTE2 DTEObject, EnvDTE.AddIn AddInObject, DraraRen.CAppSettings AppSettingsObject_HKCU, DraraRen.CAppSettings AppSettingsObject_HKLM, DAO.Workspace WorkspaceObject, DAO.Database dbTeam, bool EmptyGrid)
+        {
+            dte = DTEObject;
+            settings = AppSettingsObject_HKCU;
+            object control = null;
+            window = ((EnvDTE80.Windows2)dte.Windows).CreateToolWindow2(AddInObject, typeof(ResultsPane).Assembly.Location, typeof(ResultsPane).FullName,
+                "Designer Analyzer Results", "{" + typeof(ResultsPane).GUID.ToString().ToUpper() + "}", ref control);
+            pane = (ResultsPane)control;
+            pane.Rows.DoubleClick += (sender, e) => ExecuteCommand(BrowseInCode);
+            pane.Rows.MouseUp += (sender, e) =>
+            {
+                if (e.Button == MouseButtons.Right)
+                    MenuPopupAsked?.Invoke(e.X, e.Y, !window.IsFloating, false, pane.Rows.Items.Count, pane.Rows.SelectedItems.Count > 0, true, "");
+            };
+        }
+
+        public bool GetOption()
+        {
+            using (var options = new OptionsWindow(settings))
+                return options.ShowDialog() == DialogResult.OK;
+        }
+
+        public void ShowResults()
+        {
+            window.Visible = true;
+        }
+
+        public EnvDTE.Window WindowObject()
+        {
+            return window;
+        }
+
+        public void ExecuteCommand(short CommandID)
+        {
+            switch (CommandID)
+            {
+                case BrowseInCode:
+                    if (pane.Rows.SelectedItems.Count > 0)
+                    {
+                        ListViewItem row = pane.Rows.SelectedItems[0];
+                        BrowseInCodeAsked?.Invoke(FindItem(row.SubItems[0].Text, row.SubItems[2].Text, row.SubItems[1].Text), row.SubItems[6].Text);
+                    }
+                    break;
+                case Clear:
+                    pane.Rows.Items.Clear();
+                    break;
+                case Sort:
+                    pane.Rows.Sorting = pane.Rows.Sorting == SortOrder.Ascending ? SortOrder.Descending : SortOrder.Ascending;
+                    pane.Rows.Sort();
+                    break;
+                case Hide:
+                    window.Visible = false;
+                    break;
+                default:
+                    throw new NotImplementedException("ExecuteCommand " + CommandID);
+            }
+        }
+
+        /// <summary>
+        /// A new search starts from an empty pane.
+        /// </summary>
+        public void PrepareOperation(short CommandID)
+        {
+            if (CommandID == NewSearch)
+                pane.Rows.Items.Clear();
+        }
+
+        public void FinishOperation(short CommandID)
+        {
+            window.Visible = true;
+        }
+
+        public void ProblemFound(string ProjectName, string ProjectItemName, string ProjectItemPath, string Category, string Text, string Severity, string ControlName)
+        {
+            pane.Rows.Items.Add(new ListViewItem(new[] { ProjectName, ProjectItemName, ProjectItemPath, Category, Text, Severity, ControlName }));
+        }
+
+        /// <summary>
+        /// The plain list takes the system colours; there is no theme to follow.
+        /// </summary>
+        public void UpdateVisuals()
+        {
+        }
+
+        public void Shutdown()
+        {
+            if (window != null)
+                window.Close(EnvDTE.vsSaveChanges.vsSaveChangesNo);
+            window = null;
+            pane = null;
+        }
+
+        public void InitForOption(EnvDTE80.DTE2 DTEObject, EnvDTE.AddIn AddInObject, DraraRen.CAppSettings AppSettingsObject_HKCU, DraraRen.CAppSettings AppSettingsObject_HKLM, DAO.Workspace WorkspaceObject, DAO.Database dbTeam) { throw new NotImplementedException(); }
+        public void CallDesignerAnalyzerOptions() { throw new NotImplementedException(); }
+
+        /// <summary>
+        /// The project item of a row: the item of that name in the project of that name, in the
+        /// folder path given (folders joined by backslashes, empty at the project's root).
+        /// </summary>
+        private EnvDTE.ProjectItem FindItem(string projectName, string path, string itemName)
+        {
+            foreach (EnvDTE.Project project in dte.Solution.Projects)
+            {
+                if (project.Name != projectName)
+                    continue;
+                EnvDTE.ProjectItems items = project.ProjectItems;
+                foreach (string folder in path.Split(new[] { '\\' }, StringSplitOptions.RemoveEmptyEntries))
+                    items = items.Item(folder).ProjectItems;
+                foreach (EnvDTE.ProjectItem item in items)
+                    if (item.Name == itemName)
+                        return item;
+            }
+            return null;
+        }
+    }
+
+    /// <summary>
+    /// The results pane: one row a problem (project, item, path, category, problem, severity, control).
+    /// </summary>
+    [Guid("C4A1F3B2-8E5D-4A7C-9B16-2F0D7E3A5C81")]
+    public sealed class ResultsPane : UserControl
+    {
+        public readonly ListView Rows = new ListView { Name = "lvwResults", View = View.Details, FullRowSelect = true, MultiSelect = false, Dock = DockStyle.Fill };
+
+        public ResultsPane()
+        {
+            foreach (string column in new[] { "Project", "Item", "Path", "Category", "Problem", "Severity", "Control" })
+                Rows.Columns.Add(column, 100);
+            Controls.Add(Rows);
+        }
+    }
+
+    /// <summary>
+    /// The analysis options: the scope and the rules to check, read from and saved to the
+    /// settings section DesignerAnalyzer (a rule is on unless its setting is 0).
+    /// </summary>
+    internal sealed class OptionsWindow : Form
+    {
+        private const string Section = "DesignerAnalyzer";
+        private static readonly string[] Scopes = { "Current component", "All open designers", "Current project", "Entire solution", "", "Solution folder" };
+        private static readonly string[] Rules = { "AnalyzeFormCaption", "AnalyzeDCExistence", "AnalyzeTabOrder", "AnalyzeStartUpPosition", "AnalyzeSizeableFormsMinSize",
+            "AnalyzeAllCaps", "AnalyzeDesignerMargins", "AnalyzeEmptyCaption", "AnalyzeHotkeys", "AnalyzeNotAligned", "OnlyIdentical", "AnalyzeSameSize", "SizeOnlyIdentical",
+            "AnalyzeOkCancel", "AnalyzeStandardHotkeys", "AnalyzeNonSystemColor", "AnalyzeForeColor", "AnalyzeBackColor", "AnalyzeFont" };
+
+        private readonly DraraRen.CAppSettings settings;
+        private readonly ComboBox scope = new ComboBox { Name = "cmbScope", DropDownStyle = ComboBoxStyle.DropDownList, Left = 10, Top = 10, Width = 300 };
+        private readonly CheckedListBox rules = new CheckedListBox { Name = "lstRules", Left = 10, Top = 40, Width = 300, Height = 330, CheckOnClick = true };
+
+        public OptionsWindow(DraraRen.CAppSettings settings)
+        {
+            this.settings = settings;
+            Text = "Designer Analyzer Options";
+            ClientSize = new Size(320, 410);
+            StartPosition = FormStartPosition.CenterScreen;
+            foreach (string name in Scopes)
+                if (name.Length > 0)
+                    scope.Items.Add(name);
+            int scopeValue = Convert.ToInt32(Read("Scope"));
+            scope.SelectedItem = Scopes[Math.Max(0, Math.Min(Scopes.Length, scopeValue) - 1)];
+            if (scope.SelectedIndex < 0)
+                scope.SelectedIndex = 0;
+            foreach (string rule in Rules)
+                rules.Items.Add(rule, Convert.ToInt32(Read(rule)) != 0);
+            var ok = new Button { Name = "btnOK", Text = "OK", DialogResult = DialogResult.OK, Left = 150, Top = 378, Width = 75 };
+            var cancel = new Button { Name = "btnCancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Left = 235, Top = 378, Width = 75 };
+            ok.Click += (sender, e) => Save();
+            Controls.AddRange(new Control[] { scope, rules, ok, cancel });
+            AcceptButton = ok;
+            CancelButton = cancel;
+        }
+
+        private object Read(string key)
+        {
+            string section = Section;
+            object byDefault = 1;
+            return settings.GetSetting(ref section, ref key, ref byDefault);
+        }
+
+        private void Write(string key, object value)
+        {
+            string section = Section;
+            settings.SaveSetting(ref section, ref key, ref value);
+        }
+
+        private void Save()
+        {
+            Write("Scope", Array.IndexOf(Scopes, (string)scope.SelectedItem) + 1);
+            for (int i = 0; i < Rules.Length; i++)
+                Write(Rules[i], rules.GetItemChecked(i) ? 1 : 0);
+        }
+    }
+}
