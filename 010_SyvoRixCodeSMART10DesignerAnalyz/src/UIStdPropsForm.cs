@@ -119,6 +119,8 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer {
             rstFold.Fields["Name"].Value = "New Folder";
             rstFold.Fields["Kind"].Value = (int)CtlFolderTypes.CtlPropFolder;
             rstFold.Update();
+            // Update leaves the row that was current before AddNew current; the new row is the last one.
+            rstFold.MoveLast();
             int nID = (int)rstFold.Fields["ID"].Value;
             rstFold.Close();
 

@@ -1,7 +1,8 @@
 // Stand-in for the support library's global object (DraraRen.CSuppGlobalClass), which can't be had; ComStandIns
 // (stubs/ole32) creates it for `new CSuppGlobalClass()`. It answers the add-in's folders: MyCsDocsFolder (the
 // add-in's folder in the user's documents) and AppDataFolder (its folder in the user's application data), each
-// with the trailing backslash its callers join file names to. The other members throw NotImplementedException.
+// with the trailing backslash its callers join file names to; ProcessError appends the error to Errors.log in the
+// first and shows it in a message box unless bNoMsgBox is set. The other members throw NotImplementedException.
 using System;
 using System.IO;
 using System.Runtime.InteropServices;
@@ -51,7 +52,18 @@ namespace DraraRenStandIn
         bool DraraRen._CSuppGlobal.IsInMethod(ref EnvDTE.Document docX, ref EnvDTE.VirtualPoint vpX) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.IsInNamespace(ref EnvDTE.Document docX, ref EnvDTE.VirtualPoint vpX) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.IsInType(ref EnvDTE.Document docX, ref EnvDTE.VirtualPoint vpX) { throw new NotImplementedException(); }
-        void DraraRen._CSuppGlobal.ProcessError(ref string sErrDesc, ref string sLocation, ref int iLine, ref bool bNoMsgBox) { throw new NotImplementedException(); }
+        /// <summary>
+        /// Appends the error to Errors.log in MyCsDocsFolder and shows it unless bNoMsgBox is set.
+        /// </summary>
+        void DraraRen._CSuppGlobal.ProcessError(ref string sErrDesc, ref string sLocation, ref int iLine, ref bool bNoMsgBox)
+        {
+            string folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), Folder);
+            string text = sErrDesc + (!string.IsNullOrEmpty(sLocation) ? Environment.NewLine + "Location: " + sLocation + (iLine > 0 ? ", line " + iLine : "") : "");
+            Directory.CreateDirectory(folder);
+            File.AppendAllText(Path.Combine(folder, "Errors.log"), DateTime.Now.ToString("s") + " " + text + Environment.NewLine);
+            if (!bNoMsgBox)
+                System.Windows.Forms.MessageBox.Show(text, "CodeSMART", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+        }
         void DraraRen._CSuppGlobal.SetWindowOntop(ref int hWindow) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.ShutdownHtmlHelp() { throw new NotImplementedException(); }
         EnvDTE.CodeElement DraraRen._CSuppGlobal.CEFP_FirstBelow(ref EnvDTE.Document docX, ref bool IsEnclosing_Out, ref EnvDTE.TextPoint tpX, ref DraraRen.CEFP_MaxDepth MaxDepth) { throw new NotImplementedException(); }

@@ -15,7 +15,7 @@ namespace SyvoRix.Tests
     /// checks the designer of the active form against the rules switched on and lists what breaks them in the
     /// component's results pane.
     /// </summary>
-    public class SyvoRixCodeSMART10DesignerAnalyzTests
+    public class SyvoRixCodeSMART10DesignerAnalyzTests : IDisposable
     {
         private const string FormText = "namespace Shop\r\n{\r\n    public class OrderForm : System.Windows.Forms.Form\r\n    {\r\n    }\r\n}\r\n";
         private const string ClassText = "namespace Shop\r\n{\r\n    public class Order\r\n    {\r\n    }\r\n}\r\n";
@@ -26,6 +26,8 @@ namespace SyvoRix.Tests
         private readonly DAO.Database team;
         private readonly StandInIde ide;
         private readonly IDesignerHost host;
+        private readonly string form;
+        private readonly CDesigner designer;
 
         /// <summary>
         /// The team database made from its template as the add-in makes it, the user's settings under a new
@@ -43,14 +45,25 @@ namespace SyvoRix.Tests
             string company = "SyvoRix", application = "DesignerAnalyzerTest" + Guid.NewGuid().ToString("N");
             settings.Init(ref company, ref application);
             ide = StandInIde.Open(Path.Combine(folder, "Shop.csproj"));
-            ide.OpenDocument(Path.Combine(folder, "OrderForm.cs"));
+            form = Path.Combine(folder, "OrderForm.cs");
+            ide.OpenDocument(form);
             host = (IDesignerHost)ide.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object;
+            ((Form)host.RootComponent).Name = "OrderForm";
+            designer = new CDesigner(ide.Dte, null, settings, settings, workspace, team);
+        }
+
+        /// <summary>The design surface and the results pane go before the run ends (Mono's graphics library is gone at exit).</summary>
+        public void Dispose()
+        {
+            designer.Shutdown();
+            (host.GetService(typeof(DesignSurface)) as DesignSurface)?.Dispose();
         }
 
         /// <summary>Adds a control of the type, named and with the text given, to the form at the place given.</summary>
         private T Add<T>(string name, string text, int left, int top, int width, int height) where T : Control
         {
             var control = (T)host.CreateComponent(typeof(T), name);
+            control.Name = name;
             control.Text = text;
             control.SetBounds(left, top, width, height);
             control.Parent = (Form)host.RootComponent;
@@ -75,30 +88,48 @@ namespace SyvoRix.Tests
         }
 
         /// <summary>
-        /// Runs the add-in's command; the options window that the component opens is confirmed as it stands.
-        /// Gives the rows of the results pane: category, problem and control of each.
+        /// Runs the add-in's command on the file (the form unless another is given) as the active document; the
+        /// options window that the component opens is confirmed as it stands. Gives the rows of the results pane:
+        /// the problem and the control of each.
         /// </summary>
-        private string[] Analyze(CDesigner designer)
+        private string[] Analyze(string file = null)
         {
+            ide.OpenDocument(file ?? form);
             var timer = new Timer { Interval = 50 };
             timer.Tick += (s, e) =>
             {
-                Form form = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.Controls.Find("btnOK", true).Length > 0);
-                if (form == null)
+                Form options = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Visible && f.Modal && f.Controls.Find("btnOK", true).Length > 0);
+                if (options == null)
                     return;
                 timer.Stop();
-                ((Button)form.Controls.Find("btnOK", true)[0]).PerformClick();
+                ((Button)options.Controls.Find("btnOK", true)[0]).PerformClick();
             };
             timer.Start();
             Assert.True(designer.HandleCommand("DesignerAnalyzer"));
             timer.Dispose();
-            var rows = (ListView)ide.ToolWindowsMade.Single().Object.GetType().GetField("Rows").GetValue(ide.ToolWindowsMade.Single().Object);
-            return rows.Items.Cast<ListViewItem>().Select(r => r.SubItems[3].Text + ": " + r.SubItems[4].Text + " [" + r.SubItems[6].Text + "]").ToArray();
+            return Shown();
         }
 
-        private CDesigner Designer()
+        /// <summary>The results pane's list.</summary>
+        private ListView Pane()
         {
-            return new CDesigner(ide.Dte, null, settings, settings, workspace, team);
+            return ((Control)ide.ToolWindowsMade.Single().Object).Controls.OfType<ListView>().Single();
+        }
+
+        private string[] Shown()
+        {
+            return Pane().Items.Cast<ListViewItem>().Select(r => r.SubItems[4].Text + " [" + r.SubItems[6].Text + "]").ToArray();
+        }
+
+        /// <summary>Adds a row to a table of the team database.</summary>
+        private void TeamRow(string table, params (string Field, object Value)[] values)
+        {
+            DAO.Recordset rs = team.OpenRecordset(table, DAO.RecordsetTypeEnum.dbOpenDynaset);
+            rs.AddNew();
+            foreach (var value in values)
+                rs.Fields[value.Field].Value = value.Value;
+            rs.Update();
+            rs.Close();
         }
 
         [Fact]
@@ -108,10 +139,122 @@ namespace SyvoRix.Tests
             Add<Button>("btnSave", "SAVE", 10, 10, 75, 23);
             Add<Label>("lblName", "", 10, 40, 75, 23);
             Add<Button>("btnClose", "&Close", 10, 70, 75, 23);
-            string[] rows = Analyze(Designer());
+            string[] rows = Analyze();
             Assert.Equal(2, rows.Length);
             Assert.Contains(rows, r => r.Contains("upper case") && r.EndsWith("[btnSave]"));
             Assert.Contains(rows, r => r.EndsWith("[lblName]"));
+        }
+        [Fact]
+        public void DesignerAnalyzerOnAClassFileListsNothing()
+        {
+            Rules("AnalyzeAllCaps", "AnalyzeEmptyCaption", "AnalyzeDCExistence");
+            Add<Button>("btnSave", "SAVE", 10, 10, 75, 23);
+            Assert.Empty(Analyze(Path.Combine(Path.GetDirectoryName(form), "Order.cs")));
+            Assert.Equal("Ready", ide.Dte.StatusBar.Text);
+        }
+
+        [Fact]
+        public void BrowseInCodeSelectsTheControlOfTheRowInItsDesigner()
+        {
+            Rules("AnalyzeEmptyCaption");
+            Add<Button>("btnSave", "&Save", 10, 10, 75, 23);
+            Label name = Add<Label>("lblName", "", 10, 40, 75, 23);
+            Analyze();
+            Pane().Items[0].Selected = true;
+            Assert.True(designer.HandleCommand("ResultPane_BrowseInCode"));
+            var selection = (ISelectionService)host.GetService(typeof(ISelectionService));
+            Assert.Same(name, selection.PrimarySelection);
+        }
+
+        [Fact]
+        public void RefreshChecksTheSameFormAgainAndClearEmptiesThePane()
+        {
+            Rules("AnalyzeAllCaps");
+            Button save = Add<Button>("btnSave", "SAVE", 10, 10, 75, 23);
+            Add<Button>("btnNew", "NEW", 10, 40, 75, 23);
+            Assert.Equal(2, Analyze().Length);
+            save.Text = "&Save";
+            ide.OpenDocument(Path.Combine(Path.GetDirectoryName(form), "Order.cs"));
+            Assert.True(designer.HandleCommand("ResultPane_Refresh"));
+            Assert.Equal(new[] { "The <btnNew> control has the caption property value in upper case [btnNew]" }, Shown());
+            Assert.True(designer.HandleCommand("ResultPane_Clear"));
+            Assert.Empty(Shown());
+        }
+
+        [Fact]
+        public void FormRulesCheckCaptionStartPositionMinimumSizeAndDefaultButtons()
+        {
+            Rules("AnalyzeFormCaption", "AnalyzeDCExistence", "AnalyzeStartUpPosition", "AnalyzeSizeableFormsMinSize");
+            var root = (Form)host.RootComponent;
+            root.Text = "Form12";
+            root.StartPosition = FormStartPosition.Manual;
+            root.AcceptButton = Add<Button>("btnOK", "&OK", 10, 10, 75, 23);
+            string[] rows = Analyze();
+            Assert.True(4 == rows.Length, string.Join("\n", rows));
+            Assert.Contains(rows, r => r.Contains("caption seems to have the default value"));
+            Assert.Contains(rows, r => r.Contains("StartPosition property is set to 'Manual'"));
+            Assert.Contains(rows, r => r.Contains("MinimumSize property not explicitly set"));
+            Assert.Contains(rows, r => r.Contains("doesn't have the 'CancelButton' property set"));
+
+            // The team's default caption replaces "Form"; a fixed border needs no minimum size.
+            TeamRow("AnalysisOptions", ("OperationID", 2), ("OptionID", "_DefaultFormCaption"), ("OptionValue", "Window"));
+            root.Text = "Window";
+            root.FormBorderStyle = FormBorderStyle.FixedDialog;
+            root.StartPosition = FormStartPosition.CenterParent;
+            root.CancelButton = root.AcceptButton;
+            Assert.Equal(new[] { "The <OrderForm> caption seems to have the default value. Do not forget to set it to an explicit value []" }, Analyze());
+        }
+
+        [Fact]
+        public void HotkeyRulesCheckMnemonicsStandardHotkeysAndOkCancelButtons()
+        {
+            Rules("AnalyzeHotkeys", "AnalyzeOkCancel", "AnalyzeStandardHotkeys");
+            var root = (Form)host.RootComponent;
+            root.AcceptButton = Add<Button>("btnOK", "&OK", 200, 10, 75, 23);
+            Add<Button>("btnCancel", "Cancel", 200, 40, 75, 23);
+            Add<Button>("btnHelp", "He&lp", 200, 70, 75, 23);
+            string[] rows = Analyze();
+            Assert.True(4 == rows.Length, string.Join("\n", rows));
+            Assert.Contains(rows, r => r.Contains("<btnCancel> doesn't appear to have a hotkey"));
+            Assert.Contains(rows, r => r.Contains("<btnCancel> command button has the caption set to 'Cancel' but its hotkey is missing"));
+            Assert.Contains(rows, r => r.Contains("<btnHelp> command button has the caption set to 'He&lp' but its hotkey is missing or nonstandard"));
+            Assert.Contains(rows, r => r.Contains("<btnCancel> command button has the caption set to 'Cancel' but it isn't a cancel button"));
+        }
+
+        [Fact]
+        public void TabOrderRuleFollowsTheRowsTopToBottomAndLeftToRight()
+        {
+            Rules("AnalyzeTabOrder");
+            TextBox name = Add<TextBox>("txtName", "", 10, 10, 100, 20);
+            TextBox city = Add<TextBox>("txtCity", "", 120, 12, 100, 20);
+            TextBox notes = Add<TextBox>("txtNotes", "", 10, 60, 210, 20);
+            name.TabIndex = 0;
+            city.TabIndex = 1;
+            notes.TabIndex = 2;
+            Assert.Empty(Analyze());
+            city.TabIndex = 2;
+            notes.TabIndex = 1;
+            Assert.Equal(new[] { "The <OrderForm.cs> designer appears to have an incorrect tab order - make sure this is not the case []" }, Analyze());
+        }
+
+        [Fact]
+        public void ColorAndFontRulesCheckAgainstSystemColorsTheTeamsExceptionsAndTheTeamsFont()
+        {
+            Rules("AnalyzeNonSystemColor", "AnalyzeBackColor", "AnalyzeFont");
+            var root = (Form)host.RootComponent;
+            root.Font = new System.Drawing.Font(System.Drawing.FontFamily.GenericSansSerif, 8.25f);
+            Add<Button>("btnRed", "&Red", 10, 10, 75, 23).BackColor = System.Drawing.Color.Red;
+            Add<Button>("btnTinted", "&Tinted", 10, 40, 75, 23).BackColor = System.Drawing.ColorTranslator.FromWin32(0x123456);
+            Add<Label>("lblTitle", "&Title", 10, 70, 75, 23).Font = new System.Drawing.Font(System.Drawing.FontFamily.GenericSerif, 10f);
+            TeamRow("BackExceptions", ("FullName", "System.Windows.Forms.Button"), ("BackColor", 0x123456), ("VSVersion", "10.0"));
+            TeamRow("NonSysExceptions", ("Property", "TransparencyKey"));
+            TeamRow("AnalysisOptions", ("OperationID", 2), ("OptionID", "_FontName"), ("OptionValue", root.Font.Name));
+            string[] rows = Analyze();
+            Assert.True(4 == rows.Length, string.Join("\n", rows));
+            Assert.Contains("The <btnRed> control has a non-system value for the <BackColor> property [btnRed]", rows);
+            Assert.Contains("The <btnRed> control has a nonstandard value for the <BackColor> property [btnRed]", rows);
+            Assert.Contains("The <btnTinted> control has a non-system value for the <BackColor> property [btnTinted]", rows);
+            Assert.Contains(rows, r => r.StartsWith("The <lblTitle> control has a nonstandard value for the 'Font' property") && r.Contains(", 10pt'"));
         }
     }
 }
