@@ -231,7 +231,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
         /// <summary>
         /// Creates the pane lazily on first use. If creation fails, nothing is shown.
         /// </summary>
-        public void ShowResults(bool emptyGrid)
+        public void ShowResults(bool emptyGrid = false)
         {
             if (m_analyzerCOM == null)
                 CreateWindow(emptyGrid);

@@ -256,5 +256,19 @@ namespace SyvoRix.Tests
             Assert.Contains("The <btnTinted> control has a non-system value for the <BackColor> property [btnTinted]", rows);
             Assert.Contains(rows, r => r.StartsWith("The <lblTitle> control has a nonstandard value for the 'Font' property") && r.Contains(", 10pt'"));
         }
+
+        [Fact]
+        public void LayoutRulesCheckTheMarginsAndTheAlignmentOfControls()
+        {
+            Rules("AnalyzeDesignerMargins", "AnalyzeNotAligned");
+            Add<Button>("btnFind", "&Find", 9, 12, 75, 23);
+            Add<Button>("btnSave", "&Save", 12, 60, 75, 23);
+            Add<Button>("btnClose", "&Close", 14, 90, 75, 23);
+            string[] rows = Analyze();
+            Assert.True(3 == rows.Length, string.Join("\n", rows));
+            Assert.Contains("The distance between <btnFind> and the designer left edge is nonstandard: 9 pixels (it should be 12) [btnFind]", rows);
+            Assert.Contains("The distance between <btnClose> and the designer left edge is nonstandard: 14 pixels (it should be 12) [btnClose]", rows);
+            Assert.Contains("Controls <btnSave> and <btnClose> do not seem to be properly aligned on their 'left' values [btnSave]", rows);
+        }
     }
 }
