@@ -89,10 +89,10 @@ namespace SyvoRix.Tests
 
         /// <summary>
         /// Runs the add-in's command on the file (the form unless another is given) as the active document; the
-        /// options window that the component opens is confirmed as it stands. Gives the rows of the results pane:
-        /// the problem and the control of each.
+        /// options window that the component opens is confirmed, with the scope chosen where one is given. Gives the
+        /// rows of the results pane: the problem and the control of each.
         /// </summary>
-        private string[] Analyze(string file = null)
+        private string[] Analyze(string file = null, string scope = null)
         {
             ide.OpenDocument(file ?? form);
             var timer = new Timer { Interval = 50 };
@@ -102,6 +102,8 @@ namespace SyvoRix.Tests
                 if (options == null)
                     return;
                 timer.Stop();
+                if (scope != null)
+                    ((ComboBox)options.Controls.Find("cmbScope", true)[0]).SelectedItem = scope;
                 ((Button)options.Controls.Find("btnOK", true)[0]).PerformClick();
             };
             timer.Start();
@@ -151,6 +153,16 @@ namespace SyvoRix.Tests
             Add<Button>("btnSave", "SAVE", 10, 10, 75, 23);
             Assert.Empty(Analyze(Path.Combine(Path.GetDirectoryName(form), "Order.cs")));
             Assert.Equal("Ready", ide.Dte.StatusBar.Text);
+        }
+
+        [Fact]
+        public void ProjectScopeChecksTheFormsOfTheActiveDocumentsProject()
+        {
+            Rules("AnalyzeAllCaps");
+            Add<Button>("btnSave", "SAVE", 10, 10, 75, 23);
+            string order = Path.Combine(Path.GetDirectoryName(form), "Order.cs");
+            Assert.Equal(new[] { "The <btnSave> control has the caption property value in upper case [btnSave]" }, Analyze(order, "Current project"));
+            Assert.Empty(Analyze(order, "Current component"));
         }
 
         [Fact]
