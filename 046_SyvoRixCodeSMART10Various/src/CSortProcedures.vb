@@ -83,7 +83,7 @@ Private Class CItem
     ''' so far, so the element is still moved.
     ''' </summary>
     Public Sub GetSortFields()
-        Dim VBus As Boolean = m_LanguageType = ELanguageType.ELT_VB_CODE
+        Dim VBus As Boolean = m_LanguageType = ELanguageType.eltVBasic
 
         m_Name = m_CE.Name
 
@@ -91,7 +91,7 @@ Private Class CItem
             Select Case m_CE.Kind
                 Case vsCMElement.vsCMElementFunction
                     With CType(m_CE, CodeFunction)
-                        If m_LanguageType = ELanguageType.ELT_VB_CODE Then
+                        If m_LanguageType = ELanguageType.eltVBasic Then
                             If .FunctionKind = vsCMFunction.vsCMFunctionOperator Then
                                 ' Operators are keyed by their unique-signature prototype,
                                 ' with a single-space signature, instead of by name and
@@ -117,7 +117,7 @@ Private Class CItem
                             Else
                                 m_Type = GetTypeKey("Method")
                             End If
-                        ElseIf m_LanguageType = ELanguageType.ELT_CS_CODE Then
+                        ElseIf m_LanguageType = ELanguageType.eltCSharp Then
                             If .FunctionKind = vsCMFunction.vsCMFunctionOperator Then
                                 m_Name = .Prototype(vsCMPrototype.vsCMPrototypeUniqueSignature).ToString
                                 m_Signature = " "
@@ -269,7 +269,7 @@ Private Class CItem
     Private Function GetScopeKey(ByVal vsScope As vsCMAccess) As String
         Dim n As String = ""
         Dim sK As String = ""
-        Dim VBus As Boolean = m_LanguageType = ELanguageType.ELT_VB_CODE
+        Dim VBus As Boolean = m_LanguageType = ELanguageType.eltVBasic
 
         GetScopeKey = ""
 
@@ -289,9 +289,9 @@ Private Class CItem
                     sK = "z"
             End Select
 
-            If m_LanguageType = ELanguageType.ELT_VB_CODE Then
+            If m_LanguageType = ELanguageType.eltVBasic Then
                 n = CStr(m_SortSettings.VBSettings.ScopesSList.GetKey(m_SortSettings.VBSettings.ScopesSList.IndexOfValue(sK)))
-            ElseIf m_LanguageType = ELanguageType.ELT_CS_CODE Then
+            ElseIf m_LanguageType = ELanguageType.eltCSharp Then
                 n = CStr(m_SortSettings.CSSettings.ScopesSList.GetKey(m_SortSettings.CSSettings.ScopesSList.IndexOfValue(sK)))
             End If
 
@@ -351,14 +351,14 @@ Private Class CItem
     Private Function GetTypeKey(ByVal sType As String) As String
         Dim i As Integer
 
-        If m_LanguageType = ELanguageType.ELT_VB_CODE Then
+        If m_LanguageType = ELanguageType.eltVBasic Then
             i = m_SortSettings.VBSettings.TypesSList.IndexOfValue(sType)
             If i >= 0 Then
                 ' If the type name exists in the list, proceed. Else return as empty
                 GetTypeKey = CStr(m_SortSettings.VBSettings.TypesSList.GetKey(i))
                 Exit Function
             End If
-        ElseIf m_LanguageType = ELanguageType.ELT_CS_CODE Then
+        ElseIf m_LanguageType = ELanguageType.eltCSharp Then
             GetTypeKey = CStr(m_SortSettings.CSSettings.TypesSList.GetKey(m_SortSettings.CSSettings.TypesSList.IndexOfValue(sType)))
             Exit Function
         End If
@@ -616,9 +616,9 @@ Private Class CSortSettings
         mm_oAppSettings_HKCU = AppSettings_HKCU
         mm_LanguageType = LanguageType
 
-        If mm_LanguageType = ELanguageType.ELT_VB_CODE Then
+        If mm_LanguageType = ELanguageType.eltVBasic Then
             LNG = __VB
-        ElseIf mm_LanguageType = ELanguageType.ELT_CS_CODE Then
+        ElseIf mm_LanguageType = ELanguageType.eltCSharp Then
             LNG = __CS
         Else
             LNG = -1 'TO FORCE NOT A PROPER ERROR
@@ -718,7 +718,7 @@ Private Class CSortSettings
     Private Function GetSortScope() As ScopeCombo
         GetSortScope = mm_oAppSettings_HKCU.GetSetting(S_SORTPROC_REGKEY, _
                                                        "LastSortingScope", _
-                                                       ScopeCombo.SC_EnclMthd)
+                                                       ScopeCombo.Scope0_CurrentMember)
     End Function
 
     Private Function GetTypesOrder() As Collections.SortedList
@@ -765,10 +765,10 @@ Private Class CSortSettings
             .SortOrder = GetSortOrder()
             GetSignatureCriteria(.SignatureIsAscending, .SignatureIsCaseSensitive)
 
-            If mm_LanguageType = ELanguageType.ELT_VB_CODE Then
+            If mm_LanguageType = ELanguageType.eltVBasic Then
                 .VBSettings.TypesSList = GetTypesOrder()
                 .VBSettings.ScopesSList = GetScopesOrder()
-            ElseIf mm_LanguageType = ELanguageType.ELT_CS_CODE Then
+            ElseIf mm_LanguageType = ELanguageType.eltCSharp Then
                 .CSSettings.TypesSList = GetTypesOrder()
                 .CSSettings.ScopesSList = GetScopesOrder()
             End If
@@ -966,7 +966,7 @@ Public Sub GetOptions()
 
         ' Only SortScope is needed here to pick the branch. Full settings are loaded in each
         ' branch once the language is known.
-        m_SortSettings.SortScope = CInt(oAppSettings_HKCU.GetSetting("SortProcedures", "LastSortingScope", ScopeCombo.SC_EnclMthd))
+        m_SortSettings.SortScope = CInt(oAppSettings_HKCU.GetSetting("SortProcedures", "LastSortingScope", ScopeCombo.Scope0_CurrentMember))
         m_OpenDocs = New COpenDocuments
         m_dteMain.StatusBar.Clear()
 
@@ -977,10 +977,10 @@ Public Sub GetOptions()
             m_bOperationStopped = False
 
             Select Case m_SortSettings.SortScope
-                Case ScopeCombo.SC_EnclMthd
+                Case ScopeCombo.Scope0_CurrentMember
                     oSU = New CSuppGlobal
                     Try
-                        newCE = oSU.CEFP(m_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.eMD_Class)
+                        newCE = oSU.CEFP(m_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.depthClasses)
                     Catch
                         newCE = Nothing
                     End Try
@@ -995,7 +995,7 @@ Public Sub GetOptions()
 
                         If Not oTD Is Nothing Then
 
-                            m_LanguageType = Utils.GetActiveDocumentLanguageType(m_dteMain, ELanguageType.ELT_NOTSUPPORTED)
+                            m_LanguageType = Utils.GetActiveDocumentLanguageType(m_dteMain, ELanguageType.eltOther)
                             oGS = New CSortSettings(oAppSettings_HKCU, m_LanguageType)
                             m_SortSettings = oGS.GetSortSettings
                             oGS = Nothing
@@ -1021,7 +1021,7 @@ Public Sub GetOptions()
                     End If
 
 
-                Case ScopeCombo.SC_ActiveDoc
+                Case ScopeCombo.Scope1_CurrentDocument
                     Try
                         oTD = CType(m_dteMain.ActiveDocument.Object("TextDocument"), EnvDTE.TextDocument)
                     Catch
@@ -1029,7 +1029,7 @@ Public Sub GetOptions()
                     End Try
 
                     If Not oTD Is Nothing Then
-                        m_LanguageType = Utils.GetActiveDocumentLanguageType(m_dteMain, ELanguageType.ELT_NOTSUPPORTED)
+                        m_LanguageType = Utils.GetActiveDocumentLanguageType(m_dteMain, ELanguageType.eltOther)
                         oGS = New CSortSettings(oAppSettings_HKCU, m_LanguageType)
                         m_SortSettings = oGS.GetSortSettings
                         oGS = Nothing
@@ -1052,10 +1052,10 @@ Public Sub GetOptions()
                     End If
 
 
-                Case ScopeCombo.SC_ActiveProj, ScopeCombo.SC_ActSolFold
+                Case ScopeCombo.Scope3_CurrentProject, ScopeCombo.Scope6_CurrentSolFolder
                     Dim sBlockingProject As String
 
-                    If m_SortSettings.SortScope = ScopeCombo.SC_ActSolFold Then
+                    If m_SortSettings.SortScope = ScopeCombo.Scope6_CurrentSolFolder Then
                         sBlockingProject = "solution folder"
                     Else
                         sBlockingProject = "project"
@@ -1090,7 +1090,7 @@ Public Sub GetOptions()
 
                         ' The project must be a solution folder or sit directly in one;
                         ' otherwise nothing is sorted.
-                        If (m_SortSettings.SortScope = ScopeCombo.SC_ActSolFold) Then
+                        If (m_SortSettings.SortScope = ScopeCombo.Scope6_CurrentSolFolder) Then
                             Dim oFolderParent As SolutionFolder = Nothing
                             Try
                                 oFolderParent = CType(p.Object, SolutionFolder)
@@ -1125,12 +1125,12 @@ Public Sub GetOptions()
                         ' CSortSettings fills only its own language's lists. The VB lists are
                         ' loaded first, kept aside, and copied back after the C# load replaces
                         ' m_SortSettings.
-                        oGS = New CSortSettings(oAppSettings_HKCU, ELanguageType.ELT_VB_CODE)
+                        oGS = New CSortSettings(oAppSettings_HKCU, ELanguageType.eltVBasic)
                         m_SortSettings = oGS.GetSortSettings
                         oGS = Nothing
 
                         Dim vbLangSettings As stLanguageSettings = m_SortSettings.VBSettings
-                        oGS = New CSortSettings(oAppSettings_HKCU, ELanguageType.ELT_CS_CODE)
+                        oGS = New CSortSettings(oAppSettings_HKCU, ELanguageType.eltCSharp)
                         m_SortSettings = oGS.GetSortSettings
                         oGS = Nothing
                         m_SortSettings.VBSettings = vbLangSettings
@@ -1142,7 +1142,7 @@ Public Sub GetOptions()
                         m_owPane.AddSpace(True)
                     End If
 
-                Case ScopeCombo.SC_EntireSol
+                Case ScopeCombo.Scope4_EntireSolution
                     m_owPane.AddTitle("Sorting procedures in scope: entire solution", True)
 
                     Try
@@ -1159,12 +1159,12 @@ Public Sub GetOptions()
                     If bInUndoContext Then
                         ProgressTotal = CountSolution()
 
-                        oGS = New CSortSettings(oAppSettings_HKCU, ELanguageType.ELT_VB_CODE)
+                        oGS = New CSortSettings(oAppSettings_HKCU, ELanguageType.eltVBasic)
                         m_SortSettings = oGS.GetSortSettings
                         oGS = Nothing
 
                         Dim vbSolSettings As stLanguageSettings = m_SortSettings.VBSettings
-                        oGS = New CSortSettings(oAppSettings_HKCU, ELanguageType.ELT_CS_CODE)
+                        oGS = New CSortSettings(oAppSettings_HKCU, ELanguageType.eltCSharp)
                         m_SortSettings = oGS.GetSortSettings
                         oGS = Nothing
                         m_SortSettings.VBSettings = vbSolSettings
@@ -1393,11 +1393,11 @@ End Function
 Private Function GetLanguageType(ByVal LanguageName As String) As ELanguageType
     Select Case LanguageName
         Case "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}"
-            GetLanguageType = ELanguageType.ELT_VB_CODE
+            GetLanguageType = ELanguageType.eltVBasic
         Case "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}"
-            GetLanguageType = ELanguageType.ELT_CS_CODE
+            GetLanguageType = ELanguageType.eltCSharp
         Case Else
-            GetLanguageType = ELanguageType.ELT_OTHER_CODE
+            GetLanguageType = ELanguageType.eltOther
     End Select
 End Function
 
@@ -1410,17 +1410,17 @@ Private Function IsCommentLine(ByVal s As String, _
     IsCommentLine = False
 
     Select Case eltLanguageType
-        Case ELanguageType.ELT_VB_CODE
+        Case ELanguageType.eltVBasic
             If Left(s.Trim, 1).Equals("'") Or Left(s.Trim.ToUpper, 4).Equals("REM ") Then
                 IsCommentLine = True
             End If
 
-        Case ELanguageType.ELT_CS_CODE
+        Case ELanguageType.eltCSharp
             If Left(s.Trim, 2).Equals("//") Then
                 IsCommentLine = True
             End If
 
-        Case ELanguageType.ELT_OTHER_CODE
+        Case ELanguageType.eltOther
             ' IT SHOULD NOT BE ALLOWED TO RUN THAT OPERATION FOR ANY OTHER KIND OF CODE
 
     End Select
@@ -1655,10 +1655,10 @@ Private Sub SortCodeEL_Step0_BuildDirectiveList(ByVal tdX As TextDocument, _
 
     Dim s As String = ""
 
-    If Me.m_LanguageType = ELanguageType.ELT_VB_CODE Then
+    If Me.m_LanguageType = ELanguageType.eltVBasic Then
         sBegString = S_VB_IF
         sTerString = S_VB_ENDIF
-    ElseIf Me.m_LanguageType = ELanguageType.ELT_CS_CODE Then
+    ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
         sBegString = S_CS_IF
         sTerString = S_CS_ENDIF
     End If
@@ -1698,9 +1698,9 @@ Private Sub SortCodeEL_Step0_BuildDirectiveList(ByVal tdX As TextDocument, _
                 End If
 
                 epStartInner.MoveToLineAndOffset(epStartPoint.Line, 1)
-                If Me.m_LanguageType = ELanguageType.ELT_VB_CODE Then
+                If Me.m_LanguageType = ELanguageType.eltVBasic Then
                     VBGetFirstLine(epStartInner)
-                ElseIf Me.m_LanguageType = ELanguageType.ELT_CS_CODE Then
+                ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
                     CSGetFirstLine(epStartInner)
                 End If
 
@@ -1766,9 +1766,9 @@ Private Sub SortCodeEL_Step1_BuildCodeElList(ByVal ceXs As CodeElements, _
 
                 If IsLineInsideDirective(epStart.Line, DirectiveList) = False Then
 
-                    If Me.m_LanguageType = ELanguageType.ELT_VB_CODE Then
+                    If Me.m_LanguageType = ELanguageType.eltVBasic Then
                         VBGetFirstLine(epStart)
-                    ElseIf Me.m_LanguageType = ELanguageType.ELT_CS_CODE Then
+                    ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
                         CSGetFirstLine(epStart)
                     End If
 
@@ -1784,7 +1784,7 @@ Private Sub SortCodeEL_Step1_BuildCodeElList(ByVal ceXs As CodeElements, _
                         End Try
 
                         ' For VB fields the end is extended over lines continued with " _".
-                        If Me.m_LanguageType = ELanguageType.ELT_VB_CODE And ce.Kind = vsCMElement.vsCMElementVariable Then VBGetEndLine(epEnd)
+                        If Me.m_LanguageType = ELanguageType.eltVBasic And ce.Kind = vsCMElement.vsCMElementVariable Then VBGetEndLine(epEnd)
 
                         Dim cit As CItem = New CItem(ce, epStart.Line, epEnd.Line, Me.m_SortSettings, Me.m_LanguageType)
                         Dim bOK As Boolean
@@ -1863,13 +1863,13 @@ Private Function SortCodeEL_Step2_BuildRegionList(ByVal tdX As TextDocument, _
     Dim sTerString As String = ""
     Dim nTerLen As Integer = 0
 
-    If Me.m_LanguageType = ELanguageType.ELT_VB_CODE Then
+    If Me.m_LanguageType = ELanguageType.eltVBasic Then
         sBegString = S_VB_REGION
         nBegLen = S_VB_REGION.Length
 
         sTerString = S_VB_ENDREG
         nTerLen = S_VB_ENDREG.Length
-    ElseIf Me.m_LanguageType = ELanguageType.ELT_CS_CODE Then
+    ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
         sBegString = S_CS_REGION
         nBegLen = S_CS_REGION.Length
 
@@ -1949,9 +1949,9 @@ Private Function SortCodeEL_Step2_BuildRegionList(ByVal tdX As TextDocument, _
                             GoTo BACK
                         End If
 
-                        If Me.m_LanguageType = ELanguageType.ELT_VB_CODE Then
+                        If Me.m_LanguageType = ELanguageType.eltVBasic Then
                             VBGetFirstLine(epSecondRegion)
-                        ElseIf Me.m_LanguageType = ELanguageType.ELT_CS_CODE Then
+                        ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
                             CSGetFirstLine(epSecondRegion)
                         End If
 
@@ -2005,9 +2005,9 @@ Private Function SortCodeEL_Step2_BuildRegionList(ByVal tdX As TextDocument, _
                             GoTo BACK
                         End If
 
-                        If Me.m_LanguageType = ELanguageType.ELT_VB_CODE Then
+                        If Me.m_LanguageType = ELanguageType.eltVBasic Then
                             VBGetFirstLine(epRegionEnd)
-                        ElseIf Me.m_LanguageType = ELanguageType.ELT_CS_CODE Then
+                        ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
                             CSGetFirstLine(epRegionEnd)
                         End If
 
@@ -2125,9 +2125,9 @@ Private Function ObtainComments(ByVal tdX As TextDocument, _
         Dim nStartLine As Integer = epX.Line
         s = epX.GetLines(nStartLine, nStartLine + 1)
 
-        If m_LanguageType = ELanguageType.ELT_VB_CODE Then
+        If m_LanguageType = ELanguageType.eltVBasic Then
             sComSym = "'"
-        ElseIf m_LanguageType = ELanguageType.ELT_CS_CODE Then
+        ElseIf m_LanguageType = ELanguageType.eltCSharp Then
             sComSym = "//"
         End If
 
@@ -2232,10 +2232,10 @@ Private Sub SortCodeEL_Step4_AddRegionsToCodeEls(ByVal RegionList As SortedList,
     s1 = ""
     s2 = ""
 
-    If Me.m_LanguageType = ELanguageType.ELT_VB_CODE Then
+    If Me.m_LanguageType = ELanguageType.eltVBasic Then
         s1 = S_VB_REGION
         s2 = S_VB_ENDREG
-    ElseIf Me.m_LanguageType = ELanguageType.ELT_CS_CODE Then
+    ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
         s1 = S_CS_REGION
         s2 = S_CS_ENDREG
     End If
@@ -2433,7 +2433,7 @@ Private Sub SortCodeEL_Step6_AddCodeElsInNewOrder(ByVal tdX As TextDocument, _
     ' Only the document-level pass formats here. Class-level sorts are formatted in SortCodeEL
     ' when requested.
     If CodeEl Is Nothing Then
-        If Me.m_LanguageType = ELanguageType.ELT_VB_CODE Then
+        If Me.m_LanguageType = ELanguageType.eltVBasic Then
             epStart.SmartFormat(epStartInsert)
         End If
     End If
@@ -2597,13 +2597,13 @@ Private Function GetFirstMinimalLine(ByVal ceXs As CodeElements) As Integer
     Try
         For Each ce In ceXs
             If CanSortCodeElement(ce, False) Then
-                If Me.m_LanguageType = ELanguageType.ELT_VB_CODE Then
-                    ep = Get_StartPoint(ce, ELanguageType.ELT_VB_CODE)
+                If Me.m_LanguageType = ELanguageType.eltVBasic Then
+                    ep = Get_StartPoint(ce, ELanguageType.eltVBasic)
                     VBGetFirstLine(ep)
                     FirstLine = ep.Line
                     GoTo f_FOUND
-                ElseIf Me.m_LanguageType = ELanguageType.ELT_CS_CODE Then
-                    ep = Get_StartPoint(ce, ELanguageType.ELT_CS_CODE)
+                ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
+                    ep = Get_StartPoint(ce, ELanguageType.eltCSharp)
                     CSGetFirstLine(ep)
                     FirstLine = ep.Line
                     GoTo f_FOUND
@@ -2699,7 +2699,7 @@ Private Sub SortProjectItem(ByVal piX As ProjectItem)
     sLang = GetProjectItemLanguage(piX)
     m_LanguageType = GetLanguageType(sLang)
 
-    If m_LanguageType = ELanguageType.ELT_OTHER_CODE Then Exit Sub
+    If m_LanguageType = ELanguageType.eltOther Then Exit Sub
 
     ' Is It OPEN?
 

@@ -139,7 +139,7 @@ Public Class CodeLibrary
             ' that were already created in place.
             If m_wndCodeLibrary Is Nothing = False Then
                Try
-                  m_wndCodeLibrary.SetTabPicture(GetResourceBitmap(EResImage.CODE_LIBRARY, m_dteMain))
+                  m_wndCodeLibrary.SetTabPicture(GetResourceBitmap(EResImage.eciCodeLibraryManager, m_dteMain))
 
                Catch ex As Exception
                   ExceptionMessage("Exception while setting the " & _

@@ -28,31 +28,31 @@ Friend Class CodeLibraryCommandbars
     Sub UISetup_AddCommands()
 
         AddCommand(m_dteMain, m_addInMain, "CodeLibrary_NewFolder", "New &Folder", _
-        "Create a new folder", EResImage.NewFolder, "")
+        "Create a new folder", EResImage.eciCodeLibraryFolder, "")
 
         AddCommand(m_dteMain, m_addInMain, "CodeLibrary_NewItem", "New Code &Item", _
-        "Create a new code item", EResImage.NewItem, "")
+        "Create a new code item", EResImage.eciCodeLibraryItem, "")
 
         AddCommand(m_dteMain, m_addInMain, "CodeLibrary_InsertInCode", "&Insert Item in Code", _
-         "Insert current item in the code window", EResImage.None, "")
+         "Insert current item in the code window", EResImage.eciNone, "")
 
         AddCommand(m_dteMain, m_addInMain, "CodeLibrary_InsertIterativeCode", "Insert I&terative Code Item", _
-         "Open the 'Iterative Code Inserter' dialog box", EResImage.InsertIterativeCode, "")
+         "Open the 'Iterative Code Inserter' dialog box", EResImage.eciCustomCodeInsert, "")
 
         AddCommand(m_dteMain, m_addInMain, "CodeLibrary_CopyToClipboard", "&Copy to Clipboard", _
-           "Copy the current item code to Clipboard", EResImage.None, "")
+           "Copy the current item code to Clipboard", EResImage.eciNone, "")
 
         AddCommand(m_dteMain, m_addInMain, "CodeLibrary_Rename", "Rena&me", _
-            "Rename item", EResImage.None, "")
+            "Rename item", EResImage.eciNone, "")
 
         AddCommand(m_dteMain, m_addInMain, "CodeLibrary_Delete", "&Delete", _
-            "Delete item", EResImage.Delete, "")
+            "Delete item", EResImage.eciDelete, "")
 
         AddCommand(m_dteMain, m_addInMain, "CodeLibrary_Refresh", "&Refresh", _
-            "Refresh the code library", EResImage.Refresh, "")
+            "Refresh the code library", EResImage.eciRefresh, "")
 
         AddCommand(m_dteMain, m_addInMain, "CodeLibrary_ChangeSplit", "Change Split St&yle", _
-            "Change Split Style", EResImage.None, "")
+            "Change Split Style", EResImage.eciNone, "")
 
 
     End Sub
@@ -75,39 +75,39 @@ Friend Class CodeLibraryCommandbars
 
             AddButton(m_dteMain, m_addInMain, oNewBar, _
                       "CodeLibrary_NewFolder", "New &Folder", "Create a new folder", _
-                          EResImage.NewFolder, False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
+                          EResImage.eciCodeLibraryFolder, False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             AddButton(m_dteMain, m_addInMain, oNewBar, _
                       "CodeLibrary_NewItem", "New &Item", "Create a new item", _
-                           EResImage.NewItem, False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
+                           EResImage.eciCodeLibraryItem, False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             AddButton(m_dteMain, m_addInMain, oNewBar, _
                     "CodeLibrary_InsertInCode", "&Insert Item in Code", "Insert current item in the code window", _
-                     EResImage.None, True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
+                     EResImage.eciNone, True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             AddButton(m_dteMain, m_addInMain, oNewBar, _
                     "CodeLibrary_InsertIterativeCode", "Insert I&terative Code Item", "Open the 'Iterative Code Inserter' dialog box", _
-                     EResImage.InsertIterativeCode, False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
+                     EResImage.eciCustomCodeInsert, False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             AddButton(m_dteMain, m_addInMain, oNewBar, _
                    "CodeLibrary_CopyToClipboard", "&Copy to Clipboard", "Copy the current item code to Clipboard", _
-                   EResImage.None, False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
+                   EResImage.eciNone, False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             AddButton(m_dteMain, m_addInMain, oNewBar, _
                   "CodeLibrary_Rename", "Rena&me", "Rename item", _
-                  EResImage.None, True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
+                  EResImage.eciNone, True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             AddButton(m_dteMain, m_addInMain, oNewBar, _
                   "CodeLibrary_Delete", "&Delete", "Delete item", _
-                  EResImage.Delete, False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
+                  EResImage.eciDelete, False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             AddButton(m_dteMain, m_addInMain, oNewBar, _
                   "CodeLibrary_Refresh", "&Refresh", "Refresh the code library", _
-                   EResImage.Refresh, True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
+                   EResImage.eciRefresh, True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             AddButton(m_dteMain, m_addInMain, oNewBar, _
                  "CodeLibrary_ChangeSplit", "Change Split St&yle", "Change Split Style", _
-                 EResImage.None, True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
+                 EResImage.eciNone, True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
 
         End If

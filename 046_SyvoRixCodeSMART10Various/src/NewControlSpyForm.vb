@@ -88,7 +88,7 @@ Friend Class NewControlSpyForm
 
     ' Check if the designer is supported by standards
     ' ------------------------------------------------------------
-    m_bStdNotSupportedInThisDesigner = Not (Utils.IsActiveDocumentLanguageSupported(DteObject, ELanguageType.LANG_VB))
+    m_bStdNotSupportedInThisDesigner = Not (Utils.IsActiveDocumentLanguageSupported(DteObject, ELanguageType.eltVBasic))
     ' ------------------------------------------------------------
 
     ' Initialized the name taken from the text property
@@ -309,7 +309,7 @@ Friend Class NewControlSpyForm
         txtName.Focus()
         ' btnOK has DialogResult OK in the designer, so the form would close after this handler
         ' returns. Resetting DialogResult to None keeps the dialog open when the name is rejected.
-        Me.DialogResult = Windows.Forms.DialogResult.None
+        Me.DialogResult = System.Windows.Forms.DialogResult.None
       End If
     Catch ex As Exception
       Utils.ExceptionMessage("Exception while performing the changes.", ex)

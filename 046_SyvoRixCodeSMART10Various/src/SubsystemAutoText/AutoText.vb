@@ -280,7 +280,7 @@ Partial Public Class AutoText
     Public Sub HiglightLastAT()
         If m_oMarkerServerEngine Is Nothing Then
             m_oMarkerServerEngine = New SyvoRix.CodeSMART10.MarkerServer.Engine()
-            m_oMarkerServerEngine.Init(m_dteMain, SyvoRix.CodeSMART10.MarkerServer.CsMarkerType.eMT_AutoText)
+            m_oMarkerServerEngine.Init(m_dteMain, SyvoRix.CodeSMART10.MarkerServer.CsMarkerType.CsMarkerTypeAutoText)
         End If
         ' The stored 1-based column is converted to 0-based. For a three-letter word starting at
         ' column 11, this marks columns 10 to 13 on the same line.
@@ -652,7 +652,7 @@ Partial Public Class AutoText
         If InStr(sPseudoCode, "{ClassName}") > 0 Then
             sClassName = ""
             Try
-                cefR = oGlobal.CEFP(m_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.cefpMaxDepth120)
+                cefR = oGlobal.CEFP(m_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.depthTypes)
                 sClassName = CType(cefR, CodeClass).Name
             Catch
             End Try
@@ -663,7 +663,7 @@ Partial Public Class AutoText
             sMemberName = ""
             sMemberType = ""
             Try
-                cefR = oGlobal.CEFP(m_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.cefpMaxDepth130)
+                cefR = oGlobal.CEFP(m_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.depthMethods)
             Catch
             End Try
             If cefR IsNot Nothing Then

@@ -287,15 +287,15 @@ Public Class DesignerExplorer
                 ' window that was already created.
                 Try
                     m_wndDesignerExplorer.SetTabPicture( _
-                        CommandbarGlobals.GetResourceBitmap(EResImage.eri16_StructureObjects, _
+                        CommandbarGlobals.GetResourceBitmap(EResImage.eciDesignerExplorer, _
                         m_dteMain))
                 Catch ex As Exception
-                    Utils.ExceptionMessage( _
+                    Globals.Utils.ExceptionMessage( _
                         "Exception while setting the '" & S_DesignerExplorer & "' window image.", ex)
                 End Try
             End If
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while creating the '" & S_DesignerExplorer & _
+            Globals.Utils.ExceptionMessage("Exception while creating the '" & S_DesignerExplorer & _
                 "' objects.", ex)
         End Try
 
@@ -884,7 +884,7 @@ Public Class DesignerExplorer
         ' A document that cannot be checked out or edited stops the operation before anything is
         ' changed.
         If IdeSupport.InsureDocumentIsModifiable(m_dteMain, m_dteMain.ActiveDocument) = False Then
-            MsgBox(Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, "CodeSMART")
+            MsgBox(Globals.Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, "CodeSMART")
             Return
         End If
 
@@ -1007,7 +1007,7 @@ Public Class DesignerExplorer
             Try
                 m_dteMain.ExecuteCommand("View.PropertiesWindow")
             Catch ex As Exception
-                Utils.ExceptionMessage("Error while opening the Properties window.", ex)
+                Globals.Utils.ExceptionMessage("Error while opening the Properties window.", ex)
             End Try
         End If
     End Sub
@@ -1020,7 +1020,7 @@ Public Class DesignerExplorer
     ''' --------------------------------------------------------------------
     Private Sub ChangeZOrder(ByVal cmdID As ECommandID, ByVal ComponentKey As String)
         If IdeSupport.InsureDocumentIsModifiable(m_dteMain, m_dteMain.ActiveDocument) = False Then
-            MsgBox(Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, "CodeSMART")
+            MsgBox(Globals.Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, "CodeSMART")
             Return
         End If
 
@@ -1051,7 +1051,7 @@ Public Class DesignerExplorer
                 sText = " 'Send to Back' "
             End If
 
-            Utils.ExceptionMessage("Exception while calling the" + sText + "command.", ex)
+            Globals.Utils.ExceptionMessage("Exception while calling the" + sText + "command.", ex)
         End Try
     End Sub
 
@@ -2211,31 +2211,31 @@ Public Class DesignerExplorer
         Public Sub UISetup_AddCommands()
             AddCommand(m_dteMain, m_addInMain, CmdGoToControl, _
                 "Go To Component", "Go to component on Designer", _
-                EResImage.eri16_GoToProc, "")
+                EResImage.eciGoToControl, "")
 
             AddCommand(m_dteMain, m_addInMain, CmdShowProperties, _
                 "Show Properties Window", "Show Properties window", _
-                EResImage.eri16_ViewProperty, "")
+                EResImage.eciProperties, "")
 
             AddCommand(m_dteMain, m_addInMain, CmdChangeNameAndText, _
                 "Change Name and Text", "Change Name and Text properties", _
-                EResImage.eri16_Globe, "")
+                EResImage.eciChangeNameAndText, "")
 
             AddCommand(m_dteMain, m_addInMain, CmdRefresh, _
                 "Refresh", "Refresh Designer Explorer", _
-                EResImage.eri16_Refresh, "")  ' 10-27-05      Case #22400.
+                EResImage.eciRefresh, "")  ' 10-27-05      Case #22400.
 
             AddCommand(m_dteMain, m_addInMain, CmdBringToFront, _
                 "Bring To Front", "Bring to Front", _
-                EResImage.eri16_BringToFront, "")  ' 09-27-05      Case #22315.
+                EResImage.eciBringToFront, "")  ' 09-27-05      Case #22315.
 
             AddCommand(m_dteMain, m_addInMain, CmdSendToBack, _
                 "Send To Back", "Send to Back", _
-                EResImage.eri16_SendToBack, "")  ' 09-27-05      Case #22315.
+                EResImage.eciSendToBack, "")  ' 09-27-05      Case #22315.
 
             AddCommand(m_dteMain, m_addInMain, CmdDelete, _
                 "Delete", "Delete Component", _
-                EResImage.eri16_Delete, "")  ' 02-06-06      Case #23359.
+                EResImage.eciDelete, "")  ' 02-06-06      Case #23359.
         End Sub
 
         ''' --------------------------------------------------------------------
@@ -2253,37 +2253,37 @@ Public Class DesignerExplorer
             If oCmbBar Is Nothing = False Then
                 AddButton(m_dteMain, m_addInMain, oCmbBar, CmdGoToControl, _
                     "Go To Component", "Go to component on Designer", _
-                    EResImage.eri16_GoToProc, False, _
+                    EResImage.eciGoToControl, False, _
                     MsoButtonStyle.msoButtonIconAndCaption)
 
                 AddButton(m_dteMain, m_addInMain, oCmbBar, CmdShowProperties, _
                     "Show Properties Window", "Show Properties window", _
-                    EResImage.eri16_ViewProperty, False, _
+                    EResImage.eciProperties, False, _
                     MsoButtonStyle.msoButtonIconAndCaption)
 
                 AddButton(m_dteMain, m_addInMain, oCmbBar, CmdChangeNameAndText, _
                     "Change Name and Text", "Change Name and Text properties", _
-                    EResImage.eri16_Globe, True, _
+                    EResImage.eciChangeNameAndText, True, _
                     MsoButtonStyle.msoButtonIconAndCaption)
 
                 AddButton(m_dteMain, m_addInMain, oCmbBar, CmdRefresh, _
                     "Refresh", "Refresh Designer Explorer", _
-                    EResImage.eri16_Refresh, True, _
+                    EResImage.eciRefresh, True, _
                     MsoButtonStyle.msoButtonIconAndCaption)  ' 10-27-05      Case #22400.
 
                 AddButton(m_dteMain, m_addInMain, oCmbBar, CmdBringToFront, _
                     "Bring To Front", "Bring to Front", _
-                    EResImage.eri16_BringToFront, True, _
+                    EResImage.eciBringToFront, True, _
                     MsoButtonStyle.msoButtonIconAndCaption)  ' 09-27-05      Case #22315.
 
                 AddButton(m_dteMain, m_addInMain, oCmbBar, CmdSendToBack, _
                     "Send To Back", "Send to Back", _
-                    EResImage.eri16_SendToBack, False, _
+                    EResImage.eciSendToBack, False, _
                     MsoButtonStyle.msoButtonIconAndCaption)  ' 09-27-05      Case #22315.
 
                 AddButton(m_dteMain, m_addInMain, oCmbBar, CmdDelete, _
                     "Delete", "Delete Component", _
-                    EResImage.eri16_Delete, True, _
+                    EResImage.eciDelete, True, _
                     MsoButtonStyle.msoButtonIconAndCaption)  ' 02-06-06      Case #23359.
             End If
         End Sub

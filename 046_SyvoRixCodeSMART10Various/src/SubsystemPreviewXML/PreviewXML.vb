@@ -184,7 +184,7 @@ Public Class PreviewXML
           Try
             ' A failure to set the tab image is reported separately, so the window is still kept
             ' without it.
-            m_wndXML.SetTabPicture(Globals.CommandbarGlobals.GetResourceBitmap(Globals.EResImage.ImagePreviewXmlComments, dteMain))
+            m_wndXML.SetTabPicture(Globals.CommandbarGlobals.GetResourceBitmap(Globals.EResImage.eciPreviewXML, dteMain))
           Catch ex As Exception
             Globals.Utils.ExceptionMessage("Exception while setting the 'XML Comments Preview' tab image.", ex)
           End Try
