@@ -106,8 +106,6 @@ namespace DraraRen {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030007)]
         public virtual extern void CloseContext();
-        [DispId(0x68030008)]
-        public virtual extern bool IsOpen { [MethodImpl(MethodImplOptions.InternalCall)] get; }
     }
 
  
