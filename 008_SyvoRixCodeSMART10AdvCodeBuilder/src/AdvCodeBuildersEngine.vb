@@ -47,7 +47,7 @@ Public Class AdvCodeBuildersEngine
 			If bolActivo Then
 				' The language is looked up on each call rather than stored, so each run uses the
 				' document that is active at that moment.
-				form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.Void)) 
+				form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltBoth)) 
 			End If
 
 			form = Nothing
@@ -66,7 +66,7 @@ Public Class AdvCodeBuildersEngine
 			form = New FCustomAttribute
 			bolActivo = form.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, m_iTimes)
 			If bolActivo Then
-				form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.Void))
+				form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltBoth))
 			End If
 
 			form = Nothing
@@ -85,7 +85,7 @@ Public Class AdvCodeBuildersEngine
 			form = New FCustomFormatter
 			bolActivo = form.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, m_iTimes)
 			If bolActivo Then
-				form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.Void)) 
+				form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltBoth)) 
 			End If
 
 			form = Nothing
@@ -152,7 +152,7 @@ Public Class AdvCodeBuildersEngine
 			form = New FCommonObjOps
 			bolActivo = form.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, m_iTimes)
 			If bolActivo Then
-				form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.Void)) 
+				form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltBoth)) 
 			End If
 
 			form = Nothing
@@ -176,7 +176,7 @@ Public Class AdvCodeBuildersEngine
 			form = New TypeMemberOverride
 			bolActivo = form.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, oNameBuider, m_iTimes)
 			If bolActivo Then
-				form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.Void)) 
+				form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltBoth)) 
 			End If
 
 			form = Nothing
@@ -196,7 +196,7 @@ Public Class AdvCodeBuildersEngine
 			form = New FObjectSerialization
 			bolActivo = form.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, m_iTimes)
 			If bolActivo Then
-				form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.Void)) 
+				form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltBoth)) 
 			End If
 
 			form = Nothing
@@ -215,7 +215,7 @@ Public Class AdvCodeBuildersEngine
             form = New ImplementInterface
             bolActivo = form.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, m_iTimes)
             If bolActivo Then
-                form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.Void))
+                form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltBoth))
             End If
 
             form = Nothing
@@ -234,7 +234,7 @@ Public Class AdvCodeBuildersEngine
             form = New ObjConstrDestr
             bolActivo = form.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_Workspace, m_iTimes)
             If bolActivo Then
-                form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.Void))
+                form.GenerateCode(Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltBoth))
             End If
 
             form = Nothing

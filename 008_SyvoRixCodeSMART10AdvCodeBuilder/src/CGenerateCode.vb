@@ -32,7 +32,7 @@ Partial Friend Class TypeMemberOverride
                     rs = rs.Substring(0, rs.IndexOf(" "c))
                 End If
 
-                If LangType = ELanguageType.basVB Then
+                If LangType = ELanguageType.eltVBasic Then
                     rs = GetVBType(rs)
                 Else
                     rs = GetCSType(rs)
@@ -121,7 +121,7 @@ Partial Friend Class TypeMemberOverride
                         If arrInits.GetLength(0) > 0 Then
                             For c = 0 To arrInits.GetLength(0) - 1
                                 If arrInits(c).Trim.Length > 0 Then
-                                    If LangType = ELanguageType.basVB Then
+                                    If LangType = ELanguageType.eltVBasic Then
                                         rs &= arrNames(c) & ", "
                                     Else
                                         rs &= arrNames(c) & ", "
@@ -183,7 +183,7 @@ Partial Friend Class TypeMemberOverride
                 ' back to "Value".
                 sRetVarName = GetStdVariableName("Value", sRetType.Trim, LangType)
 
-                If LangType = ELanguageType.basVB Then
+                If LangType = ELanguageType.eltVBasic Then
                     If sRetVal.Length > 0 Then
                         sBody = _
                             "Dim " & sRetVarName & " As " & sRetType.Trim _
@@ -291,7 +291,7 @@ Partial Friend Class TypeMemberOverride
                         If arrInits.GetLength(0) > 0 Then
                             For c = 0 To arrInits.GetLength(0) - 1
                                 If arrInits(c).Trim.Length > 0 Then
-                                    If LangType = ELanguageType.basVB Then
+                                    If LangType = ELanguageType.eltVBasic Then
                                         ' Arguments use the bare names from the ParamNames
                                         ' prototype, not the declaration text.
                                         rs &= arrInits(c) & ", "
@@ -330,10 +330,10 @@ Partial Friend Class TypeMemberOverride
                 If Not m_oStdNames Is Nothing Then
                     Dim ft As EFileType
                     ' If LangType is neither VB nor C#, ft keeps its default value.
-                    If LangType = ELanguageType.basVB Then
-                        ft = EFileType.Basic
-                    ElseIf LangType = ELanguageType.basCSharp Then
-                        ft = EFileType.CSharp
+                    If LangType = ELanguageType.eltVBasic Then
+                        ft = EFileType.EFile_Basic
+                    ElseIf LangType = ELanguageType.eltCSharp Then
+                        ft = EFileType.EFile_CSharp
                     End If
                     sVarName = _
                         m_oStdNames.GetStdVariableName(Name, TypeName, 0, ft)

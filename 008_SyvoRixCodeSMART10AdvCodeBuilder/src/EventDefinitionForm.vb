@@ -131,7 +131,7 @@ Friend Class EventDefinitionForm
         m_iTimes = iTimes
 
         'This builder always targets C# code
-        m_eLanguageType = ELanguageType.CSharp
+        m_eLanguageType = ELanguageType.eltCSharp
 
         'Create a new instance of the naming standards library and initialize it
         m_oNS = New CNameBuilderClass
@@ -826,7 +826,7 @@ Friend Class EventDefinitionForm
 
             If EncloseInRegion Then
                 ' For the event "MyEvent", the region title is "'MyEvent' event definition code".
-                sCode = ApplyRegion(sCode, "'" & sEventName & "' event definition code", ELanguageType.CSharp, sCSIndent)
+                sCode = ApplyRegion(sCode, "'" & sEventName & "' event definition code", ELanguageType.eltCSharp, sCSIndent)
             End If
 
             sCode &= Environment.NewLine
@@ -861,7 +861,7 @@ Friend Class EventDefinitionForm
                     narrData = lstFields.Items(iField).ToString.Split(New Char() {":"c})
                     Dim sArgName As String = ""
                     Try
-                        sArgName = m_oNS.GetStdArgumentName(narrData(0).Trim, narrData(1).Trim, EFileType.CSharp)
+                        sArgName = m_oNS.GetStdArgumentName(narrData(0).Trim, narrData(1).Trim, EFileType.EFile_CSharp)
                     Catch ex As Exception
                         ' If the naming standards library throws, name and type are joined the
                         ' same way as for a clashing name.
@@ -888,7 +888,7 @@ Friend Class EventDefinitionForm
                     narrData = lstFields.Items(iField).ToString.Split(New Char() {":"c})
                     Dim sArgName As String = ""
                     Try
-                        sArgName = m_oNS.GetStdArgumentName(narrData(0).Trim, narrData(1).Trim, EFileType.CSharp)
+                        sArgName = m_oNS.GetStdArgumentName(narrData(0).Trim, narrData(1).Trim, EFileType.EFile_CSharp)
                     Catch ex As Exception
                         sArgName = narrData(0).Trim & narrData(1).Trim
                     Finally

@@ -49,7 +49,7 @@ Friend Class FAddFields : Inherits System.Windows.Forms.Form
         ' Any other language leaves the type list as it was.
         Select Case eeLanguageType
 
-            Case SyvoRix.CodeSMART10.Globals.ELanguageType.eVBASIC
+            Case SyvoRix.CodeSMART10.Globals.ELanguageType.eltVBasic
                 With cmbDataType.Items
                     .Clear()
                     .Add("Boolean")
@@ -66,7 +66,7 @@ Friend Class FAddFields : Inherits System.Windows.Forms.Form
                     cmbDataType.SelectedIndex = .IndexOf("Object")
                 End With
 
-            Case SyvoRix.CodeSMART10.Globals.ELanguageType.eCSHARP
+            Case SyvoRix.CodeSMART10.Globals.ELanguageType.eltCSharp
                 With cmbDataType.Items
                     .Clear()
                     .Add("bool")

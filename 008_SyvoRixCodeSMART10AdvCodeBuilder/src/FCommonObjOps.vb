@@ -169,7 +169,7 @@ Friend Class FCommonObjOps
             sCode = GetEqualsCode(GenerateXmlComments) & GetOverloadOpsCode(GenerateXmlComments) & GetHashingCode(GenerateXmlComments) & GetCloneCode(GenerateXmlComments)
 			
             If EncloseInRegion Then
-                sCode = Globals_Local.ApplyRegion(sCode, "Common object operations", ELanguageType.LG_CSHARP, sCSIndent)
+                sCode = Globals_Local.ApplyRegion(sCode, "Common object operations", ELanguageType.eltCSharp, sCSIndent)
             End If
 			
             ' For C#, the ICloneable base is added to the type declaration here, as a side effect
@@ -196,8 +196,8 @@ Friend Class FCommonObjOps
             Dim sCode As String
 			
             ' Both names come from the naming standards, using the given base name and type.
-            sVarDeclSimple = m_oStdNames.GetStdVariableName("obj", "System.Object", , EFileType.FT_CSHARP)
-            sVarDeclStrong = m_oStdNames.GetStdVariableName("other", m_sClassName, , EFileType.FT_CSHARP)
+            sVarDeclSimple = m_oStdNames.GetStdVariableName("obj", "System.Object", , EFileType.EFile_CSharp)
+            sVarDeclStrong = m_oStdNames.GetStdVariableName("other", m_sClassName, , EFileType.EFile_CSharp)
 			
             sCode = ""
 			
@@ -314,8 +314,8 @@ Friend Class FCommonObjOps
             sCode = ""
             ' Operators are generated only for reference types with the option checked.
             If (Me.bRefType And Me.bOverrideOps) Then
-                sVar1 = m_oStdNames.GetStdArgumentName("obj1", m_sClassName, EFileType.FT_CSHARP)
-                sVar2 = m_oStdNames.GetStdArgumentName("obj2", m_sClassName, EFileType.FT_CSHARP)
+                sVar1 = m_oStdNames.GetStdArgumentName("obj1", m_sClassName, EFileType.EFile_CSharp)
+                sVar2 = m_oStdNames.GetStdArgumentName("obj2", m_sClassName, EFileType.EFile_CSharp)
                 sCode = vbNewLine & IIf(GenerateXmlComments = True, Utils.GetXmlComment(S_OPS_EQUALITY_XML, , False), Utils.GetStdComment(S_OPS_EQUALITY_STD, False)) & _
 					"public static bool operator == (" & m_sClassName & " " & sVar1 & ", " & m_sClassName & " " & sVar2 & ")" & vbNewLine & _
 					"{" & vbNewLine & _
@@ -446,9 +446,9 @@ Friend Class FCommonObjOps
             Dim sVar2 As String = ""
             Dim sVar3 As String = ""
 			
-            sVar1 = m_oStdNames.GetStdVariableName("buffer", "System.IO.MemoryStream", , EFileType.FT_CSHARP)
-            sVar2 = m_oStdNames.GetStdVariableName("serializer", "System.Runtime.Serialization.Formatters.Binary.BinaryFormatter", , EFileType.FT_CSHARP)
-            sVar3 = m_oStdNames.GetStdVariableName("itemClone", "System.Object", , EFileType.FT_CSHARP)
+            sVar1 = m_oStdNames.GetStdVariableName("buffer", "System.IO.MemoryStream", , EFileType.EFile_CSharp)
+            sVar2 = m_oStdNames.GetStdVariableName("serializer", "System.Runtime.Serialization.Formatters.Binary.BinaryFormatter", , EFileType.EFile_CSharp)
+            sVar3 = m_oStdNames.GetStdVariableName("itemClone", "System.Object", , EFileType.EFile_CSharp)
 			
             If (ProvideCode) Then
                 ' BinaryFormatter only serializes types marked Serializable. The attribute is
@@ -596,7 +596,7 @@ Friend Class FCommonObjOps
             sCode = GetEqualsCode(GenerateXmlComments) & GetOverloadOpsCode(GenerateXmlComments) & GetHashingCode(GenerateXmlComments) & GetCloneCode(GenerateXmlComments)
 			
             If EncloseInRegion Then
-                sCode = Globals_Local.ApplyRegion(sCode, "Common object operations", ELanguageType.LB_VB, "")
+                sCode = Globals_Local.ApplyRegion(sCode, "Common object operations", ELanguageType.eltVBasic, "")
             End If
 			
             sCode = sCode & vbNewLine
@@ -612,8 +612,8 @@ Friend Class FCommonObjOps
             Dim sVarDeclStrong As String = ""
             Dim sCode As String
 			
-            sVarDeclSimple = m_oStdNames.GetStdVariableName("obj", "System.Object", , EFileType.FT_VB)
-            sVarDeclStrong = m_oStdNames.GetStdVariableName("Other", m_sClassName, , EFileType.FT_VB)
+            sVarDeclSimple = m_oStdNames.GetStdVariableName("obj", "System.Object", , EFileType.EFile_Basic)
+            sVarDeclStrong = m_oStdNames.GetStdVariableName("Other", m_sClassName, , EFileType.EFile_Basic)
 			
 			
             sCode = ""
@@ -806,9 +806,9 @@ Friend Class FCommonObjOps
             Dim sVar2 As String = ""
             Dim sVar3 As String = ""
 			
-            sVar1 = m_oStdNames.GetStdVariableName("Buffer", "System.IO.MemoryStream",  , EFileType.FT_VB)
-            sVar2 = m_oStdNames.GetStdVariableName("Serializer", "System.Runtime.Serialization.Formatters.Binary.BinaryFormatter",  , EFileType.FT_VB)
-            sVar3 = m_oStdNames.GetStdVariableName("ItemClone", "System.Object",  , EFileType.FT_VB)
+            sVar1 = m_oStdNames.GetStdVariableName("Buffer", "System.IO.MemoryStream",  , EFileType.EFile_Basic)
+            sVar2 = m_oStdNames.GetStdVariableName("Serializer", "System.Runtime.Serialization.Formatters.Binary.BinaryFormatter",  , EFileType.EFile_Basic)
+            sVar3 = m_oStdNames.GetStdVariableName("ItemClone", "System.Object",  , EFileType.EFile_Basic)
 			
             If (ProvideCode) Then
                 Dim bIsSerial As Boolean = Globals_Local.TypeHasAttribute(mm_CodeType, "Serializable")
@@ -889,8 +889,8 @@ Friend Class FCommonObjOps
 			
             sCode = ""
             If (Me.bRefType And Me.bOverrideOps) Then
-                sVar1 = m_oStdNames.GetStdArgumentName("obj1", m_sClassName, EFileType.FT_VB)
-                sVar2 = m_oStdNames.GetStdArgumentName("obj2", m_sClassName, EFileType.FT_VB)
+                sVar1 = m_oStdNames.GetStdArgumentName("obj1", m_sClassName, EFileType.EFile_Basic)
+                sVar2 = m_oStdNames.GetStdArgumentName("obj2", m_sClassName, EFileType.EFile_Basic)
                 sCode = vbNewLine & IIf(GenerateXmlComments = True, Utils.GetXmlComment(S_OPS_EQUALITY_XML.Replace("==", "="), , True), Utils.GetStdComment(S_OPS_EQUALITY_STD.Replace("==", "="), True)) & _
 					"Public Shared Operator = (" & sVar1 & " As " & m_sClassName & ", " & sVar2 & " As " & m_sClassName & ") As Boolean" & vbNewLine & _
 					Utils.GetStdComment(S_EQUALS_BOTH_NULL_CSHARP, True) & "If ((" & sVar1 & " Is Nothing) And (" & sVar2 & " Is Nothing)) Then Return True" & vbNewLine & vbNewLine & _
@@ -996,9 +996,9 @@ Friend Class FCommonObjOps
         ' The deep-cloning code option only applies while deep copy is selected.
         Me.chkAddDeep.Enabled = Me.rdbDeep.Checked
         Select Case eeLanguageType
-            Case ELanguageType.LB_VB
+            Case ELanguageType.eltVBasic
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
-            Case ELanguageType.LG_CSHARP
+            Case ELanguageType.eltCSharp
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
         End Select
 		
@@ -1033,7 +1033,7 @@ Friend Class FCommonObjOps
             Try
                 Dim sCode As String = ""
                 Select Case (m_eLanguageType)
-                    Case ELanguageType.LB_VB
+                    Case ELanguageType.eltVBasic
                         Dim cgen As New CGenerateVBCode( _
 						 m_CodeType, _
 						 ckbOverrideEquals.Checked, _
@@ -1049,7 +1049,7 @@ Friend Class FCommonObjOps
 						)
                         sCode = cgen.GetCode(chkEncloseTheInsertedTextInARegion.Checked, chkGenerateComments.Checked)
                         cgen.Shutdown()
-                    Case ELanguageType.LG_CSHARP
+                    Case ELanguageType.eltCSharp
                         Dim cgen As New CGenerateCSCode( _
 						 m_CodeType, _
 						 m_CodeType.Name, _
@@ -1067,7 +1067,7 @@ Friend Class FCommonObjOps
 						)
                         sCode = cgen.GetCode(chkEncloseTheInsertedTextInARegion.Checked, chkGenerateComments.Checked)
                         cgen.Shutdown()
-                    Case ELanguageType.LB_CPP
+                    Case ELanguageType.eltCPP
                         ' Not implemented
                         sCode = ""
                 End Select
@@ -1075,7 +1075,7 @@ Friend Class FCommonObjOps
                 Dim epStart As EditPoint = Nothing
                 Dim epEnd As EditPoint = Nothing
                 Select Case Me.m_eLanguageType
-                    Case ELanguageType.LG_CSHARP
+                    Case ELanguageType.eltCSharp
                         ' The code is inserted at the start of the line that holds the body's end
                         ' point, so it goes in before the closing brace. iLine keeps that line for
                         ' SmartFormat and for moving the caret.
@@ -1084,7 +1084,7 @@ Friend Class FCommonObjOps
                         epEnd = epStart.CreateEditPoint()
                         epEnd.StartOfLine()
                         epEnd.Insert(sCode)
-                    Case ELanguageType.LB_VB
+                    Case ELanguageType.eltVBasic
                         ' The Implements line is inserted at the start of the body first. The end
                         ' point is read afterwards, so it reflects the extra line and iLine
                         ' matches where the generated text really lands.
@@ -1100,7 +1100,7 @@ Friend Class FCommonObjOps
                         epEnd = epStart.CreateEditPoint()
                         epEnd.StartOfLine()
                         epEnd.Insert(sCode)
-                    Case ELanguageType.LB_CPP
+                    Case ELanguageType.eltCPP
                         ' Not implemented
                 End Select
 				

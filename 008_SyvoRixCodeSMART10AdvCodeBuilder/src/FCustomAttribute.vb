@@ -127,9 +127,9 @@ Partial Friend Class FCustomAttribute
         m_eLanguageType = eeLanguageType
 
         Select Case eeLanguageType
-            Case ELanguageType.eVBASIC
+            Case ELanguageType.eltVBasic
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
-            Case ELanguageType.eCSHARP
+            Case ELanguageType.eltCSharp
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
         End Select
 
@@ -142,7 +142,7 @@ Partial Friend Class FCustomAttribute
 
             sCode = ""
             Select Case eeLanguageType
-                Case ELanguageType.eVBASIC
+                Case ELanguageType.eltVBasic
                     'VB.NET
                     Dim oVB As New CGenerateVBCode(txtClassName.Text, cklbTarget, _
                         rdbAll.Checked, ckbAllowMultiple.Checked, _
@@ -150,7 +150,7 @@ Partial Friend Class FCustomAttribute
                     sCode = oVB.GetCode(chkEncloseTheInsertedTextInARegion.Checked, _
                         chkGenerateComments.Checked, Me.GetAttributesCodeForComment())
 
-                Case ELanguageType.eCSHARP
+                Case ELanguageType.eltCSharp
                     'CSHARP/C++
                     Dim oCS As New CGenerateCSCode(txtClassName.Text, cklbTarget, _
                         rdbAll.Checked, ckbAllowMultiple.Checked, _
@@ -160,7 +160,7 @@ Partial Friend Class FCustomAttribute
                         chkGenerateComments.Checked, Me.GetAttributesCodeForComment())
 
                 ' JScript yields no code, so an empty string is inserted.
-                Case ELanguageType.eJSCRIPT
+                Case ELanguageType.eltOther
                     sCode = ""
             End Select
 
@@ -183,13 +183,13 @@ Partial Friend Class FCustomAttribute
                 ' both. The Finally below always closes it.
                 Call m_dteMain.UndoContext.Open("Insert custom attribute class: " & txtClassName.Text, False)
                 Select Case m_eLanguageType
-                    Case ELanguageType.eCSHARP
+                    Case ELanguageType.eltCSharp
                         epPaste.StartOfLine()
                         epPaste.Insert(sCode)
-                    Case ELanguageType.eVBASIC
+                    Case ELanguageType.eltVBasic
                         epPaste.StartOfLine()
                         epPaste.Insert(sCode)
-                    Case ELanguageType.eJSCRIPT
+                    Case ELanguageType.eltOther
                 End Select
 
                 ' epD sat at the same spot where text was inserted and may have moved with it.
@@ -804,7 +804,7 @@ Partial Friend Class FCustomAttribute
                 ' the indent computed from the insertion point.
                 sCode = Globals_Local.ApplyRegion(sCode, _
                     "'" & sClassName & "' custom attribute class", _
-                    ELanguageType.eVBASIC, "") & Environment.NewLine
+                    ELanguageType.eltVBasic, "") & Environment.NewLine
             Else
                 sCode &= Environment.NewLine
             End If
@@ -924,7 +924,7 @@ Partial Friend Class FCustomAttribute
             If EncloseInRegion Then
                 sCode = Globals_Local.ApplyRegion(sCode, _
                     "'" & sClassName & "' custom attribute class", _
-                    ELanguageType.eCSHARP, sCSIndent) & Environment.NewLine
+                    ELanguageType.eltCSharp, sCSIndent) & Environment.NewLine
             Else
                 sCode &= Environment.NewLine
             End If

@@ -146,7 +146,7 @@ Partial Friend Class FCustomFormatter
 
         'Initialize here the objects and listbox contents, depending on the language type.
         Select Case m_eLanguageType
-            Case Globals.ELanguageType.LanguageVB
+            Case Globals.ELanguageType.eltVBasic
                 With cmbModifier.Items
                     .Clear()
                     .Add("Private")
@@ -264,7 +264,7 @@ Partial Friend Class FCustomFormatter
                 End With
                 ' The check box wording follows the region syntax of the target language.
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
-            Case Globals.ELanguageType.LanguageCS
+            Case Globals.ELanguageType.eltCSharp
                 With cmbModifier.Items
                     .Clear()
                     .Add("private")
@@ -391,7 +391,7 @@ Partial Friend Class FCustomFormatter
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
             ' For F# the lists are left unfilled. The dialog still opens, and Insert then inserts
             ' an empty string.
-            Case Globals.ELanguageType.LanguageFS
+            Case Globals.ELanguageType.eltOther
                 'Do nothing here.
         End Select
         lstTypes.Items.Clear()
@@ -408,7 +408,7 @@ Partial Friend Class FCustomFormatter
         If m_bOK Then
             Dim sCode As String = ""
             Select Case eeLanguageType
-                Case Globals.ELanguageType.LanguageVB
+                Case Globals.ELanguageType.eltVBasic
                     ' The generator keeps a reference to lstTypes.Items, not a copy of the names,
                     ' so it must run before the list is cleared or the form is disposed.
                     Dim vbInstance As New CGenerateVBCode(Me.cmbModifier.Text, _
@@ -417,7 +417,7 @@ Partial Friend Class FCustomFormatter
                     sCode = vbInstance.GetCode(chkEncloseTheInsertedTextInARegion.Checked, _
                                                chkGenerateComments.Checked, _
                                                GetDataTypeForComment())
-                Case Globals.ELanguageType.LanguageCS
+                Case Globals.ELanguageType.eltCSharp
                     Dim csInstance As New CGenerateCSCode(Me.cmbModifier.Text, _
                                                           Me.txtClassName.Text, _
                                                           Me.lstTypes.Items, _
@@ -428,7 +428,7 @@ Partial Friend Class FCustomFormatter
                                                GetDataTypeForComment())
                 ' With empty sCode the insertion step below inserts nothing, but an undo context
                 ' is still opened and closed.
-                Case Globals.ELanguageType.LanguageFS
+                Case Globals.ELanguageType.eltOther
                     'F# code generation does not apply.
                     sCode = ""
             End Select
@@ -467,13 +467,13 @@ Partial Friend Class FCustomFormatter
 
                 'Now insert the code.
                 Select Case m_eLanguageType
-                    Case Globals.ELanguageType.LanguageCS
+                    Case Globals.ELanguageType.eltCSharp
                         oEdtPt.StartOfLine()
                         oEdtPt.Insert(sCode)
-                    Case Globals.ELanguageType.LanguageVB
+                    Case Globals.ELanguageType.eltVBasic
                         oEdtPt.StartOfLine()
                         oEdtPt.Insert(sCode)
-                    Case Globals.ELanguageType.LanguageFS
+                    Case Globals.ELanguageType.eltOther
                         'Can't generate custom formatter class for F# applications.
                     Case Else
                         'Do nothing here.
@@ -552,12 +552,12 @@ Partial Friend Class FCustomFormatter
 
             'First check if the item being added already exists.
             For i = 0 To lstTypes.Items.Count - 1
-                If m_eLanguageType = Globals.ELanguageType.LanguageVB Then
+                If m_eLanguageType = Globals.ELanguageType.eltVBasic Then
                     If CStr(lstTypes.Items(i)).Trim.ToLower.Equals(Me.lstAvailableTypes.Text.Trim.ToLower) Then
                         'Item already added, so nothing left for us to do here.
                         Exit Sub
                     End If
-                ElseIf m_eLanguageType = Globals.ELanguageType.LanguageCS Then
+                ElseIf m_eLanguageType = Globals.ELanguageType.eltCSharp Then
                     If CStr(lstTypes.Items(i)).Trim.ToLower.Equals(Me.lstAvailableTypes.Text.Trim.ToLower) Then
                         'Item already added, so nothing left for us to do here.
                         Exit Sub
@@ -732,10 +732,10 @@ Partial Friend Class FCustomFormatter
                 ' Each language keeps its own stored index, because the two modifier lists differ.
                 ' F# saves none.
                 Select Case m_eLanguageType
-                    Case Globals.ELanguageType.LanguageVB
+                    Case Globals.ELanguageType.eltVBasic
                         m_oAppSettings_HKCU.SaveSetting(S_REG_KEY, _
                             "VBModifier", CObj(Me.cmbModifier.SelectedIndex))
-                    Case Globals.ELanguageType.LanguageCS
+                    Case Globals.ELanguageType.eltCSharp
                         m_oAppSettings_HKCU.SaveSetting(S_REG_KEY, _
                             "CSModifier", CObj(Me.cmbModifier.SelectedIndex))
                 End Select
@@ -1199,7 +1199,7 @@ Partial Friend Class FCustomFormatter
             If EncloseInRegion Then
                 sCode = ApplyRegion(sTemp, _
                                     "'" & sClassName & "' custom formatter class", _
-                                    Globals.ELanguageType.LanguageCS, sCSIndent) & Environment.NewLine
+                                    Globals.ELanguageType.eltCSharp, sCSIndent) & Environment.NewLine
             Else
                 sCode = sTemp & Environment.NewLine
             End If
@@ -1293,7 +1293,7 @@ Partial Friend Class FCustomFormatter
 
             If EncloseInRegion Then
                 ' VB passes no indent. The region lines are indented by SmartFormat like the rest.
-                sCode = ApplyRegion(sTemp, "'" & sClassName & "' custom formatter class", Globals.ELanguageType.LanguageVB, "") & Environment.NewLine
+                sCode = ApplyRegion(sTemp, "'" & sClassName & "' custom formatter class", Globals.ELanguageType.eltVBasic, "") & Environment.NewLine
             Else
                 sCode = sTemp & Environment.NewLine
             End If

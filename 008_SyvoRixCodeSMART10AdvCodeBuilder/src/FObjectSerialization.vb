@@ -153,11 +153,11 @@ Partial Friend Class FObjectSerialization
       cmdInsert.Enabled = AtLeastOneChecked()
 
       Select Case eeLanguageType
-         Case ELanguageType.VB
+         Case ELanguageType.eltVBasic
             chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
-         Case ELanguageType.CSharp
+         Case ELanguageType.eltCSharp
             chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
-         Case ELanguageType.JSharp
+         Case ELanguageType.eltOther
       End Select
 
       ' Blocks until the dialog closes. m_bOK stays False unless Insert was clicked, so Cancel,
@@ -182,23 +182,23 @@ Partial Friend Class FObjectSerialization
             sCode = ""
 
             Select Case eeLanguageType
-               Case ELanguageType.VB
+               Case ELanguageType.eltVBasic
                   Dim GenerateVBCode As CGenerateVBCode = New CGenerateVBCode(m_CodeType, Me.cklbFields, ckbSerialization.Checked, ckbDeserialization.Checked)
 
                   sCode = GenerateVBCode.GetCode(chkEncloseTheInsertedTextInARegion.Checked, Me.chkGenerateComments.Checked)
-               Case ELanguageType.CSharp
+               Case ELanguageType.eltCSharp
                   Dim GenerateCSCode As CGenerateCSCode = New CGenerateCSCode(m_CodeType, Me.cklbFields, ckbSerialization.Checked, _
                                                                               ckbDeserialization.Checked, GetCSIndent(m_CodeType, Nothing))
 
                   sCode = GenerateCSCode.GetCode(chkEncloseTheInsertedTextInARegion.Checked, Me.chkGenerateComments.Checked)
-               Case ELanguageType.JSharp
+               Case ELanguageType.eltOther
                   sCode = ""
             End Select
             insertionEP = Nothing
             formattingEP = Nothing
 
             Select Case m_eLanguageType
-               Case ELanguageType.CSharp
+               Case ELanguageType.eltCSharp
                   ' -----------------------------------
                   '  Insert the code in the class/struct.
                   ' -----------------------------------
@@ -211,7 +211,7 @@ Partial Friend Class FObjectSerialization
 
                   formattingEP.StartOfLine()
                   formattingEP.Insert(sCode)
-               Case ELanguageType.VB
+               Case ELanguageType.eltVBasic
                   ' -----------------------------------
                   '  Get the first editpoint in the first line of the type
                   '  and add the Implements line.
@@ -229,7 +229,7 @@ Partial Friend Class FObjectSerialization
 
                   formattingEP.StartOfLine()
                   formattingEP.Insert(sCode)
-               Case ELanguageType.JSharp
+               Case ELanguageType.eltOther
             End Select
             If Not (insertionEP Is Nothing Or _
                     formattingEP Is Nothing) Then
@@ -629,7 +629,7 @@ Partial Friend Class FObjectSerialization
          Dim SerCode As String = GetSerializationCode(GenerateXmlComments) & GetDeserializationCode(GenerateXmlComments)
 
          If EncloseInRegion = True Then
-            SerCode = ApplyRegion(SerCode, "Object serialization/deserialization", ELanguageType.VB, "")
+            SerCode = ApplyRegion(SerCode, "Object serialization/deserialization", ELanguageType.eltVBasic, "")
          End If
          ' The extra line break separates the inserted block from the type's closing line that
          ' follows it.
@@ -730,7 +730,7 @@ Partial Friend Class FObjectSerialization
          Dim SerCode As String = GetSerializationCode(GenerateXmlComments) & GetDeserializationCode(GenerateXmlComments)
 
          If EncloseInRegion = True Then
-            SerCode = ApplyRegion(SerCode, "Object serialization/deserialization", ELanguageType.CSharp, sCSIndent)
+            SerCode = ApplyRegion(SerCode, "Object serialization/deserialization", ELanguageType.eltCSharp, sCSIndent)
          End If
 
          If TypeHasAttribute(mm_CodeType, "Serializable") = False Then

@@ -47,7 +47,7 @@ Friend Module Globals_Local
         If OutTextDocument Is Nothing Then Return False
 
         'This is the best-known way to find the current code element
-        cE = g.CEFP(docX, Nothing, DraraRen.CEFP_MaxDepth.cefpMaxDepthDefault)
+        cE = g.CEFP(docX, Nothing, DraraRen.CEFP_MaxDepth.depthFields)
         If cE IsNot Nothing Then
             ' A delegate is not a valid target, so its parent is tried instead, and it is used
             ' when it can be cast back to a code element.
@@ -109,11 +109,11 @@ Friend Module Globals_Local
         ' Any other language yields an empty string. The VB region name is quoted, and the C# name
         ' is not.
         Select Case eeLanguageType
-            Case ELanguageType.eVB
+            Case ELanguageType.eltVBasic
                 sReturn = ControlChars.CrLf & "#Region " & Chr(34) & sRegionName & Chr(34) & _
                         ControlChars.CrLf & sCode & _
                         ControlChars.CrLf & "#End Region '(" & sRegionName & ")" & ControlChars.CrLf
-            Case ELanguageType.eCSharp
+            Case ELanguageType.eltCSharp
                 sReturn = ControlChars.CrLf & "#region " & sRegionName & ControlChars.CrLf & _
                         sCode & _
                         ControlChars.CrLf & "#endregion //(" & sRegionName & ")" & ControlChars.CrLf

@@ -123,9 +123,9 @@ Partial Friend Class ImplementInterface
         m_eLanguageType = eeLanguageType
 
         Select Case eeLanguageType
-            Case ELanguageType.eLanguageVB
+            Case ELanguageType.eltVBasic
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
-            Case ELanguageType.eLanguageCS
+            Case ELanguageType.eltCSharp
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
         End Select
 
@@ -162,20 +162,20 @@ Partial Friend Class ImplementInterface
                     "PrependInterfaceName", True)), m_Type.Name & "_", ""))
 
                 Select Case m_eLanguageType
-                    Case ELanguageType.eLanguageVB
+                    Case ELanguageType.eltVBasic
                         Try
                             GenerateCode_ImplIntfVB(m_Type, m_CodeType, sInterfaceName, _
                                 chkEncloseTheInsertedTextInARegion.Checked, True)
                         Catch oEx As Exception
-                            Utils.ExceptionMessage("Exception while implementing interface.", oEx)
+                            Globals.Utils.ExceptionMessage("Exception while implementing interface.", oEx)
                         End Try
 
-                    Case ELanguageType.eLanguageCS
+                    Case ELanguageType.eltCSharp
                         Try
                             GenerateCode_ImplIntfCS(m_Type, m_CodeType, sInterfaceName, _
                                   chkEncloseTheInsertedTextInARegion.Checked, True)
                         Catch oEx As Exception
-                            Utils.ExceptionMessage("Exception while implementing interface.", oEx)
+                            Globals.Utils.ExceptionMessage("Exception while implementing interface.", oEx)
                         End Try
                     Case Else
                         MsgBox("This language is not supported.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "CodeSMART")
@@ -402,7 +402,7 @@ Partial Friend Class ImplementInterface
         Catch badImg As System.BadImageFormatException
             MsgBox("The '" & badImg.FileName & "' assembly file has an invalid format.", MsgBoxStyle.Exclamation, "CodeSMART")
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while loading interfaces.", ex)
+            Globals.Utils.ExceptionMessage("Exception while loading interfaces.", ex)
 
         End Try
 
@@ -476,7 +476,7 @@ Partial Friend Class ImplementInterface
         Catch badImg As System.BadImageFormatException
             MsgBox("The '" & badImg.FileName & "' assembly file has an invalid format.", MsgBoxStyle.Exclamation, "CodeSMART")
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while loading interfaces.", ex)
+            Globals.Utils.ExceptionMessage("Exception while loading interfaces.", ex)
 
         End Try
 
@@ -540,12 +540,12 @@ Partial Friend Class ImplementInterface
 
                     m_bOK = True    'used when GenerateCode called
                 Catch ex As Exception
-                    Utils.ExceptionMessage("Exception while loading assembly or loading type from assembly.", ex)
+                    Globals.Utils.ExceptionMessage("Exception while loading assembly or loading type from assembly.", ex)
                 End Try
             End If
 
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while implementing the chosen interface.", ex)
+            Globals.Utils.ExceptionMessage("Exception while implementing the chosen interface.", ex)
         Finally
             ' The dialog closes on every path, including errors, with m_bOK left as it was.
             Close()
@@ -564,7 +564,7 @@ Partial Friend Class ImplementInterface
         Try
             m_oSupp.htmlhelp.ShowTopic("htm/AdvCodeBuilders_Interface.htm")
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while looking for help.", ex)
+            Globals.Utils.ExceptionMessage("Exception while looking for help.", ex)
 
         End Try
     End Sub
@@ -587,7 +587,7 @@ Partial Friend Class ImplementInterface
         Dim i As Integer
         Dim bRegionOpened As Boolean = False
         Dim sNewCode As String = ""
-        Dim memX As MemberInfo
+        Dim memX As System.Reflection.MemberInfo
 
         Dim mD As MemberData
 
@@ -641,7 +641,7 @@ Partial Friend Class ImplementInterface
                             sMemberBody = _
                                 vbCrLf & _
                                 CStr(IIf(chkGenerateComments.Checked, _
-                                    Utils.GetXmlComment("Event inherited from the " & tpX.Name & " interface", "", True), "")) & _
+                                    Globals.Utils.GetXmlComment("Event inherited from the " & tpX.Name & " interface", "", True), "")) & _
                                 mD.FullBody
                         Case System.Reflection.MemberTypes.Method
                             miX = CType(memX, System.Reflection.MethodInfo)
@@ -656,7 +656,7 @@ Partial Friend Class ImplementInterface
 
                                 sMemberBody = _
                                     vbCrLf & _
-                                    CStr(IIf(chkGenerateComments.Checked, Utils.GetXmlComment("Method inherited from the " & tpX.Name & " interface", "", True), "")) & _
+                                    CStr(IIf(chkGenerateComments.Checked, Globals.Utils.GetXmlComment("Method inherited from the " & tpX.Name & " interface", "", True), "")) & _
                                     mD.FullBody
                             End If
                         Case System.Reflection.MemberTypes.Property
@@ -666,7 +666,7 @@ Partial Friend Class ImplementInterface
 
                             sMemberBody = _
                                 vbCrLf & _
-                                CStr(IIf(chkGenerateComments.Checked, Utils.GetXmlComment("Property inherited from the " & tpX.Name & " interface", "", True), "")) & _
+                                CStr(IIf(chkGenerateComments.Checked, Globals.Utils.GetXmlComment("Property inherited from the " & tpX.Name & " interface", "", True), "")) & _
                                 mD.FullBody
                     End Select
 
@@ -757,7 +757,7 @@ Partial Friend Class ImplementInterface
         Dim PointEndMethodOrPropertyCall As EditPoint = Nothing
         Dim bRegionOpened As Boolean = False
         Dim sNewCode As String = ""
-        Dim memX As MemberInfo
+        Dim memX As System.Reflection.MemberInfo
         Dim mD As MemberData
 
         If tpX.IsInterface Then
@@ -795,7 +795,7 @@ Partial Friend Class ImplementInterface
 
                             sMtdCode = _
                                 vbCrLf & _
-                                CStr(IIf(chkGenerateComments.Checked, Utils.GetXmlComment("Event inherited from the " & tpX.Name & " interface", "", False), "")) & _
+                                CStr(IIf(chkGenerateComments.Checked, Globals.Utils.GetXmlComment("Event inherited from the " & tpX.Name & " interface", "", False), "")) & _
                                 mD.FullBody
                         Case System.Reflection.MemberTypes.Method
                             miX = CType(memX, System.Reflection.MethodInfo)
@@ -806,7 +806,7 @@ Partial Friend Class ImplementInterface
 
                                 sMtdCode = _
                                         vbCrLf & _
-                                        CStr(IIf(chkGenerateComments.Checked, Utils.GetXmlComment("Method inherited from the " & tpX.Name & " interface", "", False), "")) & _
+                                        CStr(IIf(chkGenerateComments.Checked, Globals.Utils.GetXmlComment("Method inherited from the " & tpX.Name & " interface", "", False), "")) & _
                                         mD.FullBody
                             End If
                         Case System.Reflection.MemberTypes.Property
@@ -816,7 +816,7 @@ Partial Friend Class ImplementInterface
 
                             sMtdCode = _
                                     vbCrLf & _
-                                    CStr(IIf(chkGenerateComments.Checked, Utils.GetXmlComment("Property inherited from the " & tpX.Name & " interface", "", False), "")) & _
+                                    CStr(IIf(chkGenerateComments.Checked, Globals.Utils.GetXmlComment("Property inherited from the " & tpX.Name & " interface", "", False), "")) & _
                                     mD.FullBody
                     End Select
 
@@ -836,7 +836,7 @@ Partial Friend Class ImplementInterface
 
                 PointEndMethodOrPropertyCall.Insert(sNewCode)
 
-                Dim cmmFake As CodeMembers
+                Dim cmmFake As CodeElements
                 cmmFake = clsX.Members
 
             ElseIf bFirstCall Then
@@ -973,7 +973,7 @@ Partial Friend Class ImplementInterface
             End If
 
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception caught by generic procedure handler while loading interfaces.", ex)
+            Globals.Utils.ExceptionMessage("Exception caught by generic procedure handler while loading interfaces.", ex)
         End Try
     End Sub
 
@@ -1235,7 +1235,7 @@ Partial Friend Class ImplementInterface
             ' no need to call showdialog()
             oSM.ShowManager()
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception when opening the 'Naming Standards Manager' dialog.", ex)
+            Globals.Utils.ExceptionMessage("Exception when opening the 'Naming Standards Manager' dialog.", ex)
         End Try
     End Sub
 

@@ -109,7 +109,7 @@ Partial Friend Class StronglyTypedCollection
 
         ' m_eLanguageType decides which modifier key SaveUserSettings writes, VBModifier or
         ' CSModifier. It must agree with the language used below to fill cmbModifiers.
-        m_eLanguageType = Utils.GetActiveDocumentLanguageType(m_dteMain, ELanguageType.elt_NotSet)
+        m_eLanguageType = Utils.GetActiveDocumentLanguageType(m_dteMain, ELanguageType.eltBoth)
 
         Try
             ' If the active document has no text document, m_bDocumentOK stays False and Insert
@@ -124,7 +124,7 @@ Partial Friend Class StronglyTypedCollection
         m_line = 1
 
         If m_tdX IsNot Nothing Then
-            m_bDocumentOK = oCDTESupport.IsDocLangOK(m_tdX.Parent, EDocLanguage.dl_cSharp_Proj, True)
+            m_bDocumentOK = oCDTESupport.IsDocLangOK(m_tdX.Parent, EDocLanguage.dlCsharp, True)
             If m_bDocumentOK Then
                 ' For a read-only document, m_line stays 1 and no code element is searched.
                 m_bReadOnly = Not (oCSuppGlobal.CanModifySingleDocument(m_tdX.Parent, False))
@@ -517,9 +517,9 @@ Partial Friend Class StronglyTypedCollection
             ' Only the modifier list of the current language is saved, so VB and C# keep separate
             ' modifier choices.
             Select Case m_eLanguageType
-                Case ELanguageType.elt_VB
+                Case ELanguageType.eltVBasic
                     .SaveSetting(S_REG_KEY, "VBModifier", cmbModifiers.SelectedIndex)
-                Case ELanguageType.elt_CSharp
+                Case ELanguageType.eltCSharp
                     .SaveSetting(S_REG_KEY, "CSModifier", cmbModifiers.SelectedIndex)
             End Select
             .SaveSetting(S_REG_KEY, "NestedEnumerator", IIf(chkNestedEnumerator.Checked, 1, 0))
@@ -730,7 +730,7 @@ Partial Friend Class StronglyTypedCollection
             If m_EncloseInRegion Then
                 ' The region is applied before the namespace wrapper is added, so in a new file
                 ' the region sits inside the namespace.
-                sResult = Globals_Local.ApplyRegion(sResult, "'" & m_CollectionName & "' strongly typed collection class", ELanguageType.elt_VB, "") & Environment.NewLine
+                sResult = Globals_Local.ApplyRegion(sResult, "'" & m_CollectionName & "' strongly typed collection class", ELanguageType.eltVBasic, "") & Environment.NewLine
             Else
                 sResult &= Environment.NewLine
             End If
@@ -1453,7 +1453,7 @@ Partial Friend Class StronglyTypedCollection
             Dim sTemp As String = Name
             GetStdParamName = sTemp
             If m_oStdNames IsNot Nothing Then
-                sTemp = m_oStdNames.GetStdArgumentName(Name, TypeName, EFileType.eft_VBNet)
+                sTemp = m_oStdNames.GetStdArgumentName(Name, TypeName, EFileType.EFile_Basic)
             End If
             If sTemp.Trim.Length > 0 Then
                 GetStdParamName = sTemp
@@ -1468,7 +1468,7 @@ Partial Friend Class StronglyTypedCollection
             Dim sTemp As String = Name
             GetStdVariableName = sTemp
             If m_oStdNames IsNot Nothing Then
-                sTemp = m_oStdNames.GetStdVariableName(Name, TypeName, 0, EFileType.eft_VBNet)
+                sTemp = m_oStdNames.GetStdVariableName(Name, TypeName, 0, EFileType.EFile_Basic)
             End If
             If sTemp.Trim.Length > 0 Then
                 GetStdVariableName = sTemp
@@ -1575,7 +1575,7 @@ Partial Friend Class StronglyTypedCollection
             If m_EncloseInRegion Then
                 ' The region wraps only the class text. The using line and namespace block are
                 ' added afterwards, outside it.
-                sResult = Globals_Local.ApplyRegion(sResult, "'" & m_CollectionName & "' strongly typed collection class", ELanguageType.elt_CSharp, "") & Environment.NewLine
+                sResult = Globals_Local.ApplyRegion(sResult, "'" & m_CollectionName & "' strongly typed collection class", ELanguageType.eltCSharp, "") & Environment.NewLine
             Else
                 sResult &= Environment.NewLine
             End If
@@ -2271,7 +2271,7 @@ Partial Friend Class StronglyTypedCollection
             Dim sTemp As String = Name
             GetStdParamName = sTemp
             If m_oStdNames IsNot Nothing Then
-                sTemp = m_oStdNames.GetStdArgumentName(Name, TypeName, EFileType.eft_CSharp)
+                sTemp = m_oStdNames.GetStdArgumentName(Name, TypeName, EFileType.EFile_CSharp)
             End If
             If sTemp.Trim.Length > 0 Then
                 GetStdParamName = sTemp
@@ -2282,7 +2282,7 @@ Partial Friend Class StronglyTypedCollection
             Dim sTemp As String = Name
             GetStdVariableName = sTemp
             If m_oStdNames IsNot Nothing Then
-                sTemp = m_oStdNames.GetStdVariableName(Name, TypeName, 0, EFileType.eft_CSharp)
+                sTemp = m_oStdNames.GetStdVariableName(Name, TypeName, 0, EFileType.EFile_CSharp)
             End If
             If sTemp.Trim.Length > 0 Then
                 GetStdVariableName = sTemp

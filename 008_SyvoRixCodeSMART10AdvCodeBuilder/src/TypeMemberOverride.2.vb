@@ -953,7 +953,7 @@ Partial Friend Class TypeMemberOverride
             ElseIf nodCollX.Count = 0 Then
 
                 'System.Object class is a special case
-                If mm_LangType = Globals.ELanguageType.CSharp Then
+                If mm_LangType = Globals.ELanguageType.eltCSharp Then
 
                     ' For C# only, a type with no listed bases gets a System.Object node beneath
                     ' it.

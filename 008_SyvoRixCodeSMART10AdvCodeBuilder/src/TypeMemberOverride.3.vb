@@ -69,7 +69,7 @@ Partial Friend Class TypeMemberOverride
 
         Private Sub SortList()
             'force LST to sort with overload members first
-            mm_LST.Sorting = Windows.Forms.SortOrder.None
+            mm_LST.Sorting = System.Windows.Forms.SortOrder.None
             Dim intItem As Integer
             For intItem = 0 To mm_LST.Items.Count - 1
                 ' Prefixing each text with the first character of its Tag, which AddListItem sets
@@ -79,11 +79,11 @@ Partial Friend Class TypeMemberOverride
                 mm_LST.Items(intItem).Text = CStr(mm_LST.Items(intItem).Tag).Substring(0, 1) + mm_LST.Items(intItem).Text
             Next 'intItem
 
-            mm_LST.Sorting = Windows.Forms.SortOrder.Ascending
+            mm_LST.Sorting = System.Windows.Forms.SortOrder.Ascending
             mm_LST.Sort()
             ' Sorting is switched off again before the prefix is removed. Otherwise the stripped
             ' texts would be re-sorted by name alone and the grouping by kind would be lost.
-            mm_LST.Sorting = Windows.Forms.SortOrder.None
+            mm_LST.Sorting = System.Windows.Forms.SortOrder.None
             'then strip off that first letter that we appended
             For intItem = 0 To mm_LST.Items.Count - 1
                 ' Removes exactly the one character added above. This relies on no item being
@@ -474,7 +474,7 @@ Partial Friend Class TypeMemberOverride
                 s6 = GetBodyString(cx, s5, CGenerateCode.mm_LangType)
                 s3 = cx.Name
 
-                If LangType = ELanguageType.LanguageVB Then
+                If LangType = ELanguageType.eltVBasic Then
                     Select Case cx.Kind
                         ' Event declarations take the same layout as methods.
                         Case vsCMElement.vsCMElementFunction, vsCMElement.vsCMElementEventsDeclaration
@@ -854,7 +854,7 @@ Partial Friend Class TypeMemberOverride
                 Try
                     ' Only VB marks overloads. For C#, or when the language cannot be read, the
                     ' result is False.
-                    If mm_LangType <> ELanguageType.LanguageVB Then
+                    If mm_LangType <> ELanguageType.eltVBasic Then
                         HasOverloads = False
                         Exit Function
                     End If
@@ -955,11 +955,11 @@ Partial Friend Class TypeMemberOverride
                     ' The last argument tells Utils.GetXmlComment whether the target is VB.
                     GetTheXMLComment = Utils.GetXmlComment( _
                             "Overrides the corresponding property from the " + ceCont.Name + " base type.", "", _
-                            (LangType = ELanguageType.LanguageVB))
+                            (LangType = ELanguageType.eltVBasic))
                 Else
                     GetTheXMLComment = Utils.GetXmlComment( _
                             "Overrides the corresponding method from the " + ceCont.Name + " base type.", "", _
-                            (LangType = ELanguageType.LanguageVB))
+                            (LangType = ELanguageType.eltVBasic))
                 End If
             End Function
 
@@ -977,14 +977,14 @@ Partial Friend Class TypeMemberOverride
                 End Select
 
                 Select Case LangType
-                    Case ELanguageType.LanguageVB
+                    Case ELanguageType.eltVBasic
                         Select Case va
                             Case vsCMAccess.vsCMAccessPublic : sX = "Public "
                             Case vsCMAccess.vsCMAccessProtected : sX = "Protected "
                             Case vsCMAccess.vsCMAccessProject : sX = "Friend "
                             Case vsCMAccess.vsCMAccessProjectOrProtected : sX = "Protected Friend "
                         End Select
-                    Case ELanguageType.LanguageCSharp
+                    Case ELanguageType.eltCSharp
                         Select Case va
                             Case vsCMAccess.vsCMAccessPublic : sX = "public "
                             Case vsCMAccess.vsCMAccessProtected : sX = "protected "
@@ -1007,7 +1007,7 @@ Partial Friend Class TypeMemberOverride
                 sX = "" 'blank out the ReturnValue to its default for this function
 
                 Select Case LangType
-                    Case ELanguageType.LanguageVB
+                    Case ELanguageType.eltVBasic
                         ' Overridable members get Overrides, plus Overloads when HasOverloads
                         ' found a differing same-named member. The rest are hidden with Shadows in
                         ' VB and new in C#.
@@ -1017,7 +1017,7 @@ Partial Friend Class TypeMemberOverride
                         Else 'don't check if the member has overloads, since its private it wont
                             sX = "Shadows "
                         End If
-                    Case ELanguageType.LanguageCSharp
+                    Case ELanguageType.eltCSharp
                         If bCanBeOverriden Then
                             sX = "override "
                         Else

@@ -30,7 +30,7 @@ Partial Friend Class TypeMemberOverride
                 Try
                     ' Overload detection applies only to VB.NET output; for C# this always reports
                     ' False.
-                    If Not (mm_LangType = ELanguageType.VB_NET) Then
+                    If Not (mm_LangType = ELanguageType.eltVBasic) Then
                         Return False
                     End If
 
@@ -259,7 +259,7 @@ Partial Friend Class TypeMemberOverride
                 Dim sBody As String = GetBodyString(rmX, LangType)
 
                 ' Any language other than VB.NET is written in C# syntax.
-                If (LangType = ELanguageType.VB_NET) Then
+                If (LangType = ELanguageType.eltVBasic) Then
                     Select Case (rmX.MemberType)
                         Case MemberTypes.Method, MemberTypes.Event
                             ' Events reach this branch too. GetReturnTypeString gives them "Sub",
@@ -422,9 +422,9 @@ Partial Friend Class TypeMemberOverride
                     ' Properties get property wording; methods and events share the method
                     ' wording.
                     If (mmX.MemberType = MemberTypes.Property) Then ' <---- get/set for properties
-                        sComment = Utils.GetXmlComment("Overrides the corresponding property from the " & tpBase.FullName() & " base type.", "", LangType = ELanguageType.VB_NET)
+                        sComment = Globals.Utils.GetXmlComment("Overrides the corresponding property from the " & tpBase.FullName() & " base type.", "", LangType = ELanguageType.eltVBasic)
                     Else
-                        sComment = Utils.GetXmlComment("Overrides the corresponding method from the " & tpBase.FullName() & " base type.", "", LangType = ELanguageType.VB_NET)
+                        sComment = Globals.Utils.GetXmlComment("Overrides the corresponding method from the " & tpBase.FullName() & " base type.", "", LangType = ELanguageType.eltVBasic)
                     End If
                 End If
 
@@ -435,7 +435,7 @@ Partial Friend Class TypeMemberOverride
             Private Shared Function GetAccessString(ByVal mmX As MemberInfo, _
                                                     ByVal LangType As ELanguageType) As String
 
-                If (LangType = ELanguageType.VB_NET) Then
+                If (LangType = ELanguageType.eltVBasic) Then
                     Select Case (mmX.MemberType)
                         Case (MemberTypes.Method)
                             Dim oTemp As MethodInfo
@@ -567,7 +567,7 @@ Partial Friend Class TypeMemberOverride
                 Dim sModifier As String = ""
                 Dim oTemp As MethodInfo
 
-                If (LangType = ELanguageType.VB_NET) Then
+                If (LangType = ELanguageType.eltVBasic) Then
                     Select Case (mmX.MemberType)
                         Case (MemberTypes.Method)
                             oTemp = CType(mmX, MethodInfo)
@@ -645,7 +645,7 @@ Partial Friend Class TypeMemberOverride
                 For Each oPR As Reflection.ParameterInfo In oParams
                     sType = TypeName(oPR.ParameterType.FullName)
 
-                    If LangType = ELanguageType.VB_NET Then
+                    If LangType = ELanguageType.eltVBasic Then
                         If oPR.IsOut Then
                             sResults = sResults & "ByRef "
                         End If
@@ -698,14 +698,14 @@ Partial Friend Class TypeMemberOverride
 
                 Select Case (mmX.MemberType)
                     Case (MemberTypes.Method)
-                        If LangType = ELanguageType.VB_NET Then
+                        If LangType = ELanguageType.eltVBasic Then
                             Return GetVBType(CType(mmX, MethodInfo).ReturnType())
                         Else
                             Return TypeName(CType(mmX, MethodInfo).ReturnType.FullName)
                         End If
 
                     Case (MemberTypes.Property)
-                        If LangType = ELanguageType.VB_NET Then
+                        If LangType = ELanguageType.eltVBasic Then
                             Return GetVBType(CType(mmX, PropertyInfo).PropertyType())
                         Else
                             Return TypeName(CType(mmX, PropertyInfo).PropertyType.FullName)
@@ -714,7 +714,7 @@ Partial Friend Class TypeMemberOverride
                     ' Events are generated as handler-style stubs, so their return type is Sub or
                     ' void.
                     Case (MemberTypes.Event)
-                        If LangType = ELanguageType.VB_NET Then
+                        If LangType = ELanguageType.eltVBasic Then
                             Return "Sub"
                         Else
                             Return "void"

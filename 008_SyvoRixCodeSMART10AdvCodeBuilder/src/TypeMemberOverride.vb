@@ -2,7 +2,7 @@ Imports DAO
 Imports EnvDTE
 Imports EnvDTE80
 Imports VSLangProj
-Imports DraraRen.CSuppGlobal
+Imports DraraRen.CSuppGlobalClass
 Imports SyvoRix.CodeSMART10.Globals
 Imports SyvoRix.CodeSMART10.Utility.Utils
 Imports SyvoRix.CodeSMART10.Utility

@@ -413,7 +413,7 @@ Partial Class TypeMemberOverride
 			End If
 
 		Catch ex As Exception
-			Utils.ExceptionMessage("Exception while initializing the Member Override objects", ex)
+			Globals.Utils.ExceptionMessage("Exception while initializing the Member Override objects", ex)
 
 		End Try
 
@@ -455,7 +455,7 @@ Partial Class TypeMemberOverride
 		'--------------------------------------------------------------------
 		'Change case
 		With Me.chkEncloseTheInsertedTextInARegion
-			If m_eLanguageType = ELanguageType.VBNet Then
+			If m_eLanguageType = ELanguageType.eltVBasic Then
 				.Text = "&Enclose generated code between #Region / #End Region"
 			Else
 				.Text = "&Enclose generated code between #region / #endregion"

@@ -63,7 +63,7 @@ Public Shared Function GetBodyString(mmX As MemberInfo, _
         sTmp.Trim, _
         LangType)
 
-    If LangType = ELanguageType.eLanguageTypeVB Then
+    If LangType = ELanguageType.eltVBasic Then
         ' An empty default only comes from void or Sub, so this branch is for functions and
         ' properties that return a value.
         If sDefaultValue.Length > 0 Then
@@ -144,7 +144,7 @@ Private Shared Function GetParamsString_Simple(mmX As MemberInfo,
     End If
 
     For Each pmThis In pmAll
-        If LangType = ELanguageType.eLanguageTypeVB Then
+        If LangType = ELanguageType.eltVBasic Then
             sTmp &= pmThis.Name & ", "
         Else
             If pmThis.IsOut Then
@@ -230,13 +230,13 @@ Private Shared Function ParamTypeName(sFullName As String) _
 
     ' For example, "System.Int32&" becomes "ByRef System.Int32" in VB or "ref System.Int32" in C#.
     If sTmp.EndsWith("&") Then
-        If CGenerateCode.mm_LangType = ELanguageType.eLanguageTypeVB Then
+        If CGenerateCode.mm_LangType = ELanguageType.eltVBasic Then
             sTmp = "ByRef " & sTmp.Substring(0, sTmp.Length - 1)
         Else
             sTmp = "ref " & sTmp.Substring(0, sTmp.Length - 1)
         End If
     Else
-        If CGenerateCode.mm_LangType = ELanguageType.eLanguageTypeVB _
+        If CGenerateCode.mm_LangType = ELanguageType.eltVBasic _
         										AndAlso _
             (sTmp.StartsWith("ref ") Or _
                 sTmp.StartsWith("out ")) _
@@ -247,7 +247,7 @@ Private Shared Function ParamTypeName(sFullName As String) _
         End If
     End If
 
-    If CGenerateCode.mm_LangType = ELanguageType.eLanguageTypeVB Then
+    If CGenerateCode.mm_LangType = ELanguageType.eltVBasic Then
         ' For example, "System.String[]" becomes "System.String()".
         sTmp = sTmp.Replace("[]", "()")
     End If
@@ -270,7 +270,7 @@ Private Shared Function TypeName(sTypeName As String) _
     sRet_TMP = sRet_TMP.Replace("+", ".")
 
     If CGenerateCode.mm_LangType = _
-        ELanguageType.eLanguageTypeVB Then
+        ELanguageType.eltVBasic Then
         sRet_TMP = sRet_TMP.Replace("System.Void", "Sub")
     Else
         sRet_TMP = sRet_TMP.Replace("System.Void", "void")

@@ -951,7 +951,7 @@ Public Class Utils
     ''' "''' &lt;summary&gt;", "'''     A", "'''     B", "''' &lt;/summary&gt;", each ending in
     ''' vbNewLine. An empty Summary or Remarks gives no block, and both empty give "".
     ''' </summary>
-    Public Shared Function GetXmlComment(ByVal Summary As String, ByVal Remarks As String, ByVal IsVB As Boolean) As String
+    Public Shared Function GetXmlComment(ByVal Summary As String, Optional ByVal Remarks As String = "", Optional ByVal IsVB As Boolean = False) As String
 
         Dim sMainPrefix As String = ""
         Dim sComment As String = ""
