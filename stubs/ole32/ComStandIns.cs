@@ -43,7 +43,20 @@ namespace ComStandIns
         {
             return assemblies
                 .SelectMany(a => { try { return a.GetTypes(); } catch (ReflectionTypeLoadException e) { return e.Types.Where(t => t != null).ToArray(); } })
-                .FirstOrDefault(t => t.IsClass && !t.IsImport && !t.IsAbstract && t.IsDefined(typeof(GuidAttribute), false) && t.GUID == clsid);
+                .FirstOrDefault(t => t.IsClass && !t.IsImport && !t.IsAbstract && HasGuid(t) && t.GUID == clsid);
+        }
+
+        // A type whose attributes name an assembly that isn't here (WPF's, under Mono) is no stand-in.
+        private static bool HasGuid(Type type)
+        {
+            try
+            {
+                return type.IsDefined(typeof(GuidAttribute), false);
+            }
+            catch (FileNotFoundException)
+            {
+                return false;
+            }
         }
 
         private static Assembly Load(string file)
