@@ -2,12 +2,13 @@ Imports System.IO
 Imports SyvoRix.CodeSMART10.Globals
 Imports SyvoRix.CodeSMART10.Various.SubsystemAutoText
 Imports SyvoRix.CodeSMART10.Various.SubsystemDifferences
+Imports SyvoRix.CodeSMART10.Various.SubsystemPreviewXML
 Imports VisualStudioStandIn
 Imports Xunit
 
 ''' <summary>
 ''' Part 046 (SyvoRix.CodeSMART10.Various) on the stand-in IDE: AutoText over the personal database made from its
-''' template, and the differences viewer over the stand-in of its COM component.
+''' template, and the differences viewer and the XML comments preview over the stand-ins of their COM components.
 ''' </summary>
 Public Class SyvoRixCodeSMART10VariousTests
 
@@ -180,6 +181,37 @@ Public Class SyvoRixCodeSMART10VariousTests
         oNothingOpen.Shutdown()
         oNothingOpen.Init()
         Assert.Null(DifferencesWindow())
+    End Sub
+
+    <Fact>
+    Public Sub XmlPreviewShowsTheCommentOfTheMemberAtTheCaretWhileVisible()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Class1.cs", "class C" & vbCrLf & "{" & vbCrLf & _
+                          "    /// <summary>Adds two" & vbCrLf & "    /// numbers.</summary>" & vbCrLf & _
+                          "    /// <param name=""a"">The first.</param>" & vbCrLf & "    /// <returns>The sum.</returns>" & vbCrLf & _
+                          "    int Add(int a, int b) { return a + b; }" & vbCrLf & _
+                          "    /// <summary>Broken</sumary>" & vbCrLf & "    void M() { }" & vbCrLf & "}" & vbCrLf)
+        Dim oPreview As New PreviewXML(ide.Dte, Nothing, New Settings, New Settings, Nothing)
+        Assert.False(oPreview.IsCreated())
+
+        ide.MoveTo(7, 10)
+        oPreview.ShowResults()
+        Assert.True(oPreview.IsVisible())
+        Dim txtPreview As Control = ide.ToolWindowsMade.Single().Form.Controls(0).Controls("txtPreview")
+        Assert.Equal("Adds two numbers." & vbCrLf & "a: The first." & vbCrLf & "Returns: The sum.", txtPreview.Text)
+
+        ' A comment that isn't XML is said to be so; hidden, the preview is left as it is.
+        ide.MoveTo(9, 10)
+        oPreview.Update()
+        Assert.Equal("The XML comment is not well-formed.", txtPreview.Text)
+        oPreview.Window.Visible = False
+        ide.MoveTo(7, 10)
+        oPreview.Update()
+        oPreview.Clear()
+        Assert.Equal("The XML comment is not well-formed.", txtPreview.Text)
+
+        oPreview.Shutdown()
+        Assert.False(oPreview.IsCreated())
     End Sub
 
 End Class
