@@ -166,14 +166,77 @@ namespace VisualStudioStandIn
     /// <summary>One code element; it answers the interfaces of its kind (CodeClass, CodeFunction ...).</summary>
     public sealed class CodeElement : ComObject
     {
-        private readonly CodeModel model;
-        private readonly SyntaxNode node;
+        private CodeModel model;
+        private SyntaxNode node;
+        private readonly EditPoint anchor;
 
         internal CodeElement(CodeModel model, SyntaxNode node) : base(Interfaces(KindOf(node) ?? vsCMElement.vsCMElementOther))
         {
             this.model = model;
             this.node = node;
             Kind = KindOf(node) ?? vsCMElement.vsCMElementOther;
+            anchor = new EditPoint(model.Document.TextDocument, node.SpanStart);
+        }
+
+        // An element follows the edits of its document, as Visual Studio's do: once the text has changed it stands
+        // for the node of the new text, of its kind, that begins where it began (its start moves with the text).
+        internal override void BeforeCall()
+        {
+            if (anchor == null || model.Text == model.Document.TextDocument.Buffer.Text)
+                return;
+            CodeModel current = model.Document.CodeModel;
+            SyntaxNode found = current.Root.DescendantNodes().FirstOrDefault(n => n.SpanStart == anchor.Index && KindOf(n) == Kind);
+            if (found != null)
+            {
+                model = current;
+                node = found;
+            }
+        }
+
+        private string NewLine
+        {
+            get { return model.Text.Contains("\r\n") ? "\r\n" : "\n"; }
+        }
+
+        /// <summary>Writes the attribute on a line of its own above the declaration; the new attribute's element.</summary>
+        public CodeElement AddAttribute(string Name, string Value, object Position)
+        {
+            BeforeCall();
+            TextBuffer text = model.Document.TextDocument.Buffer;
+            int start = Declaration.SpanStart;
+            string indent = text.Get(text.LineStart(text.LineOf(start)), start);
+            string attribute = model.IsBasic ? "<" + Name + "(" + Value + ")>" : "[" + Name + "(" + Value + ")]";
+            text.Replace(start, start, attribute + NewLine + (indent.Trim().Length == 0 ? indent : ""));
+            return model.Document.CodeModel.ElementAt(start + 1, vsCMElement.vsCMElementAttribute);
+        }
+
+        /// <summary>
+        /// Adds the interface to the type's bases (C#) or an Implements statement at the start of its body (VB). The
+        /// interface's own element stands in another file's model, so none is returned.
+        /// </summary>
+        public CodeElement AddImplementedInterface(object Base, object Position)
+        {
+            BeforeCall();
+            string name = Base as string ?? ((EnvDTE.CodeElement)Base).FullName;
+            TextBuffer text = model.Document.TextDocument.Buffer;
+            if (node is Vb.TypeBlockSyntax block)
+            {
+                SyntaxNode last = (SyntaxNode)block.Implements.LastOrDefault() ?? (SyntaxNode)block.Inherits.LastOrDefault() ?? block.BlockStatement;
+                int at = text.LineStart(text.LineOf(last.Span.End) + 1);
+                string indent = text.Get(text.LineStart(text.LineOf(block.SpanStart)), block.SpanStart);
+                text.Replace(at, at, indent + new string(' ', model.Document.TextDocument.IndentSize) + "Implements " + name + NewLine);
+            }
+            else if (node is Cs.TypeDeclarationSyntax type)
+            {
+                if (type.BaseList != null)
+                    text.Replace(type.BaseList.Span.End, type.BaseList.Span.End, ", " + name);
+                else
+                {
+                    int at = type.TypeParameterList?.Span.End ?? type.Identifier.Span.End;
+                    text.Replace(at, at, " : " + name);
+                }
+            }
+            return null;
         }
 
         // The accessor of a property that declares none (a VB auto-implemented or a C# expression-bodied one).

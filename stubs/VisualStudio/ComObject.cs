@@ -39,6 +39,11 @@ namespace VisualStudioStandIn
             return (RemotingServices.GetRealProxy(value) as ComProxy)?.Target;
         }
 
+        /// <summary>Runs before each call that reaches the object through its proxy.</summary>
+        internal virtual void BeforeCall()
+        {
+        }
+
         internal static object ProxyOf(object value)
         {
             return value is ComObject o ? o.Proxy : value;
@@ -72,7 +77,10 @@ namespace VisualStudioStandIn
                             : call.MethodName == "GetHashCode" ? Target.GetHashCode()
                             : (object)Target.ToString();
                     else
+                    {
+                        Target.BeforeCall();
                         result = ProxyOf(Call(call.MethodName, args));
+                    }
                     return new ReturnMessage(result, args, args.Length, call.LogicalCallContext, call);
                 }
                 catch (TargetInvocationException e)

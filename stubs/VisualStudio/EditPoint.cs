@@ -1,6 +1,7 @@
 // Stand-in for Visual Studio's points in a document's text (EnvDTE.TextPoint, EditPoint, VirtualPoint): a place
 // in the text that stays with it across edits, and the edits and searches that start there.
 using System;
+using System.Linq;
 using System.Text.RegularExpressions;
 using EnvDTE;
 
@@ -234,6 +235,40 @@ namespace VisualStudioStandIn
                 while (end < Buffer.LineEnd(line) && end - start < document.IndentSize * count && (Buffer.Text[end] == ' ' || Buffer.Text[end] == '\t'))
                     end++;
                 Buffer.Replace(start, end, "");
+            });
+        }
+
+        /// <summary>
+        /// Indents the lines between the two points by the depth of their code, as the editor's formatting does: in C#
+        /// the braces open before a line, in VB the blocks whose statements or members hold it.
+        /// </summary>
+        public void SmartFormat(EditPoint point)
+        {
+            ForLines(point, (line, start) =>
+            {
+                int end = start;
+                while (end < Buffer.LineEnd(line) && (Buffer.Text[end] == ' ' || Buffer.Text[end] == '\t'))
+                    end++;
+                CodeModel model = document.Document.CodeModel;
+                if (model == null || end == Buffer.LineEnd(line))
+                    return;
+                Microsoft.CodeAnalysis.SyntaxToken token = model.Root.FindToken(end);
+                int depth = 0;
+                if (!model.IsBasic)
+                {
+                    foreach (Microsoft.CodeAnalysis.SyntaxToken before in model.Root.DescendantTokens().TakeWhile(t => t.SpanStart < token.SpanStart))
+                        depth += before.ValueText == "{" ? 1 : before.ValueText == "}" ? -1 : 0;
+                    depth -= token.ValueText == "}" ? 1 : 0;
+                }
+                else
+                {
+                    Microsoft.CodeAnalysis.SyntaxNode child = token.Parent;
+                    for (Microsoft.CodeAnalysis.SyntaxNode parent = child?.Parent; parent != null && !(parent is Microsoft.CodeAnalysis.VisualBasic.Syntax.CompilationUnitSyntax); child = parent, parent = parent.Parent)
+                        if (new[] { "Statements", "Members", "Inherits", "Implements" }.Select(name => parent.GetType().GetProperty(name)?.GetValue(parent))
+                                .OfType<System.Collections.IEnumerable>().Any(list => list.Cast<object>().Contains(child)))
+                            depth++;
+                }
+                Buffer.Replace(start, end, new string(' ', document.IndentSize * Math.Max(0, depth)));
             });
         }
 

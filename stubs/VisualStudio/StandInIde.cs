@@ -17,6 +17,7 @@ namespace VisualStudioStandIn
         private readonly Dictionary<string, Properties> optionsPages = new Dictionary<string, Properties>();
         private Document activeDocument;
         private Window activeWindow;
+        private UndoContext undoContext;
 
         private StandInIde(string path) : base(typeof(EnvDTE80.DTE2), typeof(EnvDTE.DTE), typeof(EnvDTE80.DTE2))
         {
@@ -188,6 +189,11 @@ namespace VisualStudioStandIn
         public Window MainWindow { get; }
 
         public StatusBar StatusBar { get; }
+
+        public UndoContext UndoContext
+        {
+            get { return undoContext ?? (undoContext = new UndoContext(this)); }
+        }
 
         public ToolWindows ToolWindows { get; }
 

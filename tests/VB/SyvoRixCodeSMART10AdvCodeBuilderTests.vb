@@ -77,13 +77,17 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Return oEngine
     End Function
 
+    Private Shared s_oTimer As Timer
+
     ''' <summary>
     ''' Acts on the first window of that name once it shows (a dialog shown modally waits for it), and keeps the
     ''' captions of the message boxes that show meanwhile, closing them.
     ''' </summary>
     Private Shared Function WhenShown(ByVal sFormName As String, ByVal Act As Action(Of Form)) As List(Of String)
         Dim aMessages As New List(Of String)
+        If s_oTimer IsNot Nothing Then s_oTimer.Dispose()
         Dim oTimer As New Timer With {.Interval = 50}
+        s_oTimer = oTimer
         AddHandler oTimer.Tick,
             Sub()
                 For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
@@ -116,6 +120,29 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
 
         Assert.Equal({"CodeSMART"}, aMessages)
         Assert.Equal("// Orders" & vbCrLf & S_CS_CLASS, oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub CommonObjectOperationsWriteEqualsOperatorsAndACloneIntoTheClass()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("FCommonObjOps",
+            Sub(f)
+                Control(Of RadioButton)(f, "rdbShallow").PerformClick()
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementCommonObjectOps()
+
+        Dim sText As String = oIde.ActiveText
+        Assert.Empty(aMessages)
+        Assert.Contains("    public class Order : ICloneable" & vbCrLf, sText)
+        Assert.Contains("        public override bool Equals(object obj)" & vbCrLf, sText)
+        Assert.Contains("                if (!this.number.Equals(other.number)) return false;" & vbCrLf, sText)
+        Assert.Contains("        public static bool operator == (Order obj1, Order obj2)" & vbCrLf, sText)
+        Assert.Contains("            return number.GetHashCode();" & vbCrLf, sText)
+        Assert.Contains("        object ICloneable.Clone()" & vbCrLf & "        {" & vbCrLf & "            // Pass it on to System.Object's MemberwiseClone" & vbCrLf & "            return MemberwiseClone();", sText)
+        ' All of it inside the class, before its closing brace.
+        Assert.EndsWith("#endregion //(Common object operations)" & vbCrLf & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, sText)
     End Sub
 
 End Class
