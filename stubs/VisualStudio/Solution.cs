@@ -11,6 +11,7 @@ using EnvDTE;
 
 namespace VisualStudioStandIn
 {
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Solution : ComObject
     {
         private readonly StandInIde ide;
@@ -115,6 +116,15 @@ namespace VisualStudioStandIn
             get { return List.SelectMany(p => p.ProjectItems.All); }
         }
 
+        /// <summary>Closes the documents and the projects, raising the solution's events.</summary>
+        public void Close(bool saveFirst)
+        {
+            ide.Events.SolutionEvents.RaiseBeforeClosing();
+            ide.Documents.CloseAll(saveFirst ? vsSaveChanges.vsSaveChangesYes : vsSaveChanges.vsSaveChangesNo);
+            List.Clear();
+            ide.Events.SolutionEvents.RaiseAfterClosing();
+        }
+
         public ProjectItem FindProjectItem(string fileName)
         {
             return AllItems.FirstOrDefault(i => i.File != null && (i.File == fileName || Path.GetFileName(i.File) == fileName));
@@ -193,6 +203,7 @@ namespace VisualStudioStandIn
         }
     }
 
+    [System.Reflection.DefaultMember("Item")]
     public sealed class ProjectItems : ComObject
     {
         private readonly StandInIde ide;
@@ -306,7 +317,7 @@ namespace VisualStudioStandIn
             get { return 1; }
         }
 
-        public string get_FileNames(short index)
+        public string FileNames(short index)
         {
             return File;
         }
@@ -327,7 +338,7 @@ namespace VisualStudioStandIn
             get { return ide.Documents.List.Contains(document) ? document : null; }
         }
 
-        public bool get_IsOpen(string viewKind)
+        public bool IsOpen(string viewKind)
         {
             return Document != null;
         }
@@ -342,13 +353,14 @@ namespace VisualStudioStandIn
             document?.Save(fileName);
         }
 
-        public object FileCodeModel
+        public FileCodeModel FileCodeModel
         {
             get { return TextDocument?.CodeModel?.FileCodeModel; }
         }
     }
 
     /// <summary>Stand-in for EnvDTE.Properties: named values, read and set through Item(name).Value.</summary>
+    [System.Reflection.DefaultMember("Item")]
     public sealed class Properties : ComObject
     {
         private readonly StandInIde ide;

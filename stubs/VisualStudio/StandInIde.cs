@@ -17,6 +17,7 @@ namespace VisualStudioStandIn
         private readonly Dictionary<string, Properties> optionsPages = new Dictionary<string, Properties>();
         private Document activeDocument;
         private Window activeWindow;
+        private UndoContext undoContext;
 
         private StandInIde(string path) : base(typeof(EnvDTE80.DTE2), typeof(EnvDTE.DTE), typeof(EnvDTE80.DTE2))
         {
@@ -112,7 +113,7 @@ namespace VisualStudioStandIn
         /// <summary>The controls of a bar (by name), in their order.</summary>
         public IEnumerable<CommandBarControl> Controls(string commandBar)
         {
-            return CommandBars.get_Item(commandBar).Controls.List;
+            return CommandBars.Item(commandBar).Controls.List;
         }
 
         /// <summary>The text written to an output window pane.</summary>
@@ -189,6 +190,11 @@ namespace VisualStudioStandIn
 
         public StatusBar StatusBar { get; }
 
+        public UndoContext UndoContext
+        {
+            get { return undoContext ?? (undoContext = new UndoContext(this)); }
+        }
+
         public ToolWindows ToolWindows { get; }
 
         public Commands Commands { get; }
@@ -211,7 +217,7 @@ namespace VisualStudioStandIn
             get { return activeWindow; }
         }
 
-        public Properties get_Properties(string category, string page)
+        public Properties Properties(string category, string page)
         {
             OptionsPage(category, page);
             return optionsPages[category + "\\" + page];
@@ -236,7 +242,7 @@ namespace VisualStudioStandIn
             return Open(DocumentOf(fileName), true);
         }
 
-        public bool get_IsOpenFile(string viewKind, string fileName)
+        public bool IsOpenFile(string viewKind, string fileName)
         {
             return Documents.List.Any(d => d.FullName == Path.GetFullPath(fileName));
         }
@@ -329,9 +335,10 @@ namespace VisualStudioStandIn
             if (activeDocument == document)
             {
                 activeDocument = null;
-                activeWindow = MainWindow;
                 if (Documents.List.Count > 0)
                     Activate(Documents.List.Last());
+                else
+                    ActivateWindow(MainWindow);
             }
         }
 
@@ -367,7 +374,7 @@ namespace VisualStudioStandIn
 
         public bool IsFileOpen(string fileName, string viewKind)
         {
-            return ide.get_IsOpenFile(viewKind, fileName);
+            return ide.IsOpenFile(viewKind, fileName);
         }
     }
 }
