@@ -1,10 +1,10 @@
 // Stand-in for the undo context of the product's support COM library (DraraRen.CUndoContextClass), which can't be
-// had; ComStandIns (stubs/ole32) creates it for `new CUndoContext()`. The stand-in IDE keeps no undo history, so
-// the context only knows whether it is open: OpenContext opens it, CloseContext closes it.
+// had; ComStandIns (stubs/ole32) creates it for `new CUndoContext()`. It keeps whether it is open: OpenContext opens
+// it, CloseContext closes it; like the stand-in IDE's own undo context, it has no undo.
 using System.Runtime.InteropServices;
 using DraraRen;
 
-namespace SuppLibraryStandIn
+namespace DraraRenStandIn
 {
     [Guid("C9C8C752-08D0-4ECA-9B50-02030237C9DF"), ClassInterface(ClassInterfaceType.None)]
     public sealed class CUndoContext : _CUndoContext

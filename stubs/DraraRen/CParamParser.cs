@@ -8,7 +8,7 @@ using System.IO;
 using System.Runtime.InteropServices;
 using DraraRen;
 
-namespace SuppLibraryStandIn
+namespace DraraRenStandIn
 {
     [Guid("B86CACF9-D93C-4CAD-BC85-95D4AAA706D1"), ClassInterface(ClassInterfaceType.None)]
     public sealed class CParamParser : _CParamParser
