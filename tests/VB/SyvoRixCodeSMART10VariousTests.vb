@@ -8,7 +8,8 @@ Imports Xunit
 
 ''' <summary>
 ''' Part 046 (SyvoRix.CodeSMART10.Various) on the stand-in IDE: AutoText over the personal database made from its
-''' template, and the differences viewer and the XML comments preview over the stand-ins of their COM components.
+''' template, AutoBrackets, and the differences viewer and the XML comments preview over the stand-ins of their COM
+''' components.
 ''' </summary>
 Public Class SyvoRixCodeSMART10VariousTests
 
@@ -212,6 +213,54 @@ Public Class SyvoRixCodeSMART10VariousTests
 
         oPreview.Shutdown()
         Assert.False(oPreview.IsCreated())
+    End Sub
+
+    Private Shared Function NewAutoBrackets(ByVal ide As StandInIde) As AutoBrackets
+        ComStandIns.ComStandIns.Register()
+        Dim oSettings As New Settings
+        oSettings.Values("AutoBrackets\EnableAutoBrackets") = 1
+        oSettings.Values("AutoBrackets\EnableRound") = 1
+        oSettings.Values("AutoBrackets\EnableCurly") = 1
+        Dim oBrackets As New AutoBrackets(ide.Dte, oSettings)
+        oBrackets.LoadOptions()
+        Return oBrackets
+    End Function
+
+    <Fact>
+    Public Sub AutoBracketsCloseTheBracketTypedAtTheEndOfALine()
+        Dim ide = OpenIde("Module1.vb", "Module Module1" & vbCrLf & "    Sub Main()" & vbCrLf & "        Foo" & vbCrLf & "    End Sub" & vbCrLf & "End Module" & vbCrLf)
+        Dim oBrackets = NewAutoBrackets(ide)
+
+        ide.MoveTo(3, 12)
+        Dim iKey As Short = 57
+        oBrackets.HandleBracket(ActiveTextDocument(ide), S_VB, iKey, True)
+        Assert.Equal(0S, iKey)
+        ide.Type("x")
+        Assert.Contains(vbCrLf & "        Foo(x)" & vbCrLf, ide.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub AutoBracketsLeaveStringsCommentsMidLineAndTheBracketsSwitchedOff()
+        Dim sText As String = "class C" & vbCrLf & "{" & vbCrLf & "    void M()" & vbCrLf & "    {" & vbCrLf & _
+                              "        s = ""a" & vbCrLf & "        // see" & vbCrLf & "        F();" & vbCrLf & "        int[] a = " & vbCrLf & _
+                              "    }" & vbCrLf & "}" & vbCrLf
+        Dim ide = OpenIde("Class1.cs", sText)
+        Dim oBrackets = NewAutoBrackets(ide)
+        Const S_CS As String = "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}"
+
+        For Each aAt() As Integer In {New Integer() {5, 15, 57}, New Integer() {6, 15, 57}, New Integer() {7, 10, 57}, New Integer() {3, 13, 222}}
+            ide.MoveTo(aAt(0), aAt(1))
+            Dim iKey As Short = CShort(aAt(2))
+            oBrackets.HandleBracket(ActiveTextDocument(ide), S_CS, iKey, True)
+            Assert.Equal(CShort(aAt(2)), iKey)
+        Next
+        Assert.Equal(sText, ide.ActiveText)
+
+        ' A curly brace after "=" stays on its line, as an initialiser.
+        ide.MoveTo(8, 19)
+        Dim iCurly As Short = 219
+        oBrackets.HandleBracket(ActiveTextDocument(ide), S_CS, iCurly, True)
+        Assert.Contains(vbCrLf & "        int[] a = {}" & vbCrLf, ide.ActiveText)
     End Sub
 
 End Class

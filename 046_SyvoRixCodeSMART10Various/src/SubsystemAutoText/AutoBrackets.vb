@@ -438,11 +438,12 @@ Public Class AutoBrackets
     End If
   End Function
 
+  ' Mono can't hand over Nothing for a ByVal String of a Declare; as LPStr it goes as a null pointer.
   Private Declare Function FindWindowEx Lib "user32" _
     Alias "FindWindowExA" (ByVal hWnd1 As Integer, _
                            ByVal hWnd2 As Integer, _
                            ByVal lpsz1 As String, _
-                           ByVal lpsz2 As String) As Integer
+                           <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpsz2 As String) As Integer
 
   Private Declare Function IsWindowVisible Lib "user32" _
     (ByVal hwnd As Integer) As Integer
