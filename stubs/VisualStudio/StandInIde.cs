@@ -60,6 +60,15 @@ namespace VisualStudioStandIn
             return (EnvDTE.Document)Open(DocumentOf(file), true).Proxy;
         }
 
+        /// <summary>Makes a designer window over a designer host (a System.ComponentModel.Design.DesignSurface's), which
+        /// is the window's Object, as a form designer's is.</summary>
+        public EnvDTE.Window OpenDesigner(object designerHost, string caption)
+        {
+            var window = new Window(this, null, null, caption) { Object = designerHost };
+            windows.Add(window);
+            return (EnvDTE.Window)window.Proxy;
+        }
+
         /// <summary>Puts the caret (1-based line and column) into the active document.</summary>
         public void MoveTo(int line, int column)
         {

@@ -46,8 +46,8 @@ namespace VisualStudioStandIn
 
         public Document Document { get; }
 
-        /// <summary>A tool window's control.</summary>
-        public object Object { get; }
+        /// <summary>A tool window's control; a designer window's designer host.</summary>
+        public object Object { get; internal set; }
 
         public string ObjectKind { get; internal set; }
 
@@ -83,9 +83,9 @@ namespace VisualStudioStandIn
             }
         }
 
-        public int HWnd
+        public IntPtr HWnd
         {
-            get { return Form != null ? Form.Handle.ToInt32() : 0; }
+            get { return Form != null ? Form.Handle : IntPtr.Zero; }
         }
 
         public int Left { get { return Form?.Left ?? 0; } set { if (Form != null) Form.Left = value; } }

@@ -26,17 +26,22 @@ namespace ComStandIns
         [DllImport("libdl.so.2")]
         private static extern IntPtr dlsym(IntPtr library, string name);
 
+        // Tests of several classes run at once: the handler counts as registered only once the shim holds it.
         public static void Register()
         {
-            if (handler != null)
-                return;
-            string file = Path.Combine(Path.GetDirectoryName(typeof(ComStandIns).Assembly.Location), "libole32.so");
-            // RTLD_NOW | RTLD_GLOBAL: Mono's own lookup of "ole32" then finds this library by its soname.
-            IntPtr library = dlopen(file, 0x2 | 0x100);
-            if (library == IntPtr.Zero)
-                throw new DllNotFoundException(file);
-            handler = Create;
-            ((SetHandler)Marshal.GetDelegateForFunctionPointer(dlsym(library, "SetCoCreateInstanceHandler"), typeof(SetHandler)))(handler);
+            lock (typeof(ComStandIns))
+            {
+                if (handler != null)
+                    return;
+                string file = Path.Combine(Path.GetDirectoryName(typeof(ComStandIns).Assembly.Location), "libole32.so");
+                // RTLD_NOW | RTLD_GLOBAL: Mono's own lookup of "ole32" then finds this library by its soname.
+                IntPtr library = dlopen(file, 0x2 | 0x100);
+                if (library == IntPtr.Zero)
+                    throw new DllNotFoundException(file);
+                CreateHandler create = Create;
+                ((SetHandler)Marshal.GetDelegateForFunctionPointer(dlsym(library, "SetCoCreateInstanceHandler"), typeof(SetHandler)))(create);
+                handler = create;
+            }
         }
 
         private static Type Find(IEnumerable<Assembly> assemblies, Guid clsid)
@@ -75,11 +80,13 @@ namespace ComStandIns
         {
             ppv = IntPtr.Zero;
             Guid wanted = clsid;
-            Type type = Find(AppDomain.CurrentDomain.GetAssemblies(), wanted);
+            // One list of the loaded assemblies for both looks: another thread may load more in between.
+            Assembly[] assemblies = AppDomain.CurrentDomain.GetAssemblies();
+            Type type = Find(assemblies, wanted);
             if (type == null)
             {
                 // Not loaded yet: the program's other assemblies, beside this one.
-                var loaded = AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic).Select(a => Path.GetFileName(a.Location)).ToList();
+                var loaded = assemblies.Where(a => !a.IsDynamic).Select(a => Path.GetFileName(a.Location)).ToList();
                 string folder = Path.GetDirectoryName(typeof(ComStandIns).Assembly.Location);
                 type = Find(Directory.GetFiles(folder, "*.dll").Where(f => !loaded.Contains(Path.GetFileName(f))).Select(Load).Where(a => a != null), wanted);
             }

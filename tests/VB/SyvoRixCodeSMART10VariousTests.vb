@@ -1,6 +1,8 @@
+Imports System.ComponentModel.Design
 Imports System.IO
 Imports SyvoRix.CodeSMART10.Globals
 Imports SyvoRix.CodeSMART10.Various.SubsystemAutoText
+Imports SyvoRix.CodeSMART10.Various.SubsystemDesigner
 Imports SyvoRix.CodeSMART10.Various.SubsystemDifferences
 Imports SyvoRix.CodeSMART10.Various.SubsystemPreviewXML
 Imports VisualStudioStandIn
@@ -8,8 +10,8 @@ Imports Xunit
 
 ''' <summary>
 ''' Part 046 (SyvoRix.CodeSMART10.Various) on the stand-in IDE: AutoText over the personal database made from its
-''' template, AutoBrackets, and the differences viewer and the XML comments preview over the stand-ins of their COM
-''' components.
+''' template, AutoBrackets, and the property tips, the differences viewer and the XML comments preview over the
+''' stand-ins of their COM components.
 ''' </summary>
 Public Class SyvoRixCodeSMART10VariousTests
 
@@ -261,6 +263,86 @@ Public Class SyvoRixCodeSMART10VariousTests
         Dim iCurly As Short = 219
         oBrackets.HandleBracket(ActiveTextDocument(ide), S_CS, iCurly, True)
         Assert.Contains(vbCrLf & "        int[] a = {}" & vbCrLf, ide.ActiveText)
+    End Sub
+
+    ''' <summary>
+    ''' A form with a button on Mono's design surface, in a designer window of the IDE.
+    ''' </summary>
+    Private Shared Function DesignerWithButton(ByVal ide As StandInIde, ByRef btnOK As Button) As EnvDTE.Window
+        Dim oSurface As New DesignSurface(GetType(Form))
+        Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+        btnOK = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
+        btnOK.Text = "OK"
+        btnOK.Location = New Point(12, 34)
+        CType(oHost.RootComponent, Form).Controls.Add(btnOK)
+        Return ide.OpenDesigner(oHost, "Form1.vb [Design]")
+    End Function
+
+    Private Shared Sub SelectOnDesigner(ByVal oComponent As Button)
+        CType(oComponent.Site.GetService(GetType(ISelectionService)), ISelectionService).SetSelectedComponents({oComponent})
+    End Sub
+
+    ''' <summary>
+    ''' The lines of the tip window once it shows, within the time given; Nothing if it doesn't.
+    ''' </summary>
+    Private Shared Function TipsShown(ByVal iMilliseconds As Integer) As String()
+        Dim dtEnd As Date = Date.Now.AddMilliseconds(iMilliseconds)
+        Do
+            Application.DoEvents()
+            For Each oForm As Form In Application.OpenForms
+                If oForm.Name = "PropertyTips" AndAlso oForm.Visible Then Return CType(oForm.Controls("lstProperties"), ListBox).Items.Cast(Of String)().ToArray()
+            Next
+            Threading.Thread.Sleep(10)
+        Loop While Date.Now < dtEnd
+        Return Nothing
+    End Function
+
+    Private Shared Function TipsSettings() As Settings
+        Dim oSettings As New Settings
+        oSettings.Values("PropertyTips\Delay") = 10
+        oSettings.Values("PropertyTips\Properties") = "(Type);Name;Text;Location.X;TabStop;NoSuchProperty"
+        oSettings.Values("PropertyTips\TabStop") = 0
+        Return oSettings
+    End Function
+
+    <Fact>
+    Public Sub PropertyTipsShowTheChosenPropertiesOfTheComponentSelectedOnTheDesigner()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = StandInIde.Open(NewFolder())
+        Dim oTips As New PropertyTips(ide.Dte, Nothing, TipsSettings(), New Settings)
+        Dim btnOK As Button = Nothing
+        oTips.NewWindowActivated(DesignerWithButton(ide, btnOK))
+        SelectOnDesigner(btnOK)
+        Assert.Equal({"(Type): System.Windows.Forms.Button", "Name: btnOK", "Text: OK", "Location.X: 12"}, TipsShown(3000))
+        oTips.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub PropertyTipsFollowOnlyTheActiveDesignerAndOnlyWhileOn()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Class1.cs", "class C { }" & vbCrLf)
+        Dim oSettings = TipsSettings()
+        Dim oTips As New PropertyTips(ide.Dte, Nothing, oSettings, New Settings)
+        Dim btnOK As Button = Nothing
+        Dim wndDesigner = DesignerWithButton(ide, btnOK)
+
+        ' A code window after the designer ends the tips; so does the designer's closing.
+        oTips.NewWindowActivated(wndDesigner)
+        oTips.NewWindowActivated(ide.Dte.ActiveWindow)
+        SelectOnDesigner(btnOK)
+        Assert.Null(TipsShown(300))
+        oTips.NewWindowActivated(wndDesigner)
+        oTips.Clear()
+        SelectOnDesigner(btnOK)
+        Assert.Null(TipsShown(300))
+
+        ' Switched off in the Control Panel, they show no more.
+        oSettings.Values("PropertyTips\Enabled") = 0
+        oTips.SetData()
+        oTips.NewWindowActivated(wndDesigner)
+        SelectOnDesigner(btnOK)
+        Assert.Null(TipsShown(300))
+        oTips.Shutdown()
     End Sub
 
 End Class

@@ -22,19 +22,19 @@ namespace SoldeLia
         /// automation root and the main window handle.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020002)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 VBEObject, [In, Out] ref int hMainWnd);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 VBEObject, ref int hMainWnd);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020003)]
         public virtual extern void Shutdown();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020004)]
         public virtual extern void RemoveItems();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020005)]
-        public virtual extern void AddItem([In, Out, MarshalAs(UnmanagedType.BStr)] ref string String1, [In, Out, MarshalAs(UnmanagedType.BStr), Optional] ref string String2);
+        public virtual extern void AddItem([MarshalAs(UnmanagedType.BStr)] ref string String1, [MarshalAs(UnmanagedType.BStr), Optional] ref string String2);
         /// <summary>
         /// Items added with AddItem are shown at X and Y; RemoveItems clears them first so old
         /// hints are not kept.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020006)]
-        public virtual extern void ShowTipWindow([In, Out] ref int X, [In, Out] ref int Y);
+        public virtual extern void ShowTipWindow(ref int X, ref int Y);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020007)]
         public virtual extern void HideTipWindow();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020008)]
@@ -42,6 +42,6 @@ namespace SoldeLia
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020009)]
         public virtual extern void StopTimer();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002000a)]
-        public virtual extern void SetTimerInterval([In, Out] ref int iInterval);
+        public virtual extern void SetTimerInterval(ref int iInterval);
     }
 }
