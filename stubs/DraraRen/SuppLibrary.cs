@@ -1,8 +1,8 @@
 // Stand-in for the product's support library COM component (DraraRen's CSuppGlobalClass and CDTESupportClass), which
 // can't be had; ComStandIns (stubs/ole32) creates it for `New CSuppGlobal` and `New CDTESupport`. It answers over the
 // IDE it is handed: the code element at a point (CEFP, from the document's code model), whether a document may be
-// changed, the language of a document; errors are reported on the error output (and in a message box unless asked
-// not to). It has no help system. The members that no job calls throw NotImplementedException.
+// changed, the language and file type of a document; errors are reported on the error output (and in a message box
+// unless asked not to). It has no help system. The members that no job calls throw NotImplementedException.
 using System;
 using System.Windows.Forms;
 using DraraRen;
@@ -75,6 +75,12 @@ namespace DraraRenStandIn
             return false;
         }
 
+        /// <summary>A document may be changed when it isn't read-only (the stand-in IDE has no source control to ask).</summary>
+        public bool InsureDocumentIsModifiable(EnvDTE80.DTE2 DTEObject, Document docX)
+        {
+            return !docX.ReadOnly;
+        }
+
         public void ProcessError(ref string sErrDesc, ref string sLocation, ref int iLine, ref bool bNoMsgBox)
         {
             Console.Error.WriteLine(sErrDesc + (string.IsNullOrEmpty(sLocation) ? "" : " (" + sLocation + ", " + iLine + ")"));
@@ -101,7 +107,6 @@ namespace DraraRenStandIn
         void DraraRen._CSuppGlobal.FillScopeCombo(ref object ComboBoxObject, ref EnvDTE80.DTE2 DTEObject, ref bool AllOpenDocuments, ref bool FilterByActiveProjectLang, ref bool CurrentMember, ref bool CurrentClass) { throw new NotImplementedException(); }
         DraraRen.ScopeCombo DraraRen._CSuppGlobal.GetScopeFromCombo(ref object ComboBoxObject) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.InitSuppLibrary(ref DraraRen.CAppSettings AppSettings_HKCU) { throw new NotImplementedException(); }
-        bool DraraRen._CSuppGlobal.InsureDocumentIsModifiable(EnvDTE80.DTE2 DTEObject, EnvDTE.Document docX) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.InsureFileIsModifiable(ref EnvDTE80.DTE2 DTEObject, ref string FileName) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.IsGrayColor() { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.IsInClass(ref EnvDTE.Document docX, ref EnvDTE.VirtualPoint vpX) { throw new NotImplementedException(); }
@@ -167,9 +172,18 @@ namespace DraraRenStandIn
             return DocumentLanguage(oDocument, ref DocLanguage, ref ShowMsgBox).Length > 0;
         }
 
+        public EFileType FileType(Document doc)
+        {
+            switch (doc == null ? "" : doc.Language)
+            {
+                case "Basic": return EFileType.EFile_Basic;
+                case "CSharp": return EFileType.EFile_CSharp;
+                default: return EFileType.EFile_Unknown;
+            }
+        }
+
         bool DraraRen._CDTESupport.IsProjLangOK(ref EnvDTE.Project oProject, ref DraraRen.EDocLanguage DocLanguage, ref bool ShowMsgBox) { throw new NotImplementedException(); }
         string DraraRen._CDTESupport.LangLineCommentPrefix(ref EnvDTE.Document oDocument) { throw new NotImplementedException(); }
-        DraraRen.EFileType DraraRen._CDTESupport.FileType(EnvDTE.Document doc) { throw new NotImplementedException(); }
         DraraRen.MemberInfo DraraRen._CDTESupport.GetMemberInfo(ref EnvDTE.TextDocument tdX, ref EnvDTE.EditPoint epX) { throw new NotImplementedException(); }
         DraraRen.MemberInfo DraraRen._CDTESupport.GetCurrentMemberInfo(ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
         DraraRen.ClassInfo DraraRen._CDTESupport.GetCurrentClassInfo(ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }

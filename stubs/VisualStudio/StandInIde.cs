@@ -4,6 +4,9 @@
 // drive it as a user would (open a document, move the caret, select, run a command) and read what it shows.
 using System;
 using System.Collections.Generic;
+using System.ComponentModel;
+using System.ComponentModel.Design;
+using System.ComponentModel.Design.Serialization;
 using System.IO;
 using System.Linq;
 using EnvDTE;
@@ -61,9 +64,12 @@ namespace VisualStudioStandIn
         }
 
         /// <summary>Makes a designer window over a designer host (a System.ComponentModel.Design.DesignSurface's), which
-        /// is the window's Object, as a form designer's is.</summary>
-        public EnvDTE.Window OpenDesigner(object designerHost, string caption)
+        /// is the window's Object, as a form designer's is; the host gets the designer's name service if it has none.</summary>
+        public EnvDTE.Window OpenDesigner(IDesignerHost designerHost, string caption)
         {
+            var services = (IServiceContainer)designerHost.GetService(typeof(IServiceContainer));
+            if (designerHost.GetService(typeof(INameCreationService)) == null)
+                services.AddService(typeof(INameCreationService), new NameCreationService(designerHost.Container));
             var window = new Window(this, null, null, caption) { Object = designerHost };
             windows.Add(window);
             return (EnvDTE.Window)window.Proxy;
@@ -384,6 +390,41 @@ namespace VisualStudioStandIn
         public bool IsFileOpen(string fileName, string viewKind)
         {
             return ide.IsOpenFile(viewKind, fileName);
+        }
+    }
+
+    /// <summary>
+    /// The designer's name service: a name is valid when it is an identifier that no other component of the designer
+    /// has; a new one is the type's name followed by the first free number.
+    /// </summary>
+    internal sealed class NameCreationService : INameCreationService
+    {
+        private readonly IContainer container;
+
+        internal NameCreationService(IContainer container)
+        {
+            this.container = container;
+        }
+
+        public bool IsValidName(string name)
+        {
+            return !string.IsNullOrEmpty(name) && (char.IsLetter(name[0]) || name[0] == '_') && name.All(c => char.IsLetterOrDigit(c) || c == '_')
+                && container.Components[name] == null;
+        }
+
+        public void ValidateName(string name)
+        {
+            if (!IsValidName(name))
+                throw new ArgumentException("'" + name + "' is not a valid name here.");
+        }
+
+        public string CreateName(IContainer container, Type dataType)
+        {
+            string prefix = char.ToLowerInvariant(dataType.Name[0]) + dataType.Name.Substring(1);
+            int number = 1;
+            while (!IsValidName(prefix + number))
+                number++;
+            return prefix + number;
         }
     }
 }

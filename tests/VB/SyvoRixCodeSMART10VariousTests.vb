@@ -1,6 +1,7 @@
 Imports System.ComponentModel.Design
 Imports System.IO
 Imports SyvoRix.CodeSMART10.Globals
+Imports SyvoRix.CodeSMART10.Various
 Imports SyvoRix.CodeSMART10.Various.SubsystemAutoText
 Imports SyvoRix.CodeSMART10.Various.SubsystemDesigner
 Imports SyvoRix.CodeSMART10.Various.SubsystemDifferences
@@ -8,10 +9,14 @@ Imports SyvoRix.CodeSMART10.Various.SubsystemPreviewXML
 Imports VisualStudioStandIn
 Imports Xunit
 
+' Mono's Windows Forms has one UI thread: the test classes that show windows (dialogs answered by a timer, tool
+' windows, tips) can't run at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Part 046 (SyvoRix.CodeSMART10.Various) on the stand-in IDE: AutoText over the personal database made from its
-''' template, AutoBrackets, and the property tips, the differences viewer and the XML comments preview over the
-''' stand-ins of their COM components.
+''' template, AutoBrackets, the controls renamer on a designer, and the property tips, the differences viewer and the
+''' XML comments preview over the stand-ins of their COM components.
 ''' </summary>
 Public Class SyvoRixCodeSMART10VariousTests
 
@@ -56,11 +61,13 @@ Public Class SyvoRixCodeSMART10VariousTests
     End Function
 
     ''' <summary>
-    ''' The personal database made from its template beside the add-in, with one more VB item of two lines.
+    ''' The personal and team databases made from their templates beside the add-in, with one more VB item of two
+    ''' lines in the personal one.
     ''' </summary>
     Private Shared Function NewDbServer() As DbServer
         Dim sDest As String = NewFolder()
         Assert.True(Utils.CreateDatabaseFromDtd(False, Path.GetDirectoryName(GetType(Utils).Assembly.Location), sDest))
+        Assert.True(Utils.CreateDatabaseFromDtd(True, Path.GetDirectoryName(GetType(Utils).Assembly.Location), sDest))
         Dim ws As DAO.Workspace = New DAO.DBEngine().CreateWorkspace("CodeSMART", "admin", "")
         Dim db As DAO.Database = ws.OpenDatabase(Path.Combine(sDest, "Personal.mdb"))
         Dim rs As DAO.Recordset = db.OpenRecordset("MacroDefs", DAO.RecordsetTypeEnum.dbOpenTable)
@@ -73,6 +80,7 @@ Public Class SyvoRixCodeSMART10VariousTests
         rs.Close()
         Dim oServer As New DbServer
         oServer.gDbCode = db
+        oServer.gDbTeam = ws.OpenDatabase(Path.Combine(sDest, "Team.mdb"))
         Return oServer
     End Function
 
@@ -268,8 +276,7 @@ Public Class SyvoRixCodeSMART10VariousTests
     ''' <summary>
     ''' A form with a button on Mono's design surface, in a designer window of the IDE.
     ''' </summary>
-    Private Shared Function DesignerWithButton(ByVal ide As StandInIde, ByRef btnOK As Button) As EnvDTE.Window
-        Dim oSurface As New DesignSurface(GetType(Form))
+    Private Shared Function DesignerWithButton(ByVal ide As StandInIde, ByVal oSurface As DesignSurface, ByRef btnOK As Button) As EnvDTE.Window
         Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
         btnOK = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
         btnOK.Text = "OK"
@@ -311,10 +318,12 @@ Public Class SyvoRixCodeSMART10VariousTests
         Dim ide = StandInIde.Open(NewFolder())
         Dim oTips As New PropertyTips(ide.Dte, Nothing, TipsSettings(), New Settings)
         Dim btnOK As Button = Nothing
-        oTips.NewWindowActivated(DesignerWithButton(ide, btnOK))
+        Dim oSurface As New DesignSurface(GetType(Form))
+        oTips.NewWindowActivated(DesignerWithButton(ide, oSurface, btnOK))
         SelectOnDesigner(btnOK)
         Assert.Equal({"(Type): System.Windows.Forms.Button", "Name: btnOK", "Text: OK", "Location.X: 12"}, TipsShown(3000))
         oTips.Shutdown()
+        oSurface.Dispose()
     End Sub
 
     <Fact>
@@ -324,7 +333,8 @@ Public Class SyvoRixCodeSMART10VariousTests
         Dim oSettings = TipsSettings()
         Dim oTips As New PropertyTips(ide.Dte, Nothing, oSettings, New Settings)
         Dim btnOK As Button = Nothing
-        Dim wndDesigner = DesignerWithButton(ide, btnOK)
+        Dim oSurface As New DesignSurface(GetType(Form))
+        Dim wndDesigner = DesignerWithButton(ide, oSurface, btnOK)
 
         ' A code window after the designer ends the tips; so does the designer's closing.
         oTips.NewWindowActivated(wndDesigner)
@@ -343,6 +353,39 @@ Public Class SyvoRixCodeSMART10VariousTests
         SelectOnDesigner(btnOK)
         Assert.Null(TipsShown(300))
         oTips.Shutdown()
+        oSurface.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub QuickControlsRenamerNamesTheListedControlsAfterTheirTexts()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oSurface As New DesignSurface(GetType(Form))
+        Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+        Dim frm = CType(oHost.RootComponent, Form)
+        Dim aControls() As Control = {oHost.CreateComponent(GetType(Button), "Button1"), oHost.CreateComponent(GetType(Label), "Label1"),
+                                      oHost.CreateComponent(GetType(Label), "Label2"), oHost.CreateComponent(GetType(TextBox), "TextBox1")}
+        aControls(0).Text = "&Save as file..."
+        aControls(1).Text = "First name, last"
+        aControls(2).Text = "first name"
+        aControls(3).Text = "Some text"
+        frm.Controls.AddRange(aControls)
+
+        ' The dialog is answered with its Rename button, as the user would.
+        Dim tmrAnswer As New Timer With {.Interval = 50}
+        AddHandler tmrAnswer.Tick, Sub()
+                                       Dim oDialog = Application.OpenForms.OfType(Of QuickControlsRenamer)().FirstOrDefault(Function(f) f.Visible)
+                                       If oDialog Is Nothing Then Return
+                                       tmrAnswer.Stop()
+                                       CType(oDialog.Controls.Find("btnRename", True)(0), Button).PerformClick()
+                                   End Sub
+        tmrAnswer.Start()
+        Dim oRenamer As New QuickControlsRenamer(ide.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"), 0)
+        oRenamer.RenameControls()
+
+        ' Two words at most, in title case, spaces and commas as underscores; a name taken gets a number.
+        Assert.Equal({"Save_As", "First_Name", "First_Name1", "TextBox1"}, aControls.Select(Function(c) c.Site.Name).ToArray())
+        oSurface.Dispose()
     End Sub
 
 End Class
