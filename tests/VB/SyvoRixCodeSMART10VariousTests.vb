@@ -15,8 +15,8 @@ Imports Xunit
 
 ''' <summary>
 ''' Part 046 (SyvoRix.CodeSMART10.Various) on the stand-in IDE: AutoText over the personal database made from its
-''' template, AutoBrackets, the controls renamer on a designer, and the property tips, the differences viewer and the
-''' XML comments preview over the stand-ins of their COM components.
+''' template, AutoBrackets, the controls renamer on a designer, the designer helpers' options, and the property tips,
+''' the differences viewer and the XML comments preview over the stand-ins of their COM components.
 ''' </summary>
 Public Class SyvoRixCodeSMART10VariousTests
 
@@ -372,20 +372,65 @@ Public Class SyvoRixCodeSMART10VariousTests
         frm.Controls.AddRange(aControls)
 
         ' The dialog is answered with its Rename button, as the user would.
-        Dim tmrAnswer As New Timer With {.Interval = 50}
-        AddHandler tmrAnswer.Tick, Sub()
-                                       Dim oDialog = Application.OpenForms.OfType(Of QuickControlsRenamer)().FirstOrDefault(Function(f) f.Visible)
-                                       If oDialog Is Nothing Then Return
-                                       tmrAnswer.Stop()
-                                       CType(oDialog.Controls.Find("btnRename", True)(0), Button).PerformClick()
-                                   End Sub
-        tmrAnswer.Start()
+        Answer(Of QuickControlsRenamer)(Sub(f) Click(f, "btnRename"))
         Dim oRenamer As New QuickControlsRenamer(ide.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"), 0)
         oRenamer.RenameControls()
 
         ' Two words at most, in title case, spaces and commas as underscores; a name taken gets a number.
         Assert.Equal({"Save_As", "First_Name", "First_Name1", "TextBox1"}, aControls.Select(Function(c) c.Site.Name).ToArray())
         oSurface.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Acts on the next dialog of the type once it shows (its modal loop runs the timer).
+    ''' </summary>
+    Private Shared Sub Answer(Of TForm As Form)(ByVal oAction As Action(Of TForm))
+        Dim tmrAnswer As New Timer With {.Interval = 50}
+        AddHandler tmrAnswer.Tick, Sub()
+                                       Dim oDialog = Application.OpenForms.OfType(Of TForm)().FirstOrDefault(Function(f) f.Visible)
+                                       If oDialog Is Nothing Then Return
+                                       tmrAnswer.Dispose()
+                                       oAction(oDialog)
+                                   End Sub
+        tmrAnswer.Start()
+    End Sub
+
+    Private Shared Function Find(Of TControl As Control)(ByVal oForm As Form, ByVal sName As String) As TControl
+        Return CType(oForm.Controls.Find(sName, True)(0), TControl)
+    End Function
+
+    Private Shared Sub Click(ByVal oForm As Form, ByVal sButton As String)
+        Find(Of Button)(oForm, sButton).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub DesignerHelpersOptionsKeepWhatOkConfirmsOnly()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = StandInIde.Open(NewFolder())
+        Dim oSettings As New Settings
+        Dim bOffShown As Boolean
+
+        ' The coordinates switched off show their "off" picture; OK keeps the choice.
+        Answer(Of ShowCoordinatesForm)(Sub(f)
+                                           Find(Of CheckBox)(f, "chkEnableCoord").Checked = False
+                                           bOffShown = Find(Of PictureBox)(f, "picDH_OFF").Visible AndAlso Not Find(Of PictureBox)(f, "picDH_ON").Visible
+                                           Click(f, "cmdOK")
+                                       End Sub)
+        Dim frmHelpers As New ShowCoordinatesForm(ide.Dte, Nothing, oSettings)
+        frmHelpers.GetOption()
+        Assert.True(bOffShown)
+        Assert.Equal(0, oSettings.Values("Designer Tools\Helpers\EnableCoordinates"))
+        Assert.Equal(1, oSettings.Values("Designer Tools\Helpers\EnableSizer"))
+
+        ' Cancel keeps nothing.
+        Answer(Of ShowCoordinatesForm)(Sub(f)
+                                           Find(Of CheckBox)(f, "chkEnableSizer").Checked = False
+                                           Click(f, "cmdCancel")
+                                       End Sub)
+        Dim frmAgain As New ShowCoordinatesForm(ide.Dte, Nothing, oSettings)
+        frmAgain.GetOption()
+        Assert.Equal(1, oSettings.Values("Designer Tools\Helpers\EnableSizer"))
+        Assert.Equal(0, oSettings.Values("Designer Tools\Helpers\EnableCoordinates"))
     End Sub
 
 End Class
