@@ -15,8 +15,9 @@ Imports Xunit
 
 ''' <summary>
 ''' Part 046 (SyvoRix.CodeSMART10.Various) on the stand-in IDE: AutoText over the personal database made from its
-''' template, AutoBrackets, the controls renamer on a designer, the designer helpers' options, and the property tips,
-''' the differences viewer and the XML comments preview over the stand-ins of their COM components.
+''' template, AutoBrackets, the controls renamer on a designer, the designer helpers' and the Code View Assistant's
+''' options, and the property tips, the differences viewer and the XML comments preview over the stand-ins of their COM
+''' components.
 ''' </summary>
 Public Class SyvoRixCodeSMART10VariousTests
 
@@ -431,6 +432,38 @@ Public Class SyvoRixCodeSMART10VariousTests
         frmAgain.GetOption()
         Assert.Equal(1, oSettings.Values("Designer Tools\Helpers\EnableSizer"))
         Assert.Equal(0, oSettings.Values("Designer Tools\Helpers\EnableCoordinates"))
+    End Sub
+
+    <Fact>
+    Public Sub CodeViewAssistantOptionsSayWhetherOkChangedThem()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = StandInIde.Open(NewFolder())
+        Dim oSettings As New Settings
+        oSettings.Values("CVA\RHSCharPos") = 100
+
+        Answer(Of FCVAOptions)(Sub(f)
+                                   Find(Of CheckBox)(f, "chkEOL").Checked = False
+                                   Click(f, "btnOK")
+                               End Sub)
+        Dim frmOptions As New FCVAOptions(ide.Dte, Nothing, oSettings, ide.Dte)
+        Assert.True(frmOptions.GetOption())
+        Assert.True(frmOptions.SettingsChanged)
+        Assert.Equal(0, oSettings.Values("CVA\ShowEolDetails"))
+        Assert.Equal(100, oSettings.Values("CVA\RHSCharPos"))
+
+        ' OK with nothing changed, and Cancel, change nothing.
+        Answer(Of FCVAOptions)(Sub(f) Click(f, "btnOK"))
+        Dim frmSame As New FCVAOptions(ide.Dte, Nothing, oSettings, ide.Dte)
+        Assert.True(frmSame.GetOption())
+        Assert.False(frmSame.SettingsChanged)
+        Answer(Of FCVAOptions)(Sub(f)
+                                   Find(Of CheckBox)(f, "chkEnable").Checked = False
+                                   Click(f, "btnCancel")
+                               End Sub)
+        Dim frmCancelled As New FCVAOptions(ide.Dte, Nothing, oSettings, ide.Dte)
+        Assert.False(frmCancelled.GetOption())
+        Assert.False(frmCancelled.SettingsChanged)
+        Assert.Equal(1, oSettings.Values("CVA\Enabled"))
     End Sub
 
 End Class
