@@ -15,13 +15,35 @@ Imports Xunit
 
 ''' <summary>
 ''' Part 046 (SyvoRix.CodeSMART10.Various) on the stand-in IDE: AutoText over the personal database made from its
-''' template, AutoBrackets, the controls renamer on a designer, the designer helpers' and the Code View Assistant's
-''' options, and the property tips, the differences viewer and the XML comments preview over the stand-ins of their COM
-''' components.
+''' template, AutoBrackets, the name and text changer and the controls renamer on a designer, the designer helpers' and
+''' the Code View Assistant's options, and the property tips, the differences viewer and the XML comments preview over
+''' the stand-ins of their COM components.
 ''' </summary>
 Public Class SyvoRixCodeSMART10VariousTests
+    Implements IDisposable
 
     Private Const S_VB As String = "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}"
+
+    Private ReadOnly m_aSurfaces As New List(Of DesignSurface)
+    Private Shared ReadOnly s_aDialogs As New List(Of Form)
+
+    ''' <summary>
+    ''' A form on Mono's design surface.
+    ''' </summary>
+    Private Function NewDesigner() As IDesignerHost
+        Dim oSurface As New DesignSurface(GetType(Form))
+        m_aSurfaces.Add(oSurface)
+        Return CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+    End Function
+
+    ''' <summary>
+    ''' The designers, and the dialogs answered (closed, not disposed, which their finalizers would fail at exit).
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_aSurfaces.ForEach(Sub(o) o.Dispose())
+        s_aDialogs.ForEach(Sub(o) o.Dispose())
+        s_aDialogs.Clear()
+    End Sub
 
     ''' <summary>
     ''' A settings store as the add-in hands it in (HKCU or HKLM), kept in memory.
@@ -275,10 +297,10 @@ Public Class SyvoRixCodeSMART10VariousTests
     End Sub
 
     ''' <summary>
-    ''' A form with a button on Mono's design surface, in a designer window of the IDE.
+    ''' A form with a button on a designer, in a designer window of the IDE.
     ''' </summary>
-    Private Shared Function DesignerWithButton(ByVal ide As StandInIde, ByVal oSurface As DesignSurface, ByRef btnOK As Button) As EnvDTE.Window
-        Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+    Private Function DesignerWithButton(ByVal ide As StandInIde, ByRef btnOK As Button) As EnvDTE.Window
+        Dim oHost = NewDesigner()
         btnOK = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
         btnOK.Text = "OK"
         btnOK.Location = New Point(12, 34)
@@ -319,12 +341,10 @@ Public Class SyvoRixCodeSMART10VariousTests
         Dim ide = StandInIde.Open(NewFolder())
         Dim oTips As New PropertyTips(ide.Dte, Nothing, TipsSettings(), New Settings)
         Dim btnOK As Button = Nothing
-        Dim oSurface As New DesignSurface(GetType(Form))
-        oTips.NewWindowActivated(DesignerWithButton(ide, oSurface, btnOK))
+        oTips.NewWindowActivated(DesignerWithButton(ide, btnOK))
         SelectOnDesigner(btnOK)
         Assert.Equal({"(Type): System.Windows.Forms.Button", "Name: btnOK", "Text: OK", "Location.X: 12"}, TipsShown(3000))
         oTips.Shutdown()
-        oSurface.Dispose()
     End Sub
 
     <Fact>
@@ -334,8 +354,7 @@ Public Class SyvoRixCodeSMART10VariousTests
         Dim oSettings = TipsSettings()
         Dim oTips As New PropertyTips(ide.Dte, Nothing, oSettings, New Settings)
         Dim btnOK As Button = Nothing
-        Dim oSurface As New DesignSurface(GetType(Form))
-        Dim wndDesigner = DesignerWithButton(ide, oSurface, btnOK)
+        Dim wndDesigner = DesignerWithButton(ide, btnOK)
 
         ' A code window after the designer ends the tips; so does the designer's closing.
         oTips.NewWindowActivated(wndDesigner)
@@ -354,15 +373,13 @@ Public Class SyvoRixCodeSMART10VariousTests
         SelectOnDesigner(btnOK)
         Assert.Null(TipsShown(300))
         oTips.Shutdown()
-        oSurface.Dispose()
     End Sub
 
     <Fact>
     Public Sub QuickControlsRenamerNamesTheListedControlsAfterTheirTexts()
         ComStandIns.ComStandIns.Register()
         Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
-        Dim oSurface As New DesignSurface(GetType(Form))
-        Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+        Dim oHost = NewDesigner()
         Dim frm = CType(oHost.RootComponent, Form)
         Dim aControls() As Control = {oHost.CreateComponent(GetType(Button), "Button1"), oHost.CreateComponent(GetType(Label), "Label1"),
                                       oHost.CreateComponent(GetType(Label), "Label2"), oHost.CreateComponent(GetType(TextBox), "TextBox1")}
@@ -373,28 +390,37 @@ Public Class SyvoRixCodeSMART10VariousTests
         frm.Controls.AddRange(aControls)
 
         ' The dialog is answered with its Rename button, as the user would.
-        Answer(Of QuickControlsRenamer)(Sub(f) Click(f, "btnRename"))
+        Answer("QuickControlsRenamer", Sub(f) Click(f, "btnRename"))
         Dim oRenamer As New QuickControlsRenamer(ide.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"), 0)
         oRenamer.RenameControls()
 
         ' Two words at most, in title case, spaces and commas as underscores; a name taken gets a number.
         Assert.Equal({"Save_As", "First_Name", "First_Name1", "TextBox1"}, aControls.Select(Function(c) c.Site.Name).ToArray())
-        oSurface.Dispose()
     End Sub
 
     ''' <summary>
-    ''' Acts on the next dialog of the type once it shows (its modal loop runs the timer).
+    ''' Acts on the next dialog of the name (or caption, as a message box's) once it shows (its modal loop runs the
+    ''' timer), and closes it if it is still open.
     ''' </summary>
-    Private Shared Sub Answer(Of TForm As Form)(ByVal oAction As Action(Of TForm))
+    Private Shared Function Answer(ByVal sForm As String, ByVal oAction As Action(Of Form)) As Timer
         Dim tmrAnswer As New Timer With {.Interval = 50}
         AddHandler tmrAnswer.Tick, Sub()
-                                       Dim oDialog = Application.OpenForms.OfType(Of TForm)().FirstOrDefault(Function(f) f.Visible)
+                                       Dim oDialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) (f.Name = sForm OrElse f.Text = sForm) AndAlso f.Visible)
                                        If oDialog Is Nothing Then Return
                                        tmrAnswer.Dispose()
-                                       oAction(oDialog)
+                                       s_aDialogs.Add(oDialog)
+                                       Try
+                                           oAction(oDialog)
+                                       Catch ex As Exception
+                                           Console.Error.WriteLine(ex)
+                                       Finally
+                                           ' A dialog the answer left open would wait for good.
+                                           If oDialog.Visible Then oDialog.Close()
+                                       End Try
                                    End Sub
         tmrAnswer.Start()
-    End Sub
+        Return tmrAnswer
+    End Function
 
     Private Shared Function Find(Of TControl As Control)(ByVal oForm As Form, ByVal sName As String) As TControl
         Return CType(oForm.Controls.Find(sName, True)(0), TControl)
@@ -412,7 +438,7 @@ Public Class SyvoRixCodeSMART10VariousTests
         Dim bOffShown As Boolean
 
         ' The coordinates switched off show their "off" picture; OK keeps the choice.
-        Answer(Of ShowCoordinatesForm)(Sub(f)
+        Answer("ShowCoordinatesForm", Sub(f)
                                            Find(Of CheckBox)(f, "chkEnableCoord").Checked = False
                                            bOffShown = Find(Of PictureBox)(f, "picDH_OFF").Visible AndAlso Not Find(Of PictureBox)(f, "picDH_ON").Visible
                                            Click(f, "cmdOK")
@@ -424,7 +450,7 @@ Public Class SyvoRixCodeSMART10VariousTests
         Assert.Equal(1, oSettings.Values("Designer Tools\Helpers\EnableSizer"))
 
         ' Cancel keeps nothing.
-        Answer(Of ShowCoordinatesForm)(Sub(f)
+        Answer("ShowCoordinatesForm", Sub(f)
                                            Find(Of CheckBox)(f, "chkEnableSizer").Checked = False
                                            Click(f, "cmdCancel")
                                        End Sub)
@@ -441,7 +467,7 @@ Public Class SyvoRixCodeSMART10VariousTests
         Dim oSettings As New Settings
         oSettings.Values("CVA\RHSCharPos") = 100
 
-        Answer(Of FCVAOptions)(Sub(f)
+        Answer("FCVAOptions", Sub(f)
                                    Find(Of CheckBox)(f, "chkEOL").Checked = False
                                    Click(f, "btnOK")
                                End Sub)
@@ -452,11 +478,11 @@ Public Class SyvoRixCodeSMART10VariousTests
         Assert.Equal(100, oSettings.Values("CVA\RHSCharPos"))
 
         ' OK with nothing changed, and Cancel, change nothing.
-        Answer(Of FCVAOptions)(Sub(f) Click(f, "btnOK"))
+        Answer("FCVAOptions", Sub(f) Click(f, "btnOK"))
         Dim frmSame As New FCVAOptions(ide.Dte, Nothing, oSettings, ide.Dte)
         Assert.True(frmSame.GetOption())
         Assert.False(frmSame.SettingsChanged)
-        Answer(Of FCVAOptions)(Sub(f)
+        Answer("FCVAOptions", Sub(f)
                                    Find(Of CheckBox)(f, "chkEnable").Checked = False
                                    Click(f, "btnCancel")
                                End Sub)
@@ -464,6 +490,47 @@ Public Class SyvoRixCodeSMART10VariousTests
         Assert.False(frmCancelled.GetOption())
         Assert.False(frmCancelled.SettingsChanged)
         Assert.Equal(1, oSettings.Values("CVA\Enabled"))
+    End Sub
+
+    <Fact>
+    Public Sub ChangeNameAndTextNamesTheSelectedControlAfterTheTextTyped()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = NewDesigner()
+        Dim btnX = CType(oHost.CreateComponent(GetType(Button), "Button1"), Button)
+        btnX.Text = "Button1"
+        CType(oHost.RootComponent, Form).Controls.AddRange({btnX, CType(oHost.CreateComponent(GetType(TextBox), "TextBox1"), Control)})
+        Dim oSpy As New NewControlSpy(ide.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"))
+        SelectOnDesigner(btnX)
+
+        ' The name made from the first two words of the text, as Name << Text makes it.
+        Answer("NewControlSpyForm", Sub(f)
+                                        Find(Of RadioButton)(f, "rdbNoAutoFill").Checked = True
+                                        Find(Of CheckBox)(f, "chkUseOnlyTextFirstWords").Checked = True
+                                        Find(Of TextBox)(f, "txtWords").Text = "2"
+                                        Find(Of TextBox)(f, "txtText").Text = "&Save the file"
+                                        Click(f, "btnSyncName")
+                                        Click(f, "btnOK")
+                                    End Sub)
+        oSpy.HandleSelectedControl(True)
+        Assert.Equal("SaveThe", btnX.Site.Name)
+        Assert.Equal("&Save the file", btnX.Text)
+
+        ' A name that another control has is refused (with a message, closed here): the dialog stays until cancelled.
+        Dim bStayed As Boolean
+        Answer("NewControlSpyForm", Sub(f)
+                                        Find(Of TextBox)(f, "txtName").Text = "TextBox1"
+                                        Dim tmrMessage = Answer("CodeSMART", Sub(m)
+                                                                             End Sub)
+                                        Click(f, "btnOK")
+                                        tmrMessage.Dispose()
+                                        bStayed = f.Visible
+                                        Click(f, "btnCancel")
+                                    End Sub)
+        oSpy.HandleSelectedControl(True)
+        Assert.True(bStayed)
+        Assert.Equal("SaveThe", btnX.Site.Name)
+        oSpy.Shutdown()
     End Sub
 
 End Class
