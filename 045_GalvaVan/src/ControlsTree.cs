@@ -8,6 +8,8 @@ namespace GalvaVan
     // (046) name and no file declares, written as the interop declares a component of this kind,
     // with the members the callers use. The source interfaces carry the IIDs the providers look up;
     // the IID of _CControlsTree and the CLSID are not known from any file and are this part's own.
+    // Init's and AddComponent's refs carry no [In, Out]: a ref is in and out anyway, and Mono hands nothing in
+    // through a ref marked [Out].
 
     /// <summary>
     /// Default interface of the quick tree tool window, with the members the designer explorer calls.
@@ -26,7 +28,7 @@ namespace GalvaVan
         }
 
         [DispId(0x60030001)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn oAddIn, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn oAddIn, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM);
 
         [DispId(0x60030002)]
         void Create();
@@ -60,7 +62,7 @@ namespace GalvaVan
         void RestoreState();
 
         [DispId(0x6003000C)]
-        void AddComponent([In, Out, MarshalAs(UnmanagedType.BStr)] ref string AssemblyName, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ClassName, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ControlType, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ParentKey, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string NodeText, [In, Out] ref bool TabStop, [In, Out] ref bool IsControl, [In, Out, MarshalAs(UnmanagedType.IDispatch)] ref object Component);
+        void AddComponent([MarshalAs(UnmanagedType.BStr)] ref string AssemblyName, [MarshalAs(UnmanagedType.BStr)] ref string ClassName, [MarshalAs(UnmanagedType.BStr)] ref string ControlType, [MarshalAs(UnmanagedType.BStr)] ref string ParentKey, [MarshalAs(UnmanagedType.BStr)] ref string Key, [MarshalAs(UnmanagedType.BStr)] ref string NodeText, ref bool TabStop, ref bool IsControl, [MarshalAs(UnmanagedType.IDispatch)] ref object Component);
     }
 
     /// <summary>
@@ -89,7 +91,7 @@ namespace GalvaVan
         }
 
         [DispId(0x60030001), MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn oAddIn, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn oAddIn, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM);
 
         [DispId(0x60030002), MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void Create();
@@ -123,7 +125,7 @@ namespace GalvaVan
         public virtual extern void RestoreState();
 
         [DispId(0x6003000C), MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern void AddComponent([In, Out, MarshalAs(UnmanagedType.BStr)] ref string AssemblyName, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ClassName, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ControlType, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ParentKey, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string NodeText, [In, Out] ref bool TabStop, [In, Out] ref bool IsControl, [In, Out, MarshalAs(UnmanagedType.IDispatch)] ref object Component);
+        public virtual extern void AddComponent([MarshalAs(UnmanagedType.BStr)] ref string AssemblyName, [MarshalAs(UnmanagedType.BStr)] ref string ClassName, [MarshalAs(UnmanagedType.BStr)] ref string ControlType, [MarshalAs(UnmanagedType.BStr)] ref string ParentKey, [MarshalAs(UnmanagedType.BStr)] ref string Key, [MarshalAs(UnmanagedType.BStr)] ref string NodeText, ref bool TabStop, ref bool IsControl, [MarshalAs(UnmanagedType.IDispatch)] ref object Component);
 
         [method: MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern event __CControlsTree_ExecuteCommandAskedEventHandler ExecuteCommandAsked;
@@ -147,8 +149,9 @@ namespace GalvaVan
     /// The managed events of __CControlsTree; the runtime hands each subscription to
     /// __CControlsTree_EventProvider.
     /// </summary>
+    // Mono has no event providers: it calls the component's own implementation of this interface, found by the Guid.
     [ComEventInterface(typeof(__CControlsTree), typeof(__CControlsTree_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("D4E52168-5790-4D41-8005-EF617BDA2FB3")]
     public interface __CControlsTree_Event
     {
         event __CControlsTree_ExecuteCommandAskedEventHandler ExecuteCommandAsked;

@@ -64,13 +64,14 @@ namespace VisualStudioStandIn
         }
 
         /// <summary>Makes a designer window over a designer host (a System.ComponentModel.Design.DesignSurface's), which
-        /// is the window's Object, as a form designer's is; the host gets the designer's name service if it has none.</summary>
-        public EnvDTE.Window OpenDesigner(IDesignerHost designerHost, string caption)
+        /// is the window's Object, as a form designer's is; the host gets the designer's name service if it has none.
+        /// With a file, the window is that file's document's designer view.</summary>
+        public EnvDTE.Window OpenDesigner(IDesignerHost designerHost, string caption, string file = null)
         {
             var services = (IServiceContainer)designerHost.GetService(typeof(IServiceContainer));
             if (designerHost.GetService(typeof(INameCreationService)) == null)
                 services.AddService(typeof(INameCreationService), new NameCreationService(designerHost.Container));
-            var window = new Window(this, null, null, caption) { Object = designerHost };
+            var window = new Window(this, file == null ? null : DocumentOf(file), null, caption) { Object = designerHost };
             windows.Add(window);
             return (EnvDTE.Window)window.Proxy;
         }

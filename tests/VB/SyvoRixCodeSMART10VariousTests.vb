@@ -16,8 +16,8 @@ Imports Xunit
 ''' <summary>
 ''' Part 046 (SyvoRix.CodeSMART10.Various) on the stand-in IDE: AutoText over the personal database made from its
 ''' template, AutoBrackets, the name and text changer and the controls renamer on a designer, the designer helpers' and
-''' the Code View Assistant's options, and the property tips, the differences viewer and the XML comments preview over
-''' the stand-ins of their COM components.
+''' the Code View Assistant's options, and the Designer Explorer, the property tips, the differences viewer and the XML
+''' comments preview over the stand-ins of their COM components.
 ''' </summary>
 Public Class SyvoRixCodeSMART10VariousTests
     Implements IDisposable
@@ -28,12 +28,14 @@ Public Class SyvoRixCodeSMART10VariousTests
     Private Shared ReadOnly s_aDialogs As New List(Of Form)
 
     ''' <summary>
-    ''' A form on Mono's design surface.
+    ''' Form1 on Mono's design surface (which leaves the form unnamed).
     ''' </summary>
     Private Function NewDesigner() As IDesignerHost
         Dim oSurface As New DesignSurface(GetType(Form))
         m_aSurfaces.Add(oSurface)
-        Return CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+        Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+        oHost.RootComponent.Site.Name = "Form1"
+        Return oHost
     End Function
 
     ''' <summary>
@@ -531,6 +533,40 @@ Public Class SyvoRixCodeSMART10VariousTests
         Assert.True(bStayed)
         Assert.Equal("SaveThe", btnX.Site.Name)
         oSpy.Shutdown()
+    End Sub
+
+    Private Shared Function Lines(ByVal aNodes As TreeNodeCollection, Optional ByVal sIndent As String = "") As IEnumerable(Of String)
+        Return aNodes.Cast(Of TreeNode)().SelectMany(Function(n) {sIndent & n.Text}.Concat(Lines(n.Nodes, sIndent & "  ")))
+    End Function
+
+    <Fact>
+    Public Sub DesignerExplorerShowsTheComponentsOfTheActiveDesignerAsATree()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = NewDesigner()
+        Dim grpX = CType(oHost.CreateComponent(GetType(GroupBox), "grpOptions"), GroupBox)
+        grpX.Text = "Options"
+        grpX.Location = New Point(10, 40)
+        Dim btnX = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
+        btnX.Text = "&OK"
+        grpX.Controls.Add(btnX)
+        Dim lblX = CType(oHost.CreateComponent(GetType(Label), "lblZip"), Label)
+        lblX.Text = "Zip:"
+        lblX.Location = New Point(10, 10)
+        CType(oHost.RootComponent, Form).Controls.AddRange({grpX, lblX})
+        Dim wndDesigner = ide.OpenDesigner(oHost, "Form1.vb [Design]", ide.Dte.ActiveDocument.FullName)
+
+        ' By location (the default), then by name; each node "text [name] type", a parent's children under it.
+        For Each aCase In {Tuple.Create(3, {"... [Form1] Form", "  Zip: [lblZip] Label", "  Options [grpOptions] GroupBox", "    OK [btnOK] Button"}),
+                           Tuple.Create(1, {"... [Form1] Form", "  Options [grpOptions] GroupBox", "    OK [btnOK] Button", "  Zip: [lblZip] Label"})}
+            Dim oSettings As New Settings
+            oSettings.Values("DesignerExplorer\SortType") = aCase.Item1
+            Dim oExplorer As New SubsystemDesigner.DesignerExplorer(ide.Dte, Nothing, oSettings, New Settings, NewDbServer(), Nothing)
+            oExplorer.NewWindowActivated(wndDesigner, Nothing)
+            oExplorer.ShowWindow()
+            Assert.Equal(aCase.Item2, Lines(CType(ide.ToolWindowsMade.Last().Form.Controls(0), TreeView).Nodes).ToArray())
+            oExplorer.Shutdown()
+        Next
     End Sub
 
 End Class
