@@ -16,8 +16,8 @@ Imports Xunit
 ''' <summary>
 ''' Part 046 (SyvoRix.CodeSMART10.Various) on the stand-in IDE: AutoText over the personal database made from its
 ''' template, AutoBrackets, the name and text changer and the controls renamer on a designer, the designer helpers' and
-''' the Code View Assistant's options, and the Designer Explorer, the property tips, the differences viewer and the XML
-''' comments preview over the stand-ins of their COM components.
+''' the Code View Assistant's options, and the Designer Explorer, the tab order designer, the property tips, the
+''' differences viewer and the XML comments preview over the stand-ins of their COM components.
 ''' </summary>
 Public Class SyvoRixCodeSMART10VariousTests
     Implements IDisposable
@@ -567,6 +567,56 @@ Public Class SyvoRixCodeSMART10VariousTests
             Assert.Equal(aCase.Item2, Lines(CType(ide.ToolWindowsMade.Last().Form.Controls(0), TreeView).Nodes).ToArray())
             oExplorer.Shutdown()
         Next
+    End Sub
+
+    <Fact>
+    Public Sub TabOrderDesignerSetsTheTabOrderChosenInItsList()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = NewDesigner()
+        Dim txtX = CType(oHost.CreateComponent(GetType(TextBox), "txtName"), TextBox)
+        Dim btnX = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
+        Dim lblX = CType(oHost.CreateComponent(GetType(Label), "lblName"), Label)
+        txtX.TabIndex = 0
+        btnX.TabIndex = 1
+        lblX.TabIndex = 2
+        txtX.Text = ""
+        btnX.Text = "OK"
+        lblX.Text = "Name:"
+        CType(oHost.RootComponent, Form).Controls.AddRange({txtX, btnX, lblX})
+        SelectOnDesigner(btnX)
+        Dim wndDesigner = ide.OpenDesigner(oHost, "Form1.vb [Design]")
+
+        ' The control selected on the designer is moved up in the list; Apply sets the order.
+        Dim asListed() As String = Nothing
+        Answer("TabOrderDesigner", Sub(f)
+                                       asListed = Find(Of ListBox)(f, "lstOrder").Items.Cast(Of Object)().Select(Function(o) o.ToString()).ToArray()
+                                       Click(f, "btnUp")
+                                       Click(f, "btnApply")
+                                   End Sub)
+        Dim oTabOrder As New SubsystemDesigner.TabOrder(ide.Dte, New Settings, wndDesigner, 0)
+        oTabOrder.SetTabOrder()
+        oTabOrder.ShutDown()
+        Assert.Equal({"txtName (N/A)", "btnOK (OK)", "lblName (Name:)"}, asListed)
+        Assert.Equal({1, 0, 2}, {txtX.TabIndex, btnX.TabIndex, lblX.TabIndex})
+
+        ' Without the labels; a designer with nothing on it (as a message says) has no list.
+        Dim oSettings As New Settings
+        oSettings.Values("Designer Tools\TabDesigner\ShowLabels") = 0
+        Answer("TabOrderDesigner", Sub(f) asListed = Find(Of ListBox)(f, "lstOrder").Items.Cast(Of Object)().Select(Function(o) o.ToString()).ToArray())
+        Dim oWithoutLabels As New SubsystemDesigner.TabOrder(ide.Dte, oSettings, wndDesigner, 0)
+        oWithoutLabels.SetTabOrder()
+        oWithoutLabels.ShutDown()
+        Assert.Equal({"btnOK (OK)", "txtName (N/A)"}, asListed)
+        Dim bListed As Boolean
+        Dim tmrMessage = Answer("CodeSMART", Sub(m)
+                                             End Sub)
+        Dim tmrList = Answer("TabOrderDesigner", Sub(f) bListed = True)
+        Dim oEmpty As New SubsystemDesigner.TabOrder(ide.Dte, New Settings, ide.OpenDesigner(NewDesigner(), "Form2.vb [Design]"), 0)
+        oEmpty.SetTabOrder()
+        tmrMessage.Dispose()
+        tmrList.Dispose()
+        Assert.False(bListed)
     End Sub
 
 End Class

@@ -9,7 +9,9 @@ namespace WelsaZo
 {
     /// <summary>
     /// Dual COM interface of the designer; calls bind by the GUID and the DispIds below, so neither
-    /// may change without the type library.
+    /// may change without the type library. The refs of AddItemToList, GetNewOrder and Init carry no
+    /// [In, Out] (here and on the class): a ref is in and out anyway, and Mono hands nothing in
+    /// through a ref marked [Out].
     /// </summary>
     [ComImport()]
     [Guid("AA200EAC-0E54-4EEE-95F7-0A8CB37A90A3")]
@@ -29,19 +31,14 @@ namespace WelsaZo
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(1610809345)]
         void AddItemToList(
-            [In, Out]
             ref bool TabStop,
-            [In, Out]
             ref bool NoTabIndex,
-            [In, Out] [MarshalAs(UnmanagedType.BStr)]
+            [MarshalAs(UnmanagedType.BStr)]
             ref string Name,
-            [In, Out] [MarshalAs(UnmanagedType.BStr)]
+            [MarshalAs(UnmanagedType.BStr)]
             ref string SignificantProperty,
-            [In, Out]
             ref short Index,
-            [In, Out]
             ref int Left,
-            [In, Out]
             ref int Top);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
@@ -55,13 +52,10 @@ namespace WelsaZo
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(1610809347)]
         void GetNewOrder(
-            [In, Out]
             ref short Position,
-            [In, Out] [MarshalAs(UnmanagedType.BStr)]
+            [MarshalAs(UnmanagedType.BStr)]
             ref string ControlName,
-            [In, Out]
             ref short Index,
-            [In, Out]
             ref bool TabStop);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
@@ -75,11 +69,11 @@ namespace WelsaZo
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(1610809349)]
         void Init(
-            [In, Out] [MarshalAs(UnmanagedType.Interface)]
+            [MarshalAs(UnmanagedType.Interface)]
             ref EnvDTE80.DTE2 oDTE,
-            [In, Out] [MarshalAs(UnmanagedType.Interface)]
+            [MarshalAs(UnmanagedType.Interface)]
             ref DraraRen.CAppSettings AppSettingsObject_HKCU,
-            [In, Out] [MarshalAs(UnmanagedType.BStr)]
+            [MarshalAs(UnmanagedType.BStr)]
             ref string DesignerName);
 
         /// <summary>
