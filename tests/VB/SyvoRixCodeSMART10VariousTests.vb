@@ -16,8 +16,8 @@ Imports Xunit
 ''' <summary>
 ''' Part 046 (SyvoRix.CodeSMART10.Various) on the stand-in IDE: AutoText over the personal database made from its
 ''' template, AutoBrackets, the name and text changer and the controls renamer on a designer, the designer helpers' and
-''' the Code View Assistant's options, and the Designer Explorer, the tab order designer, the property tips, the
-''' differences viewer and the XML comments preview over the stand-ins of their COM components.
+''' the Code View Assistant's options, and the Designer Explorer, the tab order designer, the hot keys helper, the
+''' property tips, the differences viewer and the XML comments preview over the stand-ins of their COM components.
 ''' </summary>
 Public Class SyvoRixCodeSMART10VariousTests
     Implements IDisposable
@@ -617,6 +617,33 @@ Public Class SyvoRixCodeSMART10VariousTests
         tmrMessage.Dispose()
         tmrList.Dispose()
         Assert.False(bListed)
+    End Sub
+
+    <Fact>
+    Public Sub HotKeysAreGivenToTheCaptionsOfTheDesignersControls()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = NewDesigner()
+        Dim aControls() As Control = {oHost.CreateComponent(GetType(Button), "btnOK"), oHost.CreateComponent(GetType(Button), "btnOpen"),
+                                      oHost.CreateComponent(GetType(Label), "lblName"), oHost.CreateComponent(GetType(TextBox), "txtName")}
+        aControls(0).Text = "OK"
+        aControls(1).Text = "Open"
+        aControls(2).Text = "&Name:"
+        aControls(3).Text = "Jane"
+        CType(oHost.RootComponent, Form).Controls.AddRange(aControls)
+
+        ' Text boxes are left out; Assign and Apply write the hot keys into the captions.
+        Dim asListed() As String = Nothing
+        Answer("HotKeySupp", Sub(f)
+                                 asListed = Find(Of ListBox)(f, "lstControls").Items.Cast(Of String)().ToArray()
+                                 Click(f, "btnAssign")
+                                 Click(f, "btnApply")
+                             End Sub)
+        Dim oHotKey As New SubsystemDesigner.HotKey(ide.Dte, New Settings, ide.OpenDesigner(oHost, "Form1.vb [Design]"), NewDbServer(), Nothing, 0)
+        oHotKey.SetHotKey()
+        oHotKey.ShutDown()
+        Assert.Equal({"btnOK: OK", "btnOpen: Open", "lblName: &Name:"}, asListed)
+        Assert.Equal({"&OK", "O&pen", "&Name:", "Jane"}, aControls.Select(Function(c) c.Text).ToArray())
     End Sub
 
 End Class

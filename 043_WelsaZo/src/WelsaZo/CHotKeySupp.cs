@@ -9,15 +9,17 @@ namespace WelsaZo
     /// edited captions when ChangeCaption is raised. Declared from its callers (the Various parts'
     /// HotKey); the GUIDs are this declaration's own.
     /// </summary>
+    // Init's and AddControl's refs carry no [In, Out] (here and on the class): a ref is in and out anyway, and
+    // Mono hands nothing in through a ref marked [Out].
     [ComImport, Guid("8FCDEEE1-655D-4C98-B017-814405562450"), TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     public interface _CHotKeySupp
     {
         [DispId(0x60030000)]
         object Controls { [MethodImpl(MethodImplOptions.InternalCall)] [return: MarshalAs(UnmanagedType.IDispatch)] get; }
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 oDTE, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 oDTE, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
-        void AddControl([In, Out, MarshalAs(UnmanagedType.Interface)] ref CControl Control);
+        void AddControl([MarshalAs(UnmanagedType.Interface)] ref CControl Control);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030003)]
         bool GetOption();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030004)]
@@ -35,9 +37,10 @@ namespace WelsaZo
 
     /// <summary>
     /// The managed events of the source interface __CHotKeySupp; the runtime hands each
-    /// subscription to __CHotKeySupp_EventProvider.
+    /// subscription to __CHotKeySupp_EventProvider. Mono has no event providers: it calls the
+    /// component's own implementation of this interface, found by the Guid.
     /// </summary>
-    [ComEventInterface(typeof(__CHotKeySupp), typeof(__CHotKeySupp_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [ComEventInterface(typeof(__CHotKeySupp), typeof(__CHotKeySupp_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("5C2D8E62-7BC9-4B1B-AE6B-60C29938F953")]
     public interface __CHotKeySupp_Event
     {
         event __CHotKeySupp_ChangeCaptionEventHandler ChangeCaption;
@@ -49,9 +52,9 @@ namespace WelsaZo
         [DispId(0x60030000)]
         public virtual extern object Controls { [MethodImpl(MethodImplOptions.InternalCall)] [return: MarshalAs(UnmanagedType.IDispatch)] get; }
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 oDTE, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 oDTE, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
-        public virtual extern void AddControl([In, Out, MarshalAs(UnmanagedType.Interface)] ref CControl Control);
+        public virtual extern void AddControl([MarshalAs(UnmanagedType.Interface)] ref CControl Control);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030003)]
         public virtual extern bool GetOption();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030004)]
