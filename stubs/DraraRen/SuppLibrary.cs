@@ -1,8 +1,10 @@
 // Stand-in for the product's support library COM component (DraraRen's CSuppGlobalClass and CDTESupportClass), which
 // can't be had; ComStandIns (stubs/ole32) creates it for `New CSuppGlobal` and `New CDTESupport`. It answers over the
 // IDE it is handed: the code element at a point (CEFP, from the document's code model), whether a document may be
-// changed, the language and file type of a document; errors are reported on the error output (and in a message box
-// unless asked not to). It has no help system. The members that no job calls throw NotImplementedException.
+// changed, the language and file type of a document, the add-in's folders (MyCsDocsFolder in the user's documents,
+// AppDataFolder in the user's application data, each with the trailing backslash its callers join file names to);
+// errors are reported on the error output (and in a message box unless asked not to). It has no help
+// system. The members that no job calls throw NotImplementedException.
 using System;
 using System.Windows.Forms;
 using DraraRen;
@@ -11,8 +13,10 @@ using EnvDTE;
 namespace DraraRenStandIn
 {
     [System.Runtime.InteropServices.Guid("C99D1520-536A-45CC-BFE5-68676BF5C40B"), System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
-    public sealed class CSuppGlobal : DraraRen._CSuppGlobal
+    public sealed class CSuppGlobal : DraraRen.CSuppGlobal
     {
+        private const string Folder = "CodeSMART 10";
+
         // The code element kinds at each depth, deepest first: CEFP gives the innermost element at the point
         // that is no deeper than the depth asked for.
         private static readonly Tuple<CEFP_MaxDepth, vsCMElement>[] Scopes =
@@ -88,8 +92,16 @@ namespace DraraRenStandIn
                 MessageBox.Show(sErrDesc, "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Error);
         }
 
-        string DraraRen._CSuppGlobal.AppDataFolder { get { throw new NotImplementedException(); } }
-        string DraraRen._CSuppGlobal.MyCsDocsFolder { get { throw new NotImplementedException(); } }
+        string DraraRen._CSuppGlobal.MyCsDocsFolder
+        {
+            get { return System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), Folder) + "\\"; }
+        }
+
+        string DraraRen._CSuppGlobal.AppDataFolder
+        {
+            get { return System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Folder) + "\\"; }
+        }
+
         DraraRen.CHtmlHelp DraraRen._CSuppGlobal.htmlhelp { get { throw new NotImplementedException(); } }
         AxVisualLogger.VisualLogger DraraRen._CSuppGlobal.VLogger { get { throw new NotImplementedException(); } }
         string DraraRen._CSuppGlobal.STANDARD_SCC_MESSAGE { get { throw new NotImplementedException(); } }

@@ -76,6 +76,40 @@ namespace VisualStudioStandIn
             }
         }
 
+        /// <summary>
+        /// The indent level of the code that starts at the index, as the editor's smart indent gives it: one a
+        /// brace or a VB block that holds it, and one a C# statement under if, else or a loop without braces and a
+        /// statement of a case.
+        /// </summary>
+        internal int Depth(int index)
+        {
+            SyntaxToken token = Root.FindToken(index);
+            int depth = 0;
+            foreach (SyntaxNode node in token.Parent.AncestorsAndSelf())
+            {
+                if (IsBasic)
+                {
+                    SyntaxNode first = node.ChildNodes().FirstOrDefault(), last = node.ChildNodes().LastOrDefault();
+                    bool counts = node.GetType().Name.EndsWith("BlockSyntax") && !first.Span.Contains(token.SpanStart)
+                        && !(last is Vb.EndBlockStatementSyntax || last is Vb.LoopStatementSyntax || last is Vb.NextStatementSyntax) | !last.Span.Contains(token.SpanStart)
+                        && !node.ChildNodes().Any(c => (c is Vb.ElseIfBlockSyntax || c is Vb.ElseBlockSyntax || c is Vb.CatchBlockSyntax || c is Vb.FinallyBlockSyntax) && c.Span.Contains(token.SpanStart));
+                    if (counts)
+                        depth++;
+                    continue;
+                }
+                SyntaxToken open = node.ChildTokens().FirstOrDefault(t => t.Text == "{");
+                if (open.Text == "{" && open.SpanStart < token.SpanStart && node.ChildTokens().LastOrDefault(t => t.Text == "}") != token)
+                    depth++;
+                if (node is Cs.SwitchSectionSyntax section && section.Statements.Count > 0 && token.SpanStart >= section.Statements[0].SpanStart)
+                    depth++;
+                if (node is Cs.StatementSyntax && !(node is Cs.BlockSyntax) && !(node is Cs.IfStatementSyntax && node.Parent is Cs.ElseClauseSyntax)
+                    && (node.Parent is Cs.IfStatementSyntax || node.Parent is Cs.ElseClauseSyntax || node.Parent is Cs.WhileStatementSyntax || node.Parent is Cs.ForStatementSyntax
+                        || node.Parent is Cs.CommonForEachStatementSyntax || node.Parent is Cs.DoStatementSyntax || node.Parent is Cs.UsingStatementSyntax || node.Parent is Cs.LockStatementSyntax))
+                    depth++;
+            }
+            return depth;
+        }
+
         /// <summary>The innermost element of the kind that holds the index; null where none does.</summary>
         public CodeElement ElementAt(int index, vsCMElement scope)
         {
@@ -140,7 +174,7 @@ namespace VisualStudioStandIn
 
         public object DTE
         {
-            get { return model.Document.Ide.Proxy; }
+            get { return model?.Document.Ide.Proxy; }
         }
 
         public object Parent { get; }
@@ -191,52 +225,6 @@ namespace VisualStudioStandIn
                 model = current;
                 node = found;
             }
-        }
-
-        private string NewLine
-        {
-            get { return model.Text.Contains("\r\n") ? "\r\n" : "\n"; }
-        }
-
-        /// <summary>Writes the attribute on a line of its own above the declaration; the new attribute's element.</summary>
-        public CodeElement AddAttribute(string Name, string Value, object Position)
-        {
-            BeforeCall();
-            TextBuffer text = model.Document.TextDocument.Buffer;
-            int start = Declaration.SpanStart;
-            string indent = text.Get(text.LineStart(text.LineOf(start)), start);
-            string attribute = model.IsBasic ? "<" + Name + "(" + Value + ")>" : "[" + Name + "(" + Value + ")]";
-            text.Replace(start, start, attribute + NewLine + (indent.Trim().Length == 0 ? indent : ""));
-            return model.Document.CodeModel.ElementAt(start + 1, vsCMElement.vsCMElementAttribute);
-        }
-
-        /// <summary>
-        /// Adds the interface to the type's bases (C#) or an Implements statement at the start of its body (VB). The
-        /// interface's own element stands in another file's model, so none is returned.
-        /// </summary>
-        public CodeElement AddImplementedInterface(object Base, object Position)
-        {
-            BeforeCall();
-            string name = Base as string ?? ((EnvDTE.CodeElement)Base).FullName;
-            TextBuffer text = model.Document.TextDocument.Buffer;
-            if (node is Vb.TypeBlockSyntax block)
-            {
-                SyntaxNode last = (SyntaxNode)block.Implements.LastOrDefault() ?? (SyntaxNode)block.Inherits.LastOrDefault() ?? block.BlockStatement;
-                int at = text.LineStart(text.LineOf(last.Span.End) + 1);
-                string indent = text.Get(text.LineStart(text.LineOf(block.SpanStart)), block.SpanStart);
-                text.Replace(at, at, indent + new string(' ', model.Document.TextDocument.IndentSize) + "Implements " + name + NewLine);
-            }
-            else if (node is Cs.TypeDeclarationSyntax type)
-            {
-                if (type.BaseList != null)
-                    text.Replace(type.BaseList.Span.End, type.BaseList.Span.End, ", " + name);
-                else
-                {
-                    int at = type.TypeParameterList?.Span.End ?? type.Identifier.Span.End;
-                    text.Replace(at, at, " : " + name);
-                }
-            }
-            return null;
         }
 
         // The accessor of a property that declares none (a VB auto-implemented or a C# expression-bodied one).
@@ -484,6 +472,24 @@ namespace VisualStudioStandIn
             get { return Has("static") || Has("shared") || Has("const") || node.Parent?.Parent is Vb.ModuleBlockSyntax; }
         }
 
+        public EnvDTE80.vsCMParameterKind ParameterKind
+        {
+            get
+            {
+                var kind = EnvDTE80.vsCMParameterKind.vsCMParameterKindNone;
+                if (Has("Optional") || (node as Cs.ParameterSyntax)?.Default != null) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindOptional;
+                if (Has("ref") || Has("ByRef")) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindRef;
+                if (Has("out")) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindOut;
+                if (Has("params") || Has("ParamArray")) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindParamArray;
+                return kind;
+            }
+        }
+
+        public EnvDTE80.vsCMConstKind ConstKind
+        {
+            get { return Has("const") ? EnvDTE80.vsCMConstKind.vsCMConstKindConst : Has("readonly") ? EnvDTE80.vsCMConstKind.vsCMConstKindReadOnly : EnvDTE80.vsCMConstKind.vsCMConstKindNone; }
+        }
+
         public bool IsConstant
         {
             get { return Has("const") || Kind == vsCMElement.vsCMElementVariable && (node is Cs.EnumMemberDeclarationSyntax || node is Vb.EnumMemberDeclarationSyntax); }
@@ -492,6 +498,27 @@ namespace VisualStudioStandIn
         public bool IsAbstract
         {
             get { return Has("abstract") || Has("MustInherit") || Has("MustOverride"); }
+        }
+
+        public EnvDTE80.vsCMInheritanceKind InheritanceKind
+        {
+            get
+            {
+                if (Has("sealed") || Has("NotInheritable")) return EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindSealed;
+                if (Has("abstract") || Has("MustInherit")) return EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindAbstract;
+                return Has("new") || Has("Shadows") ? EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindNew : EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindNone;
+            }
+        }
+
+        public EnvDTE80.vsCMDataTypeKind DataTypeKind
+        {
+            get { return Has("partial") ? EnvDTE80.vsCMDataTypeKind.vsCMDataTypeKindPartial : EnvDTE80.vsCMDataTypeKind.vsCMDataTypeKindMain; }
+        }
+
+        /// <summary>A type's declarations: the stand-in knows the one in this file.</summary>
+        public CodeElements Parts
+        {
+            get { return new CodeElements(model, this, new List<CodeElement> { this }); }
         }
 
         public bool MustImplement
@@ -667,16 +694,90 @@ namespace VisualStudioStandIn
 
         public CodeElements Bases
         {
-            get { return new CodeElements(model, this, BaseNames(true).Select(n => new CodeElement(model, node) { BaseName = n }).ToList()); }
+            get { return new CodeElements(model, this, BaseNames(true).Select(TypeNamed).ToList()); }
         }
 
         public CodeElements ImplementedInterfaces
         {
-            get { return new CodeElements(model, this, BaseNames(false).Select(n => new CodeElement(model, node) { BaseName = n }).ToList()); }
+            get { return new CodeElements(model, this, BaseNames(false).Select(TypeNamed).ToList()); }
+        }
+
+        /// <summary>Writes the attribute on a line of its own above the declaration, with the declaration's indent.</summary>
+        public CodeElement AddAttribute(string name, string value, object position = null)
+        {
+            if (Current != this)
+                return Current.AddAttribute(name, value, position);
+            TextBuffer text = model.Document.TextDocument.Buffer;
+            int start = text.LineStart(text.LineOf(node.SpanStart));
+            string indent = text.Text.Substring(start, node.SpanStart - start);
+            string attribute = model.IsBasic ? "<" + name + "(" + value + ")> _" : "[" + name + (value.Length > 0 ? "(" + value + ")" : "") + "]";
+            text.Replace(start, start, indent + attribute + NewLine);
+            return null;
+        }
+
+        /// <summary>
+        /// Writes the interface into the type's declaration: at the end of a C# base list (or as one after the name), or
+        /// as a VB Implements line after the header's Inherits and Implements lines.
+        /// </summary>
+        public CodeElement AddImplementedInterface(object @base, object position = null)
+        {
+            if (Current != this)
+                return Current.AddImplementedInterface(@base, position);
+            string name = @base is CodeElement element ? element.FullName : Convert.ToString(@base);
+            TextBuffer text = model.Document.TextDocument.Buffer;
+            switch (node)
+            {
+                case Cs.TypeDeclarationSyntax t when t.BaseList != null:
+                    text.Replace(t.BaseList.Span.End, t.BaseList.Span.End, ", " + name);
+                    break;
+                case Cs.TypeDeclarationSyntax t:
+                    int end = t.TypeParameterList?.Span.End ?? t.Identifier.Span.End;
+                    text.Replace(end, end, " : " + name);
+                    break;
+                case Vb.TypeBlockSyntax b:
+                    SyntaxNode last = b.Implements.LastOrDefault() ?? b.Inherits.LastOrDefault() ?? (SyntaxNode)b.BlockStatement;
+                    int start = text.LineStart(text.LineOf(last.Span.End) + 1);
+                    text.Replace(start, start, "Implements " + name + NewLine);
+                    break;
+                default:
+                    throw new System.Runtime.InteropServices.COMException("The element implements no interfaces.");
+            }
+            return null;
+        }
+
+        // The line break of the document's text.
+        private string NewLine
+        {
+            get { return model.Document.TextDocument.Buffer.Text.Contains("\r\n") ? "\r\n" : "\n"; }
         }
 
         // A base type named in a declaration: an element that answers its name only.
         private string BaseName;
+
+        // A type that a type reference names, as such an element (of a class declared nowhere).
+        internal CodeElement Named(string name)
+        {
+            return new CodeElement(model, Microsoft.CodeAnalysis.CSharp.SyntaxFactory.ClassDeclaration(name)) { BaseName = name };
+        }
+
+        // A base type: the type of that name declared in this file, else such an element.
+        private CodeElement TypeNamed(string name)
+        {
+            SyntaxNode declared = node.SyntaxTree.GetRoot().DescendantNodes()
+                .FirstOrDefault(n => (n is Cs.BaseTypeDeclarationSyntax || n is Vb.TypeBlockSyntax) && model.Element(n).Name == name.Split('.').Last());
+            return declared != null ? model.Element(declared) : Named(name);
+        }
+
+        public bool IsGeneric
+        {
+            get { return node.ChildNodes().Any(n => n is Cs.TypeParameterListSyntax) || Declaration.ChildNodes().Any(n => n is Vb.TypeParameterListSyntax); }
+        }
+
+        /// <summary>Whether the type that holds it has other members of its name.</summary>
+        public bool IsOverloaded
+        {
+            get { return Parent is CodeElement holder && holder.Members.List.Count(m => m.Name == Name) > 1; }
+        }
 
         public CodeElement Getter
         {
@@ -777,8 +878,24 @@ namespace VisualStudioStandIn
             }
         }
 
+        // The same element in the document's current text (the one of its kind and full name at the same place in
+        // their order): Visual Studio's elements follow the edits made after they were read, and so do their points.
+        private CodeElement Current
+        {
+            get
+            {
+                CodeModel now = model.Document.CodeModel;
+                if (now == null || now == model)
+                    return this;
+                int ordinal = model.Root.DescendantNodes().Where(n => KindOf(n) == Kind).Select(model.Element).Where(e => e.FullName == FullName).ToList().IndexOf(this);
+                return now.Root.DescendantNodes().Where(n => KindOf(n) == Kind).Select(now.Element).Where(e => e.FullName == FullName).ElementAtOrDefault(ordinal) ?? this;
+            }
+        }
+
         public EditPoint GetStartPoint(vsCMPart part)
         {
+            if (Current != this)
+                return Current.GetStartPoint(part);
             switch (part)
             {
                 case vsCMPart.vsCMPartName: return Point(NameToken.SpanStart);
@@ -791,6 +908,8 @@ namespace VisualStudioStandIn
 
         public EditPoint GetEndPoint(vsCMPart part)
         {
+            if (Current != this)
+                return Current.GetEndPoint(part);
             switch (part)
             {
                 case vsCMPart.vsCMPartName: return Point(NameToken.Span.End);
@@ -858,6 +977,12 @@ namespace VisualStudioStandIn
         }
 
         public string AsString { get; }
+
+        /// <summary>The type named: an element that answers its name only.</summary>
+        public CodeElement CodeType
+        {
+            get { return parent.Named(AsFullName); }
+        }
 
         public string AsFullName
         {

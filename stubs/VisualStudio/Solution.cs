@@ -201,6 +201,169 @@ namespace VisualStudioStandIn
         {
             get { return null; }
         }
+
+        public ProjectCodeModel CodeModel
+        {
+            get { return new ProjectCodeModel(ide, this); }
+        }
+
+        /// <summary>The C# or VB project's own object (VSLangProj.VSProject).</summary>
+        public VSProject Object
+        {
+            get { return new VSProject(ide, this); }
+        }
+    }
+
+    /// <summary>A C# or VB project's object: its assembly references, the Reference items of its file.</summary>
+    public sealed class VSProject : ComObject
+    {
+        private readonly StandInIde ide;
+
+        internal VSProject(StandInIde ide, Project project) : base(typeof(VSLangProj.VSProject), typeof(VSLangProj.VSProject))
+        {
+            this.ide = ide;
+            Project = project;
+            string folder = Path.GetDirectoryName(project.FullName);
+            References = new References(ide, File.Exists(project.FullName)
+                ? XDocument.Load(project.FullName).Descendants().Where(e => e.Name.LocalName == "Reference" && e.Attribute("Include") != null)
+                    .Select(e => new Reference(ide, (string)e.Attribute("Include"), e.Elements().Where(h => h.Name.LocalName == "HintPath")
+                        .Select(h => Path.GetFullPath(Path.Combine(folder, h.Value.Replace('\\', Path.DirectorySeparatorChar)))).FirstOrDefault() ?? "")).ToList()
+                : new List<Reference>());
+            Imports = new Imports(ide, File.Exists(project.FullName)
+                ? XDocument.Load(project.FullName).Descendants().Where(e => e.Name.LocalName == "Import" && e.Attribute("Include") != null)
+                    .Select(e => (string)e.Attribute("Include")).ToList()
+                : new List<string>());
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public Project Project { get; }
+
+        public References References { get; }
+
+        /// <summary>A Visual Basic project's own imports, the Import items of its file.</summary>
+        public Imports Imports { get; }
+    }
+
+    [System.Reflection.DefaultMember("Item")]
+    public sealed class Imports : ComObject
+    {
+        private readonly StandInIde ide;
+        private readonly List<string> list;
+
+        internal Imports(StandInIde ide, List<string> list) : base(typeof(VSLangProj.Imports), typeof(VSLangProj.Imports))
+        {
+            this.ide = ide;
+            this.list = list;
+        }
+
+        public int Count
+        {
+            get { return list.Count; }
+        }
+
+        public string Item(int index)
+        {
+            return list[index - 1];
+        }
+
+        public IEnumerator GetEnumerator()
+        {
+            return list.GetEnumerator();
+        }
+    }
+
+    public sealed class References : ComObject
+    {
+        private readonly StandInIde ide;
+        private readonly List<Reference> list;
+
+        internal References(StandInIde ide, List<Reference> list) : base(typeof(VSLangProj.References), typeof(VSLangProj.References))
+        {
+            this.ide = ide;
+            this.list = list;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public int Count
+        {
+            get { return list.Count; }
+        }
+
+        public IEnumerator GetEnumerator()
+        {
+            return list.Select(r => r.Proxy).ToList().GetEnumerator();
+        }
+    }
+
+    public sealed class Reference : ComObject
+    {
+        private readonly StandInIde ide;
+
+        internal Reference(StandInIde ide, string name, string path) : base(typeof(VSLangProj.Reference), typeof(VSLangProj.Reference))
+        {
+            this.ide = ide;
+            Name = name.Split(',')[0].Trim();
+            Path = path;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public string Name { get; }
+
+        public string Path { get; }
+
+        public VSLangProj.prjReferenceType Type
+        {
+            get { return VSLangProj.prjReferenceType.prjReferenceTypeAssembly; }
+        }
+    }
+
+    /// <summary>Stand-in for EnvDTE.CodeModel: the project's language and the code elements of all its files.</summary>
+    public sealed class ProjectCodeModel : ComObject
+    {
+        private readonly StandInIde ide;
+        private readonly Project project;
+
+        internal ProjectCodeModel(StandInIde ide, Project project) : base(typeof(EnvDTE.CodeModel), typeof(EnvDTE.CodeModel), typeof(EnvDTE80.CodeModel2))
+        {
+            this.ide = ide;
+            this.project = project;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public Project Parent
+        {
+            get { return project; }
+        }
+
+        public string Language
+        {
+            get { return project.Kind == "{F184B08F-C81C-45F6-A57F-5ABD9991F28F}" ? CodeModel.Basic : CodeModel.CSharp; }
+        }
+
+        public CodeElements CodeElements
+        {
+            get
+            {
+                List<CodeElement> all = project.ProjectItems.All.Select(i => i.FileCodeModel).Where(m => m != null).SelectMany(m => m.CodeElements.List).ToList();
+                return new CodeElements(null, this, all);
+            }
+        }
     }
 
     [System.Reflection.DefaultMember("Item")]
@@ -345,12 +508,18 @@ namespace VisualStudioStandIn
 
         public Window Open(string viewKind)
         {
-            return ide.Open(TextDocument, false).Window;
+            Document opened = ide.Open(TextDocument, false);
+            return viewKind == EnvDTE.Constants.vsViewKindDesigner ? ide.OpenDesigner(opened) : opened.Window;
         }
 
         public void Save(string fileName)
         {
             document?.Save(fileName);
+        }
+
+        public Project SubProject
+        {
+            get { return null; }
         }
 
         public FileCodeModel FileCodeModel

@@ -20,7 +20,6 @@ namespace VisualStudioStandIn
         private readonly Dictionary<string, Properties> optionsPages = new Dictionary<string, Properties>();
         private Document activeDocument;
         private Window activeWindow;
-        private UndoContext undoContext;
 
         private StandInIde(string path) : base(typeof(EnvDTE80.DTE2), typeof(EnvDTE.DTE), typeof(EnvDTE80.DTE2))
         {
@@ -32,11 +31,20 @@ namespace VisualStudioStandIn
             StatusBar = new StatusBar(this);
             ToolWindows = new ToolWindows(this);
             Commands = new Commands(this);
-            CommandBars = new CommandBars(this, new[] { "MenuBar", "Standard", "Code Window", "Tools", "Solution", "Solution Folder", "Project", "Item" });
+            CommandBars = new CommandBars(this, new[] { "MenuBar", "Standard", "Code Window", "Selection", "Tools", "Solution", "Solution Folder", "Project", "Item" });
             AddIns = new AddIns(this);
             Events = new Events(this);
             ItemOperations = new ItemOperations(this);
+            UndoContext = new UndoContext(this);
             Solution = new Solution(this, Path.GetFullPath(path));
+            // The Tools/Options values that the add-ins read, as a new installation has them.
+            OptionsPage("FontsAndColors", "TextEditor")["FontFamily"] = "Consolas";
+            OptionsPage("FontsAndColors", "TextEditor")["FontSize"] = (short)10;
+            OptionsPage("FontsAndColors", "TextEditor")["FontCharacterSet"] = (byte)1;
+            OptionsPage("FontsAndColors", "Dialogs and Tool Windows")["FontFamily"] = "Segoe UI";
+            OptionsPage("FontsAndColors", "Dialogs and Tool Windows")["FontSize"] = (short)9;
+            OptionsPage("FontsAndColors", "Dialogs and Tool Windows")["FontCharacterSet"] = (byte)1;
+            OptionsPage("Environment", "Keyboard")["Scheme"] = "(Default)";
         }
 
         /// <summary>
@@ -138,6 +146,9 @@ namespace VisualStudioStandIn
             return ToolWindows.Item(pane).Text.ToString();
         }
 
+        /// <summary>The button image that a command bar control's CopyFace put on the clipboard.</summary>
+        internal object CopiedFace { get; set; }
+
         /// <summary>The names of the IDE's own commands that were executed (the stand-in runs none of them).</summary>
         public List<string> ExecutedCommands { get; } = new List<string>();
 
@@ -206,11 +217,6 @@ namespace VisualStudioStandIn
 
         public StatusBar StatusBar { get; }
 
-        public UndoContext UndoContext
-        {
-            get { return undoContext ?? (undoContext = new UndoContext(this)); }
-        }
-
         public ToolWindows ToolWindows { get; }
 
         public Commands Commands { get; }
@@ -231,6 +237,18 @@ namespace VisualStudioStandIn
         public Window ActiveWindow
         {
             get { return activeWindow; }
+        }
+
+        public UndoContext UndoContext { get; }
+
+        /// <summary>The active document's project, else the first one, as Solution Explorer would select it.</summary>
+        public object ActiveSolutionProjects
+        {
+            get
+            {
+                Project project = activeDocument?.ProjectItem?.ContainingProject ?? Solution.List.FirstOrDefault();
+                return project == null ? new object[0] : new[] { project.Proxy };
+            }
         }
 
         public Properties Properties(string category, string page)
@@ -342,6 +360,30 @@ namespace VisualStudioStandIn
             Events.WindowEvents.RaiseWindowActivated(window, lost);
         }
 
+        /// <summary>Opens a document's form designer: a window whose Object is the IDesignerHost of a design surface.</summary>
+        internal Window OpenDesigner(Document document)
+        {
+            if (document.DesignerWindow == null)
+            {
+                var surface = new System.ComponentModel.Design.DesignSurface(typeof(System.Windows.Forms.Form));
+                document.DesignerWindow = new Window(this, document, surface.GetService(typeof(System.ComponentModel.Design.IDesignerHost)), document.Name + " [Design]");
+                windows.Add(document.DesignerWindow);
+                Events.WindowEvents.RaiseWindowCreated(document.DesignerWindow);
+            }
+            ActivateWindow(document.DesignerWindow);
+            return document.DesignerWindow;
+        }
+
+        internal void CloseDesigner(Document document)
+        {
+            Window designer = document.DesignerWindow;
+            Events.WindowEvents.RaiseWindowClosing(designer);
+            windows.Remove(designer);
+            document.DesignerWindow = null;
+            if (activeWindow == designer)
+                ActivateWindow(activeDocument?.Window ?? MainWindow);
+        }
+
         internal void Close(Document document)
         {
             Events.DocumentEvents.RaiseDocumentClosing(document);
@@ -426,6 +468,61 @@ namespace VisualStudioStandIn
             while (!IsValidName(prefix + number))
                 number++;
             return prefix + number;
+        }
+    }
+
+    /// <summary>
+    /// Stand-in for EnvDTE.UndoContext: the edits made while it is open are one step; SetAborted undoes them
+    /// (the open documents get back the text they had when it was opened).
+    /// </summary>
+    public sealed class UndoContext : ComObject
+    {
+        private readonly StandInIde ide;
+        private Dictionary<Document, string> texts;
+
+        internal UndoContext(StandInIde ide) : base(typeof(EnvDTE.UndoContext), typeof(EnvDTE.UndoContext))
+        {
+            this.ide = ide;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public bool IsOpen
+        {
+            get { return texts != null; }
+        }
+
+        public bool IsStrict { get; private set; }
+
+        public bool IsAborted { get; private set; }
+
+        /// <summary>The name of the last context opened.</summary>
+        public string Name { get; private set; }
+
+        public void Open(string name, bool strict)
+        {
+            if (IsOpen)
+                throw new InvalidOperationException("An undo context is open already.");
+            Name = name;
+            texts = ide.Documents.List.ToDictionary(d => d, d => d.TextDocument.Buffer.Text);
+            IsStrict = strict;
+            IsAborted = false;
+        }
+
+        public void Close()
+        {
+            texts = null;
+        }
+
+        public void SetAborted()
+        {
+            foreach (var text in texts ?? new Dictionary<Document, string>())
+                text.Key.TextDocument.Buffer.Replace(0, text.Key.TextDocument.Buffer.Text.Length, text.Value);
+            IsAborted = true;
+            texts = null;
         }
     }
 }

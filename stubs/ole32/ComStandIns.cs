@@ -26,7 +26,8 @@ namespace ComStandIns
         [DllImport("libdl.so.2")]
         private static extern IntPtr dlsym(IntPtr library, string name);
 
-        // Tests of several classes run at once: the handler counts as registered only once the shim holds it.
+        // Tests of several classes run at once: threads that register at once return once the handler is in place,
+        // and it counts as registered only once the shim holds it.
         public static void Register()
         {
             lock (typeof(ComStandIns))
@@ -48,20 +49,7 @@ namespace ComStandIns
         {
             return assemblies
                 .SelectMany(a => { try { return a.GetTypes(); } catch (ReflectionTypeLoadException e) { return e.Types.Where(t => t != null).ToArray(); } })
-                .FirstOrDefault(t => t.IsClass && !t.IsImport && !t.IsAbstract && HasGuid(t) && t.GUID == clsid);
-        }
-
-        // A type whose attributes name an assembly that isn't here (WPF's, under Mono) is no stand-in.
-        private static bool HasGuid(Type type)
-        {
-            try
-            {
-                return type.IsDefined(typeof(GuidAttribute), false);
-            }
-            catch (FileNotFoundException)
-            {
-                return false;
-            }
+                .FirstOrDefault(t => { try { return t.IsClass && !t.IsImport && !t.IsAbstract && t.IsDefined(typeof(GuidAttribute), false) && t.GUID == clsid; } catch (FileNotFoundException) { return false; } });
         }
 
         private static Assembly Load(string file)
@@ -76,6 +64,8 @@ namespace ComStandIns
             }
         }
 
+        // Synchronized: a creation on another thread that loads the assemblies beside this one can't hide them from both searches.
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         private static int Create(ref Guid clsid, ref Guid iid, out IntPtr ppv)
         {
             ppv = IntPtr.Zero;

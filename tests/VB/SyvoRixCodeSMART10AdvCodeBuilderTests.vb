@@ -11,6 +11,7 @@ Imports Xunit
 ''' button, and reads the code written into the document.
 ''' </summary>
 Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
+    Implements IDisposable
 
     Private Const S_CS_CLASS As String =
         "namespace Shop" & vbCrLf &
@@ -78,6 +79,12 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
     End Function
 
     Private Shared s_oTimer As Timer
+
+    ''' <summary>The answering timer stops with its test: left running, it would close the message boxes of the tests after.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If s_oTimer IsNot Nothing Then s_oTimer.Dispose()
+        s_oTimer = Nothing
+    End Sub
 
     ''' <summary>
     ''' Acts on the first window of that name once it shows (a dialog shown modally waits for it), and keeps the

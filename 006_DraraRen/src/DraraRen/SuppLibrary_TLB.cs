@@ -747,7 +747,8 @@ namespace DraraRen
 
     /// <summary>
     /// The CoClass attribute maps new CSuppGlobal() to CSuppGlobalClass. The TypeLibType flags
-    /// match those on _CSuppGlobal.
+    /// match those on _CSuppGlobal, the interface it stands for (Mono calls a coclass interface's
+    /// members through the first interface it inherits).
     /// </summary>
     [ComImport()]
     [CoClass(typeof(CSuppGlobalClass))]
