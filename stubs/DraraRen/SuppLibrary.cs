@@ -3,8 +3,8 @@
 // IDE it is handed: the code element at a point (CEFP, from the document's code model), whether a document may be
 // changed, the language and file type of a document, the add-in's folders (MyCsDocsFolder in the user's documents,
 // AppDataFolder in the user's application data, each with the trailing backslash its callers join file names to);
-// errors are reported on the error output (and in a message box unless asked not to). It has no help
-// system. The members that no job calls throw NotImplementedException.
+// errors are reported on the error output and in Errors.log in MyCsDocsFolder (and in a message box unless asked
+// not to). It has no help system. The members that no job calls throw NotImplementedException.
 using System;
 using System.Windows.Forms;
 using DraraRen;
@@ -85,11 +85,16 @@ namespace DraraRenStandIn
             return !docX.ReadOnly;
         }
 
+        /// <summary>Appends the error to Errors.log in MyCsDocsFolder and shows it unless bNoMsgBox is set.</summary>
         public void ProcessError(ref string sErrDesc, ref string sLocation, ref int iLine, ref bool bNoMsgBox)
         {
             Console.Error.WriteLine(sErrDesc + (string.IsNullOrEmpty(sLocation) ? "" : " (" + sLocation + ", " + iLine + ")"));
+            string folder = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), Folder);
+            string text = sErrDesc + (!string.IsNullOrEmpty(sLocation) ? Environment.NewLine + "Location: " + sLocation + (iLine > 0 ? ", line " + iLine : "") : "");
+            System.IO.Directory.CreateDirectory(folder);
+            System.IO.File.AppendAllText(System.IO.Path.Combine(folder, "Errors.log"), DateTime.Now.ToString("s") + " " + text + Environment.NewLine);
             if (!bNoMsgBox)
-                MessageBox.Show(sErrDesc, "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                MessageBox.Show(text, "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Error);
         }
 
         string DraraRen._CSuppGlobal.MyCsDocsFolder

@@ -60,6 +60,9 @@ namespace VisualStudioStandIn
             return ide;
         }
 
+        /// <summary>The IDE that CreateObject("VisualStudio.DTE.&lt;version&gt;") hands out (AutomationServers.cs).</summary>
+        public static StandInIde Running { get; set; }
+
         public EnvDTE80.DTE2 Dte
         {
             get { return (EnvDTE80.DTE2)Proxy; }
@@ -365,8 +368,9 @@ namespace VisualStudioStandIn
         {
             if (document.DesignerWindow == null)
             {
-                var surface = new System.ComponentModel.Design.DesignSurface(typeof(System.Windows.Forms.Form));
-                document.DesignerWindow = new Window(this, document, surface.GetService(typeof(System.ComponentModel.Design.IDesignerHost)), document.Name + " [Design]");
+                if (document.DesignerHost == null)
+                    document.DesignerHost = new System.ComponentModel.Design.DesignSurface(typeof(System.Windows.Forms.Form)).GetService(typeof(System.ComponentModel.Design.IDesignerHost));
+                document.DesignerWindow = new Window(this, document, document.DesignerHost, document.Name + " [Design]");
                 windows.Add(document.DesignerWindow);
                 Events.WindowEvents.RaiseWindowCreated(document.DesignerWindow);
             }
