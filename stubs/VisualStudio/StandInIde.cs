@@ -4,6 +4,9 @@
 // drive it as a user would (open a document, move the caret, select, run a command) and read what it shows.
 using System;
 using System.Collections.Generic;
+using System.ComponentModel;
+using System.ComponentModel.Design;
+using System.ComponentModel.Design.Serialization;
 using System.IO;
 using System.Linq;
 using EnvDTE;
@@ -69,6 +72,19 @@ namespace VisualStudioStandIn
         public EnvDTE.Document OpenDocument(string file)
         {
             return (EnvDTE.Document)Open(DocumentOf(file), true).Proxy;
+        }
+
+        /// <summary>Makes a designer window over a designer host (a System.ComponentModel.Design.DesignSurface's), which
+        /// is the window's Object, as a form designer's is; the host gets the designer's name service if it has none.
+        /// With a file, the window is that file's document's designer view.</summary>
+        public EnvDTE.Window OpenDesigner(IDesignerHost designerHost, string caption, string file = null)
+        {
+            var services = (IServiceContainer)designerHost.GetService(typeof(IServiceContainer));
+            if (designerHost.GetService(typeof(INameCreationService)) == null)
+                services.AddService(typeof(INameCreationService), new NameCreationService(designerHost.Container));
+            var window = new Window(this, file == null ? null : DocumentOf(file), null, caption) { Object = designerHost };
+            windows.Add(window);
+            return (EnvDTE.Window)window.Proxy;
         }
 
         /// <summary>Puts the caret (1-based line and column) into the active document.</summary>
@@ -425,6 +441,41 @@ namespace VisualStudioStandIn
     }
 
     /// <summary>
+    /// The designer's name service: a name is valid when it is an identifier that no other component of the designer
+    /// has; a new one is the type's name followed by the first free number.
+    /// </summary>
+    internal sealed class NameCreationService : INameCreationService
+    {
+        private readonly IContainer container;
+
+        internal NameCreationService(IContainer container)
+        {
+            this.container = container;
+        }
+
+        public bool IsValidName(string name)
+        {
+            return !string.IsNullOrEmpty(name) && (char.IsLetter(name[0]) || name[0] == '_') && name.All(c => char.IsLetterOrDigit(c) || c == '_')
+                && container.Components[name] == null;
+        }
+
+        public void ValidateName(string name)
+        {
+            if (!IsValidName(name))
+                throw new ArgumentException("'" + name + "' is not a valid name here.");
+        }
+
+        public string CreateName(IContainer container, Type dataType)
+        {
+            string prefix = char.ToLowerInvariant(dataType.Name[0]) + dataType.Name.Substring(1);
+            int number = 1;
+            while (!IsValidName(prefix + number))
+                number++;
+            return prefix + number;
+        }
+    }
+
+    /// <summary>
     /// Stand-in for EnvDTE.UndoContext: the edits made while it is open are one step; SetAborted undoes them
     /// (the open documents get back the text they had when it was opened).
     /// </summary>
@@ -452,10 +503,14 @@ namespace VisualStudioStandIn
 
         public bool IsAborted { get; private set; }
 
+        /// <summary>The name of the last context opened.</summary>
+        public string Name { get; private set; }
+
         public void Open(string name, bool strict)
         {
             if (IsOpen)
                 throw new InvalidOperationException("An undo context is open already.");
+            Name = name;
             texts = ide.Documents.List.ToDictionary(d => d, d => d.TextDocument.Buffer.Text);
             IsStrict = strict;
             IsAborted = false;

@@ -1,7 +1,7 @@
 // Stand-in for the interop declarations of Visual Studio's web site projects (VsWebSite.Interop), which no
 // served package holds: only the members that the code builders call (a web site project's assembly
-// references and their strong names), and the item type the code analyzer tests a project item's Object
-// against. The GUIDs are new.
+// references and their strong names), and the item type the code builders and the code analyzer test a project
+// item's Object against. The GUIDs are new.
 using System.Collections;
 using System.Runtime.InteropServices;
 

@@ -93,7 +93,7 @@ namespace DraraRen
     }
 
     /// <summary>
-    /// The interface _CSuppGlobal.
+    /// The interface _CSuppGlobal, which holds the members of CSuppGlobal (its coclass interface).
     /// </summary>
     [ComImport()]
     [TypeLibType(4304)]
@@ -132,12 +132,8 @@ namespace DraraRen
         [DispId(0x6003000C)]
         [return: MarshalAs(UnmanagedType.Interface)]
         EnvDTE.CodeElement CEFP([
-            In,
-            Out,
             MarshalAs(UnmanagedType.Interface)
         ] ref EnvDTE.Document docX, [
-            In,
-            Out,
             Optional,
             MarshalAs(UnmanagedType.Interface)
         ] ref EnvDTE.TextPoint tpX, [
@@ -488,8 +484,8 @@ namespace DraraRen
         [DispId(0x6003000C)]
         [return: MarshalAs(UnmanagedType.Interface)]
         public virtual extern EnvDTE.CodeElement CEFP(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
-            [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX,
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
+            [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX,
             [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
