@@ -50,6 +50,8 @@ Public MustInherit Class ProcessWindowsBase
 
         ' Both subclasses derive their per-profile folder suffixes from this path in Go.
         m_sInteractiveUserStartupFolder = Environment.GetFolderPath(Environment.SpecialFolder.Startup)
+        ' Mono on Linux keeps no Startup folder (it answers ""): Windows' own place of it, in the layout Main picks.
+        If m_sInteractiveUserStartupFolder.Length = 0 Then m_sInteractiveUserStartupFolder = If(Environment.OSVersion.Version.Major >= 6, Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Microsoft\Windows", Environment.GetFolderPath(Environment.SpecialFolder.UserProfile)) & "\Start Menu\Programs\Startup"
     End Sub
 
     ''' <summary>
@@ -188,7 +190,7 @@ Public MustInherit Class ProcessWindowsBase
             For i As Integer = sFiles.GetLowerBound(0) To sFiles.GetUpperBound(0)
                 ' GetFiles returns full paths, so each entry is compared in lower case against
                 ' the full expected path.
-                Dim s As String = sFiles(i).ToLower
+                Dim s As String = sTest.ToLower & "\" & Path.GetFileName(sFiles(i)).ToLower ' GetFiles joins with "/" under Mono
                 If s = sTest.ToLower & "\please_do_not_delete_7.00.txt" Then
                     bHas7 = True
 
@@ -278,7 +280,7 @@ Public MustInherit Class ProcessWindowsBase
         Dim bHas9 As Boolean = False
         If Not sFiles Is Nothing AndAlso sFiles.Length > 0 Then
             For i As Integer = sFiles.GetLowerBound(0) To sFiles.GetUpperBound(0)
-                Dim s As String = sFiles(i).ToLower
+                Dim s As String = sTest.ToLower & "\" & Path.GetFileName(sFiles(i)).ToLower ' GetFiles joins with "/" under Mono
                 If s = sTest.ToLower & "\please_do_not_delete_7.00.txt" Then
                     bHas7 = True
 
