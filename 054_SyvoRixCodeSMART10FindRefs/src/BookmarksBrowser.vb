@@ -35,7 +35,7 @@ Public Class BookmarksBrowser
         m_markerServer = New MarkerServer.Engine
         ' The same marker server is handed to CBrowser.Init, so the pane and this class share
         ' the bookmark markers.
-        m_markerServer.Init(DteObject, MarkerServer.CsMarkerType.cs_Bookmarks)
+        m_markerServer.Init(DteObject, MarkerServer.CsMarkerType.CsMarkerTypeFindBookmarks)
     End Sub
 
 
@@ -55,7 +55,7 @@ Public Class BookmarksBrowser
     Public Sub CreateWindow(Optional ByVal EmptyGrid As Boolean = False)
         CreateCommandbars()
         Try
-            m_oBmkCOM = New CBrowser
+            m_oBmkCOM = New SynoLia.CBrowser
             m_oBmkCOM.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oWorkspace, EmptyGrid, m_markerServer)
             m_wndBmk = m_oBmkCOM.WindowObject
 
@@ -63,7 +63,7 @@ Public Class BookmarksBrowser
                 ' This has its own Try so that a failed tab image does not abort a window that
                 ' was already created.
                 Try
-                    m_wndBmk.SetTabPicture(CommandbarGlobals.GetResourceBitmap(EResImage.PIC_TAB_BOOKMARKS, m_dteMain))
+                    m_wndBmk.SetTabPicture(CommandbarGlobals.GetResourceBitmap(EResImage.eciFindBookmarks, m_dteMain))
                 Catch ex As Exception
                     Utils.ExceptionMessage("Exception while setting the 'Find Bookmarks' tab image.", ex)
                 End Try
@@ -227,7 +227,7 @@ Public Class BookmarksBrowser
         Try
             ' Button visibility is set for the bookmarks pane before the shared popup is
             ' shown. The ByRef arguments are forwarded unchanged.
-            ResultPanes.SetNewButtonsVisibility(m_dteMain, m_addinMain, CmdTable.FIND_BOOKMARKS)
+            ResultPanes.SetNewButtonsVisibility(m_dteMain, m_addinMain, CsCommandNames.FindBookmarks)
             ResultPanes.ShowPopup(m_dteMain, m_addinMain, iHitTest, Docked, GroupByBoxVisible, RowCount, IsRowSelected, CanRefresh, HitExtraInfo)
         Catch ex As Exception
             Utils.ExceptionMessage("Exception while opening the 'Result Pane' popup menu.", ex)
@@ -241,17 +241,17 @@ Public Class BookmarksBrowser
     ''' </summary>
     Public Function HandleCommand(ByVal CmdName As String) As Boolean
         Select Case CmdName
-            Case CmdTable.FIND_BOOKMARKS
+            Case CsCommandNames.FindBookmarks
                 m_oBmkCOM.ExecuteCommand(EBmkCommands.NewSearch)
-            Case CmdTable.RESULTPANE_BROWSEINCODE
+            Case CsCommandNames.ResultPane_BrowseInCode
                 m_oBmkCOM.ExecuteCommand(EBmkCommands.BrowseInCode)
-            Case CmdTable.RESULTPANE_CLEAR
+            Case CsCommandNames.ResultPane_Clear
                 m_oBmkCOM.ExecuteCommand(EBmkCommands.Clear)
-            Case CmdTable.RESULTPANE_GROUPBY
+            Case CsCommandNames.ResultPane_GroupBy
                 m_oBmkCOM.ExecuteCommand(EBmkCommands.GroupBy)
-            Case CmdTable.RESULTPANE_GROUBYBOX
+            Case CsCommandNames.ResultPane_GroupByBox
                 m_oBmkCOM.ExecuteCommand(EBmkCommands.GroupByBox)
-            Case CmdTable.RESULTPANE_GROUPBYFIELD
+            Case CsCommandNames.ResultPane_GroupByField
                 Dim nFieldID As Integer
                 Dim sField As String
                 sField = ResultPanes.GroupByFieldTag
@@ -268,19 +268,19 @@ Public Class BookmarksBrowser
                 ' This passes the computed integer, not an EBmkCommands member, because
                 ' GroupByThisField and RemoveGroup are only base values.
                 m_oBmkCOM.ExecuteCommand(nFieldID)
-            Case CmdTable.RESULTPANE_HIDE
+            Case CsCommandNames.ResultPane_Hide
                 m_oBmkCOM.ExecuteCommand(EBmkCommands.Hide)
-            Case CmdTable.RESULTPANE_LOADFILE
+            Case CsCommandNames.ResultPane_LoadFile
                 m_oBmkCOM.ExecuteCommand(EBmkCommands.LoadFile)
-            Case CmdTable.RESULTPANE_PRINT
+            Case CsCommandNames.ResultPane_Print
                 m_oBmkCOM.ExecuteCommand(EBmkCommands.PrintPreview)
-            Case CmdTable.RESULTPANE_REFRESH
+            Case CsCommandNames.ResultPane_Refresh
                 m_oBmkCOM.ExecuteCommand(EBmkCommands.Refresh)
-            Case CmdTable.RESULTPANE_SAVEFILE
+            Case CsCommandNames.ResultPane_SaveFile
                 m_oBmkCOM.ExecuteCommand(EBmkCommands.SaveFile)
-            Case CmdTable.RESULTPANE_SHOWFIELDS
+            Case CsCommandNames.ResultPane_ShowFields
                 m_oBmkCOM.ExecuteCommand(EBmkCommands.ShowFileds)
-            Case CmdTable.RESULTPANE_SORTBY
+            Case CsCommandNames.ResultPane_SortBy
                 m_oBmkCOM.ExecuteCommand(EBmkCommands.Sort)
             Case Else
                 Return False

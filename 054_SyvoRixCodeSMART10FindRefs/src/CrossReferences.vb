@@ -70,7 +70,7 @@ Public Class CrossReferences
         markerServer = New Engine
         ' The marker server must be initialised here because CreateWindow hands it to the
         ' browser's Init.
-        markerServer.Init(DteObject, CsMarkerType.FindRefMarker)
+        markerServer.Init(DteObject, CsMarkerType.CsMarkerTypeFindReferences)
 
     End Sub
 
@@ -149,7 +149,7 @@ Public Class CrossReferences
                 ' The tab image has its own handler so a failure here still leaves the pane
                 ' created and usable.
                 Try
-                    m_wndXRef.SetTabPicture(Globals.CommandbarGlobals.GetResourceBitmap(Globals.EResImage.bmRefPane, m_dteMain))
+                    m_wndXRef.SetTabPicture(Globals.CommandbarGlobals.GetResourceBitmap(Globals.EResImage.eciFindTypeRefs, m_dteMain))
                 Catch ex As Exception
                     Utils.ExceptionMessage("Exception while setting the 'Find References' tab image.", ex)
                 End Try
