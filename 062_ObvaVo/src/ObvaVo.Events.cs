@@ -136,7 +136,7 @@ namespace SynoLia
     /// to __CBrowser_EventProvider.
     /// </summary>
     [ComEventInterface(typeof(__CBrowser), typeof(__CBrowser_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("5D9990F0-CC6A-4AD0-B6B3-93B4B72ADCA3")]
     public interface __CBrowser_Event
     {
         event __CBrowser_FindMenuPopupAskedEventHandler FindMenuPopupAsked;

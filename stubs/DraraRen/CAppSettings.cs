@@ -12,7 +12,7 @@ using DraraRen;
 namespace DraraRenStandIn
 {
     [Guid("995A8947-D775-4BC8-BA3C-EB0B726CF1B9"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CAppSettings : _CAppSettings
+    public sealed class CAppSettings : DraraRen.CAppSettings
     {
         private const int ERROR_ACCESS_DENIED = 5;
 

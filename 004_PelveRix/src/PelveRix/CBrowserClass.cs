@@ -17,13 +17,13 @@ namespace PelveRix
         /// of the passed objects or the EmptyGrid flag, and callers must pass assignable variables.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030003)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In, Out] ref bool EmptyGrid, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART10.MarkerServer.Engine markerServerFindRefs);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In, Out] ref bool EmptyGrid, [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART10.MarkerServer.Engine markerServerFindRefs);
         [DispId(0x60030004), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern void ResetHighlightSettings([In, Out] ref bool bMarkersFindRefs);
         [DispId(0x60030005), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void ClearMarkers([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+        public virtual extern void ClearMarkers([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030006)]
-        public virtual extern void MarkAllInTextDocument([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+        public virtual extern void MarkAllInTextDocument([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030007)]
         public virtual extern void MarkAllInActiveTextDocument();
         /// <summary>

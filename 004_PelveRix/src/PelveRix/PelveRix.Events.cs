@@ -24,7 +24,7 @@ namespace PelveRix
     /// to __CBrowser_EventProvider.
     /// </summary>
     [ComEventInterface(typeof(__CBrowser), typeof(__CBrowser_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("215A6DF7-4599-49EC-997D-B645A603C9FB")]
     public interface __CBrowser_Event
     {
         event __CBrowser_FindMenuPopupAskedEventHandler FindMenuPopupAsked;

@@ -1,0 +1,347 @@
+// Stand-in for the result pane browsers of CodeSMART 10's cross references component (PelveRix.CBrowserClass,
+// CrossReferences.cs) and bookmarks component (SynoLia.CBrowserClass, Bookmarks.cs), which can't be had;
+// ComStandIns (stubs/ole32) creates them for 054's `New PelveRix.CBrowser` and `New SynoLia.CBrowser`. Init makes
+// the browser's result pane: a tool window that hosts a ResultPane (a summary line over a list, one row a place
+// found). The rows are marked in the open documents through the marker engine handed to Init. The commands of the
+// result pane's menu (ExecuteCommand) browse to a row (selecting it in the code and raising SelectInCode), search
+// anew, refresh, clear, group the rows by a column and hide the pane; the grid's layout files, printing, field
+// chooser and sorting do nothing here.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using EnvDTE;
+using GridEX20;
+using SyvoRix.CodeSMART10.MarkerServer;
+
+namespace FindRefsStandIn
+{
+    /// <summary>A place found: its file, line, column and length, and the texts of its row's cells.</summary>
+    public sealed class Row
+    {
+        public string File;
+        public int Line, Column, Length;
+        public string[] Cells;
+    }
+
+    public abstract class Browser
+    {
+        private const int BrowseInCode = 1, NewSearch = 3, Refresh = 4, Clear = 5, GroupBy = 11, Hide = 13, GroupByThisField = 100, RemoveGroup = 200;
+
+        protected EnvDTE80.DTE2 dte;
+        private Window window;
+        private ResultPane pane;
+        private Engine markerServer;
+        private bool highlight = true;
+
+        protected abstract string Caption { get; }
+        protected abstract string WindowGuid { get; }
+        protected abstract string[] Columns { get; }
+
+        /// <summary>Runs a new search, as the pane's New Search command asks.</summary>
+        protected abstract void Search();
+
+        /// <summary>Runs the last search again; false when there was none.</summary>
+        protected abstract bool Rerun();
+
+        protected abstract bool CanRefresh { get; }
+        protected abstract void RaiseSelectInCode(int line);
+        protected abstract void RaisePopupAsked(jgexHitTestConstants hitTest, bool groupByBoxVisible, int rowCount, bool isRowSelected, bool canRefresh, string info);
+
+        public void Init(ref EnvDTE80.DTE2 DTEObject, ref AddIn AddInObject, ref DraraRen.CAppSettings AppSettingsObject_HKCU, ref DraraRen.CAppSettings AppSettingsObject_HKLM, ref DAO.Workspace WorkspaceObject, ref bool EmptyGrid, ref Engine markerServer)
+        {
+            dte = DTEObject;
+            this.markerServer = markerServer;
+            object control = null;
+            window = ((EnvDTE80.Windows2)dte.Windows).CreateToolWindow2(AddInObject, typeof(ResultPane).Assembly.Location, typeof(ResultPane).FullName, Caption, WindowGuid, ref control);
+            pane = (ResultPane)control;
+            pane.Owner = this;
+            pane.SetColumns(Columns);
+        }
+
+        /// <summary>Lists the rows in the pane, titled by what was searched, shows it and marks the rows in the open documents.</summary>
+        protected void Show(List<Row> rows, string summary, string title)
+        {
+            ClearPaneMarkers();
+            pane.Show(rows, summary);
+            window.Caption = Caption + " - " + title;
+            ShowResults();
+            MarkOpenDocuments();
+        }
+
+        protected void Say(string text)
+        {
+            dte.StatusBar.Text = Caption + ": " + text;
+        }
+
+        public Window WindowObject()
+        {
+            return window;
+        }
+
+        public bool IsVisible()
+        {
+            return window.Visible;
+        }
+
+        public void ShowResults()
+        {
+            window.Visible = true;
+            window.Activate();
+        }
+
+        public void ExecuteCommand(ref int CommandID)
+        {
+            switch (CommandID)
+            {
+                case BrowseInCode:
+                    Browse();
+                    break;
+                case NewSearch:
+                    Search();
+                    break;
+                case Refresh:
+                    Rerun();
+                    break;
+                case Clear:
+                    ClearPaneMarkers();
+                    pane.Show(new List<Row>(), "");
+                    break;
+                case GroupBy:
+                    pane.GroupBy(pane.GroupedColumn >= 0 ? -1 : 0);
+                    break;
+                case Hide:
+                    window.Visible = false;
+                    break;
+                default:
+                    if (CommandID >= GroupByThisField && CommandID < RemoveGroup)
+                        pane.GroupBy(CommandID - GroupByThisField);
+                    else if (CommandID >= RemoveGroup)
+                        pane.GroupBy(-1);
+                    break;
+            }
+        }
+
+        /// <summary>Opens the file of the selected row (else the first), selects its place and raises SelectInCode.</summary>
+        internal void Browse()
+        {
+            Row row = pane.Selected;
+            if (row == null)
+                return;
+            dte.ItemOperations.OpenFile(row.File, Constants.vsViewKindTextView);
+            var selection = (TextSelection)dte.ActiveDocument.Selection;
+            selection.MoveToLineAndOffset(row.Line, row.Column, false);
+            selection.MoveToLineAndOffset(row.Line, row.Column + row.Length, true);
+            RaiseSelectInCode(row.Line);
+        }
+
+        internal void PopupAsked(ListViewHitTestInfo hit)
+        {
+            jgexHitTestConstants hitTest = hit.Item != null ? jgexHitTestConstants.jgexHTCell : jgexHitTestConstants.jgexHTBackGround;
+            int column = hit.Item != null && hit.SubItem != null ? hit.Item.SubItems.IndexOf(hit.SubItem) : -1;
+            // C and the column offers grouping by it, R and the column ungrouping.
+            string info = column < 0 ? "" : (column == pane.GroupedColumn ? "R" : "C") + column;
+            RaisePopupAsked(hitTest, pane.GroupedColumn >= 0, pane.Rows.Count, pane.IsRowSelected, CanRefresh, info);
+        }
+
+        public void ResetHighlightSettings(ref bool bMarkers)
+        {
+            highlight = bMarkers;
+            ClearPaneMarkers();
+            MarkOpenDocuments();
+        }
+
+        public void UpdateVisuals()
+        {
+            MarkAllInActiveTextDocument();
+        }
+
+        public void MarkAllInActiveTextDocument()
+        {
+            if (dte.ActiveDocument == null)
+                return;
+            var document = (TextDocument)dte.ActiveDocument.Object("TextDocument");
+            MarkAllInTextDocument(ref document);
+        }
+
+        public void MarkAllInTextDocument(ref TextDocument tdX)
+        {
+            if (!highlight)
+                return;
+            string file = tdX.Parent.FullName;
+            foreach (Row row in pane.Rows.Where(r => string.Equals(r.File, file, StringComparison.OrdinalIgnoreCase)))
+                Marking(d => markerServer.Mark(d, row.Line, row.Column, row.Line, row.Column + row.Length), tdX);
+        }
+
+        public void ClearMarkers(ref TextDocument tdX)
+        {
+            Marking(markerServer.ClearMarkers, tdX);
+        }
+
+        private void MarkOpenDocuments()
+        {
+            foreach (TextDocument document in OpenDocumentsOfRows())
+            {
+                TextDocument marked = document;
+                MarkAllInTextDocument(ref marked);
+            }
+        }
+
+        private void ClearPaneMarkers()
+        {
+            foreach (TextDocument document in OpenDocumentsOfRows())
+                Marking(markerServer.ClearMarkers, document);
+        }
+
+        private List<TextDocument> OpenDocumentsOfRows()
+        {
+            return pane.Rows.Select(r => r.File).Distinct(StringComparer.OrdinalIgnoreCase).Select(f => OpenDocument(dte, f)).Where(d => d != null).ToList();
+        }
+
+        /// <summary>
+        /// A marker engine's call. The engine draws in Visual Studio's WPF editor: under Mono, which has no WPF
+        /// (PresentationFramework), it fails, and the document stays unmarked.
+        /// </summary>
+        private static void Marking(Action<TextDocument> call, TextDocument document)
+        {
+            try
+            {
+                call(document);
+            }
+            catch (FileNotFoundException)
+            {
+            }
+        }
+
+        public void RestorePositions()
+        {
+        }
+
+        /// <summary>Clears the markers and closes the pane; a new browser makes its own.</summary>
+        public void Shutdown()
+        {
+            ClearPaneMarkers();
+            window.Close(vsSaveChanges.vsSaveChangesNo);
+        }
+
+        /// <summary>The source files (C# and VB) of the solution's projects.</summary>
+        protected static List<string> SolutionFiles(EnvDTE80.DTE2 dte)
+        {
+            var files = new List<string>();
+            foreach (Project project in dte.Solution.Projects)
+                AddFiles(project.ProjectItems, files);
+            return files.Where(f => f.EndsWith(".vb", StringComparison.OrdinalIgnoreCase) || f.EndsWith(".cs", StringComparison.OrdinalIgnoreCase))
+                .Distinct(StringComparer.OrdinalIgnoreCase).ToList();
+        }
+
+        private static void AddFiles(ProjectItems items, List<string> files)
+        {
+            if (items == null)
+                return;
+            foreach (ProjectItem item in items)
+            {
+                string file = item.FileCount > 0 ? item.FileNames[1] : null;
+                if (file != null && File.Exists(file))
+                    files.Add(file);
+                AddFiles(item.ProjectItems, files);
+                if (item.SubProject != null)
+                    AddFiles(item.SubProject.ProjectItems, files);
+            }
+        }
+
+        /// <summary>The file's text: its open document's where the IDE has it open, else the file's on disk.</summary>
+        protected static string Text(EnvDTE80.DTE2 dte, string file)
+        {
+            TextDocument document = OpenDocument(dte, file);
+            return document != null ? document.StartPoint.CreateEditPoint().GetText(document.EndPoint) : File.ReadAllText(file);
+        }
+
+        private static TextDocument OpenDocument(EnvDTE80.DTE2 dte, string file)
+        {
+            foreach (Document document in dte.Documents)
+                if (string.Equals(document.FullName, file, StringComparison.OrdinalIgnoreCase))
+                    return (TextDocument)document.Object("TextDocument");
+            return null;
+        }
+
+        /// <summary>The line's text, without its indent.</summary>
+        protected static string LineText(Microsoft.CodeAnalysis.SyntaxTree tree, int line)
+        {
+            return tree.GetText().Lines[line - 1].ToString().Trim();
+        }
+    }
+
+    /// <summary>The control of a browser's tool window: a summary line over a list of the rows.</summary>
+    public sealed class ResultPane : UserControl
+    {
+        private readonly Label summary = new Label { Name = "lblSummary", Dock = DockStyle.Top, Height = 20 };
+        private readonly ListView list = new ListView { Name = "lvwResults", Dock = DockStyle.Fill, View = View.Details, FullRowSelect = true, MultiSelect = false };
+
+        internal Browser Owner;
+        internal List<Row> Rows = new List<Row>();
+        internal int GroupedColumn = -1;
+
+        public ResultPane()
+        {
+            Controls.Add(list);
+            Controls.Add(summary);
+            list.DoubleClick += (s, e) => Owner?.Browse();
+            list.MouseUp += (s, e) =>
+            {
+                if (e.Button == MouseButtons.Right)
+                    Owner?.PopupAsked(list.HitTest(e.Location));
+            };
+        }
+
+        internal void SetColumns(string[] columns)
+        {
+            foreach (string column in columns)
+                list.Columns.Add(column, column == "Text" ? 300 : 80);
+        }
+
+        /// <summary>The row selected, else the first.</summary>
+        internal Row Selected
+        {
+            get { return list.SelectedItems.Count > 0 ? (Row)list.SelectedItems[0].Tag : Rows.FirstOrDefault(); }
+        }
+
+        internal bool IsRowSelected
+        {
+            get { return list.SelectedItems.Count > 0; }
+        }
+
+        internal void Show(List<Row> rows, string text)
+        {
+            Rows = rows;
+            summary.Text = text;
+            Fill();
+        }
+
+        /// <summary>Groups the rows by the column's values; -1 ungroups them.</summary>
+        internal void GroupBy(int column)
+        {
+            GroupedColumn = column;
+            Fill();
+        }
+
+        private void Fill()
+        {
+            list.BeginUpdate();
+            list.Items.Clear();
+            list.Groups.Clear();
+            foreach (Row row in Rows)
+            {
+                var item = new ListViewItem(row.Cells) { Tag = row };
+                if (GroupedColumn >= 0)
+                {
+                    string key = item.SubItems[GroupedColumn].Text;
+                    item.Group = list.Groups[key] ?? list.Groups.Add(key, key);
+                }
+                list.Items.Add(item);
+            }
+            list.ShowGroups = GroupedColumn >= 0;
+            list.EndUpdate();
+        }
+    }
+}

@@ -1,0 +1,134 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Windows.Forms
+Imports DraraRen
+Imports SyvoRix.CodeSMART10.FindRefs
+Imports SyvoRix.CodeSMART10.Globals
+Imports Xunit
+Imports StandInIde = VisualStudioStandIn.StandInIde
+
+''' <summary>
+''' Part 054 (SyvoRix.CodeSMART10.FindRefs): find references and the bookmarks browser as the add-in drives them,
+''' through the browser components (PelveRix.CBrowserClass, SynoLia.CBrowserClass) that the COM stand-ins create, on
+''' the stand-in IDE over two source files.
+''' </summary>
+Public Class SyvoRixCodeSMART10FindRefsTests
+    Implements IDisposable
+
+    Private Const ORDER As String = "Public Class Order" & vbCrLf & "    Public Total As Decimal" & vbCrLf & "End Class" & vbCrLf
+    Private Const INVOICE As String = "Public Class Invoice" & vbCrLf & "    Public Function Sum(ByVal oOrder As Order) As Decimal" & vbCrLf & "        Return oOrder.Total" & vbCrLf & "    End Function" & vbCrLf & "End Class" & vbCrLf
+
+    Private ReadOnly m_sAppName As String = "CodeSMART 10 FindRefs Tests " & Guid.NewGuid().ToString("N")
+    Private ReadOnly m_oHKCU As CAppSettings
+    Private ReadOnly m_oHKLM As CAppSettings
+    Private ReadOnly m_sFolder As String = IdeFolder("Order.vb", ORDER, "Invoice.vb", INVOICE)
+    Private ReadOnly m_oIde As StandInIde
+    Private ReadOnly m_oXRefs As CrossReferences
+    Private ReadOnly m_oBmk As BookmarksBrowser
+
+    Public Sub New()
+        ComStandIns.ComStandIns.Register()
+        m_oHKCU = NewSettings(ESettingsRoot.eSettingsRoot_HKeyCurrentUser)
+        m_oHKLM = NewSettings(ESettingsRoot.eSettingsRoot_HKeyLocalMachine)
+        m_oIde = StandInIde.Open(m_sFolder)
+        m_oXRefs = New CrossReferences(m_oIde.Dte, Nothing, m_oHKCU, m_oHKLM, Nothing)
+        m_oBmk = New BookmarksBrowser(m_oIde.Dte, Nothing, m_oHKCU, m_oHKLM, Nothing)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_oXRefs.Shutdown()
+        m_oBmk.Shutdown()
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\SyvoRix\" & m_sAppName, False)
+        Directory.Delete(m_sFolder, True)
+    End Sub
+
+    Private Function NewSettings(ByVal eRoot As ESettingsRoot) As CAppSettings
+        Dim oSettings As CAppSettings = New CAppSettingsClass()
+        oSettings.RootKey = eRoot
+        oSettings.MainBranch = "Software"
+        oSettings.CompanyName = "SyvoRix"
+        oSettings.AppName = m_sAppName
+        Return oSettings
+    End Function
+
+    Private Function List(ByVal sCaption As String) As ListView
+        Dim oPane = CType(m_oIde.ToolWindowsMade.Last(Function(w) w.Caption.StartsWith(sCaption)).Object, Control)
+        Return CType(oPane.Controls.Find("lvwResults", True).Single(), ListView)
+    End Function
+
+    ''' <summary>The rows of a result pane: file name, line, the third column and the text.</summary>
+    Private Function Rows(ByVal sCaption As String) As String()
+        Return List(sCaption).Items.Cast(Of ListViewItem)().Select(Function(i) Path.GetFileName(i.SubItems(0).Text) & ":" & i.SubItems(1).Text & ":" & i.SubItems(2).Text & ":" & i.SubItems(3).Text).ToArray()
+    End Function
+
+    Private Function FilePath(ByVal sName As String) As String
+        Return Path.Combine(m_sFolder, sName)
+    End Function
+
+    <Fact>
+    Public Sub FindReferencesListsTheNameAtTheCaretInBothFiles()
+        m_oIde.OpenDocument(FilePath("Invoice.vb"))
+        m_oIde.MoveTo(3, 25)
+
+        m_oXRefs.BrowseRefs(False)
+
+        Assert.Equal({"Invoice.vb:3:23:Return oOrder.Total", "Order.vb:2:12:Public Total As Decimal"}, Rows("Find References"))
+        Assert.True(m_oXRefs.IsVisible())
+    End Sub
+
+    <Fact>
+    Public Sub ABookmarkAddedIsFoundAndBrowsedTo()
+        m_oIde.OpenDocument(FilePath("Order.vb"))
+        m_oIde.MoveTo(2, 1)
+        m_oIde.Type("    ' BOOKMARK: check the total" & vbCrLf)
+        m_oBmk.FindBookmarks()
+        m_oIde.OpenDocument(FilePath("Invoice.vb"))
+        Dim iLine As Integer
+        AddHandler m_oBmk.SelectInCode, Sub(Line) iLine = Line
+
+        Assert.True(m_oBmk.HandleCommand(CsCommandNames.ResultPane_BrowseInCode))
+
+        Assert.Equal({"Order.vb:2:BOOKMARK:check the total"}, Rows("Find Bookmarks"))
+        Assert.Equal(2, iLine)
+        Assert.Equal(FilePath("Order.vb"), m_oIde.Dte.ActiveDocument.FullName)
+        Assert.Equal("' BOOKMARK: check the total", CType(m_oIde.Dte.ActiveDocument.Selection, EnvDTE.TextSelection).Text)
+    End Sub
+
+    <Fact>
+    Public Sub NoSymbolAtTheCaretFindsNothingAndSaysSo()
+        m_oIde.OpenDocument(FilePath("Invoice.vb"))
+        m_oIde.MoveTo(3, 10)
+
+        m_oXRefs.BrowseRefs(True)
+
+        Assert.Equal("Find References: there is no symbol at the caret.", m_oIde.Dte.StatusBar.Text)
+        Assert.Empty(Rows("Find References"))
+    End Sub
+
+    ''' <summary>
+    ''' The group by field command's tag: C (either case) and a column number groups the rows by that column (counted
+    ''' from 0), any other letter ungroups them; in both panes.
+    ''' </summary>
+    <Fact>
+    Public Sub TheGroupByFieldTagGroupsByItsColumnOrUngroups()
+        m_oIde.OpenDocument(FilePath("Invoice.vb"))
+        m_oIde.MoveTo(2, 42)
+        m_oXRefs.BrowseRefs(True)
+        m_oBmk.FindBookmarks()
+
+        ResultPanes.GroupByFieldTag = "c0"
+        Assert.True(m_oXRefs.HandleCommand(CsCommandNames.ResultPane_GroupByField))
+        Assert.Equal({"Invoice.vb", "Order.vb"}, List("Find References").Groups.Cast(Of ListViewGroup)().Select(Function(g) Path.GetFileName(g.Header)).ToArray())
+        ResultPanes.GroupByFieldTag = "C1"
+        Assert.True(m_oBmk.HandleCommand(CsCommandNames.ResultPane_GroupByField))
+        Assert.True(List("Find Bookmarks").ShowGroups)
+
+        ResultPanes.GroupByFieldTag = "R0"
+        m_oXRefs.HandleCommand(CsCommandNames.ResultPane_GroupByField)
+        ResultPanes.GroupByFieldTag = "x1"
+        m_oBmk.HandleCommand(CsCommandNames.ResultPane_GroupByField)
+        Assert.False(List("Find References").ShowGroups)
+        Assert.False(List("Find Bookmarks").ShowGroups)
+    End Sub
+
+End Class
