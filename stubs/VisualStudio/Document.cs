@@ -79,10 +79,13 @@ namespace VisualStudioStandIn
 
         internal Window Window { get; }
 
+        /// <summary>The document's window activated last: its designer while that is open, else its code window.</summary>
         public Window ActiveWindow
         {
-            get { return Window; }
+            get { return DesignerWindow != null && LastActiveWindow == DesignerWindow ? DesignerWindow : Window; }
         }
+
+        internal Window LastActiveWindow { get; set; }
 
         public Windows Windows
         {

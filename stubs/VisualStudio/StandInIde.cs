@@ -337,6 +337,8 @@ namespace VisualStudioStandIn
         {
             if (window.Form != null)
                 window.Form.Show();
+            if (window.Document != null)
+                window.Document.LastActiveWindow = window;
             if (window == activeWindow)
                 return;
             Window lost = activeWindow;
@@ -354,6 +356,7 @@ namespace VisualStudioStandIn
                 windows.Add(document.DesignerWindow);
                 Events.WindowEvents.RaiseWindowCreated(document.DesignerWindow);
             }
+            activeDocument = document;
             ActivateWindow(document.DesignerWindow);
             return document.DesignerWindow;
         }

@@ -1,3 +1,4 @@
+Imports System.ComponentModel.Design
 Imports System.IO
 Imports System.Linq
 Imports System.Windows.Forms
@@ -18,10 +19,12 @@ Public Class SyvoRixCodeSMART10FindRefsTests
     Private Const ORDER As String = "Public Class Order" & vbCrLf & "    Public Total As Decimal" & vbCrLf & "End Class" & vbCrLf
     Private Const INVOICE As String = "Public Class Invoice" & vbCrLf & "    Public Function Sum(ByVal oOrder As Order) As Decimal" & vbCrLf & "        Return oOrder.Total" & vbCrLf & "    End Function" & vbCrLf & "End Class" & vbCrLf
 
+    Private Const EDITOR As String = "using System.Windows.Forms;" & vbCrLf & "public class Editor : Form" & vbCrLf & "{" & vbCrLf & "    private Button btnSave;" & vbCrLf & "    private Button btnClose;" & vbCrLf & "    public Editor()" & vbCrLf & "    {" & vbCrLf & "        btnSave = new Button();" & vbCrLf & "        btnSave.Text = ""Save"";" & vbCrLf & "        btnClose = new Button();" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf
+
     Private ReadOnly m_sAppName As String = "CodeSMART 10 FindRefs Tests " & Guid.NewGuid().ToString("N")
     Private ReadOnly m_oHKCU As CAppSettings
     Private ReadOnly m_oHKLM As CAppSettings
-    Private ReadOnly m_sFolder As String = IdeFolder("Order.vb", ORDER, "Invoice.vb", INVOICE)
+    Private ReadOnly m_sFolder As String = IdeFolder("Order.vb", ORDER, "Invoice.vb", INVOICE, "Editor.cs", EDITOR)
     Private ReadOnly m_oIde As StandInIde
     Private ReadOnly m_oXRefs As CrossReferences
     Private ReadOnly m_oBmk As BookmarksBrowser
@@ -74,6 +77,19 @@ Public Class SyvoRixCodeSMART10FindRefsTests
 
         Assert.Equal({"Invoice.vb:3:23:Return oOrder.Total", "Order.vb:2:12:Public Total As Decimal"}, Rows("Find References"))
         Assert.True(m_oXRefs.IsVisible())
+    End Sub
+
+    ''' <summary>On a form's designer, find references lists those of the control selected there.</summary>
+    <Fact>
+    Public Sub FindReferencesOnADesignerListsTheSelectedControls()
+        Dim oHost = CType(m_oIde.Dte.Solution.FindProjectItem(FilePath("Editor.cs")).Open(EnvDTE.Constants.vsViewKindDesigner).Object, IDesignerHost)
+        oHost.RootComponent.Site.Name = "Editor"
+        Dim oButton = oHost.CreateComponent(GetType(Button), "btnSave")
+        CType(oHost.GetService(GetType(ISelectionService)), ISelectionService).SetSelectedComponents({oButton})
+
+        m_oXRefs.BrowseRefs(False)
+
+        Assert.Equal({"Editor.cs:4:20:private Button btnSave;", "Editor.cs:8:9:btnSave = new Button();", "Editor.cs:9:9:btnSave.Text = ""Save"";"}, Rows("Find References"))
     End Sub
 
     <Fact>
