@@ -455,6 +455,24 @@ namespace VisualStudioStandIn
             get { return Has("static") || Has("shared") || Has("const") || node.Parent?.Parent is Vb.ModuleBlockSyntax; }
         }
 
+        public EnvDTE80.vsCMParameterKind ParameterKind
+        {
+            get
+            {
+                var kind = EnvDTE80.vsCMParameterKind.vsCMParameterKindNone;
+                if (Has("Optional") || (node as Cs.ParameterSyntax)?.Default != null) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindOptional;
+                if (Has("ref") || Has("ByRef")) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindRef;
+                if (Has("out")) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindOut;
+                if (Has("params") || Has("ParamArray")) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindParamArray;
+                return kind;
+            }
+        }
+
+        public EnvDTE80.vsCMConstKind ConstKind
+        {
+            get { return Has("const") ? EnvDTE80.vsCMConstKind.vsCMConstKindConst : Has("readonly") ? EnvDTE80.vsCMConstKind.vsCMConstKindReadOnly : EnvDTE80.vsCMConstKind.vsCMConstKindNone; }
+        }
+
         public bool IsConstant
         {
             get { return Has("const") || Kind == vsCMElement.vsCMElementVariable && (node is Cs.EnumMemberDeclarationSyntax || node is Vb.EnumMemberDeclarationSyntax); }
@@ -463,6 +481,27 @@ namespace VisualStudioStandIn
         public bool IsAbstract
         {
             get { return Has("abstract") || Has("MustInherit") || Has("MustOverride"); }
+        }
+
+        public EnvDTE80.vsCMInheritanceKind InheritanceKind
+        {
+            get
+            {
+                if (Has("sealed") || Has("NotInheritable")) return EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindSealed;
+                if (Has("abstract") || Has("MustInherit")) return EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindAbstract;
+                return Has("new") || Has("Shadows") ? EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindNew : EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindNone;
+            }
+        }
+
+        public EnvDTE80.vsCMDataTypeKind DataTypeKind
+        {
+            get { return Has("partial") ? EnvDTE80.vsCMDataTypeKind.vsCMDataTypeKindPartial : EnvDTE80.vsCMDataTypeKind.vsCMDataTypeKindMain; }
+        }
+
+        /// <summary>A type's declarations: the stand-in knows the one in this file.</summary>
+        public CodeElements Parts
+        {
+            get { return new CodeElements(model, this, new List<CodeElement> { this }); }
         }
 
         public bool MustImplement
@@ -638,12 +677,12 @@ namespace VisualStudioStandIn
 
         public CodeElements Bases
         {
-            get { return new CodeElements(model, this, BaseNames(true).Select(n => new CodeElement(model, node) { BaseName = n }).ToList()); }
+            get { return new CodeElements(model, this, BaseNames(true).Select(TypeNamed).ToList()); }
         }
 
         public CodeElements ImplementedInterfaces
         {
-            get { return new CodeElements(model, this, BaseNames(false).Select(n => new CodeElement(model, node) { BaseName = n }).ToList()); }
+            get { return new CodeElements(model, this, BaseNames(false).Select(TypeNamed).ToList()); }
         }
 
         /// <summary>Writes the attribute on a line of its own above the declaration, with the declaration's indent.</summary>
@@ -697,6 +736,31 @@ namespace VisualStudioStandIn
 
         // A base type named in a declaration: an element that answers its name only.
         private string BaseName;
+
+        // A type that a type reference names, as such an element (of a class declared nowhere).
+        internal CodeElement Named(string name)
+        {
+            return new CodeElement(model, Microsoft.CodeAnalysis.CSharp.SyntaxFactory.ClassDeclaration(name)) { BaseName = name };
+        }
+
+        // A base type: the type of that name declared in this file, else such an element.
+        private CodeElement TypeNamed(string name)
+        {
+            SyntaxNode declared = node.SyntaxTree.GetRoot().DescendantNodes()
+                .FirstOrDefault(n => (n is Cs.BaseTypeDeclarationSyntax || n is Vb.TypeBlockSyntax) && model.Element(n).Name == name.Split('.').Last());
+            return declared != null ? model.Element(declared) : Named(name);
+        }
+
+        public bool IsGeneric
+        {
+            get { return node.ChildNodes().Any(n => n is Cs.TypeParameterListSyntax) || Declaration.ChildNodes().Any(n => n is Vb.TypeParameterListSyntax); }
+        }
+
+        /// <summary>Whether the type that holds it has other members of its name.</summary>
+        public bool IsOverloaded
+        {
+            get { return Parent is CodeElement holder && holder.Members.List.Count(m => m.Name == Name) > 1; }
+        }
 
         public CodeElement Getter
         {
@@ -896,6 +960,12 @@ namespace VisualStudioStandIn
         }
 
         public string AsString { get; }
+
+        /// <summary>The type named: an element that answers its name only.</summary>
+        public CodeElement CodeType
+        {
+            get { return parent.Named(AsFullName); }
+        }
 
         public string AsFullName
         {
