@@ -26,6 +26,7 @@ Public Class SyvoRixCodeSMART10FindRefsTests
     Private ReadOnly m_oHKLM As CAppSettings
     Private ReadOnly m_sFolder As String = IdeFolder("Order.vb", ORDER, "Invoice.vb", INVOICE, "Editor.cs", EDITOR)
     Private ReadOnly m_oIde As StandInIde
+    Private ReadOnly m_oAddin As EnvDTE.AddIn
     Private ReadOnly m_oXRefs As CrossReferences
     Private ReadOnly m_oBmk As BookmarksBrowser
 
@@ -34,8 +35,9 @@ Public Class SyvoRixCodeSMART10FindRefsTests
         m_oHKCU = NewSettings(ESettingsRoot.eSettingsRoot_HKeyCurrentUser)
         m_oHKLM = NewSettings(ESettingsRoot.eSettingsRoot_HKeyLocalMachine)
         m_oIde = StandInIde.Open(m_sFolder)
-        m_oXRefs = New CrossReferences(m_oIde.Dte, Nothing, m_oHKCU, m_oHKLM, Nothing)
-        m_oBmk = New BookmarksBrowser(m_oIde.Dte, Nothing, m_oHKCU, m_oHKLM, Nothing)
+        m_oAddin = m_oIde.AddAddIn("AxtCS10.Connect", Nothing)
+        m_oXRefs = New CrossReferences(m_oIde.Dte, m_oAddin, m_oHKCU, m_oHKLM, Nothing)
+        m_oBmk = New BookmarksBrowser(m_oIde.Dte, m_oAddin, m_oHKCU, m_oHKLM, Nothing)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -122,20 +124,26 @@ Public Class SyvoRixCodeSMART10FindRefsTests
     End Sub
 
     ''' <summary>
-    ''' The group by field command's tag: C (either case) and a column number groups the rows by that column (counted
-    ''' from 0), any other letter ungroups them; in both panes.
+    ''' A right click on a cell of a pane opens the result pane menu, whose group by field command then groups the rows
+    ''' by that column; the tag's letter decides: C (either case) groups, any other ungroups. In both panes.
     ''' </summary>
     <Fact>
-    Public Sub TheGroupByFieldTagGroupsByItsColumnOrUngroups()
+    Public Sub TheMenuOnACellGroupsByItsColumnAndAnotherTagUngroups()
         m_oIde.OpenDocument(FilePath("Invoice.vb"))
         m_oIde.MoveTo(2, 42)
         m_oXRefs.BrowseRefs(True)
         m_oBmk.FindBookmarks()
+        Dim oMenu = CommandbarGlobals.GetCommandbar(m_oIde.Dte, "CodeSMART Result Pane Menu", EnvDTE.vsCommandBarType.vsCommandBarTypePopup, True)
+        CommandbarGlobals.AddButton(m_oIde.Dte, m_oAddin, oMenu, CsCommandNames.ResultPane_GroupByField, "Group By This Field", "", EResImage.eciGroupByThisField)
+        Dim oList = List("Find References")
+        Dim oCell = oList.Items(0).SubItems(0).Bounds
+        oList.GetType().GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oList, {New MouseEventArgs(MouseButtons.Right, 1, oCell.X + 2, oCell.Y + 2, 0)})
 
-        ResultPanes.GroupByFieldTag = "c0"
+        Assert.Equal("C0", ResultPanes.GroupByFieldTag)
+        Assert.Equal(1, m_oIde.CommandBars.Item("CodeSMART Result Pane Menu").PopupsShown)
         Assert.True(m_oXRefs.HandleCommand(CsCommandNames.ResultPane_GroupByField))
-        Assert.Equal({"Invoice.vb", "Order.vb"}, List("Find References").Groups.Cast(Of ListViewGroup)().Select(Function(g) Path.GetFileName(g.Header)).ToArray())
-        ResultPanes.GroupByFieldTag = "C1"
+        Assert.Equal({"Invoice.vb", "Order.vb"}, oList.Groups.Cast(Of ListViewGroup)().Select(Function(g) Path.GetFileName(g.Header)).ToArray())
+        ResultPanes.GroupByFieldTag = "c1"
         Assert.True(m_oBmk.HandleCommand(CsCommandNames.ResultPane_GroupByField))
         Assert.True(List("Find Bookmarks").ShowGroups)
 
@@ -143,7 +151,7 @@ Public Class SyvoRixCodeSMART10FindRefsTests
         m_oXRefs.HandleCommand(CsCommandNames.ResultPane_GroupByField)
         ResultPanes.GroupByFieldTag = "x1"
         m_oBmk.HandleCommand(CsCommandNames.ResultPane_GroupByField)
-        Assert.False(List("Find References").ShowGroups)
+        Assert.False(oList.ShowGroups)
         Assert.False(List("Find Bookmarks").ShowGroups)
     End Sub
 
