@@ -11,7 +11,7 @@ Imports StandInIde = VisualStudioStandIn.StandInIde
 ''' <summary>
 ''' Part 054 (SyvoRix.CodeSMART10.FindRefs): find references and the bookmarks browser as the add-in drives them,
 ''' through the browser components (PelveRix.CBrowserClass, SynoLia.CBrowserClass) that the COM stand-ins create, on
-''' the stand-in IDE over two source files.
+''' the stand-in IDE over two VB source files and a C# form.
 ''' </summary>
 Public Class SyvoRixCodeSMART10FindRefsTests
     Implements IDisposable
