@@ -356,6 +356,8 @@ namespace VisualStudioStandIn
         {
             if (window.Form != null)
                 window.Form.Show();
+            if (window.Document != null)
+                window.Document.LastActiveWindow = window;
             if (window == activeWindow)
                 return;
             Window lost = activeWindow;
@@ -374,6 +376,7 @@ namespace VisualStudioStandIn
                 windows.Add(document.DesignerWindow);
                 Events.WindowEvents.RaiseWindowCreated(document.DesignerWindow);
             }
+            activeDocument = document;
             ActivateWindow(document.DesignerWindow);
             return document.DesignerWindow;
         }
