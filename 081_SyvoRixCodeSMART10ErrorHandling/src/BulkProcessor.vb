@@ -215,7 +215,7 @@ Dim m_bOperationStopped As Boolean
         If _
          oDTESupport.DocumentLanguage( _
           m_dteMain.ActiveDocument, _
-          DraraRen.EDocLanguage.EDL_AnyLanguage, _
+          DraraRen.EDocLanguage.dlVBOrCsharpOrCpp, _
           ) _
          .Length > 0 Then
 
@@ -443,7 +443,7 @@ Dim m_bOperationStopped As Boolean
                         Exit Sub
                     End If
 
-                    cdX = (New DraraRen.CSuppGlobal).CEFP(m_dteMain.ActiveDocument, , DraraRen.CEFP_MaxDepth.vsCMElementClass)
+                    cdX = (New DraraRen.CSuppGlobal).CEFP(m_dteMain.ActiveDocument, , DraraRen.CEFP_MaxDepth.depthClasses)
 
                     If Not cdX Is Nothing Then
                         Try
@@ -469,7 +469,7 @@ Dim m_bOperationStopped As Boolean
                             ' The first Init shows Estimating... while EstimateMembers counts the
                             ' members; that call is evaluated before the second Init, which then
                             ' sets the progress total.
-                            m_oStatus.Init(m_dteMain, estimateX.EstimateMembers(ccX), "")
+                            m_oStatus.Init(m_dteMain, estimateX.EstimateMembers(CType(ccX, EnvDTE.CodeElement)), "")
 
                             ' open it
                             undoContext.OpenContext("Insert try..catch member blocks ('" + _
@@ -911,7 +911,7 @@ Dim m_bOperationStopped As Boolean
                         Exit Sub
                     End If
 
-                    cdX = (New DraraRen.CSuppGlobal).CEFP(m_dteMain.ActiveDocument, , DraraRen.CEFP_MaxDepth.vsCMElementClass)
+                    cdX = (New DraraRen.CSuppGlobal).CEFP(m_dteMain.ActiveDocument, , DraraRen.CEFP_MaxDepth.depthClasses)
                     If cdX Is Nothing Then
                         Exit Sub
                     End If
@@ -939,7 +939,7 @@ Dim m_bOperationStopped As Boolean
                     ' create status bar
                     m_oStatus = New DraraRen.CEnvStatusBar
                     m_oStatus.Init(m_dteMain, , "Estimating...")
-                    m_oStatus.Init(m_dteMain, estimateX.EstimateMembers(ccX), "")
+                    m_oStatus.Init(m_dteMain, estimateX.EstimateMembers(CType(ccX, EnvDTE.CodeElement)), "")
 
                     ' open it up
                     undoContext.OpenContext("Remove try..catch blocks ('" + _

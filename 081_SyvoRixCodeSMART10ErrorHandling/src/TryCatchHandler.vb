@@ -64,11 +64,11 @@ Public Class TryCatchHandler
             ' Any other language identifier, including Nothing, leaves the type unknown.
             ' GetScheme and AreSettingsValid then return without doing anything.
             Case "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}"
-                m_LanguageType = ELanguageType.lngVB
+                m_LanguageType = ELanguageType.eltVBasic
             Case "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}"
-                m_LanguageType = ELanguageType.lngCSharp
+                m_LanguageType = ELanguageType.eltCSharp
             Case Else
-                m_LanguageType = ELanguageType.lngUnknown
+                m_LanguageType = ELanguageType.eltOther
         End Select
     End Sub
 #End Region
@@ -83,9 +83,9 @@ Public Class TryCatchHandler
 
         ' A default that has been found is kept per language, so later calls skip the
         ' database. When none is found nothing is kept, and each call queries again.
-        If (m_LanguageType = ELanguageType.lngVB) AndAlso VBDefaultSchemeRead Then
+        If (m_LanguageType = ELanguageType.eltVBasic) AndAlso VBDefaultSchemeRead Then
             Return VBDefaultScheme
-        ElseIf (m_LanguageType = ELanguageType.lngCSharp) AndAlso CSDefaultSchemeRead Then
+        ElseIf (m_LanguageType = ELanguageType.eltCSharp) AndAlso CSDefaultSchemeRead Then
             Return CSDefaultScheme
         Else
             Dim rsTemplates As DAO.Recordset
@@ -95,9 +95,9 @@ Public Class TryCatchHandler
 
             tDefaultEHScheme.SetInitialData()             'set data to "parent scheme not applicable"
 
-            If m_LanguageType = ELanguageType.lngVB Then
+            If m_LanguageType = ELanguageType.eltVBasic Then
                 iLangNdx = 1
-            ElseIf m_LanguageType = ELanguageType.lngCSharp Then
+            ElseIf m_LanguageType = ELanguageType.eltCSharp Then
                 iLangNdx = 2
             Else
                 'no other languages supported at present, exit
@@ -152,10 +152,10 @@ Public Class TryCatchHandler
                                         tDefaultEHScheme.Header = CStr(.Fields("Header").Value)
                                         tDefaultEHScheme.Footer = CStr(.Fields("Footer").Value)
 
-                                        If m_LanguageType = ELanguageType.lngVB Then
+                                        If m_LanguageType = ELanguageType.eltVBasic Then
                                             VBDefaultScheme = tDefaultEHScheme
                                             VBDefaultSchemeRead = True
-                                        ElseIf m_LanguageType = ELanguageType.lngCSharp Then
+                                        ElseIf m_LanguageType = ELanguageType.eltCSharp Then
                                             CSDefaultScheme = tDefaultEHScheme
                                             CSDefaultSchemeRead = True
                                         End If
@@ -202,7 +202,7 @@ Public Class TryCatchHandler
         tHandlerScheme.SetInitialData()
 
         If ceX Is Nothing Then Return tHandlerScheme
-        If m_LanguageType = ELanguageType.lngUnknown Then Return tHandlerScheme 'non-supported language not interested here
+        If m_LanguageType = ELanguageType.eltOther Then Return tHandlerScheme 'non-supported language not interested here
 
         ' A requested scheme overrides everything. Its marker is written only when the marker
         ' already in the code has a different name, and the request is returned either way.
@@ -211,9 +211,9 @@ Public Class TryCatchHandler
             ' query is made.
             tHandlerScheme = GetScheme_GetHandlerFromCode(ceX, False)
             If tHandlerScheme.Name <> RequestedHandlerScheme.Name Then
-                If m_LanguageType = ELanguageType.lngVB Then
+                If m_LanguageType = ELanguageType.eltVBasic Then
                     InsertHandler(ceX, RequestedHandlerScheme.Name, "VB")
-                ElseIf m_LanguageType = ELanguageType.lngCSharp Then
+                ElseIf m_LanguageType = ELanguageType.eltCSharp Then
                     InsertHandler(ceX, RequestedHandlerScheme.Name, "CS")
                 End If
             End If
@@ -245,7 +245,7 @@ Public Class TryCatchHandler
             tHandlerScheme = GetScheme_GetParentHandler(ceX)
             ' When no marker is found anywhere up the element chain, the language default from
             ' the team database is used.
-            If tHandlerScheme.HandlerType = HandlerType.NONEHandler Then tHandlerScheme = GetDefaultScheme()
+            If tHandlerScheme.HandlerType = HandlerType.NotSpecifiedHandler Then tHandlerScheme = GetDefaultScheme()
         ElseIf Not ParentHandlerScheme.Name Is Nothing Then
             Return ParentHandlerScheme
         Else
@@ -261,9 +261,9 @@ Public Class TryCatchHandler
     Private Function GetScheme_GetHandlerFromCode(ByVal ceX As EnvDTE.CodeElement, Optional ByVal CheckHandlerValidity As Boolean = True) As HandlerScheme
         Dim tHandlerScheme As HandlerScheme
 
-        If m_LanguageType = ELanguageType.lngVB Then
+        If m_LanguageType = ELanguageType.eltVBasic Then
             tHandlerScheme = GetScheme_GetHandlerFromCode_VB(ceX, CheckHandlerValidity)
-        ElseIf m_LanguageType = ELanguageType.lngCSharp Then
+        ElseIf m_LanguageType = ELanguageType.eltCSharp Then
             tHandlerScheme = GetScheme_GetHandlerFromCode_CS(ceX, CheckHandlerValidity)
         Else
             tHandlerScheme = Nothing
@@ -282,7 +282,7 @@ Public Class TryCatchHandler
         tHandlerScheme = New HandlerScheme
         tHandlerScheme.SetInitialData()
 
-        epStart = Utils.GetStartPoint(ceX)
+        epStart = Globals.Utils.GetStartPoint(ceX)
         epStart.StartOfLine()
         bExitLoop = True
 
@@ -324,7 +324,7 @@ Public Class TryCatchHandler
         tHandlerScheme = New HandlerScheme
         tHandlerScheme.SetInitialData()
 
-        epStart = Utils.GetStartPoint(ceX)
+        epStart = Globals.Utils.GetStartPoint(ceX)
         epStart.StartOfLine()
         bCommentStarted = False
         bExitLoop = True
@@ -380,10 +380,10 @@ Public Class TryCatchHandler
                 ' may take a parent scheme.
                 If Not (Not m_Settings.bInsertInEntryPoints And Not m_Settings.bInsertInNonEntryPoints) Then
                     cfX = CType(ceX, EnvDTE.CodeFunction)
-                    epX = Utils.GetStartPoint(cfX)
+                    epX = Globals.Utils.GetStartPoint(cfX)
 
-                    If Me.m_LanguageType = ELanguageType.lngVB Then
-                        sTempLine = epX.GetLines(Utils.GetStartPoint(cfX).Line, cfX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartBody).Line)
+                    If Me.m_LanguageType = ELanguageType.eltVBasic Then
+                        sTempLine = epX.GetLines(Globals.Utils.GetStartPoint(cfX).Line, cfX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartBody).Line)
                         ' Joining continued lines and lowercasing lets a Handles or Implements
                         ' clause be found on any header line. For example, "Sub Foo() _" plus
                         ' NewLine plus "Handles Bar.Click" becomes "sub foo() handles
@@ -461,7 +461,7 @@ Public Class TryCatchHandler
 
             tHandlerScheme = GetScheme_GetHandlerFromCode(ceTemp)
 
-            If tHandlerScheme.IsValid And (Not tHandlerScheme.HandlerType = HandlerType.NONEHandler) Then Exit For
+            If tHandlerScheme.IsValid And (Not tHandlerScheme.HandlerType = HandlerType.NotSpecifiedHandler) Then Exit For
         Next lNdx
 
         Return tHandlerScheme
@@ -606,9 +606,9 @@ Public Class TryCatchHandler
         tHandlerScheme.SetInitialData()
         ResultedScheme = tHandlerScheme
 
-        If m_LanguageType = ELanguageType.lngVB Then
+        If m_LanguageType = ELanguageType.eltVBasic Then
             iLangNdx = 1
-        ElseIf m_LanguageType = ELanguageType.lngCSharp Then
+        ElseIf m_LanguageType = ELanguageType.eltCSharp Then
             iLangNdx = 2
         Else
             Exit Sub
@@ -687,7 +687,7 @@ Public Class TryCatchHandler
         IsHandlerLine = False
 
         Select Case Me.m_LanguageType
-            Case ELanguageType.lngVB
+            Case ELanguageType.eltVBasic
                 If InStr(sTest, "' CSEH:", CompareMethod.Binary) = 1 Then
                     ' The marker must start the trimmed line with exactly this prefix and
                     ' case. For example, "' CSEH: <Std>" yields "<Std>" with the brackets
@@ -695,7 +695,7 @@ Public Class TryCatchHandler
                     HandlerName = sTest.Substring("' CSEH:".Length, sTest.Length - "' CSEH:".Length).Trim
                     IsHandlerLine = True
                 End If
-            Case ELanguageType.lngCSharp
+            Case ELanguageType.eltCSharp
                 If InStr(sTest, "// CSEH:", CompareMethod.Binary) = 1 Then
                     HandlerName = sTest.Substring("// CSEH:".Length, sTest.Length - "// CSEH:".Length).Trim
                     IsHandlerLine = True
@@ -709,13 +709,13 @@ Public Class TryCatchHandler
         ' Only functions in a supported language qualify, and a designer's InitializeComponent
         ' never gets a handler.
         If ceX.Kind <> EnvDTE.vsCMElement.vsCMElementFunction Then Exit Function 'leave silently, this is only for functions
-        If Me.m_LanguageType = ELanguageType.lngUnknown Then Exit Function      'silently leave if a non-supported language is handled
+        If Me.m_LanguageType = ELanguageType.eltOther Then Exit Function      'silently leave if a non-supported language is handled
         If IsInitializeComponentMethod(CType(ceX, EnvDTE.CodeFunction)) Then Exit Function
 
         'check to see if function settings allow error handler
-        If Me.m_LanguageType = ELanguageType.lngVB Then
+        If Me.m_LanguageType = ELanguageType.eltVBasic Then
             AreSettingsValid = AreSettingsValid_VB(CType(ceX, EnvDTE.CodeFunction))
-        ElseIf Me.m_LanguageType = ELanguageType.lngCSharp Then
+        ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
             AreSettingsValid = AreSettingsValid_CS(CType(ceX, EnvDTE.CodeFunction))
         End If
     End Function
@@ -755,8 +755,8 @@ Public Class TryCatchHandler
         Dim sTempCode As String = ""
 
         AreSettingsValid_VB = False
-        epX = Utils.GetStartPoint(cfX)
-        sTempLine = epX.GetLines(Utils.GetStartPoint(cfX).Line, cfX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartBody).Line)
+        epX = Globals.Utils.GetStartPoint(cfX)
+        sTempLine = epX.GetLines(Globals.Utils.GetStartPoint(cfX).Line, cfX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartBody).Line)
 
         sTempLine = sTempLine.Replace(" _" & System.Environment.NewLine, " ").ToLower
         If (sTempLine.IndexOf(" handles ") >= 0) Or (sTempLine.IndexOf(" implements ") >= 0) Or (cfX.FunctionKind = EnvDTE.vsCMFunction.vsCMFunctionConstructor) Then
@@ -772,7 +772,7 @@ Public Class TryCatchHandler
 
         'check for non-existing error handlers
         'if already existing, ignore
-        sTempCode = epX.GetLines(Utils.GetStartPoint(cfX).Line, cfX.EndPoint.Line)
+        sTempCode = epX.GetLines(Globals.Utils.GetStartPoint(cfX).Line, cfX.EndPoint.Line)
 
         ' A function whose text already contains "On Error Resume Next" or "On Error GoTo " is
         ' left alone.
@@ -788,7 +788,7 @@ SkipKeyword:
         Dim epX As EnvDTE.EditPoint
 
         AreSettingsValid_CS = False
-        epX = Utils.GetStartPoint(cfX)
+        epX = Globals.Utils.GetStartPoint(cfX)
 
         ' Constructors need bConstructors and bInsertInEntryPoints; every other function needs
         ' bInsertInNonEntryPoints.
@@ -817,11 +817,11 @@ SkipKeyword:
             Case "VB"
                 ' The sLanguage argument overrides the language set at construction, both for
                 ' this call and for later calls on the same object.
-                Me.m_LanguageType = ELanguageType.lngVB
+                Me.m_LanguageType = ELanguageType.eltVBasic
             Case "CS"
-                Me.m_LanguageType = ELanguageType.lngCSharp
+                Me.m_LanguageType = ELanguageType.eltCSharp
             Case Else
-                Me.m_LanguageType = ELanguageType.lngUnknown
+                Me.m_LanguageType = ELanguageType.eltOther
         End Select
 
         ' An empty handler name inserts nothing.
@@ -882,7 +882,7 @@ SkipKeyword:
         ' call deletes any existing marker line. The deletion and the new insertion then undo
         ' as one step.
         cuX.OpenContext("Insert '" & sHandler & "' exception handler in '" & ceX.Name & "'", True)
-        epStart = Utils.GetStartPoint(ceX)
+        epStart = Globals.Utils.GetStartPoint(ceX)
         lLine = InsertHandler_GetInsertionLine(epStart, sLanguage)
         epStart.MoveToLineAndOffset(lLine, 1)
         epStart.StartOfLine()

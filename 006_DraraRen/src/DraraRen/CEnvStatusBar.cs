@@ -17,7 +17,7 @@ namespace DraraRen
     {
         [DispId(1610809344)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out] ref int Max, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Label);
+        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out, Optional, DefaultParameterValue(0)] ref int Max, [In, Out, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string Label);
         [DispId(1610809345)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void InitSimple([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject);
@@ -83,7 +83,7 @@ namespace DraraRen
         public virtual extern void Init2([In, MarshalAs(UnmanagedType.Interface)] EnvDTE80.DTE2 dteX, [In, MarshalAs(UnmanagedType.Interface)] CCodeEngine oCodeEngine);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030010)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string ParseCodeFunction([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
+        public virtual extern string ParseCodeFunction([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out, Optional, DefaultParameterValue(false)] ref bool bIgnorePrompt, [In, Out, Optional, DefaultParameterValue(false)] ref bool bIgnoreCodeReposition);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030011)]
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string ParseInDocument([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument TextDoc, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);

@@ -21,7 +21,7 @@ namespace DraraRen
         /// </summary>
         [DispId(1610809344)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out] ref int Max, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Label);
+        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out, Optional, DefaultParameterValue(0)] ref int Max, [In, Out, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string Label);
         /// <summary>
         /// InitSimple takes only the DTE2 object and no maximum or label, for callers that only use
         /// SetText and Clear.

@@ -106,6 +106,8 @@ namespace DraraRen {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030007)]
         public virtual extern void CloseContext();
+        [DispId(0x60030008)]
+        public virtual extern bool IsOpen { [MethodImpl(MethodImplOptions.InternalCall)] get; }
     }
 
  

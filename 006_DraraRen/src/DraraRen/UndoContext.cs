@@ -23,6 +23,8 @@ namespace DraraRen
 
         [System.Runtime.InteropServices.DispId(0x60030007)]
         void CloseContext();
+        [System.Runtime.InteropServices.DispId(0x60030008)]
+        bool IsOpen { get; }
     }
     /// <summary>
     /// The same flags as the interface above, so the same rule applies: declaration order is the

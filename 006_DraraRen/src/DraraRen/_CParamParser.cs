@@ -75,7 +75,7 @@ namespace DraraRen
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030010)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        string ParseCodeFunction([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
+        string ParseCodeFunction([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out, Optional, DefaultParameterValue(false)] ref bool bIgnorePrompt, [In, Out, Optional, DefaultParameterValue(false)] ref bool bIgnoreCodeReposition);
         /// <summary>
         /// Same contract as ParseCodeFunction but targets a whole text document instead of one
         /// function.

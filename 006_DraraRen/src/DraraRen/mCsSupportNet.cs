@@ -322,6 +322,9 @@ namespace DraraRen
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030006)]
 		public virtual	extern void Show([In, Out, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string OperationName);
+
+		[DispId(0x60030007)]
+		public virtual	extern int Count { [MethodImpl(MethodImplOptions.InternalCall)] get; }
 	}
 	///<summary>
 	///Прокси-класс для активного класса COutputPane
