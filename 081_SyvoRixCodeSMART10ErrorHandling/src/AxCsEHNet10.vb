@@ -22,7 +22,7 @@ Namespace Global.AxCsEHNet10
     <ComImport(), Guid("6E2B8D14-5A93-4C71-B0E6-2F9D7C41A853"), _
      TypeLibType(TypeLibTypeFlags.FHidden Or TypeLibTypeFlags.FDual Or TypeLibTypeFlags.FNonExtensible Or TypeLibTypeFlags.FDispatchable)> _
     Public Interface _CEH
-        Sub Init(ByVal DTEObject As EnvDTE80.DTE2, ByVal AddinObject As EnvDTE.AddIn, ByVal AppSettings_HKCU As DraraRen.CAppSettings, ByVal AppSettings_HKLM As DraraRen.CAppSettings, ByVal DbCode As DAO.Database, ByVal DbTeam As DAO.Database)
+        Sub Init(ByVal DTEObject As EnvDTE80.DTE2, ByVal AddinObject As EnvDTE.AddIn, ByVal AppSettings_HKCU As DraraRen._CAppSettings, ByVal AppSettings_HKLM As DraraRen._CAppSettings, ByVal DbCode As DAO.Database, ByVal DbTeam As DAO.Database)
         Sub Shutdown()
         Sub EncloseSelectionInTryCatchEx(ByVal ShowDialog As Boolean)
         Sub EncloseEachLineInTryCatch(ByVal ShowDialog As Boolean)
@@ -45,7 +45,7 @@ Namespace Global.AxCsEHNet10
         Implements _CEH, CEH
 
         <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
-        Public Overridable Sub Init(ByVal DTEObject As EnvDTE80.DTE2, ByVal AddinObject As EnvDTE.AddIn, ByVal AppSettings_HKCU As DraraRen.CAppSettings, ByVal AppSettings_HKLM As DraraRen.CAppSettings, ByVal DbCode As DAO.Database, ByVal DbTeam As DAO.Database) Implements _CEH.Init
+        Public Overridable Sub Init(ByVal DTEObject As EnvDTE80.DTE2, ByVal AddinObject As EnvDTE.AddIn, ByVal AppSettings_HKCU As DraraRen._CAppSettings, ByVal AppSettings_HKLM As DraraRen._CAppSettings, ByVal DbCode As DAO.Database, ByVal DbTeam As DAO.Database) Implements _CEH.Init
         End Sub
 
         <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _

@@ -17,10 +17,10 @@ namespace DraraRen
     {
         [DispId(1610809344)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out, Optional, DefaultParameterValue(0)] ref int Max, [In, Out, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string Label);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [Optional, DefaultParameterValue(0)] ref int Max, [Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string Label);
         [DispId(1610809345)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern void InitSimple([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject);
+        public virtual extern void InitSimple([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject);
         [DispId(1610809346)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void Increment([In, Out] ref int Step, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Label);
@@ -29,7 +29,7 @@ namespace DraraRen
         public virtual extern void IncrementOnly([In, Out] ref int Step);
         [DispId(1610809348)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern void SetText([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Text);
+        public virtual extern void SetText([MarshalAs(UnmanagedType.BStr)] ref string Text);
         [DispId(1610809349)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void Clear();
@@ -78,12 +78,12 @@ namespace DraraRen
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string GetUserName();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000e)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 dteX);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 dteX);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000f)]
         public virtual extern void Init2([In, MarshalAs(UnmanagedType.Interface)] EnvDTE80.DTE2 dteX, [In, MarshalAs(UnmanagedType.Interface)] CCodeEngine oCodeEngine);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030010)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string ParseCodeFunction([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out, Optional, DefaultParameterValue(false)] ref bool bIgnorePrompt, [In, Out, Optional, DefaultParameterValue(false)] ref bool bIgnoreCodeReposition);
+        public virtual extern string ParseCodeFunction([MarshalAs(UnmanagedType.BStr)] ref string Code, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out, Optional, DefaultParameterValue(false)] ref bool bIgnorePrompt, [In, Out, Optional, DefaultParameterValue(false)] ref bool bIgnoreCodeReposition);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030011)]
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string ParseInDocument([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument TextDoc, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);

@@ -21,14 +21,14 @@ namespace DraraRen
         /// </summary>
         [DispId(1610809344)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out, Optional, DefaultParameterValue(0)] ref int Max, [In, Out, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string Label);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [Optional, DefaultParameterValue(0)] ref int Max, [Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string Label);
         /// <summary>
         /// InitSimple takes only the DTE2 object and no maximum or label, for callers that only use
         /// SetText and Clear.
         /// </summary>
         [DispId(1610809345)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        void InitSimple([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject);
+        void InitSimple([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject);
         /// <summary>
         /// Increment advances the progress by Step and replaces the label in the same call.
         /// IncrementOnly leaves the label as it is.
@@ -41,7 +41,7 @@ namespace DraraRen
         void IncrementOnly([In, Out] ref int Step);
         [DispId(1610809348)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        void SetText([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Text);
+        void SetText([MarshalAs(UnmanagedType.BStr)] ref string Text);
         [DispId(1610809349)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         void Clear();

@@ -17,7 +17,7 @@ namespace DraraRen
         /// Key is optional; when omitted, the item has to be reached by another Index.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010002)]
-        void Add([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem Item, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Key);
+        void Add([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem Item, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Key);
         /// <summary>
         /// Index is a VARIANT, so it may hold a position or a key.
         /// </summary>

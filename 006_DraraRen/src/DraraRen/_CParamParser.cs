@@ -62,7 +62,7 @@ namespace DraraRen
         /// supplied only here or through Init2.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000e)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 dteX);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 dteX);
         /// <summary>
         /// Takes the editor object and code engine by value, unlike Init, so neither reference can
         /// be replaced by the callee.
@@ -75,7 +75,7 @@ namespace DraraRen
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030010)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        string ParseCodeFunction([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out, Optional, DefaultParameterValue(false)] ref bool bIgnorePrompt, [In, Out, Optional, DefaultParameterValue(false)] ref bool bIgnoreCodeReposition);
+        string ParseCodeFunction([MarshalAs(UnmanagedType.BStr)] ref string Code, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out, Optional, DefaultParameterValue(false)] ref bool bIgnorePrompt, [In, Out, Optional, DefaultParameterValue(false)] ref bool bIgnoreCodeReposition);
         /// <summary>
         /// Same contract as ParseCodeFunction but targets a whole text document instead of one
         /// function.

@@ -291,7 +291,7 @@ namespace DraraRen
 		/// </summary>
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030002)]
-		public virtual	extern void Add([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem Item, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Key);
+		public virtual	extern void Add([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem Item, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Key);
 
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030003)]
@@ -342,7 +342,7 @@ namespace DraraRen
 		/// </summary>
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030001)]
-		public virtual	extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject);
+		public virtual	extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject);
 
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030002)]

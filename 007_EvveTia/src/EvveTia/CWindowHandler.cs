@@ -14,10 +14,11 @@ namespace EvveTia
 
     /// <summary>
     /// The managed events of the source interface __CWindowHandler; the runtime hands each
-    /// subscription to __CWindowHandler_EventProvider.
+    /// subscription to __CWindowHandler_EventProvider. Mono has no event providers: it calls the
+    /// component's own implementation of this interface, found by the Guid.
     /// </summary>
     [ComEventInterface(typeof(__CWindowHandler), typeof(__CWindowHandler_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("3C8E5A41-7B2F-4D96-A0E3-58C1F47D2B96")]
     public interface __CWindowHandler_Event
     {
         event __CWindowHandler_WindowActivatedEventHandler WindowActivated;
