@@ -4,9 +4,8 @@ namespace DraraRen
     using System.Runtime.InteropServices;
 
     /// <summary>
-    /// The rest of _CSuppGlobal (SuppLibrary_TLB.cs), the members of the coclass interface CSuppGlobal that its callers create with New:
-    /// the read-only properties they read that the fuller copies of its members (CSuppGlobal___v0
-    /// to ___v4) declare, with the same DispIds.
+    /// The rest of _CSuppGlobal (SuppLibrary_TLB.cs): the read-only properties its callers read that
+    /// the fuller copies of its members (CSuppGlobal___v0 to ___v4) declare, with the same DispIds.
     /// </summary>
     public partial interface _CSuppGlobal
     {
