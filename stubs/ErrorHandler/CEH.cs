@@ -95,9 +95,9 @@ namespace ErrorHandlerStandIn
             var templates = Templates(1).Concat(Templates(2)).ToList();
             using (var form = NewForm("'Try...Catch' Templates Manager"))
             {
-                var list = new ListBox { Dock = DockStyle.Left, Width = 150, DataSource = templates };
-                var header = new TextBox { Multiline = true, Dock = DockStyle.Top, Height = 90 };
-                var footer = new TextBox { Multiline = true, Dock = DockStyle.Fill };
+                var list = new ListBox { Name = "lstTemplates", Dock = DockStyle.Left, Width = 150, DataSource = templates };
+                var header = new TextBox { Name = "txtHeader", Multiline = true, Dock = DockStyle.Top, Height = 90 };
+                var footer = new TextBox { Name = "txtFooter", Multiline = true, Dock = DockStyle.Fill };
                 Template shown = null;
                 EventHandler keep = (s, e) =>
                 {
@@ -301,7 +301,7 @@ namespace ErrorHandlerStandIn
         {
             using (var form = NewForm("Select a 'Try...Catch' Template"))
             {
-                var list = new ListBox { Dock = DockStyle.Fill, DataSource = templates };
+                var list = new ListBox { Name = "lstTemplates", Dock = DockStyle.Fill, DataSource = templates };
                 form.Controls.Add(list);
                 form.Shown += (s, e) => list.SelectedItem = selected;
                 return form.ShowDialog() == DialogResult.OK ? list.SelectedItem as Template : null;
@@ -315,8 +315,8 @@ namespace ErrorHandlerStandIn
             var ret = new TCBulkRet { Scope = -1, Scheme = "", Header = "", Footer = "" };
             using (var form = NewForm(title))
             {
-                var scope = new ListBox { Dock = DockStyle.Left, Width = 150, DataSource = scopes };
-                var schemes = new ListBox { Dock = DockStyle.Fill, DataSource = templates };
+                var scope = new ListBox { Name = "lstScopes", Dock = DockStyle.Left, Width = 150, DataSource = scopes };
+                var schemes = new ListBox { Name = "lstTemplates", Dock = DockStyle.Fill, DataSource = templates };
                 form.Controls.Add(schemes);
                 form.Controls.Add(scope);
                 schemes.Visible = templates != null;
@@ -338,8 +338,8 @@ namespace ErrorHandlerStandIn
         {
             var form = new Form { Text = title, Width = 520, Height = 320, StartPosition = FormStartPosition.CenterScreen };
             var buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 34 };
-            var cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel };
-            var ok = new Button { Text = "OK", DialogResult = DialogResult.OK };
+            var cancel = new Button { Name = "btnCancel", Text = "Cancel", DialogResult = DialogResult.Cancel };
+            var ok = new Button { Name = "btnOK", Text = "OK", DialogResult = DialogResult.OK };
             buttons.Controls.Add(cancel);
             buttons.Controls.Add(ok);
             form.Controls.Add(buttons);

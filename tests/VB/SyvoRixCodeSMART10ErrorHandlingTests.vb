@@ -9,8 +9,10 @@ Imports Xunit
 ''' Part 081 (SyvoRix.CodeSMART10.ErrorHandling): the selected code enclosed in the default try..catch template
 ''' (through the error handling component's stand-in), and the member blocks that BulkProcessor inserts at the
 ''' caret and removes again, on the stand-in IDE with the team database made from its template and the settings
-''' kept by the settings component's stand-in (in Mono's registry).
+''' kept by the settings component's stand-in (in Mono's registry). Its windows open on the test's thread, so it runs
+''' alone (Mono's Windows Forms hangs with two threads in modal windows at once).
 ''' </summary>
+<Collection("SyvoRixCodeSMART10ErrorHandlingTests")>
 Public Class SyvoRixCodeSMART10ErrorHandlingTests
     Implements IDisposable
 
@@ -115,6 +117,64 @@ Public Class SyvoRixCodeSMART10ErrorHandlingTests
         Assert.Equal("class A|{|void Run()|{|" & sBlock.Replace("{0}", "int x = 1;") & "|" & sBlock.Replace("{0}", "x++;") & "|}|}", CodeLines(oIde.ActiveText))
     End Sub
 
+    ''' <summary>Runs the command; once its window shows, Act works on it (and leaves it with a button).</summary>
+    Private Shared Sub WithWindow(ByVal sTitle As String, ByVal Act As Action(Of Form), ByVal Command As Action)
+        Dim oTimer As New Timer With {.Interval = 50}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim oForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Text = sTitle AndAlso f.Visible)
+                                    If oForm Is Nothing Then Return
+                                    oTimer.Stop()
+                                    Act(oForm)
+                                End Sub
+        oTimer.Start()
+        Command()
+        oTimer.Dispose()
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(ByVal oForm As Form, ByVal sName As String) As T
+        Return CType(oForm.Controls.Find(sName, True)(0), T)
+    End Function
+
+    <Fact>
+    Public Sub EncloseSelectionInSpecificUsesTheTemplateChosenInTheWindow()
+        Dim rsTemplates As DAO.Recordset = m_oDbServer.gDbTeam.OpenRecordset("EHTemplates", DAO.RecordsetTypeEnum.dbOpenTable)
+        rsTemplates.AddNew()
+        rsTemplates.Fields("CategID").Value = 2
+        rsTemplates.Fields("Name").Value = "Logged"
+        rsTemplates.Fields("Header").Value = "try" & vbCrLf & "{"
+        rsTemplates.Fields("Footer").Value = "}" & vbCrLf & "catch (Exception ex)" & vbCrLf & "{" & vbCrLf & "    Log(ex);" & vbCrLf & "}"
+        rsTemplates.Fields("Default").Value = False
+        rsTemplates.Update()
+        Dim oIde As StandInIde = OpenIde("A.cs", S_CS)
+        oIde.Select(6, 1, 6, 13)
+
+        WithWindow("Select a 'Try...Catch' Template", _
+            Sub(oForm)
+                Find(Of ListBox)(oForm, "lstTemplates").SelectedIndex = 1
+                Find(Of Button)(oForm, "btnOK").PerformClick()
+            End Sub, _
+            Sub() NewErrorHandling(oIde).EncloseSelectionInTryCatch(True))
+
+        Assert.Equal("class A|{|void Run()|{|int x = 1;|try|{|x++;|}|catch (Exception ex)|{|Log(ex);|}|}|}", CodeLines(oIde.ActiveText))
+    End Sub
+
+    <Fact>
+    Public Sub TemplatesManagerSavesTheChangedTemplateOnOk()
+        Dim oIde As StandInIde = OpenIde("A.cs", S_CS)
+
+        WithWindow("'Try...Catch' Templates Manager", _
+            Sub(oForm)
+                Find(Of ListBox)(oForm, "lstTemplates").SelectedIndex = 1
+                Find(Of TextBox)(oForm, "txtHeader").Text = "try // {MemberName}" & vbCrLf & "{"
+                Find(Of Button)(oForm, "btnOK").PerformClick()
+            End Sub, _
+            Sub() NewErrorHandling(oIde).OpenTryCatchTemplatesManager())
+        oIde.Select(6, 1, 6, 13)
+        NewErrorHandling(oIde).EncloseSelectionInTryCatch(False)
+
+        Assert.Contains("try // Run" & vbCrLf, oIde.ActiveText)
+    End Sub
+
     <Fact>
     Public Sub InsertAtTheCaretWrapsTheMemberBodyInAMarkedBlock()
         Dim oIde As StandInIde = InsertAt("A.cs", S_CS, 5)
@@ -168,4 +228,8 @@ Public Class SyvoRixCodeSMART10ErrorHandlingTests
         m_oHKCU.SaveSetting(TryCatchSettings.S_EH_REGKEY, "InsertInNonEntryPointRoutines", 0)
         Assert.Equal(S_CS, InsertAt("A.cs", S_CS, 5).ActiveText)
     End Sub
+End Class
+
+<CollectionDefinition("SyvoRixCodeSMART10ErrorHandlingTests", DisableParallelization:=True)>
+Public Class SyvoRixCodeSMART10ErrorHandlingCollection
 End Class
