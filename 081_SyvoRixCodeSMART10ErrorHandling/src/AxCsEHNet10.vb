@@ -14,9 +14,9 @@ Namespace Global.AxCsEHNet10
     <StructLayout(LayoutKind.Sequential, Pack:=4)> _
     Public Structure TCBulkRet
         Public Scope As Short
-        <MarshalAs(UnmanagedType.BStr)> Public Scheme As String
-        <MarshalAs(UnmanagedType.BStr)> Public Header As String
-        <MarshalAs(UnmanagedType.BStr)> Public Footer As String
+        Public Scheme As String
+        Public Header As String
+        Public Footer As String
     End Structure
 
     <ComImport(), Guid("6E2B8D14-5A93-4C71-B0E6-2F9D7C41A853"), _

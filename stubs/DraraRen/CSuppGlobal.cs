@@ -2,7 +2,8 @@
 // (stubs/ole32) creates it for `new CSuppGlobalClass()`. It answers the add-in's folders: MyCsDocsFolder (the
 // add-in's folder in the user's documents) and AppDataFolder (its folder in the user's application data), each
 // with the trailing backslash its callers join file names to; the code element at a point of a document (CEFP, from
-// the document's code model) and whether a document may be changed. The other members throw NotImplementedException.
+// the document's code model), whether a document may be changed and a project item's name for the status bar. The
+// other members throw NotImplementedException.
 using System;
 using System.IO;
 using System.Runtime.InteropServices;
@@ -57,6 +58,12 @@ namespace DraraRenStandIn
             return inner.StartPoint.AbsoluteCharOffset >= outer.StartPoint.AbsoluteCharOffset && inner.EndPoint.AbsoluteCharOffset <= outer.EndPoint.AbsoluteCharOffset;
         }
 
+        /// <summary>The item's name as the status bar and the output pane show it: its project's name and its own.</summary>
+        public string GetStatusName(ref EnvDTE.ProjectItem piX)
+        {
+            return piX.ContainingProject.Name + "\\" + piX.Name;
+        }
+
         /// <summary>Whether the document may be changed: it isn't read-only (there is no source control here).</summary>
         public bool InsureDocumentIsModifiable(EnvDTE80.DTE2 DTEObject, EnvDTE.Document docX)
         {
@@ -103,7 +110,6 @@ namespace DraraRenStandIn
         void DraraRen._CSuppGlobal.SetWindowOntop(ref int hWindow) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.ShutdownHtmlHelp() { throw new NotImplementedException(); }
         EnvDTE.CodeElement DraraRen._CSuppGlobal.CEFP_FirstBelow(ref EnvDTE.Document docX, ref bool IsEnclosing_Out, ref EnvDTE.TextPoint tpX, ref DraraRen.CEFP_MaxDepth MaxDepth) { throw new NotImplementedException(); }
-        string DraraRen._CSuppGlobal.GetStatusName(ref EnvDTE.ProjectItem piX) { throw new NotImplementedException(); }
         string DraraRen._CSuppGlobal.GetGridVisibleColumns(ref object oGrid) { throw new NotImplementedException(); }
         short DraraRen._CSuppGlobal.GetStdAsciiCode(ref short HookedKeyCode) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.ShowWarningT(ref string DetailText, ref short T) { throw new NotImplementedException(); }

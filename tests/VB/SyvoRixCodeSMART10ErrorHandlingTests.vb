@@ -194,6 +194,20 @@ Public Class SyvoRixCodeSMART10ErrorHandlingTests
     End Sub
 
     <Fact>
+    Public Sub RemoveAtTheScopeChosenInTheWindowTakesTheBlockOut()
+        Dim oIde As StandInIde = InsertAt("A.cs", S_CS, 5)
+
+        WithWindow("Remove 'Try...Catch' Member Block(s)", _
+            Sub(oForm)
+                Find(Of ListBox)(oForm, "lstScopes").SelectedIndex = 2
+                Find(Of Button)(oForm, "btnOK").PerformClick()
+            End Sub, _
+            Sub() NewBulkProcessor(oIde).Remove())
+
+        Assert.Equal(CodeLines(S_CS), CodeLines(oIde.ActiveText))
+    End Sub
+
+    <Fact>
     Public Sub RemoveLeavesAMemberWithoutABlockAsItIs()
         Dim oIde As StandInIde = OpenIde("A.cs", S_CS)
         oIde.MoveTo(5, 9)

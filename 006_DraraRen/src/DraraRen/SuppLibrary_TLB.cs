@@ -340,7 +340,7 @@ namespace DraraRen
 
         [DispId(0x60030027)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        string GetStatusName([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
+        string GetStatusName([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
 
         [DispId(0x60030028)]
         [return: MarshalAs(UnmanagedType.BStr)]
@@ -664,7 +664,7 @@ namespace DraraRen
         [DispId(0x60030027)]
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string GetStatusName(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030028)]
