@@ -1,6 +1,7 @@
 // Stand-in for the interop declarations of Visual Studio's web site projects (VsWebSite.Interop), which no
 // served package holds: only the members that the code builders call (a web site project's assembly
-// references and their strong names). The GUIDs are new.
+// references and their strong names), and the item type the code analyzer tests a project item's Object
+// against. The GUIDs are new.
 using System.Collections;
 using System.Runtime.InteropServices;
 
@@ -25,5 +26,10 @@ namespace VsWebSite
     {
         [DispId(1)]
         string StrongName { get; }
+    }
+
+    [ComImport, Guid("5B8E2D47-1C93-4A6F-8E25-9D4B7A3C1F60"), InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
+    public interface VSWebProjectItem
+    {
     }
 }

@@ -18,7 +18,7 @@ namespace EvveTia
     /// component's own implementation of this interface, found by the Guid.
     /// </summary>
     [ComEventInterface(typeof(__CWindowHandler), typeof(__CWindowHandler_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("3C8E5A41-7B2F-4D96-A0E3-58C1F47D2B96")]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("E0A181C7-B8B5-4706-BDF3-0B2CF61B4DA3")]
     public interface __CWindowHandler_Event
     {
         event __CWindowHandler_WindowActivatedEventHandler WindowActivated;

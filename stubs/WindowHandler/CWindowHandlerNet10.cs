@@ -1,7 +1,7 @@
 // Stand-in for CodeSMART 10's window events COM component (EvveTia.CWindowHandlerClass), which can't be had;
-// ComStandIns (stubs/ole32) creates it for `New EvveTia.CWindowHandlerClass` (082's WindowHandler). As the 2003
-// edition's (CWindowHandler.cs): Init subscribes to the IDE's window events and raises WindowActivated and
-// WindowClosing with the IDE's own windows; Shutdown unsubscribes.
+// ComStandIns (stubs/ole32) creates it for `New CWindowHandler` in 047. Init subscribes to the IDE's window events
+// (DTE.Events.WindowEvents) and raises WindowActivated and WindowClosing with the IDE's own windows; Shutdown
+// unsubscribes.
 using System.Runtime.InteropServices;
 using EnvDTE;
 using EvveTia;
@@ -9,7 +9,7 @@ using EvveTia;
 namespace WindowHandlerStandIn
 {
     [Guid("6B3BC71F-516A-46A3-A071-91F8878E1B06"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CWindowHandler10 : _CWindowHandler, __CWindowHandler_Event
+    public sealed class CWindowHandlerNet10 : _CWindowHandler, __CWindowHandler_Event
     {
         private WindowEvents windowEvents;
 
@@ -19,6 +19,7 @@ namespace WindowHandlerStandIn
         public void Init(ref EnvDTE80.DTE2 DTEObject)
         {
             Shutdown();
+            // The IDE raises its events only while the events object is held.
             windowEvents = DTEObject.Events.get_WindowEvents(null);
             windowEvents.WindowActivated += OnWindowActivated;
             windowEvents.WindowClosing += OnWindowClosing;
