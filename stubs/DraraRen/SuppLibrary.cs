@@ -80,6 +80,12 @@ namespace DraraRenStandIn
         }
 
         /// <summary>A document may be changed when it isn't read-only (the stand-in IDE has no source control to ask).</summary>
+        /// <summary>The item's name as the status bar and the output pane show it: its project's name and its own.</summary>
+        public string GetStatusName(ref ProjectItem piX)
+        {
+            return piX.ContainingProject.Name + "\\" + piX.Name;
+        }
+
         public bool InsureDocumentIsModifiable(EnvDTE80.DTE2 DTEObject, Document docX)
         {
             return !docX.ReadOnly;
@@ -133,7 +139,6 @@ namespace DraraRenStandIn
         bool DraraRen._CSuppGlobal.IsInType(ref EnvDTE.Document docX, ref EnvDTE.VirtualPoint vpX) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.SetWindowOntop(ref int hWindow) { throw new NotImplementedException(); }
         EnvDTE.CodeElement DraraRen._CSuppGlobal.CEFP_FirstBelow(ref EnvDTE.Document docX, ref bool IsEnclosing_Out, ref EnvDTE.TextPoint tpX, ref DraraRen.CEFP_MaxDepth MaxDepth) { throw new NotImplementedException(); }
-        string DraraRen._CSuppGlobal.GetStatusName(ref EnvDTE.ProjectItem piX) { throw new NotImplementedException(); }
         string DraraRen._CSuppGlobal.GetGridVisibleColumns(ref object oGrid) { throw new NotImplementedException(); }
         short DraraRen._CSuppGlobal.GetStdAsciiCode(ref short HookedKeyCode) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.ShowWarningT(ref string DetailText, ref short T) { throw new NotImplementedException(); }
