@@ -1603,7 +1603,7 @@ Public Class BuildWebComments
 
             BrowseFor = New CBrowseForFolderExClass
             BrowseFor.DialogTitle = "Select the report's destination folder"
-            BrowseFor.Flags = EBrowseForFolderFlags.BIF_NEWDIALOGSTYLE Or EBrowseForFolderFlags.BIF_RETURNONLYFSDIRS
+            BrowseFor.Flags = EBrowseForFolderFlags.eBrowseForFolderFlag_UseNewUI Or EBrowseForFolderFlags.eBrowseForFolderFlag_ReturnOnlyFSDirs
             BrowseFor.HWndOwner = Handle.ToInt32
             BrowseFor.InitialPath = SaveTextBox.Text
 

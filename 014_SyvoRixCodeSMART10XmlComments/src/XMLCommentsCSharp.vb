@@ -60,7 +60,7 @@ Partial Public Class XmlCommentsInserter
                     epX = selX.ActivePoint.CreateEditPoint
                     iStartLine = epX.Line
 
-                    celX = cgX.CEFP(tdX.Parent, selX.ActivePoint, DraraRen.CEFP_MaxDepth.cefpAll)
+                    celX = cgX.CEFP(tdX.Parent, selX.ActivePoint, DraraRen.CEFP_MaxDepth.depthFields)
                     If Not celX Is Nothing Then
                         ' Uses _GetStartPoint so that enum members are compared at their navigate
                         ' point.
@@ -68,7 +68,7 @@ Partial Public Class XmlCommentsInserter
                             celX = Nothing
                         End If
                     End If
-                    celX = cgX.CEFP_FirstBelow(tdX.Parent, bNamespace, selX.ActivePoint, DraraRen.CEFP_MaxDepth.cefpAll)
+                    celX = cgX.CEFP_FirstBelow(tdX.Parent, bNamespace, selX.ActivePoint, DraraRen.CEFP_MaxDepth.depthFields)
                     If celX Is Nothing Then
 
                         ' Throw the message that cannot be inserted here
@@ -238,7 +238,7 @@ Partial Public Class XmlCommentsInserter
 
                             ' Get the current code element, if has one...
                             '--------------------------------------------
-                            celNamespaceX = cgX.CEFP(tdX.Parent, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.cefpMember)
+                            celNamespaceX = cgX.CEFP(tdX.Parent, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.depthMethods)
 
                             ' No template is expanded while the caret is inside a function or
                             ' property.
@@ -253,7 +253,7 @@ Partial Public Class XmlCommentsInserter
                             ' Else see if that next element is a valid element to add
                             ' an XMLComment template, exclude namespaces
                             '---------------------------------------------------------
-                            celX = cgX.CEFP_FirstBelow(tdX.Parent, bCheckFunc, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.cefpAll)
+                            celX = cgX.CEFP_FirstBelow(tdX.Parent, bCheckFunc, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.depthFields)
 
                             If celX Is Nothing Then
 

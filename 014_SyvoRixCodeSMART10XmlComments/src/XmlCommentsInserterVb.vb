@@ -83,7 +83,7 @@ Partial Public Class XmlCommentsInserter
                     epX = selX.ActivePoint.CreateEditPoint
                     iStartLine = epX.Line
 
-                    celX = cgX.CEFP(tdX.Parent, selX.ActivePoint, DraraRen.CEFP_MaxDepth.cefpAll)
+                    celX = cgX.CEFP(tdX.Parent, selX.ActivePoint, DraraRen.CEFP_MaxDepth.depthFields)
                     If Not celX Is Nothing Then
                         ' An element found at the caret counts only if it starts on the caret's
                         ' line. Otherwise the first element below the caret is used.
@@ -93,7 +93,7 @@ Partial Public Class XmlCommentsInserter
                     End If
 
                     If celX Is Nothing Then
-                        celX = cgX.CEFP_FirstBelow(tdX.Parent, bNamespace, selX.ActivePoint, DraraRen.CEFP_MaxDepth.cefpAll)
+                        celX = cgX.CEFP_FirstBelow(tdX.Parent, bNamespace, selX.ActivePoint, DraraRen.CEFP_MaxDepth.depthFields)
                     End If
 
                     If celX Is Nothing Then
@@ -250,7 +250,7 @@ Partial Public Class XmlCommentsInserter
                 End If
             End If
 
-            celX = cgX.CEFP(tdX.Parent, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.cefpMember)
+            celX = cgX.CEFP(tdX.Parent, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.depthMethods)
             If Not celX Is Nothing Then
                 Select Case celX.Kind
                     Case EnvDTE.vsCMElement.vsCMElementFunction, EnvDTE.vsCMElement.vsCMElementProperty
@@ -370,7 +370,7 @@ Partial Public Class XmlCommentsInserter
 
                         ' Get the current code element, if has one...
                         '--------------------------------------------
-                        celNamespaceX = cgX.CEFP(tdX.Parent, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.cefpMember)
+                        celNamespaceX = cgX.CEFP(tdX.Parent, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.depthMethods)
                         ' No template is expanded while the caret is inside a function or
                         ' property.
                         If Not celNamespaceX Is Nothing Then
@@ -386,7 +386,7 @@ Partial Public Class XmlCommentsInserter
                         ' an XMLComment template, exclude namespaces
                         '---------------------------------------------------------
                         celX = Nothing
-                        celX = cgX.CEFP_FirstBelow(tdX.Parent, bCheckFunc, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.cefpAll)
+                        celX = cgX.CEFP_FirstBelow(tdX.Parent, bCheckFunc, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.depthFields)
                         If celX Is Nothing Then
 
                             ' Nothing cascades below
@@ -529,7 +529,7 @@ Partial Public Class XmlCommentsInserter
                                 If Not IsInXMLComment(sLine) Then
                                     'This prevents the xml tag from redoing the method comment
                                     '----------------------------------------------------------
-                                    celNamespaceX = cgX.CEFP(tdX.Parent, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.cefpMember)
+                                    celNamespaceX = cgX.CEFP(tdX.Parent, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.depthMethods)
                                     If Not (celNamespaceX) Is Nothing Then
                                         Select Case celNamespaceX.Kind
                                             Case EnvDTE.vsCMElement.vsCMElementFunction, EnvDTE.vsCMElement.vsCMElementProperty
@@ -538,7 +538,7 @@ Partial Public Class XmlCommentsInserter
                                         End Select
                                     End If
 
-                                    celX = cgX.CEFP_FirstBelow(tdX.Parent, bNamespace, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.cefpAll)
+                                    celX = cgX.CEFP_FirstBelow(tdX.Parent, bNamespace, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.depthFields)
                                     If Not celX Is Nothing Then
                                         If Not celNamespaceX Is celX Then
 
@@ -646,7 +646,7 @@ Partial Public Class XmlCommentsInserter
                             If Not IsInXMLComment(sLine) Then
                                 'This prevents the xml tag from redoing the method comment
                                 '----------------------------------------------------------
-                                celNamespaceX = cgX.CEFP(tdX.Parent, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.cefpMember)
+                                celNamespaceX = cgX.CEFP(tdX.Parent, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.depthMethods)
                                 If Not (celNamespaceX) Is Nothing Then
                                     Select Case celNamespaceX.Kind
                                         Case EnvDTE.vsCMElement.vsCMElementFunction, EnvDTE.vsCMElement.vsCMElementProperty
@@ -655,7 +655,7 @@ Partial Public Class XmlCommentsInserter
                                     End Select
                                 End If
 
-                                celX = cgX.CEFP_FirstBelow(tdX.Parent, bNamespace, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.cefpAll)
+                                celX = cgX.CEFP_FirstBelow(tdX.Parent, bNamespace, tdX.Selection.ActivePoint, DraraRen.CEFP_MaxDepth.depthFields)
                                 If Not celX Is Nothing Then
                                     If Not celNamespaceX Is celX Then
 

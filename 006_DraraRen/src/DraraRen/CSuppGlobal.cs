@@ -4,12 +4,11 @@ namespace DraraRen
     using System.Runtime.InteropServices;
 
     /// <summary>
-    /// The rest of CSuppGlobal (SuppLibrary_TLB.cs): the coclass its callers create with New, and
+    /// The rest of _CSuppGlobal (SuppLibrary_TLB.cs), the members of the coclass interface CSuppGlobal that its callers create with New:
     /// the read-only properties they read that the fuller copies of its members (CSuppGlobal___v0
     /// to ___v4) declare, with the same DispIds.
     /// </summary>
-    [CoClass(typeof(CSuppGlobalClass))]
-    public partial interface CSuppGlobal
+    public partial interface _CSuppGlobal
     {
         [DispId(0x68030008)]
         string AppDataFolder { [return: MarshalAs(UnmanagedType.BStr)] get; }

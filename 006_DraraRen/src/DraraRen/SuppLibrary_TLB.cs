@@ -93,12 +93,12 @@ namespace DraraRen
     }
 
     /// <summary>
-    /// The interface CSuppGlobal.
+    /// The interface _CSuppGlobal, which holds the members of CSuppGlobal (its coclass interface).
     /// </summary>
     [ComImport()]
     [TypeLibType(4304)]
     [Guid("1048E676-19EE-4E9D-85F5-A942BEC2A9E6")]
-    public partial interface CSuppGlobal
+    public partial interface _CSuppGlobal
 
 
     {
@@ -132,12 +132,8 @@ namespace DraraRen
         [DispId(0x6003000C)]
         [return: MarshalAs(UnmanagedType.Interface)]
         EnvDTE.CodeElement CEFP([
-            In,
-            Out,
             MarshalAs(UnmanagedType.Interface)
         ] ref EnvDTE.Document docX, [
-            In,
-            Out,
             Optional,
             MarshalAs(UnmanagedType.Interface)
         ] ref EnvDTE.TextPoint tpX, [
@@ -488,8 +484,8 @@ namespace DraraRen
         [DispId(0x6003000C)]
         [return: MarshalAs(UnmanagedType.Interface)]
         public virtual extern EnvDTE.CodeElement CEFP(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
-            [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX,
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
+            [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX,
             [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
@@ -750,14 +746,14 @@ namespace DraraRen
     }
 
     /// <summary>
-    /// The CoClass attribute maps new _CSuppGlobal() to CSuppGlobalClass. The TypeLibType flags
-    /// match those on CSuppGlobal.
+    /// The CoClass attribute maps new CSuppGlobal() to CSuppGlobalClass. The TypeLibType flags
+    /// match those on _CSuppGlobal.
     /// </summary>
     [ComImport()]
     [CoClass(typeof(CSuppGlobalClass))]
     [TypeLibType(4304)]
     [Guid("176666F3-CE13-4D47-B468-8A05C0F18897")]
-    public interface _CSuppGlobal : CSuppGlobal
+    public interface CSuppGlobal : _CSuppGlobal
     {
     }
 }
