@@ -7,8 +7,6 @@ namespace DraraRen
     /// The settings store of the support library (a registry branch under RootKey\MainBranch\
     /// CompanyName\AppName), declared from what its callers use: the branch properties, Init,
     /// GetSetting, SaveSetting and LastApiError. Its IIDs are not in the files, so the GUIDs are new.
-    /// The by-reference names are marked [In] only: the component doesn't change them, and Mono hands a
-    /// managed COM object (a stand-in) an [In, Out] string empty: it marshals one only on the way back.
     /// </summary>
     [ComImport, Guid("F07BA0A9-1DFA-4C08-A8CD-53204B7F472F")]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
@@ -27,16 +25,16 @@ namespace DraraRen
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030005)]
-        void Init([In, MarshalAs(UnmanagedType.BStr)] ref string CompanyName, [In, MarshalAs(UnmanagedType.BStr)] ref string AppName);
+        void Init([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CompanyName, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string AppName);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030006)]
         [return: MarshalAs(UnmanagedType.Struct)]
-        object GetSetting([In, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Default);
+        object GetSetting([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Default);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030007)]
-        void SaveSetting([In, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, MarshalAs(UnmanagedType.Struct)] ref object Setting);
+        void SaveSetting([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, MarshalAs(UnmanagedType.Struct)] ref object Setting);
     }
 
     [ComImport, Guid("F07BA0A9-1DFA-4C08-A8CD-53204B7F472F"), CoClass(typeof(CAppSettingsClass))]
@@ -60,16 +58,16 @@ namespace DraraRen
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030005)]
-        public virtual extern void Init([In, MarshalAs(UnmanagedType.BStr)] ref string CompanyName, [In, MarshalAs(UnmanagedType.BStr)] ref string AppName);
+        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CompanyName, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string AppName);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030006)]
         [return: MarshalAs(UnmanagedType.Struct)]
-        public virtual extern object GetSetting([In, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Default);
+        public virtual extern object GetSetting([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Default);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030007)]
-        public virtual extern void SaveSetting([In, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, MarshalAs(UnmanagedType.Struct)] ref object Setting);
+        public virtual extern void SaveSetting([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, MarshalAs(UnmanagedType.Struct)] ref object Setting);
     }
 
     /// <summary>
