@@ -17,7 +17,7 @@ namespace DraraRen
     {
         [DispId(1610809344)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out] ref int Max, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Label);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out] ref int Max, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Label);
         [DispId(1610809345)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void InitSimple([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject);
