@@ -1,9 +1,10 @@
 // Stand-in for the product's support library COM component (DraraRen's CSuppGlobalClass and CDTESupportClass), which
 // can't be had; ComStandIns (stubs/ole32) creates it for `New CSuppGlobal` and `New CDTESupport`. It answers over the
-// IDE it is handed: the code element at a point (CEFP, from the document's code model), whether a document may be
+// IDE it is handed: the code element at a point (CEFP, from the document's code model) and the first one below it, whether a document may be
 // changed, the language of a document; errors are reported on the error output (and in a message box unless asked
 // not to). It has no help system. The members that no job calls throw NotImplementedException.
 using System;
+using System.Linq;
 using System.Windows.Forms;
 using DraraRen;
 using EnvDTE;
@@ -61,6 +62,52 @@ namespace DraraRenStandIn
             return innermost;
         }
 
+        /// <summary>
+        /// The first element, no deeper than the depth asked for, that starts on the point's line or below it, among
+        /// those that the innermost element holding the point holds (the file's elements at the top); where none
+        /// does, the element that holds the point, which IsEnclosing_Out then says.
+        /// </summary>
+        public CodeElement CEFP_FirstBelow(ref Document docX, ref bool IsEnclosing_Out, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth)
+        {
+            TextPoint point = tpX ?? ((TextDocument)docX.Object("TextDocument")).Selection.ActivePoint;
+            CodeElements elements = docX.ProjectItem.FileCodeModel.CodeElements;
+            CodeElement holder = null;
+            while (elements != null)
+            {
+                CodeElement inside = null;
+                foreach (CodeElement element in elements)
+                {
+                    CEFP_MaxDepth depth = MaxDepth;
+                    if (!Scopes.Any(s => s.Item2 == element.Kind && s.Item1 <= depth))
+                        continue;
+                    if (element.StartPoint.Line >= point.Line)
+                    {
+                        IsEnclosing_Out = false;
+                        return element;
+                    }
+                    if (element.EndPoint.AbsoluteCharOffset >= point.AbsoluteCharOffset)
+                    {
+                        inside = element;
+                        break;
+                    }
+                }
+                holder = inside ?? holder;
+                elements = inside?.Children;
+            }
+            IsEnclosing_Out = holder != null;
+            return holder;
+        }
+
+        public bool InsureDocumentIsModifiable(EnvDTE80.DTE2 DTEObject, Document docX)
+        {
+            return !docX.ReadOnly;
+        }
+
+        public string STANDARD_SCC_MESSAGE
+        {
+            get { return "The document can't be changed: it is read-only, or under source control and not checked out."; }
+        }
+
         private static bool Contains(CodeElement outer, CodeElement inner)
         {
             return inner.StartPoint.AbsoluteCharOffset >= outer.StartPoint.AbsoluteCharOffset && inner.EndPoint.AbsoluteCharOffset <= outer.EndPoint.AbsoluteCharOffset;
@@ -86,7 +133,6 @@ namespace DraraRenStandIn
         string DraraRen._CSuppGlobal.MyCsDocsFolder { get { throw new NotImplementedException(); } }
         DraraRen.CHtmlHelp DraraRen._CSuppGlobal.htmlhelp { get { throw new NotImplementedException(); } }
         AxVisualLogger.VisualLogger DraraRen._CSuppGlobal.VLogger { get { throw new NotImplementedException(); } }
-        string DraraRen._CSuppGlobal.STANDARD_SCC_MESSAGE { get { throw new NotImplementedException(); } }
         int DraraRen._CSuppGlobal.hMainWnd { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
         string DraraRen._CSuppGlobal.FileVersion { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
         string DraraRen._CSuppGlobal.VSVersion { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
@@ -101,7 +147,6 @@ namespace DraraRenStandIn
         void DraraRen._CSuppGlobal.FillScopeCombo(ref object ComboBoxObject, ref EnvDTE80.DTE2 DTEObject, ref bool AllOpenDocuments, ref bool FilterByActiveProjectLang, ref bool CurrentMember, ref bool CurrentClass) { throw new NotImplementedException(); }
         DraraRen.ScopeCombo DraraRen._CSuppGlobal.GetScopeFromCombo(ref object ComboBoxObject) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.InitSuppLibrary(ref DraraRen.CAppSettings AppSettings_HKCU) { throw new NotImplementedException(); }
-        bool DraraRen._CSuppGlobal.InsureDocumentIsModifiable(EnvDTE80.DTE2 DTEObject, EnvDTE.Document docX) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.InsureFileIsModifiable(ref EnvDTE80.DTE2 DTEObject, ref string FileName) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.IsGrayColor() { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.IsInClass(ref EnvDTE.Document docX, ref EnvDTE.VirtualPoint vpX) { throw new NotImplementedException(); }
@@ -110,7 +155,6 @@ namespace DraraRenStandIn
         bool DraraRen._CSuppGlobal.IsInNamespace(ref EnvDTE.Document docX, ref EnvDTE.VirtualPoint vpX) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.IsInType(ref EnvDTE.Document docX, ref EnvDTE.VirtualPoint vpX) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.SetWindowOntop(ref int hWindow) { throw new NotImplementedException(); }
-        EnvDTE.CodeElement DraraRen._CSuppGlobal.CEFP_FirstBelow(ref EnvDTE.Document docX, ref bool IsEnclosing_Out, ref EnvDTE.TextPoint tpX, ref DraraRen.CEFP_MaxDepth MaxDepth) { throw new NotImplementedException(); }
         string DraraRen._CSuppGlobal.GetStatusName(ref EnvDTE.ProjectItem piX) { throw new NotImplementedException(); }
         string DraraRen._CSuppGlobal.GetGridVisibleColumns(ref object oGrid) { throw new NotImplementedException(); }
         short DraraRen._CSuppGlobal.GetStdAsciiCode(ref short HookedKeyCode) { throw new NotImplementedException(); }

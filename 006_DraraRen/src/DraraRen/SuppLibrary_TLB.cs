@@ -122,7 +122,7 @@ namespace DraraRen
         /// </summary>
         [DispId(0x6003000B)]
         bool CanModifySingleDocument(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
             [In, Out, MarshalAs(UnmanagedType.VariantBool), Optional, DefaultParameterValue(true)] ref bool DisplayMessage);
 
         /// <summary>
@@ -333,9 +333,9 @@ namespace DraraRen
         [DispId(0x60030026)]
         [return: MarshalAs(UnmanagedType.Interface)]
         EnvDTE.CodeElement CEFP_FirstBelow(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, 
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, 
             [In, Out] ref bool IsEnclosing_Out,
-            [In, Out, Optional, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextPoint tpX, 
+            [Optional, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextPoint tpX, 
             [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
 
         [DispId(0x60030027)]
@@ -474,7 +474,7 @@ namespace DraraRen
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x6003000B)]
         public virtual extern bool CanModifySingleDocument(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
             [In, Out, Optional, DefaultParameterValue(true)] ref bool DisplayMessage);
 
         /// <summary>
@@ -655,9 +655,9 @@ namespace DraraRen
         [DispId(0x60030026)]
         [return: MarshalAs(UnmanagedType.Interface)]
         public virtual extern EnvDTE.CodeElement CEFP_FirstBelow(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
             [In, Out] ref bool IsEnclosing_Out,
-            [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX,
+            [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX,
             [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
 
         [MethodImpl(MethodImplOptions.InternalCall)]

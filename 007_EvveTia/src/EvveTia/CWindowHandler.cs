@@ -14,10 +14,11 @@ namespace EvveTia
 
     /// <summary>
     /// The managed events of the source interface __CWindowHandler; the runtime hands each
-    /// subscription to __CWindowHandler_EventProvider.
+    /// subscription to __CWindowHandler_EventProvider. Mono has no event providers: it calls the
+    /// component's own implementation of this interface, found by the Guid.
     /// </summary>
     [ComEventInterface(typeof(__CWindowHandler), typeof(__CWindowHandler_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("3C7E2D0B-8F4A-4B61-9E52-6A1D0C93F7B4")]
     public interface __CWindowHandler_Event
     {
         event __CWindowHandler_WindowActivatedEventHandler WindowActivated;

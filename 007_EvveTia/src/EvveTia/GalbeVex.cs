@@ -21,7 +21,7 @@ namespace EvveTia
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60040000)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60040001)]
         void Shutdown();
@@ -73,7 +73,7 @@ namespace EvveTia
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60040000)]
-        public extern virtual void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject);
+        public extern virtual void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60040001)]
         public extern virtual void Shutdown();

@@ -1,0 +1,152 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports SyvoRix.CodeSMART10.Globals
+Imports SyvoRix.CodeSMART10.XmlComments
+Imports StandInIde = VisualStudioStandIn.StandInIde
+Imports Xunit
+
+''' <summary>
+''' Part 014 (SyvoRix.CodeSMART10.XmlComments) on the stand-in IDE: the XML Comments commands run as the connector's
+''' command bar runs them, over the code databases made from their templates.
+''' </summary>
+Public Class SyvoRixCodeSMART10XmlCommentsTests
+
+    Private Const S_VB_CLASS As String =
+        "Public Class Order" & vbCrLf &
+        "    Public Function Total(ByVal count As Integer, ByVal price As Decimal) As Decimal" & vbCrLf &
+        "        Return count * price" & vbCrLf &
+        "    End Function" & vbCrLf &
+        "End Class" & vbCrLf
+
+    Private Const S_CS_CLASS As String =
+        "namespace Shop" & vbCrLf &
+        "{" & vbCrLf &
+        "    public class Order" & vbCrLf &
+        "    {" & vbCrLf &
+        "        public decimal Total(int count, decimal price)" & vbCrLf &
+        "        {" & vbCrLf &
+        "            return count * price;" & vbCrLf &
+        "        }" & vbCrLf &
+        "    }" & vbCrLf &
+        "}" & vbCrLf
+
+    ''' <summary>A settings branch as the add-in hands it in (HKCU or HKLM), kept in memory.</summary>
+    Private NotInheritable Class Settings
+        Implements DraraRen.CAppSettings
+
+        Public ReadOnly Values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+
+        Public Property RootKey As DraraRen.ESettingsRoot Implements DraraRen._CAppSettings.RootKey
+        Public Property MainBranch As String Implements DraraRen._CAppSettings.MainBranch
+        Public Property CompanyName As String Implements DraraRen._CAppSettings.CompanyName
+        Public Property AppName As String Implements DraraRen._CAppSettings.AppName
+
+        Public ReadOnly Property LastApiError As Integer Implements DraraRen._CAppSettings.LastApiError
+            Get
+                Return 0
+            End Get
+        End Property
+
+        Public Sub Init(ByRef CompanyName As String, ByRef AppName As String) Implements DraraRen._CAppSettings.Init
+        End Sub
+
+        Public Function GetSetting(ByRef Section As String, ByRef Key As String, Optional ByRef [Default] As Object = Nothing) As Object Implements DraraRen._CAppSettings.GetSetting
+            Dim oValue As Object = Nothing
+            Return If(Values.TryGetValue(Section & "\" & Key, oValue), oValue, [Default])
+        End Function
+
+        Public Sub SaveSetting(ByRef Section As String, ByRef Key As String, ByRef Setting As Object) Implements DraraRen._CAppSettings.SaveSetting
+            Values(Section & "\" & Key) = Setting
+        End Sub
+    End Class
+
+    Private Shared Function NewFolder() As String
+        Dim sFolder As String = Path.Combine(Path.GetTempPath(), "cs10xml_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sFolder)
+        Return sFolder
+    End Function
+
+    ''' <summary>The IDE over one new source file, its caret at the line and column given.</summary>
+    Private Shared Function OpenIde(ByVal sFileName As String, ByVal sText As String, ByVal iLine As Integer, ByVal iColumn As Integer) As StandInIde
+        ComStandIns.ComStandIns.Register()
+        Dim sFile As String = Path.Combine(NewFolder(), sFileName)
+        File.WriteAllText(sFile, sText)
+        Dim oIde As StandInIde = StandInIde.Open(sFile)
+        oIde.MoveTo(iLine, iColumn)
+        Return oIde
+    End Function
+
+    ''' <summary>The code databases as the add-in opens them, made from their templates beside Globals.</summary>
+    Private Shared Function NewDbServer() As DbServer
+        Dim sDatabases As String = NewFolder()
+        Dim sTemplates As String = Path.GetDirectoryName(GetType(Utils).Assembly.Location)
+        Utils.CreateDatabaseFromDtd(False, sTemplates, sDatabases)
+        Utils.CreateDatabaseFromDtd(True, sTemplates, sDatabases)
+        Dim oWorkspace As DAO.Workspace = New DAO.DBEngine().CreateWorkspace("CodeSMART", "admin", "")
+        Dim oDbServer As New DbServer
+        oDbServer.gDbCode = oWorkspace.OpenDatabase(Path.Combine(sDatabases, "Personal.mdb"))
+        oDbServer.gDbTeam = oWorkspace.OpenDatabase(Path.Combine(sDatabases, "Team.mdb"))
+        Return oDbServer
+    End Function
+
+    ''' <summary>The commands object as CbrXMLComments makes it for each command.</summary>
+    Private Shared Function NewCommands(ByVal oIde As StandInIde, Optional ByVal oDbServer As DbServer = Nothing) As XMLCommentsCommands
+        Dim oWindowHandler As New SyvoRix.CodeSMART10.Utility.WindowHandler
+        oWindowHandler.Init(oIde.Dte)
+        Dim oCommands As New XMLCommentsCommands
+        oCommands.Init(oIde.Dte, Nothing, New Settings, New Settings, If(oDbServer, NewDbServer()), oWindowHandler)
+        Return oCommands
+    End Function
+
+    Private Shared s_oTimer As Timer
+
+    ''' <summary>
+    ''' Acts on the first window of that name once it shows (a dialog shown modally waits for it), and keeps the texts
+    ''' of the message boxes that show meanwhile, closing them.
+    ''' </summary>
+    Private Shared Function WhenShown(ByVal sFormName As String, ByVal Act As Action(Of Form)) As List(Of String)
+        Dim aMessages As New List(Of String)
+        If s_oTimer IsNot Nothing Then s_oTimer.Dispose()
+        Dim oTimer As New Timer With {.Interval = 50}
+        s_oTimer = oTimer
+        AddHandler oTimer.Tick,
+            Sub()
+                For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                    If Not oForm.Visible Then Continue For
+                    If oForm.Name = sFormName AndAlso Act IsNot Nothing Then
+                        Dim DoIt As Action(Of Form) = Act
+                        Act = Nothing
+                        DoIt(oForm)
+                    ElseIf oForm.GetType().Name.Contains("MessageBox") Then
+                        aMessages.Add(String.Join(" ", oForm.Controls.Cast(Of Control).Select(Function(c) c.Text).Where(Function(s) s.Length > 3)))
+                        oForm.Close()
+                    End If
+                Next
+            End Sub
+        oTimer.Start()
+        Return aMessages
+    End Function
+
+    <Fact>
+    Public Sub InsertXmlCommentWritesTheTemplateAboveTheVbMethodAtTheCaret()
+        Dim oIde As StandInIde = OpenIde("Order.vb", S_VB_CLASS, 3, 9)
+        Dim aMessages As List(Of String) = WhenShown("", Nothing)
+
+        NewCommands(oIde).InsertXmlComment()
+
+        Assert.Empty(aMessages)
+        Assert.Equal(
+            "Public Class Order" & vbCrLf &
+            "    ''' <summary>" & vbCrLf &
+            "    ''' " & vbCrLf &
+            "    ''' </summary>" & vbCrLf &
+            "    ''' <param name=""count""></param>" & vbCrLf &
+            "    ''' <param name=""price""></param>" & vbCrLf &
+            "    ''' <returns></returns>" & vbCrLf &
+            "    Public Function Total(ByVal count As Integer, ByVal price As Decimal) As Decimal" & vbCrLf &
+            "        Return count * price" & vbCrLf &
+            "    End Function" & vbCrLf &
+            "End Class" & vbCrLf, oIde.ActiveText)
+    End Sub
+
+End Class
