@@ -437,11 +437,9 @@ Partial Public Class XmlCommentsInserter
 		If celX.Kind = EnvDTE.vsCMElement.vsCMElementFunction Then
 			cfX = celX
 			If cfX.Parameters.Count > 0 Then
-				' Adds one empty param line per parameter, in declaration order, each on its own
-				' line after the summary.
-				For Each prmX In cfX.Parameters
-					sAns &= vbCrLf & "<param name=""" & prmX.Name & """></param>"
-				Next prmX
+				' Adds the param pattern line after the summary; ParseParameters repeats it once per
+				' parameter, in declaration order.
+				sAns &= vbCrLf & "<param name=""{ParameterName}""></param>"
 			End If
 
 			'Get function prototype including its type, in lower case

@@ -2,7 +2,7 @@
 // can't be had; ComStandIns (stubs/ole32) creates it for `new CParamParserClass()`. It gives the machine's and the
 // user's names and today's date and time, and fills those and the solution, project and document names into a code
 // text ({SolutionName}, {ProjectName}, {DocumentName}, {ComputerName}, {UserName}, {Date}, {Time}). It asks for no
-// {Prompt} and knows no code model: the members that nothing calls throw.
+// {Prompt} and knows no code model but a member's name: the members that nothing calls throw.
 using System;
 using System.IO;
 using System.Runtime.InteropServices;
@@ -40,11 +40,12 @@ namespace SuppLibraryStandIn
                 .Replace("{Time}", GetCurrentTime());
         }
 
+        public string GetMemberName(ref EnvDTE.CodeElement celX) { return celX.Name; }
+
         public void GetActiveMemberNameAndType(ref string MemberName, ref string MemberType) { throw new NotImplementedException(); }
         public void GetActiveMemberInfo(ref string MemberName, ref string MemberType, ref string ReturnType, ref string Scope) { throw new NotImplementedException(); }
         public string GetClassName() { throw new NotImplementedException(); }
         public string GetDocumentName() { throw new NotImplementedException(); }
-        public string GetMemberName(ref EnvDTE.CodeElement celX) { throw new NotImplementedException(); }
         public string GetMemberType(ref EnvDTE.CodeElement celX) { throw new NotImplementedException(); }
         public string GetProjectName() { throw new NotImplementedException(); }
         public string GetSolutionName() { throw new NotImplementedException(); }

@@ -698,8 +698,7 @@ namespace VisualStudioStandIn
                     ((flags & (int)vsCMPrototype.vsCMPrototypeParamNames) != 0 ? p.Name : "")
                     + ((flags & (int)vsCMPrototype.vsCMPrototypeParamNames) != 0 && (flags & (int)vsCMPrototype.vsCMPrototypeParamTypes) != 0 ? (model.IsBasic ? " As " : " ") : "")
                     + ((flags & (int)vsCMPrototype.vsCMPrototypeParamTypes) != 0 ? p.Type?.AsString : ""))) + ")";
-            // A VB Sub has no As clause.
-            if ((flags & (int)vsCMPrototype.vsCMPrototypeType) != 0 && Type != null && !(model.IsBasic && Type.AsString == "Void"))
+            if ((flags & (int)vsCMPrototype.vsCMPrototypeType) != 0 && Type != null)
                 text = model.IsBasic ? text + " As " + Type.AsString : Type.AsString + " " + text;
             return text.Trim();
         }

@@ -102,7 +102,7 @@ Public Class SyvoRixCodeSMART10XmlCommentsTests
 
     ''' <summary>
     ''' Acts on the first window of that name once it shows (a dialog shown modally waits for it), and keeps the texts
-    ''' of the message boxes that show meanwhile, closing them.
+    ''' of the message boxes that show meanwhile (Mono's message box keeps its text in msgbox_text), closing them.
     ''' </summary>
     Private Shared Function WhenShown(ByVal sFormName As String, ByVal Act As Action(Of Form)) As List(Of String)
         Dim aMessages As New List(Of String)
@@ -118,7 +118,7 @@ Public Class SyvoRixCodeSMART10XmlCommentsTests
                         Act = Nothing
                         DoIt(oForm)
                     ElseIf oForm.GetType().Name.Contains("MessageBox") Then
-                        aMessages.Add(String.Join(" ", oForm.Controls.Cast(Of Control).Select(Function(c) c.Text).Where(Function(s) s.Length > 3)))
+                        aMessages.Add(CStr(oForm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oForm)))
                         oForm.Close()
                     End If
                 Next
@@ -138,7 +138,7 @@ Public Class SyvoRixCodeSMART10XmlCommentsTests
         Assert.Equal(
             "Public Class Order" & vbCrLf &
             "    ''' <summary>" & vbCrLf &
-            "    ''' " & vbCrLf &
+            "    '''     " & vbCrLf &
             "    ''' </summary>" & vbCrLf &
             "    ''' <param name=""count""></param>" & vbCrLf &
             "    ''' <param name=""price""></param>" & vbCrLf &
@@ -149,4 +149,126 @@ Public Class SyvoRixCodeSMART10XmlCommentsTests
             "End Class" & vbCrLf, oIde.ActiveText)
     End Sub
 
+
+    <Fact>
+    Public Sub InsertXmlCommentWritesTheTemplateAboveTheCSharpMethodAtTheCaret()
+        Dim oIde As StandInIde = OpenIde("Order.cs", S_CS_CLASS, 7, 13)
+        Dim aMessages As List(Of String) = WhenShown("", Nothing)
+
+        NewCommands(oIde).InsertXmlComment()
+
+        Assert.Empty(aMessages)
+        Assert.Equal(
+            "namespace Shop" & vbCrLf &
+            "{" & vbCrLf &
+            "    public class Order" & vbCrLf &
+            "    {" & vbCrLf &
+            "        /// <summary>" & vbCrLf &
+            "        ///     " & vbCrLf &
+            "        /// </summary>" & vbCrLf &
+            "        /// <param name=""count""></param>" & vbCrLf &
+            "        /// <param name=""price""></param>" & vbCrLf &
+            "        /// <returns></returns>" & vbCrLf &
+            "        public decimal Total(int count, decimal price)" & vbCrLf &
+            "        {" & vbCrLf &
+            "            return count * price;" & vbCrLf &
+            "        }" & vbCrLf &
+            "    }" & vbCrLf &
+            "}" & vbCrLf, oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub InsertXmlCommentWithNoMemberAtOrBelowTheCaretSaysSoAndLeavesTheDocument()
+        Dim oIde As StandInIde = OpenIde("Order.vb", S_VB_CLASS & vbCrLf, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("", Nothing)
+
+        NewCommands(oIde).InsertXmlComment()
+
+        Assert.Equal({"You cannot insert XML comments here."}, aMessages)
+        Assert.Equal(S_VB_CLASS & vbCrLf, oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub InsertXmlCommentKeepsAnExistingCommentAndMovesTheCaretToItsEnd()
+        Dim sText As String =
+            "Public Class Order" & vbCrLf &
+            "    ''' <summary>" & vbCrLf &
+            "    ''' The sum to pay." & vbCrLf &
+            "    ''' </summary>" & vbCrLf &
+            "    Public Function Total(ByVal count As Integer, ByVal price As Decimal) As Decimal" & vbCrLf &
+            "        Return count * price" & vbCrLf &
+            "    End Function" & vbCrLf &
+            "End Class" & vbCrLf
+        Dim oIde As StandInIde = OpenIde("Order.vb", sText, 6, 9)
+
+        NewCommands(oIde).InsertXmlComment()
+
+        Assert.Equal(sText, oIde.ActiveText)
+        Dim oSelection As EnvDTE.TextSelection = CType(oIde.Dte.ActiveDocument.Selection, EnvDTE.TextSelection)
+        Assert.Equal(4, oSelection.ActivePoint.Line)
+        Assert.Equal("    ''' </summary>".Length + 1, oSelection.ActivePoint.LineCharOffset)
+    End Sub
+
+    ''' <summary>
+    ''' A Sub gets neither param nor returns lines; a property and a class get the summary alone.
+    ''' </summary>
+    <Fact>
+    Public Sub TheTemplateHasParamAndReturnsLinesOnlyForWhatTheMemberDeclares()
+        Dim sText As String =
+            "Public Class Order" & vbCrLf &
+            "    Public Property Count As Integer" & vbCrLf &
+            "    Public Sub Clear()" & vbCrLf &
+            "    End Sub" & vbCrLf &
+            "End Class" & vbCrLf
+        Dim oIde As StandInIde = OpenIde("Order.vb", sText, 3, 5)
+        NewCommands(oIde).InsertXmlComment()
+        oIde.MoveTo(2, 5)
+        NewCommands(oIde).InsertXmlComment()
+        oIde.MoveTo(1, 1)
+        NewCommands(oIde).InsertXmlComment()
+
+        Assert.Equal(
+            "''' <summary>" & vbCrLf &
+            "'''     " & vbCrLf &
+            "''' </summary>" & vbCrLf &
+            "Public Class Order" & vbCrLf &
+            "    ''' <summary>" & vbCrLf &
+            "    '''     " & vbCrLf &
+            "    ''' </summary>" & vbCrLf &
+            "    Public Property Count As Integer" & vbCrLf &
+            "    ''' <summary>" & vbCrLf &
+            "    '''     " & vbCrLf &
+            "    ''' </summary>" & vbCrLf &
+            "    Public Sub Clear()" & vbCrLf &
+            "    End Sub" & vbCrLf &
+            "End Class" & vbCrLf, oIde.ActiveText)
+    End Sub
+
+    ''' <summary>
+    ''' A template kept in the team database for methods replaces the default one: its placeholders are filled in,
+    ''' its ignored block dropped and its param block repeated for each parameter.
+    ''' </summary>
+    <Fact>
+    Public Sub ATemplateOfTheTeamDatabaseIsFilledInForTheMember()
+        Dim oDbServer As DbServer = NewDbServer()
+        Dim rs As DAO.Recordset = oDbServer.gDbTeam.OpenRecordset("XMLComments", DAO.RecordsetTypeEnum.dbOpenTable)
+        rs.AddNew()
+        rs.Fields("XMLCommentID").Value = 9
+        rs.Fields("Comment").Value = "<summary>{MemberScope} {MemberType} {MemberName}<ignore> (draft)</ignore></summary>" & vbCrLf &
+            "<param name=""{ParameterName}"">{ParameterType}</param>" & vbCrLf & "<returns>{MemberReturnType}</returns>"
+        rs.Update()
+        rs.Close()
+        Dim oIde As StandInIde = OpenIde("Order.vb", S_VB_CLASS, 2, 5)
+
+        NewCommands(oIde, oDbServer).InsertXmlComment()
+
+        Assert.Equal(
+            "Public Class Order" & vbCrLf &
+            "    ''' <summary>Public function Total</summary>" & vbCrLf &
+            "    ''' <param name=""count"">Integer</param>" & vbCrLf &
+            "    ''' <param name=""price"">Decimal</param>" & vbCrLf &
+            "    ''' <returns>Decimal</returns>" & vbCrLf &
+            "    Public Function Total(ByVal count As Integer, ByVal price As Decimal) As Decimal" & vbCrLf &
+            "        Return count * price" & vbCrLf, oIde.ActiveText.Substring(0, oIde.ActiveText.IndexOf("    End Function")))
+    End Sub
 End Class

@@ -64,7 +64,7 @@ namespace DraraRen
         public virtual extern string GetDocumentName();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030009)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string GetMemberName([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
+        public virtual extern string GetMemberName([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000a)]
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string GetMemberType([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);

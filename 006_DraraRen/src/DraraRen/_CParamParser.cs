@@ -44,7 +44,7 @@ namespace DraraRen
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030009)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        string GetMemberName([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
+        string GetMemberName([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000a)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string GetMemberType([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
