@@ -79,6 +79,12 @@ namespace VisualStudioStandIn
             get { return FullName; }
         }
 
+        /// <summary>The solution's Name: its file's name without the extension (the folder's name for a folder).</summary>
+        public Properties Properties
+        {
+            get { return new Properties(ide, this, new Dictionary<string, object> { { "Name", Path.GetFileNameWithoutExtension(FullName.TrimEnd(Path.DirectorySeparatorChar)) } }); }
+        }
+
         public bool IsOpen
         {
             get { return true; }

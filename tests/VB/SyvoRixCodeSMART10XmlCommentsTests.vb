@@ -271,4 +271,52 @@ Public Class SyvoRixCodeSMART10XmlCommentsTests
             "    Public Function Total(ByVal count As Integer, ByVal price As Decimal) As Decimal" & vbCrLf &
             "        Return count * price" & vbCrLf, oIde.ActiveText.Substring(0, oIde.ActiveText.IndexOf("    End Function")))
     End Sub
+
+    ''' <summary>
+    ''' Build Web Comment Pages, confirmed in its dialog, writes the report of the solution's VB projects into the
+    ''' folder chosen: the solution page, and per project its frames, navigation page and a page for each type.
+    ''' </summary>
+    <Fact>
+    Public Sub CreateWebCommentsWritesTheReportPagesOfTheVbProject()
+        Dim sSolution As String = NewFolder()
+        File.WriteAllText(Path.Combine(sSolution, "Shop.vbproj"), "<Project Sdk=""Microsoft.NET.Sdk"" />")
+        File.WriteAllText(Path.Combine(sSolution, "Order.vb"),
+            "Namespace Sales" & vbCrLf &
+            "    ''' <summary>" & vbCrLf &
+            "    ''' An order of the shop." & vbCrLf &
+            "    ''' </summary>" & vbCrLf &
+            "    Public Class Order" & vbCrLf &
+            "        ''' <summary>The sum to pay.</summary>" & vbCrLf &
+            "        ''' <param name=""count"">How many.</param>" & vbCrLf &
+            "        Public Function Total(ByVal count As Integer) As Decimal" & vbCrLf &
+            "            Return count" & vbCrLf &
+            "        End Function" & vbCrLf &
+            "    End Class" & vbCrLf &
+            "End Namespace" & vbCrLf)
+        ComStandIns.ComStandIns.Register()
+        Dim oIde As StandInIde = StandInIde.Open(sSolution)
+        oIde.OpenDocument(Path.Combine(sSolution, "Order.vb"))
+        Dim sReport As String = Path.Combine(NewFolder(), "Report")
+        Dim oSettings As New Settings
+        oSettings.Values("XML Comments\LastOutputPath") = sReport
+        Dim aMessages As List(Of String) = WhenShown("BuildWebComments", Sub(f) CType(f.Controls.Find("btnOK", True).Single(), Button).PerformClick())
+        Dim oCommands As New XMLCommentsCommands
+        oCommands.Init(oIde.Dte, Nothing, oSettings, New Settings, NewDbServer(), Nothing)
+
+        ' The report's writers take the console over and close it; the runner writes on.
+        Dim oConsole As TextWriter = Console.Out
+        oCommands.CreateWebComments()
+        Console.SetOut(oConsole)
+
+        Assert.Empty(aMessages)
+        Dim sName As String = Path.GetFileName(sSolution)
+        Assert.Contains("<A HREF=""Shop/Shop.HTM"" TARGET=""_top"">Shop</A>", File.ReadAllText(Path.Combine(sReport, "Solution_" & sName & ".HTM")))
+        Assert.True(File.Exists(Path.Combine(sReport, "commentreport.css")))
+        Dim sProject As String = Path.Combine(sReport, "Shop")
+        Assert.Contains("<FRAME NAME=""BARFRAME"" SRC=""CWP0.HTM"">", File.ReadAllText(Path.Combine(sProject, "Shop.HTM")))
+        Dim sNavigation As String = File.ReadAllText(Path.Combine(sProject, "CWP0.HTM"))
+        Assert.Contains("Sales", sNavigation)
+        Assert.Contains("parent.CNTFRAME.location='CWP3.HTM'", sNavigation)
+        Assert.Contains("An order of the shop.", File.ReadAllText(Path.Combine(sProject, "CWP3.HTM")))
+    End Sub
 End Class
