@@ -319,4 +319,48 @@ Public Class SyvoRixCodeSMART10XmlCommentsTests
         Assert.Contains("parent.CNTFRAME.location='CWP3.HTM'", sNavigation)
         Assert.Contains("An order of the shop.", File.ReadAllText(Path.Combine(sProject, "CWP3.HTM")))
     End Sub
+
+    Private Const S_VB As String = "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}"
+
+    ''' <summary>The inserter as the connector makes it at start, for its keyboard hook.</summary>
+    Private Shared Function NewInserter(ByVal oIde As StandInIde) As XmlCommentsInserter
+        Return New XmlCommentsInserter(oIde.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing, True)
+    End Function
+
+    <Fact>
+    Public Sub TypingTheThirdQuoteAboveAVbMethodExpandsItsTemplate()
+        Dim sText As String = S_VB_CLASS.Replace("Public Class Order" & vbCrLf, "Public Class Order" & vbCrLf & "    ''" & vbCrLf)
+        Dim oIde As StandInIde = OpenIde("Order.vb", sText, 2, 7)
+        Dim tdX As EnvDTE.TextDocument = CType(oIde.Dte.ActiveDocument.Object("TextDocument"), EnvDTE.TextDocument)
+
+        Assert.True(NewInserter(oIde).IsXMLSpecialKey(0, 0, "'", tdX, S_VB))
+
+        Assert.Equal(
+            "Public Class Order" & vbCrLf &
+            "    ''' <summary>" & vbCrLf &
+            "    '''     " & vbCrLf &
+            "    ''' </summary>" & vbCrLf &
+            "    ''' <param name=""count""></param>" & vbCrLf &
+            "    ''' <param name=""price""></param>" & vbCrLf &
+            "    ''' <returns></returns>" & vbCrLf &
+            "    Public Function Total(ByVal count As Integer, ByVal price As Decimal) As Decimal" & vbCrLf, oIde.ActiveText.Substring(0, oIde.ActiveText.IndexOf("        Return")))
+    End Sub
+
+    ''' <summary>
+    ''' The quote is left to the editor under a comment line already there, and inside a method's body.
+    ''' </summary>
+    <Fact>
+    Public Sub TheThirdQuoteExpandsNothingUnderACommentOrInsideAMethod()
+        Dim sUnder As String = S_VB_CLASS.Replace("Public Class Order" & vbCrLf, "Public Class Order" & vbCrLf & "    ''' <summary>Sums.</summary>" & vbCrLf & "    ''" & vbCrLf)
+        Dim oIde As StandInIde = OpenIde("Order.vb", sUnder, 3, 7)
+        Dim tdX As EnvDTE.TextDocument = CType(oIde.Dte.ActiveDocument.Object("TextDocument"), EnvDTE.TextDocument)
+        Assert.False(NewInserter(oIde).IsXMLSpecialKey(0, 0, "'", tdX, S_VB))
+        Assert.Equal(sUnder, oIde.ActiveText)
+
+        Dim sInside As String = S_VB_CLASS.Replace("        Return", "        ''" & vbCrLf & "        Return")
+        oIde = OpenIde("Order.vb", sInside, 3, 11)
+        tdX = CType(oIde.Dte.ActiveDocument.Object("TextDocument"), EnvDTE.TextDocument)
+        Assert.False(NewInserter(oIde).IsXMLSpecialKey(0, 0, "'", tdX, S_VB))
+        Assert.Equal(sInside, oIde.ActiveText)
+    End Sub
 End Class
