@@ -346,6 +346,25 @@ Public Class SyvoRixCodeSMART10XmlCommentsTests
             "    Public Function Total(ByVal count As Integer, ByVal price As Decimal) As Decimal" & vbCrLf, oIde.ActiveText.Substring(0, oIde.ActiveText.IndexOf("        Return")))
     End Sub
 
+    <Fact>
+    Public Sub TypingTheThirdSlashAboveACSharpMethodExpandsItsTemplate()
+        Dim sText As String = S_CS_CLASS.Replace("    {" & vbCrLf & "        public", "    {" & vbCrLf & "        //" & vbCrLf & "        public")
+        Dim oIde As StandInIde = OpenIde("Order.cs", sText, 5, 11)
+        Dim tdX As EnvDTE.TextDocument = CType(oIde.Dte.ActiveDocument.Object("TextDocument"), EnvDTE.TextDocument)
+
+        Assert.True(NewInserter(oIde).IsXMLSpecialKey(0, 0, "/", tdX, "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}"))
+
+        Assert.Equal(
+            "    {" & vbCrLf &
+            "        /// <summary>" & vbCrLf &
+            "        ///     " & vbCrLf &
+            "        /// </summary>" & vbCrLf &
+            "        /// <param name=""count""></param>" & vbCrLf &
+            "        /// <param name=""price""></param>" & vbCrLf &
+            "        /// <returns></returns>" & vbCrLf &
+            "        public decimal Total(int count, decimal price)" & vbCrLf, oIde.ActiveText.Substring(oIde.ActiveText.IndexOf("    {"), oIde.ActiveText.IndexOf("        {") - oIde.ActiveText.IndexOf("    {")))
+    End Sub
+
     ''' <summary>
     ''' The quote is left to the editor under a comment line already there, and inside a method's body.
     ''' </summary>
