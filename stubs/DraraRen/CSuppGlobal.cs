@@ -1,19 +1,25 @@
-// Stand-in for the product's support library COM component (DraraRen's CSuppGlobalClass and CDTESupportClass), which
-// can't be had; ComStandIns (stubs/ole32) creates it for `New CSuppGlobal` and `New CDTESupport`. It answers over the
-// IDE it is handed: the code element at a point (CEFP, from the document's code model) and the first one below it, whether a document may be
-// changed, the language of a document; errors are reported on the error output (and in a message box unless asked
-// not to). It has no help system. The members that no job calls throw NotImplementedException.
+// Stand-in for the support library's global object (DraraRen.CSuppGlobalClass), which can't be had; ComStandIns
+// (stubs/ole32) creates it for `new CSuppGlobalClass()`. It answers the add-in's folders: MyCsDocsFolder (the
+// add-in's folder in the user's documents) and AppDataFolder (its folder in the user's application data), each
+// with the trailing backslash its callers join file names to. Over the IDE it is handed, it gives the code element
+// at a point (CEFP, from the document's code model) and the first one below it, and whether a document may be
+// changed; errors are reported on the error output (and in a message box unless asked not to). The other members
+// throw NotImplementedException.
 using System;
+using System.IO;
 using System.Linq;
+using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using DraraRen;
 using EnvDTE;
 
 namespace DraraRenStandIn
 {
-    [System.Runtime.InteropServices.Guid("C99D1520-536A-45CC-BFE5-68676BF5C40B"), System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
-    public sealed class CSuppGlobal : DraraRen._CSuppGlobal
+    [Guid("C99D1520-536A-45CC-BFE5-68676BF5C40B"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CSuppGlobal : DraraRen.CSuppGlobal
     {
+        private const string Folder = "CodeSMART 10";
+
         // The code element kinds at each depth, deepest first: CEFP gives the innermost element at the point
         // that is no deeper than the depth asked for.
         private static readonly Tuple<CEFP_MaxDepth, vsCMElement>[] Scopes =
@@ -31,12 +37,14 @@ namespace DraraRenStandIn
             Tuple.Create(CEFP_MaxDepth.depthNamespaces, vsCMElement.vsCMElementNamespace),
         };
 
-        public void InitHtmlHelp()
+        string DraraRen._CSuppGlobal.MyCsDocsFolder
         {
+            get { return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), Folder) + "\\"; }
         }
 
-        public void ShutdownHtmlHelp()
+        string DraraRen._CSuppGlobal.AppDataFolder
         {
+            get { return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Folder) + "\\"; }
         }
 
         /// <summary>The code element at the point (the document's caret when none is given).</summary>
@@ -129,8 +137,6 @@ namespace DraraRenStandIn
                 MessageBox.Show(sErrDesc, "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Error);
         }
 
-        string DraraRen._CSuppGlobal.AppDataFolder { get { throw new NotImplementedException(); } }
-        string DraraRen._CSuppGlobal.MyCsDocsFolder { get { throw new NotImplementedException(); } }
         DraraRen.CHtmlHelp DraraRen._CSuppGlobal.htmlhelp { get { throw new NotImplementedException(); } }
         AxVisualLogger.VisualLogger DraraRen._CSuppGlobal.VLogger { get { throw new NotImplementedException(); } }
         int DraraRen._CSuppGlobal.hMainWnd { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
@@ -146,6 +152,7 @@ namespace DraraRenStandIn
         int DraraRen._CSuppGlobal.EstimateSolutionItems(ref EnvDTE80.DTE2 DTEObject) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.FillScopeCombo(ref object ComboBoxObject, ref EnvDTE80.DTE2 DTEObject, ref bool AllOpenDocuments, ref bool FilterByActiveProjectLang, ref bool CurrentMember, ref bool CurrentClass) { throw new NotImplementedException(); }
         DraraRen.ScopeCombo DraraRen._CSuppGlobal.GetScopeFromCombo(ref object ComboBoxObject) { throw new NotImplementedException(); }
+        void DraraRen._CSuppGlobal.InitHtmlHelp() { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.InitSuppLibrary(ref DraraRen.CAppSettings AppSettings_HKCU) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.InsureFileIsModifiable(ref EnvDTE80.DTE2 DTEObject, ref string FileName) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.IsGrayColor() { throw new NotImplementedException(); }
@@ -155,6 +162,7 @@ namespace DraraRenStandIn
         bool DraraRen._CSuppGlobal.IsInNamespace(ref EnvDTE.Document docX, ref EnvDTE.VirtualPoint vpX) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.IsInType(ref EnvDTE.Document docX, ref EnvDTE.VirtualPoint vpX) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.SetWindowOntop(ref int hWindow) { throw new NotImplementedException(); }
+        void DraraRen._CSuppGlobal.ShutdownHtmlHelp() { throw new NotImplementedException(); }
         string DraraRen._CSuppGlobal.GetStatusName(ref EnvDTE.ProjectItem piX) { throw new NotImplementedException(); }
         string DraraRen._CSuppGlobal.GetGridVisibleColumns(ref object oGrid) { throw new NotImplementedException(); }
         short DraraRen._CSuppGlobal.GetStdAsciiCode(ref short HookedKeyCode) { throw new NotImplementedException(); }
@@ -170,54 +178,5 @@ namespace DraraRenStandIn
         void DraraRen._CSuppGlobal.UpdateGridVisuals(ref object grid) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.UpdateXtremeCommandbarVisuals(ref object xcbr) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.UpdateFormVisuals(ref object f, ref string exceptions) { throw new NotImplementedException(); }
-    }
-
-    [System.Runtime.InteropServices.Guid("EC3287D9-CFEC-4E43-AB86-370004902214"), System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
-    public sealed class CDTESupport : _CDTESupport
-    {
-        /// <summary>The code model language of the document, or "" when it isn't one of those asked for.</summary>
-        public string DocumentLanguage(Document docX, ref EDocLanguage DocLanguage, ref bool ShowMsgBox)
-        {
-            string language;
-            bool accepted;
-            switch (docX == null ? "" : docX.Language)
-            {
-                case "Basic":
-                    language = CodeModelLanguageConstants.vsCMLanguageVB;
-                    accepted = DocLanguage == EDocLanguage.dlVb || DocLanguage == EDocLanguage.dlVbOrCsharp || DocLanguage == EDocLanguage.dlVBOrCsharpOrCpp;
-                    break;
-                case "CSharp":
-                    language = CodeModelLanguageConstants.vsCMLanguageCSharp;
-                    accepted = DocLanguage == EDocLanguage.dlCsharp || DocLanguage == EDocLanguage.dlVbOrCsharp || DocLanguage == EDocLanguage.dlVBOrCsharpOrCpp;
-                    break;
-                case "C/C++":
-                    language = CodeModelLanguageConstants.vsCMLanguageVC;
-                    accepted = DocLanguage == EDocLanguage.dlCpp || DocLanguage == EDocLanguage.dlVBOrCsharpOrCpp;
-                    break;
-                default:
-                    language = "";
-                    accepted = false;
-                    break;
-            }
-            if (accepted)
-                return language;
-            if (ShowMsgBox)
-                MessageBox.Show("This tool doesn't work on this kind of document.", "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
-            return "";
-        }
-
-        public bool IsDocLangOK(ref Document oDocument, ref EDocLanguage DocLanguage, ref bool ShowMsgBox)
-        {
-            return DocumentLanguage(oDocument, ref DocLanguage, ref ShowMsgBox).Length > 0;
-        }
-
-        bool DraraRen._CDTESupport.IsProjLangOK(ref EnvDTE.Project oProject, ref DraraRen.EDocLanguage DocLanguage, ref bool ShowMsgBox) { throw new NotImplementedException(); }
-        string DraraRen._CDTESupport.LangLineCommentPrefix(ref EnvDTE.Document oDocument) { throw new NotImplementedException(); }
-        DraraRen.EFileType DraraRen._CDTESupport.FileType(EnvDTE.Document doc) { throw new NotImplementedException(); }
-        DraraRen.MemberInfo DraraRen._CDTESupport.GetMemberInfo(ref EnvDTE.TextDocument tdX, ref EnvDTE.EditPoint epX) { throw new NotImplementedException(); }
-        DraraRen.MemberInfo DraraRen._CDTESupport.GetCurrentMemberInfo(ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
-        DraraRen.ClassInfo DraraRen._CDTESupport.GetCurrentClassInfo(ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
-        DraraRen.ClassInfo DraraRen._CDTESupport.GetClassInfo(ref EnvDTE.TextDocument tdX, ref EnvDTE.EditPoint epX) { throw new NotImplementedException(); }
-        int DraraRen._CDTESupport.MemberCount(int Scope, ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
     }
 }
