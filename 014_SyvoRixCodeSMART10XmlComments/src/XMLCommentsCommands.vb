@@ -2,7 +2,8 @@
 ' Name:       XMLCommentsCommands
 ' Descrip:    The XML Comments commands that the connector's XML Comments command bar
 '             (CbrXMLComments) runs: each one is created, given the add-in's objects through Init,
-'             run, and shut down.
+'             run, and shut down. The templates manager is the XML comments COM component,
+'             whose declaration (AxCsXmlCommentsNet10) stands in 089 Options.
 '**************************************************************************************************
 Public Class XMLCommentsCommands
 
@@ -118,6 +119,24 @@ Public Class XMLCommentsCommands
             Throw 'Report to main caller
         Catch ex As Exception
             SyvoRix.CodeSMART10.Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.XmlComments.XMLCommentsCommands.CreateWebComments", ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Opens the XML comment templates manager of the XML comments component over the code
+    ''' databases.
+    ''' </summary>
+    Public Sub ConfigureXmlCommentTemplates()
+        Try
+            m_dteMain.StatusBar.Text = "Loading the XML Comment Templates Manager..."
+            Dim oXmlComments As AxCsXmlCommentsNet10.CXMLComments = New AxCsXmlCommentsNet10.CXMLCommentsClass
+            oXmlComments.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDBServer.gDbCode, m_oDBServer.gDbTeam, Nothing)
+            oXmlComments.CustomizeTemplates()
+            oXmlComments = Nothing
+        Catch CBE As SyvoRix.CodeSMART10.Utility.SyvoRixException
+            Throw 'Report to main caller
+        Catch ex As Exception
+            SyvoRix.CodeSMART10.Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.XmlComments.XMLCommentsCommands.ConfigureXmlCommentTemplates", ex)
         End Try
     End Sub
 
