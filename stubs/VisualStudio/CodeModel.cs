@@ -455,6 +455,24 @@ namespace VisualStudioStandIn
             get { return Has("static") || Has("shared") || Has("const") || node.Parent?.Parent is Vb.ModuleBlockSyntax; }
         }
 
+        public EnvDTE80.vsCMParameterKind ParameterKind
+        {
+            get
+            {
+                var kind = EnvDTE80.vsCMParameterKind.vsCMParameterKindNone;
+                if (Has("Optional") || (node as Cs.ParameterSyntax)?.Default != null) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindOptional;
+                if (Has("ref") || Has("ByRef")) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindRef;
+                if (Has("out")) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindOut;
+                if (Has("params") || Has("ParamArray")) kind |= EnvDTE80.vsCMParameterKind.vsCMParameterKindParamArray;
+                return kind;
+            }
+        }
+
+        public EnvDTE80.vsCMConstKind ConstKind
+        {
+            get { return Has("const") ? EnvDTE80.vsCMConstKind.vsCMConstKindConst : Has("readonly") ? EnvDTE80.vsCMConstKind.vsCMConstKindReadOnly : EnvDTE80.vsCMConstKind.vsCMConstKindNone; }
+        }
+
         public bool IsConstant
         {
             get { return Has("const") || Kind == vsCMElement.vsCMElementVariable && (node is Cs.EnumMemberDeclarationSyntax || node is Vb.EnumMemberDeclarationSyntax); }
@@ -463,6 +481,27 @@ namespace VisualStudioStandIn
         public bool IsAbstract
         {
             get { return Has("abstract") || Has("MustInherit") || Has("MustOverride"); }
+        }
+
+        public EnvDTE80.vsCMInheritanceKind InheritanceKind
+        {
+            get
+            {
+                if (Has("sealed") || Has("NotInheritable")) return EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindSealed;
+                if (Has("abstract") || Has("MustInherit")) return EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindAbstract;
+                return Has("new") || Has("Shadows") ? EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindNew : EnvDTE80.vsCMInheritanceKind.vsCMInheritanceKindNone;
+            }
+        }
+
+        public EnvDTE80.vsCMDataTypeKind DataTypeKind
+        {
+            get { return Has("partial") ? EnvDTE80.vsCMDataTypeKind.vsCMDataTypeKindPartial : EnvDTE80.vsCMDataTypeKind.vsCMDataTypeKindMain; }
+        }
+
+        /// <summary>A type's declarations: the stand-in knows the one in this file.</summary>
+        public CodeElements Parts
+        {
+            get { return new CodeElements(model, this, new List<CodeElement> { this }); }
         }
 
         public bool MustImplement
@@ -638,16 +677,90 @@ namespace VisualStudioStandIn
 
         public CodeElements Bases
         {
-            get { return new CodeElements(model, this, BaseNames(true).Select(n => new CodeElement(model, node) { BaseName = n }).ToList()); }
+            get { return new CodeElements(model, this, BaseNames(true).Select(TypeNamed).ToList()); }
         }
 
         public CodeElements ImplementedInterfaces
         {
-            get { return new CodeElements(model, this, BaseNames(false).Select(n => new CodeElement(model, node) { BaseName = n }).ToList()); }
+            get { return new CodeElements(model, this, BaseNames(false).Select(TypeNamed).ToList()); }
+        }
+
+        /// <summary>Writes the attribute on a line of its own above the declaration, with the declaration's indent.</summary>
+        public CodeElement AddAttribute(string name, string value, object position = null)
+        {
+            if (Current != this)
+                return Current.AddAttribute(name, value, position);
+            TextBuffer text = model.Document.TextDocument.Buffer;
+            int start = text.LineStart(text.LineOf(node.SpanStart));
+            string indent = text.Text.Substring(start, node.SpanStart - start);
+            string attribute = model.IsBasic ? "<" + name + "(" + value + ")> _" : "[" + name + (value.Length > 0 ? "(" + value + ")" : "") + "]";
+            text.Replace(start, start, indent + attribute + NewLine);
+            return null;
+        }
+
+        /// <summary>
+        /// Writes the interface into the type's declaration: at the end of a C# base list (or as one after the name), or
+        /// as a VB Implements line after the header's Inherits and Implements lines.
+        /// </summary>
+        public CodeElement AddImplementedInterface(object @base, object position = null)
+        {
+            if (Current != this)
+                return Current.AddImplementedInterface(@base, position);
+            string name = @base is CodeElement element ? element.FullName : Convert.ToString(@base);
+            TextBuffer text = model.Document.TextDocument.Buffer;
+            switch (node)
+            {
+                case Cs.TypeDeclarationSyntax t when t.BaseList != null:
+                    text.Replace(t.BaseList.Span.End, t.BaseList.Span.End, ", " + name);
+                    break;
+                case Cs.TypeDeclarationSyntax t:
+                    int end = t.TypeParameterList?.Span.End ?? t.Identifier.Span.End;
+                    text.Replace(end, end, " : " + name);
+                    break;
+                case Vb.TypeBlockSyntax b:
+                    SyntaxNode last = b.Implements.LastOrDefault() ?? b.Inherits.LastOrDefault() ?? (SyntaxNode)b.BlockStatement;
+                    int start = text.LineStart(text.LineOf(last.Span.End) + 1);
+                    text.Replace(start, start, "Implements " + name + NewLine);
+                    break;
+                default:
+                    throw new System.Runtime.InteropServices.COMException("The element implements no interfaces.");
+            }
+            return null;
+        }
+
+        // The line break of the document's text.
+        private string NewLine
+        {
+            get { return model.Document.TextDocument.Buffer.Text.Contains("\r\n") ? "\r\n" : "\n"; }
         }
 
         // A base type named in a declaration: an element that answers its name only.
         private string BaseName;
+
+        // A type that a type reference names, as such an element (of a class declared nowhere).
+        internal CodeElement Named(string name)
+        {
+            return new CodeElement(model, Microsoft.CodeAnalysis.CSharp.SyntaxFactory.ClassDeclaration(name)) { BaseName = name };
+        }
+
+        // A base type: the type of that name declared in this file, else such an element.
+        private CodeElement TypeNamed(string name)
+        {
+            SyntaxNode declared = node.SyntaxTree.GetRoot().DescendantNodes()
+                .FirstOrDefault(n => (n is Cs.BaseTypeDeclarationSyntax || n is Vb.TypeBlockSyntax) && model.Element(n).Name == name.Split('.').Last());
+            return declared != null ? model.Element(declared) : Named(name);
+        }
+
+        public bool IsGeneric
+        {
+            get { return node.ChildNodes().Any(n => n is Cs.TypeParameterListSyntax) || Declaration.ChildNodes().Any(n => n is Vb.TypeParameterListSyntax); }
+        }
+
+        /// <summary>Whether the type that holds it has other members of its name.</summary>
+        public bool IsOverloaded
+        {
+            get { return Parent is CodeElement holder && holder.Members.List.Count(m => m.Name == Name) > 1; }
+        }
 
         public CodeElement Getter
         {
@@ -748,8 +861,24 @@ namespace VisualStudioStandIn
             }
         }
 
+        // The same element in the document's current text (the one of its kind and full name at the same place in
+        // their order): Visual Studio's elements follow the edits made after they were read, and so do their points.
+        private CodeElement Current
+        {
+            get
+            {
+                CodeModel now = model.Document.CodeModel;
+                if (now == null || now == model)
+                    return this;
+                int ordinal = model.Root.DescendantNodes().Where(n => KindOf(n) == Kind).Select(model.Element).Where(e => e.FullName == FullName).ToList().IndexOf(this);
+                return now.Root.DescendantNodes().Where(n => KindOf(n) == Kind).Select(now.Element).Where(e => e.FullName == FullName).ElementAtOrDefault(ordinal) ?? this;
+            }
+        }
+
         public EditPoint GetStartPoint(vsCMPart part)
         {
+            if (Current != this)
+                return Current.GetStartPoint(part);
             switch (part)
             {
                 case vsCMPart.vsCMPartName: return Point(NameToken.SpanStart);
@@ -762,6 +891,8 @@ namespace VisualStudioStandIn
 
         public EditPoint GetEndPoint(vsCMPart part)
         {
+            if (Current != this)
+                return Current.GetEndPoint(part);
             switch (part)
             {
                 case vsCMPart.vsCMPartName: return Point(NameToken.Span.End);
@@ -829,6 +960,12 @@ namespace VisualStudioStandIn
         }
 
         public string AsString { get; }
+
+        /// <summary>The type named: an element that answers its name only.</summary>
+        public CodeElement CodeType
+        {
+            get { return parent.Named(AsFullName); }
+        }
 
         public string AsFullName
         {

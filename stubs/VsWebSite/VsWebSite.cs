@@ -1,6 +1,7 @@
 // Stand-in for the interop declarations of Visual Studio's web site projects (VsWebSite.Interop), which no
 // served package holds: only the members that the code builders call (a web site project's assembly
-// references and their strong names; what a web site project item is). The GUIDs are new.
+// references and their strong names), and the item type the code analyzer tests a project item's Object
+// against. The GUIDs are new.
 using System.Collections;
 using System.Runtime.InteropServices;
 
@@ -27,7 +28,7 @@ namespace VsWebSite
         string StrongName { get; }
     }
 
-    [ComImport, Guid("5B7E2D94-1C3F-4A68-8E05-D9F6B2A47C31"), InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
+    [ComImport, Guid("5B8E2D47-1C93-4A6F-8E25-9D4B7A3C1F60"), InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
     public interface VSWebProjectItem
     {
     }

@@ -26,24 +26,19 @@ namespace ComStandIns
         [DllImport("libdl.so.2")]
         private static extern IntPtr dlsym(IntPtr library, string name);
 
-        // Callers on other threads (tests run in parallel) wait until the handler is in place, and for each other's lookups.
-        private static readonly object registering = new object();
-
+        // Synchronized: threads that register at once (tests of several classes) return once the handler is in place.
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         public static void Register()
         {
-            lock (registering)
-            {
-                if (handler != null)
-                    return;
-                string file = Path.Combine(Path.GetDirectoryName(typeof(ComStandIns).Assembly.Location), "libole32.so");
-                // RTLD_NOW | RTLD_GLOBAL: Mono's own lookup of "ole32" then finds this library by its soname.
-                IntPtr library = dlopen(file, 0x2 | 0x100);
-                if (library == IntPtr.Zero)
-                    throw new DllNotFoundException(file);
-                CreateHandler create = Create;
-                ((SetHandler)Marshal.GetDelegateForFunctionPointer(dlsym(library, "SetCoCreateInstanceHandler"), typeof(SetHandler)))(create);
-                handler = create;
-            }
+            if (handler != null)
+                return;
+            string file = Path.Combine(Path.GetDirectoryName(typeof(ComStandIns).Assembly.Location), "libole32.so");
+            // RTLD_NOW | RTLD_GLOBAL: Mono's own lookup of "ole32" then finds this library by its soname.
+            IntPtr library = dlopen(file, 0x2 | 0x100);
+            if (library == IntPtr.Zero)
+                throw new DllNotFoundException(file);
+            handler = Create;
+            ((SetHandler)Marshal.GetDelegateForFunctionPointer(dlsym(library, "SetCoCreateInstanceHandler"), typeof(SetHandler)))(handler);
         }
 
         private static Type Find(IEnumerable<Assembly> assemblies, Guid clsid)
@@ -65,22 +60,19 @@ namespace ComStandIns
             }
         }
 
+        // Synchronized: a creation on another thread that loads the assemblies beside this one can't hide them from both searches.
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         private static int Create(ref Guid clsid, ref Guid iid, out IntPtr ppv)
         {
             ppv = IntPtr.Zero;
             Guid wanted = clsid;
-            Type type;
-            // One lookup at a time: another thread's may be loading the assembly that holds the class.
-            lock (registering)
+            Type type = Find(AppDomain.CurrentDomain.GetAssemblies(), wanted);
+            if (type == null)
             {
-                type = Find(AppDomain.CurrentDomain.GetAssemblies(), wanted);
-                if (type == null)
-                {
-                    // Not loaded yet: the program's other assemblies, beside this one.
-                    var loaded = AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic).Select(a => Path.GetFileName(a.Location)).ToList();
-                    string folder = Path.GetDirectoryName(typeof(ComStandIns).Assembly.Location);
-                    type = Find(Directory.GetFiles(folder, "*.dll").Where(f => !loaded.Contains(Path.GetFileName(f))).Select(Load).Where(a => a != null), wanted);
-                }
+                // Not loaded yet: the program's other assemblies, beside this one.
+                var loaded = AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic).Select(a => Path.GetFileName(a.Location)).ToList();
+                string folder = Path.GetDirectoryName(typeof(ComStandIns).Assembly.Location);
+                type = Find(Directory.GetFiles(folder, "*.dll").Where(f => !loaded.Contains(Path.GetFileName(f))).Select(Load).Where(a => a != null), wanted);
             }
             if (type == null)
                 return REGDB_E_CLASSNOTREG;

@@ -18,7 +18,7 @@ namespace EvveTia
     /// component's own implementation of this interface, found by the Guid.
     /// </summary>
     [ComEventInterface(typeof(__CWindowHandler), typeof(__CWindowHandler_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("3C7E2D0B-8F4A-4B61-9E52-6A1D0C93F7B4")]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("E0A181C7-B8B5-4706-BDF3-0B2CF61B4DA3")]
     public interface __CWindowHandler_Event
     {
         event __CWindowHandler_WindowActivatedEventHandler WindowActivated;
