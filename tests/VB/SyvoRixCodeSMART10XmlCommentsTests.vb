@@ -8,7 +8,9 @@ Imports Xunit
 ''' <summary>
 ''' Part 014 (SyvoRix.CodeSMART10.XmlComments) on the stand-in IDE: the XML Comments commands run as the connector's
 ''' command bar runs them, over the code databases made from their templates.
+''' They run apart from the other classes' tests: message boxes and dialogs are found among all the open forms.
 ''' </summary>
+<Collection("SyvoRixCodeSMART10XmlComments")>
 Public Class SyvoRixCodeSMART10XmlCommentsTests
 
     Private Const S_VB_CLASS As String =
@@ -382,4 +384,8 @@ Public Class SyvoRixCodeSMART10XmlCommentsTests
         Assert.False(NewInserter(oIde).IsXMLSpecialKey(0, 0, "'", tdX, S_VB))
         Assert.Equal(sInside, oIde.ActiveText)
     End Sub
+End Class
+
+<CollectionDefinition("SyvoRixCodeSMART10XmlComments", DisableParallelization:=True)>
+Public Class SyvoRixCodeSMART10XmlCommentsCollection
 End Class
