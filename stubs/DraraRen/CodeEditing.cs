@@ -156,6 +156,8 @@ namespace DraraRenStandIn
 
         public void Init2(EnvDTE80.DTE2 dteX, CCodeEngine oCodeEngine) { dte = dteX; }
 
+        public string GetMemberName(ref CodeElement celX) { return celX.Name; }
+
         public string GetComputerName() { return Environment.MachineName; }
 
         public string GetUserName() { return Environment.UserName; }
@@ -175,7 +177,6 @@ namespace DraraRenStandIn
         void _CParamParser.GetActiveMemberInfo(ref string MemberName, ref string MemberType, ref string ReturnType, ref string Scope) { throw new NotImplementedException(); }
         string _CParamParser.GetClassName() { throw new NotImplementedException(); }
         string _CParamParser.GetDocumentName() { throw new NotImplementedException(); }
-        string _CParamParser.GetMemberName(ref CodeElement celX) { throw new NotImplementedException(); }
         string _CParamParser.GetMemberType(ref CodeElement celX) { throw new NotImplementedException(); }
         string _CParamParser.GetProjectName() { throw new NotImplementedException(); }
         string _CParamParser.GetSolutionName() { throw new NotImplementedException(); }
