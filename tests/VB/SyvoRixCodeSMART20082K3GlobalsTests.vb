@@ -11,6 +11,7 @@ Imports Xunit
 ''' are a dictionary ("Section\Key" to value).
 ''' </summary>
 Public Class SyvoRixCodeSMART20082K3GlobalsTests
+    Implements IDisposable
 
     Private Const PROG_ID As String = "AxtCs2008_2K3.Connect"
 
@@ -83,6 +84,16 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
     ''' form's own thread. A thread timer looks for it, so
     ''' the search doesn't rest on which thread's message loop shows the form.
     ''' </summary>
+    Private Shared ReadOnly s_oTimers As New List(Of System.Threading.Timer)
+
+    ''' <summary>A closer whose window never showed stops with its test: later tests' windows are theirs.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        SyncLock s_oTimers
+            s_oTimers.ForEach(Sub(t) t.Dispose())
+            s_oTimers.Clear()
+        End SyncLock
+    End Sub
+
     Private Shared Sub WhenShown(Of T As Form)(ByVal oAct As Action(Of T), Optional ByVal fIs As Func(Of Form, Boolean) = Nothing)
         Dim oTimer As System.Threading.Timer = Nothing
         Dim bDone As Boolean = False
@@ -99,6 +110,9 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
                                                     Next
                                                 End SyncLock
                                             End Sub, Nothing, 200, 200)
+        SyncLock s_oTimers
+            s_oTimers.Add(oTimer)
+        End SyncLock
     End Sub
 
     <Fact>
