@@ -1,6 +1,6 @@
 // Stand-in for the work of the product's code builders COM components, which can't be had; each edition's
-// component class (CCodeBuildersNet10.cs, CCodeBuildersNet2K5.cs) hands its calls here. The builders work on the
-// IDE's active document, in C# or Visual Basic by its language:
+// component class (CCodeBuildersNet10.cs, CCodeBuildersNet2K5.cs, CCodeBuildersNet2K3.cs) hands its calls here.
+// The builders work on the IDE's active document, in C# or Visual Basic by its language:
 // - NewProperty and NewMethod add a member to the class at the caret: after the member that holds the caret, else
 //   at the end of the class. NewClass adds a class after the class at the caret, else before the caret's line.
 //   The name and type come from a plain window (InputWindow) in place of the component's wizard; a method without
