@@ -258,7 +258,7 @@ namespace VisualStudioStandIn
                 {
                     foreach (Microsoft.CodeAnalysis.SyntaxToken before in model.Root.DescendantTokens().TakeWhile(t => t.SpanStart < token.SpanStart))
                         depth += before.ValueText == "{" ? 1 : before.ValueText == "}" ? -1 : 0;
-                    depth -= token.ValueText == "}" ? 1 : 0;
+                    depth -= token.ValueText == "}" && token.SpanStart == end ? 1 : 0;
                 }
                 else
                 {
@@ -267,6 +267,8 @@ namespace VisualStudioStandIn
                         if (new[] { "Statements", "Members", "Inherits", "Implements" }.Select(name => parent.GetType().GetProperty(name)?.GetValue(parent))
                                 .OfType<System.Collections.IEnumerable>().Any(list => list.Cast<object>().Contains(child)))
                             depth++;
+                    // A comment line before a block's end stands in the block.
+                    depth += token.SpanStart > end && token.Parent is Microsoft.CodeAnalysis.VisualBasic.Syntax.EndBlockStatementSyntax ? 1 : 0;
                 }
                 Buffer.Replace(start, end, new string(' ', document.IndentSize * Math.Max(0, depth)));
             });

@@ -88,11 +88,17 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         If s_oTimer IsNot Nothing Then s_oTimer.Dispose()
         Dim oTimer As New Timer With {.Interval = 50}
         s_oTimer = oTimer
+        Dim iTicks As Integer = 0
         AddHandler oTimer.Tick,
             Sub()
+                iTicks += 1
                 For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
                     If Not oForm.Visible Then Continue For
-                    If oForm.Name = sFormName AndAlso Act IsNot Nothing Then
+                    If iTicks > 200 Then
+                        ' Ten seconds on: a window that the test didn't expect is closed, so the test ends.
+                        aMessages.Add("left open: " & oForm.Name)
+                        oForm.Close()
+                    ElseIf oForm.Name = sFormName AndAlso Act IsNot Nothing Then
                         Dim DoIt As Action(Of Form) = Act
                         Act = Nothing
                         DoIt(oForm)
@@ -133,16 +139,145 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
 
         NewEngine(oIde).ImplementCommonObjectOps()
 
-        Dim sText As String = oIde.ActiveText
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
         Assert.Empty(aMessages)
-        Assert.Contains("    public class Order : ICloneable" & vbCrLf, sText)
-        Assert.Contains("        public override bool Equals(object obj)" & vbCrLf, sText)
-        Assert.Contains("                if (!this.number.Equals(other.number)) return false;" & vbCrLf, sText)
-        Assert.Contains("        public static bool operator == (Order obj1, Order obj2)" & vbCrLf, sText)
-        Assert.Contains("            return number.GetHashCode();" & vbCrLf, sText)
-        Assert.Contains("        object ICloneable.Clone()" & vbCrLf & "        {" & vbCrLf & "            // Pass it on to System.Object's MemberwiseClone" & vbCrLf & "            return MemberwiseClone();", sText)
+        Assert.Contains("    public class Order : ICloneable" & vbLf, sText)
+        Assert.Contains("        public override bool Equals(object obj)" & vbLf, sText)
+        Assert.Contains("                if (!this.number.Equals(other.number)) return false;" & vbLf, sText)
+        Assert.Contains("        public static bool operator == (Order obj1, Order obj2)" & vbLf, sText)
+        Assert.Contains("            return number.GetHashCode();" & vbLf, sText)
+        Assert.Contains("        object ICloneable.Clone()" & vbLf & "        {" & vbLf & "            // Pass it on to System.Object's MemberwiseClone" & vbLf & "            return MemberwiseClone();", sText)
         ' All of it inside the class, before its closing brace.
-        Assert.EndsWith("#endregion //(Common object operations)" & vbCrLf & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, sText)
+        Assert.EndsWith("#endregion //(Common object operations)" & vbLf & vbLf & "    }" & vbLf & "}" & vbLf, sText)
+    End Sub
+
+    Private Const S_VB_CLASS As String =
+        "Namespace Shop" & vbCrLf &
+        "    Public Class Order" & vbCrLf &
+        "        Private number As Integer" & vbCrLf &
+        vbCrLf &
+        "    End Class" & vbCrLf &
+        "End Namespace" & vbCrLf
+
+    <Fact>
+    Public Sub ObjectConstructionWritesConstructorsFinalizeAndDisposeIntoAVisualBasicClass()
+        Dim oIde As StandInIde = OpenIde(".vb", S_VB_CLASS, 4, 1)
+        Dim aMessages As List(Of String) = WhenShown("ObjConstrDestr",
+            Sub(f)
+                Control(Of NumericUpDown)(f, "dmnNumber").Value = 2
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementObjectConstruction()
+
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.StartsWith("Namespace Shop" & vbLf & "    Public Class Order" & vbLf & "Implements System.IDisposable" & vbLf, sText)
+        Assert.Equal(2, sText.Split({"        Public Sub New()" & vbLf & vbLf & "            MyBase.New()" & vbLf}, StringSplitOptions.None).Length - 1)
+        Assert.Contains("        Protected Overrides Sub Finalize()" & vbLf, sText)
+        Assert.Contains("        Public Sub Dispose() _" & vbLf & "        Implements IDisposable.Dispose" & vbLf & vbLf & "            System.GC.SuppressFinalize(Me)" & vbLf, sText)
+        Assert.EndsWith("    #End Region '(Object construction/destruction)" & vbLf & vbLf & "    End Class" & vbLf & "End Namespace" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub CustomAttributeClassIsWrittenWithItsUsageAndConstructor()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("FCustomAttribute",
+            Sub(f)
+                Control(Of TextBox)(f, "txtClassName").Text = "AuditAttribute"
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).InsertCustomAttributeClass()
+
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Contains("        [AttributeUsage(AttributeTargets.All, AllowMultiple = true, Inherited = true)]" & vbLf &
+                        "        public class AuditAttribute : System.Attribute" & vbLf, sText)
+        Assert.Contains("            public AuditAttribute()" & vbLf, sText)
+        Assert.EndsWith("#endregion //('AuditAttribute' custom attribute class)" & vbLf & vbLf & "    }" & vbLf & "}" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub ObjectSerializationWritesGetObjectDataAndTheDeserializationConstructorForEachField()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("FObjectSerialization", Sub(f) Control(Of Button)(f, "cmdInsert").PerformClick())
+
+        NewEngine(oIde).ImplementObjectSerialization()
+
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Contains("    [Serializable()]" & vbLf & "    public class Order : System.Runtime.Serialization.ISerializable" & vbLf, sText)
+        Assert.Contains("            info.AddValue(""number"", number);" & vbLf, sText)
+        Assert.Contains("        protected Order(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)" & vbLf, sText)
+        Assert.Contains("            number = (int) info.GetValue(""number"", typeof(int));" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub EventDefinitionWritesTheEventWithItsAccessorsAndItsNotifier()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("EventDefinitionForm",
+            Sub(f)
+                Control(Of TextBox)(f, "txtEventName").Text = "Shipped"
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementCSharpEventDefinition()
+
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Contains("        private EventHandler <System.EventArgs> ShippedEventHandlerDelegate;" & vbLf, sText)
+        Assert.Contains("        public event EventHandler <System.EventArgs> Shipped" & vbLf, sText)
+        Assert.Contains("                ShippedEventHandlerDelegate = (EventHandler <System.EventArgs>) Delegate.Combine(ShippedEventHandlerDelegate, value); " & vbLf, sText)
+        Assert.Contains("        protected virtual void OnShipped(System.EventArgs e)" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub CustomExceptionClassIsWrittenWithItsConstructors()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("FCustomException",
+            Sub(f)
+                Control(Of TextBox)(f, "txtClassName").Text = "OrderException"
+                Control(Of Button)(f, "btnInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).InsertCustomExceptionClass()
+
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Contains("        [Serializable]" & vbLf & "        public class OrderException : System.ApplicationException, System.Runtime.Serialization.ISerializable" & vbLf, sText)
+        Assert.Contains("            public OrderException(string message) : base(message)" & vbLf, sText)
+        Assert.Contains("            public OrderException(string message, System.Exception e) : base(message, e)" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub X6Fmt()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("FCustomFormatter",
+            Sub(f)
+                Control(Of TextBox)(f, "txtClassName").Text = "OrderFormatter"
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+        NewEngine(oIde).InsertCustomFormatterClass()
+        Console.WriteLine("X6 " & String.Join(",", aMessages) & vbCrLf & oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub X7Iface()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("ImplementInterface",
+            Sub(f)
+                Control(Of ComboBox)(f, "cmbInterfaces").Text = "System.IDisposable"
+                Control(Of Button)(f, "cmdOK").PerformClick()
+            End Sub)
+        NewEngine(oIde).ImplementInterface()
+        Console.WriteLine("X7 " & String.Join(",", aMessages) & vbCrLf & oIde.ActiveText)
     End Sub
 
 End Class
