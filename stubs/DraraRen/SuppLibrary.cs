@@ -75,6 +75,12 @@ namespace DraraRenStandIn
             return false;
         }
 
+        /// <summary>No source control stands here to check the file out: a document may be changed unless it is read-only.</summary>
+        public bool InsureDocumentIsModifiable(EnvDTE80.DTE2 DTEObject, Document docX)
+        {
+            return !docX.ReadOnly;
+        }
+
         public void ProcessError(ref string sErrDesc, ref string sLocation, ref int iLine, ref bool bNoMsgBox)
         {
             Console.Error.WriteLine(sErrDesc + (string.IsNullOrEmpty(sLocation) ? "" : " (" + sLocation + ", " + iLine + ")"));
@@ -101,7 +107,6 @@ namespace DraraRenStandIn
         void DraraRen._CSuppGlobal.FillScopeCombo(ref object ComboBoxObject, ref EnvDTE80.DTE2 DTEObject, ref bool AllOpenDocuments, ref bool FilterByActiveProjectLang, ref bool CurrentMember, ref bool CurrentClass) { throw new NotImplementedException(); }
         DraraRen.ScopeCombo DraraRen._CSuppGlobal.GetScopeFromCombo(ref object ComboBoxObject) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.InitSuppLibrary(ref DraraRen.CAppSettings AppSettings_HKCU) { throw new NotImplementedException(); }
-        bool DraraRen._CSuppGlobal.InsureDocumentIsModifiable(EnvDTE80.DTE2 DTEObject, EnvDTE.Document docX) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.InsureFileIsModifiable(ref EnvDTE80.DTE2 DTEObject, ref string FileName) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.IsGrayColor() { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.IsInClass(ref EnvDTE.Document docX, ref EnvDTE.VirtualPoint vpX) { throw new NotImplementedException(); }

@@ -201,6 +201,14 @@ namespace VisualStudioStandIn
         {
             get { return null; }
         }
+
+        /// <summary>The project's language side, with its references.</summary>
+        public VSProject Object
+        {
+            get { return vsProject ?? (vsProject = new VSProject(this)); }
+        }
+
+        private VSProject vsProject;
     }
 
     [System.Reflection.DefaultMember("Item")]

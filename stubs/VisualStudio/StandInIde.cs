@@ -190,6 +190,16 @@ namespace VisualStudioStandIn
 
         public StatusBar StatusBar { get; }
 
+        /// <summary>The projects selected in Solution Explorer: the active document's, else the first.</summary>
+        public object ActiveSolutionProjects
+        {
+            get
+            {
+                Project project = activeDocument?.ProjectItem?.ContainingProject ?? Solution.List.FirstOrDefault();
+                return project == null ? new object[0] : new object[] { project.Proxy };
+            }
+        }
+
         public UndoContext UndoContext
         {
             get { return undoContext ?? (undoContext = new UndoContext(this)); }

@@ -257,27 +257,44 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
     End Sub
 
     <Fact>
-    Public Sub X6Fmt()
+    Public Sub CustomFormatterClassFormatsTheTypesChosen()
         Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
         Dim aMessages As List(Of String) = WhenShown("FCustomFormatter",
             Sub(f)
                 Control(Of TextBox)(f, "txtClassName").Text = "OrderFormatter"
+                Dim lstAvailable As ListBox = Control(Of ListBox)(f, "lstAvailableTypes")
+                lstAvailable.SelectedIndex = lstAvailable.FindStringExact("decimal")
+                Control(Of Button)(f, "btnAdd").PerformClick()
                 Control(Of Button)(f, "cmdInsert").PerformClick()
             End Sub)
+
         NewEngine(oIde).InsertCustomFormatterClass()
-        Console.WriteLine("X6 " & String.Join(",", aMessages) & vbCrLf & oIde.ActiveText)
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Contains("        public class OrderFormatter : IFormatProvider, ICustomFormatter" & vbLf, sText)
+        Assert.Contains("            public string Format(string formatString, object arg, IFormatProvider formatProvider)" & vbLf, sText)
+        Assert.Contains("                if (arg.GetType() == typeof(decimal)) " & vbLf, sText)
+        Assert.DoesNotContain("typeof(bool)", sText)
     End Sub
 
     <Fact>
-    Public Sub X7Iface()
+    Public Sub ImplementInterfaceWritesTheMembersOfTheInterfaceChosen()
         Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
         Dim aMessages As List(Of String) = WhenShown("ImplementInterface",
             Sub(f)
-                Control(Of ComboBox)(f, "cmbInterfaces").Text = "System.IDisposable"
+                ' The interfaces of the project's references and of the core library, by name and namespace.
+                Dim cmbInterfaces As ComboBox = Control(Of ComboBox)(f, "cmbInterfaces")
+                cmbInterfaces.SelectedIndex = cmbInterfaces.FindStringExact("IDisposable (System)")
                 Control(Of Button)(f, "cmdOK").PerformClick()
             End Sub)
+
         NewEngine(oIde).ImplementInterface()
-        Console.WriteLine("X7 " & String.Join(",", aMessages) & vbCrLf & oIde.ActiveText)
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Contains("    public class Order : System.IDisposable" & vbLf, sText)
+        Assert.Contains("        public void Dispose()" & vbLf & "        {" & vbLf & "            // TODO: Add IDisposable.Dispose implementation here" & vbLf & "        }" & vbLf, sText)
     End Sub
 
 End Class
