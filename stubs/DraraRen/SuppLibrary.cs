@@ -1,5 +1,6 @@
-// Stand-in for the product's support library COM component (DraraRen's CSuppGlobalClass and CDTESupportClass), which
-// can't be had; ComStandIns (stubs/ole32) creates it for `New CSuppGlobal` and `New CDTESupport`. It answers over the
+// Stand-in for the product's support library COM component (DraraRen's CSuppGlobalClass, CDTESupportClass and
+// CUndoContextClass), which can't be had; ComStandIns (stubs/ole32) creates it for `New CSuppGlobal`, `New CDTESupport`
+// and `New CUndoContext`. It answers over the
 // IDE it is handed: the code element at a point (CEFP, from the document's code model), whether a document may be
 // changed, the language of a document; errors are reported on the error output (and in a message box unless asked
 // not to). It has no help system. The members that no job calls throw NotImplementedException.
@@ -180,5 +181,39 @@ namespace DraraRenStandIn
         DraraRen.ClassInfo DraraRen._CDTESupport.GetCurrentClassInfo(ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
         DraraRen.ClassInfo DraraRen._CDTESupport.GetClassInfo(ref EnvDTE.TextDocument tdX, ref EnvDTE.EditPoint epX) { throw new NotImplementedException(); }
         int DraraRen._CDTESupport.MemberCount(int Scope, ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
+    }
+
+    /// <summary>One undo unit over the IDE's undo context: it opens one unless one is open already, and closes its own.</summary>
+    [System.Runtime.InteropServices.Guid("C9C8C752-08D0-4ECA-9B50-02030237C9DF"), System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
+    public sealed class CUndoContext : _CUndoContext
+    {
+        private EnvDTE80.DTE2 dte;
+
+        public bool IsOpen { get; private set; }
+
+        public void Init(ref EnvDTE80.DTE2 dteMain)
+        {
+            dte = dteMain;
+        }
+
+        public void OpenContext(ref string Name, ref bool Strict)
+        {
+            if (dte.UndoContext.IsOpen)
+                return;
+            dte.UndoContext.Open(Name, Strict);
+            IsOpen = true;
+        }
+
+        public void CloseContext()
+        {
+            if (IsOpen)
+                dte.UndoContext.Close();
+            IsOpen = false;
+        }
+
+        public void SetAborted()
+        {
+            throw new NotImplementedException();
+        }
     }
 }

@@ -209,6 +209,11 @@ namespace VisualStudioStandIn
         }
 
         private VSProject vsProject;
+
+        public ProjectCodeModel CodeModel
+        {
+            get { return new ProjectCodeModel(this); }
+        }
     }
 
     [System.Reflection.DefaultMember("Item")]

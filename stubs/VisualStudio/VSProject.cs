@@ -1,5 +1,5 @@
-// Stand-in for the language side of a C# or VB project (VSLangProj.VSProject, Project.Object) and its assembly
-// references (References, Reference): the <Reference> items of the project file, found by their HintPath or in
+// Stand-in for the language side of a C# or VB project (VSLangProj.VSProject, Project.Object), its assembly
+// references (References, Reference) and its code model's language (EnvDTE.CodeModel, Project.CodeModel): the <Reference> items of the project file, found by their HintPath or in
 // the framework's folder. A project made for one source file, without a project file, has none.
 using System;
 using System.Collections;
@@ -104,6 +104,26 @@ namespace VisualStudioStandIn
         public VSLangProj.prjReferenceType Type
         {
             get { return VSLangProj.prjReferenceType.prjReferenceTypeAssembly; }
+        }
+    }
+
+    public sealed class ProjectCodeModel : ComObject
+    {
+        private readonly Project project;
+
+        internal ProjectCodeModel(Project project) : base(typeof(EnvDTE.CodeModel), typeof(EnvDTE.CodeModel))
+        {
+            this.project = project;
+        }
+
+        public EnvDTE.Project Parent
+        {
+            get { return (EnvDTE.Project)project.Proxy; }
+        }
+
+        public string Language
+        {
+            get { return project.FullName.EndsWith(".vbproj", StringComparison.OrdinalIgnoreCase) ? CodeModel.Basic : CodeModel.CSharp; }
         }
     }
 }

@@ -297,4 +297,52 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Assert.Contains("        public void Dispose()" & vbLf & "        {" & vbLf & "            // TODO: Add IDisposable.Dispose implementation here" & vbLf & "        }" & vbLf, sText)
     End Sub
 
+    <Fact>
+    Public Sub MemberOverrideWritesTheOverrideOfTheBaseMemberChosen()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aListed As New List(Of String)
+        Dim aMessages As List(Of String) = WhenShown("TypeMemberOverride",
+            Sub(f)
+                ' The overridable members of the base types, System.Object's here; ticked, one is written.
+                For Each oItem As ListViewItem In Control(Of ListView)(f, "lst").Items
+                    aListed.Add(oItem.Text)
+                    oItem.Checked = (oItem.Text = "ToString()")
+                Next
+                Control(Of Button)(f, "btnInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementMemberOverride()
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Equal({"Equals(System.Object)", "Finalize()", "GetHashCode()", "ToString()"}, aListed)
+        Assert.Contains("        public override System.String ToString()" & vbLf & "        {" & vbLf &
+                        "            System.String Value;" & vbLf & vbLf &
+                        "            //TODO: Add your implementation before or after the following base method call" & vbLf &
+                        "            Value = base.ToString();" & vbLf & vbLf &
+                        "            return Value;" & vbLf & "        }" & vbLf, sText)
+        Assert.DoesNotContain("GetHashCode", sText)
+    End Sub
+
+    <Fact>
+    Public Sub StronglyTypedCollectionOfTheClassIsWrittenWithItsIndexer()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim sCollectionName As String = Nothing
+        Dim aMessages As List(Of String) = WhenShown("StronglyTypedCollection",
+            Sub(f)
+                Control(Of TextBox)(f, "txtBaseName").Text = "Order"
+                sCollectionName = Control(Of TextBox)(f, "txtCollectionName").Text
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).InsertCollectionClass()
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Equal("OrderCollection", sCollectionName)
+        Assert.Contains("        public class OrderCollection : System.Collections.CollectionBase" & vbLf, sText)
+        Assert.Contains("            public Order this[int Index]" & vbLf, sText)
+        Assert.Contains("                    return ((Order) List[Index]);" & vbLf, sText)
+    End Sub
+
 End Class

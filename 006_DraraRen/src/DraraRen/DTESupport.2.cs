@@ -26,7 +26,7 @@ namespace DraraRen {
 		[DispId(1610809345)]
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		Boolean IsDocLangOK(
-			[In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document oDocument,
+			[MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document oDocument,
 			[In, Out, Optional, DefaultParameterValue(EDocLanguage.dlVBOrCsharpOrCpp)] ref EDocLanguage DocLanguage,
 			[In, Out, Optional, DefaultParameterValue(true)] ref Boolean ShowMsgBox);
 

@@ -51,7 +51,7 @@ namespace DraraRen {
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809345)]
         public virtual extern bool IsDocLangOK(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref Document oDocument,
+            [MarshalAs(UnmanagedType.Interface)] ref Document oDocument,
             [In, Out, Optional, DefaultParameterValue(EDocLanguage.dlVBOrCsharpOrCpp)] ref EDocLanguage DocLanguage,
             [In, Out, Optional, DefaultParameterValue(true)] ref bool ShowMsgBox);
 

@@ -122,7 +122,7 @@ namespace DraraRen
         /// </summary>
         [DispId(0x6003000B)]
         bool CanModifySingleDocument(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
             [In, Out, MarshalAs(UnmanagedType.VariantBool), Optional, DefaultParameterValue(true)] ref bool DisplayMessage);
 
         /// <summary>
@@ -474,7 +474,7 @@ namespace DraraRen
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x6003000B)]
         public virtual extern bool CanModifySingleDocument(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
             [In, Out, Optional, DefaultParameterValue(true)] ref bool DisplayMessage);
 
         /// <summary>

@@ -85,7 +85,7 @@ namespace DraraRen {
         // Methods
         [DispId(0x60030004)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern void Init([In, Out] [MarshalAs(UnmanagedType.Interface)] ref DTE2 dteMain);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref DTE2 dteMain);
         
         /// <summary>
         /// Strict defaults to true when omitted; the name is passed by reference, like the other
@@ -93,7 +93,7 @@ namespace DraraRen {
         /// </summary>
         [DispId(0x60030005)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern void OpenContext([In, Out] [MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Optional, Out, DefaultParameterValue(true)] ref bool Strict);
+        public virtual extern void OpenContext([MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Optional, Out, DefaultParameterValue(true)] ref bool Strict);
         /// <summary>
         /// Marks the open context as aborted before CloseContext is called.
         /// </summary>

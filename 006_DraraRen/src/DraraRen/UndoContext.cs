@@ -13,10 +13,10 @@ namespace DraraRen
     public interface _CUndoContext
     {
         [System.Runtime.InteropServices.DispId(0x60030004)]
-        void Init([System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)] ref EnvDTE80.DTE2 dteMain);
+        void Init([System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)] ref EnvDTE80.DTE2 dteMain);
 
         [System.Runtime.InteropServices.DispId(0x60030005)]
-        void OpenContext([System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)] ref string Name, [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Optional, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.DefaultParameterValue(true)] ref bool Strict);
+        void OpenContext([System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)] ref string Name, [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Optional, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.DefaultParameterValue(true)] ref bool Strict);
 
         [System.Runtime.InteropServices.DispId(0x60030006)]
         void SetAborted();
