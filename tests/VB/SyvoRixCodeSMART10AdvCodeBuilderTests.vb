@@ -80,10 +80,11 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
     Private Shared s_oTimer As Timer
 
     ''' <summary>
-    ''' Acts on the first window of that name once it shows (a dialog shown modally waits for it), and keeps the
-    ''' captions of the message boxes that show meanwhile, closing them.
+    ''' Acts on the first window of each name given once it shows (a dialog shown modally waits for it), and keeps the
+    ''' captions of the message boxes that show meanwhile, closing them. The acts run from the window's message loop,
+    ''' so that a dialog they open in turn is acted on too.
     ''' </summary>
-    Private Shared Function WhenShown(ByVal sFormName As String, ByVal Act As Action(Of Form)) As List(Of String)
+    Private Shared Function WhenShown(ByVal sFormName As String, ByVal Act As Action(Of Form), Optional ByVal sOtherFormName As String = Nothing, Optional ByVal OtherAct As Action(Of Form) = Nothing) As List(Of String)
         Dim aMessages As New List(Of String)
         If s_oTimer IsNot Nothing Then s_oTimer.Dispose()
         Dim oTimer As New Timer With {.Interval = 50}
@@ -101,7 +102,11 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
                     ElseIf oForm.Name = sFormName AndAlso Act IsNot Nothing Then
                         Dim DoIt As Action(Of Form) = Act
                         Act = Nothing
-                        DoIt(oForm)
+                        oForm.BeginInvoke(DoIt, oForm)
+                    ElseIf oForm.Name = sOtherFormName AndAlso OtherAct IsNot Nothing Then
+                        Dim DoIt As Action(Of Form) = OtherAct
+                        OtherAct = Nothing
+                        oForm.BeginInvoke(DoIt, oForm)
                     ElseIf oForm.GetType().Name.Contains("MessageBox") Then
                         aMessages.Add(oForm.Text)
                         oForm.Close()
@@ -343,6 +348,40 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Assert.Contains("        public class OrderCollection : System.Collections.CollectionBase" & vbLf, sText)
         Assert.Contains("            public Order this[int Index]" & vbLf, sText)
         Assert.Contains("                    return ((Order) List[Index]);" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub AddFieldsRefusesTheNameOfAFieldOfTheClassAndAddsANewOneToTheExceptionClass()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aRefused As New List(Of String)
+        Dim aMessages As List(Of String) = WhenShown("FCustomException",
+            Sub(f)
+                Control(Of TextBox)(f, "txtClassName").Text = "OrderException"
+                Control(Of CheckBox)(f, "chkFields").Checked = True
+                Control(Of Button)(f, "cmdAdd").PerformClick()
+                Control(Of Button)(f, "btnInsert").PerformClick()
+            End Sub,
+            "FAddFields",
+            Sub(f)
+                ' "number" is a field of the class already: the window says so and stays open.
+                Control(Of TextBox)(f, "txtName").Text = "number"
+                Control(Of Button)(f, "cmdOK").PerformClick()
+                aRefused.Add(f.Visible & " " & Control(Of TextBox)(f, "txtName").Text)
+                Control(Of TextBox)(f, "txtName").Text = "code"
+                Dim cmbDataType As ComboBox = Control(Of ComboBox)(f, "cmbDataType")
+                cmbDataType.SelectedIndex = cmbDataType.Items.IndexOf("int")
+                Control(Of Button)(f, "cmdOK").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).InsertCustomExceptionClass()
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Equal({"True number"}, aRefused)
+        ' The message box that refused "number".
+        Assert.Single(aMessages)
+        Assert.Contains("            public OrderException (string message, int codeint) : this(message)" & vbLf & "            {" & vbLf &
+                        "                m_code  = codeint;" & vbLf, sText)
+        Assert.Contains("                m_code = (int) info.GetValue(""code"", typeof(int));" & vbLf, sText)
     End Sub
 
 End Class
