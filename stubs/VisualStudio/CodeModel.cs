@@ -393,14 +393,16 @@ namespace VisualStudioStandIn
             get { return model.Language; }
         }
 
+        // A base named in the declaration stands outside the project (its declaration isn't read): it has no project
+        // item, as Visual Studio's external elements have none.
         public ProjectItem ProjectItem
         {
-            get { return model.Document.ProjectItem; }
+            get { return BaseName == null ? model.Document.ProjectItem : null; }
         }
 
         public vsCMInfoLocation InfoLocation
         {
-            get { return vsCMInfoLocation.vsCMInfoLocationProject; }
+            get { return BaseName == null ? vsCMInfoLocation.vsCMInfoLocationProject : vsCMInfoLocation.vsCMInfoLocationExternal; }
         }
 
         public bool IsCodeType

@@ -384,4 +384,50 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Assert.Contains("                m_code = (int) info.GetValue(""code"", typeof(int));" & vbLf, sText)
     End Sub
 
+    <Fact>
+    Public Sub BuildersRefuseAnEnumAStructureAndAMethodBody()
+        Const S_TYPES As String =
+            "namespace Shop" & vbCrLf & "{" & vbCrLf &
+            "    public enum Kind" & vbCrLf & "    {" & vbCrLf & "        Small," & vbCrLf & vbCrLf & "    }" & vbCrLf &
+            "    public struct Point" & vbCrLf & "    {" & vbCrLf & "        public int X;" & vbCrLf & vbCrLf & "    }" & vbCrLf &
+            "    public class Order" & vbCrLf & "    {" & vbCrLf & "        public void Ship()" & vbCrLf & "        {" & vbCrLf & vbCrLf & "        }" & vbCrLf & "    }" & vbCrLf &
+            "}" & vbCrLf
+        ' Each time the builder says it can't insert there, shows no dialog and leaves the document as it was.
+        For Each oCase In {Tuple.Create(6, "FCommonObjOps"), Tuple.Create(11, "ObjConstrDestr"), Tuple.Create(17, "FCommonObjOps")}
+            Dim oIde As StandInIde = OpenIde(".cs", S_TYPES, oCase.Item1, 1)
+            Dim bShown As Boolean = False
+            Dim aMessages As List(Of String) = WhenShown(oCase.Item2, Sub(f) bShown = True)
+            If oCase.Item2 = "ObjConstrDestr" Then
+                NewEngine(oIde).ImplementObjectConstruction()
+            Else
+                NewEngine(oIde).ImplementCommonObjectOps()
+            End If
+            Assert.False(bShown, oCase.ToString())
+            Assert.Equal({"CodeSMART"}, aMessages)
+            Assert.Equal(S_TYPES, oIde.ActiveText)
+        Next
+
+    End Sub
+
+    <Fact>
+    Public Sub CustomAttributeRefusesANameWithASpaceAndKeepsItsDialogOpen()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aStates As New List(Of String)
+        Dim aMessages As List(Of String) = WhenShown("FCustomAttribute",
+            Sub(f)
+                Control(Of TextBox)(f, "txtClassName").Text = "Audit Attribute"
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+                aStates.Add("open after the refusal: " & f.Visible)
+                Control(Of TextBox)(f, "txtClassName").Text = "AuditAttribute"
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).InsertCustomAttributeClass()
+
+        Assert.Equal({"open after the refusal: True"}, aStates)
+        Assert.Equal({"CodeSMART"}, aMessages)
+        Assert.Contains("public class AuditAttribute : System.Attribute", oIde.ActiveText)
+        Assert.DoesNotContain("Audit Attribute", oIde.ActiveText)
+    End Sub
+
 End Class
