@@ -43,7 +43,20 @@ namespace ComStandIns
         {
             return assemblies
                 .SelectMany(a => { try { return a.GetTypes(); } catch (ReflectionTypeLoadException e) { return e.Types.Where(t => t != null).ToArray(); } })
-                .FirstOrDefault(t => t.IsClass && !t.IsImport && !t.IsAbstract && t.IsDefined(typeof(GuidAttribute), false) && t.GUID == clsid);
+                .FirstOrDefault(t => IsStandIn(t, clsid));
+        }
+
+        // A type whose attributes can't be read (they name an assembly that isn't here) is passed over.
+        private static bool IsStandIn(Type type, Guid clsid)
+        {
+            try
+            {
+                return type.IsClass && !type.IsImport && !type.IsAbstract && type.IsDefined(typeof(GuidAttribute), false) && type.GUID == clsid;
+            }
+            catch (FileNotFoundException)
+            {
+                return false;
+            }
         }
 
         private static Assembly Load(string file)

@@ -11,6 +11,7 @@ Imports Xunit
 ''' button, and reads the code written into the document.
 ''' </summary>
 Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
+    Implements IDisposable
 
     Private Const S_CS_CLASS As String =
         "namespace Shop" & vbCrLf &
@@ -79,6 +80,17 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
 
     Private Shared s_oTimer As Timer
 
+    ' The windows a test saw, message boxes first: disposed when it ends, as the builders leave them to the finalizer,
+    ' where Mono's disposal of a window whose owner is gone fails.
+    Private Shared ReadOnly s_aSeen As New List(Of Form)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each oForm As Form In s_aSeen.OrderBy(Function(f) If(f.GetType().Name.Contains("MessageBox"), 0, 1)).ToList()
+            oForm.Dispose()
+        Next
+        s_aSeen.Clear()
+    End Sub
+
     ''' <summary>
     ''' Acts on the first window of each name given once it shows (a dialog shown modally waits for it), and keeps the
     ''' captions of the message boxes that show meanwhile, closing them. The acts run from the window's message loop,
@@ -95,6 +107,7 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
                 iTicks += 1
                 For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
                     If Not oForm.Visible Then Continue For
+                    If Not s_aSeen.Contains(oForm) Then s_aSeen.Add(oForm)
                     If iTicks > 200 Then
                         ' Ten seconds on: a window that the test didn't expect is closed, so the test ends.
                         aMessages.Add("left open: " & oForm.Name)
