@@ -54,7 +54,4 @@ Namespace Global.SyvoRix.CodeSMART10.Standards
         End Function
     End Class
 
-    Public Module Standards
-    End Module
-
 End Namespace

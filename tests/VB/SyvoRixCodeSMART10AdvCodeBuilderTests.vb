@@ -443,4 +443,29 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Assert.DoesNotContain("Audit Attribute", oIde.ActiveText)
     End Sub
 
+    <Fact>
+    Public Sub CommonObjectOperationsOfAVisualBasicClassMarkItSerializableForDeepCloningWithoutRegionOrXmlComments()
+        Dim oIde As StandInIde = OpenIde(".vb", S_VB_CLASS, 4, 1)
+        Dim aMessages As List(Of String) = WhenShown("FCommonObjOps",
+            Sub(f)
+                Control(Of CheckBox)(f, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Control(Of CheckBox)(f, "chkGenerateComments").Checked = False
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementCommonObjectOps()
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        ' Deep cloning (the default) serializes the object, so the class gets the attribute it needs.
+        Assert.StartsWith("Namespace Shop" & vbLf & "    <Serializable()>" & vbLf & "    Public Class Order" & vbLf & "Implements System.ICloneable" & vbLf, sText)
+        Assert.Contains("        Public Overloads Overrides Function Equals (ByVal obj as Object) as Boolean" & vbLf, sText)
+        Assert.Contains("                If Not (Me.number.Equals(Other.number)) Then Return False" & vbLf, sText)
+        Assert.Contains("        Public Function Clone() as Object Implements ICloneable.Clone" & vbLf, sText)
+        Assert.Contains("            Serializer.Serialize(Buffer, Me)" & vbLf, sText)
+        Assert.DoesNotContain("#Region", sText)
+        Assert.DoesNotContain("<summary>", sText)
+        Assert.EndsWith("    End Class" & vbLf & "End Namespace" & vbLf, sText)
+    End Sub
+
 End Class
