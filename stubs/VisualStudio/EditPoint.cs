@@ -238,10 +238,7 @@ namespace VisualStudioStandIn
             });
         }
 
-        /// <summary>
-        /// Indents the lines between the two points by the depth of their code, as the editor's formatting does: in C#
-        /// the braces open before a line, in VB the blocks whose statements or members hold it.
-        /// </summary>
+        /// <summary>Indents the lines from here to the point as the code's nesting asks (blank lines stay).</summary>
         public void SmartFormat(EditPoint point)
         {
             ForLines(point, (line, start) =>
@@ -250,27 +247,8 @@ namespace VisualStudioStandIn
                 while (end < Buffer.LineEnd(line) && (Buffer.Text[end] == ' ' || Buffer.Text[end] == '\t'))
                     end++;
                 CodeModel model = document.Document.CodeModel;
-                if (model == null || end == Buffer.LineEnd(line))
-                    return;
-                Microsoft.CodeAnalysis.SyntaxToken token = model.Root.FindToken(end);
-                int depth = 0;
-                if (!model.IsBasic)
-                {
-                    foreach (Microsoft.CodeAnalysis.SyntaxToken before in model.Root.DescendantTokens().TakeWhile(t => t.SpanStart < token.SpanStart))
-                        depth += before.ValueText == "{" ? 1 : before.ValueText == "}" ? -1 : 0;
-                    depth -= token.ValueText == "}" && token.SpanStart == end ? 1 : 0;
-                }
-                else
-                {
-                    Microsoft.CodeAnalysis.SyntaxNode child = token.Parent;
-                    for (Microsoft.CodeAnalysis.SyntaxNode parent = child?.Parent; parent != null && !(parent is Microsoft.CodeAnalysis.VisualBasic.Syntax.CompilationUnitSyntax); child = parent, parent = parent.Parent)
-                        if (new[] { "Statements", "Members", "Inherits", "Implements" }.Select(name => parent.GetType().GetProperty(name)?.GetValue(parent))
-                                .OfType<System.Collections.IEnumerable>().Any(list => list.Cast<object>().Contains(child)))
-                            depth++;
-                    // A comment line before a block's end stands in the block.
-                    depth += token.SpanStart > end && token.Parent is Microsoft.CodeAnalysis.VisualBasic.Syntax.EndBlockStatementSyntax ? 1 : 0;
-                }
-                Buffer.Replace(start, end, new string(' ', document.IndentSize * Math.Max(0, depth)));
+                if (end < Buffer.LineEnd(line) && model != null)
+                    Buffer.Replace(start, end, new string(' ', model.Depth(end) * document.IndentSize));
             });
         }
 
