@@ -1,7 +1,6 @@
 // Stand-in for Visual Studio's points in a document's text (EnvDTE.TextPoint, EditPoint, VirtualPoint): a place
 // in the text that stays with it across edits, and the edits and searches that start there.
 using System;
-using System.Linq;
 using System.Text.RegularExpressions;
 using EnvDTE;
 
