@@ -54,4 +54,7 @@ Namespace Global.SyvoRix.CodeSMART10.Standards
         End Function
     End Class
 
+    Public Module Standards
+    End Module
+
 End Namespace

@@ -1,45 +1,85 @@
-// Stand-in for the naming standards COM component (AxCsNamingStandardsNet10.CNameBuilderClass), which can't be
-// had; ComStandIns (stubs/ole32) creates it for `new CNameBuilder()`. The component's own rules (prefixes by type,
-// kept in the code databases) are not known here: it applies none, so a name follows the standards when it is a
-// valid identifier, and the name asked for comes back made into one (characters that can't stand in an
-// identifier dropped, a leading digit preceded by '_'). Customize has no customisation screen to open.
+// Stand-in for the naming standards COM component (AxCsNamingStandardsNet2K5.CNameBuilderClass), which can't be
+// had; ComStandIns (stubs/ole32) creates it for `New CNameBuilder`. Its standards are the control prefixes of
+// standards.txt, beside this assembly (a control type's full name and its prefix a line, in any case). Init reads
+// them; GetStdControlName puts the prefix of the control's type before the significant text, whose first letter
+// it capitalises, and leaves the text of a type without a prefix as it is. Customize opens a plain window of the
+// prefixes, whose OK saves them to standards.txt. The variable, class and conformance standards are reached by
+// no job of the standards part and throw NotImplementedException.
+using System;
+using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using System.Runtime.InteropServices;
-using AxCsNamingStandardsNet10;
-using DraraRen;
+using System.Windows.Forms;
+using AxCsNamingStandardsNet2K5;
 
 namespace NamingStandardsStandIn
 {
-    [Guid("E3A41F5C-82B7-4D09-9C6E-7F1B2A58D360"), ClassInterface(ClassInterfaceType.None)]
+    [Guid("56BF6534-E12D-45D2-A2A2-B2F2B932174F"), ClassInterface(ClassInterfaceType.None)]
     public sealed class CNameBuilder : _CNameBuilder
     {
-        public void Init(EnvDTE80.DTE2 DTEObject, EnvDTE.AddIn AddinObject, CAppSettings AppSettings_HKCU, CAppSettings AppSettings_HKLM, DAO.Database DbCode, DAO.Database DbTeam, DAO.Workspace Workspace)
+        private static readonly string StandardsFile = Path.Combine(Path.GetDirectoryName(typeof(CNameBuilder).Assembly.Location), "standards.txt");
+
+        private List<KeyValuePair<string, string>> prefixes;
+
+        public void Init(EnvDTE.DTE DteObject, EnvDTE.AddIn AddinObject, CyvaTor.CAppSettings AppSettingsObject_HKCU, CyvaTor.CAppSettings AppSettingsObject_HKLM, DAO.Database DbCode, DAO.Database DbTeam, DAO.Workspace WorkspaceObject)
         {
+            prefixes = File.ReadAllLines(StandardsFile)
+                .Select(l => l.Split((char[])null, StringSplitOptions.RemoveEmptyEntries))
+                .Where(p => p.Length == 2)
+                .Select(p => new KeyValuePair<string, string>(p[0], p[1]))
+                .ToList();
+        }
+
+        public string GetStdControlName(string SignificantText, string ControlTypeFulName, CyvaTor.EFileType CurrentLanguage)
+        {
+            string text = SignificantText.Trim();
+            string prefix = prefixes.Where(p => string.Equals(p.Key, ControlTypeFulName, StringComparison.OrdinalIgnoreCase)).Select(p => p.Value).FirstOrDefault();
+            if (prefix == null || text.Length == 0)
+                return text;
+            return prefix + char.ToUpperInvariant(text[0]) + text.Substring(1);
         }
 
         public void Customize()
         {
+            using (var form = new Form { Text = "Naming Standards Manager", Width = 480, Height = 400 })
+            {
+                var grid = new DataGridView { Name = "grdPrefixes", Dock = DockStyle.Fill };
+                grid.Columns.Add("ControlType", "Control type");
+                grid.Columns.Add("Prefix", "Prefix");
+                foreach (KeyValuePair<string, string> p in prefixes)
+                    grid.Rows.Add(p.Key, p.Value);
+                var ok = new Button { Name = "btnOK", Text = "OK", DialogResult = DialogResult.OK };
+                var cancel = new Button { Name = "btnCancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Left = ok.Width + 8 };
+                var buttons = new Panel { Dock = DockStyle.Bottom, Height = ok.Height + 8 };
+                buttons.Controls.AddRange(new Control[] { ok, cancel });
+                form.Controls.AddRange(new Control[] { grid, buttons });
+                form.AcceptButton = ok;
+                form.CancelButton = cancel;
+                if (form.ShowDialog() != DialogResult.OK)
+                    return;
+                // A row whose type or prefix is left blank holds no standard.
+                prefixes = grid.Rows.Cast<DataGridViewRow>()
+                    .Select(r => new KeyValuePair<string, string>(Convert.ToString(r.Cells[0].Value).Trim(), Convert.ToString(r.Cells[1].Value).Trim()))
+                    .Where(p => p.Key.Length > 0 && p.Value.Length > 0)
+                    .ToList();
+                File.WriteAllLines(StandardsFile, prefixes.Select(p => p.Key + " " + p.Value));
+            }
         }
 
-        public string GetStdVariableName(string VariableName, string VariableTypeFullName, short VarPosition, EFileType CurrentLanguage)
+        public string GetStdVariableName(string VariableName, string VariableTypeFullName, short VarPosition, CyvaTor.EFileType CurrentLanguage)
         {
-            return Identifier(VariableName);
+            throw new NotImplementedException();
         }
 
-        public string GetStdArgumentName(string ArgumentName, string ArgumentTypeFullName, EFileType CurrentLanguage)
+        public string GetStdClassName(string SignificantText, int AClassKind)
         {
-            return Identifier(ArgumentName);
+            throw new NotImplementedException();
         }
 
-        public string GetStdControlName(string SignificantText, string ControlTypeFullName, EFileType CurrentLanguage)
+        public bool ConformsToStandards(string Name, int AnElementKind)
         {
-            return Identifier(SignificantText);
-        }
-
-        private static string Identifier(string text)
-        {
-            string name = new string((text ?? "").Where(c => char.IsLetterOrDigit(c) || c == '_').ToArray());
-            return name.Length > 0 && char.IsDigit(name[0]) ? "_" + name : name;
+            throw new NotImplementedException();
         }
     }
 }

@@ -1,19 +1,34 @@
-// Stand-in for the product's support library COM component (DraraRen's CSuppGlobalClass, CDTESupportClass and
-// CUndoContextClass), which can't be had; ComStandIns (stubs/ole32) creates it for `New CSuppGlobal`, `New CDTESupport`
-// and `New CUndoContext`. It answers over the
-// IDE it is handed: the code element at a point (CEFP, from the document's code model), whether a document may be
-// changed, the language of a document; errors are reported on the error output (and in a message box unless asked
-// not to). It has no help system. The members that no job calls throw NotImplementedException.
+// Stand-in for the support library's global object (DraraRen.CSuppGlobalClass), which can't be had; ComStandIns
+// (stubs/ole32) creates it for `new CSuppGlobalClass()`. It answers the add-in's folders: MyCsDocsFolder (the
+// add-in's folder in the user's documents) and AppDataFolder (its folder in the user's application data), each
+// with the trailing backslash its callers join file names to; and over the IDE it is handed: the code element at a
+// point (CEFP, from the document's code model) and whether a document may be changed. Errors are reported on the
+// error output (and in a message box unless asked not to). It has no help system. The other members throw
+// NotImplementedException.
 using System;
-using System.Windows.Forms;
-using DraraRen;
+using System.IO;
+using System.Runtime.InteropServices;
 using EnvDTE;
+using DraraRen;
+using System.Windows.Forms;
 
 namespace DraraRenStandIn
 {
-    [System.Runtime.InteropServices.Guid("C99D1520-536A-45CC-BFE5-68676BF5C40B"), System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
-    public sealed class CSuppGlobal : DraraRen._CSuppGlobal
+    [Guid("C99D1520-536A-45CC-BFE5-68676BF5C40B"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CSuppGlobal : DraraRen.CSuppGlobal
     {
+        private const string Folder = "CodeSMART 10";
+
+        string DraraRen._CSuppGlobal.MyCsDocsFolder
+        {
+            get { return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), Folder) + "\\"; }
+        }
+
+        string DraraRen._CSuppGlobal.AppDataFolder
+        {
+            get { return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Folder) + "\\"; }
+        }
+
         // The code element kinds at each depth, deepest first: CEFP gives the innermost element at the point
         // that is no deeper than the depth asked for.
         private static readonly Tuple<CEFP_MaxDepth, vsCMElement>[] Scopes =
@@ -89,8 +104,6 @@ namespace DraraRenStandIn
                 MessageBox.Show(sErrDesc, "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Error);
         }
 
-        string DraraRen._CSuppGlobal.AppDataFolder { get { throw new NotImplementedException(); } }
-        string DraraRen._CSuppGlobal.MyCsDocsFolder { get { throw new NotImplementedException(); } }
         DraraRen.CHtmlHelp DraraRen._CSuppGlobal.htmlhelp { get { throw new NotImplementedException(); } }
         AxVisualLogger.VisualLogger DraraRen._CSuppGlobal.VLogger { get { throw new NotImplementedException(); } }
         string DraraRen._CSuppGlobal.STANDARD_SCC_MESSAGE { get { throw new NotImplementedException(); } }
@@ -98,6 +111,7 @@ namespace DraraRenStandIn
         string DraraRen._CSuppGlobal.FileVersion { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
         string DraraRen._CSuppGlobal.VSVersion { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
         string DraraRen._CSuppGlobal.VSEdition { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
+
         short DraraRen._CSuppGlobal.CreatePath(string completeDirectory) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.AreGraphicsVisible() { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.DebugLog(ref string EventDescription) { throw new NotImplementedException(); }
@@ -132,88 +146,5 @@ namespace DraraRenStandIn
         void DraraRen._CSuppGlobal.UpdateGridVisuals(ref object grid) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.UpdateXtremeCommandbarVisuals(ref object xcbr) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.UpdateFormVisuals(ref object f, ref string exceptions) { throw new NotImplementedException(); }
-    }
-
-    [System.Runtime.InteropServices.Guid("EC3287D9-CFEC-4E43-AB86-370004902214"), System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
-    public sealed class CDTESupport : _CDTESupport
-    {
-        /// <summary>The code model language of the document, or "" when it isn't one of those asked for.</summary>
-        public string DocumentLanguage(Document docX, ref EDocLanguage DocLanguage, ref bool ShowMsgBox)
-        {
-            string language;
-            bool accepted;
-            switch (docX == null ? "" : docX.Language)
-            {
-                case "Basic":
-                    language = CodeModelLanguageConstants.vsCMLanguageVB;
-                    accepted = DocLanguage == EDocLanguage.dlVb || DocLanguage == EDocLanguage.dlVbOrCsharp || DocLanguage == EDocLanguage.dlVBOrCsharpOrCpp;
-                    break;
-                case "CSharp":
-                    language = CodeModelLanguageConstants.vsCMLanguageCSharp;
-                    accepted = DocLanguage == EDocLanguage.dlCsharp || DocLanguage == EDocLanguage.dlVbOrCsharp || DocLanguage == EDocLanguage.dlVBOrCsharpOrCpp;
-                    break;
-                case "C/C++":
-                    language = CodeModelLanguageConstants.vsCMLanguageVC;
-                    accepted = DocLanguage == EDocLanguage.dlCpp || DocLanguage == EDocLanguage.dlVBOrCsharpOrCpp;
-                    break;
-                default:
-                    language = "";
-                    accepted = false;
-                    break;
-            }
-            if (accepted)
-                return language;
-            if (ShowMsgBox)
-                MessageBox.Show("This tool doesn't work on this kind of document.", "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
-            return "";
-        }
-
-        public bool IsDocLangOK(ref Document oDocument, ref EDocLanguage DocLanguage, ref bool ShowMsgBox)
-        {
-            return DocumentLanguage(oDocument, ref DocLanguage, ref ShowMsgBox).Length > 0;
-        }
-
-        bool DraraRen._CDTESupport.IsProjLangOK(ref EnvDTE.Project oProject, ref DraraRen.EDocLanguage DocLanguage, ref bool ShowMsgBox) { throw new NotImplementedException(); }
-        string DraraRen._CDTESupport.LangLineCommentPrefix(ref EnvDTE.Document oDocument) { throw new NotImplementedException(); }
-        DraraRen.EFileType DraraRen._CDTESupport.FileType(EnvDTE.Document doc) { throw new NotImplementedException(); }
-        DraraRen.MemberInfo DraraRen._CDTESupport.GetMemberInfo(ref EnvDTE.TextDocument tdX, ref EnvDTE.EditPoint epX) { throw new NotImplementedException(); }
-        DraraRen.MemberInfo DraraRen._CDTESupport.GetCurrentMemberInfo(ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
-        DraraRen.ClassInfo DraraRen._CDTESupport.GetCurrentClassInfo(ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
-        DraraRen.ClassInfo DraraRen._CDTESupport.GetClassInfo(ref EnvDTE.TextDocument tdX, ref EnvDTE.EditPoint epX) { throw new NotImplementedException(); }
-        int DraraRen._CDTESupport.MemberCount(int Scope, ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
-    }
-
-    /// <summary>One undo unit over the IDE's undo context: it opens one unless one is open already, and closes its own.</summary>
-    [System.Runtime.InteropServices.Guid("C9C8C752-08D0-4ECA-9B50-02030237C9DF"), System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
-    public sealed class CUndoContext : _CUndoContext
-    {
-        private EnvDTE80.DTE2 dte;
-
-        public bool IsOpen { get; private set; }
-
-        public void Init(ref EnvDTE80.DTE2 dteMain)
-        {
-            dte = dteMain;
-        }
-
-        public void OpenContext(ref string Name, ref bool Strict)
-        {
-            if (dte.UndoContext.IsOpen)
-                return;
-            dte.UndoContext.Open(Name, Strict);
-            IsOpen = true;
-        }
-
-        public void CloseContext()
-        {
-            if (IsOpen)
-                dte.UndoContext.Close();
-            IsOpen = false;
-        }
-
-        public void SetAborted()
-        {
-            throw new NotImplementedException();
-        }
     }
 }
