@@ -271,10 +271,10 @@ namespace DraraRen
         [DispId(0x6003001E)]
         void ProcessError(
                 [
-            In, Out, MarshalAs(UnmanagedType.BStr)
+            MarshalAs(UnmanagedType.BStr)
         ]
         ref string sErrDesc, [
-            In, Out, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)
+            Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)
         ] ref string sLocation, [
             In, Out, Optional, DefaultParameterValue(0)
         ] ref int iLine,[
@@ -604,8 +604,8 @@ namespace DraraRen
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x6003001E)]
         public virtual extern void ProcessError(
-            [In, Out, MarshalAs(UnmanagedType.BStr)] ref string sErrDesc,
-            [In, Out, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string sLocation,
+            [MarshalAs(UnmanagedType.BStr)] ref string sErrDesc,
+            [Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string sLocation,
             [In, Out, Optional, DefaultParameterValue(0)] ref int iLine,
             [In, Out, Optional, DefaultParameterValue(true)] ref bool bNoMsgBox);
 
