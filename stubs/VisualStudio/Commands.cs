@@ -131,7 +131,14 @@ namespace VisualStudioStandIn
 
         public int ID { get; }
 
-        public object Bindings { get; set; } = new object[0];
+        private object bindings = new object[0];
+
+        /// <summary>The shortcuts ("Scope::Keys"); one given as a string reads back as an array, as in Visual Studio.</summary>
+        public object Bindings
+        {
+            get { return bindings; }
+            set { bindings = value is string binding ? new object[] { binding } : value; }
+        }
 
         public bool IsAvailable
         {
@@ -148,6 +155,7 @@ namespace VisualStudioStandIn
         {
             CommandBarControl button = ((CommandBar)Of(owner)).Controls.Add(MsoControlType.msoControlButton, position);
             button.Command = this;
+            button.Face = Bitmap;
             button.Caption = ButtonText;
             button.TooltipText = Tooltip;
             return button;
@@ -234,11 +242,11 @@ namespace VisualStudioStandIn
             ide.Execute(Item(guid, id), customIn);
         }
 
-        /// <summary>A popup bar in the parent bar (vsCommandBarTypePopup), else a new toolbar or menu.</summary>
+        /// <summary>A popup or menu bar in the parent bar (a popup control there), else a new toolbar or menu.</summary>
         public object AddCommandBar(string name, vsCommandBarType type, object commandBarParent, int position)
         {
             var parent = (CommandBar)Of(commandBarParent);
-            if (type == vsCommandBarType.vsCommandBarTypePopup && parent != null)
+            if (type != vsCommandBarType.vsCommandBarTypeToolbar && parent != null)
             {
                 CommandBarControl popup = parent.Controls.Add(MsoControlType.msoControlPopup, position);
                 popup.Caption = name;
@@ -518,6 +526,29 @@ namespace VisualStudioStandIn
 
         public int FaceId { get; set; }
 
+        /// <summary>The button's image: its command's bitmap, or the face that PasteFace put on it.</summary>
+        public object Face { get; internal set; }
+
+        /// <summary>The events object that get_CommandBarEvents hands out for this control.</summary>
+        internal CommandBarEvents Events { get; } = new CommandBarEvents();
+
+        /// <summary>The accessible name: the caption without its accelerator marks.</summary>
+        public string accName(object varChild)
+        {
+            return Caption.Replace("&", "");
+        }
+
+        /// <summary>Copies the button's image to the IDE's clipboard; a control without one throws.</summary>
+        public void CopyFace()
+        {
+            bars.Ide.CopiedFace = Face ?? throw new InvalidOperationException("The control has no face to copy.");
+        }
+
+        public void PasteFace()
+        {
+            Face = bars.Ide.CopiedFace ?? throw new InvalidOperationException("No face was copied.");
+        }
+
         public object Picture { get; set; }
 
         public object Mask { get; set; }
@@ -543,6 +574,7 @@ namespace VisualStudioStandIn
         {
             bool cancel = false;
             Click?.Invoke((CommandBarButton)Proxy, ref cancel);
+            Events.RaiseClick(Proxy, ref cancel);
             if (!cancel && Command != null)
                 bars.Ide.Execute(Command, null);
         }

@@ -26,11 +26,11 @@ Public Class SyvoRixCodeSMART10GlobalsTests
 
         Assert.Equal({S_PROGID & ".Options"}, ide.CommandNames)
         Assert.IsType(Of Bitmap)(DirectCast(ComObject.Of(cmd), VisualStudioStandIn.Command).Bitmap)
-        Assert.Equal("Global::Ctrl+Shift+O", cmd.Bindings)
+        Assert.Equal({"Global::Ctrl+Shift+O"}, CType(cmd.Bindings, Object()))
 
         ' A command that exists already is returned as it is.
         Assert.Same(cmd, CommandbarGlobals.AddCommand(ide.Dte, oAddin, "Options", "&Other...", "Other", EResImage.eciOptions, "Ctrl+O"))
-        Assert.Equal("Global::Ctrl+Shift+O", cmd.Bindings)
+        Assert.Equal({"Global::Ctrl+Shift+O"}, CType(cmd.Bindings, Object()))
         Assert.Single(ide.CommandNames)
     End Sub
 
