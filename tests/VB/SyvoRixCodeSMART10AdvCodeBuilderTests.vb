@@ -468,4 +468,25 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Assert.EndsWith("    End Class" & vbLf & "End Namespace" & vbLf, sText)
     End Sub
 
+    <Fact>
+    Public Sub ImplementInterfaceInVisualBasicWritesEachMemberWithItsImplementsClause()
+        Dim oIde As StandInIde = OpenIde(".vb", S_VB_CLASS, 4, 1)
+        Dim aMessages As List(Of String) = WhenShown("ImplementInterface",
+            Sub(f)
+                Dim cmbInterfaces As ComboBox = Control(Of ComboBox)(f, "cmbInterfaces")
+                cmbInterfaces.SelectedIndex = cmbInterfaces.FindStringExact("IComparable (System)")
+                Control(Of Button)(f, "cmdOK").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementInterface()
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.StartsWith("Namespace Shop" & vbLf & "    Public Class Order" & vbLf & "Implements System.IComparable" & vbLf, sText)
+        Assert.Contains("Public Function IComparable_CompareTo(ByVal obj As Object) As Integer _" & vbLf &
+                        "        Implements System.IComparable.CompareTo" & vbLf & "Dim retValue As Integer" & vbLf, sText)
+        Assert.Contains("Return retValue" & vbLf & vbLf & "End Function", sText)
+        Assert.EndsWith("#End Region" & vbLf & vbLf & "    End Class" & vbLf & "End Namespace" & vbLf, sText)
+    End Sub
+
 End Class
