@@ -1,6 +1,6 @@
 // Stand-in for the support library's DTE helper (DraraRen.CDTESupportClass), which can't be had; ComStandIns
 // (stubs/ole32) creates it for `New CDTESupport`. It tells the code model language of a document (VB, C# or C++ by
-// the document's language) and whether that is one of those asked for. The other members throw
+// the document's language) and whether that is one of those asked for, and a document's file type. The other members throw
 // NotImplementedException.
 using System;
 using System.Windows.Forms;
@@ -48,9 +48,18 @@ namespace DraraRenStandIn
             return DocumentLanguage(oDocument, ref DocLanguage, ref ShowMsgBox).Length > 0;
         }
 
+        public EFileType FileType(Document doc)
+        {
+            switch (doc == null ? "" : doc.Language)
+            {
+                case "Basic": return EFileType.EFile_Basic;
+                case "CSharp": return EFileType.EFile_CSharp;
+                default: return EFileType.EFile_Unknown;
+            }
+        }
+
         bool DraraRen._CDTESupport.IsProjLangOK(ref EnvDTE.Project oProject, ref DraraRen.EDocLanguage DocLanguage, ref bool ShowMsgBox) { throw new NotImplementedException(); }
         string DraraRen._CDTESupport.LangLineCommentPrefix(ref EnvDTE.Document oDocument) { throw new NotImplementedException(); }
-        DraraRen.EFileType DraraRen._CDTESupport.FileType(EnvDTE.Document doc) { throw new NotImplementedException(); }
         DraraRen.MemberInfo DraraRen._CDTESupport.GetMemberInfo(ref EnvDTE.TextDocument tdX, ref EnvDTE.EditPoint epX) { throw new NotImplementedException(); }
         DraraRen.MemberInfo DraraRen._CDTESupport.GetCurrentMemberInfo(ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
         DraraRen.ClassInfo DraraRen._CDTESupport.GetCurrentClassInfo(ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
