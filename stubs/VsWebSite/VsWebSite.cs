@@ -1,6 +1,6 @@
 // Stand-in for the interop declarations of Visual Studio's web site projects (VsWebSite.Interop), which no
 // served package holds: only the members that the code builders call (a web site project's assembly
-// references and their strong names). The GUIDs are new.
+// references and their strong names; what a web site project item is). The GUIDs are new.
 using System.Collections;
 using System.Runtime.InteropServices;
 
@@ -25,5 +25,10 @@ namespace VsWebSite
     {
         [DispId(1)]
         string StrongName { get; }
+    }
+
+    [ComImport, Guid("5B7E2D94-1C3F-4A68-8E05-D9F6B2A47C31"), InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
+    public interface VSWebProjectItem
+    {
     }
 }
