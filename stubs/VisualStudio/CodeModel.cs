@@ -218,7 +218,7 @@ namespace VisualStudioStandIn
         // for the node of the new text, of its kind, that begins where it began (its start moves with the text).
         internal override void BeforeCall()
         {
-            if (anchor == null || model.Text == model.Document.TextDocument.Buffer.Text)
+            if (anchor == null || BaseName != null || model.Text == model.Document.TextDocument.Buffer.Text)
                 return;
             CodeModel current = model.Document.CodeModel;
             SyntaxNode found = current.Root.DescendantNodes().FirstOrDefault(n => n.SpanStart == anchor.Index && KindOf(n) == Kind);
