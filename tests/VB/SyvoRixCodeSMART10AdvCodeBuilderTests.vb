@@ -85,6 +85,9 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
     Private Shared ReadOnly s_aSeen As New List(Of Form)
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The watch ends with the test, so it closes no window of the tests after it.
+        If s_oTimer IsNot Nothing Then s_oTimer.Dispose()
+        s_oTimer = Nothing
         For Each oForm As Form In s_aSeen.OrderBy(Function(f) If(f.GetType().Name.Contains("MessageBox"), 0, 1)).ToList()
             oForm.Dispose()
         Next
