@@ -1,41 +1,22 @@
-// Stand-in for the support library's undo context (DraraRen.CUndoContextClass), which can't be had; ComStandIns
-// (stubs/ole32) creates it for `New CUndoContext`.
-using System;
+// Stand-in for the undo context of the product's support COM library (DraraRen.CUndoContextClass), which can't be
+// had; ComStandIns (stubs/ole32) creates it for `new CUndoContext()`. It keeps whether it is open: OpenContext opens
+// it, CloseContext closes it; like the stand-in IDE's own undo context, it has no undo.
+using System.Runtime.InteropServices;
 using DraraRen;
 
 namespace DraraRenStandIn
 {
-    /// <summary>One undo unit over the IDE's undo context: it opens one unless one is open already, and closes its own.</summary>
-    [System.Runtime.InteropServices.Guid("C9C8C752-08D0-4ECA-9B50-02030237C9DF"), System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
+    [Guid("C9C8C752-08D0-4ECA-9B50-02030237C9DF"), ClassInterface(ClassInterfaceType.None)]
     public sealed class CUndoContext : _CUndoContext
     {
-        private EnvDTE80.DTE2 dte;
+        public void Init(ref EnvDTE80.DTE2 dteMain) { }
+
+        public void OpenContext(ref string Name, ref bool Strict) { IsOpen = true; }
+
+        public void SetAborted() { }
+
+        public void CloseContext() { IsOpen = false; }
 
         public bool IsOpen { get; private set; }
-
-        public void Init(ref EnvDTE80.DTE2 dteMain)
-        {
-            dte = dteMain;
-        }
-
-        public void OpenContext(ref string Name, ref bool Strict)
-        {
-            if (dte.UndoContext.IsOpen)
-                return;
-            dte.UndoContext.Open(Name, Strict);
-            IsOpen = true;
-        }
-
-        public void CloseContext()
-        {
-            if (IsOpen)
-                dte.UndoContext.Close();
-            IsOpen = false;
-        }
-
-        public void SetAborted()
-        {
-            throw new NotImplementedException();
-        }
     }
 }

@@ -39,6 +39,9 @@ namespace VisualStudioStandIn
         /// <summary>The form designer's window, once ProjectItem.Open(vsViewKindDesigner) has opened it.</summary>
         internal Window DesignerWindow { get; set; }
 
+        /// <summary>The form's design, kept when its designer closes, as the designer file keeps it.</summary>
+        internal object DesignerHost { get; set; }
+
         public string Name
         {
             get { return System.IO.Path.GetFileName(FullName); }
@@ -79,10 +82,13 @@ namespace VisualStudioStandIn
 
         internal Window Window { get; }
 
+        /// <summary>The document's window activated last: its designer while that is open, else its code window.</summary>
         public Window ActiveWindow
         {
-            get { return Window; }
+            get { return DesignerWindow != null && LastActiveWindow == DesignerWindow ? DesignerWindow : Window; }
         }
+
+        internal Window LastActiveWindow { get; set; }
 
         public Windows Windows
         {

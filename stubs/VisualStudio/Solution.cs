@@ -202,17 +202,130 @@ namespace VisualStudioStandIn
             get { return null; }
         }
 
-        /// <summary>The project's language side, with its references.</summary>
-        public VSProject Object
-        {
-            get { return vsProject ?? (vsProject = new VSProject(this)); }
-        }
-
-        private VSProject vsProject;
-
         public ProjectCodeModel CodeModel
         {
             get { return new ProjectCodeModel(ide, this); }
+        }
+
+        /// <summary>The C# or VB project's own object (VSLangProj.VSProject).</summary>
+        public VSProject Object
+        {
+            get { return new VSProject(ide, this); }
+        }
+    }
+
+    /// <summary>A C# or VB project's object: its assembly references, the Reference items of its file.</summary>
+    public sealed class VSProject : ComObject
+    {
+        private readonly StandInIde ide;
+
+        internal VSProject(StandInIde ide, Project project) : base(typeof(VSLangProj.VSProject), typeof(VSLangProj.VSProject))
+        {
+            this.ide = ide;
+            Project = project;
+            string folder = Path.GetDirectoryName(project.FullName);
+            References = new References(ide, File.Exists(project.FullName)
+                ? XDocument.Load(project.FullName).Descendants().Where(e => e.Name.LocalName == "Reference" && e.Attribute("Include") != null)
+                    .Select(e => new Reference(ide, (string)e.Attribute("Include"), e.Elements().Where(h => h.Name.LocalName == "HintPath")
+                        .Select(h => Path.GetFullPath(Path.Combine(folder, h.Value.Replace('\\', Path.DirectorySeparatorChar)))).FirstOrDefault() ?? "")).ToList()
+                : new List<Reference>());
+            Imports = new Imports(ide, File.Exists(project.FullName)
+                ? XDocument.Load(project.FullName).Descendants().Where(e => e.Name.LocalName == "Import" && e.Attribute("Include") != null)
+                    .Select(e => (string)e.Attribute("Include")).ToList()
+                : new List<string>());
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public Project Project { get; }
+
+        public References References { get; }
+
+        /// <summary>A Visual Basic project's own imports, the Import items of its file.</summary>
+        public Imports Imports { get; }
+    }
+
+    [System.Reflection.DefaultMember("Item")]
+    public sealed class Imports : ComObject
+    {
+        private readonly StandInIde ide;
+        private readonly List<string> list;
+
+        internal Imports(StandInIde ide, List<string> list) : base(typeof(VSLangProj.Imports), typeof(VSLangProj.Imports))
+        {
+            this.ide = ide;
+            this.list = list;
+        }
+
+        public int Count
+        {
+            get { return list.Count; }
+        }
+
+        public string Item(int index)
+        {
+            return list[index - 1];
+        }
+
+        public IEnumerator GetEnumerator()
+        {
+            return list.GetEnumerator();
+        }
+    }
+
+    public sealed class References : ComObject
+    {
+        private readonly StandInIde ide;
+        private readonly List<Reference> list;
+
+        internal References(StandInIde ide, List<Reference> list) : base(typeof(VSLangProj.References), typeof(VSLangProj.References))
+        {
+            this.ide = ide;
+            this.list = list;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public int Count
+        {
+            get { return list.Count; }
+        }
+
+        public IEnumerator GetEnumerator()
+        {
+            return list.Select(r => r.Proxy).ToList().GetEnumerator();
+        }
+    }
+
+    public sealed class Reference : ComObject
+    {
+        private readonly StandInIde ide;
+
+        internal Reference(StandInIde ide, string name, string path) : base(typeof(VSLangProj.Reference), typeof(VSLangProj.Reference))
+        {
+            this.ide = ide;
+            Name = name.Split(',')[0].Trim();
+            Path = path;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public string Name { get; }
+
+        public string Path { get; }
+
+        public VSLangProj.prjReferenceType Type
+        {
+            get { return VSLangProj.prjReferenceType.prjReferenceTypeAssembly; }
         }
     }
 
@@ -332,7 +445,18 @@ namespace VisualStudioStandIn
             File = file;
             Name = name;
             ProjectItems = new ProjectItems(ide, collection.ContainingProject, this);
-            Properties = new Properties(ide, this, new Dictionary<string, object> { { "FullPath", file }, { "FileName", name } });
+            Properties = new Properties(ide, this, new Dictionary<string, object> { { "FullPath", file }, { "FileName", name }, { "SubType", SubTypeOf(collection.ContainingProject, file) } });
+        }
+
+        /// <summary>The item's SubType (Form, UserControl, Code...) from its Compile element in the project file; Code where none is given.</summary>
+        private static string SubTypeOf(Project project, string file)
+        {
+            if (file == null || project == null || !System.IO.File.Exists(project.FullName))
+                return "Code";
+            string folder = Path.GetDirectoryName(project.FullName);
+            XElement compile = XDocument.Load(project.FullName).Descendants().FirstOrDefault(e => e.Name.LocalName == "Compile" && e.Attribute("Include") != null
+                && Path.GetFullPath(Path.Combine(folder, ((string)e.Attribute("Include")).Replace('\\', Path.DirectorySeparatorChar))) == file);
+            return (string)compile?.Elements().FirstOrDefault(e => e.Name.LocalName == "SubType") ?? "Code";
         }
 
         /// <summary>The item's file; null for a folder.</summary>

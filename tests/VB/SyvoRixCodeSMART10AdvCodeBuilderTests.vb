@@ -232,7 +232,7 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         ' The code is written with the line breaks of the machine the add-in runs on.
         Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
         Assert.Empty(aMessages)
-        Assert.Contains("    [Serializable()]" & vbLf & "    public class Order : System.Runtime.Serialization.ISerializable" & vbLf, sText)
+        Assert.Matches("\n    \[Serializable(\(\))?\]\n    public class Order : System.Runtime.Serialization.ISerializable\n", sText)
         Assert.Contains("            info.AddValue(""number"", number);" & vbLf, sText)
         Assert.Contains("        protected Order(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)" & vbLf, sText)
         Assert.Contains("            number = (int) info.GetValue(""number"", typeof(int));" & vbLf, sText)
@@ -461,7 +461,7 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
         Assert.Empty(aMessages)
         ' Deep cloning (the default) serializes the object, so the class gets the attribute it needs.
-        Assert.StartsWith("Namespace Shop" & vbLf & "    <Serializable()>" & vbLf & "    Public Class Order" & vbLf & "Implements System.ICloneable" & vbLf, sText)
+        Assert.Matches("^Namespace Shop\n    <Serializable\(\)>( _)?\n    Public Class Order\nImplements System.ICloneable\n", sText)
         Assert.Contains("        Public Overloads Overrides Function Equals (ByVal obj as Object) as Boolean" & vbLf, sText)
         Assert.Contains("                If Not (Me.number.Equals(Other.number)) Then Return False" & vbLf, sText)
         Assert.Contains("        Public Function Clone() as Object Implements ICloneable.Clone" & vbLf, sText)

@@ -93,7 +93,7 @@ namespace DraraRen
     }
 
     /// <summary>
-    /// The interface _CSuppGlobal.
+    /// The interface _CSuppGlobal, which holds the members of CSuppGlobal (its coclass interface).
     /// </summary>
     [ComImport()]
     [TypeLibType(4304)]

@@ -1,33 +1,21 @@
-// Stand-in for the support library's global object (DraraRen.CSuppGlobalClass), which can't be had; ComStandIns
-// (stubs/ole32) creates it for `new CSuppGlobalClass()`. It answers the add-in's folders: MyCsDocsFolder (the
-// add-in's folder in the user's documents) and AppDataFolder (its folder in the user's application data), each
-// with the trailing backslash its callers join file names to; and over the IDE it is handed: the code element at a
-// point (CEFP, from the document's code model) and whether a document may be changed. Errors are reported on the
-// error output (and in a message box unless asked not to). It has no help system. The other members throw
-// NotImplementedException.
+// Stand-in for the product's support library COM component (DraraRen's CSuppGlobalClass and CDTESupportClass), which
+// can't be had; ComStandIns (stubs/ole32) creates it for `New CSuppGlobal` and `New CDTESupport`. It answers over the
+// IDE it is handed: the code element at a point (CEFP, from the document's code model), whether a document may be
+// changed, the language and file type of a document, the add-in's folders (MyCsDocsFolder in the user's documents,
+// AppDataFolder in the user's application data, each with the trailing backslash its callers join file names to);
+// errors are reported on the error output and in Errors.log in MyCsDocsFolder (and in a message box unless asked
+// not to). It has no help system. The members that no job calls throw NotImplementedException.
 using System;
-using System.IO;
-using System.Runtime.InteropServices;
-using EnvDTE;
-using DraraRen;
 using System.Windows.Forms;
+using DraraRen;
+using EnvDTE;
 
 namespace DraraRenStandIn
 {
-    [Guid("C99D1520-536A-45CC-BFE5-68676BF5C40B"), ClassInterface(ClassInterfaceType.None)]
+    [System.Runtime.InteropServices.Guid("C99D1520-536A-45CC-BFE5-68676BF5C40B"), System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     public sealed class CSuppGlobal : DraraRen.CSuppGlobal
     {
         private const string Folder = "CodeSMART 10";
-
-        string DraraRen._CSuppGlobal.MyCsDocsFolder
-        {
-            get { return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), Folder) + "\\"; }
-        }
-
-        string DraraRen._CSuppGlobal.AppDataFolder
-        {
-            get { return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Folder) + "\\"; }
-        }
 
         // The code element kinds at each depth, deepest first: CEFP gives the innermost element at the point
         // that is no deeper than the depth asked for.
@@ -91,17 +79,32 @@ namespace DraraRenStandIn
             return false;
         }
 
-        /// <summary>No source control stands here to check the file out: a document may be changed unless it is read-only.</summary>
+        /// <summary>A document may be changed when it isn't read-only (the stand-in IDE has no source control to ask).</summary>
         public bool InsureDocumentIsModifiable(EnvDTE80.DTE2 DTEObject, Document docX)
         {
             return !docX.ReadOnly;
         }
 
+        /// <summary>Appends the error to Errors.log in MyCsDocsFolder and shows it unless bNoMsgBox is set.</summary>
         public void ProcessError(ref string sErrDesc, ref string sLocation, ref int iLine, ref bool bNoMsgBox)
         {
             Console.Error.WriteLine(sErrDesc + (string.IsNullOrEmpty(sLocation) ? "" : " (" + sLocation + ", " + iLine + ")"));
+            string folder = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), Folder);
+            string text = sErrDesc + (!string.IsNullOrEmpty(sLocation) ? Environment.NewLine + "Location: " + sLocation + (iLine > 0 ? ", line " + iLine : "") : "");
+            System.IO.Directory.CreateDirectory(folder);
+            System.IO.File.AppendAllText(System.IO.Path.Combine(folder, "Errors.log"), DateTime.Now.ToString("s") + " " + text + Environment.NewLine);
             if (!bNoMsgBox)
-                MessageBox.Show(sErrDesc, "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                MessageBox.Show(text, "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Error);
+        }
+
+        string DraraRen._CSuppGlobal.MyCsDocsFolder
+        {
+            get { return System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), Folder) + "\\"; }
+        }
+
+        string DraraRen._CSuppGlobal.AppDataFolder
+        {
+            get { return System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Folder) + "\\"; }
         }
 
         DraraRen.CHtmlHelp DraraRen._CSuppGlobal.htmlhelp { get { throw new NotImplementedException(); } }
@@ -111,7 +114,6 @@ namespace DraraRenStandIn
         string DraraRen._CSuppGlobal.FileVersion { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
         string DraraRen._CSuppGlobal.VSVersion { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
         string DraraRen._CSuppGlobal.VSEdition { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
-
         short DraraRen._CSuppGlobal.CreatePath(string completeDirectory) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.AreGraphicsVisible() { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.DebugLog(ref string EventDescription) { throw new NotImplementedException(); }
@@ -146,5 +148,63 @@ namespace DraraRenStandIn
         void DraraRen._CSuppGlobal.UpdateGridVisuals(ref object grid) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.UpdateXtremeCommandbarVisuals(ref object xcbr) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.UpdateFormVisuals(ref object f, ref string exceptions) { throw new NotImplementedException(); }
+    }
+
+    [System.Runtime.InteropServices.Guid("EC3287D9-CFEC-4E43-AB86-370004902214"), System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
+    public sealed class CDTESupport : _CDTESupport
+    {
+        /// <summary>The code model language of the document, or "" when it isn't one of those asked for.</summary>
+        public string DocumentLanguage(Document docX, ref EDocLanguage DocLanguage, ref bool ShowMsgBox)
+        {
+            string language;
+            bool accepted;
+            switch (docX == null ? "" : docX.Language)
+            {
+                case "Basic":
+                    language = CodeModelLanguageConstants.vsCMLanguageVB;
+                    accepted = DocLanguage == EDocLanguage.dlVb || DocLanguage == EDocLanguage.dlVbOrCsharp || DocLanguage == EDocLanguage.dlVBOrCsharpOrCpp;
+                    break;
+                case "CSharp":
+                    language = CodeModelLanguageConstants.vsCMLanguageCSharp;
+                    accepted = DocLanguage == EDocLanguage.dlCsharp || DocLanguage == EDocLanguage.dlVbOrCsharp || DocLanguage == EDocLanguage.dlVBOrCsharpOrCpp;
+                    break;
+                case "C/C++":
+                    language = CodeModelLanguageConstants.vsCMLanguageVC;
+                    accepted = DocLanguage == EDocLanguage.dlCpp || DocLanguage == EDocLanguage.dlVBOrCsharpOrCpp;
+                    break;
+                default:
+                    language = "";
+                    accepted = false;
+                    break;
+            }
+            if (accepted)
+                return language;
+            if (ShowMsgBox)
+                MessageBox.Show("This tool doesn't work on this kind of document.", "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+            return "";
+        }
+
+        public bool IsDocLangOK(ref Document oDocument, ref EDocLanguage DocLanguage, ref bool ShowMsgBox)
+        {
+            return DocumentLanguage(oDocument, ref DocLanguage, ref ShowMsgBox).Length > 0;
+        }
+
+        public EFileType FileType(Document doc)
+        {
+            switch (doc == null ? "" : doc.Language)
+            {
+                case "Basic": return EFileType.EFile_Basic;
+                case "CSharp": return EFileType.EFile_CSharp;
+                default: return EFileType.EFile_Unknown;
+            }
+        }
+
+        bool DraraRen._CDTESupport.IsProjLangOK(ref EnvDTE.Project oProject, ref DraraRen.EDocLanguage DocLanguage, ref bool ShowMsgBox) { throw new NotImplementedException(); }
+        string DraraRen._CDTESupport.LangLineCommentPrefix(ref EnvDTE.Document oDocument) { throw new NotImplementedException(); }
+        DraraRen.MemberInfo DraraRen._CDTESupport.GetMemberInfo(ref EnvDTE.TextDocument tdX, ref EnvDTE.EditPoint epX) { throw new NotImplementedException(); }
+        DraraRen.MemberInfo DraraRen._CDTESupport.GetCurrentMemberInfo(ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
+        DraraRen.ClassInfo DraraRen._CDTESupport.GetCurrentClassInfo(ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
+        DraraRen.ClassInfo DraraRen._CDTESupport.GetClassInfo(ref EnvDTE.TextDocument tdX, ref EnvDTE.EditPoint epX) { throw new NotImplementedException(); }
+        int DraraRen._CDTESupport.MemberCount(int Scope, ref EnvDTE80.DTE2 dteX) { throw new NotImplementedException(); }
     }
 }
