@@ -6,6 +6,7 @@
 // errors are reported on the error output and in Errors.log in MyCsDocsFolder (and in a message box unless asked
 // not to). It has no help system. The members that no job calls throw NotImplementedException.
 using System;
+using System.Linq;
 using System.Windows.Forms;
 using DraraRen;
 using EnvDTE;
@@ -79,10 +80,57 @@ namespace DraraRenStandIn
             return false;
         }
 
+        /// <summary>
+        /// The first element, no deeper than the depth asked for, that starts on the point's line or below it, among
+        /// those that the innermost element holding the point holds (the file's elements at the top); where none
+        /// does, the element that holds the point, which IsEnclosing_Out then says.
+        /// </summary>
+        public CodeElement CEFP_FirstBelow(ref Document docX, ref bool IsEnclosing_Out, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth)
+        {
+            TextPoint point = tpX ?? ((TextDocument)docX.Object("TextDocument")).Selection.ActivePoint;
+            CodeElements elements = docX.ProjectItem.FileCodeModel.CodeElements;
+            CodeElement holder = null;
+            while (elements != null)
+            {
+                CodeElement inside = null;
+                foreach (CodeElement element in elements)
+                {
+                    CEFP_MaxDepth depth = MaxDepth;
+                    if (!Scopes.Any(s => s.Item2 == element.Kind && s.Item1 <= depth))
+                        continue;
+                    if (element.StartPoint.Line >= point.Line)
+                    {
+                        IsEnclosing_Out = false;
+                        return element;
+                    }
+                    if (element.EndPoint.AbsoluteCharOffset >= point.AbsoluteCharOffset)
+                    {
+                        inside = element;
+                        break;
+                    }
+                }
+                holder = inside ?? holder;
+                elements = inside?.Children;
+            }
+            IsEnclosing_Out = holder != null;
+            return holder;
+        }
+
         /// <summary>A document may be changed when it isn't read-only (the stand-in IDE has no source control to ask).</summary>
         public bool InsureDocumentIsModifiable(EnvDTE80.DTE2 DTEObject, Document docX)
         {
             return !docX.ReadOnly;
+        }
+
+        public string STANDARD_SCC_MESSAGE
+        {
+            get { return "The document can't be changed: it is read-only, or under source control and not checked out."; }
+        }
+
+        /// <summary>The item's name as the status bar and the output pane show it: its project's name and its own.</summary>
+        public string GetStatusName(ref ProjectItem piX)
+        {
+            return piX.ContainingProject.Name + "\\" + piX.Name;
         }
 
         /// <summary>Appends the error to Errors.log in MyCsDocsFolder and shows it unless bNoMsgBox is set.</summary>
@@ -109,7 +157,6 @@ namespace DraraRenStandIn
 
         DraraRen.CHtmlHelp DraraRen._CSuppGlobal.htmlhelp { get { throw new NotImplementedException(); } }
         AxVisualLogger.VisualLogger DraraRen._CSuppGlobal.VLogger { get { throw new NotImplementedException(); } }
-        string DraraRen._CSuppGlobal.STANDARD_SCC_MESSAGE { get { throw new NotImplementedException(); } }
         int DraraRen._CSuppGlobal.hMainWnd { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
         string DraraRen._CSuppGlobal.FileVersion { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
         string DraraRen._CSuppGlobal.VSVersion { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
@@ -132,8 +179,6 @@ namespace DraraRenStandIn
         bool DraraRen._CSuppGlobal.IsInNamespace(ref EnvDTE.Document docX, ref EnvDTE.VirtualPoint vpX) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.IsInType(ref EnvDTE.Document docX, ref EnvDTE.VirtualPoint vpX) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.SetWindowOntop(ref int hWindow) { throw new NotImplementedException(); }
-        EnvDTE.CodeElement DraraRen._CSuppGlobal.CEFP_FirstBelow(ref EnvDTE.Document docX, ref bool IsEnclosing_Out, ref EnvDTE.TextPoint tpX, ref DraraRen.CEFP_MaxDepth MaxDepth) { throw new NotImplementedException(); }
-        string DraraRen._CSuppGlobal.GetStatusName(ref EnvDTE.ProjectItem piX) { throw new NotImplementedException(); }
         string DraraRen._CSuppGlobal.GetGridVisibleColumns(ref object oGrid) { throw new NotImplementedException(); }
         short DraraRen._CSuppGlobal.GetStdAsciiCode(ref short HookedKeyCode) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.ShowWarningT(ref string DetailText, ref short T) { throw new NotImplementedException(); }

@@ -333,14 +333,14 @@ namespace DraraRen
         [DispId(0x60030026)]
         [return: MarshalAs(UnmanagedType.Interface)]
         EnvDTE.CodeElement CEFP_FirstBelow(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, 
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, 
             [In, Out] ref bool IsEnclosing_Out,
-            [In, Out, Optional, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextPoint tpX, 
+            [Optional, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextPoint tpX, 
             [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
 
         [DispId(0x60030027)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        string GetStatusName([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
+        string GetStatusName([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
 
         [DispId(0x60030028)]
         [return: MarshalAs(UnmanagedType.BStr)]
@@ -655,16 +655,16 @@ namespace DraraRen
         [DispId(0x60030026)]
         [return: MarshalAs(UnmanagedType.Interface)]
         public virtual extern EnvDTE.CodeElement CEFP_FirstBelow(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
             [In, Out] ref bool IsEnclosing_Out,
-            [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX,
+            [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX,
             [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030027)]
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string GetStatusName(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030028)]
