@@ -12,6 +12,7 @@ Imports Xunit
 ''' </summary>
 <Collection("SyvoRixCodeSMART10XmlComments")>
 Public Class SyvoRixCodeSMART10XmlCommentsTests
+    Implements IDisposable
 
     Private Const S_VB_CLASS As String =
         "Public Class Order" & vbCrLf &
@@ -101,6 +102,12 @@ Public Class SyvoRixCodeSMART10XmlCommentsTests
     End Function
 
     Private Shared s_oTimer As Timer
+
+    ' The watch ends with the test, so it closes no message box of the tests after it.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If s_oTimer IsNot Nothing Then s_oTimer.Dispose()
+        s_oTimer = Nothing
+    End Sub
 
     ''' <summary>
     ''' Acts on the first window of that name once it shows (a dialog shown modally waits for it), and keeps the texts
