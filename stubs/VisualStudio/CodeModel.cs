@@ -84,6 +84,8 @@ namespace VisualStudioStandIn
         internal int Depth(int index)
         {
             SyntaxToken token = Root.FindToken(index);
+            // A comment or directive line before a block's end stands in the block.
+            bool inTrivia = token.SpanStart > index;
             int depth = 0;
             foreach (SyntaxNode node in token.Parent.AncestorsAndSelf())
             {
@@ -91,14 +93,14 @@ namespace VisualStudioStandIn
                 {
                     SyntaxNode first = node.ChildNodes().FirstOrDefault(), last = node.ChildNodes().LastOrDefault();
                     bool counts = node.GetType().Name.EndsWith("BlockSyntax") && !first.Span.Contains(token.SpanStart)
-                        && !(last is Vb.EndBlockStatementSyntax || last is Vb.LoopStatementSyntax || last is Vb.NextStatementSyntax) | !last.Span.Contains(token.SpanStart)
+                        && !(last is Vb.EndBlockStatementSyntax || last is Vb.LoopStatementSyntax || last is Vb.NextStatementSyntax) | (!last.Span.Contains(token.SpanStart) || inTrivia)
                         && !node.ChildNodes().Any(c => (c is Vb.ElseIfBlockSyntax || c is Vb.ElseBlockSyntax || c is Vb.CatchBlockSyntax || c is Vb.FinallyBlockSyntax) && c.Span.Contains(token.SpanStart));
                     if (counts)
                         depth++;
                     continue;
                 }
                 SyntaxToken open = node.ChildTokens().FirstOrDefault(t => t.Text == "{");
-                if (open.Text == "{" && open.SpanStart < token.SpanStart && node.ChildTokens().LastOrDefault(t => t.Text == "}") != token)
+                if (open.Text == "{" && open.SpanStart < token.SpanStart && (node.ChildTokens().LastOrDefault(t => t.Text == "}") != token || inTrivia))
                     depth++;
                 if (node is Cs.SwitchSectionSyntax section && section.Statements.Count > 0 && token.SpanStart >= section.Statements[0].SpanStart)
                     depth++;
@@ -216,7 +218,7 @@ namespace VisualStudioStandIn
         // for the node of the new text, of its kind, that begins where it began (its start moves with the text).
         internal override void BeforeCall()
         {
-            if (anchor == null || model.Text == model.Document.TextDocument.Buffer.Text)
+            if (anchor == null || BaseName != null || model.Text == model.Document.TextDocument.Buffer.Text)
                 return;
             CodeModel current = model.Document.CodeModel;
             SyntaxNode found = current.Root.DescendantNodes().FirstOrDefault(n => n.SpanStart == anchor.Index && KindOf(n) == Kind);
@@ -381,14 +383,16 @@ namespace VisualStudioStandIn
             get { return model.Language; }
         }
 
+        // A base named in the declaration stands outside the project (its declaration isn't read): it has no project
+        // item, as Visual Studio's external elements have none.
         public ProjectItem ProjectItem
         {
-            get { return model.Document.ProjectItem; }
+            get { return BaseName == null ? model.Document.ProjectItem : null; }
         }
 
         public vsCMInfoLocation InfoLocation
         {
-            get { return vsCMInfoLocation.vsCMInfoLocationProject; }
+            get { return BaseName == null ? vsCMInfoLocation.vsCMInfoLocationProject : vsCMInfoLocation.vsCMInfoLocationExternal; }
         }
 
         public bool IsCodeType

@@ -80,29 +80,49 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
 
     Private Shared s_oTimer As Timer
 
-    ''' <summary>The answering timer stops with its test: left running, it would close the message boxes of the tests after.</summary>
+    ' The windows a test saw, message boxes first: disposed when it ends, as the builders leave them to the finalizer,
+    ' where Mono's disposal of a window whose owner is gone fails.
+    Private Shared ReadOnly s_aSeen As New List(Of Form)
+
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The watch ends with the test, so it closes no window of the tests after it.
         If s_oTimer IsNot Nothing Then s_oTimer.Dispose()
         s_oTimer = Nothing
+        For Each oForm As Form In s_aSeen.OrderBy(Function(f) If(f.GetType().Name.Contains("MessageBox"), 0, 1)).ToList()
+            oForm.Dispose()
+        Next
+        s_aSeen.Clear()
     End Sub
 
     ''' <summary>
-    ''' Acts on the first window of that name once it shows (a dialog shown modally waits for it), and keeps the
-    ''' captions of the message boxes that show meanwhile, closing them.
+    ''' Acts on the first window of each name given once it shows (a dialog shown modally waits for it), and keeps the
+    ''' captions of the message boxes that show meanwhile, closing them. The acts run from the window's message loop,
+    ''' so that a dialog they open in turn is acted on too.
     ''' </summary>
-    Private Shared Function WhenShown(ByVal sFormName As String, ByVal Act As Action(Of Form)) As List(Of String)
+    Private Shared Function WhenShown(ByVal sFormName As String, ByVal Act As Action(Of Form), Optional ByVal sOtherFormName As String = Nothing, Optional ByVal OtherAct As Action(Of Form) = Nothing) As List(Of String)
         Dim aMessages As New List(Of String)
         If s_oTimer IsNot Nothing Then s_oTimer.Dispose()
         Dim oTimer As New Timer With {.Interval = 50}
         s_oTimer = oTimer
+        Dim iTicks As Integer = 0
         AddHandler oTimer.Tick,
             Sub()
+                iTicks += 1
                 For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
                     If Not oForm.Visible Then Continue For
-                    If oForm.Name = sFormName AndAlso Act IsNot Nothing Then
+                    If Not s_aSeen.Contains(oForm) Then s_aSeen.Add(oForm)
+                    If iTicks > 200 Then
+                        ' Ten seconds on: a window that the test didn't expect is closed, so the test ends.
+                        aMessages.Add("left open: " & oForm.Name)
+                        oForm.Close()
+                    ElseIf oForm.Name = sFormName AndAlso Act IsNot Nothing Then
                         Dim DoIt As Action(Of Form) = Act
                         Act = Nothing
-                        DoIt(oForm)
+                        oForm.BeginInvoke(DoIt, oForm)
+                    ElseIf oForm.Name = sOtherFormName AndAlso OtherAct IsNot Nothing Then
+                        Dim DoIt As Action(Of Form) = OtherAct
+                        OtherAct = Nothing
+                        oForm.BeginInvoke(DoIt, oForm)
                     ElseIf oForm.GetType().Name.Contains("MessageBox") Then
                         aMessages.Add(oForm.Text)
                         oForm.Close()
@@ -140,16 +160,336 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
 
         NewEngine(oIde).ImplementCommonObjectOps()
 
-        Dim sText As String = oIde.ActiveText
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
         Assert.Empty(aMessages)
-        Assert.Contains("    public class Order : ICloneable" & vbCrLf, sText)
-        Assert.Contains("        public override bool Equals(object obj)" & vbCrLf, sText)
-        Assert.Contains("                if (!this.number.Equals(other.number)) return false;" & vbCrLf, sText)
-        Assert.Contains("        public static bool operator == (Order obj1, Order obj2)" & vbCrLf, sText)
-        Assert.Contains("            return number.GetHashCode();" & vbCrLf, sText)
-        Assert.Contains("        object ICloneable.Clone()" & vbCrLf & "        {" & vbCrLf & "            // Pass it on to System.Object's MemberwiseClone" & vbCrLf & "            return MemberwiseClone();", sText)
+        Assert.Contains("    public class Order : ICloneable" & vbLf, sText)
+        Assert.Contains("        public override bool Equals(object obj)" & vbLf, sText)
+        Assert.Contains("                if (!this.number.Equals(other.number)) return false;" & vbLf, sText)
+        Assert.Contains("        public static bool operator == (Order obj1, Order obj2)" & vbLf, sText)
+        Assert.Contains("            return number.GetHashCode();" & vbLf, sText)
+        Assert.Contains("        object ICloneable.Clone()" & vbLf & "        {" & vbLf & "            // Pass it on to System.Object's MemberwiseClone" & vbLf & "            return MemberwiseClone();", sText)
         ' All of it inside the class, before its closing brace.
-        Assert.EndsWith("#endregion //(Common object operations)" & vbCrLf & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, sText)
+        Assert.EndsWith("#endregion //(Common object operations)" & vbLf & vbLf & "    }" & vbLf & "}" & vbLf, sText)
+    End Sub
+
+    Private Const S_VB_CLASS As String =
+        "Namespace Shop" & vbCrLf &
+        "    Public Class Order" & vbCrLf &
+        "        Private number As Integer" & vbCrLf &
+        vbCrLf &
+        "    End Class" & vbCrLf &
+        "End Namespace" & vbCrLf
+
+    <Fact>
+    Public Sub ObjectConstructionWritesConstructorsFinalizeAndDisposeIntoAVisualBasicClass()
+        Dim oIde As StandInIde = OpenIde(".vb", S_VB_CLASS, 4, 1)
+        Dim aMessages As List(Of String) = WhenShown("ObjConstrDestr",
+            Sub(f)
+                Control(Of NumericUpDown)(f, "dmnNumber").Value = 2
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementObjectConstruction()
+
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.StartsWith("Namespace Shop" & vbLf & "    Public Class Order" & vbLf & "Implements System.IDisposable" & vbLf, sText)
+        Assert.Equal(2, sText.Split({"        Public Sub New()" & vbLf & vbLf & "            MyBase.New()" & vbLf}, StringSplitOptions.None).Length - 1)
+        Assert.Contains("        Protected Overrides Sub Finalize()" & vbLf, sText)
+        Assert.Contains("        Public Sub Dispose() _" & vbLf & "        Implements IDisposable.Dispose" & vbLf & vbLf & "            System.GC.SuppressFinalize(Me)" & vbLf, sText)
+        Assert.EndsWith("    #End Region '(Object construction/destruction)" & vbLf & vbLf & "    End Class" & vbLf & "End Namespace" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub CustomAttributeClassIsWrittenWithItsUsageAndConstructor()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("FCustomAttribute",
+            Sub(f)
+                Control(Of TextBox)(f, "txtClassName").Text = "AuditAttribute"
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).InsertCustomAttributeClass()
+
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Contains("        [AttributeUsage(AttributeTargets.All, AllowMultiple = true, Inherited = true)]" & vbLf &
+                        "        public class AuditAttribute : System.Attribute" & vbLf, sText)
+        Assert.Contains("            public AuditAttribute()" & vbLf, sText)
+        Assert.EndsWith("#endregion //('AuditAttribute' custom attribute class)" & vbLf & vbLf & "    }" & vbLf & "}" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub ObjectSerializationWritesGetObjectDataAndTheDeserializationConstructorForEachField()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("FObjectSerialization", Sub(f) Control(Of Button)(f, "cmdInsert").PerformClick())
+
+        NewEngine(oIde).ImplementObjectSerialization()
+
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Matches("\n    \[Serializable(\(\))?\]\n    public class Order : System.Runtime.Serialization.ISerializable\n", sText)
+        Assert.Contains("            info.AddValue(""number"", number);" & vbLf, sText)
+        Assert.Contains("        protected Order(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)" & vbLf, sText)
+        Assert.Contains("            number = (int) info.GetValue(""number"", typeof(int));" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub EventDefinitionWritesTheEventWithItsAccessorsAndItsNotifier()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("EventDefinitionForm",
+            Sub(f)
+                Control(Of TextBox)(f, "txtEventName").Text = "Shipped"
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementCSharpEventDefinition()
+
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Contains("        private EventHandler <System.EventArgs> ShippedEventHandlerDelegate;" & vbLf, sText)
+        Assert.Contains("        public event EventHandler <System.EventArgs> Shipped" & vbLf, sText)
+        Assert.Contains("                ShippedEventHandlerDelegate = (EventHandler <System.EventArgs>) Delegate.Combine(ShippedEventHandlerDelegate, value); " & vbLf, sText)
+        Assert.Contains("        protected virtual void OnShipped(System.EventArgs e)" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub CustomExceptionClassIsWrittenWithItsConstructors()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("FCustomException",
+            Sub(f)
+                Control(Of TextBox)(f, "txtClassName").Text = "OrderException"
+                Control(Of Button)(f, "btnInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).InsertCustomExceptionClass()
+
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Contains("        [Serializable]" & vbLf & "        public class OrderException : System.ApplicationException, System.Runtime.Serialization.ISerializable" & vbLf, sText)
+        Assert.Contains("            public OrderException(string message) : base(message)" & vbLf, sText)
+        Assert.Contains("            public OrderException(string message, System.Exception e) : base(message, e)" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub CustomFormatterClassFormatsTheTypesChosen()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("FCustomFormatter",
+            Sub(f)
+                Control(Of TextBox)(f, "txtClassName").Text = "OrderFormatter"
+                Dim lstAvailable As ListBox = Control(Of ListBox)(f, "lstAvailableTypes")
+                lstAvailable.SelectedIndex = lstAvailable.FindStringExact("decimal")
+                Control(Of Button)(f, "btnAdd").PerformClick()
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).InsertCustomFormatterClass()
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Contains("        public class OrderFormatter : IFormatProvider, ICustomFormatter" & vbLf, sText)
+        Assert.Contains("            public string Format(string formatString, object arg, IFormatProvider formatProvider)" & vbLf, sText)
+        Assert.Contains("                if (arg.GetType() == typeof(decimal)) " & vbLf, sText)
+        Assert.DoesNotContain("typeof(bool)", sText)
+    End Sub
+
+    <Fact>
+    Public Sub ImplementInterfaceWritesTheMembersOfTheInterfaceChosen()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("ImplementInterface",
+            Sub(f)
+                ' The interfaces of the project's references and of the core library, by name and namespace.
+                Dim cmbInterfaces As ComboBox = Control(Of ComboBox)(f, "cmbInterfaces")
+                cmbInterfaces.SelectedIndex = cmbInterfaces.FindStringExact("IDisposable (System)")
+                Control(Of Button)(f, "cmdOK").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementInterface()
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Contains("    public class Order : System.IDisposable" & vbLf, sText)
+        Assert.Contains("        public void Dispose()" & vbLf & "        {" & vbLf & "            // TODO: Add IDisposable.Dispose implementation here" & vbLf & "        }" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub MemberOverrideWritesTheOverrideOfTheBaseMemberChosen()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aListed As New List(Of String)
+        Dim aMessages As List(Of String) = WhenShown("TypeMemberOverride",
+            Sub(f)
+                ' The overridable members of the base types, System.Object's here; ticked, one is written.
+                For Each oItem As ListViewItem In Control(Of ListView)(f, "lst").Items
+                    aListed.Add(oItem.Text)
+                    oItem.Checked = (oItem.Text = "ToString()")
+                Next
+                Control(Of Button)(f, "btnInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementMemberOverride()
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Equal({"Equals(System.Object)", "Finalize()", "GetHashCode()", "ToString()"}, aListed)
+        Assert.Contains("        public override System.String ToString()" & vbLf & "        {" & vbLf &
+                        "            System.String Value;" & vbLf & vbLf &
+                        "            //TODO: Add your implementation before or after the following base method call" & vbLf &
+                        "            Value = base.ToString();" & vbLf & vbLf &
+                        "            return Value;" & vbLf & "        }" & vbLf, sText)
+        Assert.DoesNotContain("GetHashCode", sText)
+    End Sub
+
+    <Fact>
+    Public Sub StronglyTypedCollectionOfTheClassIsWrittenWithItsIndexer()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim sCollectionName As String = Nothing
+        Dim aMessages As List(Of String) = WhenShown("StronglyTypedCollection",
+            Sub(f)
+                Control(Of TextBox)(f, "txtBaseName").Text = "Order"
+                sCollectionName = Control(Of TextBox)(f, "txtCollectionName").Text
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).InsertCollectionClass()
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Equal("OrderCollection", sCollectionName)
+        Assert.Contains("        public class OrderCollection : System.Collections.CollectionBase" & vbLf, sText)
+        Assert.Contains("            public Order this[int Index]" & vbLf, sText)
+        Assert.Contains("                    return ((Order) List[Index]);" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub AddFieldsRefusesTheNameOfAFieldOfTheClassAndAddsANewOneToTheExceptionClass()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aRefused As New List(Of String)
+        Dim aMessages As List(Of String) = WhenShown("FCustomException",
+            Sub(f)
+                Control(Of TextBox)(f, "txtClassName").Text = "OrderException"
+                Control(Of CheckBox)(f, "chkFields").Checked = True
+                Control(Of Button)(f, "cmdAdd").PerformClick()
+                Control(Of Button)(f, "btnInsert").PerformClick()
+            End Sub,
+            "FAddFields",
+            Sub(f)
+                ' "number" is a field of the class already: the window says so and stays open.
+                Control(Of TextBox)(f, "txtName").Text = "number"
+                Control(Of Button)(f, "cmdOK").PerformClick()
+                aRefused.Add(f.Visible & " " & Control(Of TextBox)(f, "txtName").Text)
+                Control(Of TextBox)(f, "txtName").Text = "code"
+                Dim cmbDataType As ComboBox = Control(Of ComboBox)(f, "cmbDataType")
+                cmbDataType.SelectedIndex = cmbDataType.Items.IndexOf("int")
+                Control(Of Button)(f, "cmdOK").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).InsertCustomExceptionClass()
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Equal({"True number"}, aRefused)
+        ' The message box that refused "number".
+        Assert.Single(aMessages)
+        Assert.Contains("            public OrderException (string message, int codeint) : this(message)" & vbLf & "            {" & vbLf &
+                        "                m_code  = codeint;" & vbLf, sText)
+        Assert.Contains("                m_code = (int) info.GetValue(""code"", typeof(int));" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub BuildersRefuseAnEnumAStructureAndAMethodBody()
+        Const S_TYPES As String =
+            "namespace Shop" & vbCrLf & "{" & vbCrLf &
+            "    public enum Kind" & vbCrLf & "    {" & vbCrLf & "        Small," & vbCrLf & vbCrLf & "    }" & vbCrLf &
+            "    public struct Point" & vbCrLf & "    {" & vbCrLf & "        public int X;" & vbCrLf & vbCrLf & "    }" & vbCrLf &
+            "    public class Order" & vbCrLf & "    {" & vbCrLf & "        public void Ship()" & vbCrLf & "        {" & vbCrLf & vbCrLf & "        }" & vbCrLf & "    }" & vbCrLf &
+            "}" & vbCrLf
+        ' Each time the builder says it can't insert there, shows no dialog and leaves the document as it was.
+        For Each oCase In {Tuple.Create(6, "FCommonObjOps"), Tuple.Create(11, "ObjConstrDestr"), Tuple.Create(17, "FCommonObjOps")}
+            Dim oIde As StandInIde = OpenIde(".cs", S_TYPES, oCase.Item1, 1)
+            Dim bShown As Boolean = False
+            Dim aMessages As List(Of String) = WhenShown(oCase.Item2, Sub(f) bShown = True)
+            If oCase.Item2 = "ObjConstrDestr" Then
+                NewEngine(oIde).ImplementObjectConstruction()
+            Else
+                NewEngine(oIde).ImplementCommonObjectOps()
+            End If
+            Assert.False(bShown, oCase.ToString())
+            Assert.Equal({"CodeSMART"}, aMessages)
+            Assert.Equal(S_TYPES, oIde.ActiveText)
+        Next
+
+    End Sub
+
+    <Fact>
+    Public Sub CustomAttributeRefusesANameWithASpaceAndKeepsItsDialogOpen()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aStates As New List(Of String)
+        Dim aMessages As List(Of String) = WhenShown("FCustomAttribute",
+            Sub(f)
+                Control(Of TextBox)(f, "txtClassName").Text = "Audit Attribute"
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+                aStates.Add("open after the refusal: " & f.Visible)
+                Control(Of TextBox)(f, "txtClassName").Text = "AuditAttribute"
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).InsertCustomAttributeClass()
+
+        Assert.Equal({"open after the refusal: True"}, aStates)
+        Assert.Equal({"CodeSMART"}, aMessages)
+        Assert.Contains("public class AuditAttribute : System.Attribute", oIde.ActiveText)
+        Assert.DoesNotContain("Audit Attribute", oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub CommonObjectOperationsOfAVisualBasicClassMarkItSerializableForDeepCloningWithoutRegionOrXmlComments()
+        Dim oIde As StandInIde = OpenIde(".vb", S_VB_CLASS, 4, 1)
+        Dim aMessages As List(Of String) = WhenShown("FCommonObjOps",
+            Sub(f)
+                Control(Of CheckBox)(f, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Control(Of CheckBox)(f, "chkGenerateComments").Checked = False
+                Control(Of Button)(f, "cmdInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementCommonObjectOps()
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        ' Deep cloning (the default) serializes the object, so the class gets the attribute it needs.
+        Assert.Matches("^Namespace Shop\n    <Serializable\(\)>( _)?\n    Public Class Order\nImplements System.ICloneable\n", sText)
+        Assert.Contains("        Public Overloads Overrides Function Equals (ByVal obj as Object) as Boolean" & vbLf, sText)
+        Assert.Contains("                If Not (Me.number.Equals(Other.number)) Then Return False" & vbLf, sText)
+        Assert.Contains("        Public Function Clone() as Object Implements ICloneable.Clone" & vbLf, sText)
+        Assert.Contains("            Serializer.Serialize(Buffer, Me)" & vbLf, sText)
+        Assert.DoesNotContain("#Region", sText)
+        Assert.DoesNotContain("<summary>", sText)
+        Assert.EndsWith("    End Class" & vbLf & "End Namespace" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub ImplementInterfaceInVisualBasicWritesEachMemberWithItsImplementsClause()
+        Dim oIde As StandInIde = OpenIde(".vb", S_VB_CLASS, 4, 1)
+        Dim aMessages As List(Of String) = WhenShown("ImplementInterface",
+            Sub(f)
+                Dim cmbInterfaces As ComboBox = Control(Of ComboBox)(f, "cmbInterfaces")
+                cmbInterfaces.SelectedIndex = cmbInterfaces.FindStringExact("IComparable (System)")
+                Control(Of Button)(f, "cmdOK").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementInterface()
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.StartsWith("Namespace Shop" & vbLf & "    Public Class Order" & vbLf & "Implements System.IComparable" & vbLf, sText)
+        Assert.Contains("Public Function IComparable_CompareTo(ByVal obj As Object) As Integer _" & vbLf &
+                        "        Implements System.IComparable.CompareTo" & vbLf & "Dim retValue As Integer" & vbLf, sText)
+        Assert.Contains("Return retValue" & vbLf & vbLf & "End Function", sText)
+        Assert.EndsWith("#End Region" & vbLf & vbLf & "    End Class" & vbLf & "End Namespace" & vbLf, sText)
     End Sub
 
 End Class
