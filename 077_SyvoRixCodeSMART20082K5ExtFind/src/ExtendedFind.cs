@@ -83,10 +83,10 @@ namespace SyvoRix.CodeSMART2008_2K5.ExtFind
             _textDocumentAssist = TextDocumentAssistObject;
 				
 			markerServerOne = new SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine();
-            markerServerOne.Init(DteObject, TextDocumentAssistObject, SyvoRix.CodeSMART2008_2K5.MarkerServer.CsMarkerType.ExtFind1Marker);
+            markerServerOne.Init(DteObject, TextDocumentAssistObject, SyvoRix.CodeSMART2008_2K5.MarkerServer.CsMarkerType.CsMarkerTypeFindAndReplace);
 
             markerServerTwo = new SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine();
-            markerServerTwo.Init(DteObject, TextDocumentAssistObject, SyvoRix.CodeSMART2008_2K5.MarkerServer.CsMarkerType.ExtFind2Marker);
+            markerServerTwo.Init(DteObject, TextDocumentAssistObject, SyvoRix.CodeSMART2008_2K5.MarkerServer.CsMarkerType.CsMarkerTypeFindAndReplace2);
 
             m_wndEvents = new PelvoRio.CWindowHandlerClass();
             m_wndEvents.Init(ref m_dteMain);
@@ -128,7 +128,7 @@ namespace SyvoRix.CodeSMART2008_2K5.ExtFind
                     // second pane from being set up.
                     try
                     {
-                        Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndFind1, Globals.EResImage.nIcon_108);
+                        Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndFind1, Globals.EResImage.eciExtendedFind1);
                     }
                     catch (Exception ex)
                     {
@@ -142,7 +142,7 @@ namespace SyvoRix.CodeSMART2008_2K5.ExtFind
                 {
                     try
                     {
-                        Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndFind2, Globals.EResImage.nIcon_109);
+                        Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndFind2, Globals.EResImage.eciExtendedFind2);
                     }
                     catch (Exception ex)
                     {
