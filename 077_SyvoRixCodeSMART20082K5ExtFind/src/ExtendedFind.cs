@@ -40,7 +40,23 @@ namespace SyvoRix.CodeSMART2008_2K5.ExtFind
         private ObteVio.CExtFind m_oExtFindCOM
         {
             get { return _m_oExtFindCOM; }
-            set { _m_oExtFindCOM = value; }
+            set
+            {
+                // WithEvents: the handlers move to the new object.
+                if (_m_oExtFindCOM != null)
+                {
+                    _m_oExtFindCOM.FindMenuPopupAsked -= m_oExtFindCOM_FindMenuPopupAsked;
+                    _m_oExtFindCOM.SelectInCode -= m_oExtFindCOM_SelectInCode;
+                    _m_oExtFindCOM.OperationCompleted -= m_oExtFindCOM_OperationCompleted;
+                }
+                _m_oExtFindCOM = value;
+                if (_m_oExtFindCOM != null)
+                {
+                    _m_oExtFindCOM.FindMenuPopupAsked += m_oExtFindCOM_FindMenuPopupAsked;
+                    _m_oExtFindCOM.SelectInCode += m_oExtFindCOM_SelectInCode;
+                    _m_oExtFindCOM.OperationCompleted += m_oExtFindCOM_OperationCompleted;
+                }
+            }
         }
         [System.Runtime.CompilerServices.AccessedThroughProperty("m_oExtFindCOM")]
         private ObteVio.CExtFind _m_oExtFindCOM;
@@ -607,7 +623,15 @@ namespace SyvoRix.CodeSMART2008_2K5.ExtFind
         private PelvoRio.CWindowHandler m_wndEvents
         {
             get { return _m_wndEvents; }
-            set { _m_wndEvents = value; }
+            set
+            {
+                // WithEvents: the handler moves to the new object.
+                if (_m_wndEvents != null)
+                    _m_wndEvents.WindowActivated -= m_wndEvents_WindowActivated;
+                _m_wndEvents = value;
+                if (_m_wndEvents != null)
+                    _m_wndEvents.WindowActivated += m_wndEvents_WindowActivated;
+            }
         }
         [System.Runtime.CompilerServices.AccessedThroughProperty("m_wndEvents")]
         private PelvoRio.CWindowHandler _m_wndEvents;

@@ -28,7 +28,8 @@ namespace ExtFindStandIn
         private EnvDTE80.DTE2 dte;
         private readonly Window[] windows = new Window[2];
         private readonly ResultPane[] panes = new ResultPane[2];
-        private readonly Engine[] markerServers = new Engine[2];
+        private readonly Action<TextDocument>[] clearMarkers = new Action<TextDocument>[2];
+        private readonly Action<TextDocument, int, int, int, int>[] markers = new Action<TextDocument, int, int, int, int>[2];
         private readonly bool[] highlight = { true, true };
         private short lastPane = 1;
         private Search lastSearch = new Search();
@@ -39,9 +40,18 @@ namespace ExtFindStandIn
 
         public void Init(ref EnvDTE80.DTE2 DTEObject, ref AddIn AddInObject, ref DraraRen.CAppSettings AppSettingsObject_HKCU, ref DraraRen.CAppSettings AppSettingsObject_HKLM, ref DAO.Workspace csWorkspace, ref bool EmptyGrid, ref Engine markerServerOne, ref Engine markerServerTwo)
         {
+            Engine one = markerServerOne, two = markerServerTwo;
+            Open(DTEObject, AddInObject, d => one.ClearMarkers(d), (d, l, c, el, ec) => one.Mark(d, l, c, el, ec), d => two.ClearMarkers(d), (d, l, c, el, ec) => two.Mark(d, l, c, el, ec));
+        }
+
+        /// <summary>Makes the two result panes, whose matches the marker engines' calls mark and clear (the 2K5 component's too).</summary>
+        internal void Open(EnvDTE80.DTE2 DTEObject, AddIn AddInObject, Action<TextDocument> clearOne, Action<TextDocument, int, int, int, int> markOne, Action<TextDocument> clearTwo, Action<TextDocument, int, int, int, int> markTwo)
+        {
             dte = DTEObject;
-            markerServers[0] = markerServerOne;
-            markerServers[1] = markerServerTwo;
+            clearMarkers[0] = clearOne;
+            clearMarkers[1] = clearTwo;
+            markers[0] = markOne;
+            markers[1] = markTwo;
             for (int i = 0; i < 2; i++)
             {
                 object control = null;
@@ -236,8 +246,8 @@ namespace ExtFindStandIn
 
         public void ClearMarkers(ref TextDocument tdX)
         {
-            foreach (Engine markerServer in markerServers)
-                Marking(markerServer.ClearMarkers, tdX);
+            foreach (Action<TextDocument> clear in clearMarkers)
+                Marking(clear, tdX);
         }
 
         private void Mark(ResultPane results, TextDocument document)
@@ -246,7 +256,7 @@ namespace ExtFindStandIn
                 return;
             string file = document.Parent.FullName;
             foreach (Match match in results.Matches.Where(m => string.Equals(m.File, file, StringComparison.OrdinalIgnoreCase)))
-                Marking(d => markerServers[results.Number - 1].Mark(d, match.Line, match.Column, match.Line, match.Column + match.Length), document);
+                Marking(d => markers[results.Number - 1](d, match.Line, match.Column, match.Line, match.Column + match.Length), document);
         }
 
         private void MarkOpenDocuments(ResultPane results)
@@ -265,7 +275,7 @@ namespace ExtFindStandIn
             {
                 TextDocument document = Search.OpenDocument(dte, file);
                 if (document != null)
-                    Marking(markerServers[results.Number - 1].ClearMarkers, document);
+                    Marking(clearMarkers[results.Number - 1], document);
             }
         }
 

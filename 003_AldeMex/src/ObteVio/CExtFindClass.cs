@@ -29,14 +29,14 @@
             /// </summary>
             [MethodImpl(MethodImplOptions.InternalCall)]
             [DispId(1610809363)]
-            public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject,
-                [In, Out, MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject,
-                [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU,
-                [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM,
-                [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace,
+            public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject,
+                [MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject,
+                [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU,
+                [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM,
+                [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace,
                 [In, Out] ref bool EmptyGrid,
-                [In, Out, MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServerOne,
-                [In, Out, MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServerTwo);
+                [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServerOne,
+                [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServerTwo);
 
             /// <summary>
             /// When the pane number is omitted, 0 is passed.
@@ -92,11 +92,11 @@
             /// </summary>
             [MethodImpl(MethodImplOptions.InternalCall)]
             [DispId(1610809373)]
-            public virtual extern void ClearMarkers([In, Out, MarshalAs(UnmanagedType.Interface)] ref TextDocument tdX);
+            public virtual extern void ClearMarkers([MarshalAs(UnmanagedType.Interface)] ref TextDocument tdX);
 
             [MethodImpl(MethodImplOptions.InternalCall)]
             [DispId(1610809380)]
-            public virtual extern void MarkAllInTextDocument([In, Out, MarshalAs(UnmanagedType.Interface)] ref TextDocument tdX);
+            public virtual extern void MarkAllInTextDocument([MarshalAs(UnmanagedType.Interface)] ref TextDocument tdX);
 
             [MethodImpl(MethodImplOptions.InternalCall)]
             [DispId(1610809381)]

@@ -14,7 +14,7 @@ namespace ObteVio
         [DispId(1610809362)]
         void ExecuteCommand([In, Out] ref int CommandID, [In, Out] ref short PaneNo);
         [DispId(1610809363)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In, Out] ref bool EmptyGrid, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServerOne, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServerTwo);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In, Out] ref bool EmptyGrid, [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServerOne, [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServerTwo);
         [DispId(1610809364)]
         void ColorResultPaneIsChanged([In, Out, Optional, DefaultParameterValue((short)0)] ref short PaneNo);
         [DispId(1610809365)]
@@ -35,9 +35,9 @@ namespace ObteVio
         [DispId(1610809372)]
         bool IsVisible([In, Out] ref short WhichOne);
         [DispId(1610809373)]
-        void ClearMarkers([In, Out, MarshalAs(UnmanagedType.Interface)] ref TextDocument tdX);
+        void ClearMarkers([MarshalAs(UnmanagedType.Interface)] ref TextDocument tdX);
         [DispId(1610809380)]
-        void MarkAllInTextDocument([In, Out, MarshalAs(UnmanagedType.Interface)] ref TextDocument tdX);
+        void MarkAllInTextDocument([MarshalAs(UnmanagedType.Interface)] ref TextDocument tdX);
         [DispId(1610809381)]
         void MarkAllInActiveTextDocument();
     }
@@ -109,7 +109,7 @@ namespace ObteVio
     /// to __CExtFind_EventProvider.
     /// </summary>
     [ComEventInterface(typeof(__CExtFind), typeof(__CExtFind_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("54294547-9DD4-4684-9FC3-AAE1175F5210")]
     public interface __CExtFind_Event
     {
         event __CExtFind_FindMenuPopupAskedEventHandler FindMenuPopupAsked;

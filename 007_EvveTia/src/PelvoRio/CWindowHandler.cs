@@ -14,10 +14,11 @@ namespace PelvoRio
 
     /// <summary>
     /// The managed events of the source interface __CWindowHandler; the runtime hands each
-    /// subscription to __CWindowHandler_EventProvider.
+    /// subscription to __CWindowHandler_EventProvider. Mono has no event providers: it calls the
+    /// component's own implementation of this interface, found by the Guid.
     /// </summary>
     [ComEventInterface(typeof(__CWindowHandler), typeof(__CWindowHandler_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("20F41405-44BE-4EE6-8FB0-B4D998709A68")]
     public interface __CWindowHandler_Event
     {
         event __CWindowHandler_WindowActivatedEventHandler WindowActivated;
