@@ -32,7 +32,7 @@ namespace SyvoRix.Tests
             settings.AppName = appName;
             ide = StandInIde.Open(folder);
             // Its two marker engines need the editor's text manager, which the stand-in IDE hasn't: each says so in a box.
-            WithDialog(() => extFind = new ExtendedFind((EnvDTE.DTE)ide.Dte, null, settings, settings, null, null));
+            ModalWindows.Answering(() => extFind = new ExtendedFind((EnvDTE.DTE)ide.Dte, null, settings, settings, null, null));
         }
 
         public void Dispose()
@@ -42,34 +42,16 @@ namespace SyvoRix.Tests
             Directory.Delete(folder, true);
         }
 
-        /// <summary>
-        /// Runs the action; each modal window that shows is closed, the find window once its text, replacement and
-        /// scope are filled in and the button pressed. Gives the last window's title.
-        /// </summary>
-        private static string WithDialog(Action action, string find = null, string replace = null, int scope = 0, string button = "btnOK")
+        /// <summary>Opens the find window as the add-in's command does, fills in the text, replacement and scope and presses the button.</summary>
+        private void FindAndReplace(string find, string replace, int scope, string button)
         {
-            string text = null;
-            var timer = new Timer { Interval = 50 };
-            timer.Tick += (s, e) =>
+            ModalWindows.Answering(extFind.ShowFindDialog, form =>
             {
-                Form form = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Modal && f.Visible);
-                if (form == null)
-                    return;
-                text = form.Text;
-                if (find != null)
-                {
-                    Find<TextBox>(form, "txtFind").Text = find;
-                    Find<TextBox>(form, "txtReplace").Text = replace;
-                    Find<ComboBox>(form, "cboScope").SelectedIndex = scope;
-                    Find<Button>(form, button).PerformClick();
-                }
-                if (form.Visible)
-                    form.Close();
-            };
-            timer.Start();
-            action();
-            timer.Dispose();
-            return text;
+                Find<TextBox>(form, "txtFind").Text = find;
+                Find<TextBox>(form, "txtReplace").Text = replace;
+                Find<ComboBox>(form, "cboScope").SelectedIndex = scope;
+                Find<Button>(form, button).PerformClick();
+            });
         }
 
         private static T Find<T>(Control parent, string name) where T : Control
@@ -91,7 +73,7 @@ namespace SyvoRix.Tests
             extFind.OperationCompleted += () => completed++;
             extFind.SelectInCode += l => line = l;
 
-            WithDialog(extFind.ShowFindDialog, "decimal", "", 2, "btnFind");
+            FindAndReplace("decimal", "", 2, "btnFind");
 
             Assert.Equal(new[] { "Invoice.cs:4:12:public decimal Sum() { return Total; }", "Order.cs:3:12:public decimal Total;" }, Rows(1));
             Assert.Equal(1, completed);
@@ -105,7 +87,7 @@ namespace SyvoRix.Tests
         {
             ide.OpenDocument(Path.Combine(folder, "Order.cs"));
 
-            WithDialog(extFind.ShowFindDialog, "decimal", "double", 0, "btnReplace");
+            FindAndReplace("decimal", "double", 0, "btnReplace");
 
             Assert.Equal(Order.Replace("decimal", "double"), ide.ActiveText);
             Assert.Equal(Invoice, File.ReadAllText(Path.Combine(folder, "Invoice.cs")));
@@ -134,9 +116,9 @@ namespace SyvoRix.Tests
         [Fact]
         public void RefreshIsNotAvailableInTheEvaluationVersion()
         {
-            WithDialog(extFind.ShowFindDialog, "decimal", "", 2, "btnFind");
+            FindAndReplace("decimal", "", 2, "btnFind");
 
-            string box = WithDialog(() => extFind.HandleCommand("ResultPane_Refresh", 1));
+            string box = ModalWindows.Answering(() => extFind.HandleCommand("ResultPane_Refresh", 1));
 
             Assert.Equal("CodeSMART", box);
             Assert.Equal(2, Rows(1).Length);

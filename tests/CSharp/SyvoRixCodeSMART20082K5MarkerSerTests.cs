@@ -18,7 +18,8 @@ namespace SyvoRix.Tests
             StandInIde ide = StandInIde.Open(IdeFiles.Folder(("A.cs", "class A { }"), ("B.cs", "class B { }"), ("a.cs", "class a { }")));
             TextDocument Doc(string name) => (TextDocument)ide.Dte.Solution.FindProjectItem(name).Open().Document.Object("TextDocument");
             var engine = new Engine();
-            engine.Init(ide.Dte, null, CsMarkerType.CsMarkerTypeFindReferences);
+            // Without the editor's text manager the engine reports its construction in a message box (where the support library's stand-in is registered).
+            ModalWindows.Answering(() => engine.Init(ide.Dte, null, CsMarkerType.CsMarkerTypeFindReferences));
             TextDocument a = Doc("A.cs");
             engine.SetTextDocumentProcessed(a);
             engine.SetTextDocumentProcessed(Doc("B.cs"));
