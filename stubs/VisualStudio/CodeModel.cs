@@ -200,14 +200,31 @@ namespace VisualStudioStandIn
     /// <summary>One code element; it answers the interfaces of its kind (CodeClass, CodeFunction ...).</summary>
     public sealed class CodeElement : ComObject
     {
-        private readonly CodeModel model;
-        private readonly SyntaxNode node;
+        private CodeModel model;
+        private SyntaxNode node;
+        private readonly EditPoint anchor;
 
         internal CodeElement(CodeModel model, SyntaxNode node) : base(Interfaces(KindOf(node) ?? vsCMElement.vsCMElementOther))
         {
             this.model = model;
             this.node = node;
             Kind = KindOf(node) ?? vsCMElement.vsCMElementOther;
+            anchor = new EditPoint(model.Document.TextDocument, node.SpanStart);
+        }
+
+        // An element follows the edits of its document, as Visual Studio's do: once the text has changed it stands
+        // for the node of the new text, of its kind, that begins where it began (its start moves with the text).
+        internal override void BeforeCall()
+        {
+            if (anchor == null || model.Text == model.Document.TextDocument.Buffer.Text)
+                return;
+            CodeModel current = model.Document.CodeModel;
+            SyntaxNode found = current.Root.DescendantNodes().FirstOrDefault(n => n.SpanStart == anchor.Index && KindOf(n) == Kind);
+            if (found != null)
+            {
+                model = current;
+                node = found;
+            }
         }
 
         // The accessor of a property that declares none (a VB auto-implemented or a C# expression-bodied one).

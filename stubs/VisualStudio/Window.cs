@@ -48,7 +48,7 @@ namespace VisualStudioStandIn
         public Document Document { get; }
 
         /// <summary>A tool window's control, or a designer window's IDesignerHost.</summary>
-        public object Object { get; }
+        public object Object { get; internal set; }
 
         public string ObjectKind { get; internal set; }
 

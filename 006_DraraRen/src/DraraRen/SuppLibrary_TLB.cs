@@ -93,7 +93,7 @@ namespace DraraRen
     }
 
     /// <summary>
-    /// The interface _CSuppGlobal.
+    /// The interface _CSuppGlobal, which holds the members of CSuppGlobal (its coclass interface).
     /// </summary>
     [ComImport()]
     [TypeLibType(4304)]
@@ -122,7 +122,7 @@ namespace DraraRen
         /// </summary>
         [DispId(0x6003000B)]
         bool CanModifySingleDocument(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
             [In, Out, MarshalAs(UnmanagedType.VariantBool), Optional, DefaultParameterValue(true)] ref bool DisplayMessage);
 
         /// <summary>
@@ -132,12 +132,8 @@ namespace DraraRen
         [DispId(0x6003000C)]
         [return: MarshalAs(UnmanagedType.Interface)]
         EnvDTE.CodeElement CEFP([
-            In,
-            Out,
             MarshalAs(UnmanagedType.Interface)
         ] ref EnvDTE.Document docX, [
-            In,
-            Out,
             Optional,
             MarshalAs(UnmanagedType.Interface)
         ] ref EnvDTE.TextPoint tpX, [
@@ -275,10 +271,10 @@ namespace DraraRen
         [DispId(0x6003001E)]
         void ProcessError(
                 [
-            In, Out, MarshalAs(UnmanagedType.BStr)
+            MarshalAs(UnmanagedType.BStr)
         ]
         ref string sErrDesc, [
-            In, Out, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)
+            Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)
         ] ref string sLocation, [
             In, Out, Optional, DefaultParameterValue(0)
         ] ref int iLine,[
@@ -337,14 +333,14 @@ namespace DraraRen
         [DispId(0x60030026)]
         [return: MarshalAs(UnmanagedType.Interface)]
         EnvDTE.CodeElement CEFP_FirstBelow(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, 
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, 
             [In, Out] ref bool IsEnclosing_Out,
-            [In, Out, Optional, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextPoint tpX, 
+            [Optional, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextPoint tpX, 
             [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
 
         [DispId(0x60030027)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        string GetStatusName([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
+        string GetStatusName([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
 
         [DispId(0x60030028)]
         [return: MarshalAs(UnmanagedType.BStr)]
@@ -478,7 +474,7 @@ namespace DraraRen
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x6003000B)]
         public virtual extern bool CanModifySingleDocument(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
             [In, Out, Optional, DefaultParameterValue(true)] ref bool DisplayMessage);
 
         /// <summary>
@@ -488,8 +484,8 @@ namespace DraraRen
         [DispId(0x6003000C)]
         [return: MarshalAs(UnmanagedType.Interface)]
         public virtual extern EnvDTE.CodeElement CEFP(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
-            [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX,
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
+            [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX,
             [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
@@ -608,8 +604,8 @@ namespace DraraRen
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x6003001E)]
         public virtual extern void ProcessError(
-            [In, Out, MarshalAs(UnmanagedType.BStr)] ref string sErrDesc,
-            [In, Out, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string sLocation,
+            [MarshalAs(UnmanagedType.BStr)] ref string sErrDesc,
+            [Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] ref string sLocation,
             [In, Out, Optional, DefaultParameterValue(0)] ref int iLine,
             [In, Out, Optional, DefaultParameterValue(true)] ref bool bNoMsgBox);
 
@@ -659,16 +655,16 @@ namespace DraraRen
         [DispId(0x60030026)]
         [return: MarshalAs(UnmanagedType.Interface)]
         public virtual extern EnvDTE.CodeElement CEFP_FirstBelow(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX,
             [In, Out] ref bool IsEnclosing_Out,
-            [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX,
+            [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX,
             [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030027)]
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string GetStatusName(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030028)]
