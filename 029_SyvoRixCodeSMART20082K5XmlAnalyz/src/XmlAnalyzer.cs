@@ -240,7 +240,7 @@ namespace SyvoRix.CodeSMART2008_2K5.XmlAnalyzer
                 {
                     try
                     {
-                        SyvoRix.CodeSMART2008_2K5.Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndXML, SyvoRix.CodeSMART2008_2K5.Globals.EResImage.ERI_ToolWindowTab_CodeCommenting);
+                        SyvoRix.CodeSMART2008_2K5.Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndXML, SyvoRix.CodeSMART2008_2K5.Globals.EResImage.eciXMLAnalyzer);
                     }
                     catch (Exception ex)
                     {
