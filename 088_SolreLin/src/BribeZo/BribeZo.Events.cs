@@ -10,7 +10,7 @@ namespace BribeZo
     public interface _CXmlAnalyzer
     {
         [DispId(1610809344)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database TeamDB, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database PersonalDB, [In, Out] ref bool EmptyGrid);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database TeamDB, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database PersonalDB, [In, Out] ref bool EmptyGrid);
         [DispId(1610809345)]
         void Shutdown();
         [DispId(1610809350)]
@@ -31,7 +31,7 @@ namespace BribeZo
     public class CXmlAnalyzerClass : _CXmlAnalyzer, CXmlAnalyzer, __CXmlAnalyzer_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809344)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database TeamDB, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database PersonalDB, [In, Out] ref bool EmptyGrid);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database TeamDB, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database PersonalDB, [In, Out] ref bool EmptyGrid);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809345)]
         public virtual extern void Shutdown();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809350)]

@@ -1,0 +1,147 @@
+// Stand-in for the XML analyzer COM component of CodeSMART 2008 for VS 2005/2008 (BribeZo.CXmlAnalyzerClass, the
+// "Code Commenting Analyzer"), which can't be had; ComStandIns (stubs/ole32) creates it for `new CXmlAnalyzerClass()`.
+// Init makes its result pane, a tool window; Find analyses the active document as XML and lists each element (line,
+// column, path, attributes), or the line and message where the text stops being well-formed. ExecuteCommand browses
+// to the selected row (raising SelectInCode), refreshes, clears and hides; grouping, sorting, fields, printing and
+// layout files are the component's grid features, which throw NotImplementedException here.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Runtime.InteropServices;
+using System.Windows.Forms;
+using System.Xml;
+using BribeZo;
+
+namespace XmlAnalyzerStandIn
+{
+    [Guid("D8A1F769-DD5F-405E-9274-DFA654AD4F46"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CXmlAnalyzer : _CXmlAnalyzer
+    {
+        private const int BrowseInCode = 1, Refresh = 4, Clear = 5, Hide = 13;
+
+        private EnvDTE.DTE dte;
+        private EnvDTE.Window window;
+        private ResultsPane pane;
+
+        public event __CXmlAnalyzer_SelectInCodeEventHandler SelectInCode;
+
+        public void Init(ref EnvDTE.DTE DTEObject, ref EnvDTE.AddIn AddInObject, ref CyvaTor.CAppSettings AppSettingsObject_HKCU, ref CyvaTor.CAppSettings AppSettingsObject_HKLM, ref DAO.Workspace WorkspaceObject, ref DAO.Database TeamDB, ref DAO.Database PersonalDB, ref bool EmptyGrid)
+        {
+            dte = DTEObject;
+            object control = null;
+            window = ((EnvDTE80.Windows2)dte.Windows).CreateToolWindow2(AddInObject, typeof(ResultsPane).Assembly.Location, typeof(ResultsPane).FullName,
+                "Code Commenting Analyzer - by CodeSMART", "{" + typeof(ResultsPane).GUID.ToString().ToUpper() + "}", ref control);
+            pane = (ResultsPane)control;
+            pane.Rows.DoubleClick += (sender, e) => { int command = BrowseInCode; ExecuteCommand(ref command); };
+        }
+
+        public void Shutdown()
+        {
+            if (window != null)
+                window.Close(EnvDTE.vsSaveChanges.vsSaveChangesNo);
+            window = null;
+            pane = null;
+        }
+
+        public void ExecuteCommand(ref int CommandID)
+        {
+            switch (CommandID)
+            {
+                case BrowseInCode:
+                    if (pane.Rows.SelectedItems.Count > 0 && dte.ActiveDocument != null)
+                    {
+                        int line = int.Parse(pane.Rows.SelectedItems[0].SubItems[0].Text);
+                        ((EnvDTE.TextSelection)dte.ActiveDocument.Selection).GotoLine(line, false);
+                        SelectInCode?.Invoke(line);
+                    }
+                    break;
+                case Refresh:
+                    Find();
+                    break;
+                case Clear:
+                    pane.Rows.Items.Clear();
+                    break;
+                case Hide:
+                    window.Visible = false;
+                    break;
+                default:
+                    throw new NotImplementedException("ExecuteCommand " + CommandID);
+            }
+        }
+
+        public void ShowResults()
+        {
+            window.Visible = true;
+        }
+
+        public EnvDTE.Window WindowObject()
+        {
+            return window;
+        }
+
+        /// <summary>
+        /// Lists the active document's elements; a text that isn't well-formed XML ends the list with a row
+        /// holding the line, column and message of the error.
+        /// </summary>
+        public void Find()
+        {
+            pane.Rows.Items.Clear();
+            if (dte.ActiveDocument == null)
+                return;
+            var document = (EnvDTE.TextDocument)dte.ActiveDocument.Object("TextDocument");
+            string text = document.StartPoint.CreateEditPoint().GetText(document.EndPoint);
+            var path = new Stack<string>();
+            try
+            {
+                using (var reader = XmlReader.Create(new StringReader(text), new XmlReaderSettings { DtdProcessing = DtdProcessing.Ignore }))
+                {
+                    var info = (IXmlLineInfo)reader;
+                    while (reader.Read())
+                    {
+                        if (reader.NodeType == XmlNodeType.EndElement)
+                            path.Pop();
+                        if (reader.NodeType != XmlNodeType.Element)
+                            continue;
+                        int line = info.LineNumber, column = info.LinePosition;
+                        path.Push(reader.Name);
+                        string elementPath = "/" + string.Join("/", path.Reverse());
+                        var attributes = new List<string>();
+                        for (bool more = reader.MoveToFirstAttribute(); more; more = reader.MoveToNextAttribute())
+                            attributes.Add(reader.Name + "=" + reader.Value);
+                        reader.MoveToElement();
+                        if (reader.IsEmptyElement)
+                            path.Pop();
+                        Add(line, column, elementPath, string.Join("; ", attributes));
+                    }
+                }
+            }
+            catch (XmlException ex)
+            {
+                Add(ex.LineNumber, ex.LinePosition, "(error)", ex.Message);
+            }
+            window.Visible = true;
+        }
+
+        private void Add(int line, int column, string element, string detail)
+        {
+            pane.Rows.Items.Add(new ListViewItem(new[] { line.ToString(), column.ToString(), element, detail }));
+        }
+    }
+
+    /// <summary>
+    /// The result pane: one row an element (line, column, element path, attributes).
+    /// </summary>
+    [Guid("6E2B7C41-3F9A-4D85-A1C3-52D8E0B7F964")]
+    public sealed class ResultsPane : UserControl
+    {
+        public readonly ListView Rows = new ListView { Name = "lvwResults", View = View.Details, FullRowSelect = true, MultiSelect = false, Dock = DockStyle.Fill };
+
+        public ResultsPane()
+        {
+            foreach (string column in new[] { "Line", "Column", "Element", "Attributes" })
+                Rows.Columns.Add(column, 100);
+            Controls.Add(Rows);
+        }
+    }
+}
