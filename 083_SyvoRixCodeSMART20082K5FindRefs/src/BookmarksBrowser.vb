@@ -70,7 +70,7 @@ Public Class BookmarksBrowser
         ' One marker engine, tied to bookmark markers, is built per instance and handed to every
         ' browser that CreateWindow makes.
         m_oMarkerServer = New SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine
-        m_oMarkerServer.Init(DteObject, TextDocumentAssistObject, SyvoRix.CodeSMART2008_2K5.MarkerServer.CsMarkerType.Bookmark)
+        m_oMarkerServer.Init(DteObject, TextDocumentAssistObject, SyvoRix.CodeSMART2008_2K5.MarkerServer.CsMarkerType.CsMarkerTypeFindBookmarks)
     End Sub
 
 #End Region
@@ -94,7 +94,7 @@ Public Class BookmarksBrowser
                 ' A failure to set the tab image is reported on its own, so the window that was
                 ' already created is kept.
                 Try
-                    SyvoRix.CodeSMART2008_2K5.Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndBmk, SyvoRix.CodeSMART2008_2K5.Globals.EResImage.Small_Bmk)
+                    SyvoRix.CodeSMART2008_2K5.Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndBmk, SyvoRix.CodeSMART2008_2K5.Globals.EResImage.eciFindBookmarks)
                 Catch exXcp As Exception
                     SyvoRix.CodeSMART2008_2K5.Globals.Utils.ExceptionMessage("Exception while setting the 'Find Bookmarks' tab image.", exXcp)
                 End Try

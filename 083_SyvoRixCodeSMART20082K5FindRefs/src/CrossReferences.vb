@@ -67,7 +67,7 @@ Public Class CrossReferences
 
 		' The marker server is set up here because CreateWindow hands it to the pane's Init.
 		m_markerServer.Init(DteObject, TextDocumentAssistObject, _
-			CsMarkerType.CsMarkerFindRefs)
+			CsMarkerType.CsMarkerTypeFindReferences)
 	End Sub
 	''' <summary>
 	''' Handles the commands comming from a command handler. 
@@ -164,7 +164,7 @@ Public Class CrossReferences
 				' Setting the tab image has its own handler, so a failure there is reported
 				' without affecting the window that was already created.
 				Try
-					CbrButtonInitializer.SetWindowTabPicture(m_wndXRef, EResImage.eriFindResult)
+					CbrButtonInitializer.SetWindowTabPicture(m_wndXRef, EResImage.eciFindTypeRefs)
 
 				Catch exc As Exception
 					Utils.ExceptionMessage("Exception while setting the 'Find References' tab image.", exc)

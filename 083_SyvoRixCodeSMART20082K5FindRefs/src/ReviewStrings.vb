@@ -70,7 +70,7 @@ Public Class ReviewStrings
       ' The marker server is created once, with the Review Strings marker type, and lives as long
       ' as this instance.
       m_oMarkerServer = New SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine
-      m_oMarkerServer.Init(DteObject, TextDocumentAssistObject, MarkerServer.CsMarkerType.MarkerType_ReviewStrings)
+      m_oMarkerServer.Init(DteObject, TextDocumentAssistObject, MarkerServer.CsMarkerType.CsMarkerTypeReviewStrings)
   End Sub
   #End Region
 
@@ -170,7 +170,7 @@ Public Class ReviewStrings
         ' A failure setting the tab image is reported separately, so it does not abort pane
         ' creation.
         Try
-          CbrButtonInitializer.SetWindowTabPicture(m_wndRevStr, EResImage.CSAX_Img_HlMaybe_16x16x256)
+          CbrButtonInitializer.SetWindowTabPicture(m_wndRevStr, EResImage.eciReviewStrings)
         Catch ex As Exception
           Utils.ExceptionMessage("Exception while setting the 'Strings Review' tab image.", ex)
         End Try
