@@ -24,7 +24,7 @@ namespace ObvaVo
     /// to __CBrowser_EventProvider.
     /// </summary>
     [ComEventInterface(typeof(__CBrowser), typeof(__CBrowser_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("3C1B8E52-6F0A-4D7E-9B24-81E5A0C7D3F6")]
     public interface __CBrowser_Event
     {
         event __CBrowser_FindMenuPopupAskedEventHandler FindMenuPopupAsked;

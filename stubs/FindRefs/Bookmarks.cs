@@ -14,7 +14,7 @@ using SynoLia;
 namespace FindRefsStandIn
 {
     [Guid("D118D8EF-C444-4102-8919-B3FBF460FA66"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CBookmarksBrowser : Browser, _CBrowser, __CBrowser_Event
+    public class CBookmarksBrowser : Browser, _CBrowser, __CBrowser_Event
     {
         private static readonly Regex Bookmark = new Regex(@"^(?:'|//|/\*|REM\b)\s*(BOOKMARK|TODO|HACK|UNDONE)\b:?\s*(.*?)\s*(?:\*/)?$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
 

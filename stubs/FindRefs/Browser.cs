@@ -5,7 +5,8 @@
 // found). The rows are marked in the open documents through the marker engine handed to Init. The commands of the
 // result pane's menu (ExecuteCommand) browse to a row (selecting it in the code and raising SelectInCode), search
 // anew, refresh, clear, group the rows by a column and hide the pane; the grid's layout files, printing, field
-// chooser and sorting do nothing here.
+// chooser and sorting do nothing here. CodeSMART 2008's browsers for VS 2005 (BrisaRa.CBrowserClass and
+// ObvaVo.CBrowserClass, Browsers2K5.cs) are these two with that edition's Init and events.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -32,7 +33,8 @@ namespace FindRefsStandIn
         protected EnvDTE80.DTE2 dte;
         private Window window;
         private ResultPane pane;
-        private Engine markerServer;
+        private Action<TextDocument, int, int, int, int> mark;
+        private Action<TextDocument> clearMarkers;
         private bool highlight = true;
 
         protected abstract string Caption { get; }
@@ -51,8 +53,15 @@ namespace FindRefsStandIn
 
         public void Init(ref EnvDTE80.DTE2 DTEObject, ref AddIn AddInObject, ref DraraRen.CAppSettings AppSettingsObject_HKCU, ref DraraRen.CAppSettings AppSettingsObject_HKLM, ref DAO.Workspace WorkspaceObject, ref bool EmptyGrid, ref Engine markerServer)
         {
+            Init(DTEObject, AddInObject, markerServer.Mark, markerServer.ClearMarkers);
+        }
+
+        /// <summary>Makes the pane; the rows are marked and cleared through the marker engine's two calls.</summary>
+        protected void Init(EnvDTE80.DTE2 DTEObject, AddIn AddInObject, Action<TextDocument, int, int, int, int> mark, Action<TextDocument> clearMarkers)
+        {
             dte = DTEObject;
-            this.markerServer = markerServer;
+            this.mark = mark;
+            this.clearMarkers = clearMarkers;
             object control = null;
             window = ((EnvDTE80.Windows2)dte.Windows).CreateToolWindow2(AddInObject, typeof(ResultPane).Assembly.Location, typeof(ResultPane).FullName, Caption, WindowGuid, ref control);
             pane = (ResultPane)control;
@@ -171,12 +180,12 @@ namespace FindRefsStandIn
                 return;
             string file = tdX.Parent.FullName;
             foreach (Row row in pane.Rows.Where(r => string.Equals(r.File, file, StringComparison.OrdinalIgnoreCase)))
-                Marking(d => markerServer.Mark(d, row.Line, row.Column, row.Line, row.Column + row.Length), tdX);
+                Marking(d => mark(d, row.Line, row.Column, row.Line, row.Column + row.Length), tdX);
         }
 
         public void ClearMarkers(ref TextDocument tdX)
         {
-            Marking(markerServer.ClearMarkers, tdX);
+            Marking(clearMarkers, tdX);
         }
 
         private void MarkOpenDocuments()
@@ -191,7 +200,7 @@ namespace FindRefsStandIn
         private void ClearPaneMarkers()
         {
             foreach (TextDocument document in OpenDocumentsOfRows())
-                Marking(markerServer.ClearMarkers, document);
+                Marking(clearMarkers, document);
         }
 
         private List<TextDocument> OpenDocumentsOfRows()

@@ -17,7 +17,7 @@ using Vb = Microsoft.CodeAnalysis.VisualBasic;
 namespace FindRefsStandIn
 {
     [Guid("088F305A-82BE-4DE2-B49D-D4F3F8805732"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CBrowser : Browser, _CBrowser, __CBrowser_Event
+    public class CBrowser : Browser, _CBrowser, __CBrowser_Event
     {
         // The scopes, as 054's CrossReferences numbers them (ELastOp).
         private const short TypeRefs = 1, FunctionRefs = 2, FieldRefs = 3, ParameterRefs = 4, VariableRefs = 5;

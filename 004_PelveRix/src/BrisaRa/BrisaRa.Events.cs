@@ -24,7 +24,7 @@ namespace BrisaRa
     /// to __CBrowser_EventProvider.
     /// </summary>
     [ComEventInterface(typeof(__CBrowser), typeof(__CBrowser_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("A7D42F19-5C3E-4B86-8E0D-2F9B61C4E5A8")]
     public interface __CBrowser_Event
     {
         event __CBrowser_FindMenuPopupAskedEventHandler FindMenuPopupAsked;

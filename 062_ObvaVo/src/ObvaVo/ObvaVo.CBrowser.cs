@@ -9,13 +9,13 @@ namespace ObvaVo
     public interface _CBrowser
     {
         [DispId(1610809344)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In, Out] ref bool EmptyGrid, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServer);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In, Out] ref bool EmptyGrid, [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServer);
         [DispId(1610809345)]
         void ResetHighlightSettings([In, Out] ref bool bMarkersBookmarks);
         [DispId(1610809346)]
-        void ClearMarkers([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+        void ClearMarkers([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
         [DispId(1610809347)]
-        void MarkAllInTextDocument([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+        void MarkAllInTextDocument([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
         [DispId(1610809348)]
         void MarkAllInActiveTextDocument();
         [DispId(1610809349)]
@@ -38,13 +38,13 @@ namespace ObvaVo
     public class CBrowserClass : _CBrowser, CBrowser, __CBrowser_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809344)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In, Out] ref bool EmptyGrid, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServer);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In, Out] ref bool EmptyGrid, [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServer);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809345)]
         public virtual extern void ResetHighlightSettings([In, Out] ref bool bMarkersBookmarks);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809346)]
-        public virtual extern void ClearMarkers([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+        public virtual extern void ClearMarkers([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809347)]
-        public virtual extern void MarkAllInTextDocument([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+        public virtual extern void MarkAllInTextDocument([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809348)]
         public virtual extern void MarkAllInActiveTextDocument();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809349)]
