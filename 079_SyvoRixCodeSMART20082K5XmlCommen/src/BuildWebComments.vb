@@ -1795,8 +1795,8 @@ Public Class BuildWebComments
 
             With oBrowse
                 .DialogTitle = "Select the report's destination folder"
-                .Flags = CyvaTor.EBrowseForFolderFlags.BIF_RETURNONLYFSDIRS _
-                    Or CyvaTor.EBrowseForFolderFlags.BIF_NEWDIALOGSTYLE
+                .Flags = CyvaTor.EBrowseForFolderFlags.eBrowseForFolderFlag_ReturnOnlyFSDirs _
+                    Or CyvaTor.EBrowseForFolderFlags.eBrowseForFolderFlag_UseNewUI
                 .HWndOwner = Handle.ToInt32()
                 .InitialPath = SaveTextBox.Text
                 If .Browse() Then

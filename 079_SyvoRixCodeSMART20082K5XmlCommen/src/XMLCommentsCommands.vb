@@ -55,14 +55,14 @@ Public Class XMLCommentsCommands
         ' language and can be modified.
         Try
             If Not SyvoRix.CodeSMART2008_2K5.Globals.Utils.IsProjectOpen(m_dteMain, False) Then Exit Sub '// + 04/08/2010 ALM# 2790
-            If m_WindowHandler.ActiveEditorWindowType() <> SyvoRix.CodeSMART2008_2K5.Utility.ActiveEditorWindowTypeEnum.ActiveDocumentIsCodeWindow Then
+            If m_WindowHandler.ActiveEditorWindowType() <> SyvoRix.CodeSMART2008_2K5.Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
                 '// +09/28/2009 ALM# 2540
                 '// The inserting of comments is applicable to code windows only; the DESIGNER windows are not supported
                 SyvoRix.CodeSMART2008_2K5.Globals.Utils.StdNoDocActiveMessage(False)
                 '// -09/28/2009 ALM# 2540
                 Exit Sub
             End If
-            If Not SyvoRix.CodeSMART2008_2K5.Globals.Utils.IsActiveDocumentLanguageSupported(m_dteMain, SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eCodeProcessing_XmlDoc) Then '// +2031 01/19/2010
+            If Not SyvoRix.CodeSMART2008_2K5.Globals.Utils.IsActiveDocumentLanguageSupported(m_dteMain, SyvoRix.CodeSMART2008_2K5.Globals.ELanguageType.eltVbNetCBoth) Then '// +2031 01/19/2010
                 SyvoRix.CodeSMART2008_2K5.Globals.Utils.StdNoDocActiveMessage(False)
                 Exit Sub
             End If

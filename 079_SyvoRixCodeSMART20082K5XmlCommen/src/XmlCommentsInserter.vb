@@ -1365,7 +1365,7 @@ Public Class XmlCommentsInserter
             iLine = epX.Line
 
             ' Get the code element that starts on the current line
-            celX = suGen.CEFP(tdX.Parent, tsX.ActivePoint, CEFP_MaxDepth.CEFP_MD_ClassMembers)
+            celX = suGen.CEFP(tdX.Parent, tsX.ActivePoint, CEFP_MaxDepth.depthFields)
             ' An element found at the caret counts only when it starts on the caret's line. An
             ' element that merely encloses the caret gives way to the next one below.
             If celX IsNot Nothing AndAlso tsX.ActivePoint.Line <> SyvoRix.CodeSMART2008_2K5.Globals.Utils.GetStartPoint(celX).Line Then
@@ -1374,7 +1374,7 @@ Public Class XmlCommentsInserter
 
             ' Otherwise get the first code element below
             If celX Is Nothing Then
-                celX = suGen.CEFP_FirstBelow(tdX.Parent, bInVbFor, tsX.ActivePoint, CEFP_MaxDepth.CEFP_MD_ClassMembers)
+                celX = suGen.CEFP_FirstBelow(tdX.Parent, bInVbFor, tsX.ActivePoint, CEFP_MaxDepth.depthFields)
             End If
 
             ' With no element and the caret on an XML comment line, nothing happens and no message
@@ -1478,7 +1478,7 @@ Public Class XmlCommentsInserter
             End If
 
             ' Get the enclosing code element
-            celX = suGen.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.CEFP_MD_Methods)
+            celX = suGen.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthMethods)
 
             If celX IsNot Nothing Then
                 Select Case celX.Kind
@@ -1570,7 +1570,7 @@ Public Class XmlCommentsInserter
                         If IsInXMLComment(sLine) = True Then Exit Try
 
                         ' Get the enclosing code element
-                        celX = suGen.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.CEFP_MD_Methods)
+                        celX = suGen.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthMethods)
 
                         If celX IsNot Nothing Then
                             Select Case celX.Kind
@@ -1582,7 +1582,7 @@ Public Class XmlCommentsInserter
                         celY = Nothing
 
                         ' Get the first code element below
-                        celY = suGen.CEFP_FirstBelow(tdX.Parent, bInVbFor, tdX.Selection.ActivePoint, CEFP_MaxDepth.CEFP_MD_ClassMembers)
+                        celY = suGen.CEFP_FirstBelow(tdX.Parent, bInVbFor, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthFields)
                         ' Stops when there is no element below, or when it is the element that
                         ' already encloses the caret.
                         If celY Is Nothing Then Exit Try
@@ -1686,7 +1686,7 @@ Public Class XmlCommentsInserter
                             If IsInXMLComment(sLine) = False Then
 
                                 ' Get the enclosing code element
-                                celX = suGen.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.CEFP_MD_Methods)
+                                celX = suGen.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthMethods)
 
                                 If celX IsNot Nothing Then
                                     Select Case celX.Kind
@@ -1697,7 +1697,7 @@ Public Class XmlCommentsInserter
                                 End If
 
                                 ' Get the first code element below
-                                celY = suGen.CEFP_FirstBelow(tdX.Parent, False, tdX.Selection.ActivePoint, CEFP_MaxDepth.CEFP_MD_ClassMembers)
+                                celY = suGen.CEFP_FirstBelow(tdX.Parent, False, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthFields)
                                 If celY Is Nothing Then Exit Do
                                 If celY Is celX Then Exit Do
 
@@ -1786,7 +1786,7 @@ Public Class XmlCommentsInserter
                         If IsInXMLComment(sLine) = False Then
 
                             ' Get the enclosing code element
-                            celX = suGen.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.CEFP_MD_Methods)
+                            celX = suGen.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthMethods)
 
                             If celX IsNot Nothing Then
                                 Select Case celX.Kind
@@ -1797,7 +1797,7 @@ Public Class XmlCommentsInserter
                             End If
 
                             ' Get the first code element below
-                            celY = suGen.CEFP_FirstBelow(tdX.Parent, False, tdX.Selection.ActivePoint, CEFP_MaxDepth.CEFP_MD_ClassMembers)
+                            celY = suGen.CEFP_FirstBelow(tdX.Parent, False, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthFields)
                             If celY Is Nothing Then Exit Do
                             If celY Is celX Then Exit Do
 
@@ -2280,13 +2280,13 @@ GET_READY_NEXT:
             iLine = epX.Line
 
             ' Get the enclosing code element
-            celX = suGen.CEFP(tdX.Parent, tsX.ActivePoint, CEFP_MaxDepth.CEFP_MD_ClassMembers)
+            celX = suGen.CEFP(tdX.Parent, tsX.ActivePoint, CEFP_MaxDepth.depthFields)
             If celX IsNot Nothing AndAlso tsX.ActivePoint.Line <> _GetStartPoint(celX).Line Then
                 celX = Nothing
             End If
 
             ' Get the first code element below
-            celY = suGen.CEFP_FirstBelow(tdX.Parent, bInVbFor, tsX.ActivePoint, CEFP_MaxDepth.CEFP_MD_ClassMembers)
+            celY = suGen.CEFP_FirstBelow(tdX.Parent, bInVbFor, tsX.ActivePoint, CEFP_MaxDepth.depthFields)
             If celY Is Nothing Then
 
                 ' No code element to document
@@ -2393,7 +2393,7 @@ GET_READY_NEXT:
                     If IsInXMLComment(sLine) = True Then Exit Do
 
                     ' Get the enclosing code element
-                    celX = suGen.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.CEFP_MD_Methods)
+                    celX = suGen.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthMethods)
 
                     If celX IsNot Nothing Then
                         Select Case celX.Kind
@@ -2404,7 +2404,7 @@ GET_READY_NEXT:
                     End If
 
                     ' Get the first code element below
-                    celY = suGen.CEFP_FirstBelow(tdX.Parent, bInVbFor, tdX.Selection.ActivePoint, CEFP_MaxDepth.CEFP_MD_ClassMembers)
+                    celY = suGen.CEFP_FirstBelow(tdX.Parent, bInVbFor, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthFields)
                     If celY Is Nothing Then Exit Do
                     If celY Is celX Then Exit Do
                     If celY.Kind = vsCMElement.vsCMElementFunction And bInVbFor = True Then Exit Do
