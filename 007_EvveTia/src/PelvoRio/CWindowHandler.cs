@@ -14,10 +14,11 @@ namespace PelvoRio
 
     /// <summary>
     /// The managed events of the source interface __CWindowHandler; the runtime hands each
-    /// subscription to __CWindowHandler_EventProvider.
+    /// subscription to __CWindowHandler_EventProvider. Mono has no event providers: it calls the
+    /// component's own implementation of this interface, found by the Guid.
     /// </summary>
     [ComEventInterface(typeof(__CWindowHandler), typeof(__CWindowHandler_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("A9B3176D-ADA3-4A0C-A4DD-0F3F275CF760")]
     public interface __CWindowHandler_Event
     {
         event __CWindowHandler_WindowActivatedEventHandler WindowActivated;

@@ -104,7 +104,7 @@ namespace PelvoRio
         /// </summary>
         [global::System.Runtime.InteropServices.DispIdAttribute(1610809344)]
         [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        void Init([global::System.Runtime.InteropServices.InAttribute()] [global::System.Runtime.InteropServices.OutAttribute()] [global::System.Runtime.InteropServices.MarshalAsAttribute(global::System.Runtime.InteropServices.UnmanagedType.Interface)] ref global::EnvDTE.DTE DTEObject);
+        void Init([global::System.Runtime.InteropServices.MarshalAsAttribute(global::System.Runtime.InteropServices.UnmanagedType.Interface)] ref global::EnvDTE.DTE DTEObject);
 
         /// <summary>
         /// Stops the component; call it before releasing the object so window events stop arriving
@@ -133,7 +133,7 @@ namespace PelvoRio
         /// </summary>
         [global::System.Runtime.InteropServices.DispIdAttribute(1610809344)]
         [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        public virtual extern void Init([global::System.Runtime.InteropServices.InAttribute()] [global::System.Runtime.InteropServices.OutAttribute()] [global::System.Runtime.InteropServices.MarshalAsAttribute(global::System.Runtime.InteropServices.UnmanagedType.Interface)] ref global::EnvDTE.DTE DTEObject);
+        public virtual extern void Init([global::System.Runtime.InteropServices.MarshalAsAttribute(global::System.Runtime.InteropServices.UnmanagedType.Interface)] ref global::EnvDTE.DTE DTEObject);
 
         [global::System.Runtime.InteropServices.DispIdAttribute(1610809345)]
         [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
