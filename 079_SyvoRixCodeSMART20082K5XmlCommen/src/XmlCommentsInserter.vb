@@ -445,11 +445,9 @@ Public Class XmlCommentsInserter
                     ' the following template applies to a method
                     fcX = CType(celX, CodeFunction)
 
-                    ' Each parameter gets a param line with its actual name.
+                    ' The param pattern line; ParseParameters repeats it once per parameter, with its name.
                     If fcX.Parameters.Count > 0 Then
-                        For Each cpX In fcX.Parameters
-                            sReturn = sReturn & vbCrLf & "<param name=" & Chr(34) & cpX.Name & Chr(34) & "></param>"
-                        Next cpX
+                        sReturn = sReturn & vbCrLf & "<param name=" & Chr(34) & "{ParameterName}" & Chr(34) & "></param>"
                     End If
 
                     ' The prototype holds the type, e.g. "system.void dowork", and is lowercased
@@ -464,7 +462,7 @@ Public Class XmlCommentsInserter
                             If Not sPrototype.StartsWith("system.void ") Then sReturn = sReturn & vbCrLf & "<returns></returns>"
 
                         Case "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}"
-                            If sPrototype.IndexOf(" As ") > 0 Then sReturn = sReturn & vbCrLf & "<returns></returns>"
+                            If sPrototype.IndexOf(" as ") > 0 Then sReturn = sReturn & vbCrLf & "<returns></returns>"
 
                     End Select
 

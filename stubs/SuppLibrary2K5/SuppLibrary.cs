@@ -5,7 +5,8 @@
 // (025) call do work: the code element at a point (CEFP, from the IDE's code model), whether a document can be
 // changed and is in a language asked for, the undo context (over the IDE's UndoContext), the settings store (a
 // registry branch, LastApiError its last error), the error report and the unregistered version's warning, the
-// status bar, the output pane, the list of documents opened by a run and the code template parameters. A
+// status bar, the output pane, the list of documents opened by a run and the code template parameters, and the
+// first code element below a point (for the XML comments, 079). A
 // project-wide run leaves out the items that could not be had (which other ones its settings leave out is not
 // known here). The help
 // viewer isn't rebuilt: InitHtmlHelp has nothing to prepare. The other members throw NotImplementedException.
@@ -98,7 +99,43 @@ namespace SuppLibrary2K5StandIn
         public bool IsInType(ref Document docX, ref VirtualPoint vpX) => throw new NotImplementedException();
         public void SetWindowOntop(ref int hWindow) => throw new NotImplementedException();
         public void ShutdownHtmlHelp() => throw new NotImplementedException();
-        public CodeElement CEFP_FirstBelow(ref Document docX, ref bool IsEnclosing_Out, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth) => throw new NotImplementedException();
+        /// <summary>
+        /// The first code element (down to the depth) that starts on or below the point's line; else the innermost one
+        /// that encloses the point, IsEnclosing_Out telling which.
+        /// </summary>
+        public CodeElement CEFP_FirstBelow(ref Document docX, ref bool IsEnclosing_Out, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth)
+        {
+            TextPoint point = tpX ?? ((TextDocument)docX.Object("TextDocument")).Selection.ActivePoint;
+            CEFP_MaxDepth depth = MaxDepth;
+            vsCMElement[] kinds = Namespaces.Concat(Classes).Concat(Types)
+                .Concat(depth >= CEFP_MaxDepth.depthMethods ? Methods : new vsCMElement[0])
+                .Concat(depth >= CEFP_MaxDepth.depthFields ? Fields : new vsCMElement[0]).ToArray();
+            CodeElements elements = docX.ProjectItem.FileCodeModel.CodeElements;
+            CodeElement holder = null;
+            while (elements != null)
+            {
+                CodeElement inside = null;
+                foreach (CodeElement element in elements)
+                {
+                    if (!kinds.Contains(element.Kind))
+                        continue;
+                    if (element.StartPoint.Line >= point.Line)
+                    {
+                        IsEnclosing_Out = false;
+                        return element;
+                    }
+                    if (element.EndPoint.AbsoluteCharOffset >= point.AbsoluteCharOffset)
+                    {
+                        inside = element;
+                        break;
+                    }
+                }
+                holder = inside ?? holder;
+                elements = inside?.Children;
+            }
+            IsEnclosing_Out = holder != null;
+            return holder;
+        }
         /// <summary>The item's name as the status bar shows it: its project and its name.</summary>
         public string GetStatusName(ref ProjectItem piX) => piX.ContainingProject?.Name + "\\" + piX.Name;
         public string GetGridVisibleColumns(ref object oGrid) => throw new NotImplementedException();

@@ -136,7 +136,7 @@ namespace CyvaTor
         /// </summary>
         [DispId(1610809379)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        EnvDTE.CodeElement CEFP_FirstBelow([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In] [Out] ref bool IsEnclosing_Out, [In] [Out] [Optional] [MarshalAs(UnmanagedType.Interface)] [IDispatchConstant] ref EnvDTE.TextPoint tpX, [In] [Out] [Optional] [DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
+        EnvDTE.CodeElement CEFP_FirstBelow([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In] [Out] ref bool IsEnclosing_Out, [Optional] [MarshalAs(UnmanagedType.Interface)] [IDispatchConstant] ref EnvDTE.TextPoint tpX, [In] [Out] [Optional] [DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
 
         [DispId(1610809380)]
         [return: MarshalAs(UnmanagedType.BStr)]
