@@ -98,10 +98,10 @@ Public Class SyvoRixCodeSMART20082K5XmlCommentsTests
     End Sub
 
     ''' <summary>
-    ''' Keeps the texts of the modal message boxes that show (Mono's message box keeps its text in msgbox_text),
-    ''' closing them.
+    ''' Acts on the first modal window of that name once it shows, and keeps the texts of the modal message boxes that
+    ''' show meanwhile (Mono's message box keeps its text in msgbox_text), closing them.
     ''' </summary>
-    Private Shared Function CatchMessages() As List(Of String)
+    Private Shared Function WhenShown(ByVal sFormName As String, ByVal Act As Action(Of Form)) As List(Of String)
         Dim aMessages As New List(Of String)
         If s_oTimer IsNot Nothing Then s_oTimer.Dispose()
         Dim oTimer As New Timer With {.Interval = 50}
@@ -109,7 +109,12 @@ Public Class SyvoRixCodeSMART20082K5XmlCommentsTests
         AddHandler oTimer.Tick,
             Sub()
                 For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
-                    If oForm.Visible AndAlso oForm.Modal AndAlso oForm.GetType().Name.Contains("MessageBox") Then
+                    If Not oForm.Visible OrElse Not oForm.Modal Then Continue For
+                    If oForm.Name = sFormName AndAlso Act IsNot Nothing Then
+                        Dim DoIt As Action(Of Form) = Act
+                        Act = Nothing
+                        DoIt(oForm)
+                    ElseIf oForm.GetType().Name.Contains("MessageBox") Then
                         aMessages.Add(CStr(oForm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oForm)))
                         oForm.Close()
                     End If
@@ -122,7 +127,7 @@ Public Class SyvoRixCodeSMART20082K5XmlCommentsTests
     <Fact>
     Public Sub InsertXmlCommentWritesTheTemplateAboveTheVbMethodAtTheCaret()
         Dim oIde As StandInIde = OpenIde("Order.vb", S_VB_CLASS, 2, 5)
-        Dim aMessages As List(Of String) = CatchMessages()
+        Dim aMessages As List(Of String) = WhenShown("", Nothing)
 
         NewCommands(oIde).InsertXmlComment()
 
@@ -144,12 +149,55 @@ Public Class SyvoRixCodeSMART20082K5XmlCommentsTests
     <Fact>
     Public Sub InsertXmlCommentWithNoMemberAtOrBelowTheCaretSaysSoAndLeavesTheDocument()
         Dim oIde As StandInIde = OpenIde("Order.vb", S_VB_CLASS & vbCrLf, 6, 1)
-        Dim aMessages As List(Of String) = CatchMessages()
+        Dim aMessages As List(Of String) = WhenShown("", Nothing)
 
         NewCommands(oIde).InsertXmlComment()
 
         Assert.Equal({"You cannot insert XML comments here."}, aMessages)
         Assert.Equal(S_VB_CLASS & vbCrLf, oIde.ActiveText)
+    End Sub
+
+    ''' <summary>
+    ''' Build Web Comment Pages, confirmed in its dialog, writes the report of the solution's VB projects into the
+    ''' folder chosen: the solution page, and per project its frames and a page for each type.
+    ''' </summary>
+    <Fact>
+    Public Sub CreateWebCommentsWritesTheReportPagesOfTheVbProject()
+        Dim sSolution As String = NewFolder()
+        File.WriteAllText(Path.Combine(sSolution, "Shop.vbproj"), "<Project Sdk=""Microsoft.NET.Sdk"" />")
+        File.WriteAllText(Path.Combine(sSolution, "Order.vb"),
+            "Namespace Sales" & vbCrLf &
+            "    ''' <summary>" & vbCrLf &
+            "    ''' An order of the shop." & vbCrLf &
+            "    ''' </summary>" & vbCrLf &
+            "    Public Class Order" & vbCrLf &
+            "        ''' <summary>The sum to pay.</summary>" & vbCrLf &
+            "        Public Function Total(ByVal count As Integer) As Decimal" & vbCrLf &
+            "            Return count" & vbCrLf &
+            "        End Function" & vbCrLf &
+            "    End Class" & vbCrLf &
+            "End Namespace" & vbCrLf)
+        ComStandIns.ComStandIns.Register()
+        Dim oIde As StandInIde = StandInIde.Open(sSolution)
+        oIde.OpenDocument(Path.Combine(sSolution, "Order.vb"))
+        Dim sReport As String = Path.Combine(NewFolder(), "Report")
+        Dim oSettings As New Settings
+        oSettings.Values("XML Comments\LastOutputPath") = sReport
+        Dim aMessages As List(Of String) = WhenShown("BuildWebComments", Sub(f) CType(f.Controls.Find("btnOK", True).Single(), Button).PerformClick())
+        Dim oCommands As New XMLCommentsCommands
+        oCommands.Init(oIde.Dte, Nothing, oSettings, New Settings, NewDbServer(), Nothing)
+
+        ' The report's writers may take the console over and close it; the runner writes on.
+        Dim oConsole As TextWriter = Console.Out
+        oCommands.CreateWebComments()
+        Console.SetOut(oConsole)
+
+        Assert.Empty(aMessages)
+        Dim sName As String = Path.GetFileName(sSolution)
+        Assert.Contains("<A HREF=""Shop/Shop.HTM"" TARGET=""_top"">Shop</A>", File.ReadAllText(Path.Combine(sReport, "Solution_" & sName & ".HTM")))
+        Dim sProject As String = Path.Combine(sReport, "Shop")
+        Assert.Contains("<FRAME NAME=""BARFRAME"" SRC=""CWP0.HTM"">", File.ReadAllText(Path.Combine(sProject, "Shop.HTM")))
+        Assert.Contains("An order of the shop.", File.ReadAllText(Path.Combine(sProject, "CWP3.HTM")))
     End Sub
 End Class
 
