@@ -27,6 +27,7 @@ namespace SolvaRen
 
     public enum ESettingsRoot
     {
+        HKEY_CURRENT_USER = -2147483647,
     }
 
     public enum ESysMetric
