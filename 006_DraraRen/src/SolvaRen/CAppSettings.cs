@@ -25,16 +25,16 @@ namespace SolvaRen
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030005)]
-        void Init([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CompanyName, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string AppName);
+        void Init([In, MarshalAs(UnmanagedType.BStr)] ref string CompanyName, [In, MarshalAs(UnmanagedType.BStr)] ref string AppName);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030006)]
         [return: MarshalAs(UnmanagedType.Struct)]
-        object GetSetting([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Default);
+        object GetSetting([In, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Default);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030007)]
-        void SaveSetting([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, MarshalAs(UnmanagedType.Struct)] ref object Setting);
+        void SaveSetting([In, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, MarshalAs(UnmanagedType.Struct)] ref object Setting);
     }
 
     [ComImport, Guid("8C012BCE-FB93-40DA-89BC-8645F4653A08"), CoClass(typeof(CAppSettingsClass))]
@@ -58,16 +58,16 @@ namespace SolvaRen
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030005)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CompanyName, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string AppName);
+        public virtual extern void Init([In, MarshalAs(UnmanagedType.BStr)] ref string CompanyName, [In, MarshalAs(UnmanagedType.BStr)] ref string AppName);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030006)]
         [return: MarshalAs(UnmanagedType.Struct)]
-        public virtual extern object GetSetting([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Default);
+        public virtual extern object GetSetting([In, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Default);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030007)]
-        public virtual extern void SaveSetting([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, MarshalAs(UnmanagedType.Struct)] ref object Setting);
+        public virtual extern void SaveSetting([In, MarshalAs(UnmanagedType.BStr)] ref string Section, [In, MarshalAs(UnmanagedType.BStr)] ref string Key, [In, Out, MarshalAs(UnmanagedType.Struct)] ref object Setting);
     }
 
     /// <summary>
