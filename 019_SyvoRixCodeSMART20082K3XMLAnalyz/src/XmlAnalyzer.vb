@@ -172,7 +172,7 @@ Public Class XmlAnalyzer
 			If (Not (m_wndXML Is Nothing)) Then
 				' set the tab icon
 				Try
-					Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndXML, Globals.EResImage.imgProject_Properties_Visual_Studio_XML_pane)
+					Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndXML, Globals.EResImage.eciXMLAnalyzer)
 				Catch ex As Exception
 					Globals.Utils.ExceptionMessage("Exception while setting the 'Code Commenting Analyzer' tab image.", ex)
 				End Try
