@@ -12,9 +12,9 @@ namespace SolreLin
     public interface DocXMLAnalyzer : _DocXMLAnalyzer, __DocXMLAnalyzer_Event { }
 
     /// <summary>
-    /// The managed events of the source interface __CXMLAnalyzer.
+    /// The managed events of the source interface __CXMLAnalyzer; Mono subscribes through the component's own implementation of this interface, found by the Guid.
     /// </summary>
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("6FE2D3F2-E151-4ECA-99E1-F0554F8CE68B")]
     public interface __CXMLAnalyzer_Event
     {
         event __CXMLAnalyzer_FindMenuPopupAskedEventHandler FindMenuPopupAsked;

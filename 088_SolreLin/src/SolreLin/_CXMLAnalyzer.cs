@@ -20,13 +20,13 @@ namespace SolreLin
         /// </summary>
         [DispId(1610809344)]
         void Init(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject,
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject,
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU,
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM,
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, 
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database TeamDB, 
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database PersonalDB, 
+            [MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject,
+            [MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject,
+            [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU,
+            [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM,
+            [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, 
+            [MarshalAs(UnmanagedType.Interface)] ref DAO.Database TeamDB, 
+            [MarshalAs(UnmanagedType.Interface)] ref DAO.Database PersonalDB, 
             [In, Out] ref bool EmptyGrid);
 
         [DispId(1610809345)]
