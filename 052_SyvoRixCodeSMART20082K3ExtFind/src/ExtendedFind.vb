@@ -104,7 +104,7 @@ Public Class ExtendedFind
                 ' Each tab image failure is caught on its own, so a failure on pane 1 still
                 ' lets pane 2 be fetched and set up.
                 Try
-                    CbrButtonInitializer.SetWindowTabPicture(m_wndFind1, EResImage.Find1)
+                    CbrButtonInitializer.SetWindowTabPicture(m_wndFind1, EResImage.eciExtendedFind1)
                 Catch ex As Exception
                     Utils.ExceptionMessage("Exception while setting the 'Extended Find and Replace 1' tab image.", ex)
                 End Try
@@ -113,7 +113,7 @@ Public Class ExtendedFind
             m_wndFind2 = Me.m_oExtFindCOM.WindowObject(2)
             If m_wndFind2 IsNot Nothing Then
                 Try
-                    CbrButtonInitializer.SetWindowTabPicture(m_wndFind2, EResImage.Find2)
+                    CbrButtonInitializer.SetWindowTabPicture(m_wndFind2, EResImage.eciExtendedFind2)
                 Catch ex As Exception
                     Utils.ExceptionMessage("Exception while setting the 'Extended Find and Replace 2' tab image.", ex)
                 End Try
