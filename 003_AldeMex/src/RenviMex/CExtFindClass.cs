@@ -29,7 +29,7 @@ namespace RenviMex
     /// </summary>
     [DispId(1610809354)]
     [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-    public virtual extern  void Init([MarshalAs(UnmanagedType.Interface), In, Out] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface), In, Out] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface), In, Out] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface), In, Out] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface), In, Out] ref DAO.Workspace csWorkspace, ref bool EmptyGrid);
+    public virtual extern  void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, ref bool EmptyGrid);
     /// <summary>
     /// Omitting PaneNo sends 0, while SearchLocally and ShowFindDialog default to -1 and GetPaneNo
     /// to 1. The default differs per method, so code that wraps these calls must not assume one
@@ -161,7 +161,7 @@ namespace RenviMex
     void ExecuteCommand(ref int CommandID, ref short PaneNo);
     [DispId(1610809354)]
     [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-    void Init([MarshalAs(UnmanagedType.Interface), In, Out] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface), In, Out] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface), In, Out] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface), In, Out] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface), In, Out] ref DAO.Workspace csWorkspace, ref bool EmptyGrid);
+    void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, ref bool EmptyGrid);
     [DispId(1610809355)]
     [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
     void ColorResultPaneIsChanged([Optional, DefaultParameterValue((short)0), In, Out] ref short PaneNo);

@@ -14,7 +14,7 @@ namespace RenviMex
     /// <summary>
     /// The managed events of the source interface __CExtFind.
     /// </summary>
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("3F1B7C52-8E0A-4D6B-9C21-5A7E4B2D9F13")]
     public interface __CExtFind_Event
     {
         event __CExtFind_FindMenuPopupAskedEventHandler FindMenuPopupAsked;
