@@ -48,7 +48,7 @@ namespace VisualStudioStandIn
 
         internal static object ProxyOf(object value)
         {
-            return value is ComObject o ? o.Proxy : value;
+            return value is ComObject o && !RemotingServices.IsTransparentProxy(value) ? o.Proxy : value;
         }
 
         private sealed class ComProxy : RealProxy, IRemotingTypeInfo

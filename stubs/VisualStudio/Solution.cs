@@ -198,6 +198,9 @@ namespace VisualStudioStandIn
 
         public Properties Properties { get; }
 
+        /// <summary>The project's variables (EnvDTE.Globals), kept while the IDE runs.</summary>
+        public Globals Globals { get; } = new Globals();
+
         public bool Saved
         {
             get { return true; }
@@ -547,6 +550,37 @@ namespace VisualStudioStandIn
 
     /// <summary>Stand-in for EnvDTE.Properties: named values, read and set through Item(name).Value.</summary>
     [System.Reflection.DefaultMember("Item")]
+    /// <summary>Named variables of a project (EnvDTE.Globals).</summary>
+    public sealed class Globals : ComObject
+    {
+        internal readonly Dictionary<string, object> Values = new Dictionary<string, object>();
+        internal readonly HashSet<string> Persisted = new HashSet<string>();
+
+        internal Globals() : base(typeof(EnvDTE.Globals), typeof(EnvDTE.Globals))
+        {
+        }
+
+        public bool VariableExists(string name)
+        {
+            return Values.ContainsKey(name);
+        }
+
+        public object VariableValue(string name)
+        {
+            return Values[name];
+        }
+
+        public void set_VariableValue(string name, object value)
+        {
+            Values[name] = value;
+        }
+
+        public void set_VariablePersists(string name, bool value)
+        {
+            if (value) Persisted.Add(name); else Persisted.Remove(name);
+        }
+    }
+
     public sealed class Properties : ComObject
     {
         private readonly StandInIde ide;
