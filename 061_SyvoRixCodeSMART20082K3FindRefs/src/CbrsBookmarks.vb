@@ -12,7 +12,7 @@ Friend Class CbrsBookmarks
     Private dteMain As EnvDTE.DTE
     Private addInMain As EnvDTE.AddIn
 
-    Public cbMain As Microsoft.Office.Core.CommandBar
+    Public cbMain As CommandBar
     ''' <summary>
     ''' These event objects are kept in fields so that their Click handlers stay connected for
     ''' as long as this object lives.
@@ -31,19 +31,19 @@ Friend Class CbrsBookmarks
     Private WithEvents cbeSort As EnvDTE.CommandBarEvents
     Private WithEvents cbeHide As EnvDTE.CommandBarEvents
 
-    Public cbcSelect As Microsoft.Office.Core.CommandBarButton
-    Public cbcRefresh As Microsoft.Office.Core.CommandBarButton
-    Public cbcClear As Microsoft.Office.Core.CommandBarButton
-    Public cbcNew As Microsoft.Office.Core.CommandBarButton
-    Public cbcLoadFile As Microsoft.Office.Core.CommandBarButton
-    Public cbcSaveFile As Microsoft.Office.Core.CommandBarButton
-    Public cbcGroupByThisFiled As Microsoft.Office.Core.CommandBarButton
-    Public cbcGroupByBox As Microsoft.Office.Core.CommandBarButton
-    Public cbcShowFields As Microsoft.Office.Core.CommandBarButton
-    Public cbcGroupBy As Microsoft.Office.Core.CommandBarButton
-    Public cbcSort As Microsoft.Office.Core.CommandBarButton
-    Public cbcPrint As Microsoft.Office.Core.CommandBarButton
-    Public cbcHide As Microsoft.Office.Core.CommandBarButton
+    Public cbcSelect As CommandBarButton
+    Public cbcRefresh As CommandBarButton
+    Public cbcClear As CommandBarButton
+    Public cbcNew As CommandBarButton
+    Public cbcLoadFile As CommandBarButton
+    Public cbcSaveFile As CommandBarButton
+    Public cbcGroupByThisFiled As CommandBarButton
+    Public cbcGroupByBox As CommandBarButton
+    Public cbcShowFields As CommandBarButton
+    Public cbcGroupBy As CommandBarButton
+    Public cbcSort As CommandBarButton
+    Public cbcPrint As CommandBarButton
+    Public cbcHide As CommandBarButton
 
     Public Event ClickedRefresh()
     Public Event ClickedBrowseInCode()
@@ -70,25 +70,25 @@ Friend Class CbrsBookmarks
         If Not (cbMain Is Nothing) Then Exit Sub
         ' Add's fourth argument marks the popup as temporary, so the host does not keep it
         ' between sessions.
-        cbMain = CType(dteMain.CommandBars, Microsoft.Office.Core.CommandBars).Add("Bookmarks CommandBar", Microsoft.Office.Core.MsoBarPosition.msoBarPopup, , True)
+        cbMain = CType(dteMain.CommandBars, CommandBars).Add("Bookmarks CommandBar", MsoBarPosition.msoBarPopup, , True)
         If Not (cbMain Is Nothing) Then
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSelect, cbeSelect, "Bro&wse In Code", "Bro&wse In Code", CType(-1, Globals.EResImage), Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcNew, cbeNew, "&New Find Bookmarks...", "&New Find Bookmarks", CType(263, Globals.EResImage), Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcLoadFile, cbeLoadFile, "&Load File", "&Load File", CType(-1, Globals.EResImage), Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSaveFile, cbeSaveFile, "Save &As...", "Save &As...", CType(-1, Globals.EResImage), Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSelect, cbeSelect, "Bro&wse In Code", "Bro&wse In Code", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcNew, cbeNew, "&New Find Bookmarks...", "&New Find Bookmarks", CType(263, Globals.EResImage), MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcLoadFile, cbeLoadFile, "&Load File", "&Load File", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSaveFile, cbeSaveFile, "Save &As...", "Save &As...", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
             cbcSaveFile.FaceId = 3
 
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcRefresh, cbeRefresh, "&Refresh", "&Refresh", CType(251, Globals.EResImage), Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcClear, cbeClear, "&Clear Results", "&Clear Results", CType(-1, Globals.EResImage), Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcPrint, cbePrint, "&Print", "&Print", CType(252, Globals.EResImage), Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcRefresh, cbeRefresh, "&Refresh", "&Refresh", CType(251, Globals.EResImage), MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcClear, cbeClear, "&Clear Results", "&Clear Results", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcPrint, cbePrint, "&Print", "&Print", CType(252, Globals.EResImage), MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
 
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByThisFiled, cbeGroupByThisFiled, "&Group By This Field", "&Group By This Field", CType(262, Globals.EResImage), Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByBox, cbeGroupByBox, "Group &By Box", "Group &By Box", CType(254, Globals.EResImage), Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByThisFiled, cbeGroupByThisFiled, "&Group By This Field", "&Group By This Field", CType(262, Globals.EResImage), MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByBox, cbeGroupByBox, "Group &By Box", "Group &By Box", CType(254, Globals.EResImage), MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
 
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcShowFields, cbeShowFields, "Show &Fields...", "Show &Fields...", CType(-1, Globals.EResImage), Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, True, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupBy, cbeGroupBy, "Gr&oup By...", "Gr&oup By...", CType(-1, Globals.EResImage), Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSort, cbeSort, "Sor&t By...", "Sor&t By...", CType(-1, Globals.EResImage), Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcHide, cbeHide, "&Hide", "&Hide", CType(-1, Globals.EResImage), Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, True, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcShowFields, cbeShowFields, "Show &Fields...", "Show &Fields...", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, True, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupBy, cbeGroupBy, "Gr&oup By...", "Gr&oup By...", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSort, cbeSort, "Sor&t By...", "Sor&t By...", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcHide, cbeHide, "&Hide", "&Hide", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, True, "", 0, "")
         End If
     End Sub
 
@@ -145,7 +145,7 @@ Friend Class CbrsBookmarks
 
         ' IIf returns Object, so Option Strict requires the cast back to MsoButtonState. The
         ' button shows as pressed while the group-by box is visible.
-        cbcGroupByBox.State = CType(IIf(GroupByBoxVisible, Microsoft.Office.Core.MsoButtonState.msoButtonDown, Microsoft.Office.Core.MsoButtonState.msoButtonUp), Microsoft.Office.Core.MsoButtonState)
+        cbcGroupByBox.State = CType(IIf(GroupByBoxVisible, MsoButtonState.msoButtonDown, MsoButtonState.msoButtonUp), MsoButtonState)
 
         cbMain.ShowPopup()
     End Sub
@@ -203,7 +203,7 @@ Friend Class CbrsBookmarks
     End Sub
 
     Private Sub cbeGroupByThisFiled_Click(ByVal CommandBarControl As Object, ByRef handled As Boolean, ByRef CancelDefault As Boolean) Handles cbeGroupByThisFiled.Click
-        Dim button As Microsoft.Office.Core.CommandBarButton = CType(CommandBarControl, Microsoft.Office.Core.CommandBarButton)
+        Dim button As CommandBarButton = CType(CommandBarControl, CommandBarButton)
         ' A click with an empty Tag raises nothing.
         If button.Tag.Length > 0 Then
             RaiseEvent GroupByThisField(button.Tag)

@@ -19,20 +19,20 @@ Friend Class CbrsCrossReferences
 #Region " Declarations "
 
 #Region "--CommandBars--"
-    Public cbMain As Microsoft.Office.Core.CommandBar
+    Public cbMain As CommandBar
 
-    Public cbcSelect As Microsoft.Office.Core.CommandBarButton
-    Public cbcRefresh As Microsoft.Office.Core.CommandBarButton
-    Public cbcClear As Microsoft.Office.Core.CommandBarButton
-    Public cbcLoadFile As Microsoft.Office.Core.CommandBarButton
-    Public cbcSaveFile As Microsoft.Office.Core.CommandBarButton
-    Public cbcGroupByThisFiled As Microsoft.Office.Core.CommandBarButton
-    Public cbcGroupByBox As Microsoft.Office.Core.CommandBarButton
-    Public cbcShowFields As Microsoft.Office.Core.CommandBarButton
-    Public cbcGroupBy As Microsoft.Office.Core.CommandBarButton
-    Public cbcSort As Microsoft.Office.Core.CommandBarButton
-    Public cbcPrint As Microsoft.Office.Core.CommandBarButton
-    Public cbcHide As Microsoft.Office.Core.CommandBarButton
+    Public cbcSelect As CommandBarButton
+    Public cbcRefresh As CommandBarButton
+    Public cbcClear As CommandBarButton
+    Public cbcLoadFile As CommandBarButton
+    Public cbcSaveFile As CommandBarButton
+    Public cbcGroupByThisFiled As CommandBarButton
+    Public cbcGroupByBox As CommandBarButton
+    Public cbcShowFields As CommandBarButton
+    Public cbcGroupBy As CommandBarButton
+    Public cbcSort As CommandBarButton
+    Public cbcPrint As CommandBarButton
+    Public cbcHide As CommandBarButton
 #End Region
 
 #End Region
@@ -83,25 +83,25 @@ Friend Class CbrsCrossReferences
         If (cbMain Is Nothing) Then
             ' A popup bar is shown only through ShowPopup. The final True makes it temporary, so
             ' the host does not keep it between sessions.
-            cbMain = CType(dteMain.CommandBars, Microsoft.Office.Core.CommandBars).Add("Find References CommandBar", Microsoft.Office.Core.MsoBarPosition.msoBarPopup, , True)
+            cbMain = CType(dteMain.CommandBars, CommandBars).Add("Find References CommandBar", MsoBarPosition.msoBarPopup, , True)
             If Not cbMain Is Nothing Then
-                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSelect, cbeSelect, "Bro&wse In Code", "Bro&wse In Code", EResImage.IMG_UNKNOWN, Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSelect, cbeSelect, "Bro&wse In Code", "Bro&wse In Code", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, False, "", 0, "")
 
-                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcLoadFile, cbeLoadFile, "&Load File", "&Load File", EResImage.IMG_UNKNOWN, Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, True, "", 0, "")
-                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSaveFile, cbeSaveFile, "Save &As...", "Save &As...", EResImage.IMG_UNKNOWN, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
+                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcLoadFile, cbeLoadFile, "&Load File", "&Load File", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, True, "", 0, "")
+                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSaveFile, cbeSaveFile, "Save &As...", "Save &As...", EResImage.eciNone, MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
                 cbcSaveFile.FaceId = 3
 
-                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcRefresh, cbeRefresh, "&Refresh", "&Refresh", EResImage.RefreshStatus, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
-                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcClear, cbeClear, "&Clear Results", "&Clear Results", EResImage.IMG_UNKNOWN, Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcPrint, cbePrint, "&Print", "&Print", EResImage.IMG_FINDREF_PRINT, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
+                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcRefresh, cbeRefresh, "&Refresh", "&Refresh", EResImage.eciRefresh, MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
+                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcClear, cbeClear, "&Clear Results", "&Clear Results", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcPrint, cbePrint, "&Print", "&Print", EResImage.eciPrint, MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
 
-                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByThisFiled, cbeGroupByThisFiled, "&Group By This Field", "&Group By This Field", EResImage.IMG_FINDREFS_GROUPBY, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
-                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByBox, cbeGroupByBox, "Group &By Box", "Group &By Box", EResImage.IMG_GROUP_BY_BOX, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
+                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByThisFiled, cbeGroupByThisFiled, "&Group By This Field", "&Group By This Field", EResImage.eciGroupByThisField, MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
+                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByBox, cbeGroupByBox, "Group &By Box", "Group &By Box", EResImage.eciGroupByBox, MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
 
-                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcShowFields, cbeShowFields, "Show &Fields...", "Show &Fields...", EResImage.IMG_UNKNOWN, Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, True, "", 0, "")
-                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupBy, cbeGroupBy, "Gr&oup By...", "Gr&oup By...", EResImage.IMG_UNKNOWN, Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSort, cbeSort, "Sor&t By...", "Sor&t By...", EResImage.IMG_UNKNOWN, Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcHide, cbeHide, "&Hide", "&Hide", EResImage.IMG_UNKNOWN, Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption, True, "", 0, "")
+                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcShowFields, cbeShowFields, "Show &Fields...", "Show &Fields...", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, True, "", 0, "")
+                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupBy, cbeGroupBy, "Gr&oup By...", "Gr&oup By...", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSort, cbeSort, "Sor&t By...", "Sor&t By...", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+                Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcHide, cbeHide, "&Hide", "&Hide", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, True, "", 0, "")
             End If
         End If
     End Sub
@@ -151,7 +151,7 @@ Friend Class CbrsCrossReferences
             End If
             ' IIf returns Object, so Option Strict needs the cast. The button shows pressed while
             ' the group-by box is visible.
-            cbcGroupByBox.State = CType(IIf(GroupByBoxVisible, Microsoft.Office.Core.MsoButtonState.msoButtonDown, Microsoft.Office.Core.MsoButtonState.msoButtonUp), Microsoft.Office.Core.MsoButtonState)
+            cbcGroupByBox.State = CType(IIf(GroupByBoxVisible, MsoButtonState.msoButtonDown, MsoButtonState.msoButtonUp), MsoButtonState)
             cbMain.ShowPopup()
         End If
     End Sub
@@ -218,7 +218,7 @@ Friend Class CbrsCrossReferences
     End Sub
 
     Private Sub cbeGroupByThisFiled_Click(ByVal CommandBarControl As Object, ByRef handled As Boolean, ByRef CancelDefault As Boolean) Handles cbeGroupByThisFiled.Click
-        Dim btn As Microsoft.Office.Core.CommandBarButton = CType(CommandBarControl, Microsoft.Office.Core.CommandBarButton)
+        Dim btn As CommandBarButton = CType(CommandBarControl, CommandBarButton)
         ' An empty Tag raises no event, so subscribers always get a non-empty field string.
         If btn.Tag.Length > 0 Then
             RaiseEvent GroupByThisField(btn.Tag)

@@ -115,7 +115,7 @@ Public Class ReviewStrings
 				' The tab image has its own handler so that a failure there does not discard a
 				' window that was already created.
 				Try
-					CbrButtonInitializer.SetWindowTabPicture(m_wndRevStr, EResImage.eri_ViewStrings)
+					CbrButtonInitializer.SetWindowTabPicture(m_wndRevStr, EResImage.eciReviewStrings)
 				Catch SetTabPicEx As Exception
 					Utils.ExceptionMessage("Exception while setting the 'Strings Review' tab image.", SetTabPicEx)
 				End Try
@@ -341,7 +341,7 @@ Public Class CrossReferences
 			m_wndXRef = Me.m_oXRefCOM.WindowObject
 			If Not m_wndXRef Is Nothing Then
 				Try
-					CbrButtonInitializer.SetWindowTabPicture(m_wndXRef, EResImage.eri_FindRefs)
+					CbrButtonInitializer.SetWindowTabPicture(m_wndXRef, EResImage.eciFindMemberRefs)
 				Catch SetTabPicEx As Exception
 					Utils.ExceptionMessage("Exception while setting the 'Find References' tab image.", SetTabPicEx)
 				End Try

@@ -94,7 +94,7 @@ Public Class BookmarksBrowser
             If Not m_wndBmk Is Nothing Then
                 ' A failed tab image is caught separately so the window stays usable.
                 Try
-                    ENV.CbrButtonInitializer.SetWindowTabPicture(m_wndBmk, ENV.EResImage.eImgBookmarksBrowser)
+                    ENV.CbrButtonInitializer.SetWindowTabPicture(m_wndBmk, ENV.EResImage.eciFindBookmarks)
                 Catch ex As Exception
                     ENV.Utils.ExceptionMessage("Exception while setting the 'Find Bookmarks' tab image.", ex)
                 End Try
