@@ -21,7 +21,7 @@ namespace GarveRix
     /// to __CBrowser_EventProvider.
     /// </summary>
     [ComEventInterface(typeof(__CBrowser), typeof(__CBrowser_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("7A2C5E19-4B8D-4F36-A0E1-C95D3B6F8A24")]
     public interface __CBrowser_Event
     {
         event __CBrowser_FindMenuPopupAskedEventHandler FindMenuPopupAsked;

@@ -21,7 +21,7 @@ namespace GarveRix
         /// 0x60030000 in the other two, so don't copy them from one class to another.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030003)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In, Out] ref bool EmptyGrid);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In, Out] ref bool EmptyGrid);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030004)]
         public virtual extern void CheckClassForDead([In, Out, MarshalAs(UnmanagedType.Interface), Optional, IDispatchConstant] ref CodeClass ACodeClass);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
@@ -166,7 +166,7 @@ namespace GarveRix
     public interface _CBrowser
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030003)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In, Out] ref bool EmptyGrid);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In, Out] ref bool EmptyGrid);
         [DispId(0x60030004), MethodImpl(MethodImplOptions.InternalCall)]
         void CheckClassForDead([In, Out, MarshalAs(UnmanagedType.Interface), Optional, IDispatchConstant] ref CodeClass ACodeClass);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
