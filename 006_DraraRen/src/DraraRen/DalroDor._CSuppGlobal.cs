@@ -7,7 +7,7 @@ namespace DraraRen
     using System.Runtime.CompilerServices;
     using System.Runtime.InteropServices;
 
-#if DRARAREN_CSUPPGLOBAL_COPY // the members of CSuppGlobal (SuppLibrary_TLB.cs), whose _CSuppGlobal is its coclass interface
+#if DRARAREN_CSUPPGLOBAL_COPY // a repeat of the members that _CSuppGlobal holds in SuppLibrary_TLB.cs and CSuppGlobal.cs
     /// <summary>
     /// Interface for CSuppGlobal Ax COM object
     /// </summary>
