@@ -481,9 +481,9 @@ Public Class CbrButtonInitializer
 
     Public Shared Sub InitCommandBarButtonEx(ByVal dteMain As DTE, ByVal addInMain As AddIn, ByVal ParentObject As Microsoft.VisualStudio.CommandBars.CommandBar, ByRef MainObject As CommandBarButton, ByRef EventObject As CommandBarEvents, _
     ByVal sCaption As String, ByVal sTTText As String, _
-    ByVal ImageIndex As EResImage, _
-    ByVal CbbStyle As MsoButtonStyle, _
-    ByVal BeginGroup As Boolean, _
+    Optional ByVal ImageIndex As EResImage = EResImage.eciNone, _
+    Optional ByVal CbbStyle As MsoButtonStyle = MsoButtonStyle.msoButtonIconAndCaption, _
+    Optional ByVal BeginGroup As Boolean = False, _
     Optional ByVal ShortcutString As String = "", _
     Optional ByVal AddBefore As Integer = 0, _
     Optional ByVal Tag As String = "")
@@ -528,9 +528,9 @@ Public Class CbrButtonInitializer
     ''' </summary>
     Public Shared Sub InitCommandBarButtonEx(ByVal dteMain As DTE, ByVal addInMain As AddIn, ByVal ParentObject As Microsoft.VisualStudio.CommandBars.CommandBarPopup, ByRef MainObject As CommandBarButton, ByRef EventObject As CommandBarEvents, _
     ByVal sCaption As String, ByVal sTTText As String, _
-    ByVal ImageIndex As EResImage, _
-    ByVal CbbStyle As MsoButtonStyle, _
-    ByVal BeginGroup As Boolean, _
+    Optional ByVal ImageIndex As EResImage = EResImage.eciNone, _
+    Optional ByVal CbbStyle As MsoButtonStyle = MsoButtonStyle.msoButtonIconAndCaption, _
+    Optional ByVal BeginGroup As Boolean = False, _
     Optional ByVal ShortcutString As String = "", _
     Optional ByVal AddBefore As Integer = 0, _
     Optional ByVal Tag As String = "")

@@ -51,7 +51,7 @@ AddNewPopup:
     Return AddMenu
   End Function
 
-  Public Shared Function AddCommand(ByVal oDTE As DTE, ByVal oAddin As AddIn, ByVal CommandName As String, ByVal Caption As String, ByVal ToolTip As String, ByVal ImageIndex As EResImage, Optional ByVal ShortcutString As String = "") As Command
+  Public Shared Function AddCommand(ByVal oDTE As DTE, ByVal oAddin As AddIn, ByVal CommandName As String, ByVal Caption As String, ByVal ToolTip As String, Optional ByVal ImageIndex As EResImage = EResImage.eciNone, Optional ByVal ShortcutString As String = "") As Command
     AddCommand = Nothing
     Dim LocalShortcutString As String = ShortcutString
     Try
@@ -74,7 +74,7 @@ AddNewPopup:
     End Try
   End Function
 
-  Public Shared Function AddButton(ByVal oDTE As DTE, ByVal oAddin As AddIn, ByVal ParentCommandbar As CommandBar, ByVal CommandName As String, ByVal Caption As String, ByVal ToolTip As String, ByVal ImageIndex As EResImage, Optional ByVal Tag As String = "", Optional ByVal BeginGroup As Boolean = False, Optional ByVal ButtonStyle As MsoButtonStyle = MsoButtonStyle.msoButtonIconAndCaption, Optional ByVal ShortcutString As String = "", Optional ByVal Position As Integer = 0, Optional ByVal AcceptSimilars As Boolean = False) As CommandBarButton
+  Public Shared Function AddButton(ByVal oDTE As DTE, ByVal oAddin As AddIn, ByVal ParentCommandbar As CommandBar, ByVal CommandName As String, ByVal Caption As String, ByVal ToolTip As String, Optional ByVal ImageIndex As EResImage = EResImage.eciNone, Optional ByVal Tag As String = "", Optional ByVal BeginGroup As Boolean = False, Optional ByVal ButtonStyle As MsoButtonStyle = MsoButtonStyle.msoButtonIconAndCaption, Optional ByVal ShortcutString As String = "", Optional ByVal Position As Integer = 0, Optional ByVal AcceptSimilars As Boolean = False) As CommandBarButton
     Dim NewButton As CommandBarButton
     Dim Iter As CommandBarControl
     Dim BtnCommand As Command

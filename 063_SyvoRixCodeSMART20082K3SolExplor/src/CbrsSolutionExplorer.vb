@@ -24,22 +24,22 @@ Friend Class CbrsSolutionExplorer
 
   Private Const CMB_FileMultiSelection As String = "Code Explorer File MultiSelection - by CodeSMART"
 
-  Private cbSolution As Microsoft.Office.Core.CommandBar
-  Private cbcRename As Microsoft.Office.Core.CommandBarButton
-  Private cbcUnhideFolders As Microsoft.Office.Core.CommandBarButton
-  Private cbpAdd As Microsoft.Office.Core.CommandBarPopup
-  Private cbcAddNewItem As Microsoft.Office.Core.CommandBarButton
-  Private cbcAddExistingItem As Microsoft.Office.Core.CommandBarButton
-  Private cbcAddNewSolutionFolder As Microsoft.Office.Core.CommandBarButton
+  Private cbSolution As CommandBar
+  Private cbcRename As CommandBarButton
+  Private cbcUnhideFolders As CommandBarButton
+  Private cbpAdd As CommandBarPopup
+  Private cbcAddNewItem As CommandBarButton
+  Private cbcAddExistingItem As CommandBarButton
+  Private cbcAddNewSolutionFolder As CommandBarButton
   Private WithEvents cbeUnhideFolders As EnvDTE.CommandBarEvents
   Private WithEvents cbeAddExistingItem As EnvDTE.CommandBarEvents
   Private WithEvents cbeAddNewItem As EnvDTE.CommandBarEvents
   Private WithEvents cbeAddNewSolutionFolder As EnvDTE.CommandBarEvents
   Private WithEvents cbeRename As EnvDTE.CommandBarEvents
 
-  Private cbSolutionFolder As Microsoft.Office.Core.CommandBar
-  Private cbpAdd2 As Microsoft.Office.Core.CommandBarPopup
-  Private cbcAddNewSolutionFolder2 As Microsoft.Office.Core.CommandBarButton
+  Private cbSolutionFolder As CommandBar
+  Private cbpAdd2 As CommandBarPopup
+  Private cbcAddNewSolutionFolder2 As CommandBarButton
   Private WithEvents cbeAddNewSolutionFolder2 As EnvDTE.CommandBarEvents
 
   Private Declare Sub ODS Lib "kernel32" Alias "OutputDebugStringA" (ByVal lpOutputString As String)
@@ -56,46 +56,46 @@ Friend Class CbrsSolutionExplorer
   ''' </summary>
   Public Sub UISetup_AddCommands()
 
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_GotoStart", "Go To &Start Point", "Go the code element's start point", EResImage.efImgGotoStartPoint)
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_GotoEnd", "Go To &End Point", "Go the code element's end point", EResImage.efImgGotoEndPoint)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_GotoStart", "Go To &Start Point", "Go the code element's start point", EResImage.eciGoToCodeStartPoint)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_GotoEnd", "Go To &End Point", "Go the code element's end point", EResImage.eciGoToCodeEndPoint)
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_GotoDeclaration", "Go To &Declaration", "Go the code element's declaration")
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_GotoImplementation", "Go To &Implementation", "Go the code element's implementation")
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_SelectInCode", "Se&lect In Code", "Select the code element's code")
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_BuildCodeFlowNodes", "Build 'Code &Flow' nodes", "Build 'Code Flow' nodes for the current method")
 
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_InsertClass", "Insert Simple &Class...", "Insert simple class", EResImage.efImgInsertClass)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_InsertClass", "Insert Simple &Class...", "Insert simple class", EResImage.eciInsertClass)
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_InsertAttributeClass", "Insert Custom &Attribute Class...", "Insert custom attribute class")
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_InsertExceptionClass", "Insert Custom &Exception Class...", "Insert custom exception class", EResImage.efImgInsertException)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_InsertExceptionClass", "Insert Custom &Exception Class...", "Insert custom exception class", EResImage.eciInsertCustomExceptionClass)
 
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_ImplementInterface", "Implement &Interface...", "Implement interface", EResImage.efImgImplementInterface)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_ImplementInterface", "Implement &Interface...", "Implement interface", EResImage.eciImplementInterface)
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_ImplementObjectConstruction", "Implement Object &Construction and Destruction...", "Implement object construction and destruction")
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_ImplementCommonOps", "Implement Common Object &Operations...", "Implement common object operations")
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_ImplementMemberOverride", "Implement Member O&verride...", "Implement member override")
 
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_InsertProperty", "Add New &Property...", "Insert property", EResImage.efImgInsertProperty)
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_InsertMethod", "Add New &Method...", "Insert method", EResImage.efImgInsertMethod)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_InsertProperty", "Add New &Property...", "Insert property", EResImage.eciNewProp)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_InsertMethod", "Add New &Method...", "Insert method", EResImage.eciNewMeth)
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_Cut", "Cu&t", "Cut the code element's code")
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_Copy", "C&opy", "Copy the code element's code", EResImage.efImgCopy)
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_Delete", "&Delete", "Delete the code element's code", EResImage.efImgDelete)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_Copy", "C&opy", "Copy the code element's code", EResImage.eciCopyToClipboard)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_Delete", "&Delete", "Delete the code element's code", EResImage.eciDelete)
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_AddToWorkbench", "Add to &Workbench", "Add to workbench")
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_Refresh", "&Refresh", "&Refresh", EResImage.efImgRefresh)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_Refresh", "&Refresh", "&Refresh", EResImage.eciRefresh)
 
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_OpenFiles", "&Open", "Open selected files", EResImage.efImgOpen)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_OpenFiles", "&Open", "Open selected files", EResImage.eciOpenItem)
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_ExcludeFiles", "&Exclude From Project", "Exclude selected files from their containing projects")
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_DeleteFiles", "&Remove", "Remove selected files", EResImage.efImgDelete)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_DeleteFiles", "&Remove", "Remove selected files", EResImage.eciDelete)
 
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_RebuildAll", "&Rebuild All", "Rebuild All")
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_CloseSolution", "&Close Solution", "Close Solution")
 
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_ViewCode", "&View Code", "View the item's code", EResImage.efImgDoubleClick)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_ViewCode", "&View Code", "View the item's code", EResImage.eciViewCode)
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_SelectInTree", "Select &Node in Code Explorer", "Go to correspondent node in Code Explorer")
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_MarkNode", "&Mark Node", "Marks the selected node")
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_UnmarkNode", "&Unmark Node", "Unmarks the selected node")
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_DeleteNavi", "&Delete", "Delete the selected node", EResImage.efImgDelete)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_DeleteNavi", "&Delete", "Delete the selected node", EResImage.eciDelete)
     CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_ClearNavi", "&Clear Pane", "Delete All Nodes")
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_AddToWorkbenchNavi", "Add To &Workbench", "Adds the selected node to Workbench", EResImage.efImgAddToWorkbench)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_AddToWorkbenchNavi", "Add To &Workbench", "Adds the selected node to Workbench", EResImage.eciWorkbench)
 
-    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_AddToWorkbenchCW", "&Add Code Element to Workbench", "Adds the current code element to Workbench", EResImage.efImgAddToWorkbench)
+    CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_AddToWorkbenchCW", "&Add Code Element to Workbench", "Adds the current code element to Workbench", EResImage.eciWorkbench)
 
   End Sub
 
@@ -111,61 +111,61 @@ Friend Class CbrsSolutionExplorer
   End Sub
 
   Private Sub CreateFileMultiSelectionCommandbars()
-    Dim cbCodeExp As Microsoft.Office.Core.CommandBar
+    Dim cbCodeExp As CommandBar
     cbCodeExp = CmbUtils.GetCommandbar(m_dteMain, CMB_FileMultiSelection)
     If (cbCodeExp Is Nothing) Then Exit Sub
 
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_OpenFiles", "&Open", "Open selected files", EResImage.efImgOpen)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_OpenFiles", "&Open", "Open selected files", EResImage.eciOpenItem)
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_ExcludeFiles", "&Exclude From Project", "Exclude selected files from their containing projects", , , True)
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_DeleteFiles", "&Remove", "Remove selected files", EResImage.efImgDelete, , True)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_DeleteFiles", "&Remove", "Remove selected files", EResImage.eciDelete, , True)
   End Sub
 
   Private Sub CreateSpecificCommandbars()
-    Dim cbCodeExp As Microsoft.Office.Core.CommandBar
+    Dim cbCodeExp As CommandBar
     cbCodeExp = CmbUtils.GetCommandbar(m_dteMain, CMB_CodeExplorerTree)
     If (cbCodeExp Is Nothing) Then Exit Sub
 
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_GotoStart", "Go To &Start Point", "Go the code element's start point", EResImage.efImgGotoStartPoint)
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_GotoEnd", "Go To &End Point", "Go the code element's end point", EResImage.efImgGotoEndPoint)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_GotoStart", "Go To &Start Point", "Go the code element's start point", EResImage.eciGoToCodeStartPoint)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_GotoEnd", "Go To &End Point", "Go the code element's end point", EResImage.eciGoToCodeEndPoint)
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_GotoDeclaration", "Go To &Declaration", "Go the code element's declaration", , , True)
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_GotoImplementation", "Go To &Implementation", "Go the code element's implementation", , , True)
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_SelectInCode", "Se&lect In Code", "Select the code element's code", , , True)
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_BuildCodeFlowNodes", "Build 'Code &Flow' nodes", "Build 'Code Flow' nodes for the current method", , , True)
 
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_InsertClass", "Insert Simple &Class...", "Insert simple class", EResImage.efImgInsertClass, , True)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_InsertClass", "Insert Simple &Class...", "Insert simple class", EResImage.eciInsertClass, , True)
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_InsertAttributeClass", "Insert Custom &Attribute Class...", "Insert custom attribute class")
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_InsertExceptionClass", "Insert Custom &Exception Class...", "Insert custom exception class", EResImage.efImgInsertException)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_InsertExceptionClass", "Insert Custom &Exception Class...", "Insert custom exception class", EResImage.eciInsertCustomExceptionClass)
 
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_ImplementInterface", "Implement &Interface...", "Implement interface", EResImage.efImgImplementInterface, , True)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_ImplementInterface", "Implement &Interface...", "Implement interface", EResImage.eciImplementInterface, , True)
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_ImplementObjectConstruction", "Implement Object &Construction and Destruction...", "Implement object construction and destruction")
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_ImplementCommonOps", "Implement Common Object &Operations...", "Implement common object operations")
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_ImplementMemberOverride", "Implement Member O&verride...", "Implement member override")
 
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_InsertProperty", "Add New &Property...", "Insert property", EResImage.efImgInsertProperty, , True)
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_InsertMethod", "Add New &Method...", "Insert method", EResImage.efImgInsertMethod)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_InsertProperty", "Add New &Property...", "Insert property", EResImage.eciNewProp, , True)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_InsertMethod", "Add New &Method...", "Insert method", EResImage.eciNewMeth)
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_Cut", "Cu&t", "Cut the code element's code", , , True)
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_Copy", "C&opy", "Copy the code element's code", EResImage.efImgCopy)
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_Delete", "&Delete", "Delete the code element's code", EResImage.efImgDelete)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_Copy", "C&opy", "Copy the code element's code", EResImage.eciCopyToClipboard)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_Delete", "&Delete", "Delete the code element's code", EResImage.eciDelete)
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_AddToWorkbench", "Add to &Workbench", "Add to workbench", , , True)
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_Refresh", "&Refresh", "&Refresh", EResImage.efImgRefresh, , True)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_Refresh", "&Refresh", "&Refresh", EResImage.eciRefresh, , True)
   End Sub
 
   Private Sub CreateLowerPanesCommandbars()
-    Dim cbCodeExp As Microsoft.Office.Core.CommandBar
+    Dim cbCodeExp As CommandBar
     cbCodeExp = CmbUtils.GetCommandbar(m_dteMain, CMB_NaviPanes)
     If (cbCodeExp Is Nothing) Then Exit Sub
 
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_ViewCode", "&View Code", "View the item's code", EResImage.efImgDoubleClick)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_ViewCode", "&View Code", "View the item's code", EResImage.eciViewCode)
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_SelectInTree", "Select &Node in Code Explorer", "Go to correspondent node in Code Explorer")
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_MarkNode", "&Mark Node", "Marks the selected node", , , True)
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_UnmarkNode", "&Unmark Node", "Unmarks the selected node")
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_DeleteNavi", "&Delete", "Delete the selected node", EResImage.efImgDelete, , True)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_DeleteNavi", "&Delete", "Delete the selected node", EResImage.eciDelete, , True)
     CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_ClearNavi", "&Clear Pane", "Delete All Nodes")
-    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_AddToWorkbenchNavi", "Add To &Workbench", "Adds the selected node to Workbench", EResImage.efImgAddToWorkbench, , True)
+    CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_AddToWorkbenchNavi", "Add To &Workbench", "Adds the selected node to Workbench", EResImage.eciWorkbench, , True)
   End Sub
 
   Private Sub CreateEmptySpaceCommandbars()
-    Dim cbCodeExp As Microsoft.Office.Core.CommandBar
+    Dim cbCodeExp As CommandBar
     cbCodeExp = CmbUtils.GetCommandbar(m_dteMain, CMB_CodeExplorerArea)
     If (cbCodeExp Is Nothing) Then Exit Sub
 
@@ -196,20 +196,20 @@ Friend Class CbrsSolutionExplorer
   ''' Copies the New, Open, Recent Files and Recent Projects entries of the IDE File menu into
   ''' cbParent. Any kind already present is skipped, and failed copies are ignored one at a time.
   ''' </summary>
-  Private Sub LoadRecentPopups(ByVal cbParent As Microsoft.Office.Core.CommandBar)
-    Dim cbpFile As Microsoft.Office.Core.CommandBarPopup = Nothing
-    Dim cbpRecentFiles As Microsoft.Office.Core.CommandBarPopup = Nothing
-    Dim cbpRecentProjects As Microsoft.Office.Core.CommandBarPopup = Nothing
-    Dim cbpNew As Microsoft.Office.Core.CommandBarPopup = Nothing
-    Dim cbpOpen As Microsoft.Office.Core.CommandBarPopup = Nothing
+  Private Sub LoadRecentPopups(ByVal cbParent As CommandBar)
+    Dim cbpFile As CommandBarPopup = Nothing
+    Dim cbpRecentFiles As CommandBarPopup = Nothing
+    Dim cbpRecentProjects As CommandBarPopup = Nothing
+    Dim cbpNew As CommandBarPopup = Nothing
+    Dim cbpOpen As CommandBarPopup = Nothing
     Dim bRecentFiles As Boolean = False
     Dim bRecentProjects As Boolean = False
     Dim bNew As Boolean = False
     Dim bOpen As Boolean = False
 
     Dim cb As CommandBar
-    Dim cbpMenu As Microsoft.Office.Core.CommandBarPopup
-    Dim cbcControl As Microsoft.Office.Core.CommandBarControl
+    Dim cbpMenu As CommandBarPopup
+    Dim cbcControl As CommandBarControl
 
     ' A prefix match also counts items copied one by one, such as "New Project" or "Open File".
     ' Each flag stays True once set, so a single match is enough.
@@ -225,10 +225,10 @@ Friend Class CbrsSolutionExplorer
     Try
       ' The File popup is found by its accessible name on "MenuBar". If the lookup throws or no
       ' name matches, cbpFile stays Nothing and nothing is copied.
-      cb = CType(m_dteMain.CommandBars, Microsoft.Office.Core.CommandBars).Item("MenuBar")
+      cb = CType(m_dteMain.CommandBars, CommandBars).Item("MenuBar")
       For Each cbcControl In cb.Controls
         If cbcControl.accName = "File" Then
-          cbpFile = CType(cbcControl, Microsoft.Office.Core.CommandBarPopup)
+          cbpFile = CType(cbcControl, CommandBarPopup)
           Exit For
         End If
       Next cbcControl
@@ -239,8 +239,8 @@ Friend Class CbrsSolutionExplorer
     ' Only popup controls are checked here, by exact name. Plain buttons are handled by the
     ' fallback loops below.
     For Each cbcControl In cbpFile.Controls
-      If cbcControl.Type = Microsoft.Office.Core.MsoControlType.msoControlPopup Then
-        cbpMenu = CType(cbcControl, Microsoft.Office.Core.CommandBarPopup)
+      If cbcControl.Type = MsoControlType.msoControlPopup Then
+        cbpMenu = CType(cbcControl, CommandBarPopup)
         If Not bRecentFiles AndAlso cbpMenu.accName.Equals("Recent Files") Then
           cbpRecentFiles = cbpMenu
         ElseIf Not bRecentProjects AndAlso cbpMenu.accName.Equals("Recent Projects") Then
@@ -265,7 +265,7 @@ Friend Class CbrsSolutionExplorer
     If Not bNew Then
       If Not cbpNew Is Nothing Then
         Try
-          Dim cbcButton As Microsoft.Office.Core.CommandBarControl
+          Dim cbcButton As CommandBarControl
           cbcButton = cbpNew.Copy(cbParent)
           cbcButton.BeginGroup = True
           cbcButton.Enabled = True
@@ -279,9 +279,9 @@ Friend Class CbrsSolutionExplorer
           For Each cbcControl In cbpFile.Controls
             ' Only plain buttons whose accessible name begins with "New " are copied. Only the
             ' first one gets BeginGroup, so they appear as one group.
-            If (cbcControl.Type = Microsoft.Office.Core.MsoControlType.msoControlButton And cbcControl.accName.StartsWith("New ")) Then
+            If (cbcControl.Type = MsoControlType.msoControlButton And cbcControl.accName.StartsWith("New ")) Then
               Try
-                Dim cbcButton As Microsoft.Office.Core.CommandBarControl
+                Dim cbcButton As CommandBarControl
                 cbcButton = cbcControl.Copy(cbParent)
                 ' Each copied button's caption starts with "New ", so its meaning stays clear
                 ' outside the File menu.
@@ -302,7 +302,7 @@ Friend Class CbrsSolutionExplorer
     If Not bOpen Then
       If Not cbpOpen Is Nothing Then
         Try
-          Dim cbcButton As Microsoft.Office.Core.CommandBarControl
+          Dim cbcButton As CommandBarControl
           cbcButton = cbpOpen.Copy(cbParent)
           If Not bFirstRefell Then
             cbcButton.BeginGroup = True
@@ -317,9 +317,9 @@ Friend Class CbrsSolutionExplorer
           ' own group even when New items came before it.
           bFirstRefell = False
           For Each cbcControl In cbpFile.Controls
-            If (cbcControl.Type = Microsoft.Office.Core.MsoControlType.msoControlButton And cbcControl.accName.StartsWith("Open ")) Then
+            If (cbcControl.Type = MsoControlType.msoControlButton And cbcControl.accName.StartsWith("Open ")) Then
               Try
-                Dim cbcButton As Microsoft.Office.Core.CommandBarControl
+                Dim cbcButton As CommandBarControl
                 cbcButton = cbcControl.Copy(cbParent)
                 ' Each copied button's caption starts with "Open ", matching the New buttons
                 ' above.
@@ -343,7 +343,7 @@ Friend Class CbrsSolutionExplorer
     bFirstRefell = False
     If Not bRecentFiles AndAlso Not cbpRecentFiles Is Nothing Then
       Try
-        Dim cbcButton As Microsoft.Office.Core.CommandBarControl
+        Dim cbcButton As CommandBarControl
         cbcButton = cbpRecentFiles.Copy(cbParent)
         cbcButton.BeginGroup = True
         bFirstRefell = True
@@ -353,7 +353,7 @@ Friend Class CbrsSolutionExplorer
     End If
     If Not bRecentProjects AndAlso Not cbpRecentProjects Is Nothing Then
       Try
-        Dim cbcButton As Microsoft.Office.Core.CommandBarControl
+        Dim cbcButton As CommandBarControl
         cbcButton = cbpRecentProjects.Copy(cbParent)
         If Not bFirstRefell Then cbcButton.BeginGroup = True
         cbcButton = Nothing
@@ -380,12 +380,12 @@ Friend Class CbrsSolutionExplorer
   Private Sub AddToSolutionFolderCmdbar()
 #If CODESMART_2008 Then
     Try
-      cbSolutionFolder = m_dteMain.CommandBars.Item("Solution Folder")
+      cbSolutionFolder = CType(m_dteMain.CommandBars, CommandBars).Item("Solution Folder")
     Catch
     End Try
     If (cbSolutionFolder Is Nothing) Then Exit Sub
     Try
-      cbpAdd2 = CType(cbSolutionFolder.Controls.Item("Add"), Microsoft.Office.Core.CommandBarPopup)
+      cbpAdd2 = CType(cbSolutionFolder.Controls.Item("Add"), CommandBarPopup)
     Catch
     End Try
     If (cbpAdd2 Is Nothing) Then Exit Sub
@@ -394,7 +394,7 @@ Friend Class CbrsSolutionExplorer
     RemoveFromSolutionFolderCmdbar()
 
     CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbSolutionFolder, cbcAddNewSolutionFolder2, cbeAddNewSolutionFolder2, _
-      "Add New Solution Fol&der", "Adds a new solution folder", EResImage.efImgNewFolder, , , , cbpAdd2.Index + 1)
+      "Add New Solution Fol&der", "Adds a new solution folder", EResImage.eciCodeLibraryFolder, , , , cbpAdd2.Index + 1)
     CType(cbcAddNewSolutionFolder2, CommandBarButton).Tag = "CodeExp"
 
     ' The button is created hidden, and nothing in this class makes it visible.
@@ -404,12 +404,12 @@ Friend Class CbrsSolutionExplorer
 
   Private Sub AddToSolutionCmdbar()
     Try
-      cbSolution = m_dteMain.CommandBars.Item("Solution")
+      cbSolution = CType(m_dteMain.CommandBars, CommandBars).Item("Solution")
     Catch
     End Try
     If (cbSolution Is Nothing) Then Exit Sub
     Try
-      cbpAdd = CType(cbSolution.Controls.Item("Add"), Microsoft.Office.Core.CommandBarPopup)
+      cbpAdd = CType(cbSolution.Controls.Item("Add"), CommandBarPopup)
     Catch
     End Try
     If (cbpAdd Is Nothing) Then Exit Sub
@@ -418,7 +418,7 @@ Friend Class CbrsSolutionExplorer
     RemoveFromSolutionCmdbar()
 
     CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbSolution, cbcAddNewSolutionFolder, cbeAddNewSolutionFolder, _
-      "Add New Solution Fol&der", "Adds a new solution folder", EResImage.efImgNewFolder, , , , cbpAdd.Index + 1)
+      "Add New Solution Fol&der", "Adds a new solution folder", EResImage.eciCodeLibraryFolder, , , , cbpAdd.Index + 1)
     CType(cbcAddNewSolutionFolder, CommandBarButton).Tag = "CodeExp"
 
     CType(cbcAddNewSolutionFolder, CommandBarButton).Visible = False
@@ -429,12 +429,12 @@ Friend Class CbrsSolutionExplorer
     CType(cbcRename, CommandBarButton).Visible = False
 
     CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbpAdd, cbcAddNewItem, cbeAddNewItem, _
-      "Ne&w Item...", "Adds a new item", EResImage.efImgNewFolder, , True)
+      "Ne&w Item...", "Adds a new item", EResImage.eciCodeLibraryFolder, , True)
     CType(cbcAddNewItem, CommandBarButton).Tag = "CodeExp"
 
     CType(cbcAddNewItem, CommandBarButton).Visible = False
     CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbpAdd, cbcAddExistingItem, cbeAddExistingItem, _
-      "Existin&g Item...", "Adds an existing item", EResImage.efImgNewFolder)
+      "Existin&g Item...", "Adds an existing item", EResImage.eciCodeLibraryFolder)
     CType(cbcAddExistingItem, CommandBarButton).Tag = "CodeExp"
 
     CType(cbcAddExistingItem, CommandBarButton).Visible = False
@@ -478,13 +478,13 @@ Friend Class CbrsSolutionExplorer
 
   Public Sub ShowEmptyAreaPopup()
 
-    Dim cbCodeExp As Microsoft.Office.Core.CommandBar
+    Dim cbCodeExp As CommandBar
     cbCodeExp = CmbUtils.GetCommandbar(m_dteMain, CMB_CodeExplorerArea)
     If (cbCodeExp Is Nothing) Then Exit Sub
 
     Dim cmdClose As EnvDTE.Command
     Dim cmdRebuild As EnvDTE.Command
-    Dim cbcControl As Microsoft.Office.Core.CommandBarControl
+    Dim cbcControl As CommandBarControl
     cmdClose = m_dteMain.Commands.Item("File.CloseSolution", -1)
     cmdRebuild = m_dteMain.Commands.Item("Build.RebuildSolution", -1)
     For Each cbcControl In cbCodeExp.Controls
@@ -507,10 +507,10 @@ Friend Class CbrsSolutionExplorer
   ''' and 2.
   ''' </summary>
   Public Sub ShowNaviPanePopup(ByVal bIsNode As Boolean, ByVal Pane As Short, ByVal NodeType As Short, ByVal IsNodeMarked As Boolean, ByVal PaneNodes As Short)
-    Dim cbCodeExp As Microsoft.Office.Core.CommandBar
+    Dim cbCodeExp As CommandBar
     cbCodeExp = CmbUtils.GetCommandbar(m_dteMain, CMB_NaviPanes)
     If (cbCodeExp Is Nothing) Then Exit Sub
-    Dim cbcControl As Microsoft.Office.Core.CommandBarControl
+    Dim cbcControl As CommandBarControl
     Dim strItem As String
     For Each cbcControl In cbCodeExp.Controls
       ' Controls are identified by command name, not by caption, because the caption of
@@ -552,19 +552,19 @@ Friend Class CbrsSolutionExplorer
   ''' This repeats the command registration and the button setup of the multi-selection menu, so
   ''' both places must stay in step. Any exception is swallowed, leaving whatever was already added.
   ''' </summary>
-  Public Sub CodeSMART2007Beta2Update(ByVal cbMain As Microsoft.Office.Core.CommandBar)
+  Public Sub CodeSMART2007Beta2Update(ByVal cbMain As CommandBar)
     Try
 
-      CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_OpenFiles", "&Open", "Open selected files", EResImage.efImgOpen)
+      CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_OpenFiles", "&Open", "Open selected files", EResImage.eciOpenItem)
       CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_ExcludeFiles", "&Exclude From Project", "Exclude selected files from their containing projects")
-      CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_DeleteFiles", "&Remove", "Remove selected files", EResImage.efImgDelete)
+      CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeExp_DeleteFiles", "&Remove", "Remove selected files", EResImage.eciDelete)
 
-      Dim cbCodeExp As Microsoft.Office.Core.CommandBar
+      Dim cbCodeExp As CommandBar
       cbCodeExp = CmbUtils.GetCommandbar(m_dteMain, CMB_FileMultiSelection)
       If (cbCodeExp Is Nothing) Then Exit Sub
-      CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_OpenFiles", "&Open", "Open selected files", EResImage.efImgOpen)
+      CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_OpenFiles", "&Open", "Open selected files", EResImage.eciOpenItem)
       CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_ExcludeFiles", "&Exclude From Project", "Exclude selected files from their containing projects", , , True)
-      CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_DeleteFiles", "&Remove", "Remove selected files", EResImage.efImgDelete, , True)
+      CmbUtils.AddButton(m_dteMain, m_addInMain, cbCodeExp, "CodeExp_DeleteFiles", "&Remove", "Remove selected files", EResImage.eciDelete, , True)
     Catch ex As Exception
     End Try
   End Sub

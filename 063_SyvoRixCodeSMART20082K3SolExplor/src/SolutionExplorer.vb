@@ -262,7 +262,7 @@ Public Class SolutionExplorer
         Try
             ' The tool is found by commandbar and control caption, so renaming those captions
             ' makes this fail. The failure is swallowed, and the tree resync is then skipped too.
-            CType(m_dteMain.CommandBars("Code Edit Tools - by CodeSMART").Controls("Implement"), Microsoft.Office.Core.CommandBarPopup).Controls("Common Object Operations").Execute()
+            CType(m_dteMain.CommandBars("Code Edit Tools - by CodeSMART").Controls("Implement"), CommandBarPopup).Controls("Common Object Operations").Execute()
             m_oSolExpCOM.ExecuteCommand(3) 'resync the tree
         Catch
         End Try
@@ -271,7 +271,7 @@ Public Class SolutionExplorer
 
     Private Sub m_oSolExpCOM_ImplementInterface() Handles m_oSolExpCOM.ImplementInterface
         Try
-            CType(m_dteMain.CommandBars("Code Edit Tools - by CodeSMART").Controls("Implement"), Microsoft.Office.Core.CommandBarPopup).Controls("Interface").Execute()
+            CType(m_dteMain.CommandBars("Code Edit Tools - by CodeSMART").Controls("Implement"), CommandBarPopup).Controls("Interface").Execute()
             m_oSolExpCOM.ExecuteCommand(3) 'resync the tree
         Catch
 
@@ -281,7 +281,7 @@ Public Class SolutionExplorer
 
     Private Sub m_oSolExpCOM_ImplementObjConstrDestr() Handles m_oSolExpCOM.ImplementObjConstrDestr
         Try
-            CType(m_dteMain.CommandBars("Code Edit Tools - by CodeSMART").Controls("Implement"), Microsoft.Office.Core.CommandBarPopup).Controls("Object Construction and Destruction").Execute()
+            CType(m_dteMain.CommandBars("Code Edit Tools - by CodeSMART").Controls("Implement"), CommandBarPopup).Controls("Object Construction and Destruction").Execute()
             m_oSolExpCOM.ExecuteCommand(3) 'resync the tree
         Catch
 
@@ -291,7 +291,7 @@ Public Class SolutionExplorer
 
     Private Sub m_oSolExpCOM_InsertCustomAttrClass() Handles m_oSolExpCOM.InsertCustomAttrClass
         Try
-            CType(m_dteMain.CommandBars("Code Edit Tools - by CodeSMART").Controls("New Class"), Microsoft.Office.Core.CommandBarPopup).Controls("Custom Attribute Class").Execute()
+            CType(m_dteMain.CommandBars("Code Edit Tools - by CodeSMART").Controls("New Class"), CommandBarPopup).Controls("Custom Attribute Class").Execute()
             m_oSolExpCOM.ExecuteCommand(3) 'resync the tree
         Catch
 
@@ -301,7 +301,7 @@ Public Class SolutionExplorer
 
     Private Sub m_oSolExpCOM_InsertCustomExcClass() Handles m_oSolExpCOM.InsertCustomExcClass
         Try
-            CType(m_dteMain.CommandBars("Code Edit Tools - by CodeSMART").Controls("New Class"), Microsoft.Office.Core.CommandBarPopup).Controls("Custom Exception Class").Execute()
+            CType(m_dteMain.CommandBars("Code Edit Tools - by CodeSMART").Controls("New Class"), CommandBarPopup).Controls("Custom Exception Class").Execute()
             m_oSolExpCOM.ExecuteCommand(3) 'resync the tree
         Catch
 
@@ -311,7 +311,7 @@ Public Class SolutionExplorer
 
     Private Sub m_oSolExpCOM_ImplementMemberOverride() Handles m_oSolExpCOM.ImplementMemberOverride
         Try
-            CType(m_dteMain.CommandBars("Code Edit Tools - by CodeSMART").Controls("Implement"), Microsoft.Office.Core.CommandBarPopup).Controls("Member Override").Execute()
+            CType(m_dteMain.CommandBars("Code Edit Tools - by CodeSMART").Controls("Implement"), CommandBarPopup).Controls("Member Override").Execute()
             m_oSolExpCOM.ExecuteCommand(3) 'resync the tree
         Catch
 
@@ -332,7 +332,7 @@ Public Class SolutionExplorer
     ''' <summary>
     ''' Uses a temporary menu instance, released right after the update.
     ''' </summary>
-    Public Sub CodeSMART2007Beta2Update(ByVal cbMain As Microsoft.Office.Core.CommandBar)
+    Public Sub CodeSMART2007Beta2Update(ByVal cbMain As CommandBar)
         Dim oSolExpCommandbars As New CbrsSolutionExplorer(m_dteMain, m_addinMain)
 
         oSolExpCommandbars.CodeSMART2007Beta2Update(cbMain)
