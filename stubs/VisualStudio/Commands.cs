@@ -195,12 +195,18 @@ namespace VisualStudioStandIn
             get { return List.Count; }
         }
 
+        /// <summary>The IDE's own commands that add-ins look up by name (to read IsAvailable); they aren't listed with those made.</summary>
+        private static readonly string[] IdeCommands = { "File.CloseSolution", "Build.RebuildSolution" };
+        private readonly Dictionary<string, Command> ideCommands = new Dictionary<string, Command>();
+
         /// <summary>By full name, by Guid and ID, or by 1-based position; one that doesn't exist throws.</summary>
         public Command Item(object index, int id)
         {
             Command command = index is string name
                 ? List.FirstOrDefault(c => string.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase) || (c.Guid == name && c.ID == id))
                 : List.ElementAtOrDefault(Convert.ToInt32(index) - 1);
+            if (command == null && index is string ideName && IdeCommands.Contains(ideName) && !ideCommands.TryGetValue(ideName, out command))
+                ideCommands[ideName] = command = new Command(ide, null, ideName, ideName, "", null, 0);
             return command ?? throw new ArgumentException("The command is not found: " + index);
         }
 

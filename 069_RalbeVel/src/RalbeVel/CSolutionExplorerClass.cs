@@ -57,14 +57,14 @@ namespace RalbeVel
         [DispIdAttribute(1610809384)]
         [MethodImplAttribute(MethodImplOptions.InternalCall)]
         public virtual extern   void Init(
-            [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref DTE oDTE, 
-            [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref AddIn oAddIn, 
-            [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, 
-            [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, 
-            [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, 
-            [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, 
-            [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, 
-            [In] [Out] [MarshalAs(UnmanagedType.IDispatch)] ref object oCmdSpy);
+            [MarshalAs(UnmanagedType.Interface)] ref DTE oDTE, 
+            [MarshalAs(UnmanagedType.Interface)] ref AddIn oAddIn, 
+            [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, 
+            [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, 
+            [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, 
+            [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, 
+            [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, 
+            [MarshalAs(UnmanagedType.IDispatch)] ref object oCmdSpy);
         
         [DispIdAttribute(1610809385)]
         [return: MarshalAs(UnmanagedType.Interface)]
@@ -97,7 +97,7 @@ namespace RalbeVel
         [DispIdAttribute(1610809397)]
         [MethodImplAttribute(MethodImplOptions.InternalCall)]
         public virtual extern   bool HandleCommand(
-            [In] [Out] [MarshalAs(UnmanagedType.BStr)] ref string CommandName);
+            [MarshalAs(UnmanagedType.BStr)] ref string CommandName);
         
         /// <summary>
         /// The window is passed by reference as an interface, so the callee can swap the caller's
@@ -106,6 +106,6 @@ namespace RalbeVel
         [DispIdAttribute(1610809398)]
         [MethodImplAttribute(MethodImplOptions.InternalCall)]
         public virtual extern   void SyncronizeWithCodeWindow(
-            [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Window wndX);
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Window wndX);
     }
 }

@@ -28,7 +28,7 @@ namespace RalbeVel
 	/// SolExpNodeClick, the name its handlers use.
 	/// </summary>
 	[ComEventInterface(typeof(__CSolutionExplorer), typeof(__CSolutionExplorer_EventProvider))]
-	[TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+	[TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("5B0E8C2A-7D41-4F93-A6E2-3C9D1F0B7E54")]
 	public interface __CSolutionExplorer_Event
 	{
 		event __CSolutionExplorer_InsertCustomAttrClassEventHandler InsertCustomAttrClass;

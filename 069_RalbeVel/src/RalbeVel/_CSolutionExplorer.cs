@@ -49,7 +49,7 @@ namespace RalbeVel
         /// </summary>
         [DispIdAttribute(1610809384)]
         [MethodImplAttribute(MethodImplOptions.InternalCall)]
-        void Init([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref DTE oDTE, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref AddIn oAddIn, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In] [Out] [MarshalAs(UnmanagedType.IDispatch)] ref object oCmdSpy);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref DTE oDTE, [MarshalAs(UnmanagedType.Interface)] ref AddIn oAddIn, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [MarshalAs(UnmanagedType.IDispatch)] ref object oCmdSpy);
         
         [DispIdAttribute(1610809385)]
         [return: MarshalAs(UnmanagedType.Interface)]
@@ -74,10 +74,10 @@ namespace RalbeVel
         
         [DispIdAttribute(1610809397)]
         [MethodImplAttribute(MethodImplOptions.InternalCall)]
-        bool HandleCommand([In] [Out] [MarshalAs(UnmanagedType.BStr)] ref string CommandName);
+        bool HandleCommand([MarshalAs(UnmanagedType.BStr)] ref string CommandName);
         
         [DispIdAttribute(1610809398)]
         [MethodImplAttribute(MethodImplOptions.InternalCall)]
-        void SyncronizeWithCodeWindow([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Window wndX);
+        void SyncronizeWithCodeWindow([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Window wndX);
     }
 }
