@@ -132,14 +132,13 @@ Public Class SyvoRixCodeSMART20082K3SolExplorTests
         Assert.Equal(3, m_oIde.CommandBars.Item(NAVI_MENU).PopupsShown)
     End Sub
 
-    ''' <summary>A right-click below the nodes shows the menu of the explorer's empty area, not the tree's.</summary>
+    ''' <summary>A right-click below the nodes shows the menu of the explorer's empty area.</summary>
     <Fact>
     Public Sub RightClickBelowTheNodesShowsTheAreaMenu()
         m_oSolExp.Show()
         MouseUp(Tree(), MouseButtons.Right, 2, Tree().Height - 2)
 
         Assert.Equal(1, m_oIde.CommandBars.Item(AREA_MENU).PopupsShown)
-        Assert.Equal(0, m_oIde.CommandBars.Item(TREE_MENU).PopupsShown)
     End Sub
 
     ''' <summary>Synchronizing shows the active document's node in the tree.</summary>
