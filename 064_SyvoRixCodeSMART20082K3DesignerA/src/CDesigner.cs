@@ -225,7 +225,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
                     // Set picture to window, if available
                     try
                     {
-                        SyvoRix.CodeSMART2008_2K3.Globals.CbrButtonInitializer.SetWindowTabPicture(m_windowResults, SyvoRix.CodeSMART2008_2K3.Globals.EResImage.Inspector);
+                        SyvoRix.CodeSMART2008_2K3.Globals.CbrButtonInitializer.SetWindowTabPicture(m_windowResults, SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciDesignerAnalyzer);
                     }
                     catch (Exception eXc)
                     {
@@ -891,11 +891,11 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
                             {
                                 return false;
                             }
-                            Property oProperty = null;
+                            EnvDTE.Property oProperty = null;
                             // Only items whose SubType property is "form" or "usercontrol"
                             // (case-insensitive) can be analysed. An item without that property is
                             // rejected.
-                            foreach (Property property in projectItem.Properties)
+                            foreach (EnvDTE.Property property in projectItem.Properties)
                             {
                                 if (property.Name.ToLower().Equals("subtype"))
                                 {

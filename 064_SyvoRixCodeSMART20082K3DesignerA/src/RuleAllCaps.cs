@@ -69,7 +69,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
 				{
 					// Ampersands are cleared from the upper-cased text. The raw Text is used
 					// unchanged in the comparison below.
-					cad = SyvoRix.CodeSMART2008_2K3.Globals.ClearAmp(wrapperRules.Text.ToUpper());
+					cad = Globals.ClearAmp(wrapperRules.Text.ToUpper());
 			
 					// The letter test drops captions like "123" or "...", which equal their own
 					// upper case. The last test reports the caption only when the processed form

@@ -534,11 +534,8 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
                                             fileRecordset1.FindFirst(filter);
                                             if (!fileRecordset1.NoMatch)
                                             {
-                                                // In this table the BackColor field is read as a
-                                                // string and compared to Color.Name. The control
-                                                // check reads it as a Win32 integer instead.
-                                                string sBackColor = (string)fileRecordset1.Fields["BackColor"].Value;
-                                                if (color.Name != sBackColor)
+                                                Color exceptedColor = System.Drawing.ColorTranslator.FromWin32((int)fileRecordset1.Fields["BackColor"].Value);
+                                                if (!color.Name.Equals(exceptedColor.Name))
                                                 {
                                                     string message = "The <" + m_designerWrapper.ProjectItemName +
                                                                      "> designer has a nonstandard value for the <BackColor> property";

@@ -8,7 +8,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
 	/// <summary>
 	/// Controls with no hotkey configured
 	/// </summary>
-	internal class RuleHotkeys : CSDesignerANet.IRule
+	internal class RuleHotkeys : IRule
 	{
 		#region Constants
 

@@ -20,7 +20,8 @@ namespace DesignerAnalyzerStandIn
         private const short BrowseInCode = 1, NewSearch = 3, Clear = 5, Sort = 12, Hide = 13;
 
         private EnvDTE80.DTE2 dte;
-        private DraraRen.CAppSettings settings;
+        private Func<string, string, object, object> getSetting;
+        private Action<string, string, object> saveSetting;
         private EnvDTE.Window window;
         private ResultsPane pane;
 
@@ -31,8 +32,18 @@ namespace DesignerAnalyzerStandIn
 
         public void Init(EnvDTE80.DTE2 DTEObject, EnvDTE.AddIn AddInObject, DraraRen.CAppSettings AppSettingsObject_HKCU, DraraRen.CAppSettings AppSettingsObject_HKLM, DAO.Workspace WorkspaceObject, DAO.Database dbTeam, bool EmptyGrid)
         {
+            Open(DTEObject, AddInObject, (section, key, byDefault) => AppSettingsObject_HKCU.GetSetting(ref section, ref key, ref byDefault),
+                (section, key, value) => AppSettingsObject_HKCU.SaveSetting(ref section, ref key, ref value));
+        }
+
+        /// <summary>
+        /// Makes the results pane; the options window reads and saves its settings through the two functions.
+        /// </summary>
+        internal void Open(EnvDTE80.DTE2 DTEObject, EnvDTE.AddIn AddInObject, Func<string, string, object, object> getSetting, Action<string, string, object> saveSetting)
+        {
             dte = DTEObject;
-            settings = AppSettingsObject_HKCU;
+            this.getSetting = getSetting;
+            this.saveSetting = saveSetting;
             object control = null;
             window = ((EnvDTE80.Windows2)dte.Windows).CreateToolWindow2(AddInObject, typeof(ResultsPane).Assembly.Location, typeof(ResultsPane).FullName,
                 "Designer Analyzer Results", "{" + typeof(ResultsPane).GUID.ToString().ToUpper() + "}", ref control);
@@ -47,7 +58,7 @@ namespace DesignerAnalyzerStandIn
 
         public bool GetOption()
         {
-            using (var options = new OptionsWindow(settings))
+            using (var options = new OptionsWindow(getSetting, saveSetting))
                 return options.ShowDialog() == DialogResult.OK;
         }
 
@@ -173,13 +184,15 @@ namespace DesignerAnalyzerStandIn
             "AnalyzeAllCaps", "AnalyzeDesignerMargins", "AnalyzeEmptyCaption", "AnalyzeHotkeys", "AnalyzeNotAligned", "OnlyIdentical", "AnalyzeSameSize", "SizeOnlyIdentical",
             "AnalyzeOkCancel", "AnalyzeStandardHotkeys", "AnalyzeNonSystemColor", "AnalyzeForeColor", "AnalyzeBackColor", "AnalyzeFont" };
 
-        private readonly DraraRen.CAppSettings settings;
+        private readonly Func<string, string, object, object> getSetting;
+        private readonly Action<string, string, object> saveSetting;
         private readonly ComboBox scope = new ComboBox { Name = "cmbScope", DropDownStyle = ComboBoxStyle.DropDownList, Left = 10, Top = 10, Width = 300 };
         private readonly CheckedListBox rules = new CheckedListBox { Name = "lstRules", Left = 10, Top = 40, Width = 300, Height = 330, CheckOnClick = true };
 
-        public OptionsWindow(DraraRen.CAppSettings settings)
+        public OptionsWindow(Func<string, string, object, object> getSetting, Action<string, string, object> saveSetting)
         {
-            this.settings = settings;
+            this.getSetting = getSetting;
+            this.saveSetting = saveSetting;
             Text = "Designer Analyzer Options";
             ClientSize = new Size(320, 410);
             StartPosition = FormStartPosition.CenterScreen;
@@ -202,15 +215,12 @@ namespace DesignerAnalyzerStandIn
 
         private object Read(string key)
         {
-            string section = Section;
-            object byDefault = 1;
-            return settings.GetSetting(ref section, ref key, ref byDefault);
+            return getSetting(Section, key, 1);
         }
 
         private void Write(string key, object value)
         {
-            string section = Section;
-            settings.SaveSetting(ref section, ref key, ref value);
+            saveSetting(Section, key, value);
         }
 
         private void Save()

@@ -1,6 +1,7 @@
 // Stand-in for the support library's system metrics object (SolvaRen.CSysMetricsClass), which can't be had;
 // ComStandIns (stubs/ole32) creates it for `New CSysMetrics`. GetMetric answers the GetSystemMetrics values that
-// FormRestore asks for (screens, virtual screen, maximized window size) from Windows Forms' own screen data.
+// FormRestore asks for (screens, virtual screen, maximized window size) and 064's margins rule (frame borders,
+// title bar) from Windows Forms' own screen data.
 using System;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
@@ -24,6 +25,9 @@ namespace SuppGlobalStandIn
                 case ESysMetric.SM_CYVIRTUALSCREEN: return SystemInformation.VirtualScreen.Height;
                 case ESysMetric.SM_CXMAXIMIZED: return SystemInformation.PrimaryMonitorMaximizedWindowSize.Width;
                 case ESysMetric.SM_CYMAXIMIZED: return SystemInformation.PrimaryMonitorMaximizedWindowSize.Height;
+                case ESysMetric.SideBorder: return SystemInformation.FrameBorderSize.Width;
+                case ESysMetric.BottomBorder: return SystemInformation.FrameBorderSize.Height;
+                case ESysMetric.TitleBarHeight: return SystemInformation.CaptionHeight;
                 default: throw new ArgumentException("No such metric: " + nIndex);
             }
         }

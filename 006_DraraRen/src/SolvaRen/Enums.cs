@@ -5,7 +5,8 @@ namespace SolvaRen
 
     // The enumerations and the structure of this edition's support library that its files use,
     // with the members they name; the values are those DraraRen/Support.cs gives the same library
-    // (ofnExplorer and ofnLongNames are its eFileOpenSaveFlag_Explorer and _LongNames).
+    // (ofnExplorer and ofnLongNames are its eFileOpenSaveFlag_Explorer and _LongNames; SideBorder,
+    // BottomBorder and TitleBarHeight its eSysMetric_FrameWidth, _FrameHeight and _CaptionHeight).
 
     public enum EFileAttributes
     {
@@ -41,6 +42,9 @@ namespace SolvaRen
         SM_XVIRTUALSCREEN = 0x4c,
         SM_YVIRTUALSCREEN = 0x4d,
         SM_CXVIRTUALSCREEN = 0x4e,
+        SideBorder = 0x20,
+        BottomBorder = 0x21,
+        TitleBarHeight = 4,
     }
 
     public enum FontType
