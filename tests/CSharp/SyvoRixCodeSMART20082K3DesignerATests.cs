@@ -1,0 +1,232 @@
+using System;
+using System.ComponentModel.Design;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using StandInIde = VisualStudioStandIn.StandInIde;
+using CDesigner = SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer.CDesigner;
+using Utils = SyvoRix.CodeSMART2008_2K3.Globals.Utils;
+using Xunit;
+
+namespace SyvoRix.Tests
+{
+    /// <summary>
+    /// Part 064 (SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer): the designer analyzer of CodeSMART 2008 for VS 2003. Its
+    /// command asks the designer analyzer component (the COM class LorleRel.CDesignerAnalyzerClass, which the COM
+    /// stand-ins create) for its options, checks the designer of the active form against the rules switched on, lists
+    /// what breaks them in the component's results pane, and keeps the analysis options in the team database.
+    /// </summary>
+    public class SyvoRixCodeSMART20082K3DesignerATests : IDisposable
+    {
+        private const string FormText = "namespace Shop\r\n{\r\n    public class OrderForm : System.Windows.Forms.Form\r\n    {\r\n    }\r\n}\r\n";
+        private const string ClassText = "namespace Shop\r\n{\r\n    public class Order\r\n    {\r\n    }\r\n}\r\n";
+        private const string Project = "<Project>\r\n  <ItemGroup>\r\n    <Compile Include=\"OrderForm.cs\">\r\n      <SubType>Form</SubType>\r\n    </Compile>\r\n    <Compile Include=\"Order.cs\" />\r\n  </ItemGroup>\r\n</Project>\r\n";
+
+        private readonly SolvaRen.CAppSettings settings;
+        private readonly DAO.Database team;
+        private readonly StandInIde ide;
+        private readonly IDesignerHost host;
+        private readonly string form;
+        private readonly CDesigner designer;
+
+        /// <summary>
+        /// As the add-in starts: the team database made from its template, the user's settings under a new application
+        /// name, the command bar images' engine; and a project whose form is open in its designer.
+        /// </summary>
+        public SyvoRixCodeSMART20082K3DesignerATests()
+        {
+            ComStandIns.ComStandIns.Register();
+            string folder = IdeFiles.Folder(("Shop.csproj", Project), ("OrderForm.cs", FormText), ("Order.cs", ClassText));
+            Utils.CreateDatabaseFromDtd(true, Path.GetDirectoryName(typeof(Utils).Assembly.Location), folder);
+            DAO.Workspace workspace = new DAO.DBEngine().CreateWorkspace("CodeSMART", "admin", "");
+            team = workspace.OpenDatabase(Path.Combine(folder, "Team.mdb"));
+            settings = new SolvaRen.CAppSettingsClass();
+            string company = "SyvoRix", application = "DesignerAnalyzer2K3Test" + Guid.NewGuid().ToString("N");
+            settings.Init(ref company, ref application);
+            ide = StandInIde.Open(Path.Combine(folder, "Shop.csproj"));
+            var dte = (EnvDTE.DTE)ide.Dte;
+            SyvoRix.CodeSMART2008_2K3.Globals.CbrButtonInitializer.CommandbarFaceCopierEngine_Init(dte, null, settings);
+            form = Path.Combine(folder, "OrderForm.cs");
+            ide.OpenDocument(form);
+            host = (IDesignerHost)ide.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object;
+            ((Form)host.RootComponent).Name = "OrderForm";
+            designer = new CDesigner(dte, null, settings, settings, workspace, team);
+        }
+
+        public void Dispose()
+        {
+            designer.Shutdown();
+            (host.GetService(typeof(DesignSurface)) as DesignSurface)?.Dispose();
+        }
+
+        private T Add<T>(string name, string text, int left, int top) where T : Control
+        {
+            var control = (T)host.CreateComponent(typeof(T), name);
+            control.Name = name;
+            control.Text = text;
+            control.SetBounds(left, top, 75, 23);
+            control.Parent = (Form)host.RootComponent;
+            return control;
+        }
+
+        /// <summary>Switches on only the rules given (by their settings' names), for the current component.</summary>
+        private void Rules(params string[] on)
+        {
+            string section = "DesignerAnalyzer";
+            foreach (string rule in new[] { "AnalyzeFormCaption", "AnalyzeDCExistence", "AnalyzeTabOrder", "AnalyzeStartUpPosition", "AnalyzeSizeableFormsMinSize",
+                "AnalyzeAllCaps", "AnalyzeDesignerMargins", "AnalyzeEmptyCaption", "AnalyzeHotkeys", "AnalyzeNotAligned", "AnalyzeSameSize",
+                "AnalyzeOkCancel", "AnalyzeStandardHotkeys", "AnalyzeNonSystemColor", "AnalyzeForeColor", "AnalyzeBackColor", "AnalyzeFont", "Scope" })
+            {
+                string key = rule;
+                object value = on.Contains(rule) || rule == "Scope" ? 1 : 0;
+                settings.SaveSetting(ref section, ref key, ref value);
+            }
+        }
+
+        /// <summary>
+        /// Runs the add-in's command with the file (the form unless another is given) as the active document; the
+        /// component's options window is confirmed (or cancelled), and any other modal window (an error) is closed
+        /// and fails the test. Gives the rows of the results pane: the problem and the control of each.
+        /// </summary>
+        private string[] Analyze(string file = null, bool confirm = true)
+        {
+            ide.OpenDocument(file ?? form);
+            string error = null;
+            ModalWindows.Answering(() => Assert.True(designer.HandleCommand("DesignerAnalyzer")), window =>
+            {
+                Button button = window.Controls.Find(confirm ? "btnOK" : "btnCancel", true).OfType<Button>().FirstOrDefault();
+                if (button != null)
+                    button.PerformClick();
+                else
+                    error = window.Text + ": " + string.Join(" ", window.Controls.Cast<Control>().Select(c => c.Text));
+            });
+            Assert.Null(error);
+            return Shown();
+        }
+
+        private ListView Pane()
+        {
+            return ((Control)ide.ToolWindowsMade.Single().Object).Controls.OfType<ListView>().Single();
+        }
+
+        private string[] Shown()
+        {
+            return Pane().Items.Cast<ListViewItem>().Select(r => r.SubItems[4].Text + " [" + r.SubItems[6].Text + "]").ToArray();
+        }
+
+        private void TeamRow(string table, params (string Field, object Value)[] values)
+        {
+            DAO.Recordset rs = team.OpenRecordset(table, DAO.RecordsetTypeEnum.dbOpenDynaset);
+            rs.AddNew();
+            foreach (var value in values)
+                rs.Fields[value.Field].Value = value.Value;
+            rs.Update();
+            rs.Close();
+        }
+
+        [Fact]
+        public void DesignerAnalyzerListsTheRuleBreaksOfTheActiveForm()
+        {
+            Rules("AnalyzeAllCaps", "AnalyzeEmptyCaption");
+            Add<Button>("btnSave", "SAVE", 10, 10);
+            Add<Label>("lblName", "", 10, 40);
+            Add<Button>("btnClose", "&Close", 10, 70);
+            string[] rows = Analyze();
+            Assert.True(2 == rows.Length, string.Join("\n", rows));
+            Assert.Contains(rows, r => r.Contains("upper case") && r.EndsWith("[btnSave]"));
+            Assert.Contains(rows, r => r.EndsWith("[lblName]"));
+        }
+
+        [Fact]
+        public void DesignerAnalyzerOnAClassFileOrCancelledListsNothing()
+        {
+            Rules("AnalyzeAllCaps");
+            Add<Button>("btnSave", "SAVE", 10, 10);
+            Assert.Empty(Analyze(Path.Combine(Path.GetDirectoryName(form), "Order.cs")));
+            Assert.Equal("Ready", ide.Dte.StatusBar.Text);
+            Assert.Single(Analyze());
+            Assert.Single(Analyze(confirm: false));
+        }
+
+        [Fact]
+        public void TeamOptionsAreSavedOnceAndReadBackByTheNextAnalysis()
+        {
+            Rules("AnalyzeFormCaption");
+            var root = (Form)host.RootComponent;
+            root.Text = "Window";
+            Assert.Empty(Analyze());
+            Assert.Empty(Analyze());
+            DAO.Recordset rs = team.OpenRecordset("SELECT OptionID, OptionValue FROM AnalysisOptions WHERE OperationID = 2", DAO.RecordsetTypeEnum.dbOpenSnapshot);
+            int rows = 0;
+            for (; !rs.EOF; rs.MoveNext())
+            {
+                rows++;
+                if ((string)rs.Fields["OptionID"].Value == "_DefaultFormCaption")
+                    Assert.Equal("Form", rs.Fields["OptionValue"].Value);
+            }
+            rs.Close();
+            Assert.Equal(14, rows);
+
+            rs = team.OpenRecordset("SELECT * FROM AnalysisOptions WHERE OptionID = '_DefaultFormCaption'", DAO.RecordsetTypeEnum.dbOpenDynaset);
+            rs.Edit();
+            rs.Fields["OptionValue"].Value = "Window";
+            rs.Update();
+            rs.Close();
+            Assert.Equal(new[] { "The <OrderForm> caption seems to have the default value. Do not forget to set it to an explicit value []" }, Analyze());
+        }
+
+        [Fact]
+        public void DesignersBackColorIsCheckedAgainstTheTeamsColorForItsType()
+        {
+            Rules("AnalyzeNonSystemColor", "AnalyzeBackColor");
+            TeamRow("NonSysExceptions", ("Property", "TransparencyKey"));
+            Assert.Empty(Analyze());
+            TeamRow("BackExceptions", ("FullName", host.RootComponent.GetType().FullName), ("BackColor", 0x123456), ("VSVersion", "7.1"));
+            Assert.Equal(new[] { "The <OrderForm.cs> designer has a nonstandard value for the <BackColor> property []" }, Analyze());
+        }
+
+        [Fact]
+        public void MarginsRuleMeasuresTheRightEdgeInsideTheFrame()
+        {
+            Rules("AnalyzeDesignerMargins");
+            var root = (Form)host.RootComponent;
+            root.ClientSize = new System.Drawing.Size(300, 200);
+            Add<Button>("btnFind", "&Find", 12, 12);
+            Button close = Add<Button>("btnClose", "&Close", 300 - 12 - 75, 200 - 12 - 23);
+            Assert.Empty(Analyze());
+            close.Left -= 3;
+            Assert.Equal(new[] { "The distance between <btnClose> and the designer right edge is nonstandard: 15 pixels (it should be 12) [btnClose]" }, Analyze());
+        }
+
+        [Fact]
+        public void BrowseInCodeSelectsTheRowsControlAndWithoutARowNothing()
+        {
+            Rules("AnalyzeEmptyCaption");
+            Label name = Add<Label>("lblName", "", 10, 40);
+            Analyze();
+            var selection = (ISelectionService)host.GetService(typeof(ISelectionService));
+            selection.SetSelectedComponents(new object[] { host.RootComponent });
+            Assert.True(designer.HandleCommand("ResultPane_BrowseInCode"));
+            Assert.Same(host.RootComponent, selection.PrimarySelection);
+            Pane().Items[0].Selected = true;
+            Assert.True(designer.HandleCommand("ResultPane_BrowseInCode"));
+            Assert.Same(name, selection.PrimarySelection);
+        }
+
+        [Fact]
+        public void RefreshChecksTheSameFormAgainAndAfterClearNothing()
+        {
+            Rules("AnalyzeAllCaps");
+            Button save = Add<Button>("btnSave", "SAVE", 10, 10);
+            Add<Button>("btnNew", "NEW", 10, 40);
+            Assert.Equal(2, Analyze().Length);
+            save.Text = "&Save";
+            ide.OpenDocument(Path.Combine(Path.GetDirectoryName(form), "Order.cs"));
+            Assert.True(designer.HandleCommand("ResultPane_Refresh"));
+            Assert.Equal(new[] { "The <btnNew> control has the caption property value in upper case [btnNew]" }, Shown());
+            Assert.True(designer.HandleCommand("ResultPane_Clear"));
+            Assert.True(designer.HandleCommand("ResultPane_Refresh"));
+            Assert.Empty(Shown());
+        }
+    }
+}
