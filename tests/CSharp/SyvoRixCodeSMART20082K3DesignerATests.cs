@@ -228,5 +228,57 @@ namespace SyvoRix.Tests
             Assert.True(designer.HandleCommand("ResultPane_Refresh"));
             Assert.Empty(Shown());
         }
+        [Fact]
+        public void FormRulesCheckCaptionStartPositionMinimumSizeAndDefaultButtons()
+        {
+            Rules("AnalyzeFormCaption", "AnalyzeDCExistence", "AnalyzeStartUpPosition", "AnalyzeSizeableFormsMinSize");
+            var root = (Form)host.RootComponent;
+            root.Text = "Form12";
+            root.StartPosition = FormStartPosition.Manual;
+            root.AcceptButton = Add<Button>("btnOK", "&OK", 10, 10);
+            string[] rows = Analyze();
+            Assert.True(4 == rows.Length, string.Join("\n", rows));
+            Assert.Contains(rows, r => r.Contains("caption seems to have the default value"));
+            Assert.Contains(rows, r => r.Contains("StartPosition property is set to 'Manual'"));
+            Assert.Contains(rows, r => r.Contains("MinimumSize property not explicitly set"));
+            Assert.Contains(rows, r => r.Contains("doesn't have the 'CancelButton' property set"));
+            root.Text = "Orders";
+            root.FormBorderStyle = FormBorderStyle.FixedDialog;
+            root.StartPosition = FormStartPosition.CenterParent;
+            root.CancelButton = root.AcceptButton;
+            Assert.Empty(Analyze());
+        }
+
+        [Fact]
+        public void HotkeyRulesCheckMnemonicsStandardHotkeysAndOkCancelButtons()
+        {
+            Rules("AnalyzeHotkeys", "AnalyzeOkCancel", "AnalyzeStandardHotkeys");
+            var root = (Form)host.RootComponent;
+            root.AcceptButton = Add<Button>("btnOK", "&OK", 200, 10);
+            Add<Button>("btnCancel", "Cancel", 200, 40);
+            Add<Button>("btnHelp", "He&lp", 200, 70);
+            string[] rows = Analyze();
+            Assert.True(4 == rows.Length, string.Join("\n", rows));
+            Assert.Contains(rows, r => r.Contains("<btnCancel> doesn't appear to have a hotkey"));
+            Assert.Contains(rows, r => r.Contains("<btnCancel> command button has the caption set to 'Cancel' but its hotkey is missing"));
+            Assert.Contains(rows, r => r.Contains("<btnHelp> command button has the caption set to 'He&lp' but its hotkey is missing or nonstandard"));
+            Assert.Contains(rows, r => r.Contains("<btnCancel> command button has the caption set to 'Cancel' but it isn't a cancel button"));
+        }
+
+        [Fact]
+        public void TabOrderRuleFollowsTheRowsTopToBottomAndLeftToRight()
+        {
+            Rules("AnalyzeTabOrder");
+            TextBox name = Add<TextBox>("txtName", "", 10, 10);
+            TextBox city = Add<TextBox>("txtCity", "", 120, 12);
+            TextBox notes = Add<TextBox>("txtNotes", "", 10, 60);
+            name.TabIndex = 0;
+            city.TabIndex = 1;
+            notes.TabIndex = 2;
+            Assert.Empty(Analyze());
+            city.TabIndex = 2;
+            notes.TabIndex = 1;
+            Assert.Equal(new[] { "The <OrderForm.cs> designer appears to have an incorrect tab order - make sure this is not the case []" }, Analyze());
+        }
     }
 }
