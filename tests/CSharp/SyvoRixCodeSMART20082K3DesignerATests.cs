@@ -280,5 +280,25 @@ namespace SyvoRix.Tests
             notes.TabIndex = 1;
             Assert.Equal(new[] { "The <OrderForm.cs> designer appears to have an incorrect tab order - make sure this is not the case []" }, Analyze());
         }
+        [Fact]
+        public void ControlColorAndFontRulesCheckAgainstSystemColorsTheTeamsExceptionsAndTheTeamsFont()
+        {
+            Rules("AnalyzeNonSystemColor", "AnalyzeBackColor", "AnalyzeFont");
+            ide.Version = "7.10";
+            var root = (Form)host.RootComponent;
+            root.Font = new System.Drawing.Font(System.Drawing.FontFamily.GenericSansSerif, 8.25f);
+            Add<Button>("btnRed", "&Red", 10, 10).BackColor = System.Drawing.Color.Red;
+            Add<Button>("btnTinted", "&Tinted", 10, 40).BackColor = System.Drawing.ColorTranslator.FromWin32(0x123456);
+            Add<Label>("lblTitle", "&Title", 10, 70).Font = new System.Drawing.Font(System.Drawing.FontFamily.GenericSerif, 10f);
+            TeamRow("BackExceptions", ("FullName", "System.Windows.Forms.Button"), ("BackColor", 0x123456), ("VSVersion", "7.1"));
+            TeamRow("NonSysExceptions", ("Property", "TransparencyKey"));
+            TeamRow("AnalysisOptions", ("OperationID", 2), ("OptionID", "_FontName"), ("OptionValue", root.Font.Name));
+            string[] rows = Analyze();
+            Assert.True(4 == rows.Length, string.Join("\n", rows));
+            Assert.Contains("The <btnRed> control has a non-system value for the <BackColor> property [btnRed]", rows);
+            Assert.Contains("The <btnRed> control has a nonstandard value for the <BackColor> property [btnRed]", rows);
+            Assert.Contains("The <btnTinted> control has a non-system value for the <BackColor> property [btnTinted]", rows);
+            Assert.Contains(rows, r => r.StartsWith("The <lblTitle> control has a nonstandard value for the 'Font' property") && r.Contains(", 10pt'"));
+        }
     }
 }
