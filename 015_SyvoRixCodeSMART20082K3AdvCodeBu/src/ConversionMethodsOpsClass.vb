@@ -31,7 +31,7 @@ Friend Class ConversionMethodsOpsClass
     ' State-specific state
     Private m_TextDoc As EnvDTE.TextDocument
     Private m_CodeType As EnvDTE.CodeType
-    Private m_eLanguageType As Globals.ELanguageType = Globals.ELanguageType.eBasic
+    Private m_eLanguageType As Globals.ELanguageType = Globals.ELanguageType.eltVBasic
     Private oNS As AxCsNamingStandardsNet2K3.CNameBuilder
 
     ''' <summary>
@@ -140,7 +140,7 @@ Friend Class ConversionMethodsOpsClass
         Dim sTemp As String = ""
 
         Select Case elt
-            Case Globals.ELanguageType.eBasic
+            Case Globals.ELanguageType.eltVBasic
                 sResult += sTemp + Environment.NewLine + "' Constructs " + m_CodeType.Name + _
                     " from " + cdiX.TypeName + Environment.NewLine + _
                     "Public Sub New(" + "ByVal " + GetValueArgName(cdiX.TypeName, "Basic") + _
@@ -150,14 +150,14 @@ Friend Class ConversionMethodsOpsClass
                     Environment.NewLine
             ' A C# constructor takes the class name, while the Basic form above is always named
             ' New.
-            Case Globals.ELanguageType.eCSharp
+            Case Globals.ELanguageType.eltCSharp
                 sResult += sTemp + Environment.NewLine + _
                     "// Constructs " + m_CodeType.Name + " from " + cdiX.TypeName + Environment.NewLine + _
                     "public " + m_CodeType.Name + "(" + cdiX.TypeName + " " + GetValueArgName(cdiX.TypeName, "CSharp") + ") {" + Environment.NewLine + _
                     "// TODO: Add constructor code." + Environment.NewLine + _
                     Environment.NewLine + "}" + Environment.NewLine
             ' HTML output has no conversion code, so the result stays empty.
-            Case Globals.ELanguageType.eHTML
+            Case Globals.ELanguageType.eltOther
         End Select
 
         Return sResult
@@ -174,7 +174,7 @@ Friend Class ConversionMethodsOpsClass
         Dim ToTypeNameString As String = ""
 
         Select Case elt
-            Case Globals.ELanguageType.eBasic
+            Case Globals.ELanguageType.eltVBasic
                 ToTypeNameString = cdiX.TypeName
                 ToTypeNameString = ToTypeNameString.Trim()
                 ' An empty or all-blank type name makes this length -1, which Right rejects with
@@ -190,7 +190,7 @@ Friend Class ConversionMethodsOpsClass
                     "' TODO: Add conversion method code." + _
                     Environment.NewLine + Environment.NewLine + "End Function" + _
                     Environment.NewLine
-            Case Globals.ELanguageType.eCSharp
+            Case Globals.ELanguageType.eltCSharp
                 ToTypeNameString = cdiX.TypeName
                 ToTypeNameString = ToTypeNameString.Trim()
                 ToTypeNameString = Left(ToTypeNameString, 1).ToUpper + Right(ToTypeNameString, _
@@ -200,7 +200,7 @@ Friend Class ConversionMethodsOpsClass
                     "public " + cdiX.TypeName + " To" + ToTypeNameString + "() {" + Environment.NewLine + _
                     "// TODO: Add conversion method code." + _
                     Environment.NewLine + Environment.NewLine + "}" + Environment.NewLine
-            Case Globals.ELanguageType.eHTML
+            Case Globals.ELanguageType.eltOther
         End Select
 
         Return sResult
@@ -218,9 +218,9 @@ Friend Class ConversionMethodsOpsClass
         Select Case elt
             ' Only C# gets conversion operators here, so the Basic branch always returns an empty
             ' string.
-            Case Globals.ELanguageType.eBasic
+            Case Globals.ELanguageType.eltVBasic
                 ' N/A
-            Case Globals.ELanguageType.eCSharp
+            Case Globals.ELanguageType.eltCSharp
                 ' A value of 1 emits an explicit operator and 2 an implicit one; any other value
                 ' emits nothing.
                 If cdiX.FromTypeOperator = 1 Then
@@ -238,7 +238,7 @@ Friend Class ConversionMethodsOpsClass
                         "// TODO: Add code for conversion operator." + Environment.NewLine + _
                         Environment.NewLine + "}" + Environment.NewLine
                 End If
-            Case Globals.ELanguageType.eHTML
+            Case Globals.ELanguageType.eltOther
         End Select
 
         Return sResult
@@ -255,9 +255,9 @@ Friend Class ConversionMethodsOpsClass
         Dim sTemp As String = ""
 
         Select Case elt
-            Case Globals.ELanguageType.eBasic
+            Case Globals.ELanguageType.eltVBasic
                 ' N/A
-            Case Globals.ELanguageType.eCSharp
+            Case Globals.ELanguageType.eltCSharp
                 ' Same coding as the from-type operator: 1 explicit, 2 implicit, other values emit
                 ' nothing.
                 If cdiX.ToTypeOperator = 1 Then
@@ -273,7 +273,7 @@ Friend Class ConversionMethodsOpsClass
                         "// TODO: Add implicit operator conversion code." + Environment.NewLine + _
                         Environment.NewLine + "}" + Environment.NewLine
                 End If
-            Case Globals.ELanguageType.eHTML
+            Case Globals.ELanguageType.eltOther
         End Select
 
         Return sResult
@@ -294,13 +294,13 @@ Friend Class ConversionMethodsOpsClass
         ' "CSharp" falls back to "Value" with the generic file type.
         If LanguageString.Equals("Basic") Then
             ConstString = "Value"
-            eLanguageType = EFileType.eVBCode
+            eLanguageType = EFileType.EFile_Basic
         ElseIf LanguageString.Equals("CSharp") Then
             ConstString = "value"
-            eLanguageType = EFileType.eCSharpCode
+            eLanguageType = EFileType.EFile_CSharp
         Else
             ConstString = "Value"
-            eLanguageType = EFileType.eGeneric
+            eLanguageType = EFileType.EFile_Unknown
         End If
 
         Try

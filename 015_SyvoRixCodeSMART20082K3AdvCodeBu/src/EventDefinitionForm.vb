@@ -80,7 +80,7 @@ Friend Class EventDefinitionForm
 
         m_oSupp.InitHtmlHelp()
         m_iTimes = iTimes
-        m_eLanguageType = ELanguageType.iCSharp
+        m_eLanguageType = ELanguageType.eltCSharp
 
         m_oNS = New CNameBuilderClass
         m_oNS.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_DBPers, m_DBTeam, m_Workspace)
@@ -202,7 +202,7 @@ Friend Class EventDefinitionForm
 
             If EncloseInRegion Then
                 ' For event "Saved" the region title is "'Saved' event definition code".
-                sCode = ApplyRegion(sCode, "'" & sEventName & "' event definition code", ELanguageType.iCSharp, sCSIndent)
+                sCode = ApplyRegion(sCode, "'" & sEventName & "' event definition code", ELanguageType.eltCSharp, sCSIndent)
             End If
 
             sCode = sCode & Environment.NewLine
@@ -237,7 +237,7 @@ Friend Class EventDefinitionForm
                         ' throws, or gives back the field name again (ignoring case), the name
                         ' becomes the field name followed by the type, e.g. "Count : int" gives
                         ' Countint.
-                        sArgName = m_oNS.GetStdArgumentName(s(0).Trim, s(1).Trim, EFileType.iCSharpFile)
+                        sArgName = m_oNS.GetStdArgumentName(s(0).Trim, s(1).Trim, EFileType.EFile_CSharp)
                     Catch ex As Exception
                         sArgName = s(0).Trim & s(1).Trim
                     Finally
@@ -258,7 +258,7 @@ Friend Class EventDefinitionForm
                     s = lstFields.Items(i).ToString.Split(":"c)
                     sType = ""
                     Try
-                        sType = m_oNS.GetStdArgumentName(s(0).Trim, s(1).Trim, EFileType.iCSharpFile)
+                        sType = m_oNS.GetStdArgumentName(s(0).Trim, s(1).Trim, EFileType.EFile_CSharp)
                     Catch ex As Exception
                         sType = s(0).Trim & s(1).Trim
                     Finally

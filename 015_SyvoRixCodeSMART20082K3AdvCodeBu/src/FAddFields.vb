@@ -57,7 +57,7 @@ Friend Class FAddFields
 
         Select Case (eeLanguageType)
 
-            Case Globals.ELanguageType.eVB
+            Case Globals.ELanguageType.eltVBasic
                 With cmbDataType.Items
                     .Clear()
                     .Add("Boolean")
@@ -74,7 +74,7 @@ Friend Class FAddFields
                     cmbDataType.SelectedIndex = .IndexOf("Object")
                 End With
 
-            Case Globals.ELanguageType.eCS
+            Case Globals.ELanguageType.eltCSharp
                 With cmbDataType.Items
                     .Clear()
                     .Add("bool")
@@ -97,7 +97,7 @@ Friend Class FAddFields
 
             ' This language gets no list of its own, so the combo keeps whatever items it already
             ' holds.
-            Case Globals.ELanguageType.eVC
+            Case Globals.ELanguageType.eltOther
         End Select
 
         Try

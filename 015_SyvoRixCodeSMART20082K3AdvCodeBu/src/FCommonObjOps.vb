@@ -249,10 +249,10 @@ Friend Class FCommonObjOps
 
         ' The designer text shows the VB region syntax, so C# gets its own wording here.
         Select Case eeLanguageType
-            Case ELanguageType.eLangVB
+            Case ELanguageType.eltVBasic
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code " & _
                          "between #Region / #End Region"
-            Case ELanguageType.eLangCSharp
+            Case ELanguageType.eltCSharp
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code " & _
                          "between #region / #endregion"
         End Select
@@ -303,7 +303,7 @@ Friend Class FCommonObjOps
         ' alone. ckbBaseFirst counts only while it is enabled, so a remembered check for a type
         ' whose base is Object has no effect.
         Select Case m_eLanguageType
-            Case ELanguageType.eLangVB
+            Case ELanguageType.eltVBasic
 
                 ' --- generate code
                 With New CGenerateVBCode(m_CodeType, _
@@ -320,7 +320,7 @@ Friend Class FCommonObjOps
                     .Shutdown()
                 End With
 
-            Case ELanguageType.eLangCSharp
+            Case ELanguageType.eltCSharp
 
                 ' --- generate code
                 With New CGenerateCSCode(m_CodeType, m_CodeType.Name, _
@@ -339,7 +339,7 @@ Friend Class FCommonObjOps
                 End With
 
             ' eLang80 produces no code, and the insertion below does nothing for it.
-            Case ELanguageType.eLang80
+            Case ELanguageType.eltOther
 
                 ' --- not supported
                 sCode = ""
@@ -351,7 +351,7 @@ Friend Class FCommonObjOps
             Dim iLineOpen As Integer
 
             Select Case m_eLanguageType
-                Case ELanguageType.eLangCSharp
+                Case ELanguageType.eltCSharp
                     ' The end point is read only after GetCode has returned. Generation may
                     ' already have edited the type's declaration, by adding ICloneable or the
                     ' Serializable attribute, and that moves the closing line.
@@ -362,7 +362,7 @@ Friend Class FCommonObjOps
                     ' closing brace and leaves that line intact below it.
                     epInsert.StartOfLine()
                     epInsert.Insert(sCode)
-                Case ELanguageType.eLangVB
+                Case ELanguageType.eltVBasic
                     ' Add the ICloneable interface if needed
                     If (ckbClone.Checked And (rdbShallow.Checked Or rdbDeep.Checked)) AndAlso _
                         Not Globals_Local.TypeHasInterface(m_CodeType, "ICloneable", True, True) Then
@@ -382,7 +382,7 @@ Friend Class FCommonObjOps
                     epInsert = ep.CreateEditPoint
                     epInsert.StartOfLine()
                     epInsert.Insert(sCode)
-                Case ELanguageType.eLang80
+                Case ELanguageType.eltOther
                     ' --- do nothing
             End Select
 
@@ -442,7 +442,7 @@ Friend Class FCommonObjOps
         ckbBaseFirst.Enabled = bActive And rdbRefType.Checked And _
                                Not m_bBaseTypeIsObject
         ckbOverloadOps.Enabled = bActive And rdbRefType.Checked And _
-                                 m_eLanguageType = ELanguageType.eLangCSharp
+                                 m_eLanguageType = ELanguageType.eltCSharp
 
     End Sub
 
@@ -454,13 +454,13 @@ Friend Class FCommonObjOps
     Private Sub rdbValueType_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles rdbValueType.CheckedChanged
         ckbBaseFirst.Enabled = rdbRefType.Checked And Not m_bBaseTypeIsObject
         ckbOverloadOps.Enabled = rdbRefType.Checked And _
-                                 m_eLanguageType = ELanguageType.eLangCSharp
+                                 m_eLanguageType = ELanguageType.eltCSharp
     End Sub
 
     Private Sub rdbRefType_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles rdbRefType.CheckedChanged
         ckbBaseFirst.Enabled = rdbRefType.Checked And Not m_bBaseTypeIsObject
         ckbOverloadOps.Enabled = rdbRefType.Checked And _
-                                 m_eLanguageType = ELanguageType.eLangCSharp
+                                 m_eLanguageType = ELanguageType.eltCSharp
     End Sub
 
     ''' <summary>
@@ -470,7 +470,7 @@ Friend Class FCommonObjOps
     Private Sub FCommonObjOps_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Activated
         If ckbOverrideEquals.Checked Then
             ckbOverloadOps.Enabled = rdbRefType.Checked And _
-                                     m_eLanguageType = ELanguageType.eLangCSharp
+                                     m_eLanguageType = ELanguageType.eltCSharp
         Else
             ckbOverloadOps.Enabled = False
         End If
@@ -1060,7 +1060,7 @@ Friend Class FCommonObjOps
 
             If EncloseInRegion Then
                 GetCode = Globals_Local.ApplyRegion(GetCode, "Common object operations", _
-                                                    ELanguageType.eLangCSharp, sCSIndent)
+                                                    ELanguageType.eltCSharp, sCSIndent)
             End If
 
             ' Add the ICloneable interface if needed
@@ -1083,8 +1083,8 @@ Friend Class FCommonObjOps
 
             ' Parameter names follow the active naming standards; 'obj' and 'other' are the base
             ' names handed to the builder.
-            sVarOther = m_oStdNames.GetStdVariableName("obj", "System.Object", 0, EFileType.eCSharp)
-            sVarOtherStrong = m_oStdNames.GetStdVariableName("other", m_sClassName, 0, EFileType.eCSharp)
+            sVarOther = m_oStdNames.GetStdVariableName("obj", "System.Object", 0, EFileType.EFile_CSharp)
+            sVarOtherStrong = m_oStdNames.GetStdVariableName("other", m_sClassName, 0, EFileType.EFile_CSharp)
 
             Dim sEquals As String
 
@@ -1238,8 +1238,8 @@ Friend Class FCommonObjOps
             GetOverloadOpsCode = ""
 
             If bRefType And bOverrideOps Then
-                sObj1 = m_oStdNames.GetStdArgumentName("obj1", m_sClassName, EFileType.eCSharp)
-                sObj2 = m_oStdNames.GetStdArgumentName("obj2", m_sClassName, EFileType.eCSharp)
+                sObj1 = m_oStdNames.GetStdArgumentName("obj1", m_sClassName, EFileType.EFile_CSharp)
+                sObj2 = m_oStdNames.GetStdArgumentName("obj2", m_sClassName, EFileType.EFile_CSharp)
                 ' The generated null tests cast to object so they compare references instead of
                 ' calling the operator being defined, which would recurse. When both are null the
                 ' result is true, when only obj1 is null it is false, and otherwise obj1.Equals
@@ -1406,10 +1406,10 @@ Friend Class FCommonObjOps
             Dim sFormatterVar As String = ""
             Dim sItemCloneVar As String = ""
 
-            sMemoryStreamVar = m_oStdNames.GetStdVariableName("buffer", "System.IO.MemoryStream", 0, EFileType.eCSharp)
+            sMemoryStreamVar = m_oStdNames.GetStdVariableName("buffer", "System.IO.MemoryStream", 0, EFileType.EFile_CSharp)
             sFormatterVar = m_oStdNames.GetStdVariableName("serializer", "System.Runtime.Serialization" & _
-                                    ".Formatters.Binary.BinaryFormatter", 0, EFileType.eCSharp)
-            sItemCloneVar = m_oStdNames.GetStdVariableName("itemClone", "System.Object", 0, EFileType.eCSharp)
+                                    ".Formatters.Binary.BinaryFormatter", 0, EFileType.EFile_CSharp)
+            sItemCloneVar = m_oStdNames.GetStdVariableName("itemClone", "System.Object", 0, EFileType.EFile_CSharp)
 
             If ProvideCode Then
                 ' BinaryFormatter serializes only types marked Serializable, so the attribute is
@@ -1568,7 +1568,7 @@ Friend Class FCommonObjOps
                       GetCloneCode(GenerateXmlComments)
             If EncloseInRegion Then
                 GetCode = Globals_Local.ApplyRegion(GetCode, "Common object operations", _
-                                                    ELanguageType.eLangVB, "")
+                                                    ELanguageType.eltVBasic, "")
             End If
 
             GetCode = GetCode + Environment.NewLine
@@ -1581,8 +1581,8 @@ Friend Class FCommonObjOps
             Dim sVarOtherStrong As String = ""
             Dim sEquals As String
 
-            sVarOther = m_oStdNames.GetStdVariableName("obj", "System.Object", 0, EFileType.eVB)
-            sVarOtherStrong = m_oStdNames.GetStdVariableName("Other", m_sClassName, 0, EFileType.eVB)
+            sVarOther = m_oStdNames.GetStdVariableName("obj", "System.Object", 0, EFileType.EFile_Basic)
+            sVarOtherStrong = m_oStdNames.GetStdVariableName("Other", m_sClassName, 0, EFileType.EFile_Basic)
 
             GetEqualsCode = ""
 
@@ -1827,10 +1827,10 @@ Friend Class FCommonObjOps
             Dim sFormatterVar As String = ""
             Dim sItemCloneVar As String = ""
 
-            sMemoryStreamVar = m_oStdNames.GetStdVariableName("Buffer", "System.IO.MemoryStream", 0, EFileType.eVB)
+            sMemoryStreamVar = m_oStdNames.GetStdVariableName("Buffer", "System.IO.MemoryStream", 0, EFileType.EFile_Basic)
             sFormatterVar = m_oStdNames.GetStdVariableName("Serializer", "System.Runtime.Serialization" & _
-                                               ".Formatters.Binary.BinaryFormatter", 0, EFileType.eVB)
-            sItemCloneVar = m_oStdNames.GetStdVariableName("ItemClone", "System.Object", 0, EFileType.eVB)
+                                               ".Formatters.Binary.BinaryFormatter", 0, EFileType.EFile_Basic)
+            sItemCloneVar = m_oStdNames.GetStdVariableName("ItemClone", "System.Object", 0, EFileType.EFile_Basic)
 
             If ProvideCode Then
                 ' BinaryFormatter requires Serializable, so the attribute is added here in VB form

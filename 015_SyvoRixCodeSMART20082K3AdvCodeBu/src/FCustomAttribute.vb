@@ -114,9 +114,9 @@ Partial Friend Class FCustomAttribute
         ' The region syntax differs by language, so the checkbox caption is set before the dialog
         ' is shown. CSPCS uses the Visual Basic generator and #Region wording.
         Select Case eeLanguageType
-            Case ELanguageType.language_CSPCS
+            Case ELanguageType.eltVBasic
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
-            Case ELanguageType.language_CSharp
+            Case ELanguageType.eltCSharp
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
         End Select
 
@@ -130,18 +130,18 @@ Partial Friend Class FCustomAttribute
         sCode = ""
 
         Select Case eeLanguageType
-            Case ELanguageType.language_CSPCS
+            Case ELanguageType.eltVBasic
                 Dim oCodeGen As New CGenerateVBCode(Me.txtClassName.Text, Me.cklbTarget, _
                                                     Me.rdbAll.Checked, Me.ckbAllowMultiple.Checked, _
                                                     Me.ckbInherited.Enabled And Me.ckbInherited.Checked)
                 sCode = oCodeGen.GetCode(Me.chkEncloseTheInsertedTextInARegion.Checked, Me.chkGenerateComments.Checked, GetAttributesCodeForComment)
-            Case ELanguageType.language_CSharp
+            Case ELanguageType.eltCSharp
                 Dim oCodeGen As New CGenerateCSCode(Me.txtClassName.Text, Me.cklbTarget, _
                                                     Me.rdbAll.Checked, Me.ckbAllowMultiple.Checked, _
                                                     Me.ckbInherited.Enabled And Me.ckbInherited.Checked, _
                                                     GetCSIndent(m_CodeType, m_CodeNamespace))
                 sCode = oCodeGen.GetCode(Me.chkEncloseTheInsertedTextInARegion.Checked, Me.chkGenerateComments.Checked, GetAttributesCodeForComment)
-            Case ELanguageType.language_None
+            Case ELanguageType.eltOther
                 'shouldn't get here
                 sCode = ""
         End Select
@@ -171,15 +171,15 @@ Partial Friend Class FCustomAttribute
 
             Select Case m_eLanguageType
 
-                Case ELanguageType.language_CSharp
+                Case ELanguageType.eltCSharp
                     edtEP.StartOfLine()
                     edtEP.Insert(sCode)
 
-                Case ELanguageType.language_CSPCS
+                Case ELanguageType.eltVBasic
                     edtEP.StartOfLine()
                     edtEP.Insert(sCode)
 
-                Case ELanguageType.language_None
+                Case ELanguageType.eltOther
                     'shouldn't get here
             End Select
 
@@ -567,7 +567,7 @@ Partial Friend Class FCustomAttribute
 
             If EncloseInRegion Then
                 ' The VB path gets no indent string; only the C# path passes the computed indent.
-                sTxt = ApplyRegion(sTxt, "'" & sClassName & "' custom attribute class", ELanguageType.language_CSPCS, "") & vbCrLf
+                sTxt = ApplyRegion(sTxt, "'" & sClassName & "' custom attribute class", ELanguageType.eltVBasic, "") & vbCrLf
             Else
                 sTxt = sTxt & vbCrLf
             End If
@@ -677,7 +677,7 @@ Partial Friend Class FCustomAttribute
                    & GetBodyCode(GenerateXmlComments)
 
             If EncloseInRegion Then
-                sTxt = ApplyRegion(sTxt, "'" & sClassName & "' custom attribute class", ELanguageType.language_CSharp, sCSIndent) & vbCrLf
+                sTxt = ApplyRegion(sTxt, "'" & sClassName & "' custom attribute class", ELanguageType.eltCSharp, sCSIndent) & vbCrLf
             Else
                 sTxt = sTxt & vbCrLf
             End If

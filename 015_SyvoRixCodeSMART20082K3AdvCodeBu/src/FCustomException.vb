@@ -156,7 +156,7 @@ Friend Class FCustomException
             If EncloseInRegion Then
                 ' VB gets no indent for the region lines; the C# generator passes the one computed
                 ' from the insertion point.
-                sReturn = ApplyRegion(sReturn, "'" & sClassName & "' custom exception class", ELanguageType.ltBasic, "") & Environment.NewLine
+                sReturn = ApplyRegion(sReturn, "'" & sClassName & "' custom exception class", ELanguageType.eltVBasic, "") & Environment.NewLine
             Else
                 sReturn &= Environment.NewLine
             End If
@@ -247,7 +247,7 @@ Friend Class FCustomException
                 aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                 Dim m_aName As String = ""
                 Try
-                    m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.eftVB)
+                    m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
                 Catch e As Exception
                     m_aName = "m_" & aux(0)
                 Finally
@@ -269,7 +269,7 @@ Friend Class FCustomException
                 aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                 Dim m_aName As String = ""
                 Try
-                    m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.eftVB)
+                    m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
                 Catch e As Exception
                     m_aName = "m_" & aux(0)
                 Finally
@@ -301,7 +301,7 @@ Friend Class FCustomException
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim m_aName As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.eftVB)
+                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
                     Catch e As Exception
                         m_aName = "m_" & aux(0)
                     Finally
@@ -338,7 +338,7 @@ Friend Class FCustomException
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim m_aName As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.eftVB)
+                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
                     Catch e As Exception
                         m_aName = "m_" & aux(0)
                     Finally
@@ -391,7 +391,7 @@ Friend Class FCustomException
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim m_Name As String = ""
                     Try
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.eftVB)
+                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
                     Catch e As Exception
                         m_Name = aux(0).Trim & aux(1).Trim
                     Finally
@@ -421,8 +421,8 @@ Friend Class FCustomException
                     Dim m_aName As String = ""
                     Dim m_Name As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.eftVB)
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.eftVB)
+                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
+                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
                     Catch e As Exception
                         m_aName = "m_" & aux(0)
                         m_Name = aux(0).Trim & aux(1).Trim
@@ -453,7 +453,7 @@ Friend Class FCustomException
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim m_Name As String = ""
                     Try
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.eftVB)
+                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
                     Catch e As Exception
                         m_Name = aux(0).Trim & aux(1).Trim
                     Finally
@@ -478,8 +478,8 @@ Friend Class FCustomException
                     Dim m_aName As String = ""
                     Dim m_Name As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.eftVB)
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.eftVB)
+                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
+                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
                     Catch e As Exception
                         m_aName = "m_" & aux(0)
                         m_Name = aux(0).Trim & aux(1).Trim
@@ -623,7 +623,7 @@ Friend Class FCustomException
 
             ' Apply "Region" if requested
             If EncloseInRegion Then
-                sReturn = ApplyRegion(sReturn, "'" & sClassName & "' custom exception class", ELanguageType.ltCSharp, sCSIndent) & Environment.NewLine
+                sReturn = ApplyRegion(sReturn, "'" & sClassName & "' custom exception class", ELanguageType.eltCSharp, sCSIndent) & Environment.NewLine
             Else
                 sReturn &= Environment.NewLine
             End If
@@ -700,7 +700,7 @@ Friend Class FCustomException
                 aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                 Dim m_aName As String = ""
                 Try
-                    m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.eftCS)
+                    m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
                 Catch e As Exception
                     m_aName = "m_" & aux(0).Trim
                 Finally
@@ -717,7 +717,7 @@ Friend Class FCustomException
                 aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                 Dim m_aName As String = ""
                 Try
-                    m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.eftCS)
+                    m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
                 Catch e As Exception
                     m_aName = "m_" & aux(0).Trim
                 Finally
@@ -750,7 +750,7 @@ Friend Class FCustomException
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim m_aName As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.eftCS)
+                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
                     Catch e As Exception
                         m_aName = "m_" & aux(0).Trim
                     Finally
@@ -785,7 +785,7 @@ Friend Class FCustomException
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim m_aName As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.eftCS)
+                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
                     Catch e As Exception
                         m_aName = "m_" & aux(0).Trim
                     Finally
@@ -833,7 +833,7 @@ Friend Class FCustomException
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim m_Name As String = ""
                     Try
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.eftCS)
+                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
                     Catch e As Exception
                         m_Name = aux(0).Trim & aux(1).Trim
                     Finally
@@ -859,8 +859,8 @@ Friend Class FCustomException
                     Dim m_aName As String = ""
                     Dim m_Name As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.eftCS)
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.eftCS)
+                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
                     Catch e As Exception
                         m_aName = "m_" & aux(0).Trim
                         m_Name = aux(0).Trim & aux(1).Trim
@@ -889,7 +889,7 @@ Friend Class FCustomException
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim m_Name As String = ""
                     Try
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.eftCS)
+                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
                     Catch e As Exception
                         m_Name = aux(0).Trim & aux(1).Trim
                     Finally
@@ -912,8 +912,8 @@ Friend Class FCustomException
                     Dim m_aName As String = ""
                     Dim m_Name As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.eftCS)
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.eftCS)
+                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
                     Catch e As Exception
                         m_aName = "m_" & aux(0).Trim
                         m_Name = aux(0).Trim & aux(1).Trim
@@ -1080,7 +1080,7 @@ Friend Class FCustomException
 
         m_eLanguageType = eeLanguageType
         Select Case m_eLanguageType
-            Case ELanguageType.ltBasic
+            Case ELanguageType.eltVBasic
                 With cmbModifiers.Items
                     .Clear()
                     .Add("Private")
@@ -1094,7 +1094,7 @@ Friend Class FCustomException
                 End With
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
 
-            Case ELanguageType.ltCSharp
+            Case ELanguageType.eltCSharp
 
                 With cmbModifiers.Items
                     .Clear()
@@ -1108,7 +1108,7 @@ Friend Class FCustomException
                 End With
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
 
-            Case ELanguageType.ltCPP
+            Case ELanguageType.eltOther
                 ' Not supported yet, will do...
 
         End Select
@@ -1126,7 +1126,7 @@ Friend Class FCustomException
         Dim sCode As String = ""
         Select Case eeLanguageType
 
-            Case ELanguageType.ltBasic
+            Case ELanguageType.eltVBasic
                 ' Generate code for VB
                 sCode = New CGenerateVbCode(cmbModifiers.Text, _
                                             txtClassName.Text, _
@@ -1137,7 +1137,7 @@ Friend Class FCustomException
                                             lstFields, _
                                             chkSerialization.Checked).GetCode(chkEncloseTheInsertedTextInARegion.Checked, chkGenerateComments.Checked, GetAdditionalFieldsForComment())
 
-            Case ELanguageType.ltCSharp
+            Case ELanguageType.eltCSharp
                 ' Generate code for C#
                 Dim sCSIndent As String = GetCSIndent(m_CodeType, m_CodeNamespace)
 
@@ -1151,7 +1151,7 @@ Friend Class FCustomException
                                             chkSerialization.Checked, _
                                             sCSIndent).GetCode(chkEncloseTheInsertedTextInARegion.Checked, chkGenerateComments.Checked, GetAdditionalFieldsForComment())
 
-            Case ELanguageType.ltCPP
+            Case ELanguageType.eltOther
                 sCode = ""
 
         End Select
@@ -1187,15 +1187,15 @@ Friend Class FCustomException
             ' text. The range from this line to objEditPoint is reformatted below.
             Dim lCurrentLine As Integer = objCurPoint.Line
             Select Case m_eLanguageType
-                Case ELanguageType.ltCSharp
+                Case ELanguageType.eltCSharp
                     ' StartOfLine makes the text begin at the start of that line rather than in
                     ' the middle of it.
                     objEditPoint.StartOfLine()
                     objEditPoint.Insert(sCode)
-                Case ELanguageType.ltBasic
+                Case ELanguageType.eltVBasic
                     objEditPoint.StartOfLine()
                     objEditPoint.Insert(sCode)
-                Case ELanguageType.ltCPP
+                Case ELanguageType.eltOther
                     ' Not supported yet !!!
             End Select
 
@@ -1531,11 +1531,11 @@ Friend Class FCustomException
                 Try
                     ' Save settings to the user registry
                     Select Case m_eLanguageType
-                        Case ELanguageType.ltBasic
+                        Case ELanguageType.eltVBasic
                             .SaveSetting(S_REG_KEY, "VBModifier", cmbModifiers.SelectedIndex)
-                        Case ELanguageType.ltCSharp
+                        Case ELanguageType.eltCSharp
                             .SaveSetting(S_REG_KEY, "CSModifier", cmbModifiers.SelectedIndex)
-                        Case ELanguageType.ltCPP
+                        Case ELanguageType.eltOther
                             ' Does not apply
                     End Select
                     ' Booleans are stored as 1/0, the form Init reads back.

@@ -148,7 +148,7 @@ Partial Friend Class FCustomFormatter
     Public Sub GenerateCode(ByVal eeLanguageType As ELanguageType)
         m_eLanguageType = eeLanguageType
         Select Case m_eLanguageType
-            Case ELanguageType.eVBLanguage
+            Case ELanguageType.eltVBasic
                 With cmbModifier.Items
                     .Clear()
                     .Add("Private")
@@ -249,7 +249,7 @@ Partial Friend Class FCustomFormatter
                     lstAvailableTypes.SelectedIndex = .IndexOf("Object")
                 End With
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
-            Case ELanguageType.eCSLanguage
+            Case ELanguageType.eltCSharp
                 With cmbModifier.Items
                     .Clear()
                     .Add("private")
@@ -358,7 +358,7 @@ Partial Friend Class FCustomFormatter
                     lstAvailableTypes.SelectedIndex = .IndexOf("object")
                 End With
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
-            Case ELanguageType.eMCPPLanguage
+            Case ELanguageType.eltOther
         End Select
         ' Each showing starts with nothing selected to format, which also keeps Insert
         ' disabled until a type is added.
@@ -373,18 +373,18 @@ Partial Friend Class FCustomFormatter
 
         Dim sCode As String = String.Empty
         Select Case eeLanguageType
-            Case ELanguageType.eVBLanguage
+            Case ELanguageType.eltVBasic
                 ' lstTypes.Items is passed as the live collection, and the generator reads it
                 ' inside GetCode. This works after the dialog has closed because a form shown
                 ' with ShowDialog is hidden on Close, not disposed.
                 Dim oGen As New CGenerateVBCode(cmbModifier.Text, txtClassName.Text, lstTypes.Items)
                 sCode = oGen.GetCode(chkEncloseTheInsertedTextInARegion.Checked, chkGenerateComments.Checked, GetDataTypeForComment())
-            Case ELanguageType.eCSLanguage
+            Case ELanguageType.eltCSharp
                 ' Only the C# generator receives the indent of the enclosing type or
                 ' namespace; it is used for the region lines.
                 Dim oGen As New CGenerateCSCode(cmbModifier.Text, txtClassName.Text, lstTypes.Items, GetCSIndent(m_CodeType, m_CodeNamespace))
                 sCode = oGen.GetCode(chkEncloseTheInsertedTextInARegion.Checked, chkGenerateComments.Checked, GetDataTypeForComment())
-            Case ELanguageType.eMCPPLanguage
+            Case ELanguageType.eltOther
                 sCode = String.Empty
         End Select
 
@@ -416,13 +416,13 @@ Partial Friend Class FCustomFormatter
             ' The VB and C# branches are the same. For eMCPPLanguage nothing is inserted,
             ' since sCode is empty.
             Select Case m_eLanguageType
-                Case ELanguageType.eCSLanguage
+                Case ELanguageType.eltCSharp
                     ep.StartOfLine()
                     ep.Insert(sCode)
-                Case ELanguageType.eVBLanguage
+                Case ELanguageType.eltVBasic
                     ep.StartOfLine()
                     ep.Insert(sCode)
-                Case ELanguageType.eMCPPLanguage
+                Case ELanguageType.eltOther
             End Select
 
             ' Re-anchored to column 1 of the target line, so the range formatted below starts
@@ -494,10 +494,10 @@ Partial Friend Class FCustomFormatter
             For t = 0 To lstTypes.Items.Count - 1
                 ' Duplicates are checked after trimming and ignoring case. The VB and C# tests
                 ' are identical.
-                If (m_eLanguageType = ELanguageType.eVBLanguage) AndAlso _
+                If (m_eLanguageType = ELanguageType.eltVBasic) AndAlso _
                      (CStr(lstTypes.Items.Item(t)).Trim.ToLower.Equals(lstAvailableTypes.Text.Trim.ToLower)) Then _
                             Exit Sub
-                If (m_eLanguageType = ELanguageType.eCSLanguage) AndAlso _
+                If (m_eLanguageType = ELanguageType.eltCSharp) AndAlso _
                      (CStr(lstTypes.Items.Item(t)).Trim.ToLower.Equals(lstAvailableTypes.Text.Trim.ToLower)) Then _
                             Exit Sub
             Next t
@@ -665,11 +665,11 @@ Partial Friend Class FCustomFormatter
             With m_oAppSettings_HKCU
                 Try
                     Select Case m_eLanguageType
-                        Case ELanguageType.eVBLanguage
+                        Case ELanguageType.eltVBasic
                             ' Separate keys keep the VB and C# modifier choices apart. They
                             ' are saved on Cancel too.
                             .SaveSetting(S_REG_KEY, "VBModifier", CObj(cmbModifier.SelectedIndex))
-                        Case ELanguageType.eCSLanguage
+                        Case ELanguageType.eltCSharp
                             .SaveSetting(S_REG_KEY, "CSModifier", CObj(cmbModifier.SelectedIndex))
                     End Select
                     ' Written as 1 or 0 and read back in Init through CBool.
@@ -1097,7 +1097,7 @@ Partial Friend Class FCustomFormatter
             If EncloseInRegion Then
                 ' The VB region gets no indent argument.
                 GetCode = ApplyRegion(GetCode, "'" & sClassName & "' custom formatter class", _
-                 ELanguageType.eVBLanguage, "") & Environment.NewLine
+                 ELanguageType.eltVBasic, "") & Environment.NewLine
             Else
                 GetCode &= Environment.NewLine
             End If
@@ -1180,7 +1180,7 @@ Partial Friend Class FCustomFormatter
             If EncloseInRegion Then
                 ' The indent from GetCSIndent applies only to the region lines.
                 GetCode = ApplyRegion(GetCode, "'" & sClassName & "' custom formatter class", _
-                 ELanguageType.eCSLanguage, sCSIndent) & Environment.NewLine
+                 ELanguageType.eltCSharp, sCSIndent) & Environment.NewLine
             Else
                 GetCode &= Environment.NewLine
             End If

@@ -198,9 +198,9 @@ Friend Class FObjectSerialization
         'Set the VB/C# common texts on the "Enclose generated code..." checkbox
         Select Case eeLanguageType
             ' The designer default is the Visual Basic wording, and the C# case replaces it.
-            Case Globals.ELanguageType.vb
+            Case Globals.ELanguageType.eltVBasic
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
-            Case Globals.ELanguageType.cs
+            Case Globals.ELanguageType.eltCSharp
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
         End Select
 
@@ -237,7 +237,7 @@ Friend Class FObjectSerialization
             Dim sCodeContent As String = ""
             Dim oSelection As TextSelection
             Select Case eeLanguageType
-                Case Globals.ELanguageType.vb
+                Case Globals.ELanguageType.eltVBasic
 
                     '
                     'Get code content
@@ -249,7 +249,7 @@ Friend Class FObjectSerialization
                         chkEncloseTheInsertedTextInARegion.Checked, _
                         chkGenerateComments.Checked)
 
-                Case Globals.ELanguageType.cs
+                Case Globals.ELanguageType.eltCSharp
 
                     '
                     'Get code content
@@ -261,7 +261,7 @@ Friend Class FObjectSerialization
                 ' With no language no edit point is created. The format step then raises, the
                 ' exception is swallowed by the Catch below, and Finally still closes the undo
                 ' block.
-                Case Globals.ELanguageType.none
+                Case Globals.ELanguageType.eltOther
 
                     '
                     'Nothing to generate here
@@ -272,7 +272,7 @@ Friend Class FObjectSerialization
             '
             'Locate the end point of the class
             Select Case m_eLanguageType
-                Case Globals.ELanguageType.cs
+                Case Globals.ELanguageType.eltCSharp
                     '
                     'Get cursor position
                     oEndPoint = m_CodeType.GetEndPoint(vsCMPart.vsCMPartBody).CreateEditPoint
@@ -290,7 +290,7 @@ Friend Class FObjectSerialization
                     oStartPoint.StartOfLine()
                     oStartPoint.Insert(sCodeContent)
 
-                Case Globals.ELanguageType.vb
+                Case Globals.ELanguageType.eltVBasic
                     '
                     'Insert Implements clause
                     oEndPoint = m_CodeType.GetStartPoint(vsCMPart.vsCMPartBody).CreateEditPoint
@@ -315,7 +315,7 @@ Friend Class FObjectSerialization
                     oStartPoint.StartOfLine()
                     oStartPoint.Insert(sCodeContent)
 
-                Case Globals.ELanguageType.none
+                Case Globals.ELanguageType.eltOther
 
             End Select
 
@@ -882,7 +882,7 @@ Friend Class FObjectSerialization
             'Enclose generated code in a #region / #end region block
             If EncloseInRegion Then
                 ' Visual Basic regions get no indent string, and SmartFormat indents them later.
-                sCode = Globals_Local.ApplyRegion(sCode, "Object serialization/deserialization", Globals.ELanguageType.vb, "")
+                sCode = Globals_Local.ApplyRegion(sCode, "Object serialization/deserialization", Globals.ELanguageType.eltVBasic, "")
             End If
 
             '
@@ -1056,7 +1056,7 @@ Friend Class FObjectSerialization
             '
             'Enclose generated code in a #region / #end region block
             If EncloseInRegion Then
-                sCode = Globals_Local.ApplyRegion(sCode, "Object serialization/deserialization", Globals.ELanguageType.cs, sCSIndent)
+                sCode = Globals_Local.ApplyRegion(sCode, "Object serialization/deserialization", Globals.ELanguageType.eltCSharp, sCSIndent)
             End If
 
             '

@@ -65,7 +65,7 @@ Friend Module Globals_Local
 
         'Get current location in class
         With suppG
-            eleCur = .CEFP(docX, txtPoint, CEFP_MaxDepth)
+            eleCur = .CEFP(docX, txtPoint, CEFP_MaxDepth.depthFields)
 
             If Not (eleCur Is Nothing) Then
                 'Check if is deligate
@@ -143,7 +143,7 @@ Friend Module Globals_Local
     Public Function ApplyRegion(ByVal sCode As String, ByVal sRegionName As String, ByVal eeLanguageType As ELanguageType, Optional ByVal sCSIndent As String = "") As String
         Dim sRegionText As String
         Select Case eeLanguageType
-            Case ELanguageType.vb
+            Case ELanguageType.eltVBasic
 
                 'Apply Region to string
                 sRegionText = vbCrLf & "#Region """ & sRegionName & """" & vbCrLf
@@ -152,7 +152,7 @@ Friend Module Globals_Local
                 sRegionText = sRegionText & ")" & vbCrLf
                 Return sRegionText
 
-            Case ELanguageType.ciCSharp
+            Case ELanguageType.eltCSharp
 
                 'Apply Region to string
                 sRegionText = vbCrLf & "#region " & sRegionName & vbCrLf
@@ -160,7 +160,7 @@ Friend Module Globals_Local
                 sRegionText = sRegionText & vbCrLf & "#endregion //(" & sRegionName
                 sRegionText = sRegionText & ")" & vbCrLf
                 Return sRegionText
-            Case ELanguageType.vb_net
+            Case ELanguageType.eltVBasic
         End Select
 
         ' vb_net and any other language value get Nothing instead of region text.

@@ -9,6 +9,8 @@ Imports AxCsSyntaxSupportNet
 Imports SyvoRix.CodeSMART2008_2K3.Globals
 Imports SyvoRix.CodeSMART2008_2K3.Globals.Utils
 Imports SyvoRix.Utility
+Imports MemberInfo = System.Reflection.MemberInfo
+Imports Utils = SyvoRix.CodeSMART2008_2K3.Globals.Utils
 Friend Class ImplementInterface
     Inherits System.Windows.Forms.Form
 
@@ -788,9 +790,9 @@ Friend Class ImplementInterface
         m_eLanguageType = eeLanguageType
 
         Select Case eeLanguageType
-            Case Globals.ELanguageType.ltVB_NET
+            Case Globals.ELanguageType.eltVBasic
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #Region / #End Region"
-            Case Globals.ELanguageType.ltCS_NET
+            Case Globals.ELanguageType.eltCSharp
                 chkEncloseTheInsertedTextInARegion.Text = "&Enclose generated code between #region / #endregion"
         End Select
 
@@ -817,14 +819,14 @@ Friend Class ImplementInterface
             sInterfaceName = IIf(bPrependInterfaceName, m_Type.Name & "_", "")
 
             Select Case m_eLanguageType
-                Case Globals.ELanguageType.ltVB_NET
+                Case Globals.ELanguageType.eltVBasic
                     Try
                         GenerateCode_ImplIntfVB(m_Type, m_CodeType, sInterfaceName, chkEncloseTheInsertedTextInARegion.Checked, True)
                     Catch exVB As Exception
                         Utils.ExceptionMessage("Exception while implementing interface.", exVB)
                     End Try
 
-                Case Globals.ELanguageType.ltCS_NET
+                Case Globals.ELanguageType.eltCSharp
                     Try
                         GenerateCode_ImplIntfCS(m_Type, m_CodeType, sInterfaceName, chkEncloseTheInsertedTextInARegion.Checked, True)
                     Catch exCS As Exception

@@ -150,10 +150,10 @@ Friend Class ObjConstrDestr
     ' VB writes #Region/#End Region and C# writes #region/#endregion, so the caption follows the
     ' target language.
     Select Case eeLanguageType
-      Case ELanguageType.eLanguageTypeVB
+      Case ELanguageType.eltVBasic
         chkEncloseTheInsertedTextInARegion.Text = _
             "&Enclose generated code between #Region / #End Region"
-      Case ELanguageType.eLanguageTypeCS
+      Case ELanguageType.eltCSharp
         chkEncloseTheInsertedTextInARegion.Text = _
             "&Enclose generated code between #region / #endregion"
     End Select
@@ -167,19 +167,19 @@ Friend Class ObjConstrDestr
     SaveControlsStatus()
 
     Select Case eeLanguageType
-      Case ELanguageType.eLanguageTypeVB
+      Case ELanguageType.eltVBasic
         GVBCode = New CGenerateVBCode(ckbConstructor.Checked, ckbBase.Checked, _
                                       CInt(dmnNumber.Value), _
                                       ckbFinalize.Checked, ckbDispose.Checked)
         sGenCode = (GVBCode.GetCode(chkEncloseTheInsertedTextInARegion.Checked, _
                                     chkGenerateComments.Checked))
-      Case ELanguageType.eLanguageTypeCS
+      Case ELanguageType.eltCSharp
         GCSCode = New CGenerateCSCode(m_CodeType.Name, ckbConstructor.Checked, ckbBase.Checked, _
                                       CInt(dmnNumber.Value), _
                                       ckbFinalize.Checked, ckbDispose.Checked, GetCSIndent(m_CodeType, Nothing))
         sGenCode = (GCSCode.GetCode(chkEncloseTheInsertedTextInARegion.Checked, _
                                     chkGenerateComments.Checked))
-      Case ELanguageType.eLanguageTypeIncorrect
+      Case ELanguageType.eltOther
         sGenCode = ""
     End Select
 
@@ -193,7 +193,7 @@ Friend Class ObjConstrDestr
 
       Select Case m_eLanguageType
 
-        Case ELanguageType.eLanguageTypeCS
+        Case ELanguageType.eltCSharp
 
           'Add inherited interfaces, if appropriate
           If _
@@ -210,7 +210,7 @@ Friend Class ObjConstrDestr
           ep.StartOfLine()
           ep.Insert(sGenCode)
 
-        Case ELanguageType.eLanguageTypeVB
+        Case ELanguageType.eltVBasic
 
           'Add inherited interfaces, if appropriate
           If _
@@ -234,7 +234,7 @@ Friend Class ObjConstrDestr
           ' the inserted text, so epAux..ep spans exactly the new code.
           ep.Insert(sGenCode)
 
-        Case ELanguageType.eLanguageTypeIncorrect
+        Case ELanguageType.eltOther
 
       End Select
 
@@ -590,7 +590,7 @@ Friend Class ObjConstrDestr
           GetDisposeCode(GenerateXmlComments)
 
       If EncloseInRegion Then
-        sCode = ApplyRegion(sCode, "Object construction/destruction", ELanguageType.eLanguageTypeVB, "")
+        sCode = ApplyRegion(sCode, "Object construction/destruction", ELanguageType.eltVBasic, "")
       End If
 
       ' The trailing NewLine keeps the last generated End Sub or brace off the line that closes
@@ -690,7 +690,7 @@ Friend Class ObjConstrDestr
           GetDisposeCode(GenerateXmlComments)
 
       If EncloseInRegion Then
-        sCode = ApplyRegion(sCode, "Object construction/destruction", ELanguageType.eLanguageTypeCS, sCSIndent)
+        sCode = ApplyRegion(sCode, "Object construction/destruction", ELanguageType.eltCSharp, sCSIndent)
       End If
 
       sCode &= NewLine

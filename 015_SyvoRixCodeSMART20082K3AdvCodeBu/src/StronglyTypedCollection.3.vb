@@ -72,7 +72,7 @@ Partial Friend Class StronglyTypedCollection
 		m_bReadOnly = False
 		m_line = 1
 		If Not m_tdX Is Nothing Then
-			m_bDocumentOK = oDTESupp.IsDocLangOK(m_tdX.Parent, EDocLanguage.eCSharpDocument)
+			m_bDocumentOK = oDTESupp.IsDocLangOK(m_tdX.Parent, EDocLanguage.dlCsharp)
 			If m_bDocumentOK = True Then
 				m_bReadOnly = Not oGlobalSupp.CanModifySingleDocument(m_tdX.Parent)
 				If (m_bReadOnly = False) Then

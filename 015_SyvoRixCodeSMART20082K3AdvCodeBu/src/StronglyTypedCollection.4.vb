@@ -45,14 +45,14 @@ Partial Friend Class StronglyTypedCollection
             ' choices do not overwrite each other. Other language types store no modifier.
             Select Case m_eLanguageType
 
-                Case LanguageType.VB
+                Case LanguageType.eltVBasic
 
                     key = S_REG_KEY
                     value = "VBModifier"
                     objValue = Me.cmbModifiers.SelectedIndex
                     .SaveSetting(key, value, objValue)
 
-                Case LanguageType.CSharp
+                Case LanguageType.eltCSharp
 
                     key = S_REG_KEY
                     value = "CSModifier"
@@ -691,7 +691,7 @@ Partial Friend Class StronglyTypedCollection
             If Me.m_EncloseInRegion Then
                 ' The region title quotes the collection name. The trailing newline is added
                 ' here in both branches, so the class always ends with one blank line.
-                sResultCode = ApplyRegion(sResultCode, "'" & Me.m_CollectionName & "' strongly typed collection class", LanguageType.VB, "") + Environment.NewLine
+                sResultCode = ApplyRegion(sResultCode, "'" & Me.m_CollectionName & "' strongly typed collection class", LanguageType.eltVBasic, "") + Environment.NewLine
 
             Else
                 sResultCode += Environment.NewLine

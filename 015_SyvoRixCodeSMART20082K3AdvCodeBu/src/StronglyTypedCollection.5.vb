@@ -162,7 +162,7 @@ Partial Friend Class StronglyTypedCollection
             GetStdParamName = sResult
 
             If Not m_oStdNames Is Nothing Then
-                sResult = m_oStdNames.GetStdArgumentName(Name, TypeName, EFileType.kVbFile)
+                sResult = m_oStdNames.GetStdArgumentName(Name, TypeName, EFileType.EFile_Basic)
             End If
 
             If sResult.Trim().Length > 0 Then
@@ -177,7 +177,7 @@ Partial Friend Class StronglyTypedCollection
             GetStdVariableName = sResult
 
             If Not m_oStdNames Is Nothing Then
-                sResult = m_oStdNames.GetStdVariableName(Name, TypeName, 0, EFileType.kVbFile)
+                sResult = m_oStdNames.GetStdVariableName(Name, TypeName, 0, EFileType.EFile_Basic)
             End If
 
             If sResult.Trim().Length > 0 Then
@@ -300,7 +300,7 @@ Partial Friend Class StronglyTypedCollection
             ' The region wraps only the class. The using line and namespace are added
             ' afterwards, so they stay outside the region.
             If (m_EncloseInRegion = True) Then
-                sCode = Globals_Local.ApplyRegion(sCode, "'" & m_CollectionName & "' strongly typed collection class", Globals.ELanguageType.kCsLang, "") & Environment.NewLine
+                sCode = Globals_Local.ApplyRegion(sCode, "'" & m_CollectionName & "' strongly typed collection class", Globals.ELanguageType.eltCSharp, "") & Environment.NewLine
             Else
                 sCode = sCode & Environment.NewLine
             End If

@@ -929,7 +929,7 @@ Partial Friend Class StronglyTypedCollection
 
                 ' The C# file type is passed so the argument naming rules for C# source are
                 ' applied.
-                sArgName = m_oStdNames.GetStdArgumentName(Name, TypeName, SolvaRen.EFileType.ftCSharp)
+                sArgName = m_oStdNames.GetStdArgumentName(Name, TypeName, SolvaRen.EFileType.EFile_CSharp)
 
             End If
 

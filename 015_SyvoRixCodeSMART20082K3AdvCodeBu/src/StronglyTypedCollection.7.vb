@@ -14,7 +14,7 @@ Partial Friend Class StronglyTypedCollection
             ' object is set.
             GetStdVariableName = sTypedVariable
             If Not m_oStdNames Is Nothing Then
-                sTypedVariable = m_oStdNames.GetStdVariableName(Name, TypeName, 0S, EFileType.eftCSharp)
+                sTypedVariable = m_oStdNames.GetStdVariableName(Name, TypeName, 0S, EFileType.EFile_CSharp)
             End If
             ' A blank result from the naming standards is ignored, so the caller still gets the
             ' plain Name back.

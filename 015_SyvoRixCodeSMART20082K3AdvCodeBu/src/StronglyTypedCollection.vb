@@ -13,6 +13,8 @@ Partial Friend Class StronglyTypedCollection
 	Inherits System.Windows.Forms.Form
 	
     Private m_sCode As String = ""
+    Private LastX As Integer
+    Private LastY As Integer
 
     Public Sub New()
         MyBase.New()

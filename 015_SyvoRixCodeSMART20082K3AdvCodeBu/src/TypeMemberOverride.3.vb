@@ -71,7 +71,7 @@ Partial Friend Class TypeMemberOverride
         lblLabel1.Left = lst.Left + 11
 
         With chkEncloseTheInsertedTextInARegion
-            If m_eLanguageType = ELanguageType.C_Sharp Then
+            If m_eLanguageType = ELanguageType.eltCSharp Then
                 .Text = "&Enclose generated code between #Region / #End Region"
             Else
                 .Text = "&Enclose generated code between #region / #endregion"
@@ -1271,7 +1271,7 @@ Partial Friend Class TypeMemberOverride
 
             If bHasBaseTypes = True Then
 
-                LoadBaseAndInterfaces(mm_Class, Nothing)
+                LoadBaseAndInterfaces(CType(mm_Class, EnvDTE.CodeElement), Nothing)
 
             Else
 

@@ -240,7 +240,7 @@ Partial Friend Class TypeMemberOverride
             If Not (exBases Is Nothing) Then
                 If (exBases.Count = 0) Then
                     ' Only VB shows the implicit System.Object base when no base is declared.
-                    If mm_LangType = ELanguageType.lanVBNET Then
+                    If mm_LangType = ELanguageType.eltVBasic Then
                         ' Add the default base = system.Object for VB.
                         Dim t As System.Type = System.Type.GetType("System.Object")
                         If nodCodeEl Is Nothing Then

@@ -67,7 +67,7 @@ Partial Friend Class TypeMemberOverride
                 stName = bgnCodeElement.Name
 
                 ' Now set the member body
-                If LangType = ELanguageType.langVB Then
+                If LangType = ELanguageType.eltVBasic Then
                     ' Let's serve the output to the member
                     Select Case bgnCodeElement.Kind
 
@@ -429,7 +429,7 @@ Partial Friend Class TypeMemberOverride
 
                 ' If default behavior is override then override operator is optional and it is for this reason
                 ' that we return always false.
-                If mm_LangType <> ELanguageType.langVB Then Return bRes
+                If mm_LangType <> ELanguageType.eltVBasic Then Return bRes
 
                 Dim cfF As CodeFunction = Nothing
 
@@ -517,11 +517,11 @@ Partial Friend Class TypeMemberOverride
                         ' This has its parent
                         If ceX.Kind = vsCMElement.vsCMElementProperty Then
                             ' This is property
-                            sRes = Utils.GetXmlComment("Overrides the corresponding property from the " & cp.Name & " base type.", "", (LangType = ELanguageType.langVB))
+                            sRes = Utils.GetXmlComment("Overrides the corresponding property from the " & cp.Name & " base type.", "", (LangType = ELanguageType.eltVBasic))
 
                         Else
                             ' This is method
-                            sRes = Utils.GetXmlComment("Overrides the corresponding method from the " & cp.Name & " base type.", "", (LangType = ELanguageType.langVB))
+                            sRes = Utils.GetXmlComment("Overrides the corresponding method from the " & cp.Name & " base type.", "", (LangType = ELanguageType.eltVBasic))
                         End If
                     End If
                 End If
@@ -547,7 +547,7 @@ Partial Friend Class TypeMemberOverride
                 End Select
 
                 Select Case LangType
-                    Case ELanguageType.langVB
+                    Case ELanguageType.eltVBasic
                         Select Case vsaAccess
                             Case vsCMAccess.vsCMAccessPublic
                                 sRet = "Public "
@@ -560,7 +560,7 @@ Partial Friend Class TypeMemberOverride
                             Case vsCMAccess.vsCMAccessPrivate 'cmAccessPrivate
                         End Select
 
-                    Case ELanguageType.langCsharp
+                    Case ELanguageType.eltCSharp
                         Select Case vsaAccess
                             Case vsCMAccess.vsCMAccessPublic 'cmAccessPublic
                                 sRet = "public "
@@ -585,7 +585,7 @@ Partial Friend Class TypeMemberOverride
                 sRet = ""
 
                 Select Case LangType
-                    Case ELanguageType.langVB
+                    Case ELanguageType.eltVBasic
                         ' Must decide if a "Overrides"/"Overloads" keywords are to be used.
                         If bCanBeOverriden = True Then
                             sRet = "Overrides "
@@ -595,7 +595,7 @@ Partial Friend Class TypeMemberOverride
                             sRet = "Shadows "
                         End If
 
-                    Case ELanguageType.langCsharp
+                    Case ELanguageType.eltCSharp
                         ' The C# modifier is override for an overridable member and new otherwise.
                         ' Overload information is not used.
                         If bCanBeOverriden = True Then
@@ -625,7 +625,7 @@ Partial Friend Class TypeMemberOverride
                 ' Cut at the first space in the string
                 If sRet.IndexOf(" "c) > 0 Then sRet = sRet.Substring(0, sRet.IndexOf(" "c))
 
-                If LangType = ELanguageType.langVB Then
+                If LangType = ELanguageType.eltVBasic Then
                     sRet = GetVBType(sRet)
                 Else
                     sRet = GetCSType(sRet)
@@ -735,7 +735,7 @@ Partial Friend Class TypeMemberOverride
                                 ' only where its name is non-blank, and its text is then taken
                                 ' from vPar2.
                                 If vPar(nParX).Trim.Length > 0 Then
-                                    If LangType = ELanguageType.langVB Then
+                                    If LangType = ELanguageType.eltVBasic Then
                                         sRet = sRet & vPar2(nParX) & ", "
                                     Else
                                         sRet = sRet & vPar2(nParX) & ", "

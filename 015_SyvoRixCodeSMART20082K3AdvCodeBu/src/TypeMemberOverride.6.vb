@@ -2,6 +2,7 @@ Imports EnvDTE
 Imports VB = Microsoft.VisualBasic
 Imports SyvoRix.CodeSMART2008_2K3.Globals
 Imports System.Reflection
+Imports MemberInfo = System.Reflection.MemberInfo
 Imports SolvaRen
 
 
@@ -54,7 +55,7 @@ Partial Friend Class TypeMemberOverride
 
                 Dim sValueName As String = ""
                 sValueName = GetStdVariableName("Value", sRetType.Trim(), LangType)
-                If LangType = ELanguageType.eVB Then
+                If LangType = ELanguageType.eltVBasic Then
                     If sbRet.Length > 0 Then
                         Dim aBufs() As String
 
@@ -211,7 +212,7 @@ Partial Friend Class TypeMemberOverride
                             For ii = 0 To sArray1.GetLength(0) - 1
                                 If sArray1(ii).Trim().Length > 0 Then
 
-                                    If (LangType = ELanguageType.eVB) Then
+                                    If (LangType = ELanguageType.eltVBasic) Then
                                         sVBDef = sVBDef + sArray1(ii) + ", "
                                     Else
                                         ' arr2 is read at the same index as sArray1, so both
@@ -254,10 +255,10 @@ Partial Friend Class TypeMemberOverride
 
                 ' Without the naming service, the name passed in is returned unchanged.
                 If Not m_oStdNames Is Nothing Then
-                    If (LangType = ELanguageType.eVB) Then
-                        eFTP = EFileType.eVBFile
-                    ElseIf (LangType = ELanguageType.eCSharp) Then
-                        eFTP = EFileType.eCSHarpFile
+                    If (LangType = ELanguageType.eltVBasic) Then
+                        eFTP = EFileType.EFile_Basic
+                    ElseIf (LangType = ELanguageType.eltCSharp) Then
+                        eFTP = EFileType.EFile_CSharp
                     End If
 
                     sRet = m_oStdNames.GetStdVariableName(Name, TypeName, 0, eFTP)
@@ -500,7 +501,7 @@ Partial Friend Class TypeMemberOverride
                 Try
                     ' Overloads are checked only for VB. The implicit conversion below throws
                     ' for a property or event, and the Catch returns False for it.
-                    If mm_LangType <> ELanguageType.eVB Then
+                    If mm_LangType <> ELanguageType.eltVBasic Then
                         Return bRet
                     End If
                     miT = oMember

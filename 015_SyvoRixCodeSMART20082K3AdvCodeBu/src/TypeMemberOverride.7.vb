@@ -58,7 +58,7 @@ Partial Friend Class TypeMemberOverride
                         Dim sRetType As String = GetReturnTypeString(oMInf, LangType) & " "
                         Dim sBody As String = GetBodyString(oMInf, LangType)
 
-                        If LangType = ELanguageType.VB_NET Then
+                        If LangType = ELanguageType.eltVBasic Then
 
                             ' handle method case
                             Select Case oMInf.MemberType
@@ -244,11 +244,11 @@ Partial Friend Class TypeMemberOverride
                         If mmX.MemberType = MemberTypes.Property Then
 
                             ' The last argument is True for VB output, False for C#.
-                            sRtrn = Utils.GetXmlComment("Overrides the corresponding property from the " & oT.FullName & " base type.", "", LangType = ELanguageType.VB_NET)
+                            sRtrn = Utils.GetXmlComment("Overrides the corresponding property from the " & oT.FullName & " base type.", "", LangType = ELanguageType.eltVBasic)
 
                         Else
 
-                            sRtrn = Utils.GetXmlComment("Overrides the corresponding method from the " & oT.FullName & " base type.", "", LangType = ELanguageType.VB_NET)
+                            sRtrn = Utils.GetXmlComment("Overrides the corresponding method from the " & oT.FullName & " base type.", "", LangType = ELanguageType.eltVBasic)
 
                         End If
 
@@ -275,7 +275,7 @@ Partial Friend Class TypeMemberOverride
                 Dim moRemoveAccess As MethodInfo
                 Dim sAddAccess As String
 
-                If LangType = ELanguageType.VB_NET Then
+                If LangType = ELanguageType.eltVBasic Then
 
                     Select Case mmX.MemberType
 
@@ -429,7 +429,7 @@ Partial Friend Class TypeMemberOverride
                 Dim mo As MethodInfo
                 Dim sMod As String = ""
 
-                If LangType = ELanguageType.VB_NET Then
+                If LangType = ELanguageType.eltVBasic Then
 
                     Select Case mmX.MemberType
 
@@ -533,7 +533,7 @@ Partial Friend Class TypeMemberOverride
                             sPT = TypeName(moParam.ParameterType.FullName)
 
                             ' vb.net
-                            If LangType = ELanguageType.VB_NET Then
+                            If LangType = ELanguageType.eltVBasic Then
 
                                 If moParam.IsOut Then
                                     sParams &= "ByRef "
@@ -613,7 +613,7 @@ Partial Friend Class TypeMemberOverride
 
                         Dim mo As MethodInfo = mmX
 
-                        If LangType = ELanguageType.VB_NET Then
+                        If LangType = ELanguageType.eltVBasic Then
                             Return GetVBType(mo.ReturnType)
                         Else
                             ' C# uses the full type name through TypeName, without keyword
@@ -625,7 +625,7 @@ Partial Friend Class TypeMemberOverride
 
                         Dim mo As PropertyInfo = mmX
 
-                        If LangType = ELanguageType.VB_NET Then
+                        If LangType = ELanguageType.eltVBasic Then
                             Return GetVBType(mo.PropertyType)
                         Else
                             Return TypeName(mo.PropertyType.FullName)
@@ -633,7 +633,7 @@ Partial Friend Class TypeMemberOverride
 
                     Case MemberTypes.Event
 
-                        If LangType = ELanguageType.VB_NET Then
+                        If LangType = ELanguageType.eltVBasic Then
                             Return "Sub"
                         Else
                             Return "void"

@@ -64,7 +64,7 @@ Partial Friend Class TypeMemberOverride
                 ' + default comments
                 '----------------------------------------------------------
 
-                If LangType = ELanguageType.VB Then    '-- VB
+                If LangType = ELanguageType.eltVBasic Then    '-- VB
 
                     If s.Length > 0 Then
                         ' A property is read as MyBase.Name with no argument list; methods get
@@ -123,7 +123,7 @@ Partial Friend Class TypeMemberOverride
                     pis = CType(mi, System.Reflection.MethodBase).GetParameters()
                     If pis.GetLength(0) <> 0 Then
                         For Each pi In pis
-                            If LangType = ELanguageType.VB Then
+                            If LangType = ELanguageType.eltVBasic Then
                                 result &= pi.Name & ", "
                             Else
                                 ' Out parameters are written with "ref" as well, not "out".
@@ -186,18 +186,18 @@ Partial Friend Class TypeMemberOverride
                     ' This reads the shared mm_LangType, not a parameter, so that field must hold
                     ' the target language first; TypeName works the same way. "System.Int32&"
                     ' gives "ByRef System.Int32" in VB and "ref System.Int32" in C#.
-                    If mm_LangType = ELanguageType.VB Then
+                    If mm_LangType = ELanguageType.eltVBasic Then
                         result = "ByRef " & result.Substring(0, result.Length - 1)
                     Else
                         result = "ref " & result.Substring(0, result.Length - 1)
                     End If
-                ElseIf mm_LangType = ELanguageType.VB AndAlso (result.StartsWith("ref ") Or result.StartsWith("out ")) Then
+                ElseIf mm_LangType = ELanguageType.eltVBasic AndAlso (result.StartsWith("ref ") Or result.StartsWith("out ")) Then
                     ' Substring(4) drops the four-character "ref " or "out " prefix, so "out Foo"
                     ' becomes "ByRef Foo".
                     result = "ByRef " & result.Substring(4)
                 End If
 
-                If mm_LangType = ELanguageType.VB Then
+                If mm_LangType = ELanguageType.eltVBasic Then
                     ' Example: "System.Byte[]" becomes "System.Byte()".
                     result = result.Replace("[]", "()")
                 End If
@@ -213,7 +213,7 @@ Partial Friend Class TypeMemberOverride
                 ' needs "Outer.Inner".
                 sResult = sResult.Replace("+", ".")
 
-                If mm_LangType = ELanguageType.VB Then
+                If mm_LangType = ELanguageType.eltVBasic Then
                     sResult = sResult.Replace("System.Void", "Sub")
                 Else
                     sResult = sResult.Replace("System.Void", "void")

@@ -1,5 +1,5 @@
 // Interop declaration of the CNameBuilder class of the product's naming standards COM library AxCsNamingStandardsNet2K3,
-// which is not in the repository: only the members that NameBuilder and StandardsManager call. The files name no IIDs
+// which is not in the repository: only the members that NameBuilder, StandardsManager and 015 call. The files name no IIDs
 // or CLSIDs, so the GUIDs are new; the class and element kinds reach the component as 075's own enums (their numbers).
 using System.Runtime.CompilerServices;
 using System.Runtime.InteropServices;
@@ -14,6 +14,7 @@ namespace AxCsNamingStandardsNet2K3
         void Init(ref EnvDTE.DTE DteObject, ref EnvDTE.AddIn AddinObject, ref SolvaRen.CAppSettings AppSettingsObject_HKCU, ref SolvaRen.CAppSettings AppSettingsObject_HKLM, ref DAO.Database DbCode, ref DAO.Database DbTeam, ref DAO.Workspace WorkspaceObject);
         string GetStdControlName(string SignificantText, string ControlTypeFulName, SolvaRen.EFileType CurrentLanguage);
         string GetStdVariableName(string VariableName, string VariableTypeFullName, ref short VarPosition, SolvaRen.EFileType CurrentLanguage);
+        string GetStdArgumentName(string ArgumentName, string ArgumentTypeFullName, SolvaRen.EFileType CurrentLanguage);
         string GetStdClassName(string SignificantText, ClassKind AClassKind);
         bool ConformsToStandards(string Name, ElementKind AnElementKind);
         void Customize();
@@ -35,6 +36,9 @@ namespace AxCsNamingStandardsNet2K3
 
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         public extern virtual string GetStdVariableName(string VariableName, string VariableTypeFullName, ref short VarPosition, SolvaRen.EFileType CurrentLanguage);
+
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
+        public extern virtual string GetStdArgumentName(string ArgumentName, string ArgumentTypeFullName, SolvaRen.EFileType CurrentLanguage);
 
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         public extern virtual string GetStdClassName(string SignificantText, ClassKind AClassKind);

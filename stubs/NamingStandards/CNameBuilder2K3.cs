@@ -27,6 +27,11 @@ namespace NamingStandardsStandIn
             return builder.GetStdVariableName(VariableName, VariableTypeFullName, VarPosition, (CyvaTor.EFileType)CurrentLanguage);
         }
 
+        public string GetStdArgumentName(string ArgumentName, string ArgumentTypeFullName, SolvaRen.EFileType CurrentLanguage)
+        {
+            return builder.GetStdArgumentName(ArgumentName, ArgumentTypeFullName, (CyvaTor.EFileType)CurrentLanguage);
+        }
+
         public string GetStdClassName(string SignificantText, ClassKind AClassKind)
         {
             return builder.GetStdClassName(SignificantText, (int)AClassKind);

@@ -19,6 +19,9 @@ namespace SolvaRen
 
     public enum EFileType
     {
+        EFile_Unknown = 0,
+        EFile_Basic = 1,
+        EFile_CSharp = 2,
     }
 
     public enum EMsgResponse
