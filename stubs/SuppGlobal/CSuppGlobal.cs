@@ -1,8 +1,10 @@
 // Stand-in for the support library's global object (SolvaRen.CSuppGlobalClass) of the VS 2003 edition, which can't
 // be had; ComStandIns (stubs/ole32) creates it for `New SolvaRen.CSuppGlobal`. Only the members that the jobs call do
-// work: MyCsDocsFolder (the user's CodeSMART documents folder, which holds the Databases folder) and ProcessError
-// (writes the error to Errors.log in that folder and shows it in a message box unless bNoMsgBox is set). The rest of
-// the COM interface throws NotImplementedException: a class can't implement an interface in part.
+// work: MyCsDocsFolder (the user's CodeSMART documents folder, which holds the Databases folder), ProcessError
+// (writes the error to Errors.log in that folder and shows it in a message box unless bNoMsgBox is set), and the code
+// element at a point and whether a document may be changed, handed on to the 2K5 support library's stand-in (the help
+// viewer isn't rebuilt: InitHtmlHelp has nothing to prepare). The rest of the COM interface throws
+// NotImplementedException: a class can't implement an interface in part.
 using System;
 using System.IO;
 using System.Runtime.InteropServices;
@@ -15,6 +17,20 @@ namespace SuppGlobalStandIn
     [Guid("372842B7-9AD7-4923-8A55-3E1825426EF8"), ClassInterface(ClassInterfaceType.None)]
     public sealed class CSuppGlobal : _CSuppGlobal
     {
+        private readonly SuppLibrary2K5StandIn.CSuppGlobal support = new SuppLibrary2K5StandIn.CSuppGlobal();
+
+        public bool CanModifySingleDocument(ref Document docX, ref bool DisplayMessage) => support.CanModifySingleDocument(ref docX, ref DisplayMessage);
+        public bool InsureDocumentIsModifiable(DTE DTEObject, Document docX) => support.InsureDocumentIsModifiable(DTEObject, docX);
+        public void InitHtmlHelp()
+        {
+        }
+
+        public CodeElement CEFP(ref Document docX, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth)
+        {
+            CyvaTor.CEFP_MaxDepth depth = (CyvaTor.CEFP_MaxDepth)MaxDepth;
+            return support.CEFP(ref docX, ref tpX, ref depth);
+        }
+
         public string MyCsDocsFolder
         {
             get { return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "CodeSMART") + Path.DirectorySeparatorChar; }
@@ -31,8 +47,6 @@ namespace SuppGlobalStandIn
 
         short _CSuppGlobal.CreatePath(string completeDirectory) => throw new NotImplementedException();
         bool _CSuppGlobal.AreGraphicsVisible() => throw new NotImplementedException();
-        bool _CSuppGlobal.CanModifySingleDocument(ref Document docX, ref bool DisplayMessage) => throw new NotImplementedException();
-        CodeElement _CSuppGlobal.CEFP(ref Document docX, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth) => throw new NotImplementedException();
         void _CSuppGlobal.DebugLog(ref string EventDescription) => throw new NotImplementedException();
         string _CSuppGlobal.DoHL(ref string Text) => throw new NotImplementedException();
         void _CSuppGlobal.DrawGrip(ref int ClientHwnd, ref int ClientHDC) => throw new NotImplementedException();
@@ -43,9 +57,7 @@ namespace SuppGlobalStandIn
         int _CSuppGlobal.get_hMainWnd() => throw new NotImplementedException();
         void _CSuppGlobal.set_hMainWnd(ref int p0) => throw new NotImplementedException();
         void _CSuppGlobal.set_FileVersion(ref string p0) => throw new NotImplementedException();
-        void _CSuppGlobal.InitHtmlHelp() => throw new NotImplementedException();
         void _CSuppGlobal.InitSuppLibrary(ref CAppSettings AppSettings_HKCU) => throw new NotImplementedException();
-        bool _CSuppGlobal.InsureDocumentIsModifiable(DTE DTEObject, Document docX) => throw new NotImplementedException();
         bool _CSuppGlobal.InsureFileIsModifiable(ref DTE DTEObject, ref string FileName) => throw new NotImplementedException();
         bool _CSuppGlobal.IsGrayColor() => throw new NotImplementedException();
         bool _CSuppGlobal.IsInClass(ref Document docX, ref VirtualPoint vpX) => throw new NotImplementedException();

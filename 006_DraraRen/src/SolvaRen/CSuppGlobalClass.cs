@@ -21,15 +21,17 @@ namespace SolvaRen
     /// Several parameters are passed by ref, so the native side may write them back. Optional ref
     /// arguments fall back to the DefaultParameterValue shown when omitted.
     /// </summary>
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x6003005b)]
-    public extern virtual bool CanModifySingleDocument([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In, Out, Optional, DefaultParameterValue(true)] ref bool DisplayMessage);
+    public extern virtual bool CanModifySingleDocument([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In, Out, Optional, DefaultParameterValue(true)] ref bool DisplayMessage);
     /// <summary>
     /// The optional text point, when not supplied, is passed as an IDispatch constant. MaxDepth
     /// defaults to depthFields.
     /// </summary>
     [return: MarshalAs(UnmanagedType.Interface)]
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x6003005c)]
-    public extern virtual EnvDTE.CodeElement CEFP([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX, [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
+    public extern virtual EnvDTE.CodeElement CEFP([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX, [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
     [DispId(0x6003005d)]
     public extern virtual void DebugLog([In, Out, MarshalAs(UnmanagedType.BStr)] ref string EventDescription);
     [return: MarshalAs(UnmanagedType.BStr)]
@@ -62,6 +64,7 @@ namespace SolvaRen
     [SpecialName]
     [DispId(0x68030055)]
     public extern virtual void set_FileVersion([In, Out, MarshalAs(UnmanagedType.BStr)] ref string p0);
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x60030064)]
     public extern virtual void InitHtmlHelp();
     [DispId(0x60030065)]
@@ -70,6 +73,7 @@ namespace SolvaRen
     /// Unlike its neighbours, this method takes its arguments by value and marks them [In] only, so
     /// nothing is written back.
     /// </summary>
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x60030066)]
     public extern virtual bool InsureDocumentIsModifiable([In, MarshalAs(UnmanagedType.Interface)] EnvDTE.DTE DTEObject, [In, MarshalAs(UnmanagedType.Interface)] EnvDTE.Document docX);
     [DispId(0x60030067)]

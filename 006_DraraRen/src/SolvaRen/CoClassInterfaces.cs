@@ -18,7 +18,7 @@ namespace SolvaRen
         [DispId(0x60030015), MethodImpl(MethodImplOptions.InternalCall)]
         string DocumentLanguage([MarshalAs(UnmanagedType.Interface), In] EnvDTE.Document docX, [DefaultParameterValue(EDocLanguage.dlVBOrCsharpOrCpp), Optional, Out, In] ref EDocLanguage DocLanguage, [DefaultParameterValue(false), Optional, In, Out] ref bool ShowMsgBox);
         [DispId(0x60030016), MethodImpl(MethodImplOptions.InternalCall)]
-        bool IsDocLangOK([MarshalAs(UnmanagedType.Interface), Out, In] ref EnvDTE.Document oDocument, [Optional, DefaultParameterValue(EDocLanguage.dlVBOrCsharpOrCpp), Out, In] ref EDocLanguage DocLanguage, [DefaultParameterValue(false), Optional, Out, In] ref bool ShowMsgBox);
+        bool IsDocLangOK([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document oDocument, [Optional, DefaultParameterValue(EDocLanguage.dlVBOrCsharpOrCpp), Out, In] ref EDocLanguage DocLanguage, [DefaultParameterValue(false), Optional, Out, In] ref bool ShowMsgBox);
         [return: MarshalAs(UnmanagedType.BStr)]
         [DispId(0x60030017), MethodImpl(MethodImplOptions.InternalCall)]
         string LangLineCommentPrefix([Out, In, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document oDocument);
