@@ -102,28 +102,47 @@ Public Class SyvoRixCodeSMART20082K3AdvCodeBuTests
         Return CType(frm.Controls.Find(sName, True)(0), T)
     End Function
 
+    Private Const S_VB_SOURCE As String = "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf
+    Private Const S_CS_SOURCE As String = "namespace Shop" & vbCrLf & "{" & vbCrLf & "    public class Customer" & vbCrLf & "    {" & vbCrLf & "        private string name;|" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf
+
+    <Fact>
+    Public Sub ObjectConstructionWritesTheConstructorFinalizerAndDispose()
+        Dim sText As String = RunBuilder("Shop.vb", S_VB_SOURCE, "ObjConstrDestr", _
+            Sub(frm)
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementObjectConstruction())
+        Assert.Equal({"Public Class Shop", "Implements System.IDisposable", "Private m_iCount As Integer", _
+                      "Public Sub New()", "MyBase.New()", "End Sub", "Protected Overrides Sub Finalize()", "End Sub", _
+                      "Public Sub Dispose() _", "Implements IDisposable.Dispose", "System.GC.SuppressFinalize(Me)", "End Sub", _
+                      "End Class"}, CodeLines(sText))
+    End Sub
+
     <Fact>
     Public Sub StronglyTypedCollectionIsWrittenIntoTheCSharpClass()
-        Dim sText As String = RunBuilder("Customer.cs", _
-            "namespace Shop" & vbCrLf & "{" & vbCrLf & "    public class Customer" & vbCrLf & "    {" & vbCrLf & "        private string name;|" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, _
-            "StronglyTypedCollection", _
+        Dim sText As String = RunBuilder("Customer.cs", S_CS_SOURCE, "StronglyTypedCollection", _
             Sub(frm)
                 Find(Of TextBox)(frm, "txtBaseName").Text = "Order"
                 Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
                 Find(Of Button)(frm, "cmdInsert").PerformClick()
             End Sub, _
             Sub(oEngine) oEngine.InsertCollectionClass())
+        ' The collection of Order items (named from it) goes in at the end of the class at the caret; the loop
+        ' variable is named by the naming standards (the Int32 prefix).
         Dim asLines() As String = CodeLines(sText)
-        Console.WriteLine(String.Join(vbLf, asLines))
-        Assert.Contains("public class OrderCollection : System.Collections.CollectionBase", asLines)
+        Assert.Equal({"private string name;", "public class OrderCollection : System.Collections.CollectionBase"}, asLines.Skip(4).Take(2))
+        Assert.Contains("public int Add(Order Value)", asLines)
+        Assert.Contains("public Order this[int iIndex]", asLines)
+        Assert.Contains("for (int iCounter = 0; iCounter < Value.Length; iCounter++)", asLines)
+        Assert.Contains("public class OrderEnumerator : System.Collections.IEnumerator", asLines)
+        Assert.Equal({"}", "}", "}", "}"}, asLines.Skip(asLines.Length - 4))
     End Sub
 
     <Fact>
     Public Sub MemberOverrideWritesTheChosenOverride()
         Dim asShown As New List(Of String)
-        Dim sText As String = RunBuilder("Shop.vb", _
-            "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf, _
-            "TypeMemberOverride", _
+        Dim sText As String = RunBuilder("Shop.vb", S_VB_SOURCE, "TypeMemberOverride", _
             Sub(frm)
                 Dim tvw As TreeView = Find(Of TreeView)(frm, "tvw")
                 tvw.SelectedNode = tvw.Nodes(0)
@@ -134,9 +153,173 @@ Public Class SyvoRixCodeSMART20082K3AdvCodeBuTests
                 Find(Of Button)(frm, "btnInsert").PerformClick()
             End Sub, _
             Sub(oEngine) oEngine.ImplementMemberOverride())
-        Console.WriteLine(String.Join(vbLf, asShown))
-        Console.WriteLine(sText)
-        Console.WriteLine(String.Join(vbLf, m_asMessages))
+        ' A class without a base derives from Object, whose overridable members are listed; the checked one is
+        ' overridden, calling the base into a local named by the naming standards.
+        Assert.Equal({"Object:Equals(System.Object)", "Object:Finalize()", "Object:GetHashCode()", "Object:ToString()"}, asShown)
+        Assert.Equal({"Public Class Shop", "Private m_iCount As Integer", _
+                      "Public Overrides Function ToString() As System.String", "Dim sValue As System.String", _
+                      "sValue = MyBase.ToString()", "Return sValue", "End Function", "End Class"}, CodeLines(sText))
+    End Sub
+
+    <Fact>
+    Public Sub CustomExceptionGetsTheAddedField()
+        Dim sText As String = RunBuilder("Shop.vb", S_VB_SOURCE, _
+            New Dictionary(Of String, Action(Of Form)) From { _
+                {"FCustomException", Sub(frm)
+                                         Find(Of TextBox)(frm, "txtClassName").Text = "OrderException"
+                                         Find(Of CheckBox)(frm, "chkFields").Checked = True
+                                         Find(Of Button)(frm, "cmdAdd").PerformClick()
+                                         Find(Of CheckBox)(frm, "chkSerialization").Checked = False
+                                         Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                                         Find(Of Button)(frm, "btnInsert").PerformClick()
+                                     End Sub}, _
+                {"FAddFields", Sub(frm)
+                                   Find(Of TextBox)(frm, "txtName").Text = "OrderId"
+                                   Find(Of ComboBox)(frm, "cmbDataType").SelectedItem = "Integer"
+                                   Find(Of Button)(frm, "cmdOK").PerformClick()
+                               End Sub}}, _
+            Sub(oEngine) oEngine.InsertCustomExceptionClass())
+        ' The field gets the naming standard's class-level name, its constructor argument the argument standard's
+        ' name, and a read-only property of its own name.
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Equal({"Public Class Shop", "Private m_iCount As Integer", "<Serializable()> _", "Public Class OrderException", _
+                      "Inherits System.ApplicationException", "Private m_iOrderId As  Integer", "ReadOnly Property OrderId() As Integer", _
+                      "Get", "Return m_iOrderId", "End Get", "End Property"}, asLines.Take(11))
+        Assert.Contains("Public Sub New(ByVal Message as String, ByVal iOrderId As  Integer)", asLines)
+        Assert.Equal(2, asLines.Count(Function(l) l = "m_iOrderId = iOrderId"))
+        Assert.Equal({"End Class", "End Class"}, asLines.Skip(asLines.Length - 2))
+    End Sub
+
+    <Fact>
+    Public Sub CustomAttributeClassIsWrittenIntoTheClass()
+        Dim sText As String = RunBuilder("Shop.vb", S_VB_SOURCE, "FCustomAttribute", _
+            Sub(frm)
+                Find(Of TextBox)(frm, "txtClassName").Text = "Audited"
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.InsertCustomAttributeClass())
+        Assert.Equal({"Public Class Shop", "Private m_iCount As Integer", _
+                      "<AttributeUsage(AttributeTargets.All, AllowMultiple:=True, Inherited:=True)> _", "Public Class Audited", _
+                      "Inherits System.Attribute", "Public Sub New()", "End Sub", "End Class", "End Class"}, CodeLines(sText))
+    End Sub
+
+    <Fact>
+    Public Sub CustomFormatterFormatsTheChosenTypes()
+        Dim sText As String = RunBuilder("Shop.vb", S_VB_SOURCE, "FCustomFormatter", _
+            Sub(frm)
+                Find(Of TextBox)(frm, "txtClassName").Text = "ShopFormatter"
+                Dim lst As ListBox = Find(Of ListBox)(frm, "lstAvailableTypes")
+                lst.SelectedIndex = lst.Items.IndexOf("Integer")
+                Find(Of Button)(frm, "btnAdd").PerformClick()
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.InsertCustomFormatterClass())
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Equal({"Public Class ShopFormatter", "Implements IFormatProvider, ICustomFormatter"}, _
+                     asLines.SkipWhile(Function(l) l <> "Public Class ShopFormatter").Take(2))
+        Assert.Contains("If (arg.GetType() is GetType(Integer)) Then", asLines)
+        Assert.Equal({"End Function", "End Class", "End Class"}, asLines.Skip(asLines.Length - 3))
+    End Sub
+
+    <Fact>
+    Public Sub EventDefinitionWritesTheEventAndItsRaiser()
+        Dim sText As String = RunBuilder("Customer.cs", S_CS_SOURCE, "EventDefinitionForm", _
+            Sub(frm)
+                Find(Of TextBox)(frm, "txtEventName").Text = "Renamed"
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementCSharpEventDefinition())
+        Assert.Equal({"namespace Shop", "{", "public class Customer", "{", "private string name;", _
+                      "public delegate void RenamedEventHandler(object sender, System.EventArgs args);", _
+                      "private RenamedEventHandler RenamedEventHandlerDelegate;", "public event RenamedEventHandler Renamed", "{", _
+                      "add", "{", "RenamedEventHandlerDelegate = (RenamedEventHandler) Delegate.Combine(RenamedEventHandlerDelegate, value);", "}", _
+                      "remove", "{", "RenamedEventHandlerDelegate = (RenamedEventHandler) Delegate.Remove(RenamedEventHandlerDelegate, value);", "}", "}", _
+                      "protected virtual void OnRenamed(System.EventArgs e)", "{", "if (RenamedEventHandlerDelegate != null)", "{", _
+                      "RenamedEventHandlerDelegate(this, e);", "}", "}", "}", "}"}, CodeLines(sText))
+    End Sub
+
+    <Fact>
+    Public Sub CommonObjectOperationsCompareHashAndCloneTheFields()
+        Dim sText As String = RunBuilder("Shop.vb", S_VB_SOURCE, "FCommonObjOps", _
+            Sub(frm)
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementCommonObjectOps())
+        ' By default Equals compares each field, the hash is the fields', and the deep clone goes through
+        ' serialization, which makes the class serializable.
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Equal({"<Serializable> Public Class Shop", "Implements System.ICloneable", "Private m_iCount As Integer", _
+                      "Public Overloads Overrides Function Equals (ByVal oObj as Object) as Boolean"}, asLines.Take(4))
+        Assert.Contains("If Not (Me.m_iCount.Equals(Other.m_iCount)) Then Return False", asLines)
+        Assert.Contains("Return m_iCount.GetHashCode()", asLines)
+        Assert.Contains("Public Function Clone() as Object Implements ICloneable.Clone", asLines)
+        Assert.Equal("End Class", asLines.Last())
+    End Sub
+
+    <Fact>
+    Public Sub ObjectSerializationWritesEachField()
+        Dim sText As String = RunBuilder("Shop.vb", S_VB_SOURCE, "FObjectSerialization", _
+            Sub(frm)
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementObjectSerialization())
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Equal({"<Serializable> Public Class Shop", "Implements System.Runtime.Serialization.ISerializable", "Private m_iCount As Integer", _
+                      "Public Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, _", _
+                      "ByVal context as System.Runtime.Serialization.StreamingContext) _", _
+                      "Implements System.Runtime.Serialization.ISerializable.GetObjectData", _
+                      "info.AddValue(""m_iCount"", m_iCount)", "End Sub", _
+                      "Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, _"}, asLines.Take(9))
+        Assert.Equal("End Class", asLines.Last())
+    End Sub
+
+    <Fact>
+    Public Sub ImplementInterfaceWritesTheChosenInterfacesMembers()
+        Dim sText As String = RunBuilder("Shop.vb", S_VB_SOURCE, "ImplementInterface", _
+            Sub(frm)
+                Dim cmb As ComboBox = Find(Of ComboBox)(frm, "cmbInterfaces")
+                cmb.SelectedItem = cmb.Items.Cast(Of Object)().First(Function(i) i.ToString() = "IComparable (System)")
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdOK").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementInterface())
+        Assert.Equal({"Public Class Shop", "Implements System.IComparable", "Private m_iCount As Integer", _
+                      "Public Function IComparable_CompareTo(ByVal obj As Object) As Integer _", _
+                      "Implements System.IComparable.CompareTo", "Dim retValue As Integer", "retValue = 0", "Return retValue", _
+                      "End Function", "End Class"}, CodeLines(sText))
+    End Sub
+
+    <Fact>
+    Public Sub MistakesAreToldAndLeaveTheDocumentAsItWas()
+        ' The caret outside every class: no window opens.
+        Dim sSource As String = "Imports System" & vbCrLf & "|" & vbCrLf & "Public Class Shop" & vbCrLf & "End Class" & vbCrLf
+        Dim bShown As Boolean = False
+        Dim sText As String = RunBuilder("Shop.vb", sSource, "TypeMemberOverride", Sub(frm) bShown = True, _
+                                         Sub(oEngine) oEngine.ImplementMemberOverride())
+        Assert.False(bShown)
+        Assert.Equal(sSource.Replace("|", ""), sText)
+        Assert.Equal({"Cannot insert the requested code here. Not a valid insertion location."}, m_asMessages)
+        ' A collection named as its items can't be inserted, nor one into a document that is not C#.
+        Dim abInsert As New List(Of Boolean)
+        For Each sFile As String In {"Customer.cs", "Shop.vb"}
+            sSource = If(sFile.EndsWith(".cs"), S_CS_SOURCE, S_VB_SOURCE)
+            sText = RunBuilder(sFile, sSource, "StronglyTypedCollection", _
+                               Sub(frm)
+                                   Find(Of TextBox)(frm, "txtBaseName").Text = "Order"
+                                   abInsert.Add(Find(Of Button)(frm, "cmdInsert").Enabled)
+                                   Find(Of TextBox)(frm, "txtCollectionName").Text = " order "
+                                   abInsert.Add(Find(Of Button)(frm, "cmdInsert").Enabled)
+                                   Find(Of Button)(frm, "cmdClose").PerformClick()
+                               End Sub, _
+                               Sub(oEngine) oEngine.InsertCollectionClass())
+            Assert.Equal(sSource.Replace("|", ""), sText)
+        Next
+        Assert.Equal({True, False, False, False}, abInsert)
     End Sub
 
 End Class
