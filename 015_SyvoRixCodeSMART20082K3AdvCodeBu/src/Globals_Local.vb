@@ -182,7 +182,7 @@ Friend Module Globals_Local
 
         Try
             'Get the type
-            sReturn = cvX.Prototype(vsCMPrototype.vsCMPrototypeType).ToString.Trim
+            sReturn = cvX.Type.AsString.Trim
             s = ""
             s = sReturn
 

@@ -274,8 +274,9 @@ Public Class SyvoRixCodeSMART20082K3AdvCodeBuTests
                       "ByVal context as System.Runtime.Serialization.StreamingContext) _", _
                       "Implements System.Runtime.Serialization.ISerializable.GetObjectData", _
                       "info.AddValue(""m_iCount"", m_iCount)", "End Sub", _
-                      "Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, _"}, asLines.Take(9))
-        Assert.Equal("End Class", asLines.Last())
+                      "Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, _", _
+                      "ByVal context as System.Runtime.Serialization.StreamingContext)", _
+                      "m_iCount = CType(Info.GetValue(""m_iCount"", GetType(Integer)), Integer)", "End Sub", "End Class"}, asLines)
     End Sub
 
     <Fact>
