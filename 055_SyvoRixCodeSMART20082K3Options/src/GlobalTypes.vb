@@ -52,6 +52,14 @@ Module GlobalTypes
 
     Public g_bBoldMembers As Boolean
 
+    ''' <summary>
+    ''' The LangType of a language in the code databases' Languages table (Visual Basic 1, Visual C# 2,
+    ''' Visual C++ 3).
+    ''' </summary>
+    Public Enum TLANGTYPE
+        ltVCPP = 3
+    End Enum
+
     Public Sub SetControlFont(ByVal ctlX As Control, ByVal DTEObject As DTE)
         'Sets dialog control fonts to VS IDE font
         Dim fntX As Font

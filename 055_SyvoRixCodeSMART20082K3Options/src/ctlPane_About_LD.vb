@@ -26,7 +26,7 @@ Friend Class ctlPane_About_LD
     Public Sub InitOptions()
 
         Dim oAppSettings As New SolvaRen.CAppSettings
-        oAppSettings.RootKey = SolvaRen.ESettingsRoot.csRootHKCU
+        oAppSettings.RootKey = SolvaRen.ESettingsRoot.HKEY_CURRENT_USER
         oAppSettings.MainBranch = "Software"
         oAppSettings.CompanyName = "SyvoRix"
         oAppSettings.AppName = "CodeSMART 2009 for VS.NET"
@@ -57,7 +57,7 @@ Friend Class ctlPane_About_LD
 
     Private Sub AxLinkEx1_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles AxLinkEx1.LinkClicked
         Try
-            Process.Start("http://www.vendor.example")
+            System.Diagnostics.Process.Start("http://www.vendor.example")
         Catch oEx As Exception
             Utils.ExceptionMessage("Exception while accessing SyvoRix home page.", oEx)
         End Try
@@ -206,7 +206,7 @@ Friend Class ctlPane_About_LD
         End Try
 
 
-        Dim oBgWorker1 As New SyvoRix.CodeSMART2008_2K3.WebUpdate.Process(AddressOf oConnectToServer.GetUpdateInformation)
+        Dim oBgWorker1 As New SyvoRix.CodeSMART2008_2K3.WebUpdate.Process(oConnectToServer.GetUpdateInformation)
 
         Try
             oBgWorker1.Analyze()

@@ -186,7 +186,7 @@ Friend Class ctlPane_General_CodeDB
                 .AddNew()
                 .Fields("Name").Value = "Visual C++"
                 .Fields("LangType").Value = TLANGTYPE.ltVCPP
-                .Update(UpdateCriteria:=1, Force:=False)
+                .Update(UpdateType:=1, Force:=False)
             End If
         End With
 
@@ -243,7 +243,7 @@ Friend Class ctlPane_General_CodeDB
                 .InitialPath = lblLabelPathPersonal.Text
                 .HWndOwner = ParentForm.Handle.ToInt32()
                 .DialogTitle = "Please select below the location of the 'Personal.mdb' database"
-                .Flags = EBrowseForFolderFlags.bffShowFilesWhenBrowsing
+                .Flags = EBrowseForFolderFlags.eBrowseForFolderFlag_IncludeFiles
                 If .Browse Then
                     sPath = .SelectedPath.Trim()
                     ' A cancelled or empty selection leaves the current path and its status
@@ -280,7 +280,7 @@ Friend Class ctlPane_General_CodeDB
                 .InitialPath = lblLabelPathTeam.Text
                 .HWndOwner = ParentForm.Handle.ToInt32()
                 .DialogTitle = "Please select below the location of the 'Team.mdb' database"
-                .Flags = EBrowseForFolderFlags.bffShowFilesWhenBrowsing
+                .Flags = EBrowseForFolderFlags.eBrowseForFolderFlag_IncludeFiles
                 If .Browse Then
                     sPath = .SelectedPath
                     If sPath.Length > 0 Then

@@ -229,7 +229,7 @@ Friend Class ctlPane_General_Offline
                 .InitialPath = lblOfflinePath.Text
                 .HWndOwner = Me.ParentForm.Handle.ToInt32()
                 .DialogTitle = "Please select below the location of the offline databases"
-                .Flags = EBrowseForFolderFlags.eBff_ReturnFSOnly
+                .Flags = EBrowseForFolderFlags.eBrowseForFolderFlag_ReturnOnlyFSDirs
                 If .Browse() Then
                     sNewPath = .SelectedPath.Trim()
                     ' A cancelled or empty selection keeps the current path.

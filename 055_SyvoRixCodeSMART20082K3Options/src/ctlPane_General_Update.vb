@@ -56,7 +56,7 @@ Friend Class ctlPane_General_Update : Inherits System.Windows.Forms.UserControl
         ' write the same registry location.
         Dim oAppSettings As New CAppSettings
         With oAppSettings
-            .RootKey = ESettingsRoot.eHKCU
+            .RootKey = ESettingsRoot.HKEY_CURRENT_USER
             .MainBranch = "Software"
             .CompanyName = "SyvoRix"
             .AppName = "CodeSMART 2009 for VS.NET"
@@ -108,7 +108,7 @@ Friend Class ctlPane_General_Update : Inherits System.Windows.Forms.UserControl
 
         Dim oAppSettings As New CAppSettings
         With oAppSettings
-            .RootKey = ESettingsRoot.eHKCU
+            .RootKey = ESettingsRoot.HKEY_CURRENT_USER
             .MainBranch = "Software"
             .CompanyName = "SyvoRix"
             .AppName = "CodeSMART 2009 for VS.NET"
@@ -164,7 +164,7 @@ Friend Class ctlPane_General_Update : Inherits System.Windows.Forms.UserControl
 
         ' Process pulls its data through the GetUpdateInformation delegate, so GetInformation is
         ' called first and Shutdown only after Analyze.
-        oProcess = New WebUpdate.Process(AddressOf oConnectToServer.GetUpdateInformation)
+        oProcess = New WebUpdate.Process(oConnectToServer.GetUpdateInformation)
         Try
             oProcess.Analyze()
         Catch ex As Exception

@@ -29,7 +29,7 @@ Friend Class ctlPane_Interface_DialogPos
         iMetrics = 1
         Try
             ' If the query fails, iMetrics stays 1 and the single-monitor default is used.
-            iMetrics = oSysMetrics.GetMetric(SolvaRen.ESysMetric.CSM_CMONITORS)
+            iMetrics = oSysMetrics.GetMetric(SolvaRen.ESysMetric.SM_CMONITORS)
         Catch
 
 

@@ -1,5 +1,5 @@
 Imports Microsoft.Win32
-Imports SolvaRen._CAppSettings
+Imports SolvaRen.CAppSettingsClass
 Imports System
 Imports System.Timers
 Imports SyvoRix.CodeSMART2008_2K3.Globals

@@ -129,7 +129,7 @@ Friend Class ctlPane_SP_Paths
                 .InitialPath = Me.lblMainDic.Text
                 .HWndOwner = l_hWnd
                 .DialogTitle = "Please select below the location of the main dictionary file(s)"
-                .Flags = EBrowseForFolderFlags.dffBrowseForFolder
+                .Flags = EBrowseForFolderFlags.eBrowseForFolderFlag_ReturnOnlyFSDirs
 
                 If .Browse Then
                     sPath = .SelectedPath
@@ -172,7 +172,7 @@ Friend Class ctlPane_SP_Paths
                 .InitialPath = Me.lblCustDic.Text
                 .HWndOwner = l_hWnd
                 .DialogTitle = "Please select below the location of the custom dictionary file"
-                .Flags = EBrowseForFolderFlags.dffBrowseForFolder
+                .Flags = EBrowseForFolderFlags.eBrowseForFolderFlag_ReturnOnlyFSDirs
 
                 If .Browse Then
                     sPath = .SelectedPath

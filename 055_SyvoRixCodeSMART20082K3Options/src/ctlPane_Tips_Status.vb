@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Imports SolvaRen.CAppSettings
+Imports SolvaRen.CAppSettingsClass
 Friend Class ctlPane_Tips_Status
 
     Public Sub New()
