@@ -1,7 +1,8 @@
 // Stand-in for the support library's global object (SolvaRen.CSuppGlobalClass) of the VS 2003 edition, which can't
 // be had; ComStandIns (stubs/ole32) creates it for `New SolvaRen.CSuppGlobal`. Only the members that the jobs call do
-// work: MyCsDocsFolder (the user's CodeSMART documents folder, which holds the Databases folder) and ProcessError
-// (writes the error to Errors.log in that folder and shows it in a message box unless bNoMsgBox is set). The rest of
+// work: MyCsDocsFolder (the user's CodeSMART documents folder, which holds the Databases folder), AppDataFolder (the
+// user's CodeSMART application data folder) and ProcessError (writes the error to Errors.log in the documents folder
+// and shows it in a message box unless bNoMsgBox is set). The rest of
 // the COM interface throws NotImplementedException: a class can't implement an interface in part.
 using System;
 using System.IO;
@@ -18,6 +19,11 @@ namespace SuppGlobalStandIn
         public string MyCsDocsFolder
         {
             get { return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "CodeSMART") + Path.DirectorySeparatorChar; }
+        }
+
+        public string AppDataFolder
+        {
+            get { return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "CodeSMART") + Path.DirectorySeparatorChar; }
         }
 
         public void ProcessError(ref string sErrDesc, ref string sLocation, ref int iLine, ref bool bNoMsgBox)
@@ -66,7 +72,6 @@ namespace SuppGlobalStandIn
         void _CSuppGlobal.set_VSVersion(ref string p0) => throw new NotImplementedException();
         string _CSuppGlobal.get_VSEdition() => throw new NotImplementedException();
         void _CSuppGlobal.set_VSEdition(ref string p0) => throw new NotImplementedException();
-        string _CSuppGlobal.AppDataFolder => throw new NotImplementedException();
         CHtmlHelp _CSuppGlobal.htmlhelp => throw new NotImplementedException();
         AxVisualLogger.VisualLogger _CSuppGlobal.VLogger => throw new NotImplementedException();
         string _CSuppGlobal.STANDARD_SCC_MESSAGE => throw new NotImplementedException();

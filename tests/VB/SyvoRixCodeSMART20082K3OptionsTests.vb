@@ -1,0 +1,123 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Windows.Forms
+Imports SolvaRen
+Imports SyvoRix.CodeSMART2008_2K3.Options
+Imports Xunit
+
+''' <summary>
+''' Part 055 (SyvoRix.CodeSMART2008_2K3.Options): the Options dialog of the VS 2003 edition as its Options command
+''' opens it, on the stand-in IDE, with the settings kept by the support library's stand-in (stubs/SuppGlobal) in
+''' Mono's registry.
+''' </summary>
+Public Class SyvoRixCodeSMART20082K3OptionsTests
+    Implements IDisposable
+
+    Private ReadOnly m_sAppName As String = "CodeSMART 2K3 Options Tests " & Guid.NewGuid().ToString("N")
+    Private ReadOnly m_sFolder As String = Path.Combine(Path.GetTempPath(), m_sAppName)
+    Private ReadOnly m_oHKCU As CAppSettings
+    Private ReadOnly m_oHKLM As CAppSettings
+
+    Public Sub New()
+        ComStandIns.ComStandIns.Register()
+        Directory.CreateDirectory(m_sFolder)
+        m_oHKCU = NewSettings()
+        m_oHKLM = NewSettings()
+        m_oHKCU.SaveSetting("Settings", "AppPath", m_sFolder & "\")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\SyvoRix\" & m_sAppName, False)
+        Directory.Delete(m_sFolder, True)
+    End Sub
+
+    Private Function NewSettings() As CAppSettings
+        Dim oSettings As CAppSettings = New CAppSettingsClass()
+        oSettings.RootKey = ESettingsRoot.HKEY_CURRENT_USER
+        oSettings.MainBranch = "Software"
+        oSettings.CompanyName = "SyvoRix"
+        oSettings.AppName = m_sAppName
+        Return oSettings
+    End Function
+
+    ''' <summary>
+    ''' Runs the Options command's steps (Init, the evaluation setting, GetOptions); once the dialog shows, Act
+    ''' works on it.
+    ''' </summary>
+    Private Function RunOptions(ByVal Act As Action(Of Form), Optional ByVal oOptions As COptions = Nothing) As Boolean
+        Dim oIde = VisualStudioStandIn.StandInIde.Open(m_sFolder)
+        If oOptions Is Nothing Then oOptions = New COptions
+        oOptions.Init(CType(oIde.Dte, EnvDTE.DTE), Nothing, m_oHKCU, m_oHKLM, New SyvoRix.CodeSMART2008_2K3.Globals.DbServer, Nothing)
+        m_oHKCU.SaveSetting("Settings", "LastOutputPanePos", m_oHKLM.LastApiError)
+        WhenShown("FOptions", Act)
+        Return oOptions.GetOptions()
+    End Function
+
+    ''' <summary>
+    ''' Once a window of that class shows (in the modal loop of the dialog that opens it), Act works on it; a
+    ''' window that Act leaves open is closed, so the modal loop always ends.
+    ''' </summary>
+    Private Shared Sub WhenShown(ByVal sClass As String, ByVal Act As Action(Of Form))
+        Dim oTimer As New Timer With {.Interval = 50}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim oForm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = sClass AndAlso f.Modal AndAlso f.Visible)
+                                    If oForm Is Nothing Then Return
+                                    oTimer.Dispose()
+                                    Try
+                                        Act(oForm)
+                                    Finally
+                                        If oForm.Visible Then oForm.Close()
+                                    End Try
+                                End Sub
+        oTimer.Start()
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(ByVal oParent As Control, ByVal sName As String) As T
+        Return CType(oParent.Controls.Find(sName, True).Single(), T)
+    End Function
+
+    ''' <summary>Selects the pane in the categories tree, as a click on it does.</summary>
+    Private Shared Sub ShowPane(ByVal oForm As Form, ByVal sTag As String)
+        Dim tv = Find(Of TreeView)(oForm, "tv")
+        tv.SelectedNode = tv.Nodes.Cast(Of TreeNode).SelectMany(Function(n) {n}.Concat(n.Nodes.Cast(Of TreeNode))).Single(Function(n) CStr(n.Tag) = sTag)
+    End Sub
+
+    Private Shared Function VisiblePane(ByVal oForm As Form) As String
+        Return Find(Of Panel)(oForm, "pnlControls").Controls.Cast(Of Control).Single(Function(c) c.Visible).Name.ToLower()
+    End Function
+
+    <Fact>
+    Public Sub AChangedOptionIsSavedOnOK()
+        Dim bOK = RunOptions(Sub(f)
+                                 ShowPane(f, "ctlPane_Tips_Delay")
+                                 Find(Of TextBox)(f, "txtDelay").Text = "400"
+                                 Find(Of Button)(f, "cmdOK").PerformClick()
+                             End Sub)
+
+        Assert.True(bOK)
+        Assert.Equal("400", m_oHKCU.GetSetting("PropertyTips", "Delay", ""))
+    End Sub
+
+    <Fact>
+    Public Sub TheDialogOpensOnTheLicencePaneThenOnTheLastPaneShownAndCancelSavesNoOption()
+        Dim sShown As String = ""
+        Dim sEvaluation As String = ""
+        Dim bOK = RunOptions(Sub(f)
+                                 sShown = VisiblePane(f)
+                                 sEvaluation = Find(Of Label)(f, "lblEvaluationVersion").Text
+                                 ShowPane(f, "ctlPane_Tips_Delay")
+                                 Find(Of TextBox)(f, "txtDelay").Text = "400"
+                                 Find(Of Button)(f, "cmdCancel").PerformClick()
+                             End Sub)
+
+        Assert.False(bOK)
+        Assert.Equal("ctlpane_about_ld1", sShown)
+        ' The evaluation check stays in force: no licence stands behind these settings.
+        Assert.Equal("EVALUATION VERSION - EXPIRED", sEvaluation)
+        Assert.Equal("none", m_oHKCU.GetSetting("PropertyTips", "Delay", "none"))
+
+        RunOptions(Sub(f) sShown = VisiblePane(f))
+        Assert.Equal("ctlpane_tips_delay1", sShown)
+    End Sub
+
+End Class
