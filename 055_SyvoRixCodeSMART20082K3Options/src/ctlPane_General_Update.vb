@@ -162,7 +162,7 @@ Friend Class ctlPane_General_Update : Inherits System.Windows.Forms.UserControl
 
         End Try
 
-        ' Process pulls its data through the GetUpdateInformation delegate, so GetInformation is
+        ' Process analyzes the information that GetInformation fetched, so GetInformation is
         ' called first and Shutdown only after Analyze.
         oProcess = New WebUpdate.Process(oConnectToServer.GetUpdateInformation)
         Try

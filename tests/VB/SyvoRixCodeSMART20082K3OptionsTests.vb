@@ -120,4 +120,96 @@ Public Class SyvoRixCodeSMART20082K3OptionsTests
         Assert.Equal("ctlpane_tips_delay1", sShown)
     End Sub
 
+    <Fact>
+    Public Sub ADelayOutOfItsRangeIsNotSaved()
+        Dim bOK = RunOptions(Sub(f)
+                                 Find(Of TextBox)(f, "txtDelay").Text = "5000"
+                                 Find(Of TextBox)(f, "txtAutoClose").Text = "30"
+                                 Find(Of Button)(f, "cmdOK").PerformClick()
+                             End Sub)
+
+        Assert.True(bOK)
+        Assert.Equal("none", m_oHKCU.GetSetting("PropertyTips", "Delay", "none"))
+        Assert.Equal("30", m_oHKCU.GetSetting("PropertyTips", "CloseInterval", "none"))
+    End Sub
+
+    <Fact>
+    Public Sub TheAddInIsToldOfAnAutosyncChangeOnlyWhenOKSavesAnotherValue()
+        Dim oOptions As New COptions
+        RunOptions(Sub(f) Find(Of Button)(f, "cmdOK").PerformClick(), oOptions)
+        Assert.False(oOptions.AutoSyncChanged)
+
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_SolutionExplorer_Behavior")
+                       Find(Of CheckBox)(f, "chkAutosyncCurrent").Checked = False
+                       Find(Of Button)(f, "cmdOK").PerformClick()
+                   End Sub, oOptions)
+
+        Assert.True(oOptions.AutoSyncChanged)
+        Assert.Equal(0, CInt(m_oHKCU.GetSetting("Solution Explorer", "AutosyncPI", 1)))
+    End Sub
+
+    <Fact>
+    Public Sub TheCodeAnalyzerAndShortcutPanesAskTheAddInForTheirWork()
+        Dim oOptions As New COptions
+        Dim iCodeAnalyzer, iShortcuts As Integer
+        AddHandler oOptions.ShowCAOprions, Sub() iCodeAnalyzer += 1
+        AddHandler oOptions.ResetCommandShortcuts, Sub() iShortcuts += 1
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_CA_Settings")
+                       Find(Of Button)(Find(Of Control)(f, "ctlPane_CA_Settings1"), "btnCUstomize").PerformClick()
+                       ShowPane(f, "ctlPane_Keyboard_Shortcuts")
+                       Find(Of Button)(Find(Of Control)(f, "ctlPane_Keyboard_Shortcuts1"), "Button1").PerformClick()
+                   End Sub, oOptions)
+
+        Assert.Equal(1, iCodeAnalyzer)
+        Assert.Equal(1, iShortcuts)
+    End Sub
+
+    <Fact>
+    Public Sub CheckNowShowsTheNewerBuildOnTheUpdateServer()
+        Const sBranch As String = "Software\SyvoRix\CodeSMART 2009 for VS.NET"
+        File.WriteAllText(Path.Combine(m_sFolder, "CS2009Net.upd"), "Version=6.4|Date=2026-12-01|WhatsNew=|Trial=|NewProduct=<None>|NewWhatsNew=|NewTrial=")
+        Try
+            Using oServer As New WebUpdateServer.UpdateServer(m_sFolder)
+                ' The proxy settings of the Web Update pane lead to the update server on this machine.
+                Using oProxy = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(sBranch & "\VS2003\Proxy")
+                    oProxy.SetValue("ConfigurationType", 0)
+                    oProxy.SetValue("Address", "http://127.0.0.1")
+                    oProxy.SetValue("Port", oServer.Port.ToString())
+                End Using
+                Dim sShown As String = ""
+                RunOptions(Sub(f)
+                               ShowPane(f, "ctlPane_General_Update")
+                               WhenShown("NewVersion", Sub(d) sShown = d.Controls.OfType(Of Label).First(Function(c) Not TypeOf c Is LinkLabel).Text)
+                               Find(Of Button)(f, "btnCheckNow").PerformClick()
+                           End Sub)
+
+                Assert.Equal("A new release of CodeSMART is available: build 4 (you have build 3).", sShown)
+            End Using
+        Finally
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(sBranch & "\VS2003", False)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheSearchBoxShowsTheMatchingCategoriesAndOpensTheChosenPane()
+        Dim aFound As String() = Nothing
+        Dim sShown As String = ""
+        Dim bTreeBack As Boolean
+        RunOptions(Sub(f)
+                       Find(Of TextBox)(f, "txtSearch").Text = "behav"
+                       Dim tvwSearch = Find(Of TreeView)(f, "tvwSearch")
+                       aFound = tvwSearch.Nodes.Cast(Of TreeNode).SelectMany(Function(n) {n.Text.Trim}.Concat(n.Nodes.Cast(Of TreeNode).Select(Function(c) "  " & c.Text))).ToArray()
+                       tvwSearch.SelectedNode = tvwSearch.Nodes(1).Nodes(0)
+                       sShown = VisiblePane(f)
+                       Find(Of TextBox)(f, "txtSearch").Text = ""
+                       bTreeBack = Find(Of Control)(f, "ctlOptionsSelector1").Visible AndAlso Not tvwSearch.Visible
+                   End Sub)
+
+        Assert.Equal({"Code Explorer", "  Behavior", "Property Tips", "  Behavior"}, aFound)
+        Assert.Equal("ctlpane_tips_delay1", sShown)
+        Assert.True(bTreeBack)
+    End Sub
+
 End Class
