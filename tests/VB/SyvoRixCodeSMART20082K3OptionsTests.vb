@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Linq
 Imports System.Windows.Forms
 Imports SolvaRen
+Imports SyvoRix.CodeSMART2008_2K3.Globals
 Imports SyvoRix.CodeSMART2008_2K3.Options
 Imports Xunit
 
@@ -17,6 +18,7 @@ Public Class SyvoRixCodeSMART20082K3OptionsTests
     Private ReadOnly m_sFolder As String = Path.Combine(Path.GetTempPath(), m_sAppName)
     Private ReadOnly m_oHKCU As CAppSettings
     Private ReadOnly m_oHKLM As CAppSettings
+    Private ReadOnly m_oWorkspace As DAO.Workspace = New DAO.DBEngine().CreateWorkspace("CodeSMART", "Admin", "")
 
     Public Sub New()
         ComStandIns.ComStandIns.Register()
@@ -44,10 +46,11 @@ Public Class SyvoRixCodeSMART20082K3OptionsTests
     ''' Runs the Options command's steps (Init, the evaluation setting, GetOptions); once the dialog shows, Act
     ''' works on it.
     ''' </summary>
-    Private Function RunOptions(ByVal Act As Action(Of Form), Optional ByVal oOptions As COptions = Nothing) As Boolean
+    Private Function RunOptions(ByVal Act As Action(Of Form), Optional ByVal oOptions As COptions = Nothing, Optional ByVal oDbServer As DbServer = Nothing) As Boolean
         Dim oIde = VisualStudioStandIn.StandInIde.Open(m_sFolder)
         If oOptions Is Nothing Then oOptions = New COptions
-        oOptions.Init(CType(oIde.Dte, EnvDTE.DTE), Nothing, m_oHKCU, m_oHKLM, New SyvoRix.CodeSMART2008_2K3.Globals.DbServer, Nothing)
+        If oDbServer Is Nothing Then oDbServer = New DbServer
+        oOptions.Init(CType(oIde.Dte, EnvDTE.DTE), Nothing, m_oHKCU, m_oHKLM, oDbServer, m_oWorkspace)
         m_oHKCU.SaveSetting("Settings", "LastOutputPanePos", m_oHKLM.LastApiError)
         WhenShown("FOptions", Act)
         Return oOptions.GetOptions()
@@ -210,6 +213,51 @@ Public Class SyvoRixCodeSMART20082K3OptionsTests
         Assert.Equal({"Code Explorer", "  Behavior", "Property Tips", "  Behavior"}, aFound)
         Assert.Equal("ctlpane_tips_delay1", sShown)
         Assert.True(bTreeBack)
+    End Sub
+
+    ''' <summary>The personal and team databases made from their templates in the folder, where the add-in's settings name them.</summary>
+    Private Function DatabasesIn(ByVal sDir As String) As DbServer
+        Dim sTemplates As String = Path.GetDirectoryName(GetType(Utils).Assembly.Location)
+        Assert.True(Utils.CreateDatabaseFromDtd(False, sTemplates, sDir))
+        Assert.True(Utils.CreateDatabaseFromDtd(True, sTemplates, sDir))
+        m_oHKCU.SaveSetting("Databases", "PersonalDbPath", sDir)
+        m_oHKCU.SaveSetting("Databases", "TeamDbPath", sDir)
+        Dim oServer As New DbServer()
+        oServer.SetCaObject(New CodeAutomation(Nothing, m_oHKCU, oServer, m_oWorkspace))
+        Return oServer
+    End Function
+
+    <Fact>
+    Public Sub TheDatabasesPaneTellsWhetherEachFolderHoldsItsDatabase()
+        Dim sPersonal As String = Path.Combine(m_sFolder, "Personal") & "\"
+        Dim sTeam As String = Path.Combine(m_sFolder, "Team") & "\"
+        Assert.True(Utils.CreateDatabaseFromDtd(False, Path.GetDirectoryName(GetType(Utils).Assembly.Location), sPersonal))
+        Directory.CreateDirectory(sTeam)
+        File.WriteAllText(sTeam & "Team.mdb", "not a database")
+        m_oHKCU.SaveSetting("Databases", "PersonalDbPath", sPersonal)
+        m_oHKCU.SaveSetting("Databases", "TeamDbPath", sTeam)
+        Dim sPersonalStatus As String = "", sTeamStatus As String = ""
+        RunOptions(Sub(f)
+                       sPersonalStatus = Find(Of Label)(f, "lblPersonalDBStatus").Text
+                       sTeamStatus = Find(Of Label)(f, "lblTeamDBStatus").Text
+                   End Sub)
+
+        Assert.Equal("Status: This folder contains a 'Personal.mdb' file.", sPersonalStatus)
+        Assert.Equal("Status: The 'Team.mdb' file does not have the required format.", sTeamStatus)
+    End Sub
+
+    <Fact>
+    Public Sub TheNamingStandardsPaneOpensTheStandardsManagerOverTheAddInsDatabases()
+        Dim oDbServer As DbServer = DatabasesIn(Path.Combine(m_sFolder, "Databases") & "\")
+        Dim sShown As String = ""
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_Naming_Standards")
+                       WhenShown("Form", Sub(d) sShown = d.Text)
+                       Find(Of Button)(f, "btnStandards").PerformClick()
+                   End Sub, oDbServer:=oDbServer)
+        oDbServer.Release()
+
+        Assert.Equal("Naming Standards Manager", sShown)
     End Sub
 
 End Class
