@@ -260,4 +260,22 @@ Public Class SyvoRixCodeSMART20082K3OptionsTests
         Assert.Equal("Naming Standards Manager", sShown)
     End Sub
 
+    <Fact>
+    Public Sub UpdateNowCopiesTheDatabasesIntoTheOfflineFolder()
+        Dim oDbServer As DbServer = DatabasesIn(Path.Combine(m_sFolder, "Databases") & "\")
+        Dim sOffline As String = Path.Combine(m_sFolder, "Offline")
+        m_oHKCU.SaveSetting("Databases\Offline", "OfflineDbPath", sOffline & "\")
+        Dim sDone As String = ""
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_General_Offline")
+                       WhenShown("MessageBoxForm", Sub(d) sDone = d.Text)
+                       Find(Of Button)(f, "cmdUpdate").PerformClick()
+                   End Sub, oDbServer:=oDbServer)
+        oDbServer.Release()
+
+        Assert.Equal("CodeSMART", sDone)
+        Assert.True(File.Exists(Path.Combine(sOffline, "Personal.mdb")))
+        Assert.True(File.Exists(Path.Combine(sOffline, "Team.mdb")))
+    End Sub
+
 End Class
