@@ -1,3 +1,4 @@
+Imports System.Collections.Generic
 Imports System.IO
 Imports System.Linq
 Imports System.Windows.Forms
@@ -29,6 +30,9 @@ Public Class SyvoRixCodeSMART20082K3OptionsTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The add-in drops its dialogs undisposed; a finalizer that disposed one later would lay out a form gone by then.
+        s_lShown.ForEach(Sub(f) f.Dispose())
+        s_lShown.Clear()
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\SyvoRix\" & m_sAppName, False)
         Directory.Delete(m_sFolder, True)
     End Sub
@@ -60,12 +64,15 @@ Public Class SyvoRixCodeSMART20082K3OptionsTests
     ''' Once a window of that class shows (in the modal loop of the dialog that opens it), Act works on it; a
     ''' window that Act leaves open is closed, so the modal loop always ends.
     ''' </summary>
+    Private Shared ReadOnly s_lShown As New List(Of Form)
+
     Private Shared Sub WhenShown(ByVal sClass As String, ByVal Act As Action(Of Form))
         Dim oTimer As New Timer With {.Interval = 50}
         AddHandler oTimer.Tick, Sub()
                                     Dim oForm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = sClass AndAlso f.Modal AndAlso f.Visible)
                                     If oForm Is Nothing Then Return
                                     oTimer.Dispose()
+                                    s_lShown.Add(oForm)
                                     Try
                                         Act(oForm)
                                     Finally
