@@ -355,7 +355,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
             }
             catch (Exception ex)
             {
-                Utils.ExceptionMessage("Exception while processing document: " +
+                Globals.Utils.ExceptionMessage("Exception while processing document: " +
                     piX.get_FileNames(1), ex);
             }
         }//ProcessProjectItem
@@ -462,7 +462,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                 try { celParentType = typeinfo.CodType as CodeElement; }
                 catch { }
                 MemberInfo miX = new MemberInfo(celParentType, ceX);
-                Problem pX = new Problem(miX, CategoryKind.Standards, (int)StandardsSubcategory.DeclarationSize);
+                Problem pX = new Problem(miX, CategoryKind.Standards, (int)StandardsKind.DeclarationSize);
                 OnProblemFound(new ProblemFoundEventArgs(pX));
             }
         }//AvoidSmallDeclarationNames
@@ -482,7 +482,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                     if (eventEngine.ProperDelegate == false)
                     {
                         MemberInfo miX = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
-                        Problem pX = new Problem(miX, CategoryKind.Standards, (int)StandardsSubcategory.IncorrectDelegate, ceX.Name);
+                        Problem pX = new Problem(miX, CategoryKind.Standards, (int)StandardsKind.EventHandlersRecommendedSignature, ceX.Name);
                         OnProblemFound(new ProblemFoundEventArgs(pX));
                     }
                 }
@@ -675,7 +675,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                             MemberInfo miY = new MemberInfo(null, typeinfo.CodType as CodeElement);
                             Problem pY = new Problem(
                                 miY, CategoryKind.Standards,
-                                (int)StandardsSubcategory.GeneralNamingHabbits,
+                                (int)StandardsKind.TypeNamingHabbit,
                                 "enum item prefixed");
                             OnProblemFound(new ProblemFoundEventArgs(pY));
                         }
@@ -695,7 +695,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                 MemberInfo miX = new MemberInfo(null, typeinfo.CodType as CodeElement);
                 Problem pX = new Problem(
                     miX, CategoryKind.Standards,
-                    (int)StandardsSubcategory.GeneralNamingHabbits, strMsg);
+                    (int)StandardsKind.TypeNamingHabbit, strMsg);
                 OnProblemFound(new ProblemFoundEventArgs(pX));
             }
         }//TypeNamingHabbits
@@ -711,7 +711,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                 MemberInfo miX = new MemberInfo(null, typeinfo.CodType as CodeElement);
                 Problem pX = new Problem(
                     miX, CategoryKind.CodeComplexity,
-                    (int)CodeComplexitySubcategory.TooManyMembers, cnt.ToString());
+                    (int)CodeComplexityKind.TypeMemberCount, cnt.ToString());
                 OnProblemFound(new ProblemFoundEventArgs(pX));
             }
         }//CountTypeMembers
@@ -729,7 +729,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                         typeinfo.DeserializationConstructor as CodeElement);
                     Problem pX = new Problem(
                         miX, CategoryKind.Standards,
-                        (int)StandardsSubcategory.SerialInconsistency,
+                        (int)StandardsKind.SerializationConsistency,
                         "private");
                     OnProblemFound(new ProblemFoundEventArgs(pX));
                 }
@@ -740,7 +740,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                         typeinfo.DeserializationConstructor as CodeElement);
                     Problem pX = new Problem(
                         miX, CategoryKind.Standards,
-                        (int)StandardsSubcategory.SerialInconsistency,
+                        (int)StandardsKind.SerializationConsistency,
                         "protected");
                     OnProblemFound(new ProblemFoundEventArgs(pX));
                 }
@@ -771,7 +771,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                         typeinfo.CodType as CodeElement);
                     Problem pX = new Problem(
                         miX, CategoryKind.Standards,
-                        (int)StandardsSubcategory.SerialInconsistency,
+                        (int)StandardsKind.SerializationConsistency,
                         "attribute");
                     OnProblemFound(new ProblemFoundEventArgs(pX));
                 }
@@ -789,7 +789,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                 MemberInfo miX = new MemberInfo(null, typeinfo.CodType as CodeElement);
                 Problem pX = new Problem(
                     miX, CategoryKind.PotentialProblems,
-                    (int)PotentialProblemsSubcategory.EqualsGetHashCodeCheck,
+                    (int)PotentialProblemsKind.EqualsGetHashCode,
                     "Equals");
                 OnProblemFound(new ProblemFoundEventArgs(pX));
             }
@@ -798,7 +798,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                 MemberInfo miX = new MemberInfo(null, typeinfo.CodType as CodeElement);
                 Problem pX = new Problem(
                     miX, CategoryKind.PotentialProblems,
-                    (int)PotentialProblemsSubcategory.EqualsGetHashCodeCheck,
+                    (int)PotentialProblemsKind.EqualsGetHashCode,
                     "GetHashCode");
                 OnProblemFound(new ProblemFoundEventArgs(pX));
             }
@@ -814,7 +814,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                 MemberInfo miX = new MemberInfo(null, ceX);
                 Problem pX = new Problem(
                             miX, CategoryKind.Standards,
-                            (int)StandardsSubcategory.InterfacePrefix);
+                            (int)StandardsKind.InterfacePrefix);
                 OnProblemFound(new ProblemFoundEventArgs(pX));
             }
         }//CorrectPrefixForInterface
@@ -877,7 +877,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                     null, (CodeElement)typeinfo.CodType);
                 Problem pX = new Problem(
                     miX, CategoryKind.Standards,
-                    (int)StandardsSubcategory.TypeInheritanceSuffix,
+                    (int)StandardsKind.TypeInheritanceSuffix,
                     strProblem);
                 OnProblemFound(new ProblemFoundEventArgs(pX));
             }
@@ -903,7 +903,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                 MemberInfo miX = new MemberInfo(null, typeinfo.CodType as CodeElement);
                 Problem pX = new Problem(
                     miX, CategoryKind.PotentialProblems,
-                    (int)PotentialProblemsSubcategory.AttributeUsageCheck);
+                    (int)PotentialProblemsKind.AtributeUsagePresence);
                 OnProblemFound(new ProblemFoundEventArgs(pX));
             }
         }//CustomAttributesMustHaveAttributeUsage
@@ -1223,7 +1223,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
         {
             // Polled once per function, so cancellation takes effect at function granularity, and
             // everything above unwinds by checking m_bOperationStopped.
-            if (Utils.IsOperationStopRequested())
+            if (Globals.Utils.IsOperationStopRequested())
             {
                 m_bOperationStopped = true;
                 return;
@@ -1304,7 +1304,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                         {
                             LocalInfo liOriginal = DQ[li.InitExpr];
                             Problem pOriginal = new Problem(liOriginal, CategoryKind.Optimization,
-                                (int)OptimizationSubcategory.LocalConstantsPromoting, liOriginal.CodElement.Name);
+                                (int)OptimizationKind.LocalConstantsPromoting, liOriginal.CodElement.Name);
                             // The problem's Name is set to the shared initializer expression.
                             pOriginal.Name = liOriginal.InitExpr;
                             DQFinal.Add(liOriginal.InitExpr, pOriginal);

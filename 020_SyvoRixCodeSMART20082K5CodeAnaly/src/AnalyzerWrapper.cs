@@ -177,7 +177,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
             }
         }
 
-        private void ConnectToEvents(LordaRex.Analyzer engine)
+        private void ConnectToEvents(Analyzer engine)
         {
             engine.ImplementorFound += new System.EventHandler<ImplementorFoundEventArgs>(engine_ImplementorFound);
             engine.InheritanceFound += new System.EventHandler<InheritanceFoundEventArgs>(engine_InheritanceFound);
@@ -185,7 +185,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
             engine.ProblemFound += new System.EventHandler<ProblemFoundEventArgs>(engine_ProblemFound);
         }
 
-        private void DisconnectFromEvents(LordaRex.Analyzer engine)
+        private void DisconnectFromEvents(Analyzer engine)
         {
             // Removing a newly created delegate works because delegates with the same target and
             // method compare equal.
@@ -245,21 +245,21 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                             return false;
                         }
                         break;
-                    case ((int)DeadCodeKind.FunctionX):
+                    case ((int)DeadCodeKind.Method):
                         if (!Options.DeadCode.Method)
                         {
                             return false;
                         }
                         break;
-                    case ((int)DeadCodeKind.LocalVariables):
-                    case ((int)DeadCodeKind.ConstLocalVariables):
+                    case ((int)DeadCodeKind.LocalVar):
+                    case ((int)DeadCodeKind.LocalConst):
                         if (!Options.DeadCode.Local)
                         {
                             return false;
                         }
                         break;
-                    case ((int)DeadCodeKind.TypeFields):
-                    case ((int)DeadCodeKind.ConstTypeFields):
+                    case ((int)DeadCodeKind.Var):
+                    case ((int)DeadCodeKind.Const):
                         if (!Options.DeadCode.TypeField)
                         {
                             return false;
@@ -271,20 +271,20 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                             return false;
                         }
                         break;
-                    case ((int)DeadCodeKind.Delegates):
+                    case ((int)DeadCodeKind.Delegate):
                         if (!Options.DeadCode.Delegate)
                         {
                             return false;
                         }
                         break;
-                    case ((int)DeadCodeKind.GlobalEnumMembers):
-                    case ((int)DeadCodeKind.NonGlobalEnumMembers):
+                    case ((int)DeadCodeKind.Enum):
+                    case ((int)DeadCodeKind.EnumItem):
                         if (!Options.DeadCode.Enum)
                         {
                             return false;
                         }
                         break;
-                    case ((int)DeadCodeKind.Events):
+                    case ((int)DeadCodeKind.Event):
                         if (!Options.DeadCode.Event)
                         {
                             return false;
@@ -296,19 +296,19 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                             return false;
                         }
                         break;
-                    case ((int)DeadCodeKind.Params):
+                    case ((int)DeadCodeKind.Param):
                         if (!Options.DeadCode.Param)
                         {
                             return false;
                         }
                         break;
-                    case ((int)DeadCodeKind.Properties):
+                    case ((int)DeadCodeKind.Property):
                         if (!Options.DeadCode.Prop)
                         {
                             return false;
                         }
                         break;
-                    case ((int)DeadCodeKind.Structs):
+                    case ((int)DeadCodeKind.Struct):
                         if (!Options.DeadCode.Struct)
                         {
                             return false;
@@ -428,7 +428,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                 switch (problem.Category)
                 {
                     case (CategoryKind.DeadCode):
-                        if (problem.Kind == ((int)DeadCodeKind.Params))
+                        if (problem.Kind == ((int)DeadCodeKind.Param))
                         {
                             if (implementors.ContainsKey(problem.CodElement.FullName))
                             {
@@ -444,7 +444,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                         }
                         break;
                     case (CategoryKind.PotentialProblems):
-                        if (implementors.ContainsKey(problem.CodElement.FullName) && (problem.Kind == ((int)PotentialProblemKind.EmptyCatchBlock)))
+                        if (implementors.ContainsKey(problem.CodElement.FullName) && (problem.Kind == ((int)PotentialProblemsKind.EmptyCatchBlock)))
                         {
                             problem.CanBeReported = false;
                         }
@@ -472,11 +472,11 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                     case (CategoryKind.Standards):
                         if (implementors.ContainsKey(problem.CodElement.FullName))
                         {
-                            if (problem.Kind == ((int)StandardKind.ClassOrInterfaceNameShouldHavePrefix))
+                            if (problem.Kind == ((int)StandardsKind.InterfacePrefix))
                             {
                                 problem.CanBeReported = false;
                             }
-                            else if (problem.Kind == ((int)StandardKind.ParamersOrMethodsShouldNotHaveUnderscoreInName))
+                            else if (problem.Kind == ((int)StandardsKind.ParamersOrMethodsShouldNotHaveUnderscoreInName))
                             {
                                 problem.CanBeReported = false;
                             }

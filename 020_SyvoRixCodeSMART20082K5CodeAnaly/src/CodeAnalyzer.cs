@@ -66,23 +66,23 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
             // handed to the COM analyzer by ref in CreateWindow.
             markerServerCodeComplexity = new MarkerServer.Engine();
             if (markerServerCodeComplexity != null)
-                markerServerCodeComplexity.Init(DteObject, oTextDocumentAssist, MarkerServer.CsMarkerType.MT_CodeComplexity);
+                markerServerCodeComplexity.Init(DteObject, oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeCA_CodeComplexity);
 
             markerServerCodingStandards = new MarkerServer.Engine();
             if (markerServerCodingStandards != null)
-                markerServerCodingStandards.Init(DteObject, oTextDocumentAssist, MarkerServer.CsMarkerType.MT_CodingStandards);
+                markerServerCodingStandards.Init(DteObject, oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeCA_CodingStandards);
 
             markerServerDeadCode = new MarkerServer.Engine();
             if (markerServerDeadCode != null)
-                markerServerDeadCode.Init(DteObject, oTextDocumentAssist, MarkerServer.CsMarkerType.MT_DeadCode);
+                markerServerDeadCode.Init(DteObject, oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeCA_DeadCode);
 
             markerServerPotentialProblems = new MarkerServer.Engine();
             if (markerServerPotentialProblems != null)
-                markerServerPotentialProblems.Init(DteObject, oTextDocumentAssist, MarkerServer.CsMarkerType.MT_PotentialProblems);
+                markerServerPotentialProblems.Init(DteObject, oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeCA_PotentialProblems);
 
             markerServerSpeedOptimization = new MarkerServer.Engine();
             if (markerServerSpeedOptimization != null)
-                markerServerSpeedOptimization.Init(DteObject, oTextDocumentAssist, MarkerServer.CsMarkerType.MT_SpeedOptimization);
+                markerServerSpeedOptimization.Init(DteObject, oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeCA_SpeedOptimizations);
         }
 
         #endregion
@@ -226,7 +226,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                 {
                     try
                     {
-                        SyvoRix.CodeSMART2008_2K5.Globals.CbrButtonInitializer.SetWindowTabPicture(m_windowProblems, SyvoRix.CodeSMART2008_2K5.Globals.EResImage.RI_ANALYZER);
+                        SyvoRix.CodeSMART2008_2K5.Globals.CbrButtonInitializer.SetWindowTabPicture(m_windowProblems, SyvoRix.CodeSMART2008_2K5.Globals.EResImage.eciCodeAnalyzer);
                     }
                     catch (Exception e)
                     {
@@ -530,6 +530,24 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
             if (SelectInCode != null)
                 SelectInCode(this, e);
         }
+        #endregion
+
+        #region ConnectToCOMEvents, DisconnectFromCOMEvents
+
+        private void ConnectToCOMEvents()
+        {
+            m_analyzerCOM.MenuPopupAsked += m_analyzerCOM_MenuPopupAsked;
+            m_analyzerCOM.OperationAsked += m_analyzerCOM_OperationAsked;
+            m_analyzerCOM.BrowseInCodeAsked += m_analyzerCOM_BrowseInCodeAsked;
+        }
+
+        private void DisconnectFromCOMEvents()
+        {
+            m_analyzerCOM.MenuPopupAsked -= m_analyzerCOM_MenuPopupAsked;
+            m_analyzerCOM.OperationAsked -= m_analyzerCOM_OperationAsked;
+            m_analyzerCOM.BrowseInCodeAsked -= m_analyzerCOM_BrowseInCodeAsked;
+        }
+
         #endregion
 
         #region ECommands

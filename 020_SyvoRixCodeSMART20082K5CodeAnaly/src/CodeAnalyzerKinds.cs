@@ -34,7 +34,13 @@ internal enum CodeComplexityKind
     CyclomaticComplexity = 6,
     MethodLineCount = 7,
     BlockConditionComplexity = 8,
-    NestedBlocks = 9
+    NestedBlocks = 9,
+    /// <summary>
+    /// Kinds that AnalyzerWrapper excuses for implementors and that no engine reports; numbered past
+    /// the others, so they never equal a reported kind.
+    /// </summary>
+    RecursiveCycle = 100,
+    TooManyAccessedClasses = 101
 }
 
 /// <summary>

@@ -45,14 +45,14 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                 if (isVB && element.Name.ToLower().StartsWith(ceX.Name.ToLower()))
                 {
                     LocalInfo info = new LocalInfo(element);
-                    Problem problem = new Problem(info, CategoryKind.Standards, (int)StandardKind.EnumItemShouldNotBePrefixedWithEnumName, element.Name);
+                    Problem problem = new Problem(info, CategoryKind.Standards, (int)StandardsKind.EnumItemsPrefix, element.Name);
 
                     m_problems.Add(problem);
                 }
                 else if (!isVB && element.Name.StartsWith(ceX.Name))
                 {
                     LocalInfo info = new LocalInfo(element);
-                    Problem problem = new Problem(info, CategoryKind.Standards, (int)StandardKind.EnumItemShouldNotBePrefixedWithEnumName, element.Name);
+                    Problem problem = new Problem(info, CategoryKind.Standards, (int)StandardsKind.EnumItemsPrefix, element.Name);
 
                     m_problems.Add(problem);
                 }

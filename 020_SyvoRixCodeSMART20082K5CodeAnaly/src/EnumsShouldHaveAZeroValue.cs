@@ -91,7 +91,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
             info.EndLine = info.Line;
             info.EndCol = info.Col + info.Name.Length;
 
-            m_problem = new Problem(info, CategoryKind.Standards, (int)StandardKind.EnumsShouldHaveAZeroValue, ceX.Name);
+            m_problem = new Problem(info, CategoryKind.Standards, (int)StandardsKind.EnumsZeroValue, ceX.Name);
         }
 
         public Problem Problem

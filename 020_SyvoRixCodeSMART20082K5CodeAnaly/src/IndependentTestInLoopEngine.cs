@@ -272,7 +272,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                     info.EndCol = info.Col + len;
                 }
 
-                Problem problem = new Problem(info, CategoryKind.Optimization, (int)OptimizationKind.IndependentTestInLoop, sCondition);
+                Problem problem = new Problem(info, CategoryKind.Optimization, (int)OptimizationKind.IndependentConditionInLoop, sCondition);
                 m_problems.Add(problem);
             }
         }
@@ -456,7 +456,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                     info.EndCol = info.Col + len;
                 }
 
-                Problem problem = new Problem(info, CategoryKind.Optimization, (int)OptimizationKind.IndependentTestInLoop, sCondition);
+                Problem problem = new Problem(info, CategoryKind.Optimization, (int)OptimizationKind.IndependentConditionInLoop, sCondition);
                 m_problems.Add(problem);
             }
         }

@@ -467,7 +467,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
             info.EndCol = info.Col + "system.gc.collect".Length;
           }
 
-          Problem problem = new Problem(info, CategoryKind.Optimization, (int)OptimizationCategory.GCCollectCall);
+          Problem problem = new Problem(info, CategoryKind.Optimization, (int)OptimizationKind.GCCollectCalls);
 
           m_problems.Add(problem);
         }
@@ -491,7 +491,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
         // The marker spans only the keyword. For example, a throw at column 9 ends at column 14.
         info.EndCol = info.Col + "throw".Length;
 
-        Problem problem = new Problem(info, CategoryKind.Optimization, (int)OptimizationCategory.ThrowException);
+        Problem problem = new Problem(info, CategoryKind.Optimization, (int)OptimizationKind.ThrowException);
 
         m_problems.Add(problem);
       }
@@ -584,7 +584,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
         {
           info = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
 
-          problem = new Problem(info, CategoryKind.PotentialProblems, (int)PotentialProblemCategory.MethodPropertyConflict, member.Name);
+          problem = new Problem(info, CategoryKind.PotentialProblems, (int)PotentialProblemsKind.MethodPropertyConflict, member.Name);
 
           m_problems.Add(problem);
 
@@ -614,7 +614,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 
         if (iID == VB_SymbolID.TypeCharacter)
         {
-          problem = new Problem(lInfo, CategoryKind.Standards, (int)StandardsCategory.VBTypeCharactersUsage, Grammar.GetValue(Grammar.GetParent(lInfo.NodeIndex)));
+          problem = new Problem(lInfo, CategoryKind.Standards, (int)StandardsKind.VBTypeCharactersUsage, Grammar.GetValue(Grammar.GetParent(lInfo.NodeIndex)));
 
           m_problems.Add(problem);
         }
@@ -656,7 +656,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
           {
             if (IsDeclarationOkay_VB(lInfo, forInitializerDeclarations) == false)
             {
-              problem = new Problem(lInfo, CategoryKind.Standards, (int)StandardsCategory.DeclarationSize);
+              problem = new Problem(lInfo, CategoryKind.Standards, (int)StandardsKind.DeclarationSize);
 
               m_problems.Add(problem);
             }
@@ -668,7 +668,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
       {
         if (pInfo.Name.Length < Options.Standards.DeclarationSizeValue)
         {
-          problem = new Problem(pInfo, CategoryKind.Standards, (int)StandardsCategory.DeclarationSize);
+          problem = new Problem(pInfo, CategoryKind.Standards, (int)StandardsKind.DeclarationSize);
 
           // Short parameter names go to possible problems, while short local names go to problems.
           m_possibleproblems.Add(problem);
@@ -753,7 +753,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
           {
             if (IsDeclarationOkay_CSharp(lInfo, forInitializerDeclarations) == false)
             {
-              problem = new Problem(lInfo, CategoryKind.Standards, (int)StandardsCategory.DeclarationSize);
+              problem = new Problem(lInfo, CategoryKind.Standards, (int)StandardsKind.DeclarationSize);
 
               m_problems.Add(problem);
             }
@@ -765,7 +765,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
       {
         if (pInfo.Name.Length < Options.Standards.DeclarationSizeValue)
         {
-          problem = new Problem(pInfo, CategoryKind.Standards, (int)StandardsCategory.DeclarationSize);
+          problem = new Problem(pInfo, CategoryKind.Standards, (int)StandardsKind.DeclarationSize);
 
           m_possibleproblems.Add(problem);
         }
@@ -913,7 +913,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
       lInfo.EndCol = lInfo.Col + sBlockName.Length;
 
       // The detail is the count and the block name, for example "3:if".
-      Problem problem = new Problem(lInfo, CategoryKind.CodeComplexity, (int)CodeComplexityCategory.BlockConditionComplexity, iRet.ToString() + ":" + sBlockName);
+      Problem problem = new Problem(lInfo, CategoryKind.CodeComplexity, (int)CodeComplexityKind.BlockConditionComplexity, iRet.ToString() + ":" + sBlockName);
       
       m_problems.Add(problem);
     }
@@ -993,7 +993,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
       {
         MemberInfo info = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
 
-        Problem problem = new Problem(info, CategoryKind.CodeComplexity, (int)CodeComplexityCategory.MethodLineCount, iResult.ToString());
+        Problem problem = new Problem(info, CategoryKind.CodeComplexity, (int)CodeComplexityKind.MethodLineCount, iResult.ToString());
 
         m_problems.Add(problem);
       }
@@ -1085,7 +1085,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
       {
         MemberInfo memberInfo = new MemberInfo(m_memberInfo);
 
-        Problem problem = new Problem(memberInfo, CategoryKind.CodeComplexity, (int)CodeComplexityCategory.NoFunctionality);
+        Problem problem = new Problem(memberInfo, CategoryKind.CodeComplexity, (int)CodeComplexityKind.NoFunctionality);
 
         // This result is filed as a possible problem, not a problem.
         m_possibleproblems.Add(problem);
@@ -1121,7 +1121,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
         {
           MemberInfo memberInfo = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
 
-          Problem problem = new Problem(memberInfo, CategoryKind.Standards, (int)StandardsCategory.StaticInGenericType);
+          Problem problem = new Problem(memberInfo, CategoryKind.Standards, (int)StandardsKind.StaticInGenericTypes);
 
           m_problems.Add(problem);
         }
@@ -1164,7 +1164,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
           {
             MemberInfo memberInfoP = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
 
-            Problem problemP = new Problem(memberInfoP, CategoryKind.Standards, (int)StandardsCategory.ProtectedVirtualInSealedTypes, "protected");
+            Problem problemP = new Problem(memberInfoP, CategoryKind.Standards, (int)StandardsKind.ProtectedVirtualInSealedTypes, "protected");
 
             m_problems.Add(problemP);
 
@@ -1175,7 +1175,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
         {
           MemberInfo memberInfoV = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
 
-          Problem problemV = new Problem(memberInfoV, CategoryKind.Standards, (int)StandardsCategory.ProtectedVirtualInSealedTypes, "virtual");
+          Problem problemV = new Problem(memberInfoV, CategoryKind.Standards, (int)StandardsKind.ProtectedVirtualInSealedTypes, "virtual");
 
           m_problems.Add(problemV);
         }
@@ -1203,7 +1203,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
         {
           MemberInfo memberInfo = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
 
-          Problem problem = new Problem(memberInfo, CategoryKind.Standards, (int)StandardsCategory.ConstructorInAbstractTypes, typeinfo.CodType.Name);
+          Problem problem = new Problem(memberInfo, CategoryKind.Standards, (int)StandardsKind.ConstructorInAbstractTypes, typeinfo.CodType.Name);
 
           m_problems.Add(problem);
         }
@@ -1421,7 +1421,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
       {
         MemberInfo memberInfo = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
 
-        Problem problem = new Problem(memberInfo, CategoryKind.Standards, (int)StandardsCategory.PropertyInsteadMethod);
+        Problem problem = new Problem(memberInfo, CategoryKind.Standards, (int)StandardsKind.PropertiesInsteadMethods);
 
         m_possibleproblems.Add(problem);
       }
@@ -1457,7 +1457,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
               {
                 lInfo = new LocalInfo(ceX, iNode, DeadCodeKind.None);
 
-                problem = new Problem(lInfo, CategoryKind.DeadCode, (int)DeadCodeCategory.TrueFalseCondition, (iParent == CSharp_SymbolID.IfStatement ? "if" : "else if"));
+                problem = new Problem(lInfo, CategoryKind.DeadCode, (int)DeadCodeKind.TrueFalseConditions, (iParent == CSharp_SymbolID.IfStatement ? "if" : "else if"));
 
                 m_problems.Add(problem);
               }
@@ -1523,7 +1523,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 
           lInfo.EndCol = lInfo.Col + Grammar.GetValue(lInfo.NodeIndex).Length;
 
-          problem = new Problem(lInfo, CategoryKind.PotentialProblems, (int)PotentialProblemCategory.IfConditionAssignment);
+          problem = new Problem(lInfo, CategoryKind.PotentialProblems, (int)PotentialProblemsKind.IfConditionAssignment);
           
           m_problems.Add(problem);
         }
@@ -1545,7 +1545,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
       {
         MemberInfo info = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
 
-        Problem problem = new Problem(info, CategoryKind.CodeComplexity, (int)CodeComplexityCategory.CyclomaticComplexity, iRet.ToString());
+        Problem problem = new Problem(info, CategoryKind.CodeComplexity, (int)CodeComplexityKind.CyclomaticComplexity, iRet.ToString());
 
         m_problems.Add(problem);
       }
@@ -1597,7 +1597,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 
         value = Grammar.GetValue(datingrand);
 
-        problem = new Problem(lInfo, CategoryKind.PotentialProblems, (int)PotentialProblemCategory.NullValueStringInitialization, value);
+        problem = new Problem(lInfo, CategoryKind.PotentialProblems, (int)PotentialProblemsKind.StringInitialization, value);
 
         m_problems.Add(problem);
       }
@@ -1674,7 +1674,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
         {
           if (typeinfo.Constants.ContainsKey(sKey) == true)
           {
-            m_problems.Add(new Problem(lInfo, CategoryKind.Optimization, (int)OptimizationCategory.InitializationWithConstValueInsteadLiteral, typeinfo.Constants[sKey].ToString()));
+            m_problems.Add(new Problem(lInfo, CategoryKind.Optimization, (int)OptimizationKind.LocalConstValueHidesFieldConstValue, typeinfo.Constants[sKey].ToString()));
           }
         }
       }
@@ -1724,7 +1724,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
           {
             LocalInfo dInfo = new LocalInfo(ceX, iNode, DeadCodeKind.None);
 
-            m_problems.Add(new Problem(dInfo, CategoryKind.Optimization, (int)OptimizationCategory.ConstantIntroductionInsteadLiteralUsage, local.Name));
+            m_problems.Add(new Problem(dInfo, CategoryKind.Optimization, (int)OptimizationKind.ConstInsteadLiteral, local.Name));
 
             found = true;
 
@@ -1738,7 +1738,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
           {
             LocalInfo info = new LocalInfo(ceX, iNode, DeadCodeKind.None);
 
-            m_problems.Add(new Problem(info, CategoryKind.Optimization, (int)OptimizationCategory.ConstantIntroductionInsteadLiteralUsage, typeinfo.Constants[literal].ToString()));
+            m_problems.Add(new Problem(info, CategoryKind.Optimization, (int)OptimizationKind.ConstInsteadLiteral, typeinfo.Constants[literal].ToString()));
           }
         }
       }
@@ -1984,7 +1984,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 
       foreach (ParamInfo info in oParams)
       {
-        problem = new Problem(info, CategoryKind.PotentialProblems, (int)PotentialProblemCategory.OptionalParamInPublic);
+        problem = new Problem(info, CategoryKind.PotentialProblems, (int)PotentialProblemsKind.OptionalParametersInPublics);
 
         m_possibleproblems.Add(problem);
       }
@@ -2013,7 +2013,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
       {
         MemberInfo memberInfo = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
 
-        Problem problem = new Problem(memberInfo, CategoryKind.Standards, (int)StandardsCategory.PropertyInsteadMethod);
+        Problem problem = new Problem(memberInfo, CategoryKind.Standards, (int)StandardsKind.PropertiesInsteadMethods);
 
         m_possibleproblems.Add(problem);
       }
@@ -2051,7 +2051,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
       {
         MemberInfo info = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
 
-        Problem problem = new Problem(info, CategoryKind.CodeComplexity, (int)CodeComplexityCategory.CyclomaticComplexity, iRet.ToString());
+        Problem problem = new Problem(info, CategoryKind.CodeComplexity, (int)CodeComplexityKind.CyclomaticComplexity, iRet.ToString());
 
         m_problems.Add(problem);
       }
@@ -2084,7 +2084,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 
         value = Grammar.GetValue(iParent);
 
-        problem = new Problem(lInfo, CategoryKind.PotentialProblems, (int)PotentialProblemCategory.NullValueStringInitialization, value);
+        problem = new Problem(lInfo, CategoryKind.PotentialProblems, (int)PotentialProblemsKind.StringInitialization, value);
 
         m_problems.Add(problem);
       }
@@ -2156,7 +2156,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
               {
                 lInfo = new LocalInfo(ceX, iNode, DeadCodeKind.None);
 
-                problem = new Problem(lInfo, CategoryKind.DeadCode, (int)DeadCodeCategory.TrueFalseCondition, (iParent == VB_SymbolID.IfThenStatement ? "if" : "elseif"));
+                problem = new Problem(lInfo, CategoryKind.DeadCode, (int)DeadCodeKind.TrueFalseConditions, (iParent == VB_SymbolID.IfThenStatement ? "if" : "elseif"));
 
                 m_problems.Add(problem);
               }
@@ -2204,7 +2204,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 
           lInfo.EndCol = lInfo.Col + "exit function".Length;
 
-          problem = new Problem(lInfo, CategoryKind.PotentialProblems, (int)PotentialProblemCategory.ReturnInsteadExitFunction, value);
+          problem = new Problem(lInfo, CategoryKind.PotentialProblems, (int)PotentialProblemsKind.ReturnInsteadExitFunction, value);
           
           m_problems.Add(problem);
         }
@@ -2313,7 +2313,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 
           lInfo.EndCol = lInfo.Col + "With".Length;
 
-          problem = new Problem(lInfo, CategoryKind.CodeComplexity, (int)CodeComplexityCategory.WithBlockNecessity, iCount.ToString());
+          problem = new Problem(lInfo, CategoryKind.CodeComplexity, (int)CodeComplexityKind.WithBlockNecessity, iCount.ToString());
           
           m_problems.Add(problem);
         }
@@ -2341,7 +2341,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
         {
           if (typeinfo.Constants.ContainsKey(sKey) == true)
           {
-            m_problems.Add(new Problem(lInfo, CategoryKind.Optimization, (int)OptimizationCategory.InitializationWithConstValueInsteadLiteral, typeinfo.Constants[sKey].ToString()));
+            m_problems.Add(new Problem(lInfo, CategoryKind.Optimization, (int)OptimizationKind.LocalConstValueHidesFieldConstValue, typeinfo.Constants[sKey].ToString()));
           }
         }
       }
@@ -2387,7 +2387,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
           {
             LocalInfo dInfo = new LocalInfo(ceX, iNode, DeadCodeKind.None);
             
-            m_problems.Add(new Problem(dInfo, CategoryKind.Optimization, (int)OptimizationCategory.ConstantIntroductionInsteadLiteralUsage, local.Name));
+            m_problems.Add(new Problem(dInfo, CategoryKind.Optimization, (int)OptimizationKind.ConstInsteadLiteral, local.Name));
             
             found = true;
             
@@ -2401,7 +2401,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
           {
             LocalInfo info = new LocalInfo(ceX, iNode, DeadCodeKind.None);
             
-            m_problems.Add(new Problem(info, CategoryKind.Optimization, (int)OptimizationCategory.ConstantIntroductionInsteadLiteralUsage, typeinfo.Constants[literal].ToString()));
+            m_problems.Add(new Problem(info, CategoryKind.Optimization, (int)OptimizationKind.ConstInsteadLiteral, typeinfo.Constants[literal].ToString()));
           }
         }
       }
@@ -2439,7 +2439,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
           // finding, and parameters are checked only when no local matched.
           if (local.Name.Equals(member.Name) == true)
           {
-            problem = new Problem(local, CategoryKind.PotentialProblems, (int)PotentialProblemCategory.LocalHidesTypeMember, member.Name);
+            problem = new Problem(local, CategoryKind.PotentialProblems, (int)PotentialProblemsKind.LocalsHideTypeMembers, member.Name);
 
             m_problems.Add(problem);
 
@@ -2455,7 +2455,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
           {
             if (pInfo.Name.Equals(member.Name) == true)
             {
-              problem = new Problem(pInfo, CategoryKind.PotentialProblems, (int)PotentialProblemCategory.LocalHidesTypeMember, member.Name);
+              problem = new Problem(pInfo, CategoryKind.PotentialProblems, (int)PotentialProblemsKind.LocalsHideTypeMembers, member.Name);
 
               m_problems.Add(problem);
 
@@ -2533,7 +2533,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
       {
         MemberInfo info = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
 
-        Problem problem = new Problem(info, CategoryKind.CodeComplexity,(int)CodeComplexityCategory.MethodParamaterCount, iResult.ToString());
+        Problem problem = new Problem(info, CategoryKind.CodeComplexity,(int)CodeComplexityKind.MethodParameterCount, iResult.ToString());
 
         // Too many parameters is filed as a possible problem.
         m_possibleproblems.Add(problem);

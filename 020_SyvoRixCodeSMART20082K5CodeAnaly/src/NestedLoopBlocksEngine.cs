@@ -67,56 +67,56 @@ internal class NestedLoopBlocksEngine : IDisposable
     {
         List<BlockData> blocks = new List<BlockData>();
 
-        int[] loops = Grammar.FindAll("ForStatement");
+        int[] loops = Grammar.FindAll("ForStatement").ToArray();
         
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "For"));
         }
         
-        loops = Grammar.FindAll("ForEachStatement");
+        loops = Grammar.FindAll("ForEachStatement").ToArray();
         
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "For Each"));
         }
 
-        loops = Grammar.FindAll("WhileStatement");
+        loops = Grammar.FindAll("WhileStatement").ToArray();
         
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "While"));
         }
 
-        loops = Grammar.FindAll("DoWhileLoopStatement");
+        loops = Grammar.FindAll("DoWhileLoopStatement").ToArray();
         
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "Do"));
         }
 
-        loops = Grammar.FindAll("DoUntilLoopStatement");
+        loops = Grammar.FindAll("DoUntilLoopStatement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "Do"));
         }
 
-        loops = Grammar.FindAll("DoLoopWhileUntilStatement");
+        loops = Grammar.FindAll("DoLoopWhileUntilStatement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "Do"));
         }
 
-        loops = Grammar.FindAll("IfThenStatement");
+        loops = Grammar.FindAll("IfThenStatement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "If"));
         }
 
-        loops = Grammar.FindAll("ElseIfStatement");
+        loops = Grammar.FindAll("ElseIfStatement").ToArray();
 
         foreach (int node in (int[])loops)
         {
@@ -125,28 +125,28 @@ internal class NestedLoopBlocksEngine : IDisposable
             blocks.Add(new BlockData(node, ""));
         }
 
-        loops = Grammar.FindAll("ElseStatement");
+        loops = Grammar.FindAll("ElseStatement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, ""));
         }
 
-        loops = Grammar.FindAll("SelectStatement");
+        loops = Grammar.FindAll("SelectStatement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "Select Case"));
         }
 
-        loops = Grammar.FindAll("SyncLockStatement");
+        loops = Grammar.FindAll("SyncLockStatement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "SyncLock"));
         }
 
-        loops = Grammar.FindAll("UsingStatement");
+        loops = Grammar.FindAll("UsingStatement").ToArray();
 
         foreach (int node in (int[])loops)
         {
@@ -158,21 +158,21 @@ internal class NestedLoopBlocksEngine : IDisposable
         {
             // Try, Catch and Finally take part in depth only when the option is on; otherwise code
             // inside them keeps the depth of the enclosing block.
-            loops = Grammar.FindAll("TryStatement");
+            loops = Grammar.FindAll("TryStatement").ToArray();
 
             foreach (int node in (int[])loops)
             {
                 blocks.Add(new BlockData(node, "Try"));
             }
 
-            loops = Grammar.FindAll("CatchStatement");
+            loops = Grammar.FindAll("CatchStatement").ToArray();
 
             foreach (int node in (int[])loops)
             {
                 blocks.Add(new BlockData(node, ""));
             }
 
-            loops = Grammar.FindAll("FinallyStatement");
+            loops = Grammar.FindAll("FinallyStatement").ToArray();
 
             foreach (int node in (int[])loops)
             {
@@ -235,84 +235,84 @@ internal class NestedLoopBlocksEngine : IDisposable
     {
         List<BlockData> blocks = new List<BlockData>();
 
-        int[] loops = Grammar.FindAll("for_statement");
+        int[] loops = Grammar.FindAll("for_statement").ToArray();
         
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "for"));
         }
         
-        loops = Grammar.FindAll("foreach_statement");
+        loops = Grammar.FindAll("foreach_statement").ToArray();
         
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "foreach"));
         }
 
-        loops = Grammar.FindAll("do_statement");
+        loops = Grammar.FindAll("do_statement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "do"));
         }
         
-        loops = Grammar.FindAll("while_statement");
+        loops = Grammar.FindAll("while_statement").ToArray();
         
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "while"));
         }
 
-        loops = Grammar.FindAll("if_statement");
+        loops = Grammar.FindAll("if_statement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "if"));
         }
 
-        loops = Grammar.FindAll("elseif_statement");
+        loops = Grammar.FindAll("elseif_statement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, ""));
         }
 
-        loops = Grammar.FindAll("else_statement");
+        loops = Grammar.FindAll("else_statement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, ""));
         }
 
-        loops = Grammar.FindAll("switch_statement");
+        loops = Grammar.FindAll("switch_statement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "switch"));
         }
 
-        loops = Grammar.FindAll("lock_statement");
+        loops = Grammar.FindAll("lock_statement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "lock"));
         }
 
-        loops = Grammar.FindAll("checked_statement");
+        loops = Grammar.FindAll("checked_statement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "checked"));
         }
 
-        loops = Grammar.FindAll("unchecked_statement");
+        loops = Grammar.FindAll("unchecked_statement").ToArray();
 
         foreach (int node in (int[])loops)
         {
             blocks.Add(new BlockData(node, "unchecked"));
         }
 
-        loops = Grammar.FindAll("using_statement");
+        loops = Grammar.FindAll("using_statement").ToArray();
 
         foreach (int node in (int[])loops)
         {
@@ -322,21 +322,21 @@ internal class NestedLoopBlocksEngine : IDisposable
         //optional blocks
         if (Options.CodeComplexity.NestedBlocksTryCatchFinally)
         {
-            loops = Grammar.FindAll("try_statement");
+            loops = Grammar.FindAll("try_statement").ToArray();
 
             foreach (int node in (int[])loops)
             {
                 blocks.Add(new BlockData(node, "try"));
             }
 
-            loops = Grammar.FindAll("catch_statement");
+            loops = Grammar.FindAll("catch_statement").ToArray();
 
             foreach (int node in (int[])loops)
             {
                 blocks.Add(new BlockData(node, ""));
             }
 
-            loops = Grammar.FindAll("finally_statement");
+            loops = Grammar.FindAll("finally_statement").ToArray();
 
             foreach (int node in (int[])loops)
             {

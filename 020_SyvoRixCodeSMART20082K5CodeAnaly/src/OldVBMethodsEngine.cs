@@ -205,7 +205,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                             int iParent = Grammar.GetDirectParent(usage.NodeIndex, VB_SymbolID.Statement);
                             if (iParent != 0)
                             {   // warning only if inside a method
-                                int category = m_onlyAnalyzeReplace ? (int)CategoryKind.UnsupportedMethod : (int)CategoryKind.VBUpgrade;
+                                int category = m_onlyAnalyzeReplace ? (int)CategoryKind.Optimization : (int)CategoryKind.PotentialProblems;
                                 int rule = m_onlyAnalyzeReplace ? 1 : 11; // replace method or just upgrade
                                 string sOldMethod = usage.Name;
 
@@ -351,7 +351,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                             int iParent = Grammar.GetDirectParent(usage.NodeIndex, CSharp_SymbolID.Statement);
                             if (iParent != 0)
                             {   // warning only if inside a method
-                                int category = m_onlyAnalyzeReplace ? (int)CategoryKind.UnsupportedMethod : (int)CategoryKind.VBUpgrade;
+                                int category = m_onlyAnalyzeReplace ? (int)CategoryKind.Optimization : (int)CategoryKind.PotentialProblems;
                                 int rule = m_onlyAnalyzeReplace ? 1 : 11; // replace method or just upgrade
 
                                 Problem problem = new Problem(info, (CategoryKind)category, rule, usage.Name);

@@ -20,7 +20,11 @@ internal enum PotentialProblemsKind
     StaticObjectFields = 8,
     MethodPropertyConflict = 9,
     AtributeUsagePresence = 10,
-    VBSpecificFunctions = 11
+    VBSpecificFunctions = 11,
+    /// <summary>
+    /// A kind that AnalyzerWrapper excuses for implementors and that no engine reports.
+    /// </summary>
+    EmptyCatchBlock = 100
 }
 
 }

@@ -28,7 +28,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
         /// </summary>
         public void Process(TypeInfo typeinfo, EnvDTE.CodeElement ceX, List<UsageInfo> usages)
         {
-            int[] reDIMstatements = Grammar.FindAll("RedimStatement");
+            int[] reDIMstatements = Grammar.FindAll("RedimStatement").ToArray();
 
             foreach (int reDIMstatement in (int[])reDIMstatements)
             {

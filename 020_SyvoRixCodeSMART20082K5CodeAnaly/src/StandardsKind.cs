@@ -21,6 +21,10 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
         ConstructorInAbstractTypes = 9,
         ProtectedVirtualInSealedTypes = 10,
         StaticInGenericTypes = 11,
-        EnumsZeroValue = 12
+        EnumsZeroValue = 12,
+        /// <summary>
+        /// A kind that AnalyzerWrapper excuses for implementors and that no engine reports.
+        /// </summary>
+        ParamersOrMethodsShouldNotHaveUnderscoreInName = 100
     }
 }

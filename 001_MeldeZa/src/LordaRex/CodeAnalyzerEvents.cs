@@ -67,13 +67,25 @@ namespace LordaRex
     public delegate void __DocCodeAnalyzer_ClearAllEventHandler();
 
     /// <summary>
-    /// The event interfaces that the event providers name. No caller subscribes, so they declare no
-    /// events.
+    /// The event interfaces that the event providers name. The 2K5 CodeAnalyzer subscribes to the
+    /// analyzer's events; Mono has no event providers, it calls the component's own implementation of
+    /// this interface, found by the Guid. No caller subscribes to the document analyzer's events, so it
+    /// declares none.
     /// </summary>
     [ComEventInterface(typeof(__CCodeAnalyzer), typeof(__CCodeAnalyzer_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("54B0AFA1-A67D-4767-A8A8-D367A07FF357")]
     public interface __CCodeAnalyzer_Event
     {
+        event __CCodeAnalyzer_MenuPopupAskedEventHandler MenuPopupAsked;
+        event __CCodeAnalyzer_OperationAskedEventHandler OperationAsked;
+        event __CCodeAnalyzer_BrowseInCodeAskedEventHandler BrowseInCodeAsked;
+    }
+
+    internal sealed partial class __CCodeAnalyzer_EventProvider
+    {
+        event __CCodeAnalyzer_MenuPopupAskedEventHandler __CCodeAnalyzer_Event.MenuPopupAsked { add { add_MenuPopupAsked(value); } remove { remove_MenuPopupAsked(value); } }
+        event __CCodeAnalyzer_OperationAskedEventHandler __CCodeAnalyzer_Event.OperationAsked { add { add_OperationAsked(value); } remove { remove_OperationAsked(value); } }
+        event __CCodeAnalyzer_BrowseInCodeAskedEventHandler __CCodeAnalyzer_Event.BrowseInCodeAsked { add { add_BrowseInCodeAsked(value); } remove { remove_BrowseInCodeAsked(value); } }
     }
 
     [ComEventInterface(typeof(__DocCodeAnalyzer), typeof(__DocCodeAnalyzer_EventProvider))]
