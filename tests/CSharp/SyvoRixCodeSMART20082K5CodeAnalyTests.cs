@@ -1,0 +1,91 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using SyvoRix.CodeSMART2008_2K5.CodeAnalyzer;
+using StandInIde = VisualStudioStandIn.StandInIde;
+using Xunit;
+
+namespace SyvoRix.Tests
+{
+    /// <summary>
+    /// The code analyzer of the 2K5 edition (020) analyses the stand-in IDE's documents through the 2K5 grammar and
+    /// results components (LordaRex), which the COM stand-ins create, and lists its findings in its tool window.
+    /// </summary>
+    public class SyvoRixCodeSMART20082K5CodeAnalyTests : IDisposable
+    {
+        private readonly string appName = "CodeSMART 2K5 CodeAnaly Tests " + Guid.NewGuid().ToString("N");
+        private readonly CyvaTor.CAppSettings settings;
+        private StandInIde ide;
+        private CodeAnalyzer analyzer;
+
+        public SyvoRixCodeSMART20082K5CodeAnalyTests()
+        {
+            ComStandIns.ComStandIns.Register();
+            settings = new CyvaTor.CAppSettingsClass();
+            settings.CompanyName = "SyvoRix";
+            settings.AppName = appName;
+        }
+
+        public void Dispose()
+        {
+            analyzer?.Shutdown();
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(@"Software\SyvoRix\" + appName, false);
+        }
+
+        private void Set(string section, string key, object value)
+        {
+            settings.SaveSetting(ref section, ref key, ref value);
+        }
+
+        /// <summary>Opens the files (one is the active document, more are a solution) and makes the analyzer as the add-in does.</summary>
+        private void Open(params (string Name, string Text)[] files)
+        {
+            string folder = IdeFiles.Folder(files);
+            string templates = Path.GetDirectoryName(typeof(SyvoRix.CodeSMART2008_2K5.Globals.Utils).Assembly.Location);
+            Assert.True(SyvoRix.CodeSMART2008_2K5.Globals.Utils.CreateDatabaseFromDtd(true, templates, folder));
+            DAO.Workspace workspace = new DAO.DBEngine().CreateWorkspace("CodeSMART", "admin", "");
+            DAO.Database team = workspace.OpenDatabase(Path.Combine(folder, "Team.mdb"));
+            ide = StandInIde.Open(files.Length == 1 ? Path.Combine(folder, files[0].Name) : folder);
+            // Its five marker engines need the editor's text manager, which the stand-in IDE hasn't: each says so in a box.
+            ModalWindows.Answering(() => analyzer = new CodeAnalyzer((EnvDTE.DTE)ide.Dte, ide.AddAddIn("AxtCs2008_2K5.Connect", null), settings, settings, team, workspace, null));
+        }
+
+        /// <summary>The rows of the results window as "category|kind|line|information|name".</summary>
+        private List<string> Rows()
+        {
+            var grid = (ListView)((Control)ide.ToolWindowsMade.Single(w => w.Caption == "Code Analyzer Problems").Object).Controls[0];
+            return grid.Items.Cast<ListViewItem>().Select(i => string.Join("|", i.SubItems[0].Text, i.SubItems[1].Text, i.SubItems[4].Text, i.SubItems[5].Text, i.SubItems[2].Text)).ToList();
+        }
+
+        [Fact]
+        public void SolutionAnalysisListsTheDeadMethodAndTheInterfaceWithoutPrefix()
+        {
+            string shapes = "namespace Shapes\r\n{\r\n    public interface Shape\r\n    {\r\n        double Area();\r\n    }\r\n}\r\n";
+            string circle = string.Join("\r\n",
+                "namespace Shapes",
+                "{",
+                "    public class Circle : Shape",
+                "    {",
+                "        private double radius;",
+                "        public double Area()",
+                "        {",
+                "            return 3.14 * radius * radius;",
+                "        }",
+                "        private double Unused()",
+                "        {",
+                "            return radius;",
+                "        }",
+                "    }",
+                "}");
+            Set("CodeAnalyzer", "Scope", 4);
+            Open(("Shapes.cs", shapes), ("Circle.cs", circle));
+            Assert.True(analyzer.HandleCommand("CodeAnalyzer"));
+            List<string> rows = Rows();
+            Assert.Contains("Dead Code|7|10||Unused", rows);
+            Assert.Contains(rows, r => r.StartsWith("Coding Standards|1|") && r.EndsWith("|Shape"));
+            Assert.DoesNotContain(rows, r => r.EndsWith("|radius") || r.EndsWith("|Area"));
+        }
+    }
+}
