@@ -87,5 +87,71 @@ namespace SyvoRix.Tests
             Assert.Contains(rows, r => r.StartsWith("Coding Standards|1|") && r.EndsWith("|Shape"));
             Assert.DoesNotContain(rows, r => r.EndsWith("|radius") || r.EndsWith("|Area"));
         }
+
+        [Fact]
+        public void ResultsPaneBrowsesToAFindingAndClears()
+        {
+            string source = "class Counter\r\n{\r\n    private int total;\r\n    public int Add(int value)\r\n    {\r\n        total += value;\r\n        return total;\r\n    }\r\n    private int Twice()\r\n    {\r\n        return total * 2;\r\n    }\r\n}\r\n";
+            Open(("Counter.cs", source));
+            int browsed = 0;
+            analyzer.SelectInCode += (sender, e) => browsed = e.line;
+            Assert.True(analyzer.HandleCommand("CodeAnalyzer"));
+            Assert.True(analyzer.IsVisible());
+            Assert.Equal(new[] { "Dead Code|7|9||Twice" }, Rows());
+            Assert.True(analyzer.HandleCommand("ResultPane_BrowseInCode"));
+            Assert.Equal(9, browsed);
+            Assert.Equal(9, ((EnvDTE.TextSelection)ide.Dte.ActiveDocument.Selection).ActivePoint.Line);
+            // The evaluation version has no refresh: it says so and the list stays.
+            Assert.Equal("CodeSMART", ModalWindows.Answering(() => analyzer.HandleCommand("ResultPane_Refresh")));
+            Assert.Single(Rows());
+            Assert.True(analyzer.HandleCommand("ResultPane_Clear"));
+            Assert.Empty(Rows());
+            Assert.True(analyzer.HandleCommand("ResultPane_Hide"));
+            Assert.False(analyzer.IsVisible());
+            Assert.False(analyzer.HandleCommand("ResultPane_Unknown"));
+        }
+
+        [Fact]
+        public void VisualBasicLoopsNestedTooDeepAndOldFunctions()
+        {
+            string source = string.Join("\r\n",
+                "Public Class Grid",
+                "    Public Function Fill(ByVal size As Integer) As String",
+                "        Dim text As String = \"\"",
+                "        Dim cells() As Integer",
+                "        For i As Integer = 1 To size",
+                "            For j As Integer = 1 To size",
+                "                Do While j < size",
+                "                    While i < j",
+                "                        For k As Integer = 1 To size",
+                "                            ReDim cells(k)",
+                "                            text = Microsoft.VisualBasic.Left(text, k)",
+                "                        Next",
+                "                    End While",
+                "                Loop",
+                "            Next",
+                "        Next",
+                "        Return Microsoft.VisualBasic.Replace(text, \" \", \"_\")",
+                "    End Function",
+                "End Class");
+            Open(("Grid.vb", source));
+            Assert.True(analyzer.HandleCommand("CodeAnalyzer"));
+            // The fifth loop deep, the ReDim in a loop, and the old VB functions (Replace also as a speed matter).
+            Assert.Equal(new[] { "Code Complexity|9|9|For:5", "Potential Problems|11|11|Left", "Potential Problems|11|17|Replace", "Speed Optimization|1|17|Replace", "Speed Optimization|9|10|ReDim cells(k)" },
+                Rows().Select(r => string.Join("|", r.Split('|').Take(4))).OrderBy(r => r, StringComparer.Ordinal).ToArray());
+        }
+
+        [Fact]
+        public void DeadCodeOptionsLeaveOutWhatIsTurnedOff()
+        {
+            string source = "class Store\r\n{\r\n    private int stock;\r\n    private int count;\r\n    public int Count()\r\n    {\r\n        return count;\r\n    }\r\n    private void Log(int level)\r\n    {\r\n    }\r\n}\r\n";
+            Open(("Store.cs", source));
+            Assert.True(analyzer.HandleCommand("CodeAnalyzer"));
+            Assert.Equal(new[] { "Dead Code|3|9||level", "Dead Code|4|3||stock", "Dead Code|7|9||Log" }, Rows().Where(r => r.StartsWith("Dead Code|")).OrderBy(r => r, StringComparer.Ordinal).ToArray());
+            // Unused methods turned off, the next analysis lists the rest.
+            Set(@"CodeAnalyzer\DeadCode", "Method", 0);
+            Assert.True(analyzer.HandleCommand("CodeAnalyzer"));
+            Assert.Equal(new[] { "Dead Code|3|9||level", "Dead Code|4|3||stock" }, Rows().Where(r => r.StartsWith("Dead Code|")).OrderBy(r => r, StringComparer.Ordinal).ToArray());
+        }
     }
 }
