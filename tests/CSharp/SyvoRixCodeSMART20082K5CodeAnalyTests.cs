@@ -153,5 +153,20 @@ namespace SyvoRix.Tests
             Assert.True(analyzer.HandleCommand("CodeAnalyzer"));
             Assert.Equal(new[] { "Dead Code|3|9||level", "Dead Code|4|3||stock" }, Rows().Where(r => r.StartsWith("Dead Code|")).OrderBy(r => r, StringComparer.Ordinal).ToArray());
         }
+
+        [Fact]
+        public void ShowResultsMakesTheEmptyPaneAndShutdownLetsItBeMadeAgain()
+        {
+            Open(("Empty.cs", "class Empty\r\n{\r\n}\r\n"));
+            Assert.False(analyzer.IsCreated());
+            analyzer.ShowResults(true);
+            Assert.True(analyzer.IsCreated());
+            Assert.True(analyzer.IsVisible());
+            Assert.Empty(Rows());
+            analyzer.CloseWindow();
+            Assert.False(analyzer.IsVisible());
+            analyzer.Shutdown();
+            Assert.False(analyzer.IsCreated());
+        }
     }
 }
