@@ -5,7 +5,7 @@ Imports EnvDTE
 
 Imports Ax = SolvaRen
 Imports CsEHNet = AxCsEHNet2K3
-Imports CsGlbConst = SyvoRix.CodeSMART2008_2K3.Globals.GlobalConsts
+Imports CsGlbConst = SyvoRix.CodeSMART2008_2K3.ErrorHandling.GlobalConsts
 Imports CsUtl = SyvoRix.CodeSMART2008_2K3.Globals.Utils
 Imports Utl = SyvoRix.Utility.IdeSupport
 
@@ -108,7 +108,7 @@ Public Class BulkProcessor
         Try
             ' If no text document was found, reading its Parent throws. The exception is caught
             ' and oCE stays Nothing.
-            oCE = oSupp.CEFP(oTextDoc.Parent, Nothing, Ax.CEFP_MaxDepth.UptoFunction)
+            oCE = oSupp.CEFP(oTextDoc.Parent, Nothing, Ax.CEFP_MaxDepth.depthMethods)
         Catch
         End Try
 
@@ -158,7 +158,7 @@ Public Class BulkProcessor
         End Try
 
         Try
-            oCE = oSupp.CEFP(oTextDoc.Parent, Nothing, Ax.CEFP_MaxDepth.UptoFunction)
+            oCE = oSupp.CEFP(oTextDoc.Parent, Nothing, Ax.CEFP_MaxDepth.depthMethods)
         Catch
         End Try
 
@@ -209,7 +209,7 @@ Public Class BulkProcessor
         oStatus.SetText("Loading the Insert 'Try...Catch' Member Block(s) subsystem...")
 
         oSupp = New Ax.CSuppGlobal
-        oCE = oSupp.CEFP(m_DteMain.ActiveDocument, Nothing, Ax.CEFP_MaxDepth.UptoFunction)
+        oCE = oSupp.CEFP(m_DteMain.ActiveDocument, Nothing, Ax.CEFP_MaxDepth.depthMethods)
         oSupp = Nothing
 
         ' With no element at the caret, or an enum or delegate there, the dialog is seeded with
@@ -309,7 +309,7 @@ Public Class BulkProcessor
                     oCodeElement = oSuppG.CEFP( _
                             m_DteMain.ActiveDocument, _
                             Nothing, _
-                            Ax.CEFP_MaxDepth.UptoFunction)
+                            Ax.CEFP_MaxDepth.depthMethods)
                     oSuppG = Nothing
 
                     If oCodeElement IsNot Nothing Then
@@ -406,7 +406,7 @@ exit_:
                     Dim oSuppG As New Ax.CSuppGlobal
 
                     oCodeElement = oSuppG.CEFP(m_DteMain.ActiveDocument, _
-                            Nothing, Ax.CEFP_MaxDepth.UptoClass)
+                            Nothing, Ax.CEFP_MaxDepth.depthClasses)
 
                     oSuppG = Nothing
 
@@ -440,7 +440,7 @@ exit_:
                     ' The first Init puts "Estimating..." on the status bar while EstimateMembers,
                     ' evaluated for the second call, counts the members. The second Init then sets
                     ' the real total.
-                    m_oStatus.Init(m_DteMain, oEstimate.EstimateMembers(oCT), "")
+                    m_oStatus.Init(m_DteMain, oEstimate.EstimateMembers(CType(oCT, CodeElement)), "")
 
                     oUndo.OpenContext( _
                             "Insert try..catch member blocks ('" _
@@ -746,7 +746,7 @@ exit4_:
                     ' Get the current point location and look for a function here
                     Dim oSuppG As New Ax.CSuppGlobal
                     oCodeElement = oSuppG.CEFP(m_DteMain.ActiveDocument, Nothing, _
-                            Ax.CEFP_MaxDepth.UptoFunction)
+                            Ax.CEFP_MaxDepth.depthMethods)
                     oSuppG = Nothing
                     If oCodeElement IsNot Nothing Then
 
@@ -811,7 +811,7 @@ exit_:
                     ' Get the current point location
                     Dim oSuppG As New Ax.CSuppGlobal
                     oCodeElement = oSuppG.CEFP( _
-                            m_DteMain.ActiveDocument, Nothing, Ax.CEFP_MaxDepth.UptoClass)
+                            m_DteMain.ActiveDocument, Nothing, Ax.CEFP_MaxDepth.depthClasses)
                     oSuppG = Nothing
                     If oCodeElement Is Nothing Then GoTo exit2_
 
@@ -839,7 +839,7 @@ exit_:
                     ' Let's init the status bar
                     m_oStatus = New Ax.CEnvStatusBar
                     m_oStatus.Init(m_DteMain, 0, "Estimating...")
-                    m_oStatus.Init(m_DteMain, oEstimate.EstimateMembers(oCT), "")
+                    m_oStatus.Init(m_DteMain, oEstimate.EstimateMembers(CType(oCT, CodeElement)), "")
 
                     oUndo.OpenContext( _
                             "Remove try..catch blocks ('" _

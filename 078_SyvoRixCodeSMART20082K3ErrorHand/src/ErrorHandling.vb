@@ -165,7 +165,7 @@ Public Class ErrorHandling
         If Not IsProjectOpen(dteMain, False) Then Exit Sub
         ' Only a text editor document is accepted. Any other active window gets the standard
         ' message and the command ends.
-        If oWindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.atTextEditorDoc Then StdNoDocActiveMessage(False) : Exit Sub
+        If oWindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then StdNoDocActiveMessage(False) : Exit Sub
 
         ' The status text is set before CEH.Init, so it stays visible while the subsystem loads.
         Dim oProgBar As CEnvStatusBar = New CEnvStatusBar
@@ -191,7 +191,7 @@ Public Class ErrorHandling
         End If
 
         If Not IsProjectOpen(dteMain, False) Then Exit Sub
-        If oWindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.atTextEditorDoc Then StdNoDocActiveMessage(False) : Exit Sub
+        If oWindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then StdNoDocActiveMessage(False) : Exit Sub
 
         Dim oProgBar As CEnvStatusBar = New CEnvStatusBar
         oProgBar.Init(dteMain, 0, "")

@@ -15,12 +15,12 @@ Friend Class LocalUtils
     Public Shared Function IsCommentLine(ByVal sLine As String, ByVal LanguageType As ELanguageType) As Boolean
         Dim bRet As Boolean = False
         Select Case LanguageType
-            Case ELanguageType.CSHARP
+            Case ELanguageType.eltCSharp
                 If Left$(sLine.Trim(), 2).Equals("//") Then
                     bRet = True
                 End If
                 Return bRet
-            Case ELanguageType.VB
+            Case ELanguageType.eltVBasic
                 ' VB REM matches in any case, but only when a space follows it.
                 If Left$(sLine.Trim(), 1).Equals("'") or Left$(sLine.Trim.ToUpper(), 4).Equals("REM ") Then
                     bRet = True
@@ -111,11 +111,11 @@ Friend Class LocalUtils
                 Return True
             End Try
             Select Case cfX.Language
-                Case vsCMLanguage.vsCMLanguageVB
+                Case CodeModelLanguageConstants.vsCMLanguageVB
                     If Not Utils.IsVBAPIDeclaration(cfX) Then
                         Return False
                     End If
-                Case vsCMLanguage.vsCMLanguageCSharp
+                Case CodeModelLanguageConstants.vsCMLanguageCSharp
                     If Not Utils.IsCSAPIDeclaration(cfX) Then
                         Return False
                     End If

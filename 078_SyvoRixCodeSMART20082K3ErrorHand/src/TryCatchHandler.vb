@@ -58,9 +58,9 @@ Public Class TryCatchHandler
 		' Any other string, Nothing included, makes the language unsupported; GetScheme and
 		' AreSettingsValid then return without work.
 		Select Case sLangName
-			Case "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}" : Me.m_LanguageType = ELanguageType.VBLanguageType
-			Case "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}" : Me.m_LanguageType = ELanguageType.CSLanguageType
-			Case Else : Me.m_LanguageType = ELanguageType.NoSupportLanguageType
+			Case "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}" : Me.m_LanguageType = ELanguageType.eltVBasic
+			Case "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}" : Me.m_LanguageType = ELanguageType.eltCSharp
+			Case Else : Me.m_LanguageType = ELanguageType.eltOther
 		End Select
 	End Sub
 
@@ -72,14 +72,14 @@ Public Class TryCatchHandler
 		Dim eiDefault As HandlerScheme
 
 		'Retrieve only once the default scheme for a specific language
-		If (Me.m_LanguageType = ELanguageType.VBLanguageType) Then
+		If (Me.m_LanguageType = ELanguageType.eltVBasic) Then
 			' The cache is filled only when a row marked Default is found, so a language
 			' without one reads the database on every call.
 			If (GlobalConsts.VBDefaultSchemeReaded = True) Then
 				GetDefaultScheme = GlobalConsts.VBDefaultScheme
 				Exit Function
 			End If
-		ElseIf (Me.m_LanguageType = ELanguageType.CSLanguageType) Then
+		ElseIf (Me.m_LanguageType = ELanguageType.eltCSharp) Then
 			If (GlobalConsts.CSDefaultSchemeReaded = True) Then
 				GetDefaultScheme = GlobalConsts.CSDefaultScheme
 				Exit Function
@@ -92,9 +92,9 @@ Public Class TryCatchHandler
 		GetDefaultScheme = eiDefault
 		'Get the default scheme from DB
 		Dim iLanguage As Integer
-		If Me.m_LanguageType = ELanguageType.VBLanguageType Then
+		If Me.m_LanguageType = ELanguageType.eltVBasic Then
 			iLanguage = 1
-		ElseIf Me.m_LanguageType = ELanguageType.CSLanguageType Then
+		ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
 			iLanguage = 2
 		Else
 			Exit Function
@@ -149,10 +149,10 @@ Public Class TryCatchHandler
 									eiDefault.Header = CStr(rs.Fields("Header").Value)
 									eiDefault.Footer = CStr(rs.Fields("Footer").Value)
 
-									If Me.m_LanguageType = ELanguageType.VBLanguageType Then
+									If Me.m_LanguageType = ELanguageType.eltVBasic Then
 										GlobalConsts.VBDefaultScheme = eiDefault
 										GlobalConsts.VBDefaultSchemeReaded = True
-									ElseIf Me.m_LanguageType = ELanguageType.CSLanguageType Then
+									ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
 										GlobalConsts.CSDefaultScheme = eiDefault
 										GlobalConsts.CSDefaultSchemeReaded = True
 									End If
@@ -188,7 +188,7 @@ Public Class TryCatchHandler
 		'Check to be sure that the method is valid
 		If TypeOf ceX Is EnvDTE.CodeElement = False Then Exit Function
 		'Check for a valid language
-		If (Me.m_LanguageType = ELanguageType.NoSupportLanguageType) Then Exit Function
+		If (Me.m_LanguageType = ELanguageType.eltOther) Then Exit Function
 
 		If (Not (RequestedHandlerScheme.Name Is Nothing)) AndAlso _
 			(RequestedHandlerScheme.Name.Length > 0) Then
@@ -199,9 +199,9 @@ Public Class TryCatchHandler
 			' or undo step.
 			If (Result.Name <> RequestedHandlerScheme.Name) Then
 				'Insert new handler
-				If Me.m_LanguageType = ELanguageType.VBLanguageType Then
+				If Me.m_LanguageType = ELanguageType.eltVBasic Then
 					Call Me.InsertHandler(ceX, RequestedHandlerScheme.Name, "VB")
-				ElseIf Me.m_LanguageType = ELanguageType.CSLanguageType Then
+				ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
 					Call Me.InsertHandler(ceX, RequestedHandlerScheme.Name, "CS")
 				End If
 			End If
@@ -272,9 +272,9 @@ Public Class TryCatchHandler
 	Private Function GetScheme_GetHandlerFromCode(ByVal ceX As EnvDTE.CodeElement, _
 									Optional ByVal CheckHandlerValidity As Boolean = True) As HandlerScheme
 
-		If (Me.m_LanguageType = ELanguageType.VBLanguageType) Then
+		If (Me.m_LanguageType = ELanguageType.eltVBasic) Then
 			GetScheme_GetHandlerFromCode = Me.GetScheme_GetHandlerFromCode_VB(ceX, CheckHandlerValidity)
-		ElseIf (Me.m_LanguageType = ELanguageType.CSLanguageType) Then
+		ElseIf (Me.m_LanguageType = ELanguageType.eltCSharp) Then
 			GetScheme_GetHandlerFromCode = Me.GetScheme_GetHandlerFromCode_CS(ceX, CheckHandlerValidity)
 		End If
 	End Function
@@ -418,7 +418,7 @@ Public Class TryCatchHandler
 						' Line continuations are joined and the text lowered so " handles "
 						' and " implements " match across lines: "Sub A() _" then "Handles
 						' B.Click" becomes "sub a() handles b.click".
-						If (Me.m_LanguageType = ELanguageType.VBLanguageType) Then
+						If (Me.m_LanguageType = ELanguageType.eltVBasic) Then
 							'VB function
 							Previous = epX.GetLines(cfOp.StartPoint.Line, cfOp.GetStartPoint(EnvDTE.vsCMPart.vsCMPartBody).Line)
 
@@ -640,9 +640,9 @@ Public Class TryCatchHandler
 
 
 		Dim iLanguage As Integer
-		If Me.m_LanguageType = ELanguageType.VBLanguageType Then
+		If Me.m_LanguageType = ELanguageType.eltVBasic Then
 			iLanguage = 1
-		ElseIf Me.m_LanguageType = ELanguageType.CSLanguageType Then
+		ElseIf Me.m_LanguageType = ELanguageType.eltCSharp Then
 			iLanguage = 2
 		Else
 			Exit Sub
@@ -726,7 +726,7 @@ Public Class TryCatchHandler
 		ReturnedValue = False
 
 		Select Case Me.m_LanguageType
-			Case ELanguageType.VBLanguageType
+			Case ELanguageType.eltVBasic
 				' The prefix must start the trimmed line. The rest, trimmed, is returned with
 				' its brackets: "' CSEH: <Default>" gives "<Default>". HandlerName is left as
 				' it was when the line does not match.
@@ -734,7 +734,7 @@ Public Class TryCatchHandler
 					HandlerName = Handler.Substring("' CSEH:".Length, Handler.Length - "' CSEH:".Length).Trim
 					ReturnedValue = True
 				End If
-			Case ELanguageType.CSLanguageType
+			Case ELanguageType.eltCSharp
 				If InStr(Handler, "// CSEH:") = 1 Then
 					HandlerName = Handler.Substring("// CSEH:".Length, Handler.Length - "// CSEH:".Length).Trim
 					ReturnedValue = True
@@ -756,16 +756,16 @@ Public Class TryCatchHandler
 
 		'at the moment will check only for functions
 		If (ceX.Kind = EnvDTE.vsCMElement.vsCMElementFunction) Then
-			If (Me.m_LanguageType = ELanguageType.NoSupportLanguageType) Then
+			If (Me.m_LanguageType = ELanguageType.eltOther) Then
 				AreSettingsValid = ReturnedValue
 				Exit Function
 			End If
 
 			Dim cfX As EnvDTE.CodeFunction = CType(ceX, EnvDTE.CodeFunction)
 			If Not (Me.IsInitializeComponentMethod(cfX)) Then
-				If (Me.m_LanguageType = ELanguageType.VBLanguageType) Then
+				If (Me.m_LanguageType = ELanguageType.eltVBasic) Then
 					ReturnedValue = Me.AreSettingsValid_VB(cfX)
-				ElseIf (Me.m_LanguageType = ELanguageType.CSLanguageType) Then
+				ElseIf (Me.m_LanguageType = ELanguageType.eltCSharp) Then
 					ReturnedValue = Me.AreSettingsValid_CS(cfX)
 				End If
 			End If
@@ -905,11 +905,11 @@ Public Class TryCatchHandler
 		If (sLanguage = "VB") Then
 			' This replaces the language set by the constructor or LanguageName, and the new
 			' value stays for later calls on this instance.
-			Me.m_LanguageType = ELanguageType.VBLanguageType
+			Me.m_LanguageType = ELanguageType.eltVBasic
 		ElseIf (sLanguage = "CS") Then
-			Me.m_LanguageType = ELanguageType.CSLanguageType
+			Me.m_LanguageType = ELanguageType.eltCSharp
 		Else
-			Me.m_LanguageType = ELanguageType.NoSupportLanguageType
+			Me.m_LanguageType = ELanguageType.eltOther
 		End If
 		If (sHandler.Length = 0) Then Exit Sub
 		' Without an element, the code element at the caret of the active document is used.
@@ -929,7 +929,7 @@ Public Class TryCatchHandler
 			If tsX Is Nothing Then Exit Sub
 			'Get current code element
 			csUtilGlobal = New SolvaRen.CSuppGlobal
-			ceX = csUtilGlobal.CEFP(dX, tsX.ActivePoint, SolvaRen.CEFP_MaxDepth.cefp_MatchAnyCodeElement)
+			ceX = csUtilGlobal.CEFP(dX, tsX.ActivePoint, SolvaRen.CEFP_MaxDepth.depthFields)
 			If ceX Is Nothing Then Exit Sub
 		End If
 		If Not (ceX.Kind = EnvDTE.vsCMElement.vsCMElementClass _

@@ -269,6 +269,9 @@ namespace SolvaRen
     [DispId(1610809363)]
     void Clear();
 
+    [DispId(1610809359)]
+    int Count { get; }
+
     /// <summary>
     /// DispId -4 is the COM enumerator member, so foreach over this collection goes through it, and
     /// the custom marshaler wraps the returned enumerator so .NET code can walk it as an

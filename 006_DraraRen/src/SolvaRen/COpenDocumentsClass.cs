@@ -38,6 +38,9 @@ namespace SolvaRen {
         [DispId(1610809363)]
         public virtual extern void Clear();
 
+        [DispId(1610809359)]
+        public virtual extern int Count { [MethodImpl(MethodImplOptions.InternalCall)] get; }
+
         /// <summary>
         /// DispId -4 is the standard COM NewEnum id; the custom marshaler turns the returned
         /// IEnumVARIANT into a .NET IEnumerator.
