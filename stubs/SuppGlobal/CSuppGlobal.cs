@@ -1,7 +1,9 @@
 // Stand-in for the support library's global object (SolvaRen.CSuppGlobalClass) of the VS 2003 edition, which can't
 // be had; ComStandIns (stubs/ole32) creates it for `New SolvaRen.CSuppGlobal`. Only the members that the jobs call do
-// work: MyCsDocsFolder (the user's CodeSMART documents folder, which holds the Databases folder) and ProcessError
-// (writes the error to Errors.log in that folder and shows it in a message box unless bNoMsgBox is set). The rest of
+// work: MyCsDocsFolder (the user's CodeSMART documents folder, which holds the Databases folder), ProcessError
+// (writes the error to Errors.log in that folder and shows it in a message box unless bNoMsgBox is set), CEFP (the
+// code element at a point, as the 2K5 library's stand-in finds it; the depths have the same values) and
+// InsureDocumentIsModifiable (there is no source control: a document can be changed unless it is read-only). The rest of
 // the COM interface throws NotImplementedException: a class can't implement an interface in part.
 using System;
 using System.IO;
@@ -29,10 +31,20 @@ namespace SuppGlobalStandIn
                 MessageBox.Show(text, "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Error);
         }
 
+        public CodeElement CEFP(ref Document docX, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth)
+        {
+            CyvaTor.CEFP_MaxDepth depth = (CyvaTor.CEFP_MaxDepth)MaxDepth;
+            return new SuppLibrary2K5StandIn.CSuppGlobal().CEFP(ref docX, ref tpX, ref depth);
+        }
+
+        public bool InsureDocumentIsModifiable(DTE DTEObject, Document docX)
+        {
+            return new SuppLibrary2K5StandIn.CSuppGlobal().InsureDocumentIsModifiable(DTEObject, docX);
+        }
+
         short _CSuppGlobal.CreatePath(string completeDirectory) => throw new NotImplementedException();
         bool _CSuppGlobal.AreGraphicsVisible() => throw new NotImplementedException();
         bool _CSuppGlobal.CanModifySingleDocument(ref Document docX, ref bool DisplayMessage) => throw new NotImplementedException();
-        CodeElement _CSuppGlobal.CEFP(ref Document docX, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth) => throw new NotImplementedException();
         void _CSuppGlobal.DebugLog(ref string EventDescription) => throw new NotImplementedException();
         string _CSuppGlobal.DoHL(ref string Text) => throw new NotImplementedException();
         void _CSuppGlobal.DrawGrip(ref int ClientHwnd, ref int ClientHDC) => throw new NotImplementedException();
@@ -45,7 +57,6 @@ namespace SuppGlobalStandIn
         void _CSuppGlobal.set_FileVersion(ref string p0) => throw new NotImplementedException();
         void _CSuppGlobal.InitHtmlHelp() => throw new NotImplementedException();
         void _CSuppGlobal.InitSuppLibrary(ref CAppSettings AppSettings_HKCU) => throw new NotImplementedException();
-        bool _CSuppGlobal.InsureDocumentIsModifiable(DTE DTEObject, Document docX) => throw new NotImplementedException();
         bool _CSuppGlobal.InsureFileIsModifiable(ref DTE DTEObject, ref string FileName) => throw new NotImplementedException();
         bool _CSuppGlobal.IsGrayColor() => throw new NotImplementedException();
         bool _CSuppGlobal.IsInClass(ref Document docX, ref VirtualPoint vpX) => throw new NotImplementedException();

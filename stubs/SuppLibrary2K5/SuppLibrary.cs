@@ -210,7 +210,7 @@ namespace SuppLibrary2K5StandIn
     }
 
     [Guid("813FB121-C08F-49C3-8854-87173BCC2567"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CUndoContext : CyvaTor.CUndoContext
+    public class CUndoContext : CyvaTor.CUndoContext
     {
         private DTE dte;
 
@@ -293,7 +293,7 @@ namespace SuppLibrary2K5StandIn
     }
 
     [Guid("EBE5D26A-E94F-46D1-9B9E-711ECC8ED76D"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CEnvStatusBar : CyvaTor.CEnvStatusBar
+    public class CEnvStatusBar : CyvaTor.CEnvStatusBar
     {
         private DTE dte;
         private int max, value;
@@ -343,7 +343,7 @@ namespace SuppLibrary2K5StandIn
 
     /// <summary>The CodeSMART pane of the IDE's output window.</summary>
     [Guid("029EEE8E-A0F6-4E71-AB19-3A76AAB64147"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class COutputPane : CyvaTor.COutputPane
+    public class COutputPane : CyvaTor.COutputPane
     {
         private OutputWindowPane pane;
 
@@ -378,7 +378,7 @@ namespace SuppLibrary2K5StandIn
 
     /// <summary>The documents that a run opened; Show brings them before the user.</summary>
     [Guid("71FAE4C9-2644-4F71-BCE4-D7F035055167"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class COpenDocuments : CyvaTor.COpenDocuments
+    public class COpenDocuments : CyvaTor.COpenDocuments
     {
         private readonly System.Collections.Generic.List<ProjectItem> items = new System.Collections.Generic.List<ProjectItem>();
 
@@ -413,7 +413,7 @@ namespace SuppLibrary2K5StandIn
 
     /// <summary>Fills a code template's parameters ({MemberName}, {ClassName}, ...) for a function.</summary>
     [Guid("B6AE8AAB-33E1-461A-8D4F-EB3F6C82E22A"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CParamParser : CyvaTor.CParamParser
+    public class CParamParser : CyvaTor.CParamParser
     {
         private DTE dte;
 

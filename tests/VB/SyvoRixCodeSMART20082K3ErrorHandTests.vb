@@ -17,10 +17,14 @@ Public Class SyvoRixCodeSMART20082K3ErrorHandTests
     Private ReadOnly m_oDbServer As New DbServer
     Private ReadOnly m_oSettings As SolvaRen.CAppSettings
     Private m_oIde As StandInIde
+    ''' <summary>The texts of the message boxes shown (and answered with their default button).</summary>
+    Private ReadOnly m_asMessages As New List(Of String)
 
     Public Sub New()
         ComStandIns.ComStandIns.Register()
+        ' A settings branch of its own: every insertion setting starts as its default.
         m_oSettings = New SolvaRen.CAppSettings
+        m_oSettings.Init("SyvoRix Tests", Path.GetFileName(m_sFolder))
         Dim sTemplates As String = Path.GetDirectoryName(GetType(Utils).Assembly.Location)
         Utils.CreateDatabaseFromDtd(False, sTemplates, m_sFolder)
         Utils.CreateDatabaseFromDtd(True, sTemplates, m_sFolder)
@@ -67,6 +71,31 @@ Public Class SyvoRixCodeSMART20082K3ErrorHandTests
         oEH.Shutdown()
     End Sub
 
+    ''' <summary>Runs the action while a timer answers each message box with its default button.</summary>
+    Private Sub Run(ByVal oAction As Action)
+        Dim tmr As New Timer With {.Interval = 50}
+        AddHandler tmr.Tick, Sub()
+                                 For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                     If frm.GetType().Name = "MessageBoxForm" AndAlso frm.Visible Then
+                                         m_asMessages.Add(CStr(frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)))
+                                         frm.Close()
+                                     End If
+                                 Next
+                             End Sub
+        tmr.Start()
+        Try
+            oAction()
+        Finally
+            tmr.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>A scope of the bulk processor (0 the member), entered behind the licence check of its commands.</summary>
+    Private Sub BulkInScope(ByVal sMethod As String)
+        Dim oBulk As New BulkProcessor(Dte, Nothing, m_oSettings, m_oSettings, m_oDbServer)
+        Run(Sub() GetType(BulkProcessor).GetMethod(sMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oBulk, {CShort(0)}))
+    End Sub
+
     Private Function Lines() As String()
         Return m_oIde.ActiveText.Split({vbCrLf, vbLf}, StringSplitOptions.None)
     End Function
@@ -88,6 +117,20 @@ Public Class SyvoRixCodeSMART20082K3ErrorHandTests
     End Sub
 
     <Fact>
+    Public Sub MemberTryCatchBlockIsInsertedAndRemovedAgain()
+        Open("Shop.vb", VB_ORDER)
+        BulkInScope("InsertInScope")
+        ' The language's default scheme of the team database, within its markers, around the member's body.
+        Assert.Equal({"    Public Sub Order(ByVal iCount As Integer)", "        '<EhHeader>", "        Try'</EhHeader>", _
+                      "            Dim iTotal As Integer", "            iTotal = iCount * 2", _
+                      "        '<EhFooter>", "        Catch ex As Exception", "            MsgBox(ex.Message)", "        End Try'</EhFooter>", _
+                      "    End Sub"}, Lines().Skip(1).Take(10))
+        BulkInScope("RemoveFromScope")
+        Assert.Equal(VB_ORDER.Replace("|", ""), m_oIde.ActiveText)
+        Assert.Empty(m_asMessages)
+    End Sub
+
+    <Fact>
     Public Sub LineNumbersAreInsertedInTheMemberAndRemovedAgain()
         Open("Shop.vb", VB_ORDER)
         Dim oEH As New ErrorHandling(Dte, Nothing, m_oSettings, m_oSettings, m_oDbServer, Nothing)
@@ -98,7 +141,12 @@ Public Class SyvoRixCodeSMART20082K3ErrorHandTests
     End Sub
 
     <Fact>
-    Public Sub NoSelectionOrCSharpCodeChangesNothingAndSaysWhy()
+    Public Sub NoMemberNoSelectionOrCSharpCodeChangesNothing()
+        ' No member at the caret: the bulk run has nothing to enclose.
+        Dim sField As String = "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf
+        Open("Shop.vb", sField)
+        BulkInScope("InsertInScope")
+        Assert.Equal(sField.Replace("|", ""), m_oIde.ActiveText)
         ' Enclosing needs lines selected.
         Open("Shop.vb", VB_ORDER)
         WithComponent(Sub(oEH) oEH.EncloseSelectionInTryCatchEx(False))

@@ -256,36 +256,36 @@ namespace SolvaRen
     /// <summary>
     /// Key is optional and travels as a VARIANT, so a missing key is sent as an empty VARIANT.
     /// </summary>
-    [DispId(1610809360)]
-    void Add([In, Out, MarshalAs(UnmanagedType.Interface)] ref ProjectItem Item, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Key);
+    [DispId(1610809360), MethodImpl(MethodImplOptions.InternalCall)]
+    void Add([MarshalAs(UnmanagedType.Interface)] ref ProjectItem Item, [Optional, MarshalAs(UnmanagedType.Struct)] ref object Key);
 
-    [DispId(1610809361)]
+    [DispId(1610809361), MethodImpl(MethodImplOptions.InternalCall)]
     void Remove([In, Out, MarshalAs(UnmanagedType.Struct)] ref object Index);
 
-    [DispId(1610809362)]
+    [DispId(1610809362), MethodImpl(MethodImplOptions.InternalCall)]
     [return: MarshalAs(UnmanagedType.Interface)]
     ProjectItem Item([In, Out, MarshalAs(UnmanagedType.Struct)] ref object Index);
 
-    [DispId(1610809363)]
+    [DispId(1610809363), MethodImpl(MethodImplOptions.InternalCall)]
     void Clear();
 
     [DispId(1610809359)]
-    int Count { get; }
+    int Count { [MethodImpl(MethodImplOptions.InternalCall)] get; }
 
     /// <summary>
     /// DispId -4 is the COM enumerator member, so foreach over this collection goes through it, and
     /// the custom marshaler wraps the returned enumerator so .NET code can walk it as an
     /// IEnumerator.
     /// </summary>
-    [DispId(-4)]
+    [DispId(-4), MethodImpl(MethodImplOptions.InternalCall)]
     [return: MarshalAs(UnmanagedType.CustomMarshaler, MarshalType = "System.Runtime.InteropServices.CustomMarshalers.EnumeratorToEnumVariantMarshaler, CustomMarshalers, Version=1.0.3300.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a")]
     new IEnumerator GetEnumerator();
 
     /// <summary>
     /// With OperationName left out, an empty string is sent.
     /// </summary>
-    [DispId(1610809364)]
-    void Show([In, Out, Optional, MarshalAs(UnmanagedType.BStr), DefaultParameterValue("")] ref string OperationName);
+    [DispId(1610809364), MethodImpl(MethodImplOptions.InternalCall)]
+    void Show([Optional, MarshalAs(UnmanagedType.BStr), DefaultParameterValue("")] ref string OperationName);
   }
 
   [Guid("EE14BB0E-5C05-47F6-99D7-C2C8C4D768E2")]
@@ -296,23 +296,23 @@ namespace SolvaRen
     /// <summary>
     /// Takes the automation object whose output window the pane writes to.
     /// </summary>
-    [DispId(1610809357)]
-    void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
+    [DispId(1610809357), MethodImpl(MethodImplOptions.InternalCall)]
+    void Init([MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
 
-    [DispId(1610809358)]
+    [DispId(1610809358), MethodImpl(MethodImplOptions.InternalCall)]
     void Activate();
 
     /// <summary>
     /// DontActivate defaults to false, so each line brings the pane forward unless the caller
     /// passes true.
     /// </summary>
-    [DispId(1610809359)]
-    void AddLine([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
+    [DispId(1610809359), MethodImpl(MethodImplOptions.InternalCall)]
+    void AddLine([MarshalAs(UnmanagedType.BStr)] ref string sText, [Optional, DefaultParameterValue(false)] ref bool DontActivate);
 
-    [DispId(1610809360)]
-    void AddTitle([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
+    [DispId(1610809360), MethodImpl(MethodImplOptions.InternalCall)]
+    void AddTitle([MarshalAs(UnmanagedType.BStr)] ref string sText, [Optional, DefaultParameterValue(false)] ref bool DontActivate);
 
-    [DispId(1610809361)]
-    void AddSpace([In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
+    [DispId(1610809361), MethodImpl(MethodImplOptions.InternalCall)]
+    void AddSpace([Optional, DefaultParameterValue(false)] ref bool DontActivate);
   }
 }

@@ -20,7 +20,7 @@ namespace SolvaRen {
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(1610809360)]
-        public virtual extern void Add([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref ProjectItem Item, [In] [Out] [Optional] [MarshalAs(UnmanagedType.Struct)] ref object Key);
+        public virtual extern void Add([MarshalAs(UnmanagedType.Interface)] ref ProjectItem Item, [Optional] [MarshalAs(UnmanagedType.Struct)] ref object Key);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(1610809361)]
@@ -55,6 +55,6 @@ namespace SolvaRen {
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(1610809364)]
-        public virtual extern void Show([In] [Out] [Optional] [DefaultParameterValue("")] [MarshalAs(UnmanagedType.BStr)] ref string OperationName);
+        public virtual extern void Show([Optional] [DefaultParameterValue("")] [MarshalAs(UnmanagedType.BStr)] ref string OperationName);
     }
 }

@@ -18,14 +18,14 @@ namespace SolvaRen
     public class COutputPaneClass : _COutputPane, COutputPane
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809357)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809358)]
         public virtual extern void Activate();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809359)]
-        public virtual extern void AddLine([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
+        public virtual extern void AddLine([MarshalAs(UnmanagedType.BStr)] ref string sText, [Optional, DefaultParameterValue(false)] ref bool DontActivate);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809360)]
-        public virtual extern void AddTitle([In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText, [In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
+        public virtual extern void AddTitle([MarshalAs(UnmanagedType.BStr)] ref string sText, [Optional, DefaultParameterValue(false)] ref bool DontActivate);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809361)]
-        public virtual extern void AddSpace([In, Out, Optional, DefaultParameterValue(false)] ref bool DontActivate);
+        public virtual extern void AddSpace([Optional, DefaultParameterValue(false)] ref bool DontActivate);
     }
 }

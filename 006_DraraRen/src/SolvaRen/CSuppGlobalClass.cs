@@ -28,8 +28,8 @@ namespace SolvaRen
     /// defaults to depthFields.
     /// </summary>
     [return: MarshalAs(UnmanagedType.Interface)]
-    [DispId(0x6003005c)]
-    public extern virtual EnvDTE.CodeElement CEFP([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX, [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
+    [DispId(0x6003005c), MethodImpl(MethodImplOptions.InternalCall)]
+    public extern virtual EnvDTE.CodeElement CEFP([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX, [Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
     [DispId(0x6003005d)]
     public extern virtual void DebugLog([In, Out, MarshalAs(UnmanagedType.BStr)] ref string EventDescription);
     [return: MarshalAs(UnmanagedType.BStr)]
@@ -70,7 +70,7 @@ namespace SolvaRen
     /// Unlike its neighbours, this method takes its arguments by value and marks them [In] only, so
     /// nothing is written back.
     /// </summary>
-    [DispId(0x60030066)]
+    [DispId(0x60030066), MethodImpl(MethodImplOptions.InternalCall)]
     public extern virtual bool InsureDocumentIsModifiable([In, MarshalAs(UnmanagedType.Interface)] EnvDTE.DTE DTEObject, [In, MarshalAs(UnmanagedType.Interface)] EnvDTE.Document docX);
     [DispId(0x60030067)]
     public extern virtual bool InsureFileIsModifiable([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string FileName);
