@@ -1,7 +1,7 @@
-// Stand-ins for the VS 2003 support library's document helper and undo context (SolvaRen.CDTESupportClass,
-// CUndoContextClass), which can't be had; ComStandIns (stubs/ole32) creates them for `New CDTESupport` and
-// `New CUndoContext`. They hand on to the 2K5 support library's stand-ins: whether a document is in a language asked
-// for, and the undo context over the IDE's own. The other members throw NotImplementedException.
+// Stand-in for the VS 2003 support library's document helper (SolvaRen.CDTESupportClass), which can't be had;
+// ComStandIns (stubs/ole32) creates it for `New CDTESupport`. It hands on to the 2K5 support library's stand-in:
+// whether a document is in a language asked for. The other members throw NotImplementedException. (The undo context
+// is stubs/SuppLibrary2K5's SuppLibrary2K3.cs.)
 using System;
 using System.Runtime.InteropServices;
 using EnvDTE;
@@ -27,16 +27,5 @@ namespace SuppGlobalStandIn
         public ClassInfo GetCurrentClassInfo(ref DTE dteX) => throw new NotImplementedException();
         public ClassInfo GetClassInfo(ref TextDocument tdX, ref EditPoint epX) => throw new NotImplementedException();
         public int MemberCount(int Scope, ref DTE dteX) => throw new NotImplementedException();
-    }
-
-    [Guid("85D1770E-6137-4F75-AB93-2F6209ECC5BD"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CUndoContext : _CUndoContext
-    {
-        private readonly SuppLibrary2K5StandIn.CUndoContext context = new SuppLibrary2K5StandIn.CUndoContext();
-
-        public void Init(ref DTE dteMain) => context.Init(ref dteMain);
-        public void OpenContext(ref string Name, ref bool Strict) => context.OpenContext(ref Name, ref Strict);
-        public void SetAborted() => context.SetAborted();
-        public void CloseContext() => context.CloseContext();
     }
 }

@@ -27,7 +27,7 @@ namespace SolvaRen
         bool CanModifySingleDocument([MarshalAs(UnmanagedType.Interface)] ref Document docX, [Optional, In, Out, DefaultParameterValue(true)] ref bool DisplayMessage);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6003005c)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        CodeElement CEFP([MarshalAs(UnmanagedType.Interface)] ref Document docX, [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref TextPoint tpX, [Optional, In, Out, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
+        CodeElement CEFP([MarshalAs(UnmanagedType.Interface)] ref Document docX, [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref TextPoint tpX, [Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6003005d)]
         void DebugLog([In, Out, MarshalAs(UnmanagedType.BStr)] ref string EventDescription);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6003005e)]
@@ -143,11 +143,13 @@ namespace SolvaRen
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030014)]
         void Init([MarshalAs(UnmanagedType.Interface)] ref DTE dteMain);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030015)]
-        void OpenContext([In, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, Optional, DefaultParameterValue(false)] ref bool Strict);
+        void OpenContext([MarshalAs(UnmanagedType.BStr)] ref string Name, [Optional, DefaultParameterValue(false)] ref bool Strict);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030016)]
         void SetAborted();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030017)]
         void CloseContext();
+        [DispId(0x68030018)]
+        bool IsOpen { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
     }
 
     [ComImport, TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable), Guid("FF4DFBA7-D8B1-4EE0-8767-20FF17F47E19")]
