@@ -20,7 +20,7 @@ Friend Class ctlPane_About_LD                                    '<---- OPTIONAL
     Dim sResult As String
     Dim sRevisionLevel As String
     With oSettings
-      .RootKey = CyvaTor.ESettingsRoot.CSR_HKEY_CURRENT_USER
+      .RootKey = CyvaTor.ESettingsRoot.HKEY_CURRENT_USER
       .MainBranch = "Software"
       .CompanyName = "SyvoRix"
       .AppName = "CodeSMART 2009 for VS.NET" '<---- YOUR ADDIN NAME HERE! (DO NOT DELETE COMMENT)

@@ -354,7 +354,7 @@ Friend Class ctlPane_General_CodeDB
                 ' an exception message.
                 .HWndOwner = ParentForm.Handle.ToInt32
                 .DialogTitle = "Please select below the location of the 'Personal.mdb' database"
-                .Flags = CyvaTor.EBrowseForFolderFlags.BIF_RETURNONLYFSDIRS
+                .Flags = CyvaTor.EBrowseForFolderFlags.eBrowseForFolderFlag_ReturnOnlyFSDirs
                 ' Browse returning False or an empty selection leaves the label and status
                 ' unchanged.
                 If .Browse Then
@@ -389,7 +389,7 @@ Friend Class ctlPane_General_CodeDB
                 .InitialPath = lblLabelPathTeam.Text
                 .HWndOwner = ParentForm.Handle.ToInt32
                 .DialogTitle = "Please select below the location of the 'Team.mdb' database"
-                .Flags = CyvaTor.EBrowseForFolderFlags.BIF_RETURNONLYFSDIRS
+                .Flags = CyvaTor.EBrowseForFolderFlags.eBrowseForFolderFlag_ReturnOnlyFSDirs
                 If .Browse Then
                     sPath = .SelectedPath
                     If sPath.Length > 0 Then

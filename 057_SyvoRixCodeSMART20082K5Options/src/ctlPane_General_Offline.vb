@@ -196,7 +196,7 @@ Friend Class ctlPane_General_Offline
                 .InitialPath = Me.lblOfflinePath.Text
                 .HWndOwner = Me.ParentForm.Handle.ToInt32
                 .DialogTitle = "Please select below the location of the offline databases"
-                .Flags = CyvaTor.EBrowseForFolderFlags.BIF_RETURNONLYFSDIRS
+                .Flags = CyvaTor.EBrowseForFolderFlags.eBrowseForFolderFlag_ReturnOnlyFSDirs
 
                 If .Browse Then
                     sPath = .SelectedPath.Trim()
@@ -209,7 +209,7 @@ Friend Class ctlPane_General_Offline
 
             End With
         Catch exp As Exception
-            Utils.ExceptionMessage("Exception while locating the offline databases.", exp)
+            Globals.Utils.ExceptionMessage("Exception while locating the offline databases.", exp)
 
         End Try
         oBff = Nothing

@@ -48,7 +48,7 @@ Friend Class ctlPane_General_Update
 		'---check if we should automatically check for updates
 		Dim bTemp As CAppSettings = New CAppSettings
 		With bTemp
-			.RootKey = MyHkey.HKEY_CURRENT_USER
+			.RootKey = ESettingsRoot.HKEY_CURRENT_USER
 			.MainBranch = "Software"
 			.CompanyName = "SyvoRix"
 			.AppName = "CodeSMART 2009 for VS.NET"
@@ -93,7 +93,7 @@ Friend Class ctlPane_General_Update
 
 		Dim bTemp As CAppSettings = New CAppSettings
 		With bTemp
-			.RootKey = MyHkey.HKEY_CURRENT_USER
+			.RootKey = ESettingsRoot.HKEY_CURRENT_USER
 			.MainBranch = "Software"
 			.CompanyName = "SyvoRix"
 			.AppName = "CodeSMART 2009 for VS.NET"
@@ -178,7 +178,7 @@ Friend Class ctlPane_General_Update
 		End Try
 
 		'---get the information relevant for this application
-		Dim oProcess As New Process(AddressOf oConnectToServer.GetUpdateInformation, g_dteMain)
+		Dim oProcess As New Process(oConnectToServer.GetUpdateInformation, g_dteMain)
 		'---check for updates
 		Try
 			oProcess.Analyze()

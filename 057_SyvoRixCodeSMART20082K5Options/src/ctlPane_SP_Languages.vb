@@ -27,7 +27,7 @@ Friend Class ctlPane_SP_Languages
 
         ' The stored name is lowercased so the Select Case and the later StrComp checks match
         ' however the setting was cased. With no stored value this reads "spellus.lex".
-        m_sMainDic = LCase$(CStr(CodeSMART2008_2K5.Globals.g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "MainDicFile", "SpellUs.lex")))
+        m_sMainDic = LCase$(CStr(g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "MainDicFile", "SpellUs.lex")))
 
         Select Case m_sMainDic
             Case "spellcz.lex"
@@ -70,7 +70,7 @@ Friend Class ctlPane_SP_Languages
         ' No selection, or the download entry, gives an empty name, which is saved as the U.S.
         ' English file. InitOptions lowercases it again on read.
         If sFile.Length = 0 Then sFile = "SpellUS.lex"
-        CodeSMART2008_2K5.Globals.g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "MainDicFile", CObj(sFile))
+        g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "MainDicFile", CObj(sFile))
     End Sub
 
     Private Sub LoadAvailableDictionaries()

@@ -91,7 +91,7 @@ Friend Class ctlPane_SP_Paths
                 .InitialPath = lblMainDic.Text
                 .HWndOwner = l_hWnd
                 .DialogTitle = "Please select below the location of the main dictionary file(s)"
-                .Flags = EBrowseForFolderFlags.BIF_ReturnOnlyFSDirs
+                .Flags = EBrowseForFolderFlags.eBrowseForFolderFlag_ReturnOnlyFSDirs
                 ' A cancelled dialog or an empty selection leaves the current path as it was.
                 If .Browse() Then
                     sPath = .SelectedPath
@@ -102,7 +102,7 @@ Friend Class ctlPane_SP_Paths
             End With
         Catch ex As Exception
             ' Any failure is reported and the label keeps its previous path.
-            ExceptionMessage("Exception while locating the main dictionary file(s).", ex)
+            Utils.ExceptionMessage("Exception while locating the main dictionary file(s).", ex)
         End Try
     End Sub
     ''' <summary>
@@ -122,7 +122,7 @@ Friend Class ctlPane_SP_Paths
                 .InitialPath = lblCustDic.Text
                 .HWndOwner = l_hWnd
                 .DialogTitle = "Please select below the location of the custom dictionary file"
-                .Flags = EBrowseForFolderFlags.BIF_ReturnOnlyFSDirs
+                .Flags = EBrowseForFolderFlags.eBrowseForFolderFlag_ReturnOnlyFSDirs
                 If .Browse() Then
                     sPath = .SelectedPath
                     If sPath.Length > 0 Then
@@ -131,7 +131,7 @@ Friend Class ctlPane_SP_Paths
                 End If
             End With
         Catch ex As Exception
-            ExceptionMessage("Exception while locating the custom dictionary file.", ex)
+            Utils.ExceptionMessage("Exception while locating the custom dictionary file.", ex)
         End Try
     End Sub
     Private Sub llbCust_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles llbCust.Enter

@@ -23,6 +23,7 @@ namespace CyvaTor
 
     public enum ESettingsRoot
     {
+        HKEY_CURRENT_USER = -2147483647,
     }
 
     public enum ESysMetric
