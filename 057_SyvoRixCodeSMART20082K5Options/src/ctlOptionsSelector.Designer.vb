@@ -1,3 +1,4 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ctlOptionsSelector
     Inherits System.Windows.Forms.UserControl
 

@@ -6,7 +6,8 @@
 // changed and is in a language asked for, the undo context (over the IDE's UndoContext), the settings store (a
 // registry branch, LastApiError its last error), the error report and the unregistered version's warning, the
 // status bar, the output pane, the list of documents opened by a run and the code template parameters, and the
-// first code element below a point (for the XML comments, 079). A
+// first code element below a point (for the XML comments, 079), the add-in's documents and application data folders
+// (for the Options dialog, 057). A
 // project-wide run leaves out the items that could not be had (which other ones its settings leave out is not
 // known here). The help
 // viewer isn't rebuilt: InitHtmlHelp has nothing to prepare. The other members throw NotImplementedException.
@@ -152,8 +153,9 @@ namespace SuppLibrary2K5StandIn
         public void set_VSVersion(ref string p0) => throw new NotImplementedException();
         public string get_VSEdition() => throw new NotImplementedException();
         public void set_VSEdition(ref string p0) => throw new NotImplementedException();
-        public string AppDataFolder => throw new NotImplementedException();
-        public string MyCsDocsFolder => throw new NotImplementedException();
+        /// <summary>The add-in's folders (with the trailing separator that callers join names to), as VS 2003's.</summary>
+        public string AppDataFolder => System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "CodeSMART") + System.IO.Path.DirectorySeparatorChar;
+        public string MyCsDocsFolder => System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "CodeSMART") + System.IO.Path.DirectorySeparatorChar;
         public CHtmlHelp htmlhelp => throw new NotImplementedException();
         public AxVisualLogger.VisualLogger VLogger => throw new NotImplementedException();
         public string STANDARD_SCC_MESSAGE => throw new NotImplementedException();

@@ -23,16 +23,21 @@ namespace TinyTools2K5StandIn
 
         public void UpdateOfflineDatabases()
         {
-            string offline = Folder("Databases\\Offline", "OfflineDbPath", "Offline");
-            Directory.CreateDirectory(offline);
-            Copy(Folder("Databases", "PersonalDbPath", ""), offline, "Personal.mdb");
-            Copy(Folder("Databases", "TeamDbPath", ""), offline, "Team.mdb");
+            Update((section, key) => { object empty = ""; return settings.GetSetting(ref section, ref key, ref empty); });
         }
 
-        private string Folder(string section, string key, string defaultBelow)
+        /// <summary>The copy, with the settings read through Setting(section, key); the 2K5 stand-in shares it.</summary>
+        internal static void Update(Func<string, string, object> Setting)
         {
-            object empty = "";
-            string path = Convert.ToString(settings.GetSetting(ref section, ref key, ref empty)).Trim().TrimEnd('\\', '/');
+            string offline = Folder(Setting, "Databases\\Offline", "OfflineDbPath", "Offline");
+            Directory.CreateDirectory(offline);
+            Copy(Folder(Setting, "Databases", "PersonalDbPath", ""), offline, "Personal.mdb");
+            Copy(Folder(Setting, "Databases", "TeamDbPath", ""), offline, "Team.mdb");
+        }
+
+        private static string Folder(Func<string, string, object> Setting, string section, string key, string defaultBelow)
+        {
+            string path = Convert.ToString(Setting(section, key)).Trim().TrimEnd('\\', '/');
             if (path.Length == 0)
                 path = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "CodeSMART", "Databases", defaultBelow);
             return path;
