@@ -140,6 +140,40 @@ Public Class SyvoRixCodeSMART20082K5OptionsTests
     End Sub
 
     <Fact>
+    Public Sub AlphabeticalSortingIsRefusedInTheEvaluationVersion()
+        Dim sWarning As String = ""
+        Dim bChecked As Boolean = True
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_SolutionExplorer_Sorting")
+                       WhenShown("MessageBoxForm", Sub(d) sWarning = CStr(d.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(d)))
+                       Find(Of RadioButton)(f, "radSortAlpha").Checked = True
+                       bChecked = Find(Of RadioButton)(f, "radSortAlpha").Checked
+                       Find(Of Button)(f, "cmdOK").PerformClick()
+                   End Sub)
+
+        Assert.EndsWith("Advanced node sorting is not available in the evaluation version.", sWarning)
+        Assert.False(bChecked)
+        Assert.Equal(0, CInt(m_oHKCU.GetSetting("Solution Explorer", "SortCENodes", 1)))
+    End Sub
+
+    <Fact>
+    Public Sub TheSpellingPaneOffersTheDictionariesInTheFolderAndSavesTheChosenOne()
+        File.WriteAllText(Path.Combine(m_sFolder, "spellus.lex"), "")
+        File.WriteAllText(Path.Combine(m_sFolder, "spellger.lex"), "")
+        Dim aLanguages As String() = Nothing
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_SP_Languages")
+                       Dim cmbLang = Find(Of ComboBox)(f, "cmbLang")
+                       aLanguages = cmbLang.Items.Cast(Of Object).Select(Function(o) CStr(o)).Take(cmbLang.Items.Count - 1).ToArray()
+                       cmbLang.SelectedItem = "German"
+                       Find(Of Button)(f, "cmdOK").PerformClick()
+                   End Sub)
+
+        Assert.Equal({"English (U.S.)", "German"}, aLanguages)
+        Assert.Equal("spellger.lex", m_oHKCU.GetSetting("Spelling", "MainDicFile", ""))
+    End Sub
+
+    <Fact>
     Public Sub TheAddInIsToldOfAnAutosyncChangeOnlyWhenOKSavesAnotherValue()
         Dim oOptions As New COptions
         RunOptions(Sub(f) Find(Of Button)(f, "cmdOK").PerformClick(), oOptions)
