@@ -83,7 +83,7 @@ Friend Class BuildEvents
                ' shown as a generic message.
                Throw
            Catch ex As Exception
-               Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.XmlComments.BuildEvents.m_BuildEvent_OnBuildProjConfigDone (System.String, System.String, System.String, System.String, System.Boolean)", ex)
+               Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.XmlComments.BuildEvents.m_BuildEvent_OnBuildProjConfigDone (System.String, System.String, System.String, System.String, System.Boolean)", ex)
            End Try
 
        End Sub

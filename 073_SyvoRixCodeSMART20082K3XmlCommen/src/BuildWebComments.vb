@@ -836,7 +836,7 @@ Public Class BuildWebComments
         End Select
         ' get access level
         Select Case celttype.Access
-            Case vsCMAccess.vsCMAccessAssembly
+            Case vsCMAccess.vsCMAccessAssemblyOrFamily
 
                 sAccess = "Assembly"
 
@@ -1149,7 +1149,7 @@ Public Class BuildWebComments
         ' Default access shows as "Public" and both Friend kinds as "Project", unlike on the type
         ' page.
         Select Case CodeProperty1.Access
-            Case vsCMAccess.vsCMAccessAssembly
+            Case vsCMAccess.vsCMAccessAssemblyOrFamily
                 sNamespaceAccess = "Assembly"
             Case vsCMAccess.vsCMAccessDefault
                 sNamespaceAccess = "Public"
@@ -1287,7 +1287,7 @@ Public Class BuildWebComments
 
         codeVariable = CType(celX, EnvDTE.CodeVariable)
         Select Case codeVariable.Access
-            Case vsCMAccess.vsCMAccessAssembly
+            Case vsCMAccess.vsCMAccessAssemblyOrFamily
                 sNamespaceAccess = "Assembly"
             Case vsCMAccess.vsCMAccessDefault
                 sNamespaceAccess = "Public"
@@ -1701,8 +1701,8 @@ Public Class BuildWebComments
             fb = New SolvaRen.CBrowseForFolderExClass()
             With fb
                 .DialogTitle = "Select the report's destination folder"
-                .Flags = SolvaRen.EBrowseForFolderFlags.BIF_RETURNONLYFSDIRS Or _
-                SolvaRen.EBrowseForFolderFlags.BIF_NEWDIALOGSTYLE
+                .Flags = SolvaRen.EBrowseForFolderFlags.eBrowseForFolderFlag_ReturnOnlyFSDirs Or _
+                SolvaRen.EBrowseForFolderFlags.eBrowseForFolderFlag_UseNewUI
                 ' The folder dialog is owned by this form and starts at the current path. An empty
                 ' selection leaves the box unchanged.
                 .HWndOwner = Me.Handle.ToInt32()

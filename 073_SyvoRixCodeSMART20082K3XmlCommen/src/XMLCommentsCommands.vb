@@ -46,13 +46,13 @@ Public Class XMLCommentsCommands
             If Globals.Utils.IsProjectOpen(m_dteMain, False) = False Then Exit Sub
 
             'Bail out if no code document is active
-            If m_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.aewteCodeWindow Then
+            If m_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
                 Globals.Utils.StdNoDocActiveMessage(False)
                 Exit Sub
             End If
             ' The flags are combined with Or, so either a Visual Basic or a C# document passes
             ' this check.
-            If Globals.Utils.IsActiveDocumentLanguageSupported(m_dteMain, Globals.ELanguageType.eltVbSwitch Or Globals.ELanguageType.eltCSharpSwitch) = False Then
+            If Globals.Utils.IsActiveDocumentLanguageSupported(m_dteMain, Globals.ELanguageType.eltVBasic Or Globals.ELanguageType.eltCSharp) = False Then
                 Globals.Utils.StdNoDocActiveMessage(False)
                 Exit Sub
             End If

@@ -76,7 +76,7 @@ Public Class XmlCommentsInserter
             epX = tsX.ActivePoint.CreateEditPoint
             iStartLine = epX.Line
 
-            celX = oSuppGlobal.CEFP(tdX.Parent, tsX.ActivePoint, CEFP_MaxDepth.MDElement)
+            celX = oSuppGlobal.CEFP(tdX.Parent, tsX.ActivePoint, CEFP_MaxDepth.depthFields)
             If celX IsNot Nothing Then
                 ' An element found at the caret counts only when it starts on the caret's line.
                 ' Otherwise the first element below is used.
@@ -85,7 +85,7 @@ Public Class XmlCommentsInserter
                 End If
             End If
             If celX Is Nothing Then
-                celX = oSuppGlobal.CEFP_FirstBelow(tdX.Parent, False, tsX.ActivePoint, CEFP_MaxDepth.MDElement)
+                celX = oSuppGlobal.CEFP_FirstBelow(tdX.Parent, False, tsX.ActivePoint, CEFP_MaxDepth.depthFields)
             End If
 
             ' Both branches return. The message is shown only when the caret is not on an XML
@@ -179,7 +179,7 @@ Public Class XmlCommentsInserter
                 If sAfter.StartsWith(S_XMLCommentStart) = False Then Return False
             End If
 
-            celX = oSuppGlobal.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.MDMember)
+            celX = oSuppGlobal.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthMethods)
             If celX IsNot Nothing Then
                 Select Case celX.Kind
                     Case vsCMElement.vsCMElementFunction, vsCMElement.vsCMElementProperty
@@ -271,7 +271,7 @@ Public Class XmlCommentsInserter
                         If IsInXMLComment(sLine) = True Then Return False
                         ' The element lookups use the caret position, not the scanned line; the
                         ' scan only finds where code starts.
-                        celX1 = oSuppGlobal.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.MDMember)
+                        celX1 = oSuppGlobal.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthMethods)
                         If celX1 IsNot Nothing Then
                             Select Case celX1.Kind
                                 Case vsCMElement.vsCMElementFunction, vsCMElement.vsCMElementProperty
@@ -280,7 +280,7 @@ Public Class XmlCommentsInserter
                         End If
 
                         celX2 = Nothing
-                        celX2 = oSuppGlobal.CEFP_FirstBelow(tdX.Parent, bPartOfCommentBlock, tdX.Selection.ActivePoint, CEFP_MaxDepth.MDElement)
+                        celX2 = oSuppGlobal.CEFP_FirstBelow(tdX.Parent, bPartOfCommentBlock, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthFields)
                         If celX2 Is Nothing Then Return False
                         ' The element below must differ from the member around the caret.
                         If celX2 Is celX1 Then Return False
@@ -390,7 +390,7 @@ Public Class XmlCommentsInserter
                 ' the scan, and the element checks then use the caret.
                 If sLine.Length > 0 AndAlso IsInXMLComment(sLine) = False Then
 
-                    celX1 = oSuppGlobal.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.MDMember)
+                    celX1 = oSuppGlobal.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthMethods)
                     If celX1 IsNot Nothing Then
                         Select Case celX1.Kind
                             Case vsCMElement.vsCMElementFunction, vsCMElement.vsCMElementProperty
@@ -398,7 +398,7 @@ Public Class XmlCommentsInserter
                         End Select
                     End If
 
-                    celX2 = oSuppGlobal.CEFP_FirstBelow(tdX.Parent, bPartOfCommentBlock, tdX.Selection.ActivePoint, CEFP_MaxDepth.MDElement)
+                    celX2 = oSuppGlobal.CEFP_FirstBelow(tdX.Parent, bPartOfCommentBlock, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthFields)
                     If celX2 Is Nothing Then Exit Do
                     If celX2 Is celX1 Then Exit Do
 
@@ -491,7 +491,7 @@ Public Class XmlCommentsInserter
 
                 If sLine.Length > 0 AndAlso IsInXMLComment(sLine) = False Then
 
-                    celX1 = oSuppGlobal.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.MDMember)
+                    celX1 = oSuppGlobal.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthMethods)
                     If celX1 IsNot Nothing Then
                         Select Case celX1.Kind
                             Case vsCMElement.vsCMElementFunction, vsCMElement.vsCMElementProperty
@@ -499,7 +499,7 @@ Public Class XmlCommentsInserter
                         End Select
                     End If
 
-                    celX2 = oSuppGlobal.CEFP_FirstBelow(tdX.Parent, bPartOfCommentBlock, tdX.Selection.ActivePoint, CEFP_MaxDepth.MDElement)
+                    celX2 = oSuppGlobal.CEFP_FirstBelow(tdX.Parent, bPartOfCommentBlock, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthFields)
                     If celX2 Is Nothing Then Exit Do
                     If celX2 Is celX1 Then Exit Do
 
@@ -992,13 +992,13 @@ Public Class XmlCommentsInserter
             epX = tsX.ActivePoint.CreateEditPoint
             iStartLine = epX.Line
 
-            celX = oSuppGlobal.CEFP(tdX.Parent, tsX.ActivePoint, CEFP_MaxDepth.MDElement)
+            celX = oSuppGlobal.CEFP(tdX.Parent, tsX.ActivePoint, CEFP_MaxDepth.depthFields)
             If celX IsNot Nothing Then
                 If tsX.ActivePoint.Line <> _GetStartPoint(celX).Line Then
                     celX = Nothing
                 End If
             End If
-            celX = oSuppGlobal.CEFP_FirstBelow(tdX.Parent, False, tsX.ActivePoint, CEFP_MaxDepth.MDElement)
+            celX = oSuppGlobal.CEFP_FirstBelow(tdX.Parent, False, tsX.ActivePoint, CEFP_MaxDepth.depthFields)
 
             If celX Is Nothing Then
                 '' we are not located near a code element, let's see if we are inside an XML comment
@@ -1099,7 +1099,7 @@ Public Class XmlCommentsInserter
                     ' A block already below stops the scan with nothing inserted.
                     If (IsInXMLComment(sLine)) Then Exit Do
 
-                    celX1 = oSuppGlobal.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.MDMember)
+                    celX1 = oSuppGlobal.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthMethods)
                     If celX1 IsNot Nothing Then
                         Select Case celX1.Kind
                             Case vsCMElement.vsCMElementFunction, vsCMElement.vsCMElementProperty
@@ -1107,7 +1107,7 @@ Public Class XmlCommentsInserter
                         End Select
                     End If
 
-                    celX2 = oSuppGlobal.CEFP_FirstBelow(tdX.Parent, bPartOfCommentBlock, tdX.Selection.ActivePoint, CEFP_MaxDepth.MDElement)
+                    celX2 = oSuppGlobal.CEFP_FirstBelow(tdX.Parent, bPartOfCommentBlock, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthFields)
                     If celX2 Is Nothing Then Exit Do
 
                     If (celX2 Is celX1) Then Exit Do
@@ -1777,7 +1777,7 @@ Public Class XmlCommentsInserter
         Dim funcX As CodeFunction
         Dim iIgnoreStartPos As Integer
         Dim iIgnoreEndPos As Integer
-        Dim oParser As CParamParser
+        Dim oParser As CyvaTor.CParamParser
         Dim oSuppGlobal As CSuppGlobal
         Dim oUtils As SyvoRix.Utility.Utils
         Dim sCompName As String = ""                      ' if CustomComputerName contains something
@@ -1800,7 +1800,7 @@ Public Class XmlCommentsInserter
 
         oSuppGlobal = New CSuppGlobal()
         oUtils = New SyvoRix.Utility.Utils()
-        oParser = New CParamParser()
+        oParser = New CyvaTor.CParamParser()
         oParser.Init(m_dteMain)
         sParsedLine = Template
 
