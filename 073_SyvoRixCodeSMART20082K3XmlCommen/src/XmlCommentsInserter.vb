@@ -1611,10 +1611,10 @@ Public Class XmlCommentsInserter
     End Function
 
     ''' <summary>
-    ''' The built-in template is a summary holding the caret marker, plus, for functions, one param
-    ''' line per parameter and a returns line. Example: Function Add(a, b) As Integer gives the
-    ''' summary block, then &lt;param name="a"&gt;&lt;/param&gt;, &lt;param
-    ''' name="b"&gt;&lt;/param&gt; and &lt;returns&gt;&lt;/returns&gt; on separate lines.
+    ''' The built-in template is a summary holding the caret marker, plus, for functions with
+    ''' parameters, one param pattern line that ParseParameters repeats once per parameter, and a
+    ''' returns line. Example: Function Add(a, b) As Integer gives the summary block, then
+    ''' &lt;param name="{ParameterName}"&gt;&lt;/param&gt; and &lt;returns&gt;&lt;/returns&gt;.
     ''' </summary>
     Private Shared Function GetDefaultXMLTemplate(ByVal celX As CodeElement) As String
 
@@ -1643,9 +1643,7 @@ Public Class XmlCommentsInserter
                 If celX.Kind = vsCMElement.vsCMElementFunction Then
                     funcX = CType(celX, CodeFunction)
                     If funcX.Parameters.Count > 0 Then
-                        For Each cpX In funcX.Parameters
-                            sParamList = sParamList & vbCrLf & "<param name=""" & cpX.Name & """></param>"
-                        Next
+                        sParamList = sParamList & vbCrLf & "<param name=""{ParameterName}""></param>"
                     End If
                     sPrototype = funcX.Prototype(vsCMPrototype.vsCMPrototypeType).ToLower
                     ' The returns line is left out only when the lowercased prototype starts with

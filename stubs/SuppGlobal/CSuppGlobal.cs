@@ -1,7 +1,8 @@
 // Stand-in for the support library's global object (SolvaRen.CSuppGlobalClass) of the VS 2003 edition, which can't
 // be had; ComStandIns (stubs/ole32) creates it for `New SolvaRen.CSuppGlobal`. Only the members that the jobs call do
-// work: MyCsDocsFolder (the user's CodeSMART documents folder, which holds the Databases folder) and ProcessError
-// (writes the error to Errors.log in that folder and shows it in a message box unless bNoMsgBox is set). The rest of
+// work: MyCsDocsFolder (the user's CodeSMART documents folder, which holds the Databases folder), ProcessError
+// (writes the error to Errors.log in that folder and shows it in a message box unless bNoMsgBox is set), and, handed on
+// to the 2K5 library's stand-in, whether a document can be changed and the code element at or first below a point. The rest of
 // the COM interface throws NotImplementedException: a class can't implement an interface in part.
 using System;
 using System.IO;
@@ -31,8 +32,22 @@ namespace SuppGlobalStandIn
 
         short _CSuppGlobal.CreatePath(string completeDirectory) => throw new NotImplementedException();
         bool _CSuppGlobal.AreGraphicsVisible() => throw new NotImplementedException();
-        bool _CSuppGlobal.CanModifySingleDocument(ref Document docX, ref bool DisplayMessage) => throw new NotImplementedException();
-        CodeElement _CSuppGlobal.CEFP(ref Document docX, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth) => throw new NotImplementedException();
+        public bool CanModifySingleDocument(ref Document docX, ref bool DisplayMessage) => new SuppLibrary2K5StandIn.CSuppGlobal().CanModifySingleDocument(ref docX, ref DisplayMessage);
+
+        /// <summary>The innermost code element at the point down to the depth: the 2K5 library's stand-in finds it.</summary>
+        public CodeElement CEFP(ref Document docX, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth)
+        {
+            var depth = (CyvaTor.CEFP_MaxDepth)MaxDepth;
+            return new SuppLibrary2K5StandIn.CSuppGlobal().CEFP(ref docX, ref tpX, ref depth);
+        }
+
+        /// <summary>The first code element on or below the point's line, else the enclosing one (as the 2K5 stand-in).</summary>
+        public CodeElement CEFP_FirstBelow(ref Document docX, ref bool IsEnclosing_Out, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth)
+        {
+            var depth = (CyvaTor.CEFP_MaxDepth)MaxDepth;
+            return new SuppLibrary2K5StandIn.CSuppGlobal().CEFP_FirstBelow(ref docX, ref IsEnclosing_Out, ref tpX, ref depth);
+        }
+
         void _CSuppGlobal.DebugLog(ref string EventDescription) => throw new NotImplementedException();
         string _CSuppGlobal.DoHL(ref string Text) => throw new NotImplementedException();
         void _CSuppGlobal.DrawGrip(ref int ClientHwnd, ref int ClientHDC) => throw new NotImplementedException();
@@ -45,7 +60,8 @@ namespace SuppGlobalStandIn
         void _CSuppGlobal.set_FileVersion(ref string p0) => throw new NotImplementedException();
         void _CSuppGlobal.InitHtmlHelp() => throw new NotImplementedException();
         void _CSuppGlobal.InitSuppLibrary(ref CAppSettings AppSettings_HKCU) => throw new NotImplementedException();
-        bool _CSuppGlobal.InsureDocumentIsModifiable(DTE DTEObject, Document docX) => throw new NotImplementedException();
+        /// <summary>There is no source control to check the document out from: as the 2K5 stand-in, unless it is read-only.</summary>
+        public bool InsureDocumentIsModifiable(DTE DTEObject, Document docX) => new SuppLibrary2K5StandIn.CSuppGlobal().InsureDocumentIsModifiable(DTEObject, docX);
         bool _CSuppGlobal.InsureFileIsModifiable(ref DTE DTEObject, ref string FileName) => throw new NotImplementedException();
         bool _CSuppGlobal.IsGrayColor() => throw new NotImplementedException();
         bool _CSuppGlobal.IsInClass(ref Document docX, ref VirtualPoint vpX) => throw new NotImplementedException();
@@ -55,7 +71,6 @@ namespace SuppGlobalStandIn
         bool _CSuppGlobal.IsInType(ref Document docX, ref VirtualPoint vpX) => throw new NotImplementedException();
         void _CSuppGlobal.SetWindowOntop(ref int hWindow) => throw new NotImplementedException();
         void _CSuppGlobal.ShutdownHtmlHelp() => throw new NotImplementedException();
-        CodeElement _CSuppGlobal.CEFP_FirstBelow(ref Document docX, ref bool IsEnclosing_Out, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth) => throw new NotImplementedException();
         string _CSuppGlobal.GetStatusName(ref ProjectItem piX) => throw new NotImplementedException();
         string _CSuppGlobal.GetGridVisibleColumns(ref object oGrid) => throw new NotImplementedException();
         short _CSuppGlobal.GetStdAsciiCode(ref short HookedKeyCode) => throw new NotImplementedException();

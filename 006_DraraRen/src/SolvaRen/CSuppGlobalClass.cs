@@ -21,15 +21,17 @@ namespace SolvaRen
     /// Several parameters are passed by ref, so the native side may write them back. Optional ref
     /// arguments fall back to the DefaultParameterValue shown when omitted.
     /// </summary>
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x6003005b)]
-    public extern virtual bool CanModifySingleDocument([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In, Out, Optional, DefaultParameterValue(true)] ref bool DisplayMessage);
+    public extern virtual bool CanModifySingleDocument([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In, Out, Optional, DefaultParameterValue(true)] ref bool DisplayMessage);
     /// <summary>
     /// The optional text point, when not supplied, is passed as an IDispatch constant. MaxDepth
     /// defaults to depthFields.
     /// </summary>
     [return: MarshalAs(UnmanagedType.Interface)]
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x6003005c)]
-    public extern virtual EnvDTE.CodeElement CEFP([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX, [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
+    public extern virtual EnvDTE.CodeElement CEFP([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX, [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
     [DispId(0x6003005d)]
     public extern virtual void DebugLog([In, Out, MarshalAs(UnmanagedType.BStr)] ref string EventDescription);
     [return: MarshalAs(UnmanagedType.BStr)]
@@ -70,6 +72,7 @@ namespace SolvaRen
     /// Unlike its neighbours, this method takes its arguments by value and marks them [In] only, so
     /// nothing is written back.
     /// </summary>
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x60030066)]
     public extern virtual bool InsureDocumentIsModifiable([In, MarshalAs(UnmanagedType.Interface)] EnvDTE.DTE DTEObject, [In, MarshalAs(UnmanagedType.Interface)] EnvDTE.Document docX);
     [DispId(0x60030067)]
@@ -100,8 +103,9 @@ namespace SolvaRen
     /// IsEnclosing_Out is an out value that the native code fills through the ref.
     /// </summary>
     [return: MarshalAs(UnmanagedType.Interface)]
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x60030076)]
-    public extern virtual EnvDTE.CodeElement CEFP_FirstBelow([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In, Out] ref bool IsEnclosing_Out, [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX, [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
+    public extern virtual EnvDTE.CodeElement CEFP_FirstBelow([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In, Out] ref bool IsEnclosing_Out, [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX, [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
     [return: MarshalAs(UnmanagedType.BStr)]
     [DispId(0x60030077)]
     public extern virtual string GetStatusName([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);

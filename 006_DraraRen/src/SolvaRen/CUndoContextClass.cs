@@ -11,18 +11,22 @@ namespace SolvaRen
   [ComImport, Guid("85D1770E-6137-4F75-AB93-2F6209ECC5BD"), TypeLibType(TypeLibTypeFlags.FCanCreate), ClassInterface(ClassInterfaceType.None)]
   public class CUndoContextClass : _CUndoContext, CUndoContext
   {
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x60030014)]
-    public extern virtual void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE dteMain);
+    public extern virtual void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE dteMain);
     /// <summary>
     /// Strict defaults to false when omitted.
     /// </summary>
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x60030015)]
-    public extern virtual void OpenContext([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, Optional, DefaultParameterValue(false)] ref bool Strict);
+    public extern virtual void OpenContext([MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, Optional, DefaultParameterValue(false)] ref bool Strict);
     /// <summary>
     /// SetAborted is meant to be called while a context is open, before CloseContext.
     /// </summary>
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x60030016)]
     public extern virtual void SetAborted();
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x60030017)]
     public extern virtual void CloseContext();
   }

@@ -24,10 +24,10 @@ namespace SolvaRen
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6003005a)]
         bool AreGraphicsVisible();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6003005b)]
-        bool CanModifySingleDocument([In, Out, MarshalAs(UnmanagedType.Interface)] ref Document docX, [Optional, In, Out, DefaultParameterValue(true)] ref bool DisplayMessage);
+        bool CanModifySingleDocument([MarshalAs(UnmanagedType.Interface)] ref Document docX, [Optional, In, Out, DefaultParameterValue(true)] ref bool DisplayMessage);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6003005c)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        CodeElement CEFP([In, Out, MarshalAs(UnmanagedType.Interface)] ref Document docX, [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref TextPoint tpX, [Optional, In, Out, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
+        CodeElement CEFP([MarshalAs(UnmanagedType.Interface)] ref Document docX, [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref TextPoint tpX, [Optional, In, Out, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6003005d)]
         void DebugLog([In, Out, MarshalAs(UnmanagedType.BStr)] ref string EventDescription);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6003005e)]
@@ -81,7 +81,7 @@ namespace SolvaRen
         void ShutdownHtmlHelp();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030076)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        CodeElement CEFP_FirstBelow([In, Out, MarshalAs(UnmanagedType.Interface)] ref Document docX, [In, Out] ref bool IsEnclosing_Out, [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref TextPoint tpX, [Optional, In, Out, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
+        CodeElement CEFP_FirstBelow([MarshalAs(UnmanagedType.Interface)] ref Document docX, [In, Out] ref bool IsEnclosing_Out, [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref TextPoint tpX, [Optional, In, Out, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030077)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string GetStatusName([In, Out, MarshalAs(UnmanagedType.Interface)] ref ProjectItem piX);
@@ -141,9 +141,9 @@ namespace SolvaRen
     public interface _CUndoContext
     {
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030014)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE dteMain);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref DTE dteMain);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030015)]
-        void OpenContext([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, Optional, DefaultParameterValue(false)] ref bool Strict);
+        void OpenContext([MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, Optional, DefaultParameterValue(false)] ref bool Strict);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030016)]
         void SetAborted();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030017)]
