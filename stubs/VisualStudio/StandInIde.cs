@@ -30,6 +30,8 @@ namespace VisualStudioStandIn
             activeWindow = MainWindow;
             StatusBar = new StatusBar(this);
             ToolWindows = new ToolWindows(this);
+            // The Output window, found by its kind, whose Object is the OutputWindow.
+            windows.Add(new Window(this, null, ToolWindows, "Output") { ObjectKind = EnvDTE.Constants.vsWindowKindOutput });
             Commands = new Commands(this);
             CommandBars = new CommandBars(this, new[] { "MenuBar", "Standard", "Code Window", "Selection", "Tools", "Solution", "Solution Folder", "Project", "Item" });
             AddIns = new AddIns(this);

@@ -259,7 +259,7 @@ namespace VisualStudioStandIn
         internal ToolWindows(StandInIde ide) : base(typeof(EnvDTE80.ToolWindows), typeof(EnvDTE80.ToolWindows), typeof(EnvDTE.OutputWindow), typeof(OutputWindowPanes))
         {
             DTE = ide.Proxy;
-            Panes.Add(new OutputWindowPane(this, "Build"));
+            Panes.Add(new OutputWindowPane(this, "Build") { Guid = "{1BD8A850-02D1-11D1-BEE7-00A0C913D1F8}" });
         }
 
         internal readonly List<OutputWindowPane> Panes = new List<OutputWindowPane>();
@@ -284,7 +284,7 @@ namespace VisualStudioStandIn
         public OutputWindowPane Item(object index)
         {
             if (index is string name)
-                return Panes.FirstOrDefault(p => p.Name == name) ?? throw new ArgumentException(name);
+                return Panes.FirstOrDefault(p => p.Name == name || string.Equals(p.Guid, name, StringComparison.OrdinalIgnoreCase)) ?? throw new ArgumentException(name);
             return Panes[Convert.ToInt32(index) - 1];
         }
 
@@ -313,6 +313,8 @@ namespace VisualStudioStandIn
         }
 
         public string Name { get; }
+
+        public string Guid { get; internal set; }
 
         public object DTE
         {

@@ -139,6 +139,162 @@ Public Class SyvoRixCodeSMART20082K3XmlCommentsTests
             "    End Function" & vbCrLf &
             "End Class" & vbCrLf, oIde.ActiveText)
     End Sub
+
+    <Fact>
+    Public Sub InsertXmlCommentWithNoMemberAtOrBelowTheCaretSaysSoAndLeavesTheDocument()
+        Dim oIde As StandInIde = OpenIde("Order.vb", S_VB_CLASS & vbCrLf, 6, 1)
+        Dim aMessages As List(Of String) = WhenShown("", Nothing)
+
+        NewCommands(oIde).InsertXmlComment()
+
+        Assert.Equal({"You cannot insert XML comments here."}, aMessages)
+        Assert.Equal(S_VB_CLASS & vbCrLf, oIde.ActiveText)
+    End Sub
+
+    ''' <summary>A member that has its XML comment already gets no second one: the caret goes to the block's end.</summary>
+    <Fact>
+    Public Sub InsertXmlCommentOnACommentedMemberMovesTheCaretToTheEndOfItsBlock()
+        Dim sText As String =
+            "Public Class Order" & vbCrLf &
+            "    ''' <summary>The sum.</summary>" & vbCrLf &
+            "    Public Function Total() As Decimal" & vbCrLf &
+            "    End Function" & vbCrLf &
+            "End Class" & vbCrLf
+        Dim oIde As StandInIde = OpenIde("Order.vb", sText, 3, 5)
+        Dim aMessages As List(Of String) = WhenShown("", Nothing)
+
+        NewCommands(oIde).InsertXmlComment()
+
+        Assert.Empty(aMessages)
+        Assert.Equal(sText, oIde.ActiveText)
+        Dim tsX As EnvDTE.TextSelection = CType(oIde.Dte.ActiveDocument.Selection, EnvDTE.TextSelection)
+        Assert.Equal({2, 36}, {tsX.ActivePoint.Line, tsX.ActivePoint.LineCharOffset})
+    End Sub
+
+    ''' <summary>The folder of the solution Shop: the VB project Shop (Order.vb) and the C# project Tools (Tool.cs).</summary>
+    Private Shared Function SolutionFolder() As String
+        Return IdeFolder(
+            "Shop.sln",
+            "Project(""{F184B08F-C81C-45F6-A57F-5ABD9991F28F}"") = ""Shop"", ""Shop\Shop.vbproj"", ""{1}""" & vbCrLf &
+            "Project(""{FAE04EC0-301F-11D3-BF4B-00C04F79EFBC}"") = ""Tools"", ""Tools\Tools.csproj"", ""{2}""" & vbCrLf,
+            "Shop/Shop.vbproj", "<Project Sdk=""Microsoft.NET.Sdk"" />",
+            "Shop/Order.vb",
+            "Namespace Sales" & vbCrLf &
+            "    ''' <summary>" & vbCrLf &
+            "    ''' An order of the shop." & vbCrLf &
+            "    ''' </summary>" & vbCrLf &
+            "    Public Class Order" & vbCrLf &
+            "        ''' <summary>The sum to pay.</summary>" & vbCrLf &
+            "        Public Function Total(ByVal count As Integer) As Decimal" & vbCrLf &
+            "            Return count" & vbCrLf &
+            "        End Function" & vbCrLf &
+            "    End Class" & vbCrLf &
+            "End Namespace" & vbCrLf,
+            "Tools/Tools.csproj", "<Project Sdk=""Microsoft.NET.Sdk"" />",
+            "Tools/Tool.cs", "class Tool { }" & vbCrLf)
+    End Function
+
+    ''' <summary>
+    ''' Generate XML Comments for the project selected: the unregistered copy's licence check holds, so the Build pane
+    ''' says so and no comments file is written.
+    ''' </summary>
+    <Fact>
+    Public Sub GenerateXmlCommentsInProjectOfTheUnregisteredCopyStopsAtTheLicenceCheck()
+        Dim sSolution As String = SolutionFolder()
+        ComStandIns.ComStandIns.Register()
+        Dim oIde As StandInIde = StandInIde.Open(sSolution)
+        oIde.OpenDocument(Path.Combine(sSolution, "Shop", "Order.vb"))
+        Dim aMessages As List(Of String) = WhenShown("", Nothing)
+
+        NewCommands(oIde).GenerateXmlCommentsInProject()
+
+        Assert.Empty(aMessages)
+        Assert.Equal("Building XML comments file for VB project Shop (by CodeSMART)... " & Environment.NewLine &
+                     "This evaluation copy of CodeSMART has expired.", oIde.OutputText("Build"))
+        Assert.Empty(Directory.GetFiles(sSolution, "*.xml", SearchOption.AllDirectories))
+    End Sub
+
+    <Fact>
+    Public Sub GenerateXmlCommentsInProjectOfACSharpProjectSaysItIsForVbOnly()
+        Dim sSolution As String = SolutionFolder()
+        ComStandIns.ComStandIns.Register()
+        Dim oIde As StandInIde = StandInIde.Open(sSolution)
+        oIde.OpenDocument(Path.Combine(sSolution, "Tools", "Tool.cs"))
+        Dim aMessages As List(Of String) = WhenShown("", Nothing)
+
+        NewCommands(oIde).GenerateXmlCommentsInProject()
+
+        Assert.Equal({"This command is supported only for Visual Basic projects."}, aMessages)
+        Assert.Equal("", oIde.OutputText("Build"))
+    End Sub
+
+    ''' <summary>
+    ''' The build events that the add-in hooks at its start (its XML comments inserter, made as Connect makes it, the
+    ''' build written on the console): a VB project built goes to the comments generator, where the licence check
+    ''' of the unregistered copy holds; a failed build goes nowhere.
+    ''' </summary>
+    <Fact>
+    Public Sub ABuiltVbProjectGoesToTheCommentsGeneratorAndAFailedOneDoesNot()
+        Dim sSolution As String = SolutionFolder()
+        ComStandIns.ComStandIns.Register()
+        Dim oIde As StandInIde = StandInIde.Open(sSolution)
+        Dim oInserter As New XmlCommentsInserter(oIde.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing, True, Nothing)
+        Dim oConsole As TextWriter = Console.Out
+        Dim oWriter As New StringWriter
+        Console.SetOut(oWriter)
+        Try
+            oIde.Events.BuildEvents.Raise(EnvDTE.vsBuildScope.vsBuildScopeSolution, EnvDTE.vsBuildAction.vsBuildActionBuild, (Path.Combine("Shop", "Shop.vbproj"), False))
+            Assert.Equal("", oWriter.ToString())
+
+            oIde.Events.BuildEvents.Raise(EnvDTE.vsBuildScope.vsBuildScopeSolution, EnvDTE.vsBuildAction.vsBuildActionBuild, (Path.Combine("Shop", "Shop.vbproj"), True))
+        Finally
+            Console.SetOut(oConsole)
+            oInserter.Shutdown()
+        End Try
+
+        Assert.Equal("Building XML comments file for VB project Shop (by CodeSMART)... " & Environment.NewLine &
+                     Environment.NewLine & "This evaluation copy of CodeSMART has expired." & Environment.NewLine, oWriter.ToString())
+    End Sub
+
+    ''' <summary>
+    ''' Build Web Comment Pages, confirmed in its dialog, writes the report of the solution's VB projects into the
+    ''' folder chosen: the solution page, and per project its frames and a page for each type.
+    ''' </summary>
+    <Fact>
+    Public Sub CreateWebCommentsWritesTheReportPagesOfTheVbProject()
+        Dim sSolution As String = SolutionFolder()
+        ComStandIns.ComStandIns.Register()
+        Dim oIde As StandInIde = StandInIde.Open(sSolution)
+        Dim sReport As String = Path.Combine(IdeFolder(), "Report")
+        Dim oSettings As New Settings
+        oSettings.Values("XML Comments\LastOutputPath") = sReport
+        Dim aMessages As List(Of String) = WhenShown("BuildWebComments", Sub(f) CType(f.Controls.Find("btnOK", True).Single(), Button).PerformClick())
+
+        ' The report's writers take the console over and close it; the runner writes on.
+        Dim oConsole As TextWriter = Console.Out
+        NewCommands(oIde, oSettings).CreateWebComments()
+        Console.SetOut(oConsole)
+
+        Assert.Empty(aMessages)
+        Assert.Contains("<A HREF=""Shop/Shop.HTM"" TARGET=""_top"">Shop</A>", File.ReadAllText(Path.Combine(sReport, "Solution_Shop.HTM")))
+        Dim sProject As String = Path.Combine(sReport, "Shop")
+        Assert.Contains("<FRAME NAME=""BARFRAME"" SRC=""CWP0.HTM"">", File.ReadAllText(Path.Combine(sProject, "Shop.HTM")))
+        Assert.Contains("An order of the shop.", File.ReadAllText(Path.Combine(sProject, "CWP3.HTM")))
+    End Sub
+
+    <Fact>
+    Public Sub CreateWebCommentsInASolutionWithNoVbProjectSaysSo()
+        Dim sSolution As String = IdeFolder("Tools/Tools.csproj", "<Project Sdk=""Microsoft.NET.Sdk"" />", "Tools/Tool.cs", "class Tool { }" & vbCrLf)
+        ComStandIns.ComStandIns.Register()
+        Dim oIde As StandInIde = StandInIde.Open(sSolution)
+        Dim oSettings As New Settings
+        oSettings.Values("XML Comments\LastOutputPath") = IdeFolder()
+        Dim aMessages As List(Of String) = WhenShown("BuildWebComments", Sub(f) f.Close())
+
+        NewCommands(oIde, oSettings).CreateWebComments()
+
+        Assert.Equal({"The current solution does not contain any Visual Basic projects. Cannot use this tool."}, aMessages)
+    End Sub
 End Class
 
 <CollectionDefinition("SyvoRixCodeSMART20082K3XmlComments", DisableParallelization:=True)>

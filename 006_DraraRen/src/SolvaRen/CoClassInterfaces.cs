@@ -66,7 +66,7 @@ namespace SolvaRen
     public interface _CEnvStatusBar
     {
         [DispId(0x6003000C), MethodImpl(MethodImplOptions.InternalCall)]
-        void Init([MarshalAs(UnmanagedType.Interface), In, Out] ref EnvDTE.DTE DTEObject, [In, Out] ref int Max, [MarshalAs(UnmanagedType.BStr), In, Out] ref string Label);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out] ref int Max, [MarshalAs(UnmanagedType.BStr)] ref string Label);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000D)]
         void InitSimple([MarshalAs(UnmanagedType.Interface), Out, In] ref EnvDTE.DTE DTEObject);
 
@@ -75,7 +75,7 @@ namespace SolvaRen
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000F)]
         void IncrementOnly([Out, In] ref int Step);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030010)]
-        void SetText([Out, In, MarshalAs(UnmanagedType.BStr)] ref string Text);
+        void SetText([MarshalAs(UnmanagedType.BStr)] ref string Text);
         [DispId(0x60030011), MethodImpl(MethodImplOptions.InternalCall)]
         void Clear();
     }
