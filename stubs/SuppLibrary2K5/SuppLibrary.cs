@@ -5,7 +5,8 @@
 // (025) call do work: the code element at a point (CEFP, from the IDE's code model), whether a document can be
 // changed and is in a language asked for, the undo context (over the IDE's UndoContext), the settings store (a
 // registry branch, LastApiError its last error), the error report and the unregistered version's warning, the
-// status bar, the output pane, the list of documents opened by a run and the code template parameters, and the
+// status bar, the output pane, the list of documents opened by a run and the code template parameters (a member's
+// name for the 2K3 XML comments, 073), and the
 // first code element below a point (for the XML comments, 079). A
 // project-wide run leaves out the items that could not be had (which other ones its settings leave out is not
 // known here). The help
@@ -439,7 +440,8 @@ namespace SuppLibrary2K5StandIn
         public string GetCurrentDate() => throw new NotImplementedException();
         public string GetCurrentTime() => throw new NotImplementedException();
         public string GetDocumentName() => throw new NotImplementedException();
-        public string GetMemberName(ref CodeElement celX) => throw new NotImplementedException();
+        /// <summary>The name of the member that the template is for.</summary>
+        public string GetMemberName(ref CodeElement celX) => celX.Name;
         public string GetProjectName() => throw new NotImplementedException();
         public string GetSolutionName() => throw new NotImplementedException();
         public string GetUserName() => throw new NotImplementedException();

@@ -60,6 +60,8 @@ Public Class SyvoRixCodeSMART20082K3XmlCommentsTests
         Return oIde
     End Function
 
+    Private Shared s_oDbServer As DbServer
+
     ''' <summary>The code databases as the add-in opens them, made from their templates beside Globals.</summary>
     Private Shared Function NewDbServer() As DbServer
         Dim sDatabases As String = IdeFolder()
@@ -69,6 +71,7 @@ Public Class SyvoRixCodeSMART20082K3XmlCommentsTests
         Utils.CreateDatabaseFromDtd(True, sTemplates, sDatabases)
         Dim oWorkspace As DAO.Workspace = New DAO.DBEngine().CreateWorkspace("CodeSMART", "admin", "")
         Dim oDbServer As New DbServer
+        s_oDbServer = oDbServer
         oDbServer.gDbCode = oWorkspace.OpenDatabase(Path.Combine(sDatabases, "Personal.mdb"))
         oDbServer.gDbTeam = oWorkspace.OpenDatabase(Path.Combine(sDatabases, "Team.mdb"))
         Return oDbServer
@@ -169,6 +172,36 @@ Public Class SyvoRixCodeSMART20082K3XmlCommentsTests
         Assert.Equal(sText, oIde.ActiveText)
         Dim tsX As EnvDTE.TextSelection = CType(oIde.Dte.ActiveDocument.Selection, EnvDTE.TextSelection)
         Assert.Equal({2, 36}, {tsX.ActivePoint.Line, tsX.ActivePoint.LineCharOffset})
+    End Sub
+
+    ''' <summary>
+    ''' A template kept in the team database for methods replaces the default one: its placeholders are filled in,
+    ''' its ignored block dropped and its param block repeated for each parameter.
+    ''' </summary>
+    <Fact>
+    Public Sub ATemplateOfTheTeamDatabaseIsFilledInForTheMember()
+        Dim oIde As StandInIde = OpenIde("Order.vb", S_VB_CLASS, 2, 5)
+        Dim oCommands As XMLCommentsCommands = NewCommands(oIde)
+        Dim rs As DAO.Recordset = s_oDbServer.gDbTeam.OpenRecordset("XMLComments", DAO.RecordsetTypeEnum.dbOpenTable)
+        rs.AddNew()
+        rs.Fields("XMLCommentID").Value = 9
+        rs.Fields("Comment").Value = "<summary>{MemberScope} {MemberType} {MemberName}<ignore> (draft)</ignore></summary>" & vbCrLf &
+            "<param name=""{ParameterName}"">{ParameterType}</param>" & vbCrLf & "<returns></returns>"
+        rs.Update()
+        rs.Close()
+        Dim aMessages As List(Of String) = WhenShown("", Nothing)
+
+        oCommands.InsertXmlComment()
+
+        Assert.Empty(aMessages)
+
+        Assert.Equal(
+            "Public Class Order" & vbCrLf &
+            "    ''' <summary>Public function Total</summary>" & vbCrLf &
+            "    ''' <param name=""count"">Integer</param>" & vbCrLf &
+            "    ''' <param name=""price"">Decimal</param>" & vbCrLf &
+            "    ''' <returns></returns>" & vbCrLf &
+            "    Public Function Total(ByVal count As Integer, ByVal price As Decimal) As Decimal" & vbCrLf, oIde.ActiveText.Substring(0, oIde.ActiveText.IndexOf("        Return")))
     End Sub
 
     ''' <summary>The folder of the solution Shop: the VB project Shop (Order.vb) and the C# project Tools (Tool.cs).</summary>

@@ -29,7 +29,7 @@ namespace CyvaTor
         string GetDocumentName();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030009)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        string GetMemberName([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
+        string GetMemberName([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000b)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string GetProjectName();
@@ -76,7 +76,7 @@ namespace CyvaTor
         public virtual extern string GetDocumentName();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030009)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string GetMemberName([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
+        public virtual extern string GetMemberName([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeElement celX);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000b)]
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string GetProjectName();
