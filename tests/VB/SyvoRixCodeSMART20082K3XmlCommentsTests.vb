@@ -204,6 +204,28 @@ Public Class SyvoRixCodeSMART20082K3XmlCommentsTests
             "    Public Function Total(ByVal count As Integer, ByVal price As Decimal) As Decimal" & vbCrLf, oIde.ActiveText.Substring(0, oIde.ActiveText.IndexOf("        Return")))
     End Sub
 
+    ''' <summary>Configure XML Comment Templates: the method template typed in the templates manager goes to the team database.</summary>
+    <Fact>
+    Public Sub ConfigureXmlCommentTemplatesSavesTheMethodTemplateTyped()
+        Dim oIde As StandInIde = OpenIde("Order.vb", S_VB_CLASS, 2, 5)
+        Dim oCommands As XMLCommentsCommands = NewCommands(oIde)
+        Dim aMessages As List(Of String) = WhenShown("XMLCommentTemplates",
+            Sub(f)
+                CType(f.Controls.Find("cboKind", True).Single(), ComboBox).SelectedItem = "Method"
+                f.Controls.Find("txtTemplate", True).Single().Text = "<summary>{MemberName}</summary>"
+                CType(f.Controls.Find("btnOK", True).Single(), Button).PerformClick()
+            End Sub)
+
+        oCommands.ConfigureXmlCommentTemplates()
+
+        Assert.Empty(aMessages)
+        Dim rs As DAO.Recordset = s_oDbServer.gDbTeam.OpenRecordset("XMLComments", DAO.RecordsetTypeEnum.dbOpenTable)
+        rs.Index = "XMLCommentID"
+        rs.Seek("=", 9)
+        Assert.Equal("<summary>{MemberName}</summary>", rs.Fields("Comment").Value)
+        rs.Close()
+    End Sub
+
     ''' <summary>The folder of the solution Shop: the VB project Shop (Order.vb) and the C# project Tools (Tool.cs).</summary>
     Private Shared Function SolutionFolder() As String
         Return IdeFolder(
@@ -259,6 +281,41 @@ Public Class SyvoRixCodeSMART20082K3XmlCommentsTests
 
         Assert.Equal({"This command is supported only for Visual Basic projects."}, aMessages)
         Assert.Equal("", oIde.OutputText("Build"))
+    End Sub
+
+    ''' <summary>Generate XML Comments for the solution: each VB project goes to the generator (which stops at the licence check), the C# one is passed over.</summary>
+    <Fact>
+    Public Sub GenerateXmlCommentsInSolutionTakesEachVbProjectOnly()
+        Dim sSolution As String = SolutionFolder()
+        ComStandIns.ComStandIns.Register()
+        Dim oIde As StandInIde = StandInIde.Open(sSolution)
+        Dim aMessages As List(Of String) = WhenShown("", Nothing)
+
+        NewCommands(oIde).GenerateXmlCommentsInSolution()
+
+        Assert.Empty(aMessages)
+        Assert.Equal("Building XML comments file for VB project Shop (by CodeSMART)... " & Environment.NewLine &
+                     "This evaluation copy of CodeSMART has expired.", oIde.OutputText("Build"))
+    End Sub
+
+    <Fact>
+    Public Sub InsertXmlCommentWritesTheTemplateAboveTheCSharpMethodAtTheCaret()
+        Dim oIde As StandInIde = OpenIde("Order.cs",
+            "public class Order" & vbCrLf & "{" & vbCrLf &
+            "    public decimal Total(int count)" & vbCrLf & "    {" & vbCrLf & "        return count;" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, 3, 5)
+        Dim aMessages As List(Of String) = WhenShown("", Nothing)
+
+        NewCommands(oIde).InsertXmlComment()
+
+        Assert.Empty(aMessages)
+        Assert.Equal(
+            "public class Order" & vbCrLf & "{" & vbCrLf &
+            "    /// <summary>" & vbCrLf &
+            "    ///     " & vbCrLf &
+            "    /// </summary>" & vbCrLf &
+            "    /// <param name=""count""></param>" & vbCrLf &
+            "    /// <returns></returns>" & vbCrLf &
+            "    public decimal Total(int count)" & vbCrLf & "    {" & vbCrLf & "        return count;" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, oIde.ActiveText)
     End Sub
 
     ''' <summary>
