@@ -174,6 +174,18 @@ Public Class SyvoRixCodeSMART20082K3XmlCommentsTests
         Assert.Equal({2, 36}, {tsX.ActivePoint.Line, tsX.ActivePoint.LineCharOffset})
     End Sub
 
+    ''' <summary>A key counts for the XML comments only while an editor pane has the focus; here no window has it.</summary>
+    <Fact>
+    Public Sub AKeyTypedWhereNoEditorPaneHasTheFocusIsNotTaken()
+        Dim oIde As StandInIde = OpenIde("Order.vb", "''" & vbCrLf & S_VB_CLASS, 1, 3)
+        Dim oInserter As New XmlCommentsInserter(oIde.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing, True, Nothing)
+        Dim tdX As EnvDTE.TextDocument = CType(oIde.Dte.ActiveDocument.Object("TextDocument"), EnvDTE.TextDocument)
+
+        Assert.False(oInserter.IsXMLSpecialKey(222, 0, "'", tdX, EnvDTE.CodeModelLanguageConstants.vsCMLanguageVB))
+        oInserter.Shutdown()
+        Assert.Equal("''" & vbCrLf & S_VB_CLASS, oIde.ActiveText)
+    End Sub
+
     ''' <summary>
     ''' A template kept in the team database for methods replaces the default one: its placeholders are filled in,
     ''' its ignored block dropped and its param block repeated for each parameter.
