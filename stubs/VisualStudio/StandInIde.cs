@@ -30,8 +30,7 @@ namespace VisualStudioStandIn
             activeWindow = MainWindow;
             StatusBar = new StatusBar(this);
             ToolWindows = new ToolWindows(this);
-            // The Output window, found by its kind, whose Object is the OutputWindow.
-            windows.Add(new Window(this, null, ToolWindows, "Output") { ObjectKind = EnvDTE.Constants.vsWindowKindOutput });
+            Output = new Window(this, null, ToolWindows, "Output") { ObjectKind = EnvDTE.Constants.vsWindowKindOutput };
             Commands = new Commands(this);
             CommandBars = new CommandBars(this, new[] { "MenuBar", "Standard", "Code Window", "Selection", "Tools", "Solution", "Solution Folder", "Project", "Item" });
             AddIns = new AddIns(this);
@@ -223,6 +222,9 @@ namespace VisualStudioStandIn
         public StatusBar StatusBar { get; }
 
         public ToolWindows ToolWindows { get; }
+
+        /// <summary>The Output window, which Windows.Item finds by its kind (not listed among the windows): its Object is the OutputWindow.</summary>
+        internal Window Output { get; }
 
         public Commands Commands { get; }
 

@@ -182,11 +182,11 @@ namespace VisualStudioStandIn
             get { return list.Count; }
         }
 
-        /// <summary>By 1-based position, by caption or by the kind Guid it was made with.</summary>
+        /// <summary>By 1-based position, by caption or by the kind Guid it was made with (the Output window's too).</summary>
         public Window Item(object index)
         {
             if (index is string name)
-                return list.FirstOrDefault(w => w.Caption == name || string.Equals(w.ObjectKind, name, StringComparison.OrdinalIgnoreCase)) ?? throw new ArgumentException(name);
+                return list.Append(ide.Output).FirstOrDefault(w => w.Caption == name || string.Equals(w.ObjectKind, name, StringComparison.OrdinalIgnoreCase)) ?? throw new ArgumentException(name);
             return list[Convert.ToInt32(index) - 1];
         }
 
