@@ -2,8 +2,8 @@
 // be had; ComStandIns (stubs/ole32) creates it for `New SolvaRen.CSuppGlobal`. Only the members that the jobs call do
 // work: MyCsDocsFolder (the user's CodeSMART documents folder, which holds the Databases folder), AppDataFolder (the
 // user's CodeSMART application data folder), ProcessError (writes the error to Errors.log in the documents folder and
-// shows it in a message box unless bNoMsgBox is set), and the code element at a point and whether a document may be
-// changed, handed on to the 2K5 support library's stand-in (the help viewer isn't rebuilt: InitHtmlHelp has nothing
+// shows it in a message box unless bNoMsgBox is set), and the code element at or first below a point and whether a document
+// may be changed, handed on to the 2K5 support library's stand-in (the help viewer isn't rebuilt: InitHtmlHelp has nothing
 // to prepare). The rest of the COM interface throws NotImplementedException: a class can't implement an interface in
 // part.
 using System;
@@ -53,6 +53,13 @@ namespace SuppGlobalStandIn
 
         short _CSuppGlobal.CreatePath(string completeDirectory) => throw new NotImplementedException();
         bool _CSuppGlobal.AreGraphicsVisible() => throw new NotImplementedException();
+        /// <summary>The first code element on or below the point's line, else the enclosing one (as the 2K5 stand-in).</summary>
+        public CodeElement CEFP_FirstBelow(ref Document docX, ref bool IsEnclosing_Out, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth)
+        {
+            var depth = (CyvaTor.CEFP_MaxDepth)MaxDepth;
+            return new SuppLibrary2K5StandIn.CSuppGlobal().CEFP_FirstBelow(ref docX, ref IsEnclosing_Out, ref tpX, ref depth);
+        }
+
         void _CSuppGlobal.DebugLog(ref string EventDescription) => throw new NotImplementedException();
         string _CSuppGlobal.DoHL(ref string Text) => throw new NotImplementedException();
         void _CSuppGlobal.DrawGrip(ref int ClientHwnd, ref int ClientHDC) => throw new NotImplementedException();
@@ -73,7 +80,6 @@ namespace SuppGlobalStandIn
         bool _CSuppGlobal.IsInType(ref Document docX, ref VirtualPoint vpX) => throw new NotImplementedException();
         void _CSuppGlobal.SetWindowOntop(ref int hWindow) => throw new NotImplementedException();
         void _CSuppGlobal.ShutdownHtmlHelp() => throw new NotImplementedException();
-        CodeElement _CSuppGlobal.CEFP_FirstBelow(ref Document docX, ref bool IsEnclosing_Out, ref TextPoint tpX, ref CEFP_MaxDepth MaxDepth) => throw new NotImplementedException();
         string _CSuppGlobal.GetStatusName(ref ProjectItem piX) => throw new NotImplementedException();
         string _CSuppGlobal.GetGridVisibleColumns(ref object oGrid) => throw new NotImplementedException();
         short _CSuppGlobal.GetStdAsciiCode(ref short HookedKeyCode) => throw new NotImplementedException();

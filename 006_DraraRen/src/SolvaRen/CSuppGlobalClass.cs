@@ -102,8 +102,9 @@ namespace SolvaRen
     /// IsEnclosing_Out is an out value that the native code fills through the ref.
     /// </summary>
     [return: MarshalAs(UnmanagedType.Interface)]
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x60030076)]
-    public extern virtual EnvDTE.CodeElement CEFP_FirstBelow([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In, Out] ref bool IsEnclosing_Out, [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX, [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
+    public extern virtual EnvDTE.CodeElement CEFP_FirstBelow([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Document docX, [In, Out] ref bool IsEnclosing_Out, [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref EnvDTE.TextPoint tpX, [In, Out, Optional, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
     [return: MarshalAs(UnmanagedType.BStr)]
     [DispId(0x60030077)]
     public extern virtual string GetStatusName([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.ProjectItem piX);

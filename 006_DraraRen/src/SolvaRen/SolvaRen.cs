@@ -81,7 +81,7 @@ namespace SolvaRen
         void ShutdownHtmlHelp();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030076)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        CodeElement CEFP_FirstBelow([In, Out, MarshalAs(UnmanagedType.Interface)] ref Document docX, [In, Out] ref bool IsEnclosing_Out, [In, Out, Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref TextPoint tpX, [Optional, In, Out, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
+        CodeElement CEFP_FirstBelow([MarshalAs(UnmanagedType.Interface)] ref Document docX, [In, Out] ref bool IsEnclosing_Out, [Optional, MarshalAs(UnmanagedType.Interface), IDispatchConstant] ref TextPoint tpX, [Optional, In, Out, DefaultParameterValue(CEFP_MaxDepth.depthFields)] ref CEFP_MaxDepth MaxDepth);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030077)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string GetStatusName([In, Out, MarshalAs(UnmanagedType.Interface)] ref ProjectItem piX);
