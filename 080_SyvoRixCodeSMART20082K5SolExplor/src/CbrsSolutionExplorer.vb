@@ -70,12 +70,12 @@ Partial Friend Class CbrsSolutionExplorer
                    "CodeExp_GotoStart", _
                    "Go To &Start Point", _
                    "Go the code element's start point", _
-                   EResImage.MSG_DIAG_VIEW_NAVI_GO_DOWN)
+                   EResImage.eciGoToCodeStartPoint)
         AddCommand(m_dteMain, m_addInMain, _
                    "CodeExp_GotoEnd", _
                    "Go To &End Point", _
                    "Go the code element's end point", _
-                   EResImage.MSG_DIAG_VIEW_NAVI_GO_UP)
+                   EResImage.eciGoToCodeEndPoint)
         AddCommand(m_dteMain, m_addInMain, _
                    "CodeExp_GotoDeclaration", _
                    "Go To &Declaration", _
@@ -94,7 +94,7 @@ Partial Friend Class CbrsSolutionExplorer
                    "CodeExp_InsertClass", _
                    "Insert Simple &Class...", _
                    "Insert simple class", _
-                   EResImage.CLASS)
+                   EResImage.eciInsertClass)
         AddCommand(m_dteMain, m_addInMain, _
                    "CodeExp_InsertAttributeClass", _
                    "Insert Custom &Attribute Class...", _
@@ -103,14 +103,14 @@ Partial Friend Class CbrsSolutionExplorer
                    "CodeExp_InsertExceptionClass", _
                    "Insert Custom &Exception Class...", _
                    "Insert custom exception class", _
-                   EResImage.EXCEPTION)
+                   EResImage.eciInsertCustomExceptionClass)
 
         ' Implement
         AddCommand(m_dteMain, m_addInMain, _
                    "CodeExp_ImplementInterface", _
                    "Implement &Interface...", _
                    "Implement interface", _
-                   EResImage.INTERFACE)
+                   EResImage.eciImplementInterface)
         AddCommand(m_dteMain, m_addInMain, _
                    "CodeExp_ImplementObjectConstruction", _
                    "Implement Object &Construction and Destruction...", _
@@ -129,12 +129,12 @@ Partial Friend Class CbrsSolutionExplorer
                    "CodeExp_InsertProperty", _
                    "Add New &Property...", _
                    "Insert property", _
-                   EResImage.PROPERTY)
+                   EResImage.eciNewProp)
         AddCommand(m_dteMain, m_addInMain, _
                    "CodeExp_InsertMethod", _
                    "Add New &Method...", _
                    "Insert method", _
-                   EResImage.METHOD)
+                   EResImage.eciNewMeth)
 
         ' Code operations
         AddCommand(m_dteMain, m_addInMain, _
@@ -145,12 +145,12 @@ Partial Friend Class CbrsSolutionExplorer
                    "CodeExp_Copy", _
                    "C&opy", _
                    "Copy the code element's code", _
-                    EResImage.COPY)
+                    EResImage.eciCopyToClipboard)
         AddCommand(m_dteMain, m_addInMain, _
                    "CodeExp_Delete", _
                    "&Delete", _
                    "Delete the code element's code", _
-                   EResImage.DELETE)
+                   EResImage.eciDelete)
 
         ' Add to Workbench
         AddCommand(m_dteMain, m_addInMain, _
@@ -177,14 +177,14 @@ Partial Friend Class CbrsSolutionExplorer
                    "CodeExp_Refresh", _
                    "&Refresh", _
                    "&Refresh", _
-                   EResImage.REFRESH)
+                   EResImage.eciRefresh)
 
         ' Open files
         AddCommand(m_dteMain, m_addInMain, _
                    "CodeExp_OpenFiles", _
                    "&Open", _
                    "Open selected files", _
-                   EResImage.OPEN)
+                   EResImage.eciOpenItem)
 
         ' Exclude files
         AddCommand(m_dteMain, m_addInMain, _
@@ -196,7 +196,7 @@ Partial Friend Class CbrsSolutionExplorer
                    "CodeExp_DeleteFiles", _
                    "&Remove", _
                    "Remove selected files", _
-                   EResImage.DELETE)
+                   EResImage.eciDelete)
 
         ' Rebuild All
         AddCommand(m_dteMain, m_addInMain, _
@@ -216,7 +216,7 @@ Partial Friend Class CbrsSolutionExplorer
                     "CodeExp_ViewCode", _
                     "&View Code", _
                     "View the item's code", _
-                    EResImage.VIEW_CODE)
+                    EResImage.eciViewCode)
 
         ' Node related
         AddCommand(m_dteMain, m_addInMain, _
@@ -235,7 +235,7 @@ Partial Friend Class CbrsSolutionExplorer
                     "CodeExp_DeleteNavi", _
                     "&Delete", _
                     "Delete the selected node", _
-                    EResImage.DELETE)
+                    EResImage.eciDelete)
         AddCommand(m_dteMain, m_addInMain, _
                     "CodeExp_ClearNavi", _
                     "&Clear Pane", _
@@ -244,14 +244,14 @@ Partial Friend Class CbrsSolutionExplorer
                    "CodeExp_AddToWorkbenchNavi", _
                    "Add To &Workbench", _
                    "Adds the selected node to Workbench", _
-                   EResImage.ADD_TO_WORKBENCH)
+                   EResImage.eciWorkbench)
 
         ' Add to workbench
         AddCommand(m_dteMain, m_addInMain, _
                    "CodeExp_AddToWorkbenchCW", _
                    "&Add Code Element to Workbench", _
                    "Adds the current code element to Workbench", _
-                   EResImage.ADD_TO_WORKBENCH)
+                   EResImage.eciWorkbench)
 
 
     End Sub
@@ -289,7 +289,7 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_GotoStart", _
                   "Go To &Start Point", _
                   "Go the code element's start point", _
-                  EResImage.MSG_DIAG_VIEW_NAVI_GO_DOWN, _
+                  EResImage.eciGoToCodeStartPoint, _
                   , _
                   False)
         AddButton(m_dteMain, m_addInMain, _
@@ -297,7 +297,7 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_GotoEnd", _
                   "Go To &End Point", _
                   "Go the code element's end point", _
-                  EResImage.MSG_DIAG_VIEW_NAVI_GO_UP, _
+                  EResImage.eciGoToCodeEndPoint, _
                   , _
                   False)
         AddButton(m_dteMain, m_addInMain, _
@@ -352,7 +352,7 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_InsertClass", _
                   "Insert Simple &Class...", _
                   "Insert simple class", _
-                  EResImage.CLASS, _
+                  EResImage.eciInsertClass, _
                   , _
                   True)
         AddButton(m_dteMain, m_addInMain, _
@@ -365,7 +365,7 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_InsertExceptionClass", _
                   "Insert Custom &Exception Class...", _
                   "Insert custom exception class", _
-                  EResImage.EXCEPTION)
+                  EResImage.eciInsertCustomExceptionClass)
 
         ' Implement
         AddButton(m_dteMain, m_addInMain, _
@@ -373,7 +373,7 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_ImplementInterface", _
                   "Implement &Interface...", _
                   "Implement interface", _
-                  EResImage.INTERFACE, _
+                  EResImage.eciImplementInterface, _
                   , _
                   True)
         AddButton(m_dteMain, m_addInMain, _
@@ -399,7 +399,7 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_InsertProperty", _
                   "Add New &Property...", _
                   "Insert property", _
-                  EResImage.PROPERTY, _
+                  EResImage.eciNewProp, _
                   , _
                   True)
         AddButton(m_dteMain, m_addInMain, _
@@ -407,7 +407,7 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_InsertMethod", _
                   "Add New &Method...", _
                   "Insert method", _
-                  EResImage.METHOD)
+                  EResImage.eciNewMeth)
 
         ' Code operations
         AddButton(m_dteMain, m_addInMain, _
@@ -422,13 +422,13 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_Copy", _
                   "C&opy", _
                   "Copy the code element's code", _
-                   EResImage.COPY)
+                   EResImage.eciCopyToClipboard)
         AddButton(m_dteMain, m_addInMain, _
                   cbMain, _
                   "CodeExp_Delete", _
                   "&Delete", _
                   "Delete the code element's code", _
-                  EResImage.DELETE)
+                  EResImage.eciDelete)
 
         ' Add to workbench
         AddButton(m_dteMain, m_addInMain, _
@@ -445,7 +445,7 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_Refresh", _
                   "&Refresh", _
                   "&Refresh", _
-                  EResImage.REFRESH, , _
+                  EResImage.eciRefresh, , _
                   True)
 
     End Sub
@@ -471,7 +471,7 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_ViewCode", _
                   "&View Code", _
                   "View the item's code", _
-                  EResImage.VIEW_CODE, , _
+                  EResImage.eciViewCode, , _
                   False)
         AddButton(m_dteMain, m_addInMain, _
                   cbMain, _
@@ -499,7 +499,7 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_DeleteNavi", _
                   "&Delete", _
                   "Delete the selected node", _
-                  EResImage.DELETE, , _
+                  EResImage.eciDelete, , _
                   True)
         AddButton(m_dteMain, m_addInMain, _
                   cbMain, _
@@ -515,7 +515,7 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_AddToWorkbenchNavi", _
                   "Add To &Workbench", _
                   "Adds the selected node to Workbench", _
-                  EResImage.ADD_TO_WORKBENCH, _
+                  EResImage.eciWorkbench, _
                   , _
                   True)
     End Sub
@@ -571,6 +571,33 @@ Partial Friend Class CbrsSolutionExplorer
 
     End Sub
 
+    ''' <summary>
+    ''' Copies to the end of cbParent the New, Open, Recent Files and Recent Projects popups of the
+    ''' IDE's File menu that it doesn't hold yet; the first one copied opens a group.
+    ''' </summary>
+    Private Sub LoadRecentPopups(ByVal cbParent As CommandBar)
+        Dim cbpFile As CommandBarPopup
+        Try
+            cbpFile = CType(CType(m_dteMain.CommandBars, CommandBars).Item("MenuBar").Controls.Item("File"), CommandBarPopup)
+        Catch
+            Return
+        End Try
+
+        Dim bFirst As Boolean = True
+        For Each sName As String In New String() {"New", "Open", "Recent Files", "Recent Projects"}
+            Dim bPresent As Boolean = False
+            For Each cbc As CommandBarControl In cbParent.Controls
+                bPresent = bPresent OrElse cbc.Caption.Replace("&", "").Equals(sName)
+            Next
+            For Each cbc As CommandBarControl In cbpFile.Controls
+                If Not bPresent AndAlso cbc.Type = MsoControlType.msoControlPopup AndAlso cbc.Caption.Replace("&", "").Equals(sName) Then
+                    cbc.Copy(cbParent).BeginGroup = bFirst
+                    bFirst = False
+                End If
+            Next
+        Next
+    End Sub
+
 #End Region
 
     Private Sub CreateFileMultiSelectionCommandbars()
@@ -586,7 +613,7 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_OpenFiles", _
                   "&Open", _
                   "Open selected files", _
-                  EResImage.OPEN, , _
+                  EResImage.eciOpenItem, , _
                   False)
         AddButton(m_dteMain, m_addInMain, _
                   cb, _
@@ -600,7 +627,7 @@ Partial Friend Class CbrsSolutionExplorer
                   "CodeExp_DeleteFiles", _
                   "&Remove", _
                   "Remove selected files", _
-                  EResImage.DELETE, , _
+                  EResImage.eciDelete, , _
                   True)
     End Sub
 
@@ -654,6 +681,34 @@ Partial Friend Class CbrsSolutionExplorer
     Private cbcAddNewSolutionFolder As CommandBarButton ' This object represents an
     ' actual control on VSºs interface that were adding to
     ' the commandbar
+
+    ''' <summary>
+    ''' Puts the explorer's hidden buttons on the Solution context menu: Add New Solution Folder after
+    ''' its Add popup, Rename, and New Item and Existing Item in that popup; a second call first
+    ''' deletes those the first made.
+    ''' </summary>
+    Private Sub AddToSolutionCmdbar()
+        Try
+            cbSolution = CType(m_dteMain.CommandBars, CommandBars).Item("Solution")
+            cbpAdd = CType(cbSolution.Controls.Item("Add"), CommandBarPopup)
+        Catch
+            Return
+        End Try
+        RemoveFromSolutionCmdbar()
+
+        CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbSolution, cbcAddNewSolutionFolder, cbeAddNewSolutionFolder, _
+            "Add New Solution Fol&der", "Adds a new solution folder", EResImage.eciAddNewSolFolder, MsoButtonStyle.msoButtonIconAndCaption, False, , cbpAdd.Index + 1, "CodeExp")
+        CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbSolution, cbcRename, cbeRename, _
+            "Rena&me", "Rename solution", EResImage.eciNone, MsoButtonStyle.msoButtonIconAndCaption, False, , cbSolution.Controls.Count - 1, "CodeExp")
+        CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbpAdd, cbcAddNewItem, cbeAddNewItem, _
+            "Ne&w Item...", "Adds a new item", EResImage.eciAddNewItem, MsoButtonStyle.msoButtonIconAndCaption, True, , , "CodeExp")
+        CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbpAdd, cbcAddExistingItem, cbeAddExistingItem, _
+            "Existin&g Item...", "Adds an existing item", EResImage.eciAddExistingItem, MsoButtonStyle.msoButtonIconAndCaption, False, , , "CodeExp")
+        cbcAddNewSolutionFolder.Visible = False
+        cbcRename.Visible = False
+        cbcAddNewItem.Visible = False
+        cbcAddExistingItem.Visible = False
+    End Sub
 
     Private Sub RemoveFromSolutionCmdbar(Optional ByVal DeleteCmdbarVariable As Boolean = False)
         ' Each Delete runs even if an earlier one failed, for example when its control is already
@@ -712,6 +767,24 @@ Partial Friend Class CbrsSolutionExplorer
     Private cbcAddNewSolutionFolder2 As CommandBarButton ' This object represents an
     ' actual control on VSºs interface that were adding to
     ' the commandbar
+
+    ''' <summary>
+    ''' Puts a hidden "Add New Solution Folder" button after the Add popup of the Solution Folder
+    ''' context menu; a second call first deletes the one the first made.
+    ''' </summary>
+    Private Sub AddToSolutionFolderCmdbar()
+        Try
+            cbSolutionFolder = CType(m_dteMain.CommandBars, CommandBars).Item("Solution Folder")
+            cbpAdd2 = CType(cbSolutionFolder.Controls.Item("Add"), CommandBarPopup)
+        Catch
+            Return
+        End Try
+        RemoveFromSolutionFolderCmdbar()
+
+        CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbSolutionFolder, cbcAddNewSolutionFolder2, cbeAddNewSolutionFolder2, _
+            "Add New Solution Fol&der", "Adds a new solution folder", EResImage.eciAddNewSolFolder, MsoButtonStyle.msoButtonIconAndCaption, False, , cbpAdd2.Index + 1, "CodeExp")
+        cbcAddNewSolutionFolder2.Visible = False
+    End Sub
 
     Private Sub RemoveFromSolutionFolderCmdbar(Optional ByVal DeleteCmdbarVariable As Boolean = False)
         ' A failed Delete must not keep the references below from being cleared.
@@ -845,7 +918,7 @@ Partial Friend Class CbrsSolutionExplorer
                        "CodeExp_OpenFiles", _
                        "&Open", _
                        "Open selected files", _
-                       EResImage.OPEN)
+                       EResImage.eciOpenItem)
 
             AddCommand(m_dteMain, m_addInMain, _
                        "CodeExp_ExcludeFiles", _
@@ -855,7 +928,7 @@ Partial Friend Class CbrsSolutionExplorer
                        "CodeExp_DeleteFiles", _
                        "&Remove", _
                        "Remove selected files", _
-                       EResImage.DELETE)
+                       EResImage.eciDelete)
 
             Dim cb As CommandBar
             cb = GetCommandbar(m_dteMain, CMB_FileMultiSelection, True)
@@ -868,7 +941,7 @@ Partial Friend Class CbrsSolutionExplorer
                       "CodeExp_OpenFiles", _
                       "&Open", _
                       "Open selected files", _
-                      EResImage.OPEN, , _
+                      EResImage.eciOpenItem, , _
                       False)
             AddButton(m_dteMain, m_addInMain, _
                       cb, _
@@ -882,7 +955,7 @@ Partial Friend Class CbrsSolutionExplorer
                       "CodeExp_DeleteFiles", _
                       "&Remove", _
                       "Remove selected files", _
-                      EResImage.DELETE, , _
+                      EResImage.eciDelete, , _
                       True)
         Catch ex As Exception
             '*** Needed in case there were breakpoints on those commands

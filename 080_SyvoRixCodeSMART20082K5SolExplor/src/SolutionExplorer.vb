@@ -247,7 +247,7 @@ Public Class SolutionExplorer
             Try
 
                 ' A failure here is reported but does not stop the rest of the creation.
-                CbrButtonInitializer.SetWindowTabPicture(m_wndSolExp, EResImage.SolutionExplorer)
+                CbrButtonInitializer.SetWindowTabPicture(m_wndSolExp, EResImage.eciCodeExplorer)
 
             Catch ex As Exception
 

@@ -19,7 +19,7 @@ namespace ObneMex
 	/// handlers use.
 	/// </summary>
 	[ComEventInterface(typeof(__CSolutionExplorer), typeof(__CSolutionExplorer_EventProvider))]
-	[TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+	[TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("9E4A6C12-3B7F-4D58-8A21-C5F0E7B3D964")]
 	public interface __CSolutionExplorer_Event
 	{
 		event __CSolutionExplorer_EmptyAreaMenuAskedEventHandler EmptyAreaMenuAsked;
@@ -32,6 +32,13 @@ namespace ObneMex
 		event __CSolutionExplorer_ImplementMemberOverrideEventHandler ImplementMemberOverride;
 		event __CSolutionExplorer_NodeClickEventHandler SolExpNodeClick;
 		event __CSolutionExplorer_OptionsChangedEventHandler OptionsChanged;
+	}
+
+	/// <summary>The kinds of node that NaviAreaMenuAsked reports in its NodeType.</summary>
+	public enum ECodeNodeType : short
+	{
+		VSNODETYPE_CODEELEMENT = 0,
+		VSNODETYPE_PROJECT = 2,
 	}
 
 	public partial class CSolutionExplorerClass
