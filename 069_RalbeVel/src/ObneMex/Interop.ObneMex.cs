@@ -52,7 +52,7 @@ namespace ObneMex
         /// CommandID is a short; larger ids do not fit.
         /// </summary>
         [DispId(1610809497)]
-        void ExecuteCommand([In, Out]ref short CommandID, [In, MarshalAs(UnmanagedType.IDispatch), Optional, IDispatchConstant]object Data);
+        void ExecuteCommand(ref short CommandID, [In, MarshalAs(UnmanagedType.IDispatch), Optional, IDispatchConstant]object Data);
         
         [DispId(1610809498)]
         void SyncronizeWithCodeWindow([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.Window wndX);
