@@ -335,7 +335,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 			}
 			catch( System.Exception ex )
 			{
-				Utils.ExceptionMessage( "Exception while processing document: " 
+				SyvoRix.CodeSMART2008_2K3.Globals.Utils.ExceptionMessage( "Exception while processing document: " 
 					+ piX.get_FileNames(1), ex );
 			}
 		}
@@ -1172,7 +1172,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 		private void ProcessFunction( EnvDTE.CodeElement ceX, TypeInfo typeinfo )
 		{
 			// Cancel is checked once per function, which is where m_bOperationStopped gets set.
-			if( Utils.IsOperationStopRequested() )
+			if( SyvoRix.CodeSMART2008_2K3.Globals.Utils.IsOperationStopRequested() )
 			{
 				m_bOperationStopped = true;
 				return;

@@ -139,7 +139,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
             {
                 // The error is shown and not rethrown, so callers cannot tell a failed run from a
                 // clean one.
-                Utils.ExceptionMessage("Error while analyzing code.", ex);
+                SyvoRix.CodeSMART2008_2K3.Globals.Utils.ExceptionMessage("Error while analyzing code.", ex);
             }
             finally
             {
@@ -186,9 +186,9 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 
                 // The membership check prevents the ArgumentException a duplicate key would raise
                 // in Add.
-                if (possibleProblems.ContainsKey(SyvoRix.CodeSMART2008_2K3.Globals.Utils.GetKey(e.problem)))
+                if (possibleProblems.ContainsKey(Utils.GetKey(e.problem)))
                     return;
-                possibleProblems.Add(SyvoRix.CodeSMART2008_2K3.Globals.Utils.GetKey(e.problem), e.problem);
+                possibleProblems.Add(Utils.GetKey(e.problem), e.problem);
             }
             catch { }
         }
@@ -209,54 +209,54 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 // A kind with no case here is allowed whenever dead-code analysis is on.
                 switch (problem.Kind)
                 {
-                    case ProblemKind.pkAPI:
+                    case (int)DeadCodeKind.API:
                         if (!Options.DeadCode.API)
                             return false;
                         break;
-                    case ProblemKind.pkMethod:
+                    case (int)DeadCodeKind.Method:
                         if (!Options.DeadCode.Method)
                             return false;
                         break;
-                    case ProblemKind.pkLocal:
-                    case ProblemKind.pkLocalEvent:
+                    case (int)DeadCodeKind.LocalVar:
+                    case (int)DeadCodeKind.LocalConst:
                         if (!Options.DeadCode.Local)
                             return false;
                         break;
-                    case ProblemKind.pkField:
-                    case ProblemKind.pkMember:
+                    case (int)DeadCodeKind.Var:
+                    case (int)DeadCodeKind.Const:
                         if (!Options.DeadCode.TypeField)
                             return false;
                         break;
-                    case ProblemKind.pkClass:
+                    case (int)DeadCodeKind.Class:
                         if (!Options.DeadCode.Class)
                             return false;
                         break;
-                    case ProblemKind.pkDelegate:
+                    case (int)DeadCodeKind.Delegate:
                         if (!Options.DeadCode.Delegate)
                             return false;
                         break;
-                    case ProblemKind.pkEnum:
-                    case ProblemKind.pkEnumMember:
+                    case (int)DeadCodeKind.Enum:
+                    case (int)DeadCodeKind.EnumItem:
                         if (!Options.DeadCode.Enum)
                             return false;
                         break;
-                    case ProblemKind.pkEvent:
+                    case (int)DeadCodeKind.Event:
                         if (!Options.DeadCode.Event)
                             return false;
                         break;
-                    case ProblemKind.pkInterface:
+                    case (int)DeadCodeKind.Interface:
                         if (!Options.DeadCode.Interface)
                             return false;
                         break;
-                    case ProblemKind.pkParam:
+                    case (int)DeadCodeKind.Param:
                         if (!Options.DeadCode.Param)
                             return false;
                         break;
-                    case ProblemKind.pkProperty:
+                    case (int)DeadCodeKind.Property:
                         if (!Options.DeadCode.Prop)
                             return false;
                         break;
-                    case ProblemKind.pkStruct:
+                    case (int)DeadCodeKind.Struct:
                         if (!Options.DeadCode.Struct)
                             return false;
                         break;
@@ -339,14 +339,14 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     case CategoryKind.DeadCode:
                         {
                             // An unused parameter on an implementor is not reported.
-                            if (problem.Kind == ProblemKind.pkParam)
+                            if (problem.Kind == (int)DeadCodeKind.Param)
                             {
                                 if (implementors.ContainsKey(problem.CodElement.FullName))
                                 {
                                     problem.CanBeReported = false;
                                 }
                             }
-                            else if (problem.Kind == ProblemKind.pkInterface || problem.Kind == ProblemKind.pkClass)
+                            else if (problem.Kind == (int)DeadCodeKind.Interface || problem.Kind == (int)DeadCodeKind.Class)
                             {
                                 // An unused class or interface that is found among the
                                 // inheritances is not reported.
@@ -361,7 +361,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                         {
                             if (implementors.ContainsKey(problem.CodElement.FullName))
                             {
-                                if (problem.Kind == ProblemKind.pkNullDereference)
+                                if (problem.Kind == (int)ProblemKind.pkNullDereference)
                                 {
                                     problem.CanBeReported = false;
                                 }
@@ -372,11 +372,11 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                         {
                             if (implementors.ContainsKey(problem.CodElement.FullName))
                             {
-                                if (problem.Kind == ProblemKind.pkCCycComplexity)
+                                if (problem.Kind == (int)CodeComplexityKind.CyclomaticComplexity)
                                 {
                                     problem.CanBeReported = false;
                                 }
-                                else if (problem.Kind == ProblemKind.pkComments)
+                                else if (problem.Kind == (int)ProblemKind.pkComments)
                                 {
                                     // This relies on implementors holding MemberInfo; with any
                                     // other type, info is null and the next line throws, which
@@ -398,11 +398,11 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                             {
                                 // The names and public-field findings are both silenced for
                                 // implementors.
-                                if (problem.Kind == ProblemKind.pkNames)
+                                if (problem.Kind == (int)ProblemKind.pkNames)
                                 {
                                     problem.CanBeReported = false;
                                 }
-                                else if (problem.Kind == ProblemKind.pkPublicFields)
+                                else if (problem.Kind == (int)ProblemKind.pkPublicFields)
                                 {
                                     problem.CanBeReported = false;
                                 }

@@ -8,7 +8,6 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
     using SolvaRen;
     using SyvoRix.CodeSMART2008_2K3.Globals;
     using EnvDTE;
-    using Utils = SyvoRix.CodeSMART2008_2K3.Globals.Utils;
     public partial class CodeAnalyzer
     {
         /// <summary>
@@ -126,7 +125,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     {
                         // The tag is one letter then a field index, e.g. "C2"; an empty or
                         // non-numeric rest makes Substring or ToInt16 throw.
-                        string sCmd = Globals.ResultPanes.GroupByFieldTag;
+                        string sCmd = ResultPanes.GroupByFieldTag;
                         short iCmd = 0;
                         //groupby operation is performed in CodeUnitComparer class, in the following indexing order:
                         //first comes element at 0 pos, then 1 etc and at 100 remove all groups  
@@ -178,7 +177,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
         public void CreateWindow(bool emptyGrid)
         {
             // Runs before the COM object exists, so it happens even when creation below fails.
-            Globals.CbrButtonInitializer.CommandbarFaceCopierEngine_Process();
+            CbrButtonInitializer.CommandbarFaceCopierEngine_Process();
             try
             {
                 // On failure m_analyzerCOM may stay set but only half set up, and IsCreated will
@@ -195,17 +194,17 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     {
                         // Kept in its own try so a failed tab image does not stop window creation
                         // from counting as done.
-                        CbrButtonInitializer.SetWindowTabPicture(m_windowProblems, EResImage.imgCA);
+                        CbrButtonInitializer.SetWindowTabPicture(m_windowProblems, EResImage.eciCodeAnalyzer);
                     }
                     catch (Exception e)
                     {
-                        Utils.ExceptionMessage("Exception while setting the 'Code Analyzer' tab image.", e);
+                        SyvoRix.CodeSMART2008_2K3.Globals.Utils.ExceptionMessage("Exception while setting the 'Code Analyzer' tab image.", e);
                     }
                 }
             }
             catch (Exception ex)
             {
-                Utils.ExceptionMessage("Exception while creating the 'Code Analyzer' objects.", ex);
+                SyvoRix.CodeSMART2008_2K3.Globals.Utils.ExceptionMessage("Exception while creating the 'Code Analyzer' objects.", ex);
             }
         }
         #region Analyzer to COM+ Events
@@ -262,7 +261,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
             }
             catch (Exception ex)
             {
-                Utils.ExceptionMessage("Exception while opening the 'Result Pane' popup menu.", ex);
+                SyvoRix.CodeSMART2008_2K3.Globals.Utils.ExceptionMessage("Exception while opening the 'Result Pane' popup menu.", ex);
             }
         }
 
@@ -277,7 +276,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
             if (CommandID == Convert.ToInt16(ECommands.NewSearch))
             {
                 // is a project open?  
-                if (!Utils.IsProjectOpen(DataUtils.DteMain, false))
+                if (!SyvoRix.CodeSMART2008_2K3.Globals.Utils.IsProjectOpen(DataUtils.DteMain, false))
                 {
                     // A new search needs an open project; a refresh does not check for one.
                     return;
@@ -289,6 +288,20 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 
             if (CommandID == Convert.ToInt16(ECommands.Refresh))
                 DoAnalysis(true);
+        }
+
+        private void ConnectToCOMEvents()
+        {
+            m_analyzerCOM.MenuPopupAsked += m_analyzerCOM_MenuPopupAsked;
+            m_analyzerCOM.OperationAsked += m_analyzerCOM_OperationAsked;
+            m_analyzerCOM.BrowseInCodeAsked += BrowseInCode;
+        }
+
+        private void DisconnectFromCOMEvents()
+        {
+            m_analyzerCOM.MenuPopupAsked -= m_analyzerCOM_MenuPopupAsked;
+            m_analyzerCOM.OperationAsked -= m_analyzerCOM_OperationAsked;
+            m_analyzerCOM.BrowseInCodeAsked -= BrowseInCode;
         }
         #endregion
 

@@ -2,7 +2,6 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 {
     using System;
     using EnvDTE;
-    using Utils = SyvoRix.CodeSMART2008_2K3.Globals.Utils;
 
     /// <summary>
     /// Static state shared by every analyzer: the DTE handle and the target of the last run, which

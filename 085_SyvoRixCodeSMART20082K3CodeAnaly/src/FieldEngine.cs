@@ -104,7 +104,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     //	We copy the current vi for the new problem. We know this copy will be reclaimed
                     //	because we know there are no events hooked up to the MemberInfo object.
                     MemberInfo vi2 = new MemberInfo(vi);
-                    Problem p = new Problem(vi2, CategoryKind.PotentialProblems, (int)PotentialProblemsKind.StaticObjectField);
+                    Problem p = new Problem(vi2, CategoryKind.PotentialProblems, (int)PotentialProblemsKind.StaticObjectFields);
                     m_problems.Add(p);
                 }
 
@@ -270,7 +270,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 //	We copy the current vi for the new problem. We know this copy will be reclaimed
                 //	because we know there are no events hooked up to the MemberInfo object.
                 MemberInfo vi2 = new MemberInfo(vi);
-                Problem p = new Problem(vi2, CategoryKind.PotentialProblems, (int)PotentialProblemsKind.PublicField);
+                Problem p = new Problem(vi2, CategoryKind.PotentialProblems, (int)PotentialProblemsKind.PublicFields);
                 m_problems.Add(p);
             }
         }

@@ -689,7 +689,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     value.StartsWith("system.gc.collect"))
                 {
                     LocalInfo local = new LocalInfo(ceX, node);
-                    Problem problem = new Problem(local, CategoryKind.Optimization, (int)OptimizationProblems.gcCollectCalls);
+                    Problem problem = new Problem(local, CategoryKind.Optimization, (int)OptimizationKind.GCCollectCalls);
                     m_problems.Add(problem);
                 }
             }
@@ -715,7 +715,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
             foreach (int node in Grammar.FindAll(statementName))
             {
                 LocalInfo local = new LocalInfo(ceX, node);
-                Problem problem = new Problem(local, CategoryKind.Optimization, (int)OptimizationProblems.throwException);
+                Problem problem = new Problem(local, CategoryKind.Optimization, (int)OptimizationKind.ThrowException);
                 m_problems.Add(problem);
             }
         }
@@ -824,7 +824,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     MemberInfo problemElem = new MemberInfo(typeinfo.CodType as CodeElement,ceX);
                     Problem problem = new Problem(problemElem, 
                         CategoryKind.PotentialProblems, 
-                        (int)PotentialProblems.MethodPropertyConflict,
+                        (int)PotentialProblemsKind.MethodPropertyConflict,
                         ceChild.Name);
                     m_problems.Add(problem);
                     break;
@@ -854,7 +854,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 if (Grammar.GetNodeSymbolID(nextSibling) == VB_SymbolID.TypeCharacter)
                 {
                     Problem problem = new Problem(local, CategoryKind.Standards,
-                        (int)StandardsProblems.usedVbTypeCharact,
+                        (int)StandardsKind.VBTypeCharactersUsage,
                         Grammar.GetValue(Grammar.GetParent(local.NodeIndex)));
                     m_problems.Add(problem);
                 }
@@ -900,7 +900,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     if (!IsDeclarationOkay_VB(local, forinitializers))
                     {
                         Problem problem = new Problem(local, CategoryKind.Standards,
-                            (int)StandardsProblems.declarationTooSmall);
+                            (int)StandardsKind.DeclarationSize);
                         m_problems.Add(problem);
                     }
                 }
@@ -914,7 +914,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 if (paramInfo.Name.Length < Options.Standards.DeclarationSizeValue)
                 {
                     Problem problem = new Problem(paramInfo, CategoryKind.Standards,
-                        (int)StandardsProblems.declarationTooSmall);
+                        (int)StandardsKind.DeclarationSize);
                     m_possibleproblems.Add(problem);
                 }
             }
@@ -998,7 +998,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     if (!IsDeclarationOkay_CSharp(local, forinitializers))
                     {
                         Problem problem = new Problem(local, CategoryKind.Standards,
-                            (int)StandardsProblems.declarationTooSmall);
+                            (int)StandardsKind.DeclarationSize);
                         m_problems.Add(problem);
                     }
                 }
@@ -1010,7 +1010,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 if (paramInfo.Name.Length < Options.Standards.DeclarationSizeValue)
                 {
                     Problem problem = new Problem(paramInfo, CategoryKind.Standards,
-                        (int)StandardsProblems.declarationTooSmall);
+                        (int)StandardsKind.DeclarationSize);
                     m_possibleproblems.Add(problem);
                 }
             }
@@ -1162,7 +1162,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 {
                     LocalInfo local = new LocalInfo(ceX, node, DeadCodeKind.None);
                     Problem problem = new Problem(local, CategoryKind.CodeComplexity,
-                        (int)ComplexityProblems.blockConditionComplexity,
+                        (int)CodeComplexityKind.BlockConditionComplexity,
                         ctr.ToString() + ":" + exp.ToString());
                     m_problems.Add(problem);
                 }
@@ -1257,7 +1257,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 {
                     LocalInfo local = new LocalInfo(ceX, node, DeadCodeKind.None);
                     Problem problem = new Problem(local, CategoryKind.CodeComplexity,
-                        (int)ComplexityProblems.blockConditionComplexity,
+                        (int)CodeComplexityKind.BlockConditionComplexity,
                         ctr.ToString() + ":" + exp.ToString());
                     m_problems.Add(problem);
                 }
@@ -1301,7 +1301,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 MemberInfo problemElem = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
                 Problem problem = new Problem(problemElem, 
                     CategoryKind.CodeComplexity, 
-                    (int)ComplexityProblems.methodLength,
+                    (int)CodeComplexityKind.MethodLineCount,
                     statemntCount.ToString());
                 m_problems.Add(problem);
             }
@@ -1407,7 +1407,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 MemberInfo problemElem = new MemberInfo(m_memberInfo);
                 Problem problem = new Problem(problemElem, 
                     CategoryKind.CodeComplexity, 
-                    (int)ComplexityProblems.noFunctionality);
+                    (int)CodeComplexityKind.NoFunctionality);
                 // This goes to the possible-problems list because the exemptions above cannot rule
                 // out every case that is meant to be empty.
                 m_possibleproblems.Add(problem);
@@ -1464,7 +1464,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                         MemberInfo problemElem = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
                         Problem problem = new Problem(problemElem,
                             CategoryKind.Standards,
-                            (int)StandardsProblems.ProtVirtInSealedProblem,"protected");
+                            (int)StandardsKind.ProtectedVirtualInSealedTypes,"protected");
                         m_problems.Add(problem);
                     }
                 }
@@ -1473,7 +1473,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     MemberInfo problemElem = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
                     Problem problem = new Problem(problemElem,
                         CategoryKind.Standards,
-                        (int)StandardsProblems.ProtVirtInSealedProblem,"virtual");
+                        (int)StandardsKind.ProtectedVirtualInSealedTypes,"virtual");
                     m_problems.Add(problem);
                 }
             }
@@ -1506,7 +1506,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     MemberInfo problemElem = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
                     Problem problem = new Problem(problemElem,
                         CategoryKind.Standards,
-                        (int)StandardsProblems.ConstructorInAbstractType,
+                        (int)StandardsKind.ConstructorInAbstractTypes,
                         typeinfo.CodType.Name);
                     m_problems.Add(problem);
                 }
@@ -1598,7 +1598,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     int idGrandParentSymbol = Grammar.GetNodeSymbolID(idGrandParent);
                     if (idGrandParentSymbol == CSharp_SymbolID.LocalVariableDeclaration)
                     {
-                        LocalInfo loc = new LocalInfo(cfX, iLocalDecl);
+                        LocalInfo loc = new LocalInfo((CodeElement)cfX, iLocalDecl);
                         // always used if of the form for(int y = ....
                         if (Grammar.GetNodeSymbolID(
                             Grammar.GetParent(idGrandParent))
@@ -1616,7 +1616,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     else if (idGrandParentSymbol 
                         == CSharp_SymbolID.LocalConstantDeclaration)
                     {
-                        LocalInfo loc = new LocalInfo(cfX, iLocalDecl);
+                        LocalInfo loc = new LocalInfo((CodeElement)cfX, iLocalDecl);
                         loc.Kind = DeadCodeKind.LocalConst;
                         col.Add(loc);
                     }
@@ -1626,7 +1626,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     int idForEachType = Grammar.GetChild(idParent);
                     if (Grammar.GetNodeSymbolID(idForEachType) == CSharp_SymbolID.Type)
                     {
-                        LocalInfo locForEach = new LocalInfo(cfX, iLocalDecl);
+                        LocalInfo locForEach = new LocalInfo((CodeElement)cfX, iLocalDecl);
                         locForEach.IsUsed = true;
                         col.Add(locForEach);
                     }
@@ -1699,7 +1699,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 MemberInfo problemElem = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
                 Problem problem = new Problem(problemElem,
                     CategoryKind.Standards,
-                    (int)StandardsProblems.propInsteadMethod);
+                    (int)StandardsKind.PropertiesInsteadMethods);
                 m_possibleproblems.Add(problem);
             }
         }
@@ -1738,7 +1738,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                                 LocalInfo loc = new LocalInfo(ceX, idConditionBlock, DeadCodeKind.None);
                                 Problem problem = new Problem(loc,
                                     CategoryKind.DeadCode,
-                                    (int)DeadCodeProblems.trueOrFalseBlocks,
+                                    (int)DeadCodeKind.TrueFalseConditions,
                                     (iParentNode == CSharp_SymbolID.IfStatement ? "if" : "else if"));
                                 m_problems.Add(problem);
                             }
@@ -1818,7 +1818,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 {
                     LocalInfo loc = new LocalInfo(ceX, iAssignment, DeadCodeKind.None);
                     Problem problem = new Problem(loc, CategoryKind.PotentialProblems,
-                        (int)PotentialProblems.AssignmentInIfBlock);
+                        (int)PotentialProblemsKind.IfConditionAssignment);
                     m_problems.Add(problem);
                 }
             }
@@ -1849,7 +1849,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 MemberInfo problemElem = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
                 Problem problem = new Problem(problemElem,
                     CategoryKind.CodeComplexity, 
-                    (int)ComplexityProblems.cyclomaticComplexity,
+                    (int)CodeComplexityKind.CyclomaticComplexity,
                     methodComplexity.ToString());
                 m_problems.Add(problem);
             }
@@ -1917,7 +1917,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 string key = Grammar.GetValue(iDeclaration);
                 Problem problem = new Problem(local,
                     CategoryKind.PotentialProblems,
-                    (int)PotentialProblems.StringMustBeInitialized,
+                    (int)PotentialProblemsKind.StringInitialization,
                     key);
                 m_problems.Add(problem);
             }
@@ -2011,7 +2011,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                         typeinfo.Constants.ContainsKey(value))
                     {
                         m_problems.Add(new Problem(local, CategoryKind.Optimization,
-                            (int)OptimizationProblems.localConstValHideConstField, 
+                            (int)OptimizationKind.LocalConstValueHidesFieldConstValue, 
                             typeinfo.Constants[value].ToString()));
                     }
                 }
@@ -2067,7 +2067,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                                 DeadCodeKind.None);
                             m_problems.Add(new Problem(problemloc,
                                 CategoryKind.Optimization,
-                                (int)OptimizationProblems.constInsteadLiteral,
+                                (int)OptimizationKind.ConstInsteadLiteral,
                                 local.Name));
                             found_local = true;
                             break;
@@ -2086,7 +2086,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                             DeadCodeKind.None);
                         m_problems.Add(new Problem(problemloc,
                             CategoryKind.Optimization,
-                            (int)OptimizationProblems.constInsteadLiteral,
+                            (int)OptimizationKind.ConstInsteadLiteral,
                             typeinfo.Constants[lit].ToString()));
                     }
                 }
@@ -2226,7 +2226,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 
                         if (idParentSymbol == VB_SymbolID.VariableDeclarator)
                         {
-                            col.Add(new LocalInfo(cfX, iLocalDecl));
+                            col.Add(new LocalInfo((CodeElement)cfX, iLocalDecl));
                         }
                         else if ((idParentSymbol == VB_SymbolID.ForStatement) ||
                             (idParentSymbol == VB_SymbolID.ForEachStatement))
@@ -2236,7 +2236,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                             if (Grammar.GetNodeSymbolID(Grammar.GetChild(iParentVD, 2)) ==
                                 VB_SymbolID.TypeSpec)
                             {
-                                LocalInfo forvar = new LocalInfo(cfX, iLocalDecl);
+                                LocalInfo forvar = new LocalInfo((CodeElement)cfX, iLocalDecl);
                                 forvar.IsUsed = true;
                                 col.Add(forvar);
                             }
@@ -2321,7 +2321,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 {
                     Problem problem = new Problem(param,
                         CategoryKind.PotentialProblems,
-                        (int)PotentialProblems.OptionalParameters);
+                        (int)PotentialProblemsKind.OptionalParametersInPublics);
                     m_possibleproblems.Add(problem);
                 }
             }
@@ -2354,7 +2354,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 MemberInfo problemElem = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
                 Problem problem = new Problem(problemElem,
                     CategoryKind.Standards,
-                    (int)StandardsProblems.propInsteadMethod);
+                    (int)StandardsKind.PropertiesInsteadMethods);
                 m_possibleproblems.Add(problem);
             }
         }
@@ -2406,7 +2406,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 MemberInfo problemElem = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
                 Problem problem = new Problem(problemElem,
                     CategoryKind.CodeComplexity, 
-                    (int)ComplexityProblems.cyclomaticComplexity,
+                    (int)CodeComplexityKind.CyclomaticComplexity,
                     methodComplexity.ToString());
                 m_problems.Add(problem);
             }
@@ -2444,7 +2444,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 string key = Grammar.GetValue(iDeclaration);
                 Problem problem = new Problem(local,
                     CategoryKind.PotentialProblems,
-                    (int)PotentialProblems.StringMustBeInitialized,
+                    (int)PotentialProblemsKind.StringInitialization,
                     key);
                 m_problems.Add(problem);
             }
@@ -2534,7 +2534,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                                 LocalInfo loc = new LocalInfo(ceX, idConditionBlock, DeadCodeKind.None);
                                 Problem problem = new Problem(loc,
                                     CategoryKind.DeadCode,
-                                    (int)DeadCodeProblems.trueOrFalseBlocks,
+                                    (int)DeadCodeKind.TrueFalseConditions,
                                     (iParentNode == VB_SymbolID.IfThenStatement ? "if" : "elseif"));
                                 m_problems.Add(problem);
                             }
@@ -2583,7 +2583,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                         DeadCodeKind.None);
                     Problem problem = new Problem(loc,
                         CategoryKind.PotentialProblems,
-                        (int)PotentialProblems.ReturnInsteadOfExit, value);
+                        (int)PotentialProblemsKind.ReturnInsteadExitFunction, value);
                     m_problems.Add(problem);
                 }
             }
@@ -2715,7 +2715,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                 {
                     LocalInfo loc = new LocalInfo(ceX, withStatement, DeadCodeKind.None);
                     Problem problem = new Problem(loc, CategoryKind.CodeComplexity,
-                        (int)ComplexityProblems.WithBlockReplacable,
+                        (int)CodeComplexityKind.WithBlockNecessity,
                         usageCount.ToString());
                     m_problems.Add(problem);
                 }
@@ -2744,7 +2744,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                         typeinfo.Constants.ContainsKey(value))
                     {
                         m_problems.Add(new Problem(local, CategoryKind.Optimization,
-                            (int)OptimizationProblems.localConstValHideConstField, 
+                            (int)OptimizationKind.LocalConstValueHidesFieldConstValue, 
                             typeinfo.Constants[value].ToString()));
                     }
                 }
@@ -2798,7 +2798,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                                 DeadCodeKind.None);
                             m_problems.Add(new Problem(problemloc,
                                 CategoryKind.Optimization,
-                                (int)OptimizationProblems.constInsteadLiteral,
+                                (int)OptimizationKind.ConstInsteadLiteral,
                                 local.Name));
                             found_local = true;
                             break;
@@ -2816,7 +2816,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                             DeadCodeKind.None);
                         m_problems.Add(new Problem(problemloc,
                             CategoryKind.Optimization,
-                            (int)OptimizationProblems.constInsteadLiteral,
+                            (int)OptimizationKind.ConstInsteadLiteral,
                             typeinfo.Constants[lit].ToString()));
                     }
                 }
@@ -2867,7 +2867,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     {
                         Problem problem = new Problem(local,
                             CategoryKind.PotentialProblems,
-                            (int)PotentialProblems.LocalsHideTypeMembers, ce.Name);
+                            (int)PotentialProblemsKind.LocalsHideTypeMembers, ce.Name);
                         m_problems.Add(problem);
                         wellPlaced = true;
                         break;
@@ -2882,7 +2882,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                         {
                             Problem problem = new Problem(param,
                                 CategoryKind.PotentialProblems,
-                                (int)PotentialProblems.LocalsHideTypeMembers, ce.Name);
+                                (int)PotentialProblemsKind.LocalsHideTypeMembers, ce.Name);
                             m_problems.Add(problem);
                             break;
                         }
@@ -2934,7 +2934,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 
             foreach (CodeElement ce in cfX.Parameters)
             {
-                parameters.Add(new ParamInfo(cfX, ce));
+                parameters.Add(new ParamInfo((CodeElement)cfX, ce));
             }
 
             return parameters;
@@ -2973,7 +2973,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
             {
                 MemberInfo problemElem = new MemberInfo(typeinfo.CodType as CodeElement, ceX);
                 Problem problem = new Problem(problemElem, CategoryKind.CodeComplexity,
-                    (int)ComplexityProblems.MethodParamLength, iParams.ToString());
+                    (int)CodeComplexityKind.MethodParameterCount, iParams.ToString());
                 // This goes to the possible-problems list because the signature may be fixed by
                 // callers.
                 m_possibleproblems.Add(problem);

@@ -251,7 +251,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer {
 					if (iNode2 != 0) {
 						// Replace-only mode files results as migration changes with report ID 1;
 						// the full list uses OldVBMethods with ID 11.
-						CategoryKind cat = (CategoryKind)(m_onlyAnalyzeReplace ? (int)CategoryKind.MigrationChange : (int)CategoryKind.OldVBMethods);
+						CategoryKind cat = (CategoryKind)(m_onlyAnalyzeReplace ? (int)CategoryKind.Optimization : (int)CategoryKind.PotentialProblems);
 						int reportID = m_onlyAnalyzeReplace ? 1 : 11;
 						string sData = usage.Name;
 						LocalInfo localinfo = new LocalInfo(ceX, usage.NodeIndex, DeadCodeKind.None);
@@ -349,7 +349,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer {
 
 					int iNode2 = Grammar.GetDirectParent(usage.NodeIndex, CSharp_SymbolID.Statement);
 					if (iNode2 != 0) {
-						CategoryKind cat = (CategoryKind)(m_onlyAnalyzeReplace ? (int)CategoryKind.MigrationChange : (int)CategoryKind.OldVBMethods);
+						CategoryKind cat = (CategoryKind)(m_onlyAnalyzeReplace ? (int)CategoryKind.Optimization : (int)CategoryKind.PotentialProblems);
 						int reportID = m_onlyAnalyzeReplace ? 1 : 11;
 						Problem problem = new Problem(localinfo, cat, reportID, usage.Name);
 						m_problems.Add(problem);

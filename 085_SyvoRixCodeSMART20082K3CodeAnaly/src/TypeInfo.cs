@@ -340,7 +340,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                                 // Is this a custom ctor?
                                 if ((m_deserializationConstructor != null))
                                     continue;
-                                if (!cf.get_Prototype((uint)vsCMPrototype.vsCMPrototypeUniqueSignature).EndsWith("#ctor(System.Runtime.Serialization.SerializationInfo,System.Runtime.Serialization.StreamingContext)"))
+                                if (!cf.get_Prototype((int)vsCMPrototype.vsCMPrototypeUniqueSignature).EndsWith("#ctor(System.Runtime.Serialization.SerializationInfo,System.Runtime.Serialization.StreamingContext)"))
                                     continue;
                                 m_deserializationConstructor = cf.Function;
                             }
