@@ -66,12 +66,12 @@ namespace SolvaRen
     public interface _CEnvStatusBar
     {
         [DispId(0x6003000C), MethodImpl(MethodImplOptions.InternalCall)]
-        void Init([MarshalAs(UnmanagedType.Interface), In, Out] ref EnvDTE.DTE DTEObject, [In, Out] ref int Max, [MarshalAs(UnmanagedType.BStr), In, Out] ref string Label);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, ref int Max, [MarshalAs(UnmanagedType.BStr)] ref string Label);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000D)]
         void InitSimple([MarshalAs(UnmanagedType.Interface), Out, In] ref EnvDTE.DTE DTEObject);
 
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000E)]
-        void Increment([In, Out] ref int Step, [Out, MarshalAs(UnmanagedType.BStr), In] ref string Label);
+        void Increment(ref int Step, [MarshalAs(UnmanagedType.BStr)] ref string Label);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000F)]
         void IncrementOnly([Out, In] ref int Step);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030010)]

@@ -202,7 +202,7 @@ namespace SolvaRen
     public class CEnvStatusBarClass : _CEnvStatusBar, CEnvStatusBar
     {
         [DispId(0x6003000C), MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern void Init([MarshalAs(UnmanagedType.Interface), In, Out] ref EnvDTE.DTE DTEObject, [In, Out] ref int Max, [MarshalAs(UnmanagedType.BStr), In, Out] ref string Label);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, ref int Max, [MarshalAs(UnmanagedType.BStr)] ref string Label);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000D)]
         public virtual extern void InitSimple([MarshalAs(UnmanagedType.Interface), Out, In] ref EnvDTE.DTE DTEObject);
         /// <summary>
@@ -210,7 +210,7 @@ namespace SolvaRen
         /// IncrementOnly keeps the current one.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000E)]
-        public virtual extern void Increment([In, Out] ref int Step, [Out, MarshalAs(UnmanagedType.BStr), In] ref string Label);
+        public virtual extern void Increment(ref int Step, [MarshalAs(UnmanagedType.BStr)] ref string Label);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000F)]
         public virtual extern void IncrementOnly([Out, In] ref int Step);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030010)]
