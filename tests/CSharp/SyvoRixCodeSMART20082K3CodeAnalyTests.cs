@@ -116,5 +116,108 @@ namespace SyvoRix.Tests
             Assert.Contains(rows, r => r.StartsWith("Code Complexity|1|8|if|"));
             Assert.DoesNotContain(rows, r => r.EndsWith("|radius") || r.EndsWith("|side"));
         }
+
+        [Fact]
+        public void ResultsPaneBrowsesToAFindingRefreshesClearsAndHides()
+        {
+            string source = string.Join("\r\n",
+                "class Counter",
+                "{",
+                "    private int total;",
+                "    public int Add(int value)",
+                "    {",
+                "        total += value;",
+                "        return total;",
+                "    }",
+                "    private int Twice()",
+                "    {",
+                "        return total * 2;",
+                "    }",
+                "}");
+            var session = new Session(null, ("Counter.cs", source));
+            Assert.True(session.Analyzer.HandleCommand("CodeAnalyzer"));
+            Assert.True(session.Analyzer.IsVisible());
+            Assert.Equal(new[] { "Dead Code|7|9||Twice" }, session.Rows());
+
+            session.Ide.MoveTo(1, 1);
+            Assert.True(session.Analyzer.HandleCommand("ResultPane_BrowseInCode"));
+            Assert.Equal(9, ((EnvDTE.TextSelection)session.Ide.Dte.ActiveDocument.Selection).ActivePoint.Line);
+
+            Assert.True(session.Analyzer.HandleCommand("ResultPane_Clear"));
+            Assert.Empty(session.Rows());
+
+            // Twice put to use, a refresh of the same document finds nothing.
+            Assert.True(session.Analyzer.HandleCommand("CodeAnalyzer"));
+            Assert.Single(session.Rows());
+            session.Ide.MoveTo(7, 9);
+            session.Ide.Type("Twice();\r\n        ");
+            Assert.True(session.Analyzer.HandleCommand("ResultPane_Refresh"));
+            Assert.Empty(session.Rows());
+            Assert.True(session.Analyzer.HandleCommand("ResultPane_Hide"));
+            Assert.False(session.Analyzer.IsVisible());
+            Assert.False(session.Analyzer.HandleCommand("ResultPane_Unknown"));
+            session.Analyzer.Shutdown();
+        }
+
+        [Fact]
+        public void DeadCodeSparesAnInterfacesParametersAndFollowsItsOptions()
+        {
+            string source = string.Join("\r\n",
+                "namespace Shop",
+                "{",
+                "    public interface IPriced",
+                "    {",
+                "        decimal Price(int quantity);",
+                "    }",
+                "    public class Item : IPriced",
+                "    {",
+                "        private decimal unit;",
+                "        public decimal Price(int quantity)",
+                "        {",
+                "            return this.unit;",
+                "        }",
+                "        private decimal Tax(decimal rate, int days)",
+                "        {",
+                "            return unit * rate;",
+                "        }",
+                "        private void Log()",
+                "        {",
+                "        }",
+                "        public decimal Total()",
+                "        {",
+                "            return Tax(2m, 0) + unit;",
+                "        }",
+                "    }",
+                "}");
+            // The unused parameter of the interface's method is spared, the other one and the empty method are not.
+            List<string> dead = Analyze(null, ("Shop.cs", source)).Where(r => r.StartsWith("Dead Code|")).ToList();
+            Assert.Equal(new[] { "Dead Code|3|14||days", "Dead Code|7|18||Log" }, dead.OrderBy(r => r).ToArray());
+
+            // Turned off in the options, unused methods are not listed.
+            var settings = new Settings();
+            settings.Values["CodeAnalyzer\\DeadCode\\Method"] = 0;
+            Assert.Equal(new[] { "Dead Code|3|14||days" }, Analyze(settings, ("Shop.cs", source)).Where(r => r.StartsWith("Dead Code|")).ToArray());
+        }
+
+        [Fact]
+        public void VisualBasicOldFunctionsAreListedAsProblemsAndReplaceAsOptimization()
+        {
+            string source = string.Join("\r\n",
+                "Public Class Label",
+                "    Private caption As String",
+                "    Public Function Format(ByVal name As String) As String",
+                "        Dim text As String = Microsoft.VisualBasic.Left(name, 3)",
+                "        caption = Microsoft.VisualBasic.Replace(text, \" \", \"_\")",
+                "        Select Case caption",
+                "            Case \"a\"",
+                "                Return text",
+                "        End Select",
+                "        Return caption",
+                "    End Function",
+                "End Class");
+            // Left and Replace are old VB functions, Replace also a speed matter; the Select has no Case Else.
+            Assert.Equal(new[] { "Potential Problems|11|4|Left|Left", "Potential Problems|11|5|Replace|Replace", "Potential Problems|5|6|vb|", "Speed Optimization|1|5|Replace|Replace" },
+                Analyze(null, ("Label.vb", source)).Select(r => r.StartsWith("Potential Problems|5|") ? r.Substring(0, r.LastIndexOf('|') + 1) : r).OrderBy(r => r, System.StringComparer.Ordinal).ToArray());
+        }
     }
 }
