@@ -249,8 +249,8 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer {
 
 					int iNode2 = Grammar.GetDirectParent(usage.NodeIndex, VB_SymbolID.Statement);
 					if (iNode2 != 0) {
-						// Replace-only mode files results as migration changes with report ID 1;
-						// the full list uses OldVBMethods with ID 11.
+						// Replace-only mode files results as speed optimizations with report ID 1 (VBSpecificReplaceUsage);
+						// the full list as potential problems with ID 11 (VBSpecificFunctions).
 						CategoryKind cat = (CategoryKind)(m_onlyAnalyzeReplace ? (int)CategoryKind.Optimization : (int)CategoryKind.PotentialProblems);
 						int reportID = m_onlyAnalyzeReplace ? 1 : 11;
 						string sData = usage.Name;

@@ -200,6 +200,37 @@ namespace SyvoRix.Tests
         }
 
         [Fact]
+        public void MethodScopeAnalysesTheMethodAtTheCaretOnly()
+        {
+            string source = string.Join("\r\n",
+                "namespace Gates",
+                "{",
+                "    class Gate",
+                "    {",
+                "        public void Open(bool now)",
+                "        {",
+                "            if (now)",
+                "            {",
+                "            }",
+                "        }",
+                "        public void Close(bool now)",
+                "        {",
+                "            while (now)",
+                "            {",
+                "            }",
+                "        }",
+                "    }",
+                "}");
+            var settings = new Settings();
+            settings.Values["CodeAnalyzer\\Scope"] = 0;
+            var session = new Session(settings, ("Gates.cs", source));
+            session.Ide.MoveTo(13, 13);
+            Assert.True(session.Analyzer.HandleCommand("CodeAnalyzer"));
+            Assert.Equal(new[] { "Code Complexity|1|13|while" }, session.Rows().Select(r => string.Join("|", r.Split('|').Take(4))).ToArray());
+            session.Analyzer.Shutdown();
+        }
+
+        [Fact]
         public void VisualBasicOldFunctionsAreListedAsProblemsAndReplaceAsOptimization()
         {
             string source = string.Join("\r\n",
