@@ -71,7 +71,7 @@ namespace SolvaRen
         void InitSimple([MarshalAs(UnmanagedType.Interface), Out, In] ref EnvDTE.DTE DTEObject);
 
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000E)]
-        void Increment([In, Out] ref int Step, [MarshalAs(UnmanagedType.BStr)] ref string Label);
+        void Increment(ref int Step, [MarshalAs(UnmanagedType.BStr)] ref string Label);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000F)]
         void IncrementOnly(ref int Step);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030010)]

@@ -210,7 +210,7 @@ namespace SolvaRen
         /// IncrementOnly keeps the current one.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000E)]
-        public virtual extern void Increment([In, Out] ref int Step, [MarshalAs(UnmanagedType.BStr)] ref string Label);
+        public virtual extern void Increment(ref int Step, [MarshalAs(UnmanagedType.BStr)] ref string Label);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000F)]
         public virtual extern void IncrementOnly(ref int Step);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030010)]
