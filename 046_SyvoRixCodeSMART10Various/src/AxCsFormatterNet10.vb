@@ -11,6 +11,8 @@ Namespace Global.AxCsFormatterNet10
     Public Interface _CFormatter
         Sub Init(ByVal DTEObject As EnvDTE80.DTE2, ByVal AddInObject As EnvDTE.AddIn, ByVal AppSettings_HKCU As DraraRen.CAppSettings, ByVal AppSettings_HKLM As DraraRen.CAppSettings, ByVal WorkspaceObject As DAO.Workspace, ByVal DbTeam As DAO.Database, ByVal DBEngineObject As DAO.DBEngine)
         Function SortProcedures() As Boolean
+        Sub ReformatCode()
+        Sub ReformatCodeUnattended()
     End Interface
 
     <ComImport(), Guid("F0E3EB06-E84E-4809-B123-E2DA8EF6987B"), CoClass(GetType(CFormatterClass))> _
@@ -29,6 +31,14 @@ Namespace Global.AxCsFormatterNet10
         <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
         Public Overridable Function SortProcedures() As Boolean Implements _CFormatter.SortProcedures
         End Function
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub ReformatCode() Implements _CFormatter.ReformatCode
+        End Sub
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub ReformatCodeUnattended() Implements _CFormatter.ReformatCodeUnattended
+        End Sub
     End Class
 
 End Namespace

@@ -45,7 +45,7 @@ Class CodeFlow
                 ' usable.
                 If Not m_wndCodeFlow Is Nothing Then
                     Try
-                        m_wndCodeFlow.SetTabPicture(SyvoRix.CodeSMART10.Globals.CommandbarGlobals.GetResourceBitmap(SyvoRix.CodeSMART10.Globals.EResImage.imlARTBMCODEFLOW, m_dteMain))
+                        m_wndCodeFlow.SetTabPicture(SyvoRix.CodeSMART10.Globals.CommandbarGlobals.GetResourceBitmap(SyvoRix.CodeSMART10.Globals.EResImage.eciCodeFlow, m_dteMain))
                     Catch oEx As Exception
                         SyvoRix.CodeSMART10.Globals.Utils.ExceptionMessage("Exception while setting the 'Code Flow' tab image.", oEx)
                     End Try

@@ -46,7 +46,7 @@ Partial Friend Class CsAddin
             ' The clipboard is saved first and restored in Finally. Initialization that goes
             ' through the clipboard then leaves the user's contents as they were, whether
             ' startup succeeds or throws.
-            Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.Save)
+            Globals.Utils.SaveRestoreClipboard(Globals.Utils.SaveRestoreClipboardOperation.Save)
 
             ' The order matters. The settings objects must exist before _InitAppPath reads
             ' AppPath. g_sAppPath and g_oWorkspace must both be set before the database checks
@@ -76,12 +76,12 @@ Partial Friend Class CsAddin
 
         Catch oEx As Exception
 
-            Utils.ExceptionMessage("Exception while initializing the main CodeSMART engine.", oEx)
+            Globals.Utils.ExceptionMessage("Exception while initializing the main CodeSMART engine.", oEx)
 
         Finally
 
             ' Runs on success, on a caught exception, and after any Exit Sub in the Try block.
-            Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.Restore)
+            Globals.Utils.SaveRestoreClipboard(Globals.Utils.SaveRestoreClipboardOperation.Restore)
 
         End Try
 
@@ -107,7 +107,7 @@ Partial Friend Class CsAddin
 
         Try
 
-            Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.Save)
+            Globals.Utils.SaveRestoreClipboard(Globals.Utils.SaveRestoreClipboardOperation.Save)
 
             _InitAppSettingsObjects()
             ' Uses the settings objects, so it must follow _InitAppSettingsObjects.
@@ -127,11 +127,11 @@ Partial Friend Class CsAddin
 
         Catch oEx As Exception
 
-            Utils.ExceptionMessage("Exception while initializing the main CodeSMART engine.", oEx)
+            Globals.Utils.ExceptionMessage("Exception while initializing the main CodeSMART engine.", oEx)
 
         Finally
 
-            Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.Restore)
+            Globals.Utils.SaveRestoreClipboard(Globals.Utils.SaveRestoreClipboardOperation.Restore)
 
         End Try
 
@@ -383,7 +383,7 @@ Partial Friend Class CsAddin
 
         Catch oEx As Exception
 
-            Utils.ExceptionMessage("Exception while initializing the CodeSMART commandbars.", oEx)
+            Globals.Utils.ExceptionMessage("Exception while initializing the CodeSMART commandbars.", oEx)
 
         End Try
 
@@ -432,7 +432,7 @@ Partial Friend Class CsAddin
 
         Catch oEx As Exception
 
-            Utils.ExceptionMessage("Exception initializing the application path.", oEx)
+            Globals.Utils.ExceptionMessage("Exception initializing the application path.", oEx)
 
         End Try
 
@@ -456,7 +456,7 @@ Partial Friend Class CsAddin
 
         Catch oEx As Exception
 
-            Utils.ExceptionMessage("Exception while creating the DAO workspace.", oEx)
+            Globals.Utils.ExceptionMessage("Exception while creating the DAO workspace.", oEx)
             bError = True
 
         End Try
@@ -469,7 +469,7 @@ Partial Friend Class CsAddin
 
         Catch oEx As Exception
 
-            Utils.ExceptionMessage("Exception while appending to the workspaces collection.", oEx)
+            Globals.Utils.ExceptionMessage("Exception while appending to the workspaces collection.", oEx)
             bError = True
 
         End Try
@@ -513,7 +513,7 @@ Partial Friend Class CsAddin
                 Try
                     g_oDBEngine = New DAO.DBEngine
                 Catch oEx As Exception
-                    Utils.ExceptionMessage("Exception while creating the PrivDBEngine and DBEngine objects")
+                    Globals.Utils.ExceptionMessage("Exception while creating the PrivDBEngine and DBEngine objects")
                     bError = True
                 End Try
 
@@ -533,7 +533,7 @@ Partial Friend Class CsAddin
                 Try
                     g_oDBEngine = New DAO.DBEngine
                 Catch oEx As Exception
-                    Utils.ExceptionMessage("Exception while creating the DBEngine object")
+                    Globals.Utils.ExceptionMessage("Exception while creating the DBEngine object")
                     bError = True
                 End Try
 
@@ -545,7 +545,7 @@ Partial Friend Class CsAddin
 
         Catch oEx As Exception
 
-            Utils.ExceptionMessage("Exception while initializing the Data objects.", oEx)
+            Globals.Utils.ExceptionMessage("Exception while initializing the Data objects.", oEx)
             bError = True
 
         End Try
@@ -616,7 +616,7 @@ Partial Friend Class CsAddin
 
         Catch oEx As Exception
 
-            Utils.ExceptionMessage("Exception while initializing the CodeSMART toolwindows.", oEx)
+            Globals.Utils.ExceptionMessage("Exception while initializing the CodeSMART toolwindows.", oEx)
 
         End Try
 
@@ -1246,7 +1246,7 @@ Partial Friend Class CsAddin
 
         Catch oEx As Exception
 
-            Utils.ExceptionMessage("Exception while cleaning the CodeSMART commandbars.", oEx)
+            Globals.Utils.ExceptionMessage("Exception while cleaning the CodeSMART commandbars.", oEx)
 
         End Try
 
@@ -1262,7 +1262,7 @@ Partial Friend Class CsAddin
             Try
                 g_oExtFind.Shutdown()
             Catch oEx As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Extended Find.", oEx)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Extended Find.", oEx)
             End Try
             g_oExtFind = Nothing
         End If
@@ -1271,7 +1271,7 @@ Partial Friend Class CsAddin
             Try
                 g_oXRefs.Shutdown()
             Catch oEx As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Find References.", oEx)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Find References.", oEx)
             End Try
             g_oXRefs = Nothing
         End If
@@ -1280,7 +1280,7 @@ Partial Friend Class CsAddin
             Try
                 g_oRevStr.Shutdown()
             Catch oEx As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Strings Review.", oEx)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Strings Review.", oEx)
             End Try
             g_oRevStr = Nothing
         End If
@@ -1289,7 +1289,7 @@ Partial Friend Class CsAddin
             Try
                 g_oXMLAnalyzer.Shutdown()
             Catch oEx As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Code Commenting Analyzer.", oEx)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Code Commenting Analyzer.", oEx)
             End Try
             g_oXMLAnalyzer = Nothing
         End If
@@ -1298,7 +1298,7 @@ Partial Friend Class CsAddin
             Try
                 g_oPreviewXML.Shutdown()
             Catch oEx As Exception
-                Utils.ExceptionMessage("Exception while shutting down the XML Comments Preview.", oEx)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the XML Comments Preview.", oEx)
             End Try
             g_oPreviewXML = Nothing
         End If
@@ -1307,7 +1307,7 @@ Partial Friend Class CsAddin
             Try
                 g_oBmk.Shutdown()
             Catch oEx As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Bookmarks.", oEx)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Bookmarks.", oEx)
             End Try
             g_oBmk = Nothing
         End If
@@ -1316,7 +1316,7 @@ Partial Friend Class CsAddin
             Try
                 g_oCodeFlow.Shutdown()
             Catch oEx As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Code Flow.", oEx)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Code Flow.", oEx)
             End Try
             g_oCodeFlow = Nothing
         End If
@@ -1325,7 +1325,7 @@ Partial Friend Class CsAddin
             Try
                 g_oDesignerExplorer.Shutdown()
             Catch oEx As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Designer Explorer.", oEx)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Designer Explorer.", oEx)
             End Try
             g_oDesignerExplorer = Nothing
         End If
@@ -1334,7 +1334,7 @@ Partial Friend Class CsAddin
             Try
                 g_oSpChecker.Shutdown()
             Catch oEx As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Spelling Checker.", oEx)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Spelling Checker.", oEx)
             End Try
             g_oSpChecker = Nothing
         End If
@@ -1343,7 +1343,7 @@ Partial Friend Class CsAddin
             Try
                 g_oCodeAnalyzer.Shutdown()
             Catch oEx As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Code Analyzer.", oEx)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Code Analyzer.", oEx)
             End Try
             g_oCodeAnalyzer = Nothing
         End If
@@ -1352,7 +1352,7 @@ Partial Friend Class CsAddin
             Try
                 g_oDesignerAnalyzer.Shutdown()
             Catch oEx As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Designer Analyzer.", oEx)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Designer Analyzer.", oEx)
             End Try
             g_oDesignerAnalyzer = Nothing
         End If
@@ -1361,7 +1361,7 @@ Partial Friend Class CsAddin
             Try
                 g_oCodeLibrary.Shutdown()
             Catch oEx As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Code Library Explorer.", oEx)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Code Library Explorer.", oEx)
             End Try
             g_oCodeLibrary = Nothing
         End If
@@ -1682,8 +1682,8 @@ Partial Friend Class CsAddin
                     ' CreateDatabaseFromDtd is called only when the file is missing. A failure
                     ' is logged, not shown.
                     If System.IO.File.Exists(sPath & "Personal.mdb") = False Then
-                        If Utils.CreateDatabaseFromDtd(False, g_sAppPath, sPath) = False Then
-                            Utils.LogOnly("Could not create default offline database at default location (1).")
+                        If Globals.Utils.CreateDatabaseFromDtd(False, g_sAppPath, sPath) = False Then
+                            Globals.Utils.LogOnly("Could not create default offline database at default location (1).")
                         End If
                     End If
 
@@ -1694,7 +1694,7 @@ Partial Friend Class CsAddin
 
             ' If the database cannot be created at a non-default path, the code falls back to
             ' the default folder and tries once more there.
-            If Utils.CreateDatabaseFromDtd(False, g_sAppPath, sPath) = False Then
+            If Globals.Utils.CreateDatabaseFromDtd(False, g_sAppPath, sPath) = False Then
                 If sPath.ToLower.Equals(sDefPath.ToLower) = False Then
                     g_oAppSettings_HKCU.SaveSetting("Databases\Offline", "OfflineDBPath", sDefPath)
                     sPath = sDefPath
@@ -1710,8 +1710,8 @@ Partial Friend Class CsAddin
                     End If
 
                     If System.IO.File.Exists(sPath & "Personal.mdb") = False Then
-                        If Utils.CreateDatabaseFromDtd(False, g_sAppPath, sPath) = False Then
-                            Utils.LogOnly("Could not create default offline database at default location (2).")
+                        If Globals.Utils.CreateDatabaseFromDtd(False, g_sAppPath, sPath) = False Then
+                            Globals.Utils.LogOnly("Could not create default offline database at default location (2).")
                         End If
                     End If
 
@@ -1722,8 +1722,8 @@ Partial Friend Class CsAddin
 
         ' Team.mdb is checked against the final folder, after any fallback above.
         If System.IO.File.Exists(sPath & "Team.mdb") = False Then
-            If Utils.CreateDatabaseFromDtd(True, g_sAppPath, sPath) = False Then
-                Utils.LogOnly("Could not create default offline team database.")
+            If Globals.Utils.CreateDatabaseFromDtd(True, g_sAppPath, sPath) = False Then
+                Globals.Utils.LogOnly("Could not create default offline team database.")
             End If
         End If
 
@@ -1809,7 +1809,7 @@ Partial Friend Class CsAddin
 
                         ' Oh no! User of SyvoRix version 2.3.5 had the dbPath pointing to his installation folder.
                         ' Try to locate two possible folders: My Docs (single dir) and user's local settings
-                        If Utils.CreateDatabaseFromDtd(bIsTeamDb, g_sAppPath, sDefPath) = True Then
+                        If Globals.Utils.CreateDatabaseFromDtd(bIsTeamDb, g_sAppPath, sDefPath) = True Then
                             g_oAppSettings_HKCU.SaveSetting("Databases", sWhichOne & "DbPath", sDefPath)
                             g_oAppSettings_HKCU.SaveSetting("Databases", sWhichOne & "DbPathAlreadyVerified", "Done")
                             Exit Sub
@@ -1828,7 +1828,7 @@ Partial Friend Class CsAddin
             ' Note: The 'CreateDatabaseFromDtd' function will only create the database if it doesn't exist.
             ' That means, if the default location (in MyDoc) has a database, it will leave it alone and set the
             ' path to that db. Otherwise it will create a complete database from the dtd file.
-            If Utils.CreateDatabaseFromDtd(bIsTeamDb, g_sAppPath, sDefPath) = True Then
+            If Globals.Utils.CreateDatabaseFromDtd(bIsTeamDb, g_sAppPath, sDefPath) = True Then
                 ' Saved only when creation succeeds. A failure leaves the setting blank, and
                 ' the next load tries again.
                 g_oAppSettings_HKCU.SaveSetting("Databases", sWhichOne & "DbPath", sDefPath)
@@ -1975,7 +1975,7 @@ Partial Friend Class CsAddin
         Dim oSettings As DraraRen.CAppSettings
 
         oSettings = New DraraRen.CAppSettingsClass()
-        oSettings.RootKey = DraraRen.ESettingsRoot.RK_HKEY_CURRENT_USER
+        oSettings.RootKey = DraraRen.ESettingsRoot.eSettingsRoot_HKeyCurrentUser
         oSettings.MainBranch = "Software"
         oSettings.CompanyName = "SyvoRix"
         oSettings.AppName = "CodeSMART 10"
@@ -2035,7 +2035,7 @@ Partial Friend Class CsAddin
                             ByVal CustomIn As Object, _
                             ByVal CustomOut As Object, _
                             ByRef CancelDefault As Boolean _
-                            )
+                            ) Handles m_oCmdEvents.BeforeExecute
     End Sub
 
     ''' <summary>
@@ -2047,7 +2047,7 @@ Partial Friend Class CsAddin
                         ByVal ID As Integer, _
                         ByVal CustomIn As Object, _
                         ByVal CustomOut As Object _
-                        )
+                        ) Handles m_oCmdEvents.AfterExecute
 
         ' This is an ordinal, case-sensitive string comparison. It matches only the exact
         ' braced uppercase form. The check below parses the Guid, so it accepts any casing.
@@ -2068,7 +2068,7 @@ Partial Friend Class CsAddin
                 Case CType(VSConstants.VSStd97CmdID.Paste, VSConstants.VSStd97CmdID), _
                         CType(VSConstants.VSStd97CmdID.Cut, VSConstants.VSStd97CmdID)
 
-                    If g_WindowHandler.ActiveEditorWindowType() = ActiveEditorWindowTypeEnum.aewCodeWindow Then
+                    If g_WindowHandler.ActiveEditorWindowType() = ActiveEditorWindowTypeEnum.wtTextDocument Then
                         If _MultilineClipboardText() Then
                         End If
                     End If
@@ -2163,7 +2163,7 @@ Partial Friend Class CsAddin
     ''' <summary>
     ''' Errors are ignored, including the case where g_oToolWindows is Nothing.
     ''' </summary>
-    Private Sub m_oDebuggerEvents_OnEnterRunMode(ByVal Reason As EnvDTE.dbgEventReason)
+    Private Sub m_oDebuggerEvents_OnEnterRunMode(ByVal Reason As EnvDTE.dbgEventReason) Handles m_oDebuggerEvents.OnEnterRunMode
         Try
             g_oToolWindows.CheckState()
 
@@ -2176,7 +2176,7 @@ Partial Friend Class CsAddin
     ''' check does not run as a manual update.
     ''' </summary>
     Private Sub tmrSplash_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles tmrSplash.Elapsed
-        Utils.bManualUpdateActivated = False
+        Globals.Utils.bManualUpdateActivated = False
         _CheckIfUpdatesAreAvailable()
     End Sub
 
@@ -2184,7 +2184,7 @@ Partial Friend Class CsAddin
     ''' Clears every tool window's results, because they belong to the solution that was just
     ''' replaced.
     ''' </summary>
-    Private Sub m_evtSol_Opened()
+    Private Sub m_evtSol_Opened() Handles m_evtSol.Opened
 
         ' New solution opened. Clear all toolwindows
         'The solution may have different languages, and thus, the compiler options may be different.
@@ -2198,7 +2198,7 @@ Partial Friend Class CsAddin
     ''' Projects of this one kind are skipped. Any exception, for example from reading
     ''' Project.Kind, is swallowed.
     ''' </summary>
-    Private Sub m_evtSol_ProjectAdded(ByVal Project As EnvDTE.Project)
+    Private Sub m_evtSol_ProjectAdded(ByVal Project As EnvDTE.Project) Handles m_evtSol.ProjectAdded
 
         Try
 
@@ -2215,7 +2215,7 @@ Partial Friend Class CsAddin
 
     End Sub
 
-    Private Sub m_evtSol_ProjectRemoved(ByVal Project As EnvDTE.Project)
+    Private Sub m_evtSol_ProjectRemoved(ByVal Project As EnvDTE.Project) Handles m_evtSol.ProjectRemoved
 
         Try
             If Not Project.Kind = "{66A2671D-8FB5-11D2-AA7E-00C04F688DDE}" Then
@@ -2227,7 +2227,7 @@ Partial Friend Class CsAddin
 
     End Sub
 
-    Private Sub m_evtSol_AfterClosing()
+    Private Sub m_evtSol_AfterClosing() Handles m_evtSol.AfterClosing
         ' All toolwindows should be cleared
         _ClearToolwindowInformation()
     End Sub
@@ -2237,7 +2237,7 @@ Partial Friend Class CsAddin
     ''' document windows the XML preview is cleared. The Designer Explorer and property tips
     ''' hooks are told about every activation.
     ''' </summary>
-    Private Sub m_oWindowEvents_WindowActivated(ByVal GotFocus As EnvDTE.Window, ByVal LostFocus As EnvDTE.Window)
+    Private Sub m_oWindowEvents_WindowActivated(ByVal GotFocus As EnvDTE.Window, ByVal LostFocus As EnvDTE.Window) Handles m_oWindowEvents.WindowActivated
 
         ' Whenever a new window receives focus, we need to highlight in the ScrollMap any locations of
         ' strings, bookmarks or code problems as determined by the CodeAnalyzer.
@@ -2305,7 +2305,7 @@ Partial Friend Class CsAddin
     ''' Clears each tool window's markers for the closing document. This happens only for Basic,
     ''' CSharp, C/C++ and Xml documents, and only when the window counts as a code window.
     ''' </summary>
-    Private Sub m_oWindowEvents_WindowClosing(ByVal Window As EnvDTE.Window)
+    Private Sub m_oWindowEvents_WindowClosing(ByVal Window As EnvDTE.Window) Handles m_oWindowEvents.WindowClosing
 
         ' Whenever a new window closes, we need to remove in the ScrollMap colored markers which are no
         ' longer there because their previous source disappeared, i.e. bookmarks or code problems as
@@ -2452,7 +2452,7 @@ Partial Friend Class CsAddin
 
         Catch oEx As Exception
 
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.Connect.CCsAddin.ClearToolwindowInformation()", oEx)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.Connect.CCsAddin.ClearToolwindowInformation()", oEx)
 
         End Try
 

@@ -158,7 +158,7 @@ Module GlobalTypes
         ' state instead of continuing from what was held while suspended.
         g_oCodeEngine.ClearAll()
         g_oCodeEngine.Suspended = False
-        g_oCodeEngine.Refresh()
+        g_oCodeEngine.Refresh(g_dteMain.ActiveDocument)
     End Sub
 
     '- SkipAutoBackup is usually True so during 'active period' the backup is not stopped,

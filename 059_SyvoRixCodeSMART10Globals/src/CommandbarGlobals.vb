@@ -302,7 +302,7 @@ Public Class CommandbarGlobals
     Shared Function AddCommand(ByVal oDTE As EnvDTE80.DTE2, ByVal oAddin As AddIn, _
                 ByVal CommandName As String, _
                 ByVal Caption As String, ByVal ToolTip As String, _
-                ByVal ImageIndex As EResImage, Optional ByVal ShortcutString As String = "") As EnvDTE.Command
+                Optional ByVal ImageIndex As EResImage = EResImage.eciNone, Optional ByVal ShortcutString As String = "") As EnvDTE.Command
         Dim MyCommand As EnvDTE.Command = Nothing
         Try
             Try
@@ -355,7 +355,7 @@ Public Class CommandbarGlobals
             ByVal ParentCommandbar As CommandBar, _
             ByVal CommandName As String, _
             ByVal Caption As String, ByVal ToolTip As String, _
-            ByVal ImageIndex As EResImage, Optional ByVal BeginGroup As Boolean = False, _
+            Optional ByVal ImageIndex As EResImage = EResImage.eciNone, Optional ByVal BeginGroup As Boolean = False, _
             Optional ByVal ButtonStyle As MsoButtonStyle = MsoButtonStyle.msoButtonIconAndCaption _
             ) As CommandBarButton
         If ParentCommandbar Is Nothing Then

@@ -61,6 +61,11 @@ End Module
 ''' eciAutoTextManager = 1 and eciCodeLibraryManager = 3. Inserting or removing a member shifts
 ''' every later value, so add new ones at the end if these numbers are stored.
 ''' </summary>
+''' <summary>The result code that the error handling component's unattended line numbering takes (049's callers).</summary>
+Public Enum ESPCCodes
+    spccOK = 1
+End Enum
+
 Public Enum EResImage
 
     eciNone = 0

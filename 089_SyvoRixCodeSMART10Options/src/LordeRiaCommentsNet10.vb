@@ -12,6 +12,9 @@ Namespace Global.LordeRiaCommentsNet10
         Sub Init(ByVal DTEObject As EnvDTE80.DTE2, ByVal AddInObject As EnvDTE.AddIn, ByVal AppSettings_HKCU As DraraRen.CAppSettings, ByVal AppSettings_HKLM As DraraRen.CAppSettings, ByVal DbCode As DAO.Database, ByVal DbTeam As DAO.Database, ByVal WorkspaceObject As DAO.Workspace)
         Sub CustomizeTemplates()
         Sub Shutdown()
+        Sub InsertComment(ByVal CommentType As Integer)
+        Sub InsertRightComment()
+        Sub InsertEmbraceCustomComment()
     End Interface
 
     <ComImport(), Guid("2BFF822A-83AD-43A7-92E6-74CECA937B9E"), CoClass(GetType(CCommentsClass))> _
@@ -33,6 +36,18 @@ Namespace Global.LordeRiaCommentsNet10
 
         <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
         Public Overridable Sub Shutdown() Implements _CComments.Shutdown
+        End Sub
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub InsertComment(ByVal CommentType As Integer) Implements _CComments.InsertComment
+        End Sub
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub InsertRightComment() Implements _CComments.InsertRightComment
+        End Sub
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub InsertEmbraceCustomComment() Implements _CComments.InsertEmbraceCustomComment
         End Sub
     End Class
 

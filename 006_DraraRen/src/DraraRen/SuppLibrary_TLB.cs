@@ -361,7 +361,7 @@ namespace DraraRen
             [In, Out] ref short T);
 
         [DispId(0x6003002B)]
-        void ShowWarning([In, Out, MarshalAs(UnmanagedType.BStr)] ref string DetailText);
+        void ShowWarning([In, Out, MarshalAs(UnmanagedType.BStr), Optional, DefaultParameterValue("")] ref string DetailText);
 
         /// <summary>
         /// Line and pos are by-reference, so the caller's string and position can both be changed
@@ -686,7 +686,7 @@ namespace DraraRen
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x6003002B)]
         public virtual extern void ShowWarning(
-            [In, Out, MarshalAs(UnmanagedType.BStr)] ref string DetailText);
+            [In, Out, MarshalAs(UnmanagedType.BStr), Optional, DefaultParameterValue("")] ref string DetailText);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x60030031)]

@@ -137,13 +137,13 @@ Namespace AppCommandbars
 				' while a wrong window type or an unsupported language shows the standard message.
 				' Reordering the checks changes which message the user sees.
 				If IsProjectOpen(g_dteMain) = False Then Exit Sub
-				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditorWindow Then
+				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
 				' This wizard, like every other one here except the event definition wizard, needs
 				' the active document to be C#.
-				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CSharpLanguage) = False Then
+				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltCSharp) = False Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -180,11 +180,11 @@ Namespace AppCommandbars
 			Static nCommandId As Integer
 			Try
 				If IsProjectOpen(g_dteMain) = False Then Exit Sub
-				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditorWindow Then
+				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
-				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CSharpLanguage) = False Then
+				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltCSharp) = False Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -213,11 +213,11 @@ Namespace AppCommandbars
 			Static nCommandId As Integer
 			Try
 				If IsProjectOpen(g_dteMain) = False Then Exit Sub
-				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditorWindow Then
+				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
-				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CSharpLanguage) = False Then
+				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltCSharp) = False Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -246,11 +246,11 @@ Namespace AppCommandbars
 			Static nCommandId As Integer
 			Try
 				If IsProjectOpen(g_dteMain) = False Then Exit Sub
-				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditorWindow Then
+				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
-				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CSharpLanguage) = False Then
+				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltCSharp) = False Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -279,11 +279,11 @@ Namespace AppCommandbars
 			Static nCommandId As Integer
 			Try
 				If IsProjectOpen(g_dteMain) = False Then Exit Sub
-				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditorWindow Then
+				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
-				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CSharpLanguage) = False Then
+				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltCSharp) = False Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -312,11 +312,11 @@ Namespace AppCommandbars
 			Static nCommandId As Integer
 			Try
 				If IsProjectOpen(g_dteMain) = False Then Exit Sub
-				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditorWindow Then
+				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
-				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CSharpLanguage) = False Then
+				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltCSharp) = False Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -345,11 +345,11 @@ Namespace AppCommandbars
 			Static nCommandId As Integer
 			Try
 				If IsProjectOpen(g_dteMain) = False Then Exit Sub
-				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditorWindow Then
+				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
-				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CSharpLanguage) = False Then
+				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltCSharp) = False Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -378,11 +378,11 @@ Namespace AppCommandbars
 			Static nCommandId As Integer
 			Try
 				If IsProjectOpen(g_dteMain) = False Then Exit Sub
-				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditorWindow Then
+				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
-				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CSharpLanguage) = False Then
+				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltCSharp) = False Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -409,7 +409,7 @@ Namespace AppCommandbars
 			Static nCommandId As Integer
 			Try
 				If IsProjectOpen(g_dteMain) = False Then Exit Sub
-				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditorWindow Then
+				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					' Unlike the other wizards, both failure branches here pass True to
 					' StdNoDocActiveMessage.
 					StdNoDocActiveMessage(True)
@@ -417,7 +417,7 @@ Namespace AppCommandbars
 				End If
 				' This is the only wizard that needs a Visual Basic document rather than C#.
 				' Copying a C# guard into it would block it in the documents it targets.
-				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VbLanguage) = False Then
+				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
 					StdNoDocActiveMessage(True)
 					Exit Sub
 				End If
@@ -446,11 +446,11 @@ Namespace AppCommandbars
 			Static nCommandId As Integer
 			Try
 				If IsProjectOpen(g_dteMain) = False Then Exit Sub
-				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditorWindow Then
+				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
-				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CSharpLanguage) = False Then
+				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltCSharp) = False Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -476,16 +476,16 @@ Namespace AppCommandbars
 		Private Sub InsertSimpleClass_Toolbar()
 			Try
 				If IsProjectOpen(g_dteMain) = False Then Exit Sub
-				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditorWindow Then
+				If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
-				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CSharpLanguage) = False Then
+				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltCSharp) = False Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
 
-				Dim oCodeBuilders As New CodeBuilders(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace)
+				Dim oCodeBuilders As New CodeBuilders.CodeBuilders(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace)
 				oCodeBuilders.InsertClass()
 			Catch ex As SyvoRixException
 				Throw

@@ -44,7 +44,7 @@ Namespace AppCommandbars
              "InsertBookmark", _
              "Insert &Bookmark", _
              "Insert a new Bookmark at the current line", _
-             EResImage.Bookmark, _
+             EResImage.eciInsertBookmark, _
              False, _
              Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
@@ -55,7 +55,7 @@ Namespace AppCommandbars
              "InsertCSBookmarks", _
              "&Insert Control Statement Bookmarks...", _
              "Open the 'Insert Control Statement Bookmarks' dialog box", _
-             EResImage.NoImage, _
+             EResImage.eciNone, _
              True, _
              Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
@@ -66,7 +66,7 @@ Namespace AppCommandbars
              "RemoveCSBookmarks", _
              "&Remove Control Statement Bookmarks...", _
              "Open the 'Remove Control Statement Bookmarks' dialog box", _
-             EResImage.NoImage, _
+             EResImage.eciNone, _
              False, _
              Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
@@ -77,7 +77,7 @@ Namespace AppCommandbars
              "FindBookmarks", _
              "&Find Bookmarks and Task List tokens...", _
              "Search for CodeSMART bookmarks and VS Task List tokens...", _
-             EResImage.Find, _
+             EResImage.eciFindBookmarks, _
              True, _
              Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
@@ -94,7 +94,7 @@ Namespace AppCommandbars
              "InsertBookmark", _
              "Insert &Bookmark", _
              "Insert a new Bookmark at the current line", _
-             EResImage.Bookmark, _
+             EResImage.eciInsertBookmark, _
              "")
 
             CommandbarGlobals.AddCommand _
@@ -103,7 +103,7 @@ Namespace AppCommandbars
              "InsertCSBookmarks", _
              "&Insert Control Statement Bookmarks...", _
              "Open the 'Insert Control Statement Bookmarks' dialog box", _
-             EResImage.NoImage, _
+             EResImage.eciNone, _
              "")
 
             CommandbarGlobals.AddCommand _
@@ -112,7 +112,7 @@ Namespace AppCommandbars
              "RemoveCSBookmarks", _
              "&Remove Control Statement Bookmarks...", _
              "Open the 'Remove Control Statement Bookmarks' dialog box", _
-             EResImage.NoImage, _
+             EResImage.eciNone, _
              "")
 
             CommandbarGlobals.AddCommand _
@@ -121,7 +121,7 @@ Namespace AppCommandbars
              "FindBookmarks", _
              "&Find Bookmarks and Task List tokens...", _
              "Search for CodeSMART bookmarks and VS Task List tokens...", _
-             EResImage.Find, _
+             EResImage.eciFindBookmarks, _
              "")
 
         End Sub
@@ -149,7 +149,7 @@ Namespace AppCommandbars
              "InsertBookmark", _
              "Insert &Bookmark", _
              "Insert a new Bookmark at the current line", _
-             EResImage.Bookmark, _
+             EResImage.eciInsertBookmark, _
              True, _
              Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
@@ -160,7 +160,7 @@ Namespace AppCommandbars
              "InsertCSBookmarks", _
              "&Insert Control Statement Bookmarks", _
              "Open the 'Insert Control Statement Bookmarks' dialog box", _
-             EResImage.NoImage, _
+             EResImage.eciNone, _
              False, _
              Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
@@ -171,7 +171,7 @@ Namespace AppCommandbars
              "RemoveCSBookmarks", _
              "&Remove Control Statement Bookmarks", _
              "Open the 'Remove Control Statement Bookmarks' dialog box", _
-             EResImage.NoImage, _
+             EResImage.eciNone, _
              False, _
              Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
@@ -233,19 +233,19 @@ Namespace AppCommandbars
             ' language. A bookmark object is created only after all three pass.
             Try
 
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
-                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                    Utils.StdNoDocActiveMessage(False)
+                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
                 ' Only VB cs or C#.
-                If Not Utils.IsActiveDocumentLanguageSupported _
+                If Not Globals.Utils.IsActiveDocumentLanguageSupported _
                        (g_dteMain, _
-                        ELanguageType.VbaCsCSharp) Then
+                        ELanguageType.eltBoth) Then
                     ' Display the error message.
-                    Utils.StdNoDocActiveMessage(False)
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     ' Stop.
                     Exit Sub
                 End If
@@ -265,7 +265,7 @@ Namespace AppCommandbars
                 ' to the user and stops here.
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.CbrBookmarks.InsertCSBookmarks", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.CbrBookmarks.InsertCSBookmarks", ex)
             End Try
 
         End Sub
@@ -276,19 +276,19 @@ Namespace AppCommandbars
 
             Try
 
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
-                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                    Utils.StdNoDocActiveMessage(False)
+                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
                 ' Only VB cs or C#.
-                If Not Utils.IsActiveDocumentLanguageSupported _
+                If Not Globals.Utils.IsActiveDocumentLanguageSupported _
                        (g_dteMain, _
-                        ELanguageType.VbaCsCSharp) Then
+                        ELanguageType.eltBoth) Then
                     ' Display the error message.
-                    Utils.StdNoDocActiveMessage(False)
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     ' Stop.
                     Exit Sub
                 End If
@@ -305,7 +305,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.CbrBookmarks.RemoveCSBookmarks", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.CbrBookmarks.RemoveCSBookmarks", ex)
             End Try
 
         End Sub
@@ -314,19 +314,19 @@ Namespace AppCommandbars
 
             Try
 
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
-                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                    Utils.StdNoDocActiveMessage(False)
+                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
                 ' Only VB cs or C#.
-                If Not Utils.IsActiveDocumentLanguageSupported _
+                If Not Globals.Utils.IsActiveDocumentLanguageSupported _
                        (g_dteMain, _
-                        ELanguageType.VbaCsCSharp) Then
+                        ELanguageType.eltBoth) Then
                     ' Display the error message.
-                    Utils.StdNoDocActiveMessage(False)
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     ' Stop.
                     Exit Sub
                 End If
@@ -340,7 +340,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.CbrBookmarks.InsertBookmark", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.CbrBookmarks.InsertBookmark", ex)
             End Try
 
         End Sub
@@ -363,7 +363,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.CbrBookmarks.FindBookmarks", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.CbrBookmarks.FindBookmarks", ex)
 
             Finally
 
@@ -386,19 +386,19 @@ Namespace AppCommandbars
 
             Try
 
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
-                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                    Utils.StdNoDocActiveMessage(False)
+                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
                 ' Only VB cs or C#.
-                If Not Utils.IsActiveDocumentLanguageSupported _
+                If Not Globals.Utils.IsActiveDocumentLanguageSupported _
                        (g_dteMain, _
-                        ELanguageType.VbaCsCSharp) Then
+                        ELanguageType.eltBoth) Then
                     ' Display the error message.
-                    Utils.StdNoDocActiveMessage(False)
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     ' Stop.
                     Exit Sub
                 End If
@@ -414,7 +414,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.CbrBookmarks.cbeInsertCSBookmarks_cw_Click", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.CbrBookmarks.cbeInsertCSBookmarks_cw_Click", ex)
             End Try
 
         End Sub
@@ -432,19 +432,19 @@ Namespace AppCommandbars
 
             Try
 
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
-                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                    Utils.StdNoDocActiveMessage(False)
+                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
                 ' Only VB cs or C#.
-                If Not Utils.IsActiveDocumentLanguageSupported _
+                If Not Globals.Utils.IsActiveDocumentLanguageSupported _
                        (g_dteMain, _
-                        ELanguageType.VbaCsCSharp) Then
+                        ELanguageType.eltBoth) Then
                     ' Display the error message.
-                    Utils.StdNoDocActiveMessage(False)
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     ' Stop.
                     Exit Sub
                 End If
@@ -460,7 +460,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.CbrBookmarks.cbeRemoveCSBookmarks_cw_Click", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.CbrBookmarks.cbeRemoveCSBookmarks_cw_Click", ex)
             End Try
 
         End Sub

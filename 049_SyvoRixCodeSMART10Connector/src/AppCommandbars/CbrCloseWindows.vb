@@ -29,7 +29,7 @@ Namespace AppCommandbars
              "CloseAllCodeWindows", _
              "Close All &Code Windows", _
              "Closes all open code windows", _
-             EResImage.CloseCodeWindow, _
+             EResImage.eciCloseCodeWindows, _
              False, _
              Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
@@ -40,7 +40,7 @@ Namespace AppCommandbars
              "CloseAllDesignerWindows", _
              "Close All &Designer Windows", _
              "Closes all open designer windows", _
-             EResImage.CloseDesignerWindows, _
+             EResImage.eciCloseDesignerWindows, _
              False, _
              Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
@@ -55,7 +55,7 @@ Namespace AppCommandbars
              "CloseAllCodeWindows", _
              "Close All &Code Windows", _
              "Closes all open code windows", _
-             EResImage.CloseCodeWindow, _
+             EResImage.eciCloseCodeWindows, _
              "")
 
             CommandbarGlobals.AddCommand _
@@ -64,7 +64,7 @@ Namespace AppCommandbars
              "CloseAllDesignerWindows", _
              "Close All &Designer Windows", _
              "Closes all open designer windows", _
-             EResImage.CloseDesignerWindows, _
+             EResImage.eciCloseDesignerWindows, _
              "")
 
         End Sub
@@ -81,7 +81,7 @@ Namespace AppCommandbars
              "CloseAllCodeWindows", _
              "Close All &Code Windows", _
              "Closes all open code windows", _
-             EResImage.CloseCodeWindow, _
+             EResImage.eciCloseCodeWindows, _
              True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon)
 
             CommandbarGlobals.AddButton _
@@ -91,7 +91,7 @@ Namespace AppCommandbars
              "CloseAllDesignerWindows", _
              "Close All &Designer Windows", _
              "Closes all open designer windows", _
-             EResImage.CloseDesignerWindows, _
+             EResImage.eciCloseDesignerWindows, _
              False, _
              Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon)
 
@@ -231,7 +231,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
 
-                Utils.ExceptionMessage("Exception while closing the code windows.", ex)
+                Globals.Utils.ExceptionMessage("Exception while closing the code windows.", ex)
 
             Finally
 
@@ -339,7 +339,7 @@ Namespace AppCommandbars
 
                 Catch ex As Exception
 
-                    Utils.ExceptionMessage("Exception while closing the designer windows.", ex)
+                    Globals.Utils.ExceptionMessage("Exception while closing the designer windows.", ex)
 
                 Finally
 
@@ -357,7 +357,7 @@ Namespace AppCommandbars
                 ' here.
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrCloseWindows.CloseDesignerWindows", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrCloseWindows.CloseDesignerWindows", ex)
             End Try
 
         End Sub

@@ -33,26 +33,26 @@ Namespace AppCommandbars
 
       '------------------
       cbrTemp = AddPopupMenu(g_dteMain, ParentCommandbar, "Simple Code &Builders", False, 0)
-      AddButton(g_dteMain, g_addinMain, cbrTemp, "InsertNewClass", "Insert New &Class...", "Open the 'Insert New Class' wizard", EResImage.None, False, MsoButtonStyle.msoButtonIconAndCaption)
-      AddButton(g_dteMain, g_addinMain, cbrTemp, "AddNewProperty", "Add New &Property...", "Open the 'Add New Property' wizard", EResImage.Property, True, MsoButtonStyle.msoButtonIconAndCaption)
-      AddButton(g_dteMain, g_addinMain, cbrTemp, "AddNewMethod", "Add New &Method...", "Open the 'Add New Method' wizard", EResImage.Sub, False, MsoButtonStyle.msoButtonIconAndCaption)
-      AddButton(g_dteMain, g_addinMain, cbrTemp, "SwitchAssignmentValues", "&Switch Assignment Values", "Switch values around the '=' character", EResImage.None, True, MsoButtonStyle.msoButtonIconAndCaption)
+      AddButton(g_dteMain, g_addinMain, cbrTemp, "InsertNewClass", "Insert New &Class...", "Open the 'Insert New Class' wizard", EResImage.eciNone, False, MsoButtonStyle.msoButtonIconAndCaption)
+      AddButton(g_dteMain, g_addinMain, cbrTemp, "AddNewProperty", "Add New &Property...", "Open the 'Add New Property' wizard", EResImage.eciNewProp, True, MsoButtonStyle.msoButtonIconAndCaption)
+      AddButton(g_dteMain, g_addinMain, cbrTemp, "AddNewMethod", "Add New &Method...", "Open the 'Add New Method' wizard", EResImage.eciNewMeth, False, MsoButtonStyle.msoButtonIconAndCaption)
+      AddButton(g_dteMain, g_addinMain, cbrTemp, "SwitchAssignmentValues", "&Switch Assignment Values", "Switch values around the '=' character", EResImage.eciNone, True, MsoButtonStyle.msoButtonIconAndCaption)
 
     End Sub
 
     Public Sub UISetup_AddCommands()
 
-      AddCommand(g_dteMain, g_addinMain, "InsertNewClass", "Insert New &Class...", "Open the 'Insert New Class' wizard", EResImage.None, "")
-      AddCommand(g_dteMain, g_addinMain, "AddNewProperty", "Add New &Property...", "Open the 'Add New Property' wizard", EResImage.Property, "Ctrl+Shift+P")
-      AddCommand(g_dteMain, g_addinMain, "AddNewMethod", "Add New &Method...", "Open the 'Add New Method' wizard", EResImage.Sub, "Ctrl+Shift+M")
-      AddCommand(g_dteMain, g_addinMain, "SwitchAssignmentValues", "&Switch Assignment Values", "Switch values around the '=' character", EResImage.None, "")
+      AddCommand(g_dteMain, g_addinMain, "InsertNewClass", "Insert New &Class...", "Open the 'Insert New Class' wizard", EResImage.eciNone, "")
+      AddCommand(g_dteMain, g_addinMain, "AddNewProperty", "Add New &Property...", "Open the 'Add New Property' wizard", EResImage.eciNewProp, "Ctrl+Shift+P")
+      AddCommand(g_dteMain, g_addinMain, "AddNewMethod", "Add New &Method...", "Open the 'Add New Method' wizard", EResImage.eciNewMeth, "Ctrl+Shift+M")
+      AddCommand(g_dteMain, g_addinMain, "SwitchAssignmentValues", "&Switch Assignment Values", "Switch values around the '=' character", EResImage.eciNone, "")
 
     End Sub
 
     Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
 
-      AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AddNewProperty", "Add New &Property...", "Open the 'Add New Property' wizard", EResImage.Property, True, MsoButtonStyle.msoButtonIcon)
-      AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AddNewMethod", "Add New &Method...", "Open the 'Add New Method' wizard", EResImage.Sub, False, MsoButtonStyle.msoButtonIcon)
+      AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AddNewProperty", "Add New &Property...", "Open the 'Add New Property' wizard", EResImage.eciNewProp, True, MsoButtonStyle.msoButtonIcon)
+      AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AddNewMethod", "Add New &Method...", "Open the 'Add New Method' wizard", EResImage.eciNewMeth, False, MsoButtonStyle.msoButtonIcon)
 
     End Sub
 
@@ -70,7 +70,7 @@ Namespace AppCommandbars
     Private Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
 
       If Not ParentCommandbar Is Nothing Then
-        AddButton(g_dteMain, g_addinMain, ParentCommandbar, "SwitchAssignmentValues", "&Switch Assignment Values", "Switch values around the '=' character", EResImage.None, True, MsoButtonStyle.msoButtonIconAndCaption)
+        AddButton(g_dteMain, g_addinMain, ParentCommandbar, "SwitchAssignmentValues", "&Switch Assignment Values", "Switch values around the '=' character", EResImage.eciNone, True, MsoButtonStyle.msoButtonIconAndCaption)
       End If
 
     End Sub
@@ -124,15 +124,15 @@ Namespace AppCommandbars
 
         ' The checks run in this order: open project, then a code editor window, then a supported
         ' language; the last two show the same no-document message.
-        If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+        If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
-        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.Code Then
-          Utils.StdNoDocActiveMessage(False)
+        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+          Globals.Utils.StdNoDocActiveMessage(False)
           Exit Sub
         End If
 
-        If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.EntireDocument) Then
-          Utils.StdNoDocActiveMessage(False)
+        If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
+          Globals.Utils.StdNoDocActiveMessage(False)
           Exit Sub
         End If
 
@@ -145,7 +145,7 @@ Namespace AppCommandbars
       Catch ex As SyvoRixException
         Throw
       Catch ex As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
            "SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrCodeBuilders.AddProperty", ex)
       Finally
         mbBusyAddProperty = False
@@ -159,15 +159,15 @@ Namespace AppCommandbars
         If mbBusyAddMethod Then Exit Sub
         mbBusyAddMethod = True
 
-        If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+        If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
-        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.Code Then
-          Utils.StdNoDocActiveMessage(False)
+        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+          Globals.Utils.StdNoDocActiveMessage(False)
           Exit Sub
         End If
 
-        If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.EntireDocument) Then
-          Utils.StdNoDocActiveMessage(False)
+        If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
+          Globals.Utils.StdNoDocActiveMessage(False)
           Exit Sub
         End If
 
@@ -178,7 +178,7 @@ Namespace AppCommandbars
       Catch ex As SyvoRixException
         Throw
       Catch ex As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
            "SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrCodeBuilders.AddMethod", ex)
       Finally
         mbBusyAddMethod = False
@@ -190,15 +190,15 @@ Namespace AppCommandbars
 
       ' This command does not set a busy flag, unlike the wizard commands.
       Try
-        If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+        If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
-        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.Code Then
-          Utils.StdNoDocActiveMessage(False)
+        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+          Globals.Utils.StdNoDocActiveMessage(False)
           Exit Sub
         End If
 
-        If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.EntireDocument) Then
-          Utils.StdNoDocActiveMessage(False)
+        If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
+          Globals.Utils.StdNoDocActiveMessage(False)
           Exit Sub
         End If
 
@@ -209,7 +209,7 @@ Namespace AppCommandbars
       Catch ex As SyvoRixException
         Throw
       Catch ex As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
            "SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrCodeBuilders.cbeSwitchAssignmentValues_Click (System.Object, System.Boolean, System.Boolean)", ex)
       End Try
 
@@ -221,15 +221,15 @@ Namespace AppCommandbars
         If mbBusyInsertClass Then Exit Sub
         mbBusyInsertClass = True
 
-        If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+        If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
-        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.Code Then
-          Utils.StdNoDocActiveMessage(False)
+        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+          Globals.Utils.StdNoDocActiveMessage(False)
           Exit Sub
         End If
 
-        If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.EntireDocument) Then
-          Utils.StdNoDocActiveMessage(False)
+        If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
+          Globals.Utils.StdNoDocActiveMessage(False)
           Exit Sub
         End If
 
@@ -240,7 +240,7 @@ Namespace AppCommandbars
       Catch ex As SyvoRixException
         Throw
       Catch ex As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
            "SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrCodeBuilders.InsertClass", ex)
       Finally
         mbBusyInsertClass = False
@@ -251,15 +251,15 @@ Namespace AppCommandbars
     Private Sub cbeNewLongOrSQLString_m_Click(ByVal CommandBarControl As Object, ByRef handled As Boolean, ByRef CancelDefault As Boolean)
 
       Try
-        If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+        If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
-        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.Code Then
-          Utils.StdNoDocActiveMessage(False)
+        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+          Globals.Utils.StdNoDocActiveMessage(False)
           Exit Sub
         End If
 
-        If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.EntireDocument) Then
-          Utils.StdNoDocActiveMessage(False)
+        If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
+          Globals.Utils.StdNoDocActiveMessage(False)
           Exit Sub
         End If
 
@@ -270,7 +270,7 @@ Namespace AppCommandbars
       Catch ex As SyvoRixException
         Throw
       Catch ex As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
            "SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrCodeBuilders.cbeNewLongOrSQLString_m_Click (System.Object, System.Boolean, System.Boolean)", ex)
       End Try
 

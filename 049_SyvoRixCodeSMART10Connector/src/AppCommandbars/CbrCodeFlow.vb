@@ -20,14 +20,14 @@ Namespace AppCommandbars
     ''' </summary>
     Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
 
-      AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ShowCodeFlowWindow", "Co&de Flow Explorer", "Open the 'Code Flow Explorer' window", EResImage.CodeFlow, False, MsoButtonStyle.msoButtonIconAndCaption)
+      AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ShowCodeFlowWindow", "Co&de Flow Explorer", "Open the 'Code Flow Explorer' window", EResImage.eciCodeFlow, False, MsoButtonStyle.msoButtonIconAndCaption)
 
     End Sub
 
     Public Sub UISetup_AddCommands()
 
-      AddCommand(g_dteMain, g_addinMain, "ShowCodeFlowWindow", "Co&de Flow Explorer", "Open the 'Code Flow Explorer' window", EResImage.CodeFlow, "")
-      AddCommand(g_dteMain, g_addinMain, "ParseMethodInCodeFlowExplorer", "&Parse Method in Code Flow Explorer", "Parse the current method in the Code Flow Explorer window", EResImage.None, "")
+      AddCommand(g_dteMain, g_addinMain, "ShowCodeFlowWindow", "Co&de Flow Explorer", "Open the 'Code Flow Explorer' window", EResImage.eciCodeFlow, "")
+      AddCommand(g_dteMain, g_addinMain, "ParseMethodInCodeFlowExplorer", "&Parse Method in Code Flow Explorer", "Parse the current method in the Code Flow Explorer window", EResImage.eciNone, "")
 
     End Sub
 
@@ -44,14 +44,14 @@ Namespace AppCommandbars
     Private Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
 
       If Not ParentCommandbar Is Nothing Then
-        AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ParseMethodInCodeFlowExplorer", "&Parse Method in Code Flow Explorer", "Parse the current method in the Code Flow Explorer window", EResImage.None, True, MsoButtonStyle.msoButtonIconAndCaption)
+        AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ParseMethodInCodeFlowExplorer", "&Parse Method in Code Flow Explorer", "Parse the current method in the Code Flow Explorer window", EResImage.eciNone, True, MsoButtonStyle.msoButtonIconAndCaption)
       End If
 
     End Sub
 
     Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
 
-      AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ShowCodeFlowWindow", "Code &Flow Explorer", "Open the 'Code Flow Explorer' window", EResImage.CodeFlow, False, MsoButtonStyle.msoButtonIcon)
+      AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ShowCodeFlowWindow", "Code &Flow Explorer", "Open the 'Code Flow Explorer' window", EResImage.eciCodeFlow, False, MsoButtonStyle.msoButtonIcon)
 
     End Sub
 
@@ -86,15 +86,15 @@ Namespace AppCommandbars
     Private Sub ParseMethod_Click()
 
       Try
-        If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+        If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
-        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.Code Then
-          Utils.StdNoDocActiveMessage(False)
+        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+          Globals.Utils.StdNoDocActiveMessage(False)
           Exit Sub
         End If
 
-        If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.EntireDocument) Then
-          Utils.StdNoDocActiveMessage(False)
+        If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
+          Globals.Utils.StdNoDocActiveMessage(False)
           Exit Sub
         End If
 
@@ -105,7 +105,7 @@ Namespace AppCommandbars
       Catch ex As SyvoRixException
         Throw
       Catch ex As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
           "SyvoRix.CodeSMART10.Connector.CbrCodeFlow.cbeParseMethod_Click", ex)
       End Try
 
@@ -118,7 +118,7 @@ Namespace AppCommandbars
       Catch ex As SyvoRixException
         Throw
       Catch ex As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
           "SyvoRix.CodeSMART10.Connector.CbrCodeFlow.cbeShowWindow_Click", ex)
       End Try
 

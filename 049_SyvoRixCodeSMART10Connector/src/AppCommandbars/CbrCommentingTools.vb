@@ -58,42 +58,42 @@ Namespace AppCommandbars
                "InsertDocumentHeader", _
                "Insert &Document Header", _
                "Insert a document header comment", _
-               EResImage.eriNone, True, _
+               EResImage.eciNone, True, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrRegularComments, _
                "InsertClassHeader", _
                "Insert &Type Header", _
                "Insert a class header comment", _
-               EResImage.eriNone, False, _
+               EResImage.eciNone, False, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrRegularComments, _
                "InsertMemberHeader", _
                "Insert M&ember Header", _
                "Insert a member comment", _
-               EResImage.eriNone, False, _
+               EResImage.eciNone, False, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrRegularComments, _
                "InsertEmbraceCommentAddedby", _
                "Embrace Comment <&Added by... at... on...>", _
                "Insert an 'Added by' comment", _
-               EResImage.eriNone, True, _
+               EResImage.eciNone, True, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrRegularComments, _
                "InsertEmbraceCommentModifiedby", _
                "Embrace Comment <&Modified by... at... on...>", _
                "Insert an 'Modified by' comment", _
-               EResImage.eriNone, False, _
+               EResImage.eciNone, False, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrRegularComments, _
                "InsertEmbraceCommentRemovedby", _
                "Embrace Comment <&Removed by... at... on...>", _
                "Insert an 'Removed by' comment", _
-               EResImage.eriNone, False, _
+               EResImage.eciNone, False, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             ' The access key is "o" here because "C" already belongs to "&Comment Block" in the
@@ -102,35 +102,35 @@ Namespace AppCommandbars
                "InsertEmbraceCommentCustom", _
                "Embrace Comment <Cust&om>", _
                "Insert a custom embrace comment", _
-               EResImage.eriNone, False, _
+               EResImage.eciNone, False, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrRegularComments, _
                "AddInlineComment", _
                "Add an &Inline Comment", _
                "Add an inline comment", _
-               EResImage.eriNone, True, _
+               EResImage.eciNone, True, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrRegularComments, _
                "CommentBlock", _
                "&Comment Block", _
                "Comment the selected block", _
-               EResImage.eriCommentBlock, True, _
+               EResImage.eciCommentBlock, True, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrRegularComments, _
                "UncommentBlock", _
                "&Uncomment Block", _
                "Uncomment the selected block", _
-               EResImage.eriUncommentBlock, False, _
+               EResImage.eciUncommentBlock, False, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrRegularComments, _
                "CustomizeStandardCommentTemplates", _
                "Customize the &Regular Comment Templates...", _
                "Open the 'Regular Comment Templates Manager'", _
-               EResImage.eriTool, True, _
+               EResImage.eciCommentTemplates, True, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
         End Sub
@@ -143,27 +143,27 @@ Namespace AppCommandbars
         Public Sub UISetup_AddCommands()
 
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertDocumentHeader", "Insert &Document Header", _
-                                "Insert a document header comment", EResImage.eriNone, "")
+                                "Insert a document header comment", EResImage.eciNone, "")
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertClassHeader", "Insert &Type Header", _
-                                "Insert a class header comment", EResImage.eriNone, "")
+                                "Insert a class header comment", EResImage.eciNone, "")
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertMemberHeader", "Insert M&ember Header", _
-                                "Insert a member comment", EResImage.eriNone, "")
+                                "Insert a member comment", EResImage.eciNone, "")
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertEmbraceCommentAddedby", "Embrace Comment <&Added by... at... on...>", _
-                                "Insert an 'Added by' comment", EResImage.eriNone, "")
+                                "Insert an 'Added by' comment", EResImage.eciNone, "")
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertEmbraceCommentModifiedby", "Embrace Comment <&Modified by... at... on...>", _
-                                "Insert an 'Modified by' comment", EResImage.eriNone, "")
+                                "Insert an 'Modified by' comment", EResImage.eciNone, "")
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertEmbraceCommentRemovedby", "Embrace Comment <&Removed by... at... on...>", _
-                                "Insert an 'Removed by' comment", EResImage.eriNone, "")
+                                "Insert an 'Removed by' comment", EResImage.eciNone, "")
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertEmbraceCommentCustom", "Embrace Comment <Cust&om>", _
-                                "Insert a custom embrace comment", EResImage.eriNone, "")
+                                "Insert a custom embrace comment", EResImage.eciNone, "")
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "AddInlineComment", "Add an &Inline Comment", _
-                                "Add an inline comment", EResImage.eriNone, "")
+                                "Add an inline comment", EResImage.eciNone, "")
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CommentBlock", "&Comment Block", _
-                                "Comment the selected block", EResImage.eriCommentBlock, "")
+                                "Comment the selected block", EResImage.eciCommentBlock, "")
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "UncommentBlock", "&Uncomment Block", _
-                                "Uncomment the selected block", EResImage.eriUncommentBlock, "")
+                                "Uncomment the selected block", EResImage.eciUncommentBlock, "")
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CustomizeStandardCommentTemplates", "Customize the &Regular Comment Templates...", _
-                                "Open the 'Regular Comment Templates Manager'", EResImage.eriTool, "")
+                                "Open the 'Regular Comment Templates Manager'", EResImage.eciCommentTemplates, "")
 
         End Sub
 
@@ -179,42 +179,42 @@ Namespace AppCommandbars
                "InsertDocumentHeader", _
                "Insert &Document Header", _
                "Inserts a document header comment", _
-               EResImage.eriNone, True, _
+               EResImage.eciNone, True, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                "InsertClassHeader", _
                "Insert &Type Header", _
                "Inserts a class header comment", _
-               EResImage.eriNone, False, _
+               EResImage.eciNone, False, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                "InsertMemberHeader", _
                "Insert M&ember Header", _
                "Inserts a member comment", _
-               EResImage.eriNone, False, _
+               EResImage.eciNone, False, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                "InsertEmbraceCommentAddedby", _
                "Embrace Comment <&Added by... at... on...>", _
                "Embrace Comment <Added by... at... on...>", _
-               EResImage.eriNone, True, _
+               EResImage.eciNone, True, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                "InsertEmbraceCommentModifiedby", _
                "Embrace Comment <&Modified by... at... on...>", _
                "Embrace Comment <Modified by... at... on...>", _
-               EResImage.eriNone, False, _
+               EResImage.eciNone, False, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                "InsertEmbraceCommentRemovedby", _
                "Embrace Comment <&Removed by... at... on...>", _
                "Embrace Comment <Removed by... at... on...>", _
-               EResImage.eriNone, False, _
+               EResImage.eciNone, False, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             ' The toolbar uses "&Custom" as its caption, which differs from the menu's "Cust&om".
@@ -222,35 +222,35 @@ Namespace AppCommandbars
                "InsertEmbraceCommentCustom", _
                "Embrace Comment <&Custom>", _
                "Embrace Comment <Custom>", _
-               EResImage.eriNone, False, _
+               EResImage.eciNone, False, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                "AddInlineComment", _
                "Add an &Inline Comment", _
                "Add an Inline Comment", _
-               EResImage.eriNone, True, _
+               EResImage.eciNone, True, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                "CommentBlock", _
                "&Comment Block", _
                "Comment Block", _
-               EResImage.eriCommentBlock, True, _
+               EResImage.eciCommentBlock, True, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                "UncommentBlock", _
                "&Uncomment Block", _
                "Uncomment Block", _
-               EResImage.eriUncommentBlock, False, _
+               EResImage.eciUncommentBlock, False, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                "CustomizeStandardCommentTemplates", _
                "Customize the &Regular Comment Templates...", _
                "Open the 'Regular Comment Templates Manager'", _
-               EResImage.eriTool, True, _
+               EResImage.eciCommentTemplates, True, _
                Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
         End Sub
@@ -330,14 +330,14 @@ Namespace AppCommandbars
 
                     ' Only a document editor window qualifies. Any other active window type gets
                     ' the standard "no document" message.
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.eaewDocument Then
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                         StdNoDocActiveMessage(False)
                         Exit Sub                                                                            ' Leave...
                     End If
 
                     ' Passing eltNONE accepts any language the helper supports. An unsupported
                     ' document gets the same "no document" message.
-                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltNONE) Then
+                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
@@ -382,12 +382,12 @@ Namespace AppCommandbars
                         Exit Sub                                                                            ' Leave
                     End If
 
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.eaewDocument Then
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                         StdNoDocActiveMessage(False)
                         Exit Sub                                                                            ' Leave...
                     End If
 
-                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltNONE) Then
+                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
@@ -409,14 +409,14 @@ Namespace AppCommandbars
                     txtEdit = txtStart.CreateEditPoint
 
                     Dim elmRet As EnvDTE.CodeElement
-                    Dim langType As ELanguageType = GetActiveDocumentLanguageType(g_dteMain, ELanguageType.eltNONE)
+                    Dim langType As ELanguageType = GetActiveDocumentLanguageType(g_dteMain, ELanguageType.eltBoth)
 
                     ' Nothing means no element was found. That case is tested below before Kind is
                     ' read.
-                    elmRet = oSupp.CEFP(docCurrent.Parent, Nothing, DraraRen.CEFP_MaxDepth.CEFP_MaxMembers)
+                    elmRet = oSupp.CEFP(docCurrent.Parent, Nothing, DraraRen.CEFP_MaxDepth.depthFields)
                     ' For VB, a class uses selector 1, an interface 7 and a module 8. Any other
                     ' kind inserts nothing.
-                    If langType = ELanguageType.eltVB Then
+                    If langType = ELanguageType.eltVBasic Then
                         If elmRet IsNot Nothing Then
                             Select Case elmRet.Kind
                                 Case EnvDTE.vsCMElement.vsCMElementClass
@@ -470,12 +470,12 @@ Namespace AppCommandbars
                         Exit Sub                                                                            ' Leave
                     End If
 
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.eaewDocument Then
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                         StdNoDocActiveMessage(False)
                         Exit Sub                                                                            ' Leave...
                     End If
 
-                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltNONE) Then
+                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
@@ -512,12 +512,12 @@ Namespace AppCommandbars
                         Exit Sub                                                                            ' Leave
                     End If
 
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.eaewDocument Then
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                         StdNoDocActiveMessage(False)
                         Exit Sub                                                                            ' Leave...
                     End If
 
-                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltNONE) Then
+                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
@@ -554,12 +554,12 @@ Namespace AppCommandbars
                         Exit Sub                                                                            ' Leave
                     End If
 
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.eaewDocument Then
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                         StdNoDocActiveMessage(False)
                         Exit Sub                                                                            ' Leave...
                     End If
 
-                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltNONE) Then
+                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
@@ -596,12 +596,12 @@ Namespace AppCommandbars
                         Exit Sub                                                                            ' Leave
                     End If
 
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.eaewDocument Then
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                         StdNoDocActiveMessage(False)
                         Exit Sub                                                                            ' Leave...
                     End If
 
-                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltNONE) Then
+                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
@@ -638,12 +638,12 @@ Namespace AppCommandbars
                         Exit Sub                                                                            ' Leave
                     End If
 
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.eaewDocument Then
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                         StdNoDocActiveMessage(False)
                         Exit Sub                                                                            ' Leave...
                     End If
 
-                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltNONE) Then
+                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
@@ -680,12 +680,12 @@ Namespace AppCommandbars
                         Exit Sub                                                                            ' Leave
                     End If
 
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.eaewDocument Then
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                         StdNoDocActiveMessage(False)
                         Exit Sub                                                                            ' Leave...
                     End If
 
-                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltNONE) Then
+                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
@@ -720,12 +720,12 @@ Namespace AppCommandbars
                     Exit Sub                                                                            ' Leave
                 End If
 
-                If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.eaewDocument Then
+                If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                     StdNoDocActiveMessage(False)
                     Exit Sub                                                                            ' Leave...
                 End If
 
-                If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltNONE) Then
+                If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
                     StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
@@ -735,7 +735,7 @@ Namespace AppCommandbars
                 Try                                                                                     ' No exception error dialog should be displayed
                     ' The document must be made editable before the built-in command runs. If it
                     ' cannot be, the source control message is shown and nothing changes.
-                    If Not InsureDocumentIsModifiable(g_dteMain, g_dteMain.ActiveDocument) Then
+                    If Not IdeSupport.InsureDocumentIsModifiable(g_dteMain, g_dteMain.ActiveDocument) Then
                         MsgBox(STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, "CodeSMART")
                         Exit Sub
                     End If
@@ -766,12 +766,12 @@ Namespace AppCommandbars
                     Exit Sub                                                                            ' Leave
                 End If
 
-                If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.eaewDocument Then
+                If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                     StdNoDocActiveMessage(False)
                     Exit Sub                                                                            ' Leave...
                 End If
 
-                If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltNONE) Then
+                If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltBoth) Then
                     StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
@@ -779,7 +779,7 @@ Namespace AppCommandbars
                 ' Exceptions from the modifiable check and the uncomment command are swallowed
                 ' here without a dialog.
                 Try                                                                                     ' No exception error dialog should be displayed
-                    If Not InsureDocumentIsModifiable(g_dteMain, g_dteMain.ActiveDocument) Then
+                    If Not IdeSupport.InsureDocumentIsModifiable(g_dteMain, g_dteMain.ActiveDocument) Then
                         MsgBox(STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, "CodeSMART")
                         Exit Sub
                     End If

@@ -31,12 +31,12 @@ Namespace AppCommandbars
             AxGl.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbMnu, _
                 "InsertIterativeCode", "Iterative Code &Inserter...", _
                 "Open the 'Insert Iterative Code' dialog box", _
-                AxGl.EResImage.imgCustomCodeInserter, False, _
+                AxGl.EResImage.eciCustomCodeInsert, False, _
                 Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
             AxGl.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbMnu, _
                 "RemoveIterativeCode", "Iterative Code &Remover...", _
                 "Open the 'Remove Iterative Code' dialog box", _
-                AxGl.EResImage.imgCustomCodeRemover, False, _
+                AxGl.EResImage.eciCustomCodeRemove, False, _
                 Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
         End Sub
 
@@ -45,11 +45,11 @@ Namespace AppCommandbars
             AxGl.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
                 "InsertIterativeCode", "Iterative Code &Inserter...", _
                 "Open the 'Insert Iterative Code' dialog box", _
-                AxGl.EResImage.imgCustomCodeInserter, "")
+                AxGl.EResImage.eciCustomCodeInsert, "")
             AxGl.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
                 "RemoveIterativeCode", "Iterative Code &Remover...", _
                 "Open the 'Remove Iterative Code' dialog box", _
-                AxGl.EResImage.imgCustomCodeRemover, "")
+                AxGl.EResImage.eciCustomCodeRemove, "")
         End Sub
 
 #End Region

@@ -36,13 +36,13 @@ Namespace AppCommandbars
             ' Add Tab Order Designer.
             AxGl.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, _
                 ParentCommandbar, "TabOrderDesigner", "&Tab Order Designer...", _
-                "Open the 'Tab Order Designer' window", AxGl.EResImage.imgTabOrderDesigner, True, _
+                "Open the 'Tab Order Designer' window", AxGl.EResImage.eciTabOrderDesigner, True, _
                 Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             ' Add HotKey Designer.
             AxGl.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, _
                 ParentCommandbar, "HotKeyDesigner", "&HotKey Designer...", _
-                "Open the 'HotKey Designer' window", AxGl.EResImage.imgHotKeyDesigner, False, _
+                "Open the 'HotKey Designer' window", AxGl.EResImage.eciHotKeyDesigner, False, _
                 Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
 
             ' Add Bulk Controls Renamer.
@@ -51,7 +51,7 @@ Namespace AppCommandbars
             ' ShowHideObsoleteCommands later shows them according to the user's toolbar settings.
             cb = AxGl.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, _
                 ParentCommandbar, "BulkControlsRenamer", "&Bulk Controls Renamer...", _
-                "Open the Bulk Controls Renamer dialog box", AxGl.EResImage.imgControlsRenamer, True, _
+                "Open the Bulk Controls Renamer dialog box", AxGl.EResImage.eciChangeNameAndText, True, _
                 Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
             If Not cb Is Nothing Then cb.Visible = False
 
@@ -59,7 +59,7 @@ Namespace AppCommandbars
             cb = AxGl.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, _
                 ParentCommandbar, "ChangeNameAndTextProperties", "&Change Name and Text Properties...", _
                 "Prompt for Name and Text properties of the selected control", _
-                AxGl.EResImage.imgChangeNameAndText, True, _
+                AxGl.EResImage.eciChangeNameAndText, True, _
                 Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
             If Not cb Is Nothing Then cb.Visible = False
         End Sub
@@ -68,20 +68,20 @@ Namespace AppCommandbars
 
             AxGl.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
                 "TabOrderDesigner", "&Tab Order Designer...", _
-                "Open the 'Tab Order Designer' window", AxGl.EResImage.imgTabOrderDesigner, "")
+                "Open the 'Tab Order Designer' window", AxGl.EResImage.eciTabOrderDesigner, "")
 
             AxGl.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
                 "HotKeyDesigner", "&HotKey Designer...", _
-                "Open the 'HotKey Designer' window", AxGl.EResImage.imgHotKeyDesigner, "")
+                "Open the 'HotKey Designer' window", AxGl.EResImage.eciHotKeyDesigner, "")
 
             AxGl.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
                 "BulkControlsRenamer", "&Bulk Controls Renamer...", _
-                "Open the Bulk Controls Renamer dialog box", AxGl.EResImage.imgControlsRenamer, "")
+                "Open the Bulk Controls Renamer dialog box", AxGl.EResImage.eciChangeNameAndText, "")
 
             AxGl.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
                 "ChangeNameAndTextProperties", "&Change Name and Text Properties...", _
                 "Prompt for Name and Text properties of the selected control", _
-                AxGl.EResImage.imgChangeNameAndText, "")
+                AxGl.EResImage.eciChangeNameAndText, "")
         End Sub
 
         ''' <summary>
@@ -93,20 +93,20 @@ Namespace AppCommandbars
             AxGl.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, _
                 ParentCommandbar, "TabOrderDesigner", "&Tab Order Designer...", _
                 "Open the 'Tab Order Designer' window", _
-                AxGl.EResImage.imgTabOrderDesigner, True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon)
+                AxGl.EResImage.eciTabOrderDesigner, True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon)
 
             ' Add the HotKey Designer.
             AxGl.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, _
                 ParentCommandbar, "HotKeyDesigner", "&HotKey Designer...", _
                 "Open the 'HotKey Designer' window", _
-                AxGl.EResImage.imgHotKeyDesigner, False, _
+                AxGl.EResImage.eciHotKeyDesigner, False, _
                 Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon)
 
             ' Add Change Name and Text dialog box.
             AxGl.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, _
                 ParentCommandbar, "ChangeNameAndTextProperties", "&Change Name and Text Properties...", _
                 "Open the 'Change Name and Text Properties' window", _
-                AxGl.EResImage.imgChangeNameAndText, True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon)
+                AxGl.EResImage.eciChangeNameAndText, True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon)
         End Sub
 
 #End Region
@@ -155,7 +155,7 @@ Namespace AppCommandbars
             AxGl.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, _
                 ParentCommandbar, "ChangeNameAndTextProperties", "C&hange Name and/or Text...", _
                 "Prompts for Name and Text properties of the selected control", _
-                AxGl.EResImage.imgChangeNameAndText, True, _
+                AxGl.EResImage.eciChangeNameAndText, True, _
                 Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
         End Sub
 

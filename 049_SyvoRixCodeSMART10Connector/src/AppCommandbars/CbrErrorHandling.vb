@@ -26,13 +26,13 @@ Namespace AppCommandbars
             ' dispatch to.
             Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMain, "EncloseSelectionInDefaultTryCatch", "Enclose Selection in &Default 'Try...Catch'", "Enclose the selected code into the default 'Try..Catch' block")
             Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMain, "EncloseSelectionInSpecificTryCatch", "Enclose Selection in &Specific 'Try...Catch'", "Enclose the selected code into a specific 'Try..Catch' block")
-            Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMain, "EncloseEachLineInDefaultTryCatch", "Enclose &Each Line in Default 'Try...Catch'", "Enclose each line in the selected code into the default 'Try..Catch' block", Globals.EResImage.resim0, True)
+            Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMain, "EncloseEachLineInDefaultTryCatch", "Enclose &Each Line in Default 'Try...Catch'", "Enclose each line in the selected code into the default 'Try..Catch' block", Globals.EResImage.eciNone, True)
             Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMain, "EncloseEachLineInSpecificTryCatch", "Enclose E&ach Line in Specific 'Try...Catch'", "Enclose each line in the selected code into a specific 'Try..Catch' block")
-            Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMain, "InsertTryCatchMemberBlocks", "&Insert 'Try...Catch' Member Block(s)...", "Insert 'Try...Catch' Member Block(s) at a specified scope", Globals.EResImage.resim0, True)
+            Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMain, "InsertTryCatchMemberBlocks", "&Insert 'Try...Catch' Member Block(s)...", "Insert 'Try...Catch' Member Block(s) at a specified scope", Globals.EResImage.eciNone, True)
             Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMain, "RemoveTryCatchMemberBlocks", "&Remove 'Try...Catch' Member Block(s)...", "Remove 'Try...Catch' Member Block(s) from a specified scope")
-            Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMain, "InsertLineNumbers", "Insert &Line Numbers...", "Insert Line Numbers at a specified scope", Globals.EResImage.resim0, True)
+            Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMain, "InsertLineNumbers", "Insert &Line Numbers...", "Insert Line Numbers at a specified scope", Globals.EResImage.eciNone, True)
             Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMain, "RemoveLineNumbers", "Remo&ve Line Numbers...", "Remove Line Numbers from a specified scope")
-            Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMain, "CustomizeTryCatchTemplates", "&Customize the 'Try...Catch' Templates...", "Open the 'Try..Catch' Templates Manager", Globals.EResImage.resimICI_TryCatchTemplatesH10, True)
+            Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMain, "CustomizeTryCatchTemplates", "&Customize the 'Try...Catch' Templates...", "Open the 'Try..Catch' Templates Manager", Globals.EResImage.eciTryCatchManager, True)
 
         End Sub
 
@@ -40,20 +40,20 @@ Namespace AppCommandbars
 
             ' Only the two selection commands get key bindings: Ctrl+F11 for the default block and
             ' Ctrl+Shift+F11 for the specific one.
-            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "EncloseSelectionInDefaultTryCatch", "Enclose Selection in &Default 'Try...Catch'", "Enclose the selected code into the default 'Try..Catch' block", Globals.EResImage.resim0, "Ctrl+F11")
-            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "EncloseSelectionInSpecificTryCatch", "Enclose Selection in &Specific 'Try...Catch'", "Enclose the selected code into a specific 'Try..Catch' block", Globals.EResImage.resim0, "Ctrl+Shift+F11")
-            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "EncloseEachLineInDefaultTryCatch", "Enclose &Each Line in Default 'Try...Catch'", "Enclose each line in the selected code into the default 'Try..Catch' block", Globals.EResImage.resim0)
-            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "EncloseEachLineInSpecificTryCatch", "Enclose E&ach Line in Specific 'Try...Catch'", "Enclose each line in the selected code into a specific 'Try..Catch' block", Globals.EResImage.resim0)
-            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertTryCatchMemberBlocks", "&Insert 'Try...Catch' Member Block(s)...", "Insert 'Try...Catch' Member Block(s) at a specified scope", Globals.EResImage.resim0)
+            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "EncloseSelectionInDefaultTryCatch", "Enclose Selection in &Default 'Try...Catch'", "Enclose the selected code into the default 'Try..Catch' block", Globals.EResImage.eciNone, "Ctrl+F11")
+            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "EncloseSelectionInSpecificTryCatch", "Enclose Selection in &Specific 'Try...Catch'", "Enclose the selected code into a specific 'Try..Catch' block", Globals.EResImage.eciNone, "Ctrl+Shift+F11")
+            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "EncloseEachLineInDefaultTryCatch", "Enclose &Each Line in Default 'Try...Catch'", "Enclose each line in the selected code into the default 'Try..Catch' block", Globals.EResImage.eciNone)
+            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "EncloseEachLineInSpecificTryCatch", "Enclose E&ach Line in Specific 'Try...Catch'", "Enclose each line in the selected code into a specific 'Try..Catch' block", Globals.EResImage.eciNone)
+            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertTryCatchMemberBlocks", "&Insert 'Try...Catch' Member Block(s)...", "Insert 'Try...Catch' Member Block(s) at a specified scope", Globals.EResImage.eciNone)
             ' InsertTryCatchMemberBlocksCW and RemoveTryCatchMemberBlocksCW are registered as
             ' commands, but UISetup_AddToMenu adds no button for them. They are reached by command
             ' name only.
-            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertTryCatchMemberBlocksCW", "&Insert 'Try...Catch' Member Block(s)", "Insert 'Try...Catch' member block(s) in the current method/class/namespace or full document", Globals.EResImage.resim0)
-            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "RemoveTryCatchMemberBlocks", "&Remove 'Try...Catch' Member Block(s)...", "Remove 'Try...Catch' Member Block(s) from a specified scope", Globals.EResImage.resim0)
-            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "RemoveTryCatchMemberBlocksCW", "&Remove 'Try...Catch' Member Block(s)", "Remove 'Try...Catch' Member Block(s) from the current method/class/namespace or full document", Globals.EResImage.resim0)
-            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertLineNumbers", "Insert &Line Numbers...", "Insert Line Numbers at a specified scope", Globals.EResImage.resim0)
-            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "RemoveLineNumbers", "Remo&ve Line Numbers...", "Remove Line Numbers from a specified scope", Globals.EResImage.resim0)
-            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CustomizeTryCatchTemplates", "&Customize the 'Try...Catch' Templates...", "Open the 'Try..Catch' Templates Manager", Globals.EResImage.resimICI_TryCatchTemplatesH10)
+            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertTryCatchMemberBlocksCW", "&Insert 'Try...Catch' Member Block(s)", "Insert 'Try...Catch' member block(s) in the current method/class/namespace or full document", Globals.EResImage.eciNone)
+            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "RemoveTryCatchMemberBlocks", "&Remove 'Try...Catch' Member Block(s)...", "Remove 'Try...Catch' Member Block(s) from a specified scope", Globals.EResImage.eciNone)
+            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "RemoveTryCatchMemberBlocksCW", "&Remove 'Try...Catch' Member Block(s)", "Remove 'Try...Catch' Member Block(s) from the current method/class/namespace or full document", Globals.EResImage.eciNone)
+            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertLineNumbers", "Insert &Line Numbers...", "Insert Line Numbers at a specified scope", Globals.EResImage.eciNone)
+            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "RemoveLineNumbers", "Remo&ve Line Numbers...", "Remove Line Numbers from a specified scope", Globals.EResImage.eciNone)
+            Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CustomizeTryCatchTemplates", "&Customize the 'Try...Catch' Templates...", "Open the 'Try..Catch' Templates Manager", Globals.EResImage.eciTryCatchManager)
 
         End Sub
 
@@ -165,7 +165,7 @@ Namespace AppCommandbars
 
             Try
 
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eCSharp) = False Then
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eltCSharp) = False Then
                     MsgBox("The requested operation can only be performed on a Visual Basic document." & _
                                 Environment.NewLine & _
                                 Environment.NewLine & _
@@ -194,7 +194,7 @@ Namespace AppCommandbars
             Catch ex As Exception
 
                 ' The text passed here names this handler in the message the user sees.
-                Call Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.InsertLineNumbers", ex)
+                Call Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.InsertLineNumbers", ex)
 
             End Try
 
@@ -204,7 +204,7 @@ Namespace AppCommandbars
 
             Try
 
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eCSharp) = False Then
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eltCSharp) = False Then
                     MsgBox("The requested operation can only be performed on a Visual Basic document." & _
                                 Environment.NewLine & _
                                 Environment.NewLine & _
@@ -228,7 +228,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
 
-                Call Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.RemoveLineNumbers", ex)
+                Call Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.RemoveLineNumbers", ex)
 
             End Try
 
@@ -239,8 +239,8 @@ Namespace AppCommandbars
             Try
 
                 'Check for the current active document
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eVisualBasic) = False Then
-                    Call Utils.StdNoDocActiveMessage(False)
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eltVBasic) = False Then
+                    Call Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
@@ -263,7 +263,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
 
-                Call Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.EncloseSelectionInDefaultTryCatch", ex)
+                Call Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.EncloseSelectionInDefaultTryCatch", ex)
 
             End Try
 
@@ -287,8 +287,8 @@ Namespace AppCommandbars
                 Application.DoEvents()
 
                 'Check for the current active document
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eVisualBasic) = False Then
-                    Call Utils.StdNoDocActiveMessage(False)
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eltVBasic) = False Then
+                    Call Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
@@ -309,7 +309,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
 
-                Call Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.EncloseSelectionInSpecificTryCatch", ex)
+                Call Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.EncloseSelectionInSpecificTryCatch", ex)
 
             Finally
 
@@ -354,7 +354,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
 
-                Call Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.TryCatchTemplatesManager", ex)
+                Call Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.TryCatchTemplatesManager", ex)
 
             Finally
 
@@ -376,7 +376,7 @@ Namespace AppCommandbars
                 bInsertTryCatchBulk_Running = True
 
                 'check if any project is present in the current solution
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
                 Dim oEH As New ErrorHandling.BulkProcessor( _
                                             g_dteMain, _
@@ -397,7 +397,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
 
-                Call Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.InsertTryCatchBulk_Menu", ex)
+                Call Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.InsertTryCatchBulk_Menu", ex)
 
             Finally
 
@@ -416,8 +416,8 @@ Namespace AppCommandbars
             Try
 
                 'Check for the current active document
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eVisualBasic) = False Then
-                    Call Utils.StdNoDocActiveMessage(False)
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eltVBasic) = False Then
+                    Call Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
@@ -439,7 +439,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
 
-                Call Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.InsertTryCatchBlocks_CW", ex)
+                Call Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.InsertTryCatchBlocks_CW", ex)
 
             End Try
 
@@ -450,7 +450,7 @@ Namespace AppCommandbars
             Try
 
                 'check if any project is present in the current solution
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
                 Dim oEH As New ErrorHandling.BulkProcessor( _
                                             g_dteMain, _
@@ -469,7 +469,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
 
-                Call Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.RemoveTryCatchBulk_Menu", ex)
+                Call Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.RemoveTryCatchBulk_Menu", ex)
 
             Finally
 
@@ -486,7 +486,7 @@ Namespace AppCommandbars
             Try
 
                 'check if any project is present in the current solution
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
                 Dim oEH As New ErrorHandling.BulkProcessor( _
                                             g_dteMain, _
@@ -505,7 +505,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
 
-                Call Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.RemoveTryCatchBulk_CW", ex)
+                Call Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.RemoveTryCatchBulk_CW", ex)
 
             Finally
 
@@ -520,8 +520,8 @@ Namespace AppCommandbars
             Try
 
                 'Check for the current active document
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eVisualBasic) = False Then
-                    Call Utils.StdNoDocActiveMessage(False)
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eltVBasic) = False Then
+                    Call Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
@@ -544,7 +544,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
 
-                Call Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.EncloseEachLineInDefaultTryCatch_Menu", ex)
+                Call Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.EncloseEachLineInDefaultTryCatch_Menu", ex)
 
             End Try
 
@@ -563,8 +563,8 @@ Namespace AppCommandbars
                 bEncloseEachLineInSpecificTryCatch_Menu_Running = True
 
                 'Check for the current active document
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eVisualBasic) = False Then
-                    Call Utils.StdNoDocActiveMessage(False)
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eltVBasic) = False Then
+                    Call Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
@@ -585,7 +585,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
 
-                Call Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.EncloseEachLineInSpecificTryCatch_Menu_", ex)
+                Call Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrErrorHandling.EncloseEachLineInSpecificTryCatch_Menu_", ex)
 
             Finally
 
@@ -648,15 +648,15 @@ Namespace AppCommandbars
 
                 ' The descriptions here differ slightly from those used in UISetup_AddCommands,
                 ' and the last registration is the one that takes effect.
-                Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertLineNumbers", "Insert &Line Numbers...", "Inserts Line Numbers at a specified scope", Globals.EResImage.resim0)
-                Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "RemoveLineNumbers", "Remo&ve Line Numbers...", "Removes Line Numbers from a specified scope", Globals.EResImage.resim0)
+                Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertLineNumbers", "Insert &Line Numbers...", "Inserts Line Numbers at a specified scope", Globals.EResImage.eciNone)
+                Call Globals.CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "RemoveLineNumbers", "Remo&ve Line Numbers...", "Removes Line Numbers from a specified scope", Globals.EResImage.eciNone)
 
                 Dim cbc As Microsoft.VisualStudio.CommandBars.CommandBarControl
                 For Each cbc In cbMain.Controls
                     If StrComp(cbc.accName, "'Try...Catch' Exception Blocks") = 0 And cbc.Type = Microsoft.VisualStudio.CommandBars.MsoControlType.msoControlPopup Then
                         Dim cbp As Microsoft.VisualStudio.CommandBars.CommandBarPopup = cbc
-                        Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbp.CommandBar, "InsertLineNumbers", "Insert &Line Numbers...", "Inserts Line Numbers at a specified scope", Globals.EResImage.resim0, True)
-                        Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbp.CommandBar, "RemoveLineNumbers", "Remo&ve Line Numbers...", "Removes Line Numbers from a specified scope", Globals.EResImage.resim0)
+                        Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbp.CommandBar, "InsertLineNumbers", "Insert &Line Numbers...", "Inserts Line Numbers at a specified scope", Globals.EResImage.eciNone, True)
+                        Call Globals.CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbp.CommandBar, "RemoveLineNumbers", "Remo&ve Line Numbers...", "Removes Line Numbers from a specified scope", Globals.EResImage.eciNone)
                         ' Stops after the first matching popup, so later popups with the same name
                         ' get no buttons.
                         Exit Sub

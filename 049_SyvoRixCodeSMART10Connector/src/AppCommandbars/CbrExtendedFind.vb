@@ -110,7 +110,7 @@ Namespace AppCommandbars
             ' When LastApiError is 0 no command is dispatched at all and False is returned, even
             ' for names this class knows.
             If g_oAppSettings_HKLM.LastApiError = 0 Then
-                ShowWarning("")
+                Call New DraraRen.CSuppGlobalClass().ShowWarning("")
                 Return False
             End If
 

@@ -39,12 +39,12 @@ Namespace AppCommandbars
             CommandbarGlobals.AddButton _
             (GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, ParentCommandbar, _
             "AutoTextManager", "&AutoText Manager...", _
-            "Open the 'AutoText Manager' window", EResImage.ImgAutoTextManager, True, _
+            "Open the 'AutoText Manager' window", EResImage.eciAutoTextManager, True, _
             MsoButtonStyle.msoButtonIconAndCaption)
             CommandbarGlobals.AddButton _
             (GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, ParentCommandbar, _
             "CodeLibraryManager", "Code &Library Explorer", _
-            "Open the 'Code Library Explorer' window", EResImage.ImgCodeLibrary, False, _
+            "Open the 'Code Library Explorer' window", EResImage.eciCodeLibraryManager, False, _
             MsoButtonStyle.msoButtonIconAndCaption)
         End Sub
 
@@ -58,35 +58,35 @@ Namespace AppCommandbars
             (GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
             "AutoTextManager", "&AutoText Manager...", _
             "Open the 'AutoText Manager' window", _
-            EResImage.ImgAutoTextManager, "")
+            EResImage.eciAutoTextManager, "")
             CommandbarGlobals.AddCommand _
             (GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
             "AutoTextCreateFromSel", "&New AutoText Item From Selection...", _
-            "Create a new AutoText item from selection", EResImage.ImgAutoTextAdd, "")
+            "Create a new AutoText item from selection", EResImage.eciAutoTextItemFromSel, "")
             ' The empty last argument on the other two commands gives them no key binding; this
             ' one gets Ctrl+Shift+Space.
             CommandbarGlobals.AddCommand _
             (GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
             "CodeLibraryManager", "Code &Library Explorer", _
             "Open the 'Code Library Explorer' window", _
-            EResImage.ImgCodeLibrary, "Ctrl+Shift+Space")
+            EResImage.eciCodeLibraryManager, "Ctrl+Shift+Space")
         End Sub
 
         Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
             CommandbarGlobals.AddButton _
             (GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, ParentCommandbar, _
            "AutoTextManager", "&AutoText Manager...", _
-           "Open the 'AutoText Manager' window", EResImage.ImgAutoTextManager, False, _
+           "Open the 'AutoText Manager' window", EResImage.eciAutoTextManager, False, _
             MsoButtonStyle.msoButtonIcon)
             CommandbarGlobals.AddButton _
             (GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, ParentCommandbar, _
             "AutoTextCreateFromSel", "&New AutoText Item From Selection...", _
-            "Create a new AutoText item from selection", EResImage.ImgAutoTextAdd, False, _
+            "Create a new AutoText item from selection", EResImage.eciAutoTextItemFromSel, False, _
             MsoButtonStyle.msoButtonIcon)
             CommandbarGlobals.AddButton _
             (GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, ParentCommandbar, _
            "CodeLibraryManager", "Code &Library Explorer", _
-           "Open the 'Code Library Explorer' window", EResImage.ImgCodeLibrary, True, _
+           "Open the 'Code Library Explorer' window", EResImage.eciCodeLibraryManager, True, _
             MsoButtonStyle.msoButtonIcon)
         End Sub
 
@@ -141,16 +141,16 @@ Namespace AppCommandbars
                 m_inAutoText = True
 
                 If [add] Then
-                    If Not Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) Then Exit Sub
+                    If Not Globals.Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) Then Exit Sub
                     If Not GlobalTypes.g_WindowHandler.ActiveEditorWindowType = _
-                    ActiveEditorWindowTypeEnum.emNone Then
-                        Utils.StdNoDocActiveMessage(False)
+                    ActiveEditorWindowTypeEnum.wtNone Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
-                    If Not Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, _
-                    ELanguageType.ltGeneric) _
+                    If Not Globals.Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, _
+                    ELanguageType.eltBoth) _
                     Then
-                        Utils.StdNoDocActiveMessage(False)
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
                     ssel = String.Empty
@@ -187,7 +187,7 @@ Namespace AppCommandbars
                 ' and stops here.
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrManagers.AutoText", ex)
             Finally
                 ' Runs on every Exit Sub inside the Try as well, so the flag is always cleared.
@@ -208,7 +208,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrManagers.CodeLibraryManager", ex)
             Finally
                 m_inCodeLibraryManager = False
@@ -236,7 +236,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrManagers.UIStdProps", ex)
             End Try
         End Sub

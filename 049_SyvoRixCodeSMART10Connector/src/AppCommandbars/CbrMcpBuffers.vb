@@ -36,7 +36,7 @@ Namespace AppCommandbars
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                                         "ViewMultipleCopyAndPasteBuffers", "Multiple Copy-and-Paste Buffers &View...", _
                                         "Shows the 'Multiple Copy && Paste Buffers' dialog box", _
-                                        EResImage.MultiCopyAndPasteBuffers, True, _
+                                        EResImage.eciMultipleCopyAndPaste, True, _
                                         Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption)
         End Sub
 
@@ -48,48 +48,48 @@ Namespace AppCommandbars
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
                                          "ViewMultipleCopyAndPasteBuffers", "Multiple Copy-and-Paste Buffers &View...", _
                                          "Shows the 'Multiple Copy && Paste Buffers' dialog box", _
-                                         EResImage.MultiCopyAndPasteBuffers, "")
+                                         EResImage.eciMultipleCopyAndPaste, "")
 
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "CopyBuffer0", "Copy Buffer &0...", "Copy Buffer 0", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer0))
+                                         "CopyBuffer0", "Copy Buffer &0...", "Copy Buffer 0", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer0))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "CopyBuffer1", "Copy Buffer &1...", "Copy Buffer 1", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer1))
+                                         "CopyBuffer1", "Copy Buffer &1...", "Copy Buffer 1", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer1))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "CopyBuffer2", "Copy Buffer &2...", "Copy Buffer 2", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer2))
+                                         "CopyBuffer2", "Copy Buffer &2...", "Copy Buffer 2", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer2))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "CopyBuffer3", "Copy Buffer &3...", "Copy Buffer 3", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer3))
+                                         "CopyBuffer3", "Copy Buffer &3...", "Copy Buffer 3", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer3))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "CopyBuffer4", "Copy Buffer &4...", "Copy Buffer 4", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer4))
+                                         "CopyBuffer4", "Copy Buffer &4...", "Copy Buffer 4", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer4))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "CopyBuffer5", "Copy Buffer &5...", "Copy Buffer 5", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer5))
+                                         "CopyBuffer5", "Copy Buffer &5...", "Copy Buffer 5", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer5))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "CopyBuffer6", "Copy Buffer &6...", "Copy Buffer 6", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer6))
+                                         "CopyBuffer6", "Copy Buffer &6...", "Copy Buffer 6", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer6))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "CopyBuffer7", "Copy Buffer &7...", "Copy Buffer 7", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer7))
+                                         "CopyBuffer7", "Copy Buffer &7...", "Copy Buffer 7", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer7))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "CopyBuffer8", "Copy Buffer &8...", "Copy Buffer 8", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer8))
+                                         "CopyBuffer8", "Copy Buffer &8...", "Copy Buffer 8", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer8))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "CopyBuffer9", "Copy Buffer &9...", "Copy Buffer 9", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer9))
+                                         "CopyBuffer9", "Copy Buffer &9...", "Copy Buffer 9", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer9))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "PasteBuffer0", "Paste Buffer &0...", "Paste Buffer 0", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer0))
+                                         "PasteBuffer0", "Paste Buffer &0...", "Paste Buffer 0", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer0))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "PasteBuffer1", "Paste Buffer &1...", "Paste Buffer 1", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer1))
+                                         "PasteBuffer1", "Paste Buffer &1...", "Paste Buffer 1", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer1))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "PasteBuffer2", "Paste Buffer &2...", "Paste Buffer 2", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer2))
+                                         "PasteBuffer2", "Paste Buffer &2...", "Paste Buffer 2", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer2))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "PasteBuffer3", "Paste Buffer &3...", "Paste Buffer 3", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer3))
+                                         "PasteBuffer3", "Paste Buffer &3...", "Paste Buffer 3", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer3))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "PasteBuffer4", "Paste Buffer &4...", "Paste Buffer 4", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer4))
+                                         "PasteBuffer4", "Paste Buffer &4...", "Paste Buffer 4", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer4))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "PasteBuffer5", "Paste Buffer &5...", "Paste Buffer 5", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer5))
+                                         "PasteBuffer5", "Paste Buffer &5...", "Paste Buffer 5", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer5))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "PasteBuffer6", "Paste Buffer &6...", "Paste Buffer 6", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer6))
+                                         "PasteBuffer6", "Paste Buffer &6...", "Paste Buffer 6", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer6))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "PasteBuffer7", "Paste Buffer &7...", "Paste Buffer 7", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer7))
+                                         "PasteBuffer7", "Paste Buffer &7...", "Paste Buffer 7", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer7))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "PasteBuffer8", "Paste Buffer &8...", "Paste Buffer 8", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer8))
+                                         "PasteBuffer8", "Paste Buffer &8...", "Paste Buffer 8", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer8))
             CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, _
-                                         "PasteBuffer9", "Paste Buffer &9...", "Paste Buffer 9", EResImage.None, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer9))
+                                         "PasteBuffer9", "Paste Buffer &9...", "Paste Buffer 9", EResImage.eciNone, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer9))
         End Sub
 
         Public Sub Initialize()

@@ -32,32 +32,32 @@ Friend Class CbrOutlining
     oSubCommandbar = CommandbarGlobals.AddPopupMenu(g_dteMain, ParentCommandbar, sSubmenuCmd)
 
     CommandbarGlobals.AddButton(g_dteMain, g_addinMain, oSubCommandbar, _
-      sCommand:="CollapseDefinitions", _
-      sCaption:="Collapse &Definitions", _
-      sToolTip:="Collapses Definitions")
+      CommandName:="CollapseDefinitions", _
+      Caption:="Collapse &Definitions", _
+      ToolTip:="Collapses Definitions")
 
     CommandbarGlobals.AddButton(g_dteMain, g_addinMain, oSubCommandbar, _
-      sCommand:="CollapseRegions", _
-      sCaption:="Collapse R&egions", _
-      sToolTip:="Collapses all 'Region' definitions in the current document")
+      CommandName:="CollapseRegions", _
+      Caption:="Collapse R&egions", _
+      ToolTip:="Collapses all 'Region' definitions in the current document")
 
     CommandbarGlobals.AddButton(g_dteMain, g_addinMain, oSubCommandbar, _
-      sCommand:="CollapseZones", _
-      sCaption:="Collapse Z&ones", _
-      sToolTip:="Collapses all 'Zone' definitions in the current document")
+      CommandName:="CollapseZones", _
+      Caption:="Collapse Z&ones", _
+      ToolTip:="Collapses all 'Zone' definitions in the current document")
 
     ' bBeginGroup puts a separator above the create buttons so they sit apart from the collapse
     ' buttons.
     CommandbarGlobals.AddButton(g_dteMain, g_addinMain, oSubCommandbar, _
-      sCommand:="CreateRegionFromSelection", _
-      sCaption:="Create &Region From Selection...", _
-      sToolTip:="Creates a new 'Region' based on the current selection", _
-      bBeginGroup:=True)
+      CommandName:="CreateRegionFromSelection", _
+      Caption:="Create &Region From Selection...", _
+      ToolTip:="Creates a new 'Region' based on the current selection", _
+      BeginGroup:=True)
 
     CommandbarGlobals.AddButton(g_dteMain, g_addinMain, oSubCommandbar, _
-      sCommand:="CreateZoneFromSelection", _
-      sCaption:="Create &Zone From Selection...", _
-      sToolTip:="Creates a new 'Zone' based on the current selection")
+      CommandName:="CreateZoneFromSelection", _
+      Caption:="Create &Zone From Selection...", _
+      ToolTip:="Creates a new 'Zone' based on the current selection")
 
   End Sub
 
@@ -67,15 +67,15 @@ Friend Class CbrOutlining
   ''' </summary>
   Public Sub UISetup_AddCommands()
 
-    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, sCommand:="CollapseDefinitions", sName:="Collapse &Definitions", sToolTip:="Collapses Definitions")
+    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, CommandName:="CollapseDefinitions", Caption:="Collapse &Definitions", ToolTip:="Collapses Definitions")
 
-    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, sCommand:="CollapseRegions", sName:="Collapse R&egions", sToolTip:="Collapses all 'Region' definitions in the current document")
+    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, CommandName:="CollapseRegions", Caption:="Collapse R&egions", ToolTip:="Collapses all 'Region' definitions in the current document")
 
-    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, sCommand:="CollapseZones", sName:="Collapse Z&ones", sToolTip:="Collapses all 'Zone' definitions in the current document")
+    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, CommandName:="CollapseZones", Caption:="Collapse Z&ones", ToolTip:="Collapses all 'Zone' definitions in the current document")
 
-    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, sCommand:="CreateRegionFromSelection", sName:="Create &Region From Selection...", sToolTip:="Creates a new 'Region' based on the current selection")
+    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, CommandName:="CreateRegionFromSelection", Caption:="Create &Region From Selection...", ToolTip:="Creates a new 'Region' based on the current selection")
 
-    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, sCommand:="CreateZoneFromSelection", sName:="Create &Zone From Selection...", sToolTip:="Creates a new 'Zone' based on the current selection")
+    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, CommandName:="CreateZoneFromSelection", Caption:="Create &Zone From Selection...", ToolTip:="Creates a new 'Zone' based on the current selection")
 
   End Sub
 
@@ -88,31 +88,31 @@ Friend Class CbrOutlining
     oSubCommandbar = CommandbarGlobals.AddPopupMenu(g_dteMain, ParentCommandbar, sSubmenuCmd, True)
 
     CommandbarGlobals.AddButton(g_dteMain, g_addinMain, oSubCommandbar, _
-      sCommand:="CollapseDefinitions", _
-      sCaption:="Collapse &Definitions", _
-      sToolTip:="Collapses Definitions")
+      CommandName:="CollapseDefinitions", _
+      Caption:="Collapse &Definitions", _
+      ToolTip:="Collapses Definitions")
 
     CommandbarGlobals.AddButton(g_dteMain, g_addinMain, oSubCommandbar, _
-      sCommand:="CollapseRegions", _
-      sCaption:="Collapse R&egions", _
-      sToolTip:="Collapses all 'Region' definitions in the current document")
+      CommandName:="CollapseRegions", _
+      Caption:="Collapse R&egions", _
+      ToolTip:="Collapses all 'Region' definitions in the current document")
 
     CommandbarGlobals.AddButton(g_dteMain, g_addinMain, oSubCommandbar, _
-      sCommand:="CollapseZones", _
-      sCaption:="Collapse Z&ones", _
-      sToolTip:="Collapses all 'Zone' definitions in the current document")
+      CommandName:="CollapseZones", _
+      Caption:="Collapse Z&ones", _
+      ToolTip:="Collapses all 'Zone' definitions in the current document")
 
 
     CommandbarGlobals.AddButton(g_dteMain, g_addinMain, oSubCommandbar, _
-      sCommand:="CreateRegionFromSelection", _
-      sCaption:="Create &Region From Selection...", _
-      sToolTip:="Creates a new 'Region' based on the current selection", _
-      bBeginGroup:=True)
+      CommandName:="CreateRegionFromSelection", _
+      Caption:="Create &Region From Selection...", _
+      ToolTip:="Creates a new 'Region' based on the current selection", _
+      BeginGroup:=True)
 
     CommandbarGlobals.AddButton(g_dteMain, g_addinMain, oSubCommandbar, _
-      sCommand:="CreateZoneFromSelection", _
-      sCaption:="Create &Zone From Selection...", _
-      sToolTip:="Creates a new 'Zone' based on the current selection")
+      CommandName:="CreateZoneFromSelection", _
+      Caption:="Create &Zone From Selection...", _
+      ToolTip:="Creates a new 'Zone' based on the current selection")
 
   End Sub
 
@@ -173,15 +173,15 @@ Friend Class CbrOutlining
     If ParentCommandbar IsNot Nothing Then
 
       CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar,
-        sCommand:="CreateRegionFromSelection",
-        sCaption:="Create &Region From Selection",
-        sToolTip:="Create a new 'Region' based on the current selection",
-        bBeginGroup:=True)
+        CommandName:="CreateRegionFromSelection",
+        Caption:="Create &Region From Selection",
+        ToolTip:="Create a new 'Region' based on the current selection",
+        BeginGroup:=True)
 
       CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar,
-        sCommand:="CreateZoneFromSelection",
-        sCaption:="Create &Zone From Selection",
-        sToolTip:="Create a new 'Zone' based on the current selection")
+        CommandName:="CreateZoneFromSelection",
+        Caption:="Create &Zone From Selection",
+        ToolTip:="Create a new 'Zone' based on the current selection")
 
     End If
 
@@ -200,14 +200,14 @@ Friend Class CbrOutlining
         ' With no project open the command exits without any message.
         If IsProjectOpen(g_dteMain) = False Then Exit Sub
 
-        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.g_enCodeEditor Then
+        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
           StdNoDocActiveMessage()
           Exit Sub
         End If
 
         ' Only Visual Basic documents in a code editor are accepted; anything else gets the
         ' standard no-document message.
-        If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CsLanguageVB) = False Then
+        If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
           StdNoDocActiveMessage()
           Exit Sub
         End If
@@ -244,12 +244,12 @@ Friend Class CbrOutlining
       Try
         If IsProjectOpen(g_dteMain) = False Then Exit Sub
 
-        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.g_enCodeEditor Then
+        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
           StdNoDocActiveMessage()
           Exit Sub
         End If
 
-        If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CsLanguageVB) = False Then
+        If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
           StdNoDocActiveMessage()
           Exit Sub
         End If
@@ -282,12 +282,12 @@ Friend Class CbrOutlining
       Try
         If IsProjectOpen(g_dteMain) = False Then Exit Sub
 
-        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.g_enCodeEditor Then
+        If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
           StdNoDocActiveMessage()
           Exit Sub
         End If
 
-        If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CsLanguageVB) = False Then
+        If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
           StdNoDocActiveMessage()
           Exit Sub
         End If
@@ -321,12 +321,12 @@ Friend Class CbrOutlining
     Try
       If IsProjectOpen(g_dteMain) = False Then Exit Sub
 
-      If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.g_enCodeEditor Then
+      If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
         StdNoDocActiveMessage()
         Exit Sub
       End If
 
-      If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CsLanguageVB) = False Then
+      If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
         StdNoDocActiveMessage()
         Exit Sub
       End If
@@ -362,12 +362,12 @@ Friend Class CbrOutlining
     Try
       If IsProjectOpen(g_dteMain) = False Then Exit Sub
 
-      If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.g_enCodeEditor Then
+      If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
         StdNoDocActiveMessage()
         Exit Sub
       End If
 
-      If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CsLanguageVB) = False Then
+      If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
         StdNoDocActiveMessage()
         Exit Sub
       End If

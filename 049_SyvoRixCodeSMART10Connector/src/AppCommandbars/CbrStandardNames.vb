@@ -24,16 +24,16 @@ Friend Class CbrStandardNames
   Public Sub UISetup_AddToMenu(ParentCommandbar As CommandBar)
 
     CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar,
-      sCommand:="NamingStandardsManager",
-      sCaption:="&Naming Standards Manager...",
-      sToolTip:="Open the 'Naming Standards Manager' window",
-      eImage:=EResImage.g_eri_NSM_Small)
+      CommandName:="NamingStandardsManager",
+      Caption:="&Naming Standards Manager...",
+      ToolTip:="Open the 'Naming Standards Manager' window",
+      ImageIndex:=EResImage.eciStandardsManager)
 
   End Sub
 
   Public Sub UISetup_AddCommands()
 
-    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, sCommand:="NamingStandardsManager", sName:="&Naming Standards Manager...", sToolTip:="Open the 'Naming Standards Manager' window", eImage:=EResImage.g_eri_NSM_Small)
+    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, CommandName:="NamingStandardsManager", Caption:="&Naming Standards Manager...", ToolTip:="Open the 'Naming Standards Manager' window", ImageIndex:=EResImage.eciStandardsManager)
 
   End Sub
 

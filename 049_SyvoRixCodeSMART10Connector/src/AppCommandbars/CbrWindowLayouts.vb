@@ -43,7 +43,7 @@ Namespace AppCommandbars
       cbWindowLayoutsManager =
                 CommandbarGlobals.AddButton(g_dteMain, g_addinMain, ParentCommandbar,
                     "WindowLayoutsManager", "Window Layouts &Manager...", "Open the 'Window Layouts Manager' dialog box",
-                      EResImage.NONE, True, MsoButtonStyle.msoButtonIconAndCaption)
+                      EResImage.eciNone, True, MsoButtonStyle.msoButtonIconAndCaption)
 
       ' Hide it, it will be shown later by ShowHideObsoleteCommands().
       If cbWindowLayoutsManager IsNot Nothing Then
@@ -66,7 +66,7 @@ Namespace AppCommandbars
       ' two calls in step.
       CommandbarGlobals.AddCommand(g_dteMain, g_addinMain,
                 "WindowLayoutsManager", "Window Layouts &Manager...", "Open the 'Window Layouts Manager' dialog box",
-                EResImage.NONE, "")
+                EResImage.eciNone, "")
 
       End Sub ' CbrWindowLayouts.UISetup_AddCommands
 
@@ -150,7 +150,7 @@ Namespace AppCommandbars
         ' rethrown.
         Throw
       Catch ex As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " &
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " &
               "SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrWindowLayouts.WindowLayoutsManager", ex)
       Finally
         '********** Exclusive dialog box handling. **********

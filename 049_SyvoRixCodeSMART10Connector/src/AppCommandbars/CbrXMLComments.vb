@@ -41,25 +41,25 @@ Namespace AppCommandbars
 
       CommandbarGlobals.AddButton(g_dteMain, g_addinMain,
             cbrXMLComments, "InsertXMLComment", "Insert &XML Comment",
-                "Insert an XML comment for the current item", EResImage.NONE, False, MsoButtonStyle.msoButtonIconAndCaption)
+                "Insert an XML comment for the current item", EResImage.eciNone, False, MsoButtonStyle.msoButtonIconAndCaption)
 
       '// 'Live XML Preview Window' commandbar button.
 
       CommandbarGlobals.AddButton(g_dteMain, g_addinMain,
             cbrXMLComments, "XMLPreview", "XML Comments &Preview Window",
-                "XML Preview comment for the current code element", EResImage.XMLPreview, True, MsoButtonStyle.msoButtonIconAndCaption)
+                "XML Preview comment for the current code element", EResImage.eciPreviewXML, True, MsoButtonStyle.msoButtonIconAndCaption)
 
       '// 'Build Web Comment Page' commandbar button.
 
       CommandbarGlobals.AddButton(g_dteMain, g_addinMain,
             cbrXMLComments, "BuildWebCommentPages", "Build &Web Comment Pages",
-                "Build solution web pages containing XML comments", EResImage.NONE, False, MsoButtonStyle.msoButtonIconAndCaption)
+                "Build solution web pages containing XML comments", EResImage.eciNone, False, MsoButtonStyle.msoButtonIconAndCaption)
 
       '// 'Customize the XML Comment Templates' lauch commandbar button.
 
       CommandbarGlobals.AddButton(g_dteMain, g_addinMain,
             cbrXMLComments, "CustomizeXMLCommentTemplates", "Customize the XML Comment &Templates...",
-                "Open the 'XML Comment Templates Manager'", EResImage.XmlTemplate, True, MsoButtonStyle.msoButtonIconAndCaption)
+                "Open the 'XML Comment Templates Manager'", EResImage.eciCommentTemplates, True, MsoButtonStyle.msoButtonIconAndCaption)
 
       End Sub ' CbrXMLComments.UISetup_AddToMenu
 
@@ -74,13 +74,13 @@ Namespace AppCommandbars
       ' Each name here must match the name given to AddButton in both the menu and the toolbar
       ' setup. Three of them must also match a Case in HandleCommand.
       CommandbarGlobals.AddCommand(g_dteMain, g_addinMain,
-                "InsertXMLComment", "Insert &XML Comment", "Insert an XML comment for the current item", EResImage.NONE, "")
+                "InsertXMLComment", "Insert &XML Comment", "Insert an XML comment for the current item", EResImage.eciNone, "")
       CommandbarGlobals.AddCommand(g_dteMain, g_addinMain,
-                "XMLPreview", "XML Comments &Preview Window", "XML Preview comment for the current code element", EResImage.XMLPreview, "")
+                "XMLPreview", "XML Comments &Preview Window", "XML Preview comment for the current code element", EResImage.eciPreviewXML, "")
       CommandbarGlobals.AddCommand(g_dteMain, g_addinMain,
-                "BuildWebCommentPages", "Build &Web Comment Pages", "Build solution web pages containing XML comments", EResImage.NONE, "")
+                "BuildWebCommentPages", "Build &Web Comment Pages", "Build solution web pages containing XML comments", EResImage.eciNone, "")
       CommandbarGlobals.AddCommand(g_dteMain, g_addinMain,
-                "CustomizeXMLCommentTemplates", "Customize the XML Comment &Templates...", "Open the 'XML Comment Templates Manager'", EResImage.XmlTemplate, "")
+                "CustomizeXMLCommentTemplates", "Customize the XML Comment &Templates...", "Open the 'XML Comment Templates Manager'", EResImage.eciCommentTemplates, "")
 
       End Sub ' CbrXMLComments.UISetup_AddCommands
 
@@ -98,21 +98,21 @@ Namespace AppCommandbars
 
       CommandbarGlobals.AddButton(g_dteMain, g_addinMain,
             ParentCommandbar, "InsertXMLComment", "Insert &XML comment",
-                "Insert an XML Comment", EResImage.NONE, False, MsoButtonStyle.msoButtonIconAndCaption)
+                "Insert an XML Comment", EResImage.eciNone, False, MsoButtonStyle.msoButtonIconAndCaption)
 
       ' Toolbar buttons reuse the menu command names, so a click from either place reaches the
       ' same Case in HandleCommand.
       CommandbarGlobals.AddButton(g_dteMain, g_addinMain,
             ParentCommandbar, "XMLPreview", "XML Comments &Preview Window",
-                "XML Preview comment for the current code element", EResImage.XMLPreview, True, MsoButtonStyle.msoButtonIconAndCaption)
+                "XML Preview comment for the current code element", EResImage.eciPreviewXML, True, MsoButtonStyle.msoButtonIconAndCaption)
 
       CommandbarGlobals.AddButton(g_dteMain, g_addinMain,
             ParentCommandbar, "BuildWebCommentPages", "Build &Web Comment Pages",
-                "Build solution web pages containing XML comments", EResImage.NONE, False, MsoButtonStyle.msoButtonIconAndCaption)
+                "Build solution web pages containing XML comments", EResImage.eciNone, False, MsoButtonStyle.msoButtonIconAndCaption)
 
       CommandbarGlobals.AddButton(g_dteMain, g_addinMain,
             ParentCommandbar, "CustomizeXMLCommentTemplates", "Customize the XML Comment &Templates...",
-                "Open the 'XML Comment Templates Manager'", EResImage.XmlTemplate, True, MsoButtonStyle.msoButtonIconAndCaption)
+                "Open the 'XML Comment Templates Manager'", EResImage.eciCommentTemplates, True, MsoButtonStyle.msoButtonIconAndCaption)
 
       End Sub ' CbrXMLComments.UISetup_AddToToolbar
 
@@ -200,7 +200,7 @@ Namespace AppCommandbars
         ' swallowed, so HandleCommand still returns True.
         Throw
       Catch ex As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " &
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " &
               "SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrXMLComments.InsertXmlComment (System.Object, System.Boolean, System.Boolean)", ex)
       Finally
         '  Add any required cleanup code here.
@@ -231,7 +231,7 @@ Namespace AppCommandbars
       Catch ax As SyvoRixException
         Throw
       Catch ex As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " &
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " &
               "SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrXMLComments.GenerateXmlComments (System.Object, System.Boolean, System.Boolean)", ex)
       Finally
         '  Add any required cleanup code here.
@@ -262,7 +262,7 @@ Namespace AppCommandbars
       Catch ax As SyvoRixException
         Throw
       Catch ex As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " &
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " &
               "SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrXMLComments.GenerateXmlCommentsSol (System.Object, System.Boolean, System.Boolean)", ex)
       Finally
         '  Add any required cleanup code here.
@@ -294,7 +294,7 @@ Namespace AppCommandbars
       Catch ax As SyvoRixException
         Throw
       Catch ex As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " &
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " &
               "SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrXMLComments.m_CreateWebComments_Menu (System.Object, System.Boolean, System.Boolean)", ex)
       Finally
         '  Add any required cleanup code here.
@@ -326,7 +326,7 @@ Namespace AppCommandbars
         ' As in the other commands, only a SyvoRixException leaves this method.
         Throw
       Catch ex As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " &
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " &
               "SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrXMLComments.m_ConfigureXmlCommentTemplates_Menu (System.Object, System.Boolean, System.Boolean)", ex)
       Finally
         '  Add any required cleanup code here.

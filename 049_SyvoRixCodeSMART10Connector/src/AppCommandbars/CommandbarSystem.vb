@@ -152,7 +152,7 @@ Namespace AppCommandbars
             End Try
 
             ' Shown once after the whole build, so several failed bars give one message.
-            If Utils.AtLeastOneCmbrError Then
+            If Globals.Utils.AtLeastOneCmbrError Then
                 MsgBox("CodeSMART failed adding one or more custom commandbars to the Visual Studio IDE (mounted commandbars should be usable though)." & vbCrLf & vbCrLf &
                        "The commandbars creation log is '{My Documents}\My CodeSMART Files\VS.NET Edition\CmbErrorLog.txt'" & " - please send this file to SyvoRix for further analysis.",
                        MsgBoxStyle.Critical, "CodeSMART")
@@ -296,14 +296,14 @@ Namespace AppCommandbars
                 cbrToolMenu = cbpMainMenu.CommandBar
 
                 ' CodeMAP
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "CodeExplorer", "&CodeMAP", "Switch to the active code window's CodeMAP", EResImage.IMG_CodesmartCodeBrowser, True)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "CodeExplorer", "&CodeMAP", "Switch to the active code window's CodeMAP", EResImage.eciCodeExplorer, True)
 
                 ' Code Flow and Code Jump for Active CodeMap. Default position (_after_ the codemap)
                 _cbrs.oCbrCodeFlow.UISetup_AddToMenu(cbrToolMenu)
 
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "DesignerExplorer", "De&signer Explorer", "Open the 'Designer Explorer' window", EResImage.IMG_DesignerExplorer)
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "DefinitionsHighlight", "&Editor View Enhancer", "Open the VS10x Editor View Enhancer about dialog", EResImage.NONE, True)
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "CommentExtender", "Comments E&xtender", "Open the VS10x Comment Extender about dialog", EResImage.NONE)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "DesignerExplorer", "De&signer Explorer", "Open the 'Designer Explorer' window", EResImage.eciDesignerExplorer)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "DefinitionsHighlight", "&Editor View Enhancer", "Open the VS10x Editor View Enhancer about dialog", EResImage.eciNone, True)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "CommentExtender", "Comments E&xtender", "Open the VS10x Comment Extender about dialog", EResImage.eciNone)
 
                 Dim cbpCodeMarker As CommandBar = CommandbarGlobals.AddPopupMenu(g_dteMain, cbrToolMenu, "Code Mar&ker", True)
 
@@ -311,7 +311,7 @@ Namespace AppCommandbars
                 CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpCodeMarker, "CodeMarkerGreen", "&Green", "Highlight the current selection with a green marker")
                 CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpCodeMarker, "CodeMarkerCyan", "&Cyan", "Highlight the current selection with a cyan marker")
                 CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpCodeMarker, "CodeMarkerMagenta", "&Magenta", "Highlight the current selection with a magenta marker")
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpCodeMarker, "CodeMarkerNone", "&Remove Highlight", "Remove highlight for the current selection", EResImage.NONE, True)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpCodeMarker, "CodeMarkerNone", "&Remove Highlight", "Remove highlight for the current selection", EResImage.eciNone, True)
 
                 Dim cbpMethodBlockMarker As CommandBar = CommandbarGlobals.AddPopupMenu(g_dteMain, cbrToolMenu, "Method &Block Highlighter")
 
@@ -319,7 +319,7 @@ Namespace AppCommandbars
                 CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMethodBlockMarker, "MethodBlockMarkerGreen", "&Green", "Highlight the current method body with a green marker")
                 CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMethodBlockMarker, "MethodBlockMarkerCyan", "&Cyan", "Highlight the current method body with a cyan marker")
                 CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMethodBlockMarker, "MethodBlockMarkerMagenta", "&Magenta", "Highlight the current method body with a magenta marker")
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMethodBlockMarker, "MethodBlockMarkerNone", "&Remove Highlight", "Remove highlight for the current method body", EResImage.NONE, True)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpMethodBlockMarker, "MethodBlockMarkerNone", "&Remove Highlight", "Remove highlight for the current method body", EResImage.eciNone, True)
 
                 ' Search and Replace
                 _cbrs.oCbrExtendedFind.UISetup_AddToMenu(cbrToolMenu)
@@ -356,20 +356,20 @@ Namespace AppCommandbars
                 ' Commenting and Tagging
                 _cbrs.oCbrXMLComments.UISetup_AddToMenu(cbrToolMenu)
 
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "CodeFormatter", "Code Fo&rmatter...", "Open the 'Code Formatter' wizard", EResImage.IMG_Formatter, True)
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "SortProcedures", "S&ort Procedures...", "Sort procedures by name and scope", EResImage.IMG_DesignerSortTool)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "CodeFormatter", "Code Fo&rmatter...", "Open the 'Code Formatter' wizard", EResImage.eciCodeReformatter, True)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "SortProcedures", "S&ort Procedures...", "Sort procedures by name and scope", EResImage.eciProcedureSorter)
 
                 _cbrs.oCbrDesignerTools.UISetup_AddToMenu(cbrToolMenu)
 
                 ' Reviews
                 Dim cbpReviews As CommandBar = CommandbarGlobals.AddPopupMenu(g_dteMain, cbrToolMenu, "R&eview and Analysis Tools", True)
 
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpReviews, "CodeAnalyzer", "&Code Analyzer...", "Perform a Code Analysis", EResImage.IMG_CodeAnalyzer, True)
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpReviews, "DesignerAnalyzer", "&Designer Analyzer...", "Open the Designer Analyzer", EResImage.IMG_DesignerAnalyzer)
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpReviews, "SpellingChecker", "Spelling C&hecker...", "Check Spelling at a Specified Scope", EResImage.IMG_SpellingChecker, True)
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpReviews, "ReviewStrings", "&Strings Review...", "Review Strings at a Specified Scope", EResImage.IMG_ReviewStrings)
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpReviews, "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Check definition and in-method comments for a Specified Scope", EResImage.IMG_CodeCommentingAnalyzer)
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpReviews, "Statistics", "Stat&istics...", "Calculate Code Statistics", EResImage.IMG_CodeStatistics, True)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpReviews, "CodeAnalyzer", "&Code Analyzer...", "Perform a Code Analysis", EResImage.eciCodeAnalyzer, True)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpReviews, "DesignerAnalyzer", "&Designer Analyzer...", "Open the Designer Analyzer", EResImage.eciDesignerAnalyzer)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpReviews, "SpellingChecker", "Spelling C&hecker...", "Check Spelling at a Specified Scope", EResImage.eciSpellingChecker, True)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpReviews, "ReviewStrings", "&Strings Review...", "Review Strings at a Specified Scope", EResImage.eciReviewStrings)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpReviews, "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Check definition and in-method comments for a Specified Scope", EResImage.eciCodeCommentingConformity)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpReviews, "Statistics", "Stat&istics...", "Calculate Code Statistics", EResImage.eciCodeStatistics, True)
 
                 ' Windows
                 Dim cbpSubMenu As CommandBar = CommandbarGlobals.AddPopupMenu(g_dteMain, cbrToolMenu, "&Windows", True)
@@ -385,13 +385,13 @@ Namespace AppCommandbars
                 CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbpOther, "SelectionPopup", "&Selection Popup", "Display information about the 'Selection Popup' VS10x extension")
 
                 ' Options
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "ControlPanel", "CodeSMART Control &Panel...", "Open the CodeSMART Control Panel", EResImage.IMG_Options, True)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "ControlPanel", "CodeSMART Control &Panel...", "Open the CodeSMART Control Panel", EResImage.eciOptions, True)
 
                 ' Help
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "OnlineDocumentation", "Online Documentation", "Open the online documentation", EResImage.HelpLink)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbrToolMenu, "OnlineDocumentation", "Online Documentation", "Open the online documentation", EResImage.eciHelp)
 
             Catch oEx As Exception
-                Utils.ExceptionMessage("Exception while creating the main menu.", oEx)
+                Globals.Utils.ExceptionMessage("Exception while creating the main menu.", oEx)
             End Try
         End Sub
 
@@ -463,13 +463,13 @@ Namespace AppCommandbars
                         End If
 
                     Catch exc As Exception
-                        Utils.ExceptionMessage("Could not set toolbar visibility for: 'CodeSMART Navigation and IDE Tools'. bShow: " & CStr(visible), exc)
+                        Globals.Utils.ExceptionMessage("Could not set toolbar visibility for: 'CodeSMART Navigation and IDE Tools'. bShow: " & CStr(visible), exc)
                     End Try
                 Else
                     Xout.LogInf("_SaveRestoreVisibility: toolbar1 is nothing")
                 End If
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception (2) while restoring CodeSMART commandbars visibility " & info & ".", ex)
+                Globals.Utils.ExceptionMessage("Exception (2) while restoring CodeSMART commandbars visibility " & info & ".", ex)
             End Try
 
             Try
@@ -493,13 +493,13 @@ Namespace AppCommandbars
                         End If
 
                     Catch exc As Exception
-                        Utils.ExceptionMessage("Could not set toolbar visibility for: 'CodeSMART Managers and Review Tools'. bShow: " & CStr(visible), exc)
+                        Globals.Utils.ExceptionMessage("Could not set toolbar visibility for: 'CodeSMART Managers and Review Tools'. bShow: " & CStr(visible), exc)
                     End Try
                 Else
                     Xout.LogInf("_SaveRestoreVisibility: toolbar2 is nothing")
                 End If
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception (3) while restoring CodeSMART commandbars visibility " & info & ".", ex)
+                Globals.Utils.ExceptionMessage("Exception (3) while restoring CodeSMART commandbars visibility " & info & ".", ex)
             End Try
 
             Try
@@ -523,13 +523,13 @@ Namespace AppCommandbars
                         End If
 
                     Catch exc As Exception
-                        Utils.ExceptionMessage("Could not set toolbar visibility for: 'CodeSMART Designer Edit Tools'. bShow: " & CStr(visible), exc)
+                        Globals.Utils.ExceptionMessage("Could not set toolbar visibility for: 'CodeSMART Designer Edit Tools'. bShow: " & CStr(visible), exc)
                     End Try
                 Else
                     Xout.LogInf("_SaveRestoreVisibility: toolbar3 is nothing")
                 End If
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception (4) while restoring CodeSMART commandbars visibility " & info & ".", ex)
+                Globals.Utils.ExceptionMessage("Exception (4) while restoring CodeSMART commandbars visibility " & info & ".", ex)
             End Try
 
             Try
@@ -553,13 +553,13 @@ Namespace AppCommandbars
                         End If
 
                     Catch exc As Exception
-                        Utils.ExceptionMessage("Could not set toolbar visibility for: 'CodeSMART Code Edit Tools'. bShow: " & CStr(visible), exc)
+                        Globals.Utils.ExceptionMessage("Could not set toolbar visibility for: 'CodeSMART Code Edit Tools'. bShow: " & CStr(visible), exc)
                     End Try
                 Else
                     Xout.LogInf("_SaveRestoreVisibility: toolbar4 is nothing")
                 End If
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception (5) while restoring CodeSMART commandbars visibility " & info & ".", ex)
+                Globals.Utils.ExceptionMessage("Exception (5) while restoring CodeSMART commandbars visibility " & info & ".", ex)
             End Try
 
             Try
@@ -576,7 +576,7 @@ Namespace AppCommandbars
                     End If
                 Next
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception (6) while restoring CodeSMART commandbars visibility " & info & ".", ex)
+                Globals.Utils.ExceptionMessage("Exception (6) while restoring CodeSMART commandbars visibility " & info & ".", ex)
             End Try
 
             Try
@@ -589,7 +589,7 @@ Namespace AppCommandbars
                     End If
                 Next
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception (7) while restoring CodeSMART commandbars visibility " & info & ".", ex)
+                Globals.Utils.ExceptionMessage("Exception (7) while restoring CodeSMART commandbars visibility " & info & ".", ex)
             End Try
         End Sub
 
@@ -650,7 +650,7 @@ Namespace AppCommandbars
 
 
             Catch exc As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem._ApplyCodeMarker", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem._ApplyCodeMarker", exc)
             End Try
 
         End Sub
@@ -673,7 +673,7 @@ Namespace AppCommandbars
                     End If
                 End If
             Catch exc As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem._ApplyMethodBlockMarker", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem._ApplyMethodBlockMarker", exc)
             End Try
         End Sub
         Public Sub HandleCommand(ByVal CmdName As String)
@@ -708,7 +708,7 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
             Catch exc1 As Exception
-                Utils.ExceptionMessage("Exception 1 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc1)
+                Globals.Utils.ExceptionMessage("Exception 1 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc1)
             End Try
 
             Try
@@ -716,7 +716,7 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
             Catch exc2 As Exception
-                Utils.ExceptionMessage("Exception 2 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc2)
+                Globals.Utils.ExceptionMessage("Exception 2 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc2)
             End Try
 
 
@@ -741,7 +741,7 @@ Namespace AppCommandbars
                             End If
                         End If
                     Catch exc As Exception
-                        Utils.ExceptionMessage("Exception 3 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
+                        Globals.Utils.ExceptionMessage("Exception 3 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
                     End Try
 
                 Case "DefinitionsHighlight"
@@ -756,7 +756,7 @@ Namespace AppCommandbars
                             End If
                         End If
                     Catch exc As Exception
-                        Utils.ExceptionMessage("Exception 4 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
+                        Globals.Utils.ExceptionMessage("Exception 4 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
                     End Try
 
                 Case "CommentExtender"
@@ -771,7 +771,7 @@ Namespace AppCommandbars
                             End If
                         End If
                     Catch exc As Exception
-                        Utils.ExceptionMessage("Exception 5 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
+                        Globals.Utils.ExceptionMessage("Exception 5 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
                     End Try
 
                 Case "CodeMarkerYellow"
@@ -808,7 +808,7 @@ Namespace AppCommandbars
                             End If
                         End If
                     Catch exc As Exception
-                        Utils.ExceptionMessage("Exception 6 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
+                        Globals.Utils.ExceptionMessage("Exception 6 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
                     End Try
                 Case "InsertDebugNames"
                     Try
@@ -822,7 +822,7 @@ Namespace AppCommandbars
                             End If
                         End If
                     Catch exc As Exception
-                        Utils.ExceptionMessage("Exception 7 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
+                        Globals.Utils.ExceptionMessage("Exception 7 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
                     End Try
 
                 Case "ScrollMap"
@@ -839,7 +839,7 @@ Namespace AppCommandbars
                             End If
                         End If
                     Catch exc As Exception
-                        Utils.ExceptionMessage("Exception 8 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
+                        Globals.Utils.ExceptionMessage("Exception 8 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
                     End Try
 
                 Case "SuperCopyPaste"
@@ -853,7 +853,7 @@ Namespace AppCommandbars
                             End If
                         End If
                     Catch exc As Exception
-                        Utils.ExceptionMessage("Exception 9 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
+                        Globals.Utils.ExceptionMessage("Exception 9 caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CommandbarSystem.HandleCommand", exc)
                     End Try
 
                 Case "DesignerExplorer"
@@ -904,7 +904,7 @@ Namespace AppCommandbars
                     g_oXMLAnalyzer.ShowResults()
                     g_oToolWindows.AdjustSizeIfNull(g_oXMLAnalyzer.Window)
                 Case "CodeAnalyzerPane"
-                    g_oCodeAnalyzer.ShowResults()
+                    g_oCodeAnalyzer.ShowResults(False)
                     g_oToolWindows.AdjustSizeIfNull(g_oCodeAnalyzer.Window)
                 Case "DesignerAnalyzerPane"
                     g_oDesignerAnalyzer.ShowResults()
@@ -1112,12 +1112,12 @@ Namespace AppCommandbars
         Private Sub DesignerAnalyzer_Click()
             Try
 
-                If Not (Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
+                If Not (Globals.Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
 
 
                 Timers_FullStop()
 
-                g_oDesignerAnalyzer.DoAnalysis()
+                g_oDesignerAnalyzer.DoAnalysis(False)
 
             Catch exc As SyvoRixException
                 ' Exceptions of this type are rethrown to the caller unchanged; all others are
@@ -1126,7 +1126,7 @@ Namespace AppCommandbars
 
             Catch exc As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.DesignerAnalyzer_Click ()", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.DesignerAnalyzer_Click ()", exc)
                 Exit Sub
             Finally
                 Timers_StartIfNecessary()
@@ -1136,18 +1136,18 @@ Namespace AppCommandbars
         Private Sub CodeAnalysis_Click()
             Try
 
-                If Not (Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
+                If Not (Globals.Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
 
                 Timers_FullStop()
 
-                g_oCodeAnalyzer.PerformAnalysis()
+                g_oCodeAnalyzer.PerformAnalysis(False)
 
             Catch exc As SyvoRixException
                 Throw
 
             Catch exc As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.CodeAnalysis_Click ()", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.CodeAnalysis_Click ()", exc)
             Finally
                 Timers_StartIfNecessary()
             End Try
@@ -1163,7 +1163,7 @@ Namespace AppCommandbars
                 If m_bUseInternalHandling Then Exit Sub
                 m_bUseInternalHandling = True
 
-                If Not (Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
+                If Not (Globals.Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
 
                 Timers_FullStop()
 
@@ -1174,7 +1174,7 @@ Namespace AppCommandbars
 
             Catch exc As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.CheckSpelling_Click ()", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.CheckSpelling_Click ()", exc)
 
             Finally
                 Timers_StartIfNecessary()
@@ -1190,7 +1190,7 @@ Namespace AppCommandbars
                 If m_bUseInternalHandling Then Exit Sub
                 m_bUseInternalHandling = True
 
-                If Not (Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
+                If Not (Globals.Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
 
                 Dim oCodeStatistics As AxCsStatsNet10.CStatistics
                 oCodeStatistics = New AxCsStatsNet10.CStatistics
@@ -1210,7 +1210,7 @@ Namespace AppCommandbars
                 Throw
             Catch exc As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeCodeStatistics_Click ()", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeCodeStatistics_Click ()", exc)
 
             Finally
                 Timers_StartIfNecessary()
@@ -1224,8 +1224,8 @@ Namespace AppCommandbars
 
             Try
 
-                If Not (Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
-                If Not (Utils.IsSupportedProjectInSolution(g_dteMain)) Then Exit Sub
+                If Not (Globals.Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
+                If Not (Globals.Utils.IsSupportedProjectInSolution(g_dteMain)) Then Exit Sub
 
                 Dim oStatus As New DraraRen.CEnvStatusBarClass
                 oStatus.Init(g_dteMain)
@@ -1257,7 +1257,7 @@ Namespace AppCommandbars
 
             Catch exc As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeCodeReformatter_Click ()", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeCodeReformatter_Click ()", exc)
             Finally
                 Timers_StartIfNecessary()
 
@@ -1280,7 +1280,7 @@ Namespace AppCommandbars
 
             Catch exc As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeOnlineDocumentation_Click ()", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeOnlineDocumentation_Click ()", exc)
             End Try
         End Sub
 
@@ -1302,7 +1302,7 @@ Namespace AppCommandbars
 
             Catch exc As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeAutoSaveBackup_Click ()", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeAutoSaveBackup_Click ()", exc)
             End Try
         End Sub
 
@@ -1385,7 +1385,7 @@ Namespace AppCommandbars
 
             Catch exc As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeControlPanel_Click ()", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeControlPanel_Click ()", exc)
             Finally
                 Timers_StartIfNecessary()
             End Try
@@ -1394,8 +1394,8 @@ Namespace AppCommandbars
         Private Sub SortProcedures_Click()
 
             Try
-                If Not (Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
-                If Not (Utils.IsSupportedProjectInSolution(g_dteMain)) Then Exit Sub
+                If Not (Globals.Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
+                If Not (Globals.Utils.IsSupportedProjectInSolution(g_dteMain)) Then Exit Sub
 
                 ' The inner Finally restarts timers and code window processing before the outer
                 ' handlers see the exception.
@@ -1431,7 +1431,7 @@ Namespace AppCommandbars
 
             Catch exc As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeSortProcedures_Click ()", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeSortProcedures_Click ()", exc)
             End Try
         End Sub
 
@@ -1491,7 +1491,7 @@ Namespace AppCommandbars
 
             Catch exc As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.ReviewStrings_Click ()", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.ReviewStrings_Click ()", exc)
 
             Finally
                 Timers_StartIfNecessary()
@@ -1517,7 +1517,7 @@ Namespace AppCommandbars
 
             Catch exc As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.PreviewXML_Click ()", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.PreviewXML_Click ()", exc)
 
             Finally
                 Timers_StartIfNecessary()
@@ -1542,7 +1542,7 @@ Namespace AppCommandbars
 
             Catch exc As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.XMLAnalyzer_Click", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.XMLAnalyzer_Click", exc)
 
             Finally
                 Timers_StartIfNecessary()
@@ -1585,7 +1585,7 @@ Namespace AppCommandbars
 
             Catch exc As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeCodeReformatter_Click (System.Object, System.Boolean, System.Boolean)", exc)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.MainCommandbar.cbeCodeReformatter_Click (System.Object, System.Boolean, System.Boolean)", exc)
             End Try
 
 
@@ -1615,30 +1615,30 @@ Namespace AppCommandbars
                     CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "Fake", "fake", "", , "")
 
                     ' CodeMAP
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeExplorer", "&Code Map", "Open the 'Code Map' side pane", EResImage.IMG_CodesmartCodeBrowser, "Ctrl+Q")
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeExplorer", "&Code Map", "Open the 'Code Map' side pane", EResImage.eciCodeExplorer, "Ctrl+Q")
 
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "DefinitionsHighlight", "&Editor View Enhancer", "Open the 'Editor View Enhancer' about dialog", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CommentExtender", "&Comment Extender", "Open the 'Comment Extender' about dialog", EResImage.NONE)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "DefinitionsHighlight", "&Editor View Enhancer", "Open the 'Editor View Enhancer' about dialog", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CommentExtender", "&Comment Extender", "Open the 'Comment Extender' about dialog", EResImage.eciNone)
 
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeMarkerYellow", "&Yellow", "Highlight the current selection using a yellow marker", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeMarkerGreen", "&Green", "Highlight the current selection using a green marker", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeMarkerCyan", "&Cyan", "Highlight the current selection using a cyan marker", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeMarkerMagenta", "&Magenta", "Highlight the current selection using a magenta marker", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeMarkerNone", "&Remove Highlight", "Remove highlight for the current selection", EResImage.NONE)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeMarkerYellow", "&Yellow", "Highlight the current selection using a yellow marker", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeMarkerGreen", "&Green", "Highlight the current selection using a green marker", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeMarkerCyan", "&Cyan", "Highlight the current selection using a cyan marker", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeMarkerMagenta", "&Magenta", "Highlight the current selection using a magenta marker", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeMarkerNone", "&Remove Highlight", "Remove highlight for the current selection", EResImage.eciNone)
 
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "MethodBlockMarkerYellow", "&Yellow", "Highlight the current method body using a yellow marker", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "MethodBlockMarkerGreen", "&Green", "Highlight the current method body using a green marker", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "MethodBlockMarkerCyan", "&Cyan", "Highlight the current method body using a cyan marker", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "MethodBlockMarkerMagenta", "&Magenta", "Highlight the current method body using a magenta marker", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "MethodBlockMarkerNone", "&Remove Highlight", "Remove highlight for the current method body", EResImage.NONE)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "MethodBlockMarkerYellow", "&Yellow", "Highlight the current method body using a yellow marker", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "MethodBlockMarkerGreen", "&Green", "Highlight the current method body using a green marker", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "MethodBlockMarkerCyan", "&Cyan", "Highlight the current method body using a cyan marker", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "MethodBlockMarkerMagenta", "&Magenta", "Highlight the current method body using a magenta marker", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "MethodBlockMarkerNone", "&Remove Highlight", "Remove highlight for the current method body", EResImage.eciNone)
 
 
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "SelectionPopup", "S&election Popup", "Displays information about the 'Selection Popup' VS10x Extension", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertDebugNames", "&Insert Debug Names", "Displays information about the 'Insert Debug Names' VS10x Extension", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ScrollMap", "S&croll Map", "Displays information about the 'Scroll Map' VS10x Extension", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "SuperCopyPaste", "S&uper Copy Paste", "Displays information about the 'Super Copy Paste' VS10x Extension", EResImage.NONE)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "SelectionPopup", "S&election Popup", "Displays information about the 'Selection Popup' VS10x Extension", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "InsertDebugNames", "&Insert Debug Names", "Displays information about the 'Insert Debug Names' VS10x Extension", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ScrollMap", "S&croll Map", "Displays information about the 'Scroll Map' VS10x Extension", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "SuperCopyPaste", "S&uper Copy Paste", "Displays information about the 'Super Copy Paste' VS10x Extension", EResImage.eciNone)
 
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "DesignerExplorer", "De&signer Explorer", "Open the 'Designer Explorer' window", EResImage.IMG_DesignerExplorer)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "DesignerExplorer", "De&signer Explorer", "Open the 'Designer Explorer' window", EResImage.eciDesignerExplorer)
 
                     ' Commands for Code Flow
                     _cbrs.oCbrCodeFlow.UISetup_AddCommands()
@@ -1680,24 +1680,24 @@ Namespace AppCommandbars
                     _cbrs.oCbrXMLComments.UISetup_AddCommands()
 
                     ' Code Formatter
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeFormatter", "Code Fo&rmatter...", "Open the 'Code Formatter' wizard", EResImage.IMG_Formatter, "")
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeFormatter", "Code Fo&rmatter...", "Open the 'Code Formatter' wizard", EResImage.eciCodeReformatter, "")
 
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeFormatterCW", "&Reformat Code", "Reformat the current method or document", EResImage.IMG_Formatter, "")
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeFormatterCW", "&Reformat Code", "Reformat the current method or document", EResImage.eciCodeReformatter, "")
 
                     ' Commands for SortProcedures
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "SortProcedures", "S&ort Procedures...", "Sort procedures by name and scope", EResImage.IMG_DesignerSortTool, "")
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "SortProcedures", "S&ort Procedures...", "Sort procedures by name and scope", EResImage.eciProcedureSorter, "")
 
                     ' Commands for Designer Tools
                     _cbrs.oCbrDesignerTools.UISetup_AddCommands()
 
                     ' commands for reviews
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeAnalyzer", "&Code Analyzer...", "Perform a code analysis", EResImage.IMG_CodeAnalyzer)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "DesignerAnalyzer", "&Designer Analyzer...", "Perform a designer analysis", EResImage.IMG_DesignerAnalyzer)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "SpellingChecker", "Spelling C&hecker...", "Check spelling at a specified scope", EResImage.IMG_SpellingChecker)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ReviewStrings", "Strings &Review...", "Review strings at a specified scope", EResImage.IMG_ReviewStrings)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Check definition and in-method comments at a specified scope", EResImage.IMG_CodeCommentingAnalyzer)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeAnalyzer", "&Code Analyzer...", "Perform a code analysis", EResImage.eciCodeAnalyzer)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "DesignerAnalyzer", "&Designer Analyzer...", "Perform a designer analysis", EResImage.eciDesignerAnalyzer)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "SpellingChecker", "Spelling C&hecker...", "Check spelling at a specified scope", EResImage.eciSpellingChecker)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ReviewStrings", "Strings &Review...", "Review strings at a specified scope", EResImage.eciReviewStrings)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Check definition and in-method comments at a specified scope", EResImage.eciCodeCommentingConformity)
 
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "Statistics", "Stat&istics...", "Calculate code statistics", EResImage.IMG_CodeStatistics)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "Statistics", "Stat&istics...", "Calculate code statistics", EResImage.eciCodeStatistics)
 
                     ' Commands for Window Managers
                     _cbrs.oCbrCloseWindows.UISetup_AddCommands()
@@ -1705,15 +1705,15 @@ Namespace AppCommandbars
                     ' commands for Multiple Layout
                     _cbrs.oCbrWindowLayouts.UISetup_AddCommands()
 
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ControlPanel", "CodeSMART Control &Panel...", "Open the CodeSMART Control Panel", EResImage.IMG_Options)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "OnlineDocumentation", "Online Documentation", "Open the online documentation", EResImage.HelpLink)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ControlPanel", "CodeSMART Control &Panel...", "Open the CodeSMART Control Panel", EResImage.eciOptions)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "OnlineDocumentation", "Online Documentation", "Open the online documentation", EResImage.eciHelp)
 
                     ' Result Panes
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeAnalyzerPane", "&Code Analyzer Results", "Show or set focus to the 'Code Analyzer' result pane", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "DesignerAnalyzerPane", "&Designer Analyzer Results", "Show or set focus to the 'Designer Analyzer' result pane", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "SpellingCheckerPane", "&Spelling Checker Results", "Show or set focus to the 'Spelling Checker' result pane", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ReviewStringsPane", "Strings Re&view Results", "Show or set focus to the 'Strings Review' result pane", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeCommentingAnalyzerPane", "Co&de Commenting Analyzer Results", "Show or set focus to the 'Code Commenting Analyzer' result pane", EResImage.NONE)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeAnalyzerPane", "&Code Analyzer Results", "Show or set focus to the 'Code Analyzer' result pane", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "DesignerAnalyzerPane", "&Designer Analyzer Results", "Show or set focus to the 'Designer Analyzer' result pane", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "SpellingCheckerPane", "&Spelling Checker Results", "Show or set focus to the 'Spelling Checker' result pane", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ReviewStringsPane", "Strings Re&view Results", "Show or set focus to the 'Strings Review' result pane", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "CodeCommentingAnalyzerPane", "Co&de Commenting Analyzer Results", "Show or set focus to the 'Code Commenting Analyzer' result pane", EResImage.eciNone)
 
                     ' Code Library
                     Dim oCodeLibrary As New CodeLibrary(g_dteMain, g_addinMain)
@@ -1727,21 +1727,21 @@ Namespace AppCommandbars
 
                     ' Result pane command names have to be commands, so that users can customize their shortcuts
 
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_BrowseInCode", "Bro&wse In Code", "Browse In Code", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_OpenAll", "&Open All", "Open All", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_LoadFile", "&Load From File", "Load From File", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_SaveFile", "Save &To File...", "Save To File...", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_Refresh", "&Refresh", "Refresh", EResImage.IMG_RefreshResultPane)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_Clear", "&Clear Results", "Clear Results", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_Print", "&Print Preview", "Print Preview", EResImage.IMG_PrintPreviewResultPanes)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_GroupByField", "&Group By This Field", "Group By This Field", EResImage.IMG_GroupByThisField)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_BrowseInCode", "Bro&wse In Code", "Browse In Code", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_OpenAll", "&Open All", "Open All", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_LoadFile", "&Load From File", "Load From File", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_SaveFile", "Save &To File...", "Save To File...", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_Refresh", "&Refresh", "Refresh", EResImage.eciRefresh)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_Clear", "&Clear Results", "Clear Results", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_Print", "&Print Preview", "Print Preview", EResImage.eciPrint)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_GroupByField", "&Group By This Field", "Group By This Field", EResImage.eciGroupByThisField)
                     ' "ResultPane_GrouByBox" must match the name used for the result-pane button,
                     ' or the button will not bind to this command.
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_GrouByBox", "Group &By Box", "Group By Box", EResImage.IMG_GroupByBox)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_ShowFields", "Show &Fields...", "Show Fields...", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_GroupBy", "Gr&oup By...", "Group By...", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_SortBy", "Sor&t By...", "Sort By...", EResImage.NONE)
-                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_Hide", "&Hide", "Hide", EResImage.NONE)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_GrouByBox", "Group &By Box", "Group By Box", EResImage.eciGroupByBox)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_ShowFields", "Show &Fields...", "Show Fields...", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_GroupBy", "Gr&oup By...", "Group By...", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_SortBy", "Sor&t By...", "Sort By...", EResImage.eciNone)
+                    CommandbarGlobals.AddCommand(g_dteMain, g_addinMain, "ResultPane_Hide", "&Hide", "Hide", EResImage.eciNone)
 
                 Catch
 
@@ -1757,25 +1757,25 @@ Namespace AppCommandbars
             Dim cbR As CommandBar = CommandbarGlobals.GetCommandbar(g_dteMain, "CodeSMART Result Pane Menu", vsCommandBarType.vsCommandBarTypePopup, True)
             If cbR Is Nothing Then Exit Sub
 
-            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "FindAndReplace1", "&New Find and Replace... (pane 1)", "New Find and Replace...", EResImage.IMG_FindAndReplace, True)
-            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "FindAndReplace2", "New Fi&nd and Replace... (pane 2)", "New Find and Replace...", EResImage.IMG_FindAndReplace2, True)
-            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "FindBookmarks", "&New Bookmarks Search...", "New Bookmarks Search...", EResImage.IMG_FindBookmarks, True)
-            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "CodeAnalyzer", "&New Code Analysis...", "New Code Analysis...", EResImage.IMG_CodeAnalyzer, True)
-            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "DesignerAnalyzer", "&New Designer Analysis...", "New Designer Analysis...", EResImage.IMG_DesignerAnalyzer, True)
-            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "SpellingChecker", "&New Spelling Check...", "New Spelling Check...", EResImage.IMG_SpellingChecker, True)
-            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ReviewStrings", "&New Strings Review...", "New Strings Review...", EResImage.IMG_ReviewStrings, True)
-            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "CodeCommentingAnalyzer", "&New Code Commenting Analysis...", "New Code Commenting Analysis...", EResImage.IMG_CodeCommentingAnalyzer, True)
+            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "FindAndReplace1", "&New Find and Replace... (pane 1)", "New Find and Replace...", EResImage.eciExtendedFind1, True)
+            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "FindAndReplace2", "New Fi&nd and Replace... (pane 2)", "New Find and Replace...", EResImage.eciExtendedFind2, True)
+            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "FindBookmarks", "&New Bookmarks Search...", "New Bookmarks Search...", EResImage.eciFindBookmarks, True)
+            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "CodeAnalyzer", "&New Code Analysis...", "New Code Analysis...", EResImage.eciCodeAnalyzer, True)
+            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "DesignerAnalyzer", "&New Designer Analysis...", "New Designer Analysis...", EResImage.eciDesignerAnalyzer, True)
+            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "SpellingChecker", "&New Spelling Check...", "New Spelling Check...", EResImage.eciSpellingChecker, True)
+            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ReviewStrings", "&New Strings Review...", "New Strings Review...", EResImage.eciReviewStrings, True)
+            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "CodeCommentingAnalyzer", "&New Code Commenting Analysis...", "New Code Commenting Analysis...", EResImage.eciCodeCommentingConformity, True)
 
             ' These command names must match the names registered in AddCommands.
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_BrowseInCode", "Bro&wse In Code", "Browse In Code", , False)
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_OpenAll", "&Open All", "Open All", , True)
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_LoadFile", "&Load From File...", "Load From File...")
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_SaveFile", "Save &To File...", "Save To File...")
-            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_Refresh", "&Refresh", "Refresh", EResImage.IMG_RefreshResultPane, True)
+            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_Refresh", "&Refresh", "Refresh", EResImage.eciRefresh, True)
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_Clear", "&Clear Results", "Clear Results")
-            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_Print", "&Print Preview", "Print Preview", EResImage.IMG_PrintPreviewResultPanes, True)
-            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_GroupByField", "&Group By This Field", "Group By This Field", EResImage.IMG_GroupByThisField, True)
-            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_GrouByBox", "Group &By Box", "Group By Box", EResImage.IMG_GroupByBox)
+            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_Print", "&Print Preview", "Print Preview", EResImage.eciPrint, True)
+            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_GroupByField", "&Group By This Field", "Group By This Field", EResImage.eciGroupByThisField, True)
+            CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_GrouByBox", "Group &By Box", "Group By Box", EResImage.eciGroupByBox)
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_ShowFields", "Show &Fields...", "Show Fields...", , True)
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_GroupBy", "Gr&oup By...", "Group By...")
             CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbR, "ResultPane_SortBy", "Sor&t By...", "Sort By...")
@@ -1864,10 +1864,10 @@ Namespace AppCommandbars
 
                 _cbrs.oCbrCodeBuilders.UISetup_AddToCodeWindowMenu(cbr, Nothing)
 
-                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbr, "CodeFormatterCW", "&Reformat Code", "Reformats the current method or document", EResImage.IMG_Formatter, True)
+                CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbr, "CodeFormatterCW", "&Reformat Code", "Reformats the current method or document", EResImage.eciCodeReformatter, True)
 
             Catch exc As Exception
-                Utils.ExceptionMessage("Exception while creating the code window commandbar buttons.", exc)
+                Globals.Utils.ExceptionMessage("Exception while creating the code window commandbar buttons.", exc)
             End Try
         End Sub
         ''' <summary>
@@ -1900,7 +1900,7 @@ Namespace AppCommandbars
                 Next
 
             Catch exc As Exception
-                Utils.ExceptionMessage("Exception while creating the designer window commandbar buttons.", exc)
+                Globals.Utils.ExceptionMessage("Exception while creating the designer window commandbar buttons.", exc)
             End Try
 
         End Sub
@@ -1916,11 +1916,11 @@ Namespace AppCommandbars
                 Dim cbDesignerEditTools As CommandBar = CommandbarGlobals.GetCommandbar(g_dteMain, "CodeSMART Designer Edit Tools", vsCommandBarType.vsCommandBarTypeToolbar, True)
 
                 If Not cbIDETools Is Nothing Then
-                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbIDETools, "CodeExplorer", "&Code Map", "Open the 'Code Map' side pane", EResImage.IMG_CodesmartCodeBrowser, False, MsoButtonStyle.msoButtonIcon)
+                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbIDETools, "CodeExplorer", "&Code Map", "Open the 'Code Map' side pane", EResImage.eciCodeExplorer, False, MsoButtonStyle.msoButtonIcon)
                     _cbrs.oCbrCodeFlow.UISetup_AddToToolbar(cbIDETools)
 
                     ' Add the 'Designer Explorer' button to the Tools toolbar
-                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbIDETools, "DesignerExplorer", "&Designer Explorer", "Open the 'Designer Explorer' window", EResImage.IMG_DesignerExplorer, False, MsoButtonStyle.msoButtonIcon)
+                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbIDETools, "DesignerExplorer", "&Designer Explorer", "Open the 'Designer Explorer' window", EResImage.eciDesignerExplorer, False, MsoButtonStyle.msoButtonIcon)
 
                     _cbrs.oCbrExtendedFind.UISetup_AddToToolbar(cbIDETools)
                     _cbrs.oCbrOutlining.UISetup_AddToToolbar(cbIDETools)
@@ -1932,8 +1932,8 @@ Namespace AppCommandbars
                     _cbrs.oCbrCodeBuilders.UISetup_AddToToolbar(cbCodeEditTools)
                     _cbrs.oCbrAdvCodeBuilders.UISetup_AddToToolbar(cbCodeEditTools)
 
-                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbCodeEditTools, "CodeFormatter", "Code Fo&rmatter...", "Open the 'Code Formatter' wizard", EResImage.IMG_Formatter, True, MsoButtonStyle.msoButtonIcon)
-                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbCodeEditTools, "SortProcedures", "S&ort Procedures...", "Open the 'Sort Procedures' wizard", EResImage.IMG_DesignerSortTool, False, MsoButtonStyle.msoButtonIcon)
+                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbCodeEditTools, "CodeFormatter", "Code Fo&rmatter...", "Open the 'Code Formatter' wizard", EResImage.eciCodeReformatter, True, MsoButtonStyle.msoButtonIcon)
+                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbCodeEditTools, "SortProcedures", "S&ort Procedures...", "Open the 'Sort Procedures' wizard", EResImage.eciProcedureSorter, False, MsoButtonStyle.msoButtonIcon)
 
                     _cbrs.oCbrErrorHandling.UISetup_AddToToolbar(cbCodeEditTools)
 
@@ -1955,13 +1955,13 @@ Namespace AppCommandbars
 
                     Dim cbReviews As CommandBar = CommandbarGlobals.AddPopupMenu(g_dteMain, cbManagersAndReviewTools, "Reviews", True)
 
-                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbReviews, "CodeAnalyzer", "&Code Analyzer...", "Perform a Code Analysis", EResImage.IMG_CodeAnalyzer)
-                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbReviews, "DesignerAnalyzer", "&Designer Analyzer...", "Open the Designer Analyzer", EResImage.IMG_DesignerAnalyzer)
+                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbReviews, "CodeAnalyzer", "&Code Analyzer...", "Perform a Code Analysis", EResImage.eciCodeAnalyzer)
+                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbReviews, "DesignerAnalyzer", "&Designer Analyzer...", "Open the Designer Analyzer", EResImage.eciDesignerAnalyzer)
 
-                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbReviews, "SpellingChecker", "&Spelling Checker...", "Check Spelling at a Specified Scope", EResImage.IMG_SpellingChecker, True)
-                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbReviews, "ReviewStrings", "&Strings Review...", "Review Strings at a Specified Scope", EResImage.IMG_ReviewStrings)
-                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbReviews, "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Code Commenting Analyzer", EResImage.IMG_CodeCommentingAnalyzer)
-                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbReviews, "Statistics", "Stat&istics...", "Calculate Code Statistics", EResImage.IMG_CodeStatistics, True)
+                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbReviews, "SpellingChecker", "&Spelling Checker...", "Check Spelling at a Specified Scope", EResImage.eciSpellingChecker, True)
+                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbReviews, "ReviewStrings", "&Strings Review...", "Review Strings at a Specified Scope", EResImage.eciReviewStrings)
+                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbReviews, "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Code Commenting Analyzer", EResImage.eciCodeCommentingConformity)
+                    CommandbarGlobals.AddButton(g_dteMain, g_addinMain, cbReviews, "Statistics", "Stat&istics...", "Calculate Code Statistics", EResImage.eciCodeStatistics, True)
 
                     ' Results
                     cbReviews = CommandbarGlobals.AddPopupMenu(g_dteMain, cbManagersAndReviewTools, "Results")
@@ -1984,7 +1984,7 @@ Namespace AppCommandbars
                 _SetToolbarPosAndVisibility(cbDesignerEditTools)
 
             Catch exc As Exception
-                Utils.ExceptionMessage("Exception while creating toolbars.", exc)
+                Globals.Utils.ExceptionMessage("Exception while creating toolbars.", exc)
             End Try
         End Sub
 

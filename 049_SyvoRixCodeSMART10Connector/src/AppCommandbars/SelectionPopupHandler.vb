@@ -21,7 +21,7 @@ Namespace AppCommandbars
             Try
                 ' The DTE object is cast to the OLE service provider so the managed
                 ' ServiceProvider wrapper can query IDE services through it.
-                osp = CType(Syvorix.CodeSmart10.Globals.g_dteMain, Microsoft.VisualStudio.OLE.Interop.IServiceProvider)
+                osp = CType(Connector.GlobalTypes.g_dteMain, Microsoft.VisualStudio.OLE.Interop.IServiceProvider)
                 If osp IsNot Nothing Then
                     sp = New ServiceProvider(osp)
                     If sp IsNot Nothing Then

@@ -101,7 +101,7 @@ Namespace KeyboardHook
                 Exit Sub
             End If
 
-            If GlobalTypes.g_WindowHandler.ActiveEditorWindowType <> Utility.ActiveEditorWindowTypeEnum.wtText Then
+            If GlobalTypes.g_WindowHandler.ActiveEditorWindowType <> Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
                 Exit Sub
             End If
 
@@ -620,7 +620,7 @@ Namespace KeyboardHook
 
             With appsetX
                 .Init("Microsoft", "VisualStudio")
-                .RootKey = DraraRen.ESettingsRoot.erHkeyCurrentUser
+                .RootKey = DraraRen.ESettingsRoot.eSettingsRoot_HKeyCurrentUser
                 Dim sR As String = "8.0"
 
                 ' Only the 9.0 registry root is detected, and every other root reads the 8.0 key.

@@ -13,7 +13,7 @@ Namespace KeyboardHook
     Private Const VK_CONTROL As Integer = &H11
     Private Const VK_MENU As Integer = &H12
 
-    Public g_oEnvKeyboardEvents As EnvKeyboardEvents
+    Friend g_oEnvKeyboardEvents As EnvKeyboardEvents
 
     Public WithEvents oKeyboardEvents As DraraRen.CKeyboardEvents
 
