@@ -4,7 +4,7 @@
 // changed, the language and file type of a document, the add-in's folders (MyCsDocsFolder in the user's documents,
 // AppDataFolder in the user's application data, each with the trailing backslash its callers join file names to);
 // errors are reported on the error output and in Errors.log in MyCsDocsFolder (and in a message box unless asked
-// not to). It has no help system. The members that no job calls throw NotImplementedException.
+// not to); the unregistered version's warning is a message box. It has no help system. The members that no job calls throw NotImplementedException.
 using System;
 using System.Linq;
 using System.Windows.Forms;
@@ -182,7 +182,11 @@ namespace DraraRenStandIn
         string DraraRen._CSuppGlobal.GetGridVisibleColumns(ref object oGrid) { throw new NotImplementedException(); }
         short DraraRen._CSuppGlobal.GetStdAsciiCode(ref short HookedKeyCode) { throw new NotImplementedException(); }
         void DraraRen._CSuppGlobal.ShowWarningT(ref string DetailText, ref short T) { throw new NotImplementedException(); }
-        void DraraRen._CSuppGlobal.ShowWarning(ref string DetailText) { throw new NotImplementedException(); }
+        /// <summary>The product isn't registered: the warning that the feature is not available.</summary>
+        void DraraRen._CSuppGlobal.ShowWarning(ref string DetailText)
+        {
+            MessageBox.Show(("This feature is not available in the unregistered version. " + DetailText).Trim(), "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+        }
         bool DraraRen._CSuppGlobal.IsPosInString(ref string Line, ref int pos) { throw new NotImplementedException(); }
         bool DraraRen._CSuppGlobal.IsEPInString(ref EnvDTE.EditPoint epX) { throw new NotImplementedException(); }
         short DraraRen._CSuppGlobal.StrCount(ref string Line, ref string substring) { throw new NotImplementedException(); }

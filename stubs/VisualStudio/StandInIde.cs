@@ -21,7 +21,7 @@ namespace VisualStudioStandIn
         private Document activeDocument;
         private Window activeWindow;
 
-        private StandInIde(string path) : base(typeof(EnvDTE80.DTE2), typeof(EnvDTE.DTE), typeof(EnvDTE80.DTE2))
+        private StandInIde(string path) : base(typeof(EnvDTE80.DTE2), typeof(EnvDTE.DTE), typeof(EnvDTE80.DTE2), typeof(Microsoft.VisualStudio.OLE.Interop.IServiceProvider))
         {
             Documents = new Documents(this);
             Windows = new Windows(this, windows);
@@ -188,6 +188,17 @@ namespace VisualStudioStandIn
         }
 
         public string Version { get; set; } = "10.0";
+
+        /// <summary>The IDE's VSIP services (IServiceProvider): its packages, editor and fonts aren't here, so none is
+        /// found (E_NOINTERFACE).</summary>
+        public int QueryService(ref Guid guidService, ref Guid riid, out IntPtr ppvObject)
+        {
+            ppvObject = IntPtr.Zero;
+            return unchecked((int)0x80004002);
+        }
+
+        /// <summary>The IDE's command line after devenv.exe (empty: an IDE started by a user).</summary>
+        public string CommandLineArguments { get; set; } = "";
 
         public string RegistryRoot { get; set; } = @"Software\Microsoft\VisualStudio\10.0";
 
