@@ -27,6 +27,7 @@ namespace VisualStudioStandIn
             };
             Saved = true;
             Window = new Window(ide, this, null, Name);
+            Window.Object = new TextWindow(Window).Proxy;
         }
 
         public object DTE

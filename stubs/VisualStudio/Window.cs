@@ -156,6 +156,17 @@ namespace VisualStudioStandIn
     }
 
     [System.Reflection.DefaultMember("Item")]
+    /// <summary>A text document window's Object.</summary>
+    public sealed class TextWindow : ComObject
+    {
+        internal TextWindow(Window parent) : base(typeof(EnvDTE.TextWindow))
+        {
+            Parent = parent;
+        }
+
+        public Window Parent { get; }
+    }
+
     public sealed class Windows : ComObject
     {
         private readonly StandInIde ide;

@@ -37,6 +37,7 @@ Namespace AppCommandbars
       AddButton(g_dteMain, g_addinMain, cbrTemp, "AddNewProperty", "Add New &Property...", "Open the 'Add New Property' wizard", EResImage.eciNewProp, True, MsoButtonStyle.msoButtonIconAndCaption)
       AddButton(g_dteMain, g_addinMain, cbrTemp, "AddNewMethod", "Add New &Method...", "Open the 'Add New Method' wizard", EResImage.eciNewMeth, False, MsoButtonStyle.msoButtonIconAndCaption)
       AddButton(g_dteMain, g_addinMain, cbrTemp, "SwitchAssignmentValues", "&Switch Assignment Values", "Switch values around the '=' character", EResImage.eciNone, True, MsoButtonStyle.msoButtonIconAndCaption)
+      AddButton(g_dteMain, g_addinMain, cbrTemp, "NewLongOrSQLString", "New &Long or SQL String...", "Turn the selected text into a long or SQL string variable", EResImage.eciNewSql, False, MsoButtonStyle.msoButtonIconAndCaption)
 
     End Sub
 
@@ -46,6 +47,7 @@ Namespace AppCommandbars
       AddCommand(g_dteMain, g_addinMain, "AddNewProperty", "Add New &Property...", "Open the 'Add New Property' wizard", EResImage.eciNewProp, "Ctrl+Shift+P")
       AddCommand(g_dteMain, g_addinMain, "AddNewMethod", "Add New &Method...", "Open the 'Add New Method' wizard", EResImage.eciNewMeth, "Ctrl+Shift+M")
       AddCommand(g_dteMain, g_addinMain, "SwitchAssignmentValues", "&Switch Assignment Values", "Switch values around the '=' character", EResImage.eciNone, "")
+      AddCommand(g_dteMain, g_addinMain, "NewLongOrSQLString", "New &Long or SQL String...", "Turn the selected text into a long or SQL string variable", EResImage.eciNewSql, "")
 
     End Sub
 
@@ -104,6 +106,8 @@ Namespace AppCommandbars
           ' The ByRef flags get literals here, so any value the handler writes to them is
           ' discarded.
           cbeSwitchAssignmentValues_Click(Nothing, False, False)
+        Case "NewLongOrSQLString"
+          cbeNewLongOrSQLString_m_Click(Nothing, False, False)
         Case Else
           ' An unknown name returns False so the caller can offer it to another handler.
           HandleCommand = False

@@ -165,7 +165,7 @@ Namespace AppCommandbars
 
             Try
 
-                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eltCSharp) = False Then
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eltVBasic) = False Then
                     MsgBox("The requested operation can only be performed on a Visual Basic document." & _
                                 Environment.NewLine & _
                                 Environment.NewLine & _
@@ -204,7 +204,7 @@ Namespace AppCommandbars
 
             Try
 
-                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eltCSharp) = False Then
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, Globals.ELanguageType.eltVBasic) = False Then
                     MsgBox("The requested operation can only be performed on a Visual Basic document." & _
                                 Environment.NewLine & _
                                 Environment.NewLine & _

@@ -1,0 +1,210 @@
+Imports System.IO
+Imports SyvoRix.CodeSMART10.Connector
+Imports VisualStudioStandIn
+Imports Xunit
+
+''' <summary>
+''' Part 049 (SyvoRix.CodeSMART10.Connector), the CodeSMART 10 add-in, as Visual Studio runs it on the stand-in IDE:
+''' OnConnection at startup and OnStartupComplete, one command of each command bar through Connect.Exec, then
+''' OnBeginShutdown and OnDisconnection. The commands run behind the evaluation check: the test hands the add-in a
+''' HKLM settings object whose loader error (LastApiError) is set.
+''' </summary>
+Public Class SyvoRixCodeSMART10ConnectorTests
+    Implements IDisposable
+
+    Private Const S_PROGID As String = "AxtCS10.Connect."
+
+    Private m_oIde As StandInIde
+    Private m_oConnect As Connect
+
+    ''' <summary>
+    ''' The HKLM settings as the installed product's loader leaves them: the add-in's own store, with the loader's
+    ''' error set.
+    ''' </summary>
+    Private NotInheritable Class LoadedSettings
+        Implements DraraRen.CAppSettings
+
+        Private ReadOnly m_oStore As DraraRen.CAppSettings
+
+        Public Sub New(ByVal oStore As DraraRen.CAppSettings)
+            m_oStore = oStore
+        End Sub
+
+        Public Property RootKey As DraraRen.ESettingsRoot Implements DraraRen._CAppSettings.RootKey
+        Public Property MainBranch As String Implements DraraRen._CAppSettings.MainBranch
+        Public Property CompanyName As String Implements DraraRen._CAppSettings.CompanyName
+        Public Property AppName As String Implements DraraRen._CAppSettings.AppName
+
+        Public ReadOnly Property LastApiError As Integer Implements DraraRen._CAppSettings.LastApiError
+            Get
+                Return 1
+            End Get
+        End Property
+
+        Public Sub Init(ByRef CompanyName As String, ByRef AppName As String) Implements DraraRen._CAppSettings.Init
+        End Sub
+
+        Public Function GetSetting(ByRef Section As String, ByRef Key As String, Optional ByRef [Default] As Object = Nothing) As Object Implements DraraRen._CAppSettings.GetSetting
+            Return m_oStore.GetSetting(Section, Key, [Default])
+        End Function
+
+        Public Sub SaveSetting(ByRef Section As String, ByRef Key As String, ByRef Setting As Object) Implements DraraRen._CAppSettings.SaveSetting
+            m_oStore.SaveSetting(Section, Key, Setting)
+        End Sub
+    End Class
+
+    ''' <summary>The add-in's globals (module GlobalTypes), as the test reads and hands them.</summary>
+    Private Shared Function GlobalField(ByVal sName As String) As Reflection.FieldInfo
+        Return GetType(Connect).Assembly.GetType("SyvoRix.CodeSMART10.Connector.GlobalTypes").GetField(sName)
+    End Function
+
+    ''' <summary>Visual Studio starting with the add-in over a file of the given text.</summary>
+    Private Sub Start(ByVal sFileName As String, ByVal sText As String, Optional ByVal bLoaded As Boolean = True)
+        ComStandIns.ComStandIns.Register()
+        Dim sFolder As String = IdeFolder(sFileName, sText)
+        m_oIde = StandInIde.Open(Path.Combine(sFolder, sFileName))
+        m_oConnect = New Connect()
+        Dim oAddIn As EnvDTE.AddIn = m_oIde.AddAddIn("AxtCS10.Connect", m_oConnect)
+        Dim aCustom As Array = New Object() {}
+        m_oConnect.OnConnection(m_oIde.Dte, Extensibility.ext_ConnectMode.ext_cm_Startup, oAddIn, aCustom)
+        m_oConnect.OnStartupComplete(aCustom)
+        If bLoaded Then GlobalField("g_oAppSettings_HKLM").SetValue(Nothing, New LoadedSettings(CType(GlobalField("g_oAppSettings_HKLM").GetValue(Nothing), DraraRen.CAppSettings)))
+    End Sub
+
+    Private Sub Shutdown()
+        If m_oConnect Is Nothing Then Return
+        Dim aCustom As Array = New Object() {}
+        m_oConnect.OnBeginShutdown(aCustom)
+        m_oConnect.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, aCustom)
+        m_oConnect = Nothing
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Shutdown()
+    End Sub
+
+    ''' <summary>
+    ''' Runs the command as the IDE does, from the caret at the line and column given; each modal window that it shows is
+    ''' handed to Answer (if given) and closed. Gives the windows' titles and, for a message box, its text.
+    ''' </summary>
+    Private Function Exec(ByVal sCommand As String, Optional ByVal iLine As Integer = 0, Optional ByVal iColumn As Integer = 1, Optional ByVal Answer As Action(Of Form) = Nothing) As List(Of String)
+        If iLine > 0 Then m_oIde.MoveTo(iLine, iColumn)
+        Dim aShown As New List(Of String)
+        Dim oTimer As New Timer With {.Interval = 50}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim oForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                                    If oForm Is Nothing Then Return
+                                    Dim oText = oForm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                    aShown.Add(oForm.Text & If(oText Is Nothing, "", ": " & CStr(oText.GetValue(oForm))))
+                                    If Answer IsNot Nothing Then Answer(oForm)
+                                    If oForm.Visible Then oForm.Close()
+                                End Sub
+        oTimer.Start()
+        Dim oIn As Object = Nothing, oOut As Object = Nothing
+        Dim bHandled As Boolean
+        m_oConnect.Exec(S_PROGID & sCommand, EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, oIn, oOut, bHandled)
+        oTimer.Dispose()
+        Assert.True(bHandled)
+        Return aShown
+    End Function
+
+    Private Const S_VB As String = "Public Class Sample" & vbCrLf & _
+        "    Public Sub Run()" & vbCrLf & _
+        "        Dim a As Integer = 1" & vbCrLf & _
+        "        Dim b As Integer = 2" & vbCrLf & _
+        "        a = b" & vbCrLf & _
+        "    End Sub" & vbCrLf & _
+        "End Class" & vbCrLf
+
+    <Fact>
+    Public Sub StartupMakesTheBarsCommandsSettingsAndDatabasesAndShutdownUnloads()
+        Start("Sample.vb", S_VB, False)
+
+        Assert.Contains("CodeSMART Code Edit Tools", m_oIde.CommandBarNames)
+        Assert.Contains("CodeSMART Result Pane Menu", m_oIde.CommandBarNames)
+        Assert.Contains(S_PROGID & "SwitchAssignmentValues", m_oIde.CommandNames)
+        Assert.Contains(S_PROGID & "NewLongOrSQLString", m_oIde.CommandNames)
+        Dim oHKCU = CType(GlobalField("g_oAppSettings_HKCU").GetValue(Nothing), DraraRen.CAppSettings)
+        Assert.Equal("CodeSMART 10", oHKCU.AppName)
+        Assert.Equal(DraraRen.ESettingsRoot.eSettingsRoot_HKeyLocalMachine, CType(GlobalField("g_oAppSettings_HKLM").GetValue(Nothing), DraraRen.CAppSettings).RootKey)
+        Dim oDbServer = CType(GlobalField("g_oDbServer").GetValue(Nothing), SyvoRix.CodeSMART10.Globals.DbServer)
+        Assert.True(oDbServer.InsureDbOpened(False))
+        Assert.NotNull(oDbServer.gDbTeam.OpenRecordset("EHTemplates", DAO.RecordsetTypeEnum.dbOpenTable))
+
+        Shutdown()
+
+        Assert.Equal("CodeSMART successfully unloaded.", m_oIde.Dte.StatusBar.Text)
+        Assert.Null(GlobalField("g_oToolWindows").GetValue(Nothing))
+    End Sub
+
+    ''' <summary>The rows of a result pane (a tool window whose caption starts so): file name, then the other columns.</summary>
+    Private Function Rows(ByVal sCaption As String) As String()
+        Dim oPane = CType(m_oIde.ToolWindowsMade.Last(Function(w) w.Caption.StartsWith(sCaption)).Object, Control)
+        Dim oList = CType(oPane.Controls.Find("lvwResults", True).Single(), ListView)
+        Return oList.Items.Cast(Of ListViewItem)().Select(Function(i) Path.GetFileName(i.SubItems(0).Text) & ":" & String.Join(":", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Skip(1).Select(Function(c) c.Text))).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub CodeBuildersSwitchTheAssignmentAtTheCaret()
+        Start("Sample.vb", S_VB)
+
+        Assert.Empty(Exec("SwitchAssignmentValues", 5))
+
+        Assert.Equal(S_VB.Replace("        a = b", "        b = a"), m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub ErrorHandlingNumbersTheLinesOfTheMember()
+        Start("Sample.vb", S_VB)
+
+        Assert.Empty(Exec("InsertLineNumbers", 3))
+
+        Assert.Contains("10:", m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub CommentingToolsCommentTheSelectionThroughTheEditor()
+        Start("Sample.vb", S_VB)
+
+        Exec("CommentBlock", 3)
+
+        Assert.Equal({"Edit.CommentSelection"}, m_oIde.ExecutedCommands)
+    End Sub
+
+    <Fact>
+    Public Sub XmlCommentsInsertTheMemberComment()
+        Start("Sample.vb", S_VB)
+
+        Exec("InsertXMLComment", 2, 16)
+
+        Assert.Contains("    ''' <summary>", m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub CloseWindowsClosesTheCodeWindows()
+        Start("Sample.vb", S_VB)
+
+        Assert.Empty(Exec("CloseAllCodeWindows"))
+
+        Assert.Equal(0, m_oIde.Dte.Documents.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ExtendedFindListsTheWordAtTheCaret()
+        Start("Sample.vb", S_VB)
+
+        Assert.Empty(Exec("FindLocally", 5, 9))
+
+        Assert.Equal({"Sample.vb:3:13:Dim a As Integer = 1", "Sample.vb:5:9:a = b"}, Rows("Find & Replace 1"))
+    End Sub
+
+    <Fact>
+    Public Sub BookmarksListTheBookmarkComments()
+        Start("Sample.vb", S_VB.Replace("        a = b", "        ' TODO: check b" & vbCrLf & "        a = b"))
+
+        Exec("FindBookmarks")
+
+        Assert.Equal({"Sample.vb:5:TODO:check b"}, Rows("Find Bookmarks"))
+    End Sub
+
+End Class
