@@ -180,7 +180,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
 				{
 					try
 					{
-						CsGlobals.CbrButtonInitializer.SetWindowTabPicture( m_windowResults, CsGlobals.EResImage.eriDesignerAnalyzer );
+						CsGlobals.CbrButtonInitializer.SetWindowTabPicture( m_windowResults, CsGlobals.EResImage.eciDesignerAnalyzer );
 					}
 					catch ( Exception exc )
 					{
@@ -979,7 +979,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
 		{
 			// This polls for a cancel request (Ctrl+C per S_PROCESSING). Once the flag is set,
 			// every later ProcessProject and ProcessProjectItems call returns at once.
-			if ( Utils.IsOperationStopRequested( false ) )
+			if ( CsGlobals.Utils.IsOperationStopRequested() )
 			{
 				m_bOperationStopped = true;
 				return;

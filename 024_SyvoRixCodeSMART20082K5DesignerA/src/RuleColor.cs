@@ -565,11 +565,8 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
 								recExcForeBack.FindFirst(sqlFindBack);
 								if (!recExcForeBack.NoMatch )
 								{
-									// BackExceptions.BackColor is read here as a colour name
-									// string, while the control check reads the same column as a
-									// Win32 integer; a row works for only one of the two.
-									string bColor = (string)recExcForeBack.Fields["BackColor"].Value;
-									if (value.Name != bColor)
+									Color bColor = ColorTranslator.FromWin32((int)recExcForeBack.Fields["BackColor"].Value);
+									if (!bColor.Name.Equals(value.Name))
 									{
 										string issueText  = "The <" + m_designerWrapper.ProjectItemName + "> designer has a nonstandard value for the <BackColor> property";
 										IssueEventArgs issue = new IssueEventArgs

@@ -97,7 +97,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
             try
             {
                 recordSet = 
-                    Globals.DAOWrapper.OpenRecordset(Globals.Globals.dbTeam, sQuery,
+                    SyvoRix.CodeSMART2008_2K5.Globals.DAOWrapper.OpenRecordset(Globals.dbTeam, sQuery,
                     DAO.RecordsetTypeEnum.dbOpenDynaset);
 
                 Type controlType = control.Component.GetType();

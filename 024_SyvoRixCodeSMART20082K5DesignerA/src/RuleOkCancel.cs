@@ -47,7 +47,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer {
       foreach (ControlWrapperRules rule in m_designerWrapper.Controls.FindAll(new Predicate<ControlWrapperRules>(IsButton))) {
         // Captions are lowercased and stripped of ampersands, so "&OK" and "ok" both match an OK
         // caption of "OK".
-        string sText = Globals.Globals.ClearAmp(rule.Text.ToLower());
+        string sText = Globals.ClearAmp(rule.Text.ToLower());
         string sName = rule.ComponentName;
         // Not an else-if: if both captions are configured the same, one button is checked against
         // both roles and counts twice.

@@ -43,10 +43,10 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer {
         return 0;
       // Configured captions are compared with ampersands removed and lowercased, so the comparison
       // ignores both case and hotkey placement.
-      string sOk = Globals.Globals.ClearAmp(m_sOk).ToLower();
-      string sCancel = Globals.Globals.ClearAmp(m_sCancel).ToLower();
-      string sApply = Globals.Globals.ClearAmp(m_sApply).ToLower();
-      string sHelp = Globals.Globals.ClearAmp(m_sHelp).ToLower();
+      string sOk = Globals.ClearAmp(m_sOk).ToLower();
+      string sCancel = Globals.ClearAmp(m_sCancel).ToLower();
+      string sApply = Globals.ClearAmp(m_sApply).ToLower();
+      string sHelp = Globals.ClearAmp(m_sHelp).ToLower();
       // Index of the first ampersand in the configured caption, or -1 if it has none; for "&OK"
       // this is 0, for "Can&cel" it is 3.
       int igAmpToCompareAtOk = m_sOk.IndexOf("&");   //the expected underscored character index
@@ -63,7 +63,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer {
           // The raw caption is used here, so "O&K" gives 1 and differs from an expected 0 even
           // though the stripped text matches.
           int igAmpToCompareAt = sText.IndexOf("&");              //real underscored character index for current command button
-          string _sBtnCopyWithoutAmp = Globals.Globals.ClearAmp(sText).ToLower();
+          string _sBtnCopyWithoutAmp = Globals.ClearAmp(sText).ToLower();
           // The else-if chain means that if two configured captions strip to the same text, only
           // the first role is checked.
           if (_sBtnCopyWithoutAmp == sOk) {

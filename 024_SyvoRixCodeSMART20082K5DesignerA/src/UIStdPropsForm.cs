@@ -9,7 +9,7 @@ using DAO;
 
 namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
 {
-    internal partial class UIStdPropsForm : Form
+    public partial class UIStdPropsForm : Form
     {
         #region Variables
         private DTE m_dteMain = null;
@@ -142,8 +142,9 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
             rsTB.Fields["Name"].Value = "New Folder";
             rsTB.Fields["Kind"].Value = ((int)ControlWrapper.ControlKind.ckCommonControl);
             rsTB.Update((int)UpdateTypeEnum.dbUpdateRegular, false);
-            // The ID is read from the recordset after Update and becomes the node key, which later
-            // renames use to find the row.
+            // Update leaves the row that was current before AddNew current; the new row is the last
+            // one. Its ID becomes the node key, which later renames use to find the row.
+            rsTB.MoveLast();
             int iID = (int)rsTB.Fields["ID"].Value;
             rsTB.Close();
             rsTB = null;

@@ -6,7 +6,8 @@
 // changed and is in a language asked for, the undo context (over the IDE's UndoContext), the settings store (a
 // registry branch, LastApiError its last error), the error report and the unregistered version's warning, the
 // status bar, the output pane, the list of documents opened by a run and the code template parameters, and the
-// first code element below a point (for the XML comments, 079). A
+// first code element below a point (for the XML comments, 079), and the frame border and title bar metrics
+// (CSysMetricsClass, for 024's margins rule). A
 // project-wide run leaves out the items that could not be had (which other ones its settings leave out is not
 // known here). The help
 // viewer isn't rebuilt: InitHtmlHelp has nothing to prepare. The other members throw NotImplementedException.
@@ -445,5 +446,20 @@ namespace SuppLibrary2K5StandIn
         public string GetUserName() => throw new NotImplementedException();
         public void Init2(DTE dteX, CCodeEngine oCodeEngine) => throw new NotImplementedException();
         public string ParseInDocument(ref string Code, ref TextDocument TextDoc, ref bool bIgnorePrompt, ref bool bIgnoreCodeReposition) => throw new NotImplementedException();
+    }
+
+    [Guid("2693B1A8-E773-48F2-BD38-F24595E407B2"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CSysMetrics : CyvaTor.CSysMetrics
+    {
+        public int GetMetric(ref ESysMetric nIndex)
+        {
+            switch (nIndex)
+            {
+                case ESysMetric.eFrameBorderW: return SystemInformation.FrameBorderSize.Width;
+                case ESysMetric.eFrameBorderH: return SystemInformation.FrameBorderSize.Height;
+                case ESysMetric.eCaptionBarH: return SystemInformation.CaptionHeight;
+                default: throw new NotImplementedException();
+            }
+        }
     }
 }

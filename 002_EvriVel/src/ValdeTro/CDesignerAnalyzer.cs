@@ -70,9 +70,13 @@ namespace ValdeTro
     public delegate void __DocDesignerAnalyzer_ClearAllEventHandler();
 
     [ComEventInterface(typeof(__CDesignerAnalyzer), typeof(__CDesignerAnalyzer_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("314AAFDA-00D7-4EBC-99AF-061F2D8DF986")]
     public interface __CDesignerAnalyzer_Event
     {
+        event __CDesignerAnalyzer_MenuPopupAskedEventHandler MenuPopupAsked;
+        event __CDesignerAnalyzer_OperationAskedEventHandler OperationAsked;
+        event __CDesignerAnalyzer_BrowseInCodeAskedEventHandler BrowseInCodeAsked;
+        event __CDesignerAnalyzer_BrowseInCodeDiffSizeEventHandler BrowseInCodeDiffSize;
     }
 
     [ComEventInterface(typeof(__DocDesignerAnalyzer), typeof(__DocDesignerAnalyzer_EventProvider))]
@@ -190,10 +194,24 @@ namespace ValdeTro
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x6003000A)]
         public virtual extern void ProblemFound([In, MarshalAs(UnmanagedType.BStr)] string ProjectName, [In, MarshalAs(UnmanagedType.BStr)] string ProjectItemName, [In, MarshalAs(UnmanagedType.BStr)] string ProjectItemPath, [In, MarshalAs(UnmanagedType.BStr)] string Category, [In, MarshalAs(UnmanagedType.BStr)] string Text, [In, MarshalAs(UnmanagedType.BStr)] string Severity, [In, MarshalAs(UnmanagedType.BStr)] string ControlName);
+
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CDesignerAnalyzer_MenuPopupAskedEventHandler MenuPopupAsked;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CDesignerAnalyzer_OperationAskedEventHandler OperationAsked;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CDesignerAnalyzer_BrowseInCodeAskedEventHandler BrowseInCodeAsked;
+        [method: MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual extern event __CDesignerAnalyzer_BrowseInCodeDiffSizeEventHandler BrowseInCodeDiffSize;
     }
 
     internal sealed partial class __CDesignerAnalyzer_EventProvider
     {
+        event __CDesignerAnalyzer_MenuPopupAskedEventHandler __CDesignerAnalyzer_Event.MenuPopupAsked { add { add_MenuPopupAsked(value); } remove { remove_MenuPopupAsked(value); } }
+        event __CDesignerAnalyzer_OperationAskedEventHandler __CDesignerAnalyzer_Event.OperationAsked { add { add_OperationAsked(value); } remove { remove_OperationAsked(value); } }
+        event __CDesignerAnalyzer_BrowseInCodeAskedEventHandler __CDesignerAnalyzer_Event.BrowseInCodeAsked { add { add_BrowseInCodeAsked(value); } remove { remove_BrowseInCodeAsked(value); } }
+        event __CDesignerAnalyzer_BrowseInCodeDiffSizeEventHandler __CDesignerAnalyzer_Event.BrowseInCodeDiffSize { add { add_BrowseInCodeDiffSize(value); } remove { remove_BrowseInCodeDiffSize(value); } }
+
         /// <summary>
         /// Unadvises every sink still connected and lets the connection point go, as removing the
         /// last handler does; Dispose calls it.

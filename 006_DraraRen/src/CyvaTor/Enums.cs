@@ -4,7 +4,8 @@ namespace CyvaTor
     using EnvDTE;
 
     // The enumerations and the structure of this edition's support library that its files use,
-    // with the members they name; the values are those DraraRen/Support.cs gives the same library.
+    // with the members they name; the values are those DraraRen/Support.cs gives the same library
+    // (eFrameBorderW, eFrameBorderH and eCaptionBarH its eSysMetric_FrameWidth, _FrameHeight and _CaptionHeight).
 
     public enum EFileOpenSaveFlags
     {
@@ -36,6 +37,9 @@ namespace CyvaTor
         SM_XVIRTUALSCREEN = 0x4c,
         SM_YVIRTUALSCREEN = 0x4d,
         SM_CXVIRTUALSCREEN = 0x4e,
+        eFrameBorderW = 0x20,
+        eFrameBorderH = 0x21,
+        eCaptionBarH = 4,
     }
 
     public enum FontType

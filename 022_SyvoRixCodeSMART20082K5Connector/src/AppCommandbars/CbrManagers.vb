@@ -131,10 +131,10 @@ Namespace AppCommandbars
         End Sub
 
         Private Sub UIStdProps()
-            Dim frmUIC As DesignerAnalyzer.UIStdProps
+            Dim frmUIC As DesignerAnalyzer.UIStdPropsForm
 
             Try
-                frmUIC = New DesignerAnalyzer.UIStdProps
+                frmUIC = New DesignerAnalyzer.UIStdPropsForm
                 If frmUIC.Init(g_dteMain, g_oAppSettings_HKCU, g_oDBEngine, g_oWorkspace, g_oDbServer.gDbTeam) Then
                     frmUIC.ShowForm()
                 End If
