@@ -105,8 +105,12 @@ namespace SyvoRix.Tests
                     error = window.Text + ": " + string.Join(" ", window.Controls.Cast<Control>().Select(c => c.Text));
             });
             Assert.Null(error);
-            var pane = ((Control)ide.ToolWindowsMade.Single().Object).Controls.OfType<ListView>().Single();
-            return pane.Items.Cast<ListViewItem>().Select(r => r.SubItems[4].Text + " [" + r.SubItems[6].Text + "]").ToArray();
+            return Pane().Items.Cast<ListViewItem>().Select(r => r.SubItems[4].Text + " [" + r.SubItems[6].Text + "]").ToArray();
+        }
+
+        private ListView Pane()
+        {
+            return ((Control)ide.ToolWindowsMade.Single().Object).Controls.OfType<ListView>().Single();
         }
 
         private void TeamRow(string table, params (string Field, object Value)[] values)
@@ -232,6 +236,93 @@ namespace SyvoRix.Tests
             Assert.Empty(Analyze());
             close.Left -= 3;
             Assert.Equal(new[] { "The distance between <btnClose> and the designer right edge is nonstandard: 15 pixels (it should be 12) [btnClose]" }, Analyze());
+        }
+
+        [Fact]
+        public void BrowseInCodeSelectsTheRowsControlAndWithoutARowNothing()
+        {
+            Rules("AnalyzeEmptyCaption");
+            Label name = Add<Label>("lblName", "", 10, 40);
+            Analyze();
+            var selection = (ISelectionService)host.GetService(typeof(ISelectionService));
+            selection.SetSelectedComponents(new object[] { host.RootComponent });
+            Assert.True(designer.HandleCommand("ResultPane_BrowseInCode"));
+            Assert.Same(host.RootComponent, selection.PrimarySelection);
+            Pane().Items[0].Selected = true;
+            Assert.True(designer.HandleCommand("ResultPane_BrowseInCode"));
+            Assert.Same(name, selection.PrimarySelection);
+        }
+
+        [Fact]
+        public void FormRulesCheckCaptionStartPositionMinimumSizeAndDefaultButtons()
+        {
+            Rules("AnalyzeFormCaption", "AnalyzeDCExistence", "AnalyzeStartUpPosition", "AnalyzeSizeableFormsMinSize");
+            var root = (Form)host.RootComponent;
+            root.Text = "Form12";
+            root.StartPosition = FormStartPosition.Manual;
+            root.AcceptButton = Add<Button>("btnOK", "&OK", 10, 10);
+            string[] rows = Analyze();
+            Assert.True(4 == rows.Length, string.Join("\n", rows));
+            Assert.Contains(rows, r => r.Contains("caption seems to have the default value"));
+            Assert.Contains(rows, r => r.Contains("StartPosition property is set to 'Manual'"));
+            Assert.Contains(rows, r => r.Contains("MinimumSize property not explicitly set"));
+            Assert.Contains(rows, r => r.Contains("doesn't have the 'CancelButton' property set"));
+            root.Text = "Orders";
+            root.FormBorderStyle = FormBorderStyle.FixedDialog;
+            root.StartPosition = FormStartPosition.CenterParent;
+            root.CancelButton = root.AcceptButton;
+            Assert.Empty(Analyze());
+        }
+
+        [Fact]
+        public void HotkeyRulesCheckMnemonicsStandardHotkeysAndOkCancelButtons()
+        {
+            Rules("AnalyzeHotkeys", "AnalyzeOkCancel", "AnalyzeStandardHotkeys");
+            ((Form)host.RootComponent).AcceptButton = Add<Button>("btnOK", "&OK", 200, 10);
+            Add<Button>("btnCancel", "Cancel", 200, 40);
+            Add<Button>("btnHelp", "He&lp", 200, 70);
+            string[] rows = Analyze();
+            Assert.True(4 == rows.Length, string.Join("\n", rows));
+            Assert.Contains(rows, r => r.Contains("<btnCancel> doesn't appear to have a hotkey"));
+            Assert.Contains(rows, r => r.Contains("<btnCancel> command button has the caption set to 'Cancel' but its hotkey is missing"));
+            Assert.Contains(rows, r => r.Contains("<btnHelp> command button has the caption set to 'He&lp' but its hotkey is missing or nonstandard"));
+            Assert.Contains(rows, r => r.Contains("<btnCancel> command button has the caption set to 'Cancel' but it isn't a cancel button"));
+        }
+
+        [Fact]
+        public void TabOrderRuleFollowsTheRowsTopToBottomAndLeftToRight()
+        {
+            Rules("AnalyzeTabOrder");
+            TextBox name = Add<TextBox>("txtName", "", 10, 10);
+            TextBox city = Add<TextBox>("txtCity", "", 120, 12);
+            TextBox notes = Add<TextBox>("txtNotes", "", 10, 60);
+            name.TabIndex = 0;
+            city.TabIndex = 1;
+            notes.TabIndex = 2;
+            Assert.Empty(Analyze());
+            city.TabIndex = 2;
+            notes.TabIndex = 1;
+            Assert.Equal(new[] { "The <OrderForm.cs> designer appears to have an incorrect tab order - make sure this is not the case []" }, Analyze());
+        }
+
+        [Fact]
+        public void ControlColorAndFontRulesCheckAgainstSystemColorsTheTeamsExceptionsAndTheTeamsFont()
+        {
+            Rules("AnalyzeNonSystemColor", "AnalyzeBackColor", "AnalyzeFont");
+            var root = (Form)host.RootComponent;
+            root.Font = new System.Drawing.Font(System.Drawing.FontFamily.GenericSansSerif, 8.25f);
+            Add<Button>("btnRed", "&Red", 10, 10).BackColor = System.Drawing.Color.Red;
+            Add<Button>("btnTinted", "&Tinted", 10, 40).BackColor = System.Drawing.ColorTranslator.FromWin32(0x123456);
+            Add<Label>("lblTitle", "&Title", 10, 70).Font = new System.Drawing.Font(System.Drawing.FontFamily.GenericSerif, 10f);
+            TeamRow("BackExceptions", ("FullName", "System.Windows.Forms.Button"), ("BackColor", 0x123456), ("VSVersion", "8.0"));
+            TeamRow("NonSysExceptions", ("Property", "TransparencyKey"));
+            TeamRow("AnalysisOptions", ("OperationID", 2), ("OptionID", "_FontName"), ("OptionValue", root.Font.Name));
+            string[] rows = Analyze();
+            Assert.True(4 == rows.Length, string.Join("\n", rows));
+            Assert.Contains("The <btnRed> control has a non-system value for the <BackColor> property [btnRed]", rows);
+            Assert.Contains("The <btnRed> control has a nonstandard value for the <BackColor> property [btnRed]", rows);
+            Assert.Contains("The <btnTinted> control has a non-system value for the <BackColor> property [btnTinted]", rows);
+            Assert.Contains(rows, r => r.StartsWith("The <lblTitle> control has a nonstandard value for the 'Font' property") && r.Contains(", 10pt'"));
         }
     }
 }
