@@ -72,7 +72,7 @@ Public Class CmbUtils
 	''' <summary>
 	''' Adds a command to the approppriate Commands collection if not already there.
 	''' </summary>
-	Public Shared Function AddCommand(ByVal oDTE As EnvDTE.DTE, ByVal oAddin As EnvDTE.AddIn, ByVal CommandName As String, ByVal Caption As String, ByVal ToolTip As String, ByVal ImageIndex As EResImage, Optional ByVal ShortcutString As String = "") As EnvDTE.Command
+	Public Shared Function AddCommand(ByVal oDTE As EnvDTE.DTE, ByVal oAddin As EnvDTE.AddIn, ByVal CommandName As String, ByVal Caption As String, ByVal ToolTip As String, Optional ByVal ImageIndex As EResImage = EResImage.eciNone, Optional ByVal ShortcutString As String = "") As EnvDTE.Command
 		Dim NewCommand As EnvDTE.Command = Nothing
 		Dim Shortcut As String = ShortcutString
 	
@@ -103,7 +103,7 @@ Public Class CmbUtils
 	''' 	Adds a new button to a given parent commandbar at the desired Position.
 	'''	Position variable might be very important depending on plenty of circumstances.
 	''' </summary>
-	Public Shared Function AddButton(ByVal oDTE As EnvDTE.DTE, ByVal oAddin As EnvDTE.AddIn, ByVal ParentCommandbar As CommandBar, ByVal CommandName As String, ByVal Caption As String, ByVal ToolTip As String, ByVal ImageIndex As EResImage, Optional ByVal Tag As String = "", Optional ByVal BeginGroup As Boolean = False, Optional ByVal ButtonStyle As MsoButtonStyle = MsoButtonStyle.msoButtonIconAndCaption, Optional ByVal ShortcutString As String = "", Optional ByVal Position As Integer = 0, Optional ByVal AcceptSimilars As Boolean = False, Optional ByVal OlderCaption As String = Nothing) As CommandBarButton
+	Public Shared Function AddButton(ByVal oDTE As EnvDTE.DTE, ByVal oAddin As EnvDTE.AddIn, ByVal ParentCommandbar As CommandBar, ByVal CommandName As String, ByVal Caption As String, ByVal ToolTip As String, Optional ByVal ImageIndex As EResImage = EResImage.eciNone, Optional ByVal Tag As String = "", Optional ByVal BeginGroup As Boolean = False, Optional ByVal ButtonStyle As MsoButtonStyle = MsoButtonStyle.msoButtonIconAndCaption, Optional ByVal ShortcutString As String = "", Optional ByVal Position As Integer = 0, Optional ByVal AcceptSimilars As Boolean = False, Optional ByVal OlderCaption As String = Nothing) As CommandBarButton
 		Dim NewCommandBarButton As CommandBarButton
 		Dim NewCommand As EnvDTE.Command
 		Dim ButtonPosition As Integer

@@ -136,7 +136,7 @@ Public Class CSortProcedures
     End Sub
 
     Public Sub GetSortFields()
-      Dim IsViz As Boolean = (m_LanguageType = Globals.ELanguageType.eVB)
+      Dim IsViz As Boolean = (m_LanguageType = Globals.ELanguageType.eltVBasic)
 
       m_Name = m_CE.Name
       ' The Catch absorbs code model failures. Fields set before a failure are kept, and the key
@@ -146,7 +146,7 @@ Public Class CSortProcedures
 
           Case vsCMElement.vsCMElementFunction
             Dim F As CodeFunction = m_CE
-            If m_LanguageType = Globals.ELanguageType.eVB Then
+            If m_LanguageType = Globals.ELanguageType.eltVBasic Then
               ' Operators take their unique signature as their name and get a blank signature, so
               ' overloads of the same operator are told apart by name.
               If F.FunctionKind = vsCMFunction.vsCMFunctionOperator Then
@@ -160,12 +160,12 @@ Public Class CSortProcedures
                 m_Signature = " "
               ElseIf F.FunctionKind = vsCMFunction.vsCMFunctionConstructor Then
                 m_Type = GetTypeKey("Constructor")
-              ElseIf Utils.IsVBAPIDeclaration(F) Then
+              ElseIf Globals.Utils.IsVBAPIDeclaration(F) Then
                 m_Type = GetTypeKey("API Declaration")
               Else
                 m_Type = GetTypeKey("Method")
               End If
-            ElseIf m_LanguageType = Globals.ELanguageType.eCS Then
+            ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
               If F.FunctionKind = vsCMFunction.vsCMFunctionOperator Then
                 m_Name = F.Prototype(vsCMPrototype.vsCMPrototypeUniqueSignature).ToString
                 m_Signature = " "
@@ -176,7 +176,7 @@ Public Class CSortProcedures
                 m_Type = GetTypeKey("constructor")
               ElseIf F.FunctionKind = vsCMFunction.vsCMFunctionOperator Then
                 m_Type = GetTypeKey("operator")
-              ElseIf Utils.IsCSAPIDeclaration(F) Then
+              ElseIf Globals.Utils.IsCSAPIDeclaration(F) Then
                 m_Type = GetTypeKey("API declaration")
               Else
                 m_Type = GetTypeKey("method")
@@ -315,7 +315,7 @@ Public Class CSortProcedures
     Private Function GetScopeKey(ByVal vsScope As EnvDTE.vsCMAccess) As String
       Dim sRet As String = ""
       Dim s As String = ""
-      Dim LNG As Boolean = (m_LanguageType = Globals.ELanguageType.eVB)
+      Dim LNG As Boolean = (m_LanguageType = Globals.ELanguageType.eltVBasic)
 
       Try
         Select Case vsScope
@@ -335,11 +335,11 @@ Public Class CSortProcedures
             s = "z"
         End Select
 
-        If m_LanguageType = Globals.ELanguageType.eVB Then
+        If m_LanguageType = Globals.ELanguageType.eltVBasic Then
           ' IndexOfValue gives -1 for a name not in the list, and GetKey(-1) throws. The Catch
           ' turns any failure into "z".
           sRet = m_SortSettings.VBSettings.ScopesSList.GetKey(m_SortSettings.VBSettings.ScopesSList.IndexOfValue(s))
-        ElseIf m_LanguageType = Globals.ELanguageType.eCS Then
+        ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
           sRet = m_SortSettings.CSSettings.ScopesSList.GetKey(m_SortSettings.CSSettings.ScopesSList.IndexOfValue(s))
         End If
         sRet = sRet.Trim()
@@ -413,7 +413,7 @@ Public Class CSortProcedures
       '// Return an index into the type order list
       '// *************************************************************
 
-      If m_LanguageType = Globals.ELanguageType.eVB Then
+      If m_LanguageType = Globals.ELanguageType.eltVBasic Then
         ' Returns the two-digit key of the position saved for this type name, such as "08". The
         ' name must match the spelling in ImplicitTypesList exactly, including case. For VB, a
         ' name that is not found gives "".
@@ -422,7 +422,7 @@ Public Class CSortProcedures
           Return m_SortSettings.VBSettings.TypesSList.GetKey(Idx)
         End If
 
-      ElseIf m_LanguageType = Globals.ELanguageType.eCS Then
+      ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
         Return m_SortSettings.CSSettings.TypesSList.GetKey(m_SortSettings.CSSettings.TypesSList.IndexOfValue(sType))
 
       End If
@@ -656,9 +656,9 @@ Public Class CSortProcedures
       Me.mm_oAppSettings_HKCU = AppSettings_HKCU
       mm_LanguageType = LanguageType
 
-      If mm_LanguageType = Globals.ELanguageType.eVB Then
+      If mm_LanguageType = Globals.ELanguageType.eltVBasic Then
         LNG = __VB
-      ElseIf mm_LanguageType = Globals.ELanguageType.eCS Then
+      ElseIf mm_LanguageType = Globals.ELanguageType.eltCSharp Then
         LNG = __CS
       Else
         LNG = -1
@@ -719,11 +719,11 @@ Public Class CSortProcedures
 
       '// Get orders of scopes and types for the current language.
       '// For VB.NET and C#.
-      If mm_LanguageType = Globals.ELanguageType.eVB Then
+      If mm_LanguageType = Globals.ELanguageType.eltVBasic Then
         sSortSettings.VBSettings.TypesSList = GetTypesOrder()
         sSortSettings.VBSettings.ScopesSList = GetScopesOrder()
 
-      ElseIf mm_LanguageType = Globals.ELanguageType.eCS Then
+      ElseIf mm_LanguageType = Globals.ELanguageType.eltCSharp Then
         sSortSettings.CSSettings.TypesSList = GetTypesOrder()
         sSortSettings.CSSettings.ScopesSList = GetScopesOrder()
 
@@ -955,7 +955,7 @@ Public Class CSortProcedures
         Case ScopeCombo.eCurrentElement
           Dim oSuppUtil As CSuppGlobal = New CSuppGlobal
           Try
-            ceFirst = oSuppUtil.CEFP(m_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.eClass)
+            ceFirst = oSuppUtil.CEFP(m_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.depthClasses)
           Catch
             ceFirst = Nothing
           End Try
@@ -968,7 +968,7 @@ Public Class CSortProcedures
               tdX = Nothing
             End Try
             If tdX IsNot Nothing Then
-              m_LanguageType = Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eVB Or Globals.ELanguageType.eCS)
+              m_LanguageType = Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVBasic Or Globals.ELanguageType.eltCSharp)
               '// get sort settings
               sortsettings = New CSortSettings(oAppSettings_HKCU, Me.m_LanguageType)
               Me.m_SortSettings = sortsettings.GetSortSettings()
@@ -996,7 +996,7 @@ Public Class CSortProcedures
             tdX = Nothing
           End Try
           If tdX IsNot Nothing Then
-            m_LanguageType = Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eVB Or Globals.ELanguageType.eCS)
+            m_LanguageType = Globals.Utils.GetActiveDocumentLanguageType(m_dteMain, Globals.ELanguageType.eltVBasic Or Globals.ELanguageType.eltCSharp)
             '// get sort settings
             sortsettings = New CSortSettings(oAppSettings_HKCU, Me.m_LanguageType)
             Me.m_SortSettings = sortsettings.GetSortSettings()
@@ -1072,12 +1072,12 @@ Public Class CSortProcedures
             '// save language-specific sort settings before
             '// the following objects get reinitialized
             '//
-            sortsettings = New CSortSettings(oAppSettings_HKCU, Globals.ELanguageType.eVB)
+            sortsettings = New CSortSettings(oAppSettings_HKCU, Globals.ELanguageType.eltVBasic)
             Me.m_SortSettings = sortsettings.GetSortSettings()
             sortsettings = Nothing
             '// save vb settings in order to retain these settings
             Dim VBSortSettings As stLanguageSettings = Me.m_SortSettings.VBSettings
-            sortsettings = New CSortSettings(oAppSettings_HKCU, Globals.ELanguageType.eCS)
+            sortsettings = New CSortSettings(oAppSettings_HKCU, Globals.ELanguageType.eltCSharp)
             Me.m_SortSettings = sortsettings.GetSortSettings()
             sortsettings = Nothing
             '// restore vb settings
@@ -1312,11 +1312,11 @@ Public Class CSortProcedures
     ' SortProjectItem skips such items.
     Select Case LanguageName
       Case "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}"
-        elt = Globals.ELanguageType.eVB
+        elt = Globals.ELanguageType.eltVBasic
       Case "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}"
-        elt = Globals.ELanguageType.eCS
+        elt = Globals.ELanguageType.eltCSharp
       Case Else
-        elt = Globals.ELanguageType.eOther
+        elt = Globals.ELanguageType.eltOther
     End Select
 
     Return elt
@@ -1326,18 +1326,18 @@ Public Class CSortProcedures
     Dim bReturn As Boolean = False
 
     Select Case eltLanguageType
-      Case Globals.ELanguageType.eCS
+      Case Globals.ELanguageType.eltCSharp
         If Left(s.Trim, 2).Equals("//") Then
           bReturn = True
         End If
-      Case Globals.ELanguageType.eVB
+      Case Globals.ELanguageType.eltVBasic
         ' "REM" counts only when followed by a space. For other languages no line counts as a
         ' comment.
         If Left(s.Trim, 1).Equals("'") Or _
           Left(s.Trim.ToUpper, 4).Equals("REM ") Then
           bReturn = True
         End If
-      Case Globals.ELanguageType.eOther
+      Case Globals.ELanguageType.eltOther
     End Select
 
     Return bReturn
@@ -1444,7 +1444,7 @@ Public Class CSortProcedures
       ' same document was already checked.
       If TestDocModifiable = True Then
         If IdeSupport.InsureDocumentIsModifiable(TextDoc.DTE, TextDoc.Parent) = False Then
-          MsgBox(Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, S_APP_NAME)
+          MsgBox(Globals.Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, S_APP_NAME)
           Exit Sub
         End If
       End If
@@ -1580,7 +1580,7 @@ Public Class CSortProcedures
       End If
 
     Catch ex As Exception
-      Utils.ExceptionMessage("Exception caught by the Sort Procedures tool.", ex)
+      Globals.Utils.ExceptionMessage("Exception caught by the Sort Procedures tool.", ex)
 
     Finally
       NewOrder = Nothing
@@ -1602,11 +1602,11 @@ Public Class CSortProcedures
     sDirectiveEnd = ""
     sTemp = ""
 
-    If m_LanguageType = Globals.ELanguageType.eVB Then
+    If m_LanguageType = Globals.ELanguageType.eltVBasic Then
       '//VB
       sDirectiveBeginnig = S_VB_IF
       sDirectiveEnd = S_VB_ENDIF
-    ElseIf m_LanguageType = Globals.ELanguageType.eCS Then
+    ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
       '//CS
       sDirectiveBeginnig = S_CS_IF
       sDirectiveEnd = S_CS_ENDIF
@@ -1650,9 +1650,9 @@ Public Class CSortProcedures
             epNew = tdX.StartPoint.CreateEditPoint
           End If
           epNew.MoveToLineAndOffset(epFirstLine.Line, 1)
-          If m_LanguageType = Globals.ELanguageType.eVB Then
+          If m_LanguageType = Globals.ELanguageType.eltVBasic Then
             VBGetFirstLine(epNew)
-          ElseIf m_LanguageType = Globals.ELanguageType.eCS Then
+          ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
             CSGetFirstLine(epNew)
           End If
 
@@ -1720,7 +1720,7 @@ Public Class CSortProcedures
           cpsI = Me.Get_StartPoint(ceX, m_LanguageType)
           cpsI.StartOfLine()
         Catch ex As Exception
-          Utils.ExceptionMessage("Exception caught by the Sort Procedures tool (A).", ex)
+          Globals.Utils.ExceptionMessage("Exception caught by the Sort Procedures tool (A).", ex)
         End Try
 
         ' Members whose start line lies strictly between an #If and its #End If are not collected,
@@ -1731,9 +1731,9 @@ Public Class CSortProcedures
 
         ' Comments and blank lines above the member move with it, so the start is pulled up to the
         ' first line of that leading block.
-        If m_LanguageType = Globals.ELanguageType.eVB Then
+        If m_LanguageType = Globals.ELanguageType.eltVBasic Then
           VBGetFirstLine(cpsI)       '// make one-line text
-        ElseIf m_LanguageType = Globals.ELanguageType.eCS Then
+        ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
           CSGetFirstLine(cpsI)
         End If
 
@@ -1746,11 +1746,11 @@ Public Class CSortProcedures
             cpeI = Me.Get_EndPoint(ceX, m_LanguageType)
             cpeI.EndOfLine()
           Catch ex As Exception
-            Utils.ExceptionMessage("Exception caught by the Sort Procedures tool (B).", ex)
+            Globals.Utils.ExceptionMessage("Exception caught by the Sort Procedures tool (B).", ex)
           End Try
           ' A VB field declaration can span several continued lines, so its end is extended over
           ' lines that end with " _".
-          If m_LanguageType = Globals.ELanguageType.eVB And ceX.Kind = vsCMElement.vsCMElementVariable Then
+          If m_LanguageType = Globals.ELanguageType.eltVBasic And ceX.Kind = vsCMElement.vsCMElementVariable Then
             VBGetEndLine(cpeI)  '// Variable - more than one line
           End If
 
@@ -1791,7 +1791,7 @@ Public Class CSortProcedures
 
       Next
     Catch ex As Exception
-      Utils.ExceptionMessage("Exception caught by the Sort Procedures tool.", ex)
+      Globals.Utils.ExceptionMessage("Exception caught by the Sort Procedures tool.", ex)
     End Try
   End Sub
 
@@ -1828,12 +1828,12 @@ Public Class CSortProcedures
     rek = New CRegionKeys(m_SortSettings.RegionsAtEnd)
     eState = eeRegion.Region_End
 
-    If m_LanguageType = Globals.ELanguageType.eVB Then
+    If m_LanguageType = Globals.ELanguageType.eltVBasic Then
       sBegReg = S_VB_REGION
       iLenBegReg = S_VB_REGION.Length
       sEndReg = S_VB_ENDREG
       iLenEndReg = S_VB_ENDREG.Length
-    ElseIf m_LanguageType = Globals.ELanguageType.eCS Then
+    ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
       sBegReg = S_CS_REGION
       iLenBegReg = S_CS_REGION.Length
       sEndReg = S_CS_ENDREG
@@ -1901,9 +1901,9 @@ Public Class CSortProcedures
               If Me.IsLineInsideDirective(epG.Line, DirectiveList) Then Exit Try
 
               ' // if #region is preceded by commented lines
-              If m_LanguageType = Globals.ELanguageType.eVB Then
+              If m_LanguageType = Globals.ELanguageType.eltVBasic Then
                 VBGetFirstLine(epG)       '// make one-line text
-              ElseIf m_LanguageType = Globals.ELanguageType.eCS Then
+              ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
                 CSGetFirstLine(epG)
               End If
 
@@ -1949,9 +1949,9 @@ Public Class CSortProcedures
               If Me.IsLineInsideDirective(epG.Line, DirectiveList) Then Exit Try
 
               ' // if #End Region is preceded by commented lines
-              If m_LanguageType = Globals.ELanguageType.eVB Then
+              If m_LanguageType = Globals.ELanguageType.eltVBasic Then
                 VBGetFirstLine(epG)       '// make one-line text
-              ElseIf m_LanguageType = Globals.ELanguageType.eCS Then
+              ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
                 CSGetFirstLine(epG)
               End If
 
@@ -2058,9 +2058,9 @@ Public Class CSortProcedures
     Try
       iLine = epX.Line
       sTemp = epX.GetLines(iLine, iLine + 1)
-      If m_LanguageType = Globals.ELanguageType.eVB Then
+      If m_LanguageType = Globals.ELanguageType.eltVBasic Then
         sComment = "'" 'VB
-      ElseIf m_LanguageType = Globals.ELanguageType.eCS Then
+      ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
         sComment = "//" 'CS
       End If
       ' With no comment marker, IndexOf gives -1, Substring throws, and the result is "". When a
@@ -2159,10 +2159,10 @@ Public Class CSortProcedures
     Dim sRegion As String = ""
     Dim sEndReg As String = ""
 
-    If m_LanguageType = Globals.ELanguageType.eVB Then
+    If m_LanguageType = Globals.ELanguageType.eltVBasic Then
       sRegion = S_VB_REGION
       sEndReg = S_VB_ENDREG
-    ElseIf m_LanguageType = Globals.ELanguageType.eCS Then
+    ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
       sRegion = S_CS_REGION
       sEndReg = S_CS_ENDREG
     End If
@@ -2235,7 +2235,7 @@ Public Class CSortProcedures
       Next
 
     Catch ex As Exception
-      Utils.ExceptionMessage("Exception caught by the Sort Procedures tool.", ex)
+      Globals.Utils.ExceptionMessage("Exception caught by the Sort Procedures tool.", ex)
     End Try
   End Sub
 
@@ -2278,7 +2278,7 @@ Public Class CSortProcedures
         ep2.Delete(ep1)
       Next
     Catch ex As Exception
-      Utils.ExceptionMessage("Exception caught by the Sort Procedures tool.", ex)
+      Globals.Utils.ExceptionMessage("Exception caught by the Sort Procedures tool.", ex)
     End Try
   End Sub
 
@@ -2334,7 +2334,7 @@ Public Class CSortProcedures
     ' when asked to.
     If CodeEl Is Nothing Then
       '// VB.NET only
-      If m_LanguageType = Globals.ELanguageType.eVB Then
+      If m_LanguageType = Globals.ELanguageType.eltVBasic Then
         z1.SmartFormat(a)
       End If
     End If
@@ -2375,7 +2375,7 @@ Public Class CSortProcedures
     Dim ok As Boolean = False
     Try
       If Not IdeSupport.InsureDocumentIsModifiable(tdX.DTE, tdX.Parent) Then
-        MsgBox(Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, S_APP_NAME)
+        MsgBox(Globals.Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, S_APP_NAME)
         Exit Sub
       End If
       ok = True
@@ -2476,7 +2476,7 @@ Public Class CSortProcedures
             End If
           Next
         Catch ex As Exception
-          Utils.ExceptionMessage("Exception caught by the Sort Procedures tool.", ex)
+          Globals.Utils.ExceptionMessage("Exception caught by the Sort Procedures tool.", ex)
 
         Finally
           NewOrder = Nothing
@@ -2507,12 +2507,12 @@ Public Class CSortProcedures
           Continue For '//next
         End If
 
-        If m_LanguageType = Globals.ELanguageType.eVB Then
-          ep = Me.Get_StartPoint(ceX, Globals.ELanguageType.eVB)
+        If m_LanguageType = Globals.ELanguageType.eltVBasic Then
+          ep = Me.Get_StartPoint(ceX, Globals.ELanguageType.eltVBasic)
           VBGetFirstLine(ep)
           I = ep.Line
-        ElseIf m_LanguageType = Globals.ELanguageType.eCS Then
-          ep = Me.Get_StartPoint(ceX, Globals.ELanguageType.eCS)
+        ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
+          ep = Me.Get_StartPoint(ceX, Globals.ELanguageType.eltCSharp)
           CSGetFirstLine(ep)
           I = ep.Line
         Else
@@ -2592,7 +2592,7 @@ Public Class CSortProcedures
     Dim cmF As FileCodeModel = Nothing
     Dim sLang As String
 
-    If Utils.IsOperationStopRequested Then
+    If Globals.Utils.IsOperationStopRequested Then
       m_bOperationStopped = True
       Exit Sub
     End If
@@ -2609,7 +2609,7 @@ Public Class CSortProcedures
     ' skipped.
     sLang = GetProjectItemLanguage(piX)
     m_LanguageType = GetLanguageType(sLang)
-    If m_LanguageType = Globals.ELanguageType.eOther Then
+    If m_LanguageType = Globals.ELanguageType.eltOther Then
       Exit Sub
     End If
 
@@ -2644,7 +2644,7 @@ Public Class CSortProcedures
     End If
     If Not tdX Is Nothing Then
       Dim oDteSupport As CDTESupport = New CDTESupport
-      Dim sGetLanguageTypeName As EDocLanguage = EDocLanguage.OTHER
+      Dim sGetLanguageTypeName As EDocLanguage = EDocLanguage.eLanOther
       If oDteSupport.DocumentLanguage(tdX.Parent, sGetLanguageTypeName, False).Length > 0 Then
         ' Items excluded in the user's settings are opened but not sorted.
         If Not (m_oPI.IsExceptedProjectItem(piX, oAppSettings_HKCU)) Then

@@ -242,7 +242,7 @@ Public Class CodeLibrary
 			' that was created.
 			If IsNothing(m_wndCodeLibrary) = False Then
 				Try
-					CbrButtonInitializer.SetWindowTabPicture(m_wndCodeLibrary, EResImage.Res_id_25x16_WinCodeLibrary)
+					CbrButtonInitializer.SetWindowTabPicture(m_wndCodeLibrary, EResImage.eciCodeLibraryManager)
 				Catch exCbr As Exception
 					Utils.ExceptionMessage("Exception while setting the 'Code Library Explorer' tab image.", exCbr)
 				End Try

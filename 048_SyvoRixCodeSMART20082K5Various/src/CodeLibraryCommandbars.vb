@@ -38,16 +38,16 @@ Friend Class CodeLibraryCommandbars
 
 		' Adds all required commands for the Code Library explorer
 
-		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.NewFolder, "New &Folder", "Create a new folder", EResImage.NewCodeFolder, "")
-		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.NewItem, "New Code &Item", "Create a new code item", EResImage.NewCodeItem, "")
+		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.NewFolder, "New &Folder", "Create a new folder", EResImage.eciCodeLibraryFolder, "")
+		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.NewItem, "New Code &Item", "Create a new code item", EResImage.eciCodeLibraryItem, "")
 		' The image argument is left out here, so the optional parameter's default applies.
 		' The same holds for Copy, Rename and Change Split.
 		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.InsertInCode, "&Insert Item in Code", "Insert current item in the code window", , "")
-		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.InsertIterativeCode, "Insert I&terative Code Item", "Opens the 'Iterative Code Inserter' dialog box", EResImage.InsertIterativeItem, "")
+		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.InsertIterativeCode, "Insert I&terative Code Item", "Opens the 'Iterative Code Inserter' dialog box", EResImage.eciCustomCodeInsert, "")
 		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.CopyToClipboard, "&Copy to Clipboard", "Copy the current item code to Clipboard", , "")
 		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.Rename, "Rena&me", "Rename item", , "")
-		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.Delete, "&Delete", "Delete item", EResImage.Close, "")
-		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.Refresh, "&Refresh", "Refresh the code library", EResImage.RefreshData, "")
+		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.Delete, "&Delete", "Delete item", EResImage.eciDelete, "")
+		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.Refresh, "&Refresh", "Refresh the code library", EResImage.eciRefresh, "")
 		CmbUtils.AddCommand(m_dteMain, m_addInMain, SpecificCommands.ChangeSplit, "Change Split St&yle", "Change Split Style", , "")
 
 	End Sub
@@ -69,14 +69,14 @@ Friend Class CodeLibraryCommandbars
 
 		' The button order here is the order of the calls, so reorder these lines to reorder
 		' the toolbar.
-		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.NewFolder, "New &Folder", "Create a new folder", EResImage.NewCodeFolder, "")
-		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.NewItem, "New &Item", "Create a new item", EResImage.NewCodeItem, "")
+		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.NewFolder, "New &Folder", "Create a new folder", EResImage.eciCodeLibraryFolder, "")
+		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.NewItem, "New &Item", "Create a new item", EResImage.eciCodeLibraryItem, "")
 		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.InsertInCode, "&Insert Item in Code", "Insert current item in the code window", , "", True)
-		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.InsertIterativeCode, "Insert I&terative Code Item", "Opens the 'Iterative Code Inserter' dialog box", EResImage.InsertIterativeItem, "")
+		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.InsertIterativeCode, "Insert I&terative Code Item", "Opens the 'Iterative Code Inserter' dialog box", EResImage.eciCustomCodeInsert, "")
 		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.CopyToClipboard, "&Copy to Clipboard", "Copy the current item code to Clipboard", , "")
 		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.Rename, "Rena&me", "Rename item", , "", True)
-		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.Delete, "&Delete", "Delete item", EResImage.Close, "")
-		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.Refresh, "&Refresh", "Refresh the code library", EResImage.RefreshData, "", True)
+		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.Delete, "&Delete", "Delete item", EResImage.eciDelete, "")
+		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.Refresh, "&Refresh", "Refresh the code library", EResImage.eciRefresh, "", True)
 		CmbUtils.AddButton(m_dteMain, m_addInMain, cbrCodeLib, SpecificCommands.ChangeSplit, "Change Split St&yle", "Change Split Style", , "", True)
 
 	End Sub

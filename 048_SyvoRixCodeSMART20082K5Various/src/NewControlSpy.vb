@@ -111,7 +111,7 @@ Public Class NewControlSpy
                     If objSelectionService.SelectionCount > 1 Then
                         MsgBox("The requested operation cannot be performed on multiple selected controls." & vbCrLf & _
                                 "Please make sure you select only one control at the time and try again.", _
-                                MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, _
+                                MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, _
                                 "CodeSMART")
                         Return sX
                     End If

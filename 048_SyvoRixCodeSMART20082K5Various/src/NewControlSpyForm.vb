@@ -86,7 +86,7 @@ Friend Class NewControlSpyForm
         m_oSupport.InitHtmlHelp()
 
         'Designers and control types for which the standards are not implemented, insofar are in a project using another language
-        m_bStdNotSupportedInThisDesigner = (Not Utils.IsActiveDocumentLanguageSupported(DTEObject, Globals.ELanguageType.papp_HtmlXml Or Globals.ELanguageType.papp_Interfaces))
+        m_bStdNotSupportedInThisDesigner = (Not Utils.IsActiveDocumentLanguageSupported(DTEObject, Globals.ELanguageType.eltOther Or Globals.ELanguageType.eltVbNetCBoth))
 
         m_sPrevName = "'" : m_sPrevText = ""
 
@@ -284,7 +284,7 @@ Friend Class NewControlSpyForm
                 ' btnOK carries DialogResult.OK, which would close the modal dialog after this
                 ' handler. Resetting it to None keeps the dialog open so the name can be
                 ' corrected.
-                Me.DialogResult = Windows.Forms.DialogResult.None
+                Me.DialogResult = System.Windows.Forms.DialogResult.None
             End If
         Catch ex As System.Exception
             Utils.ExceptionMessage("Exception while performing the changes.", ex)
@@ -554,7 +554,7 @@ Friend Class NewControlSpyForm
     Private Sub txtText_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtText.KeyDown
         Dim sTrimText As String = CStr(txtName.Text.Trim)
         Select Case e.KeyCode
-            Case Windows.Forms.Keys.Delete, Windows.Forms.Keys.Back
+            Case System.Windows.Forms.Keys.Delete, System.Windows.Forms.Keys.Back
                 ' delete selection content
                 txtText.SelectedText = ""
                 txtName.Text = sTrimText
@@ -997,9 +997,9 @@ Friend Class NewControlSpyForm
             iOpt = 2
         End If
         If Me.m_bNewControl Then
-            oAppSettings.SaveSetting(Me.S_NEWCONTROLSPY_REG, "AutoFill_NewControl", iOpt)
+            oAppSettings.SaveSetting(Me.S_NEWCONTROLSPY_REG, "AutoFill_NewControl", CObj(iOpt))
         Else
-            oAppSettings.SaveSetting(Me.S_NEWCONTROLSPY_REG, "AutoFill", iOpt)
+            oAppSettings.SaveSetting(Me.S_NEWCONTROLSPY_REG, "AutoFill", CObj(iOpt))
         End If
 
         oAppSettings = Nothing
@@ -1208,7 +1208,7 @@ Friend Class NewControlSpyForm
 
         ' set the previous position of the dialog
         m_oFormRestore = New SyvoRix.CodeSMART2008_2K5.Globals.FormRestore(m_oAppSettings_HKCU, m_dteMain)
-        Me.AutoScaleMode = Windows.Forms.AutoScaleMode.None
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         m_oFormRestore.GetPosition(Me)
 
         SetHintVariables()

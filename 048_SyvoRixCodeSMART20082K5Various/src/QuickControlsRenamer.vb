@@ -136,7 +136,7 @@ Public Class QuickControlsRenamer
 
             If clsForm Is Nothing Then Return
 
-            oStartPoint = Utils.GetStartPoint(clsForm)
+            oStartPoint = Globals.Utils.GetStartPoint(clsForm)
 
             oEndPoint = clsForm.EndPoint.CreateEditPoint
             ClassDefBeginEdPt = oStartPoint.CreateEditPoint
@@ -271,7 +271,7 @@ Public Class QuickControlsRenamer
 
         ' If the document can't be made editable the dialog stays open and m_bOK stays False.
         If IdeSupport.InsureDocumentIsModifiable(m_dteMain, m_dteMain.ActiveDocument) = False Then
-            MsgBox(Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "CodeSMART")
+            MsgBox(Globals.Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "CodeSMART")
             Exit Sub
         End If
 
@@ -293,7 +293,7 @@ Public Class QuickControlsRenamer
         Try
             m_oSupport.htmlhelp.ShowTopic("htm\DesignerTools_BulkControlRenamer.htm")
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while looking for help.", ex)
+            Globals.Utils.ExceptionMessage("Exception while looking for help.", ex)
         End Try
     End Sub
 
@@ -310,7 +310,7 @@ Public Class QuickControlsRenamer
             Dim SyvorixStandards As New StandardsManager(Me.m_dteMain, Me.m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDbServer, m_oWorkspace)
             SyvorixStandards.ShowManager()
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while showing the Naming Standards Manager window.", ex)
+            Globals.Utils.ExceptionMessage("Exception while showing the Naming Standards Manager window.", ex)
         Finally
             Try ' clear the Naming Standards hint
                 m_oAppSettings_HKCU.SaveSetting("Code Builders\Naming Standards", "ShowDesignerSection", 0)
@@ -472,7 +472,7 @@ Public Class QuickControlsRenamer
             End Try
 
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while renaming the controls in bulk.", ex)
+            Globals.Utils.ExceptionMessage("Exception while renaming the controls in bulk.", ex)
         Finally
             If transactX Is Nothing = False Then
                 ' Committed in Finally even after an exception, so renames made before the failure
@@ -545,7 +545,7 @@ Public Class QuickControlsRenamer
                             m_colControlNames.Add(sOldName & ":" & sNewName)
                         End If
                     Catch ex As Exception
-                        Utils.ExceptionMessage("Exception while setting the '" & sOldName & "' control name", ex)
+                        Globals.Utils.ExceptionMessage("Exception while setting the '" & sOldName & "' control name", ex)
                     End Try
                 Else
                     'The property name isn't changing - nothing to rename

@@ -42,8 +42,14 @@ namespace CyvaTor
     {
     }
 
+    // The members that 048's sort procedures names, at the values of DraraRen's ScopeCombo (Support.cs).
     public enum ScopeCombo
     {
+        eCurrentElement = 0,
+        eCurrentDoc = 1,
+        eCurrentProject = 3,
+        eWholeSolution = 4,
+        eCurrentSolutionFolder = 6,
     }
 
     [StructLayout(LayoutKind.Sequential, Pack = 4)]

@@ -269,7 +269,7 @@ Partial Public Class AutoText
 		
 		If m_oMarkerServerEngine Is Nothing Then
 			m_oMarkerServerEngine = New SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine
-			m_oMarkerServerEngine.Init(m_dteMain, _textDocumentAssist, SyvoRix.CodeSMART2008_2K5.MarkerServer.CsMarkerType.cs_mrkAutoText)
+			m_oMarkerServerEngine.Init(m_dteMain, _textDocumentAssist, SyvoRix.CodeSMART2008_2K5.MarkerServer.CsMarkerType.CsMarkerTypeAutoText)
 		End If
 		
 		m_oMarkerServerEngine.Mark(m_tdLastWord, m_iLastWordStartLine - 1, m_iLastWordStartCol - 1, m_iLastWordStartLine - 1, m_iLastWordStartCol + m_sLastWord.Length - 1)
@@ -295,7 +295,7 @@ Partial Public Class AutoText
 			sParam.Init2(m_dteMain, m_codeEngine)
 			
 			Try
-				sRet = sParam.ParseInDocument(sCode, tdX)
+				sRet = sParam.ParseInDocument(sCode, tdX, False, False)
 			Catch
 				' If parsing fails, the raw snippet is used. Without an active text document, no
 				' indentation is added either.

@@ -484,7 +484,7 @@ Public Class DesignerExplorer
       If Not m_wndDesignerExplorer Is Nothing Then
         Try
           ' A failed tab image is reported but does not stop creation.
-          Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndDesignerExplorer, Globals.EResImage.DesignerExplorer)
+          Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndDesignerExplorer, Globals.EResImage.eciDesignerExplorer)
         Catch ex As Exception
           Globals.Utils.ExceptionMessage("Exception while setting the 'Designer Explorer' window image.", ex)
         End Try
@@ -1943,49 +1943,49 @@ Public Class DesignerExplorer
       ( _
         m_dteMain, m_addInMain, _
         CmdGoToControl, "Go To Component", "Go to component on Designer", _
-        Globals.EResImage.GoToComponent, "" _
+        Globals.EResImage.eciGoToControl, "" _
       )
 
       Globals.CmbUtils.AddCommand _
       ( _
         m_dteMain, m_addInMain, _
         CmdShowProperties, "Show Properties Window", "Show Properties window", _
-        Globals.EResImage.ShowPropertiesWindow, "" _
+        Globals.EResImage.eciProperties, "" _
       )
 
       Globals.CmbUtils.AddCommand _
       ( _
         m_dteMain, m_addInMain, _
         CmdChangeNameAndText, "Change Name and Text", "Change Name and Text properties", _
-        Globals.EResImage.ChangeNameAndText, "" _
+        Globals.EResImage.eciChangeNameAndText, "" _
       )
 
       Globals.CmbUtils.AddCommand _
       ( _
         m_dteMain, m_addInMain, _
         CmdRefresh, "Refresh", "Refresh Designer Explorer", _
-        Globals.EResImage.RefreshWindow, "" _
+        Globals.EResImage.eciRefresh, "" _
       )
 
       Globals.CmbUtils.AddCommand _
       ( _
         m_dteMain, m_addInMain, _
         CmdBringToFront, "Bring To Front", "Bring to Front", _
-        Globals.EResImage.BringToFront, "" _
+        Globals.EResImage.eciBringToFront, "" _
       )
 
       Globals.CmbUtils.AddCommand _
       ( _
         m_dteMain, m_addInMain, _
         CmdSendToBack, "Send To Back", "Send to Back", _
-        Globals.EResImage.SendToBack, "" _
+        Globals.EResImage.eciSendToBack, "" _
       )
 
       Globals.CmbUtils.AddCommand _
       ( _
         m_dteMain, m_addInMain, _
         CmdDelete, "Delete", "Delete Component", _
-        Globals.EResImage.Delete, "" _
+        Globals.EResImage.eciDelete, "" _
       )
 
     End Sub
@@ -1999,49 +1999,49 @@ Public Class DesignerExplorer
       Globals.CmbUtils.AddButton( _
         m_dteMain, m_addInMain, oCmdBar, _
         CmdGoToControl, "Go To Component", "Go to component on Designer", _
-        Globals.EResImage.GoToComponent, "", False, _
+        Globals.EResImage.eciGoToControl, "", False, _
         MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing _
       )
 
       Globals.CmbUtils.AddButton( _
         m_dteMain, m_addInMain, oCmdBar, _
         CmdShowProperties, "Show Properties Window", "Show Properties window", _
-        Globals.EResImage.ShowPropertiesWindow, "", False, _
+        Globals.EResImage.eciProperties, "", False, _
         MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing _
       )
 
       Globals.CmbUtils.AddButton( _
         m_dteMain, m_addInMain, oCmdBar, _
         CmdChangeNameAndText, "Change Name and Text", "Change Name and Text properties", _
-        Globals.EResImage.ChangeNameAndText, "", True, _
+        Globals.EResImage.eciChangeNameAndText, "", True, _
         MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing _
       )
 
       Globals.CmbUtils.AddButton( _
         m_dteMain, m_addInMain, oCmdBar, _
         CmdRefresh, "Refresh", "Refresh Designer Explorer", _
-        Globals.EResImage.RefreshWindow, "", True, _
+        Globals.EResImage.eciRefresh, "", True, _
         MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing _
       )
 
       Globals.CmbUtils.AddButton( _
         m_dteMain, m_addInMain, oCmdBar, _
         CmdBringToFront, "Bring To Front", "Bring to Front", _
-        Globals.EResImage.BringToFront, "", True, _
+        Globals.EResImage.eciBringToFront, "", True, _
         MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing _
       )
 
       Globals.CmbUtils.AddButton( _
         m_dteMain, m_addInMain, oCmdBar, _
         CmdSendToBack, "Send To Back", "Send to Back", _
-        Globals.EResImage.SendToBack, "", False, _
+        Globals.EResImage.eciSendToBack, "", False, _
         MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing _
       )
 
       Globals.CmbUtils.AddButton( _
         m_dteMain, m_addInMain, oCmdBar, _
         CmdDelete, "Delete", "Delete Component", _
-        Globals.EResImage.Delete, "", True, _
+        Globals.EResImage.eciDelete, "", True, _
         MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing _
       )
 

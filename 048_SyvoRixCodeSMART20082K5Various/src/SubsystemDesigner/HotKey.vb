@@ -123,7 +123,7 @@ Public Class HotKey
             ' Also reached when GetDesignerHost throws, since that exception is swallowed above.
             If Me.m_DesX Is Nothing Then
                 MsgBox("A designer window must be active when using this tool.", _
-                        MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "CodeSMART")
+                        MsgBoxStyle.Information Or MsgBoxStyle.OkOnly, "CodeSMART")
             End If
         End If
 
@@ -192,7 +192,7 @@ Public Class HotKey
 
         Dim designX As New DesignerHelper
 
-        For Each controlX In Me.oHotKey.Controls
+        For Each controlX In CType(Me.oHotKey.Controls, System.Collections.IEnumerable)
             ' Components are looked up by the site name stored in AddControl, so names must not
             ' change between loading and applying.
             compX = m_DesX.Container.Components(controlX.Name)

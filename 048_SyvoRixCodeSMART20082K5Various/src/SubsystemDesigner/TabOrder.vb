@@ -2,7 +2,6 @@ Imports System.ComponentModel
 Imports System.ComponentModel.Design
 Imports SyvoRix.CodeSMART2008_2K5.Globals
 Imports SyvoRix.CodeSMART2008_2K5.Utility
-Imports VsWebSite = VsWebSite.Interop
 Imports CytaTra
 
 Namespace SubsystemDesigner
@@ -348,7 +347,7 @@ Public Class TabOrder
         ' The document must be writable before any value is written. Otherwise the message is
         ' shown and nothing is changed.
         If Not IdeSupport.InsureDocumentIsModifiable(dteMain, dteMain.ActiveDocument) Then
-            MsgBox(Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, "CodeSMART")
+            MsgBox(Globals.Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, "CodeSMART")
             Exit Sub
         End If
 

@@ -148,7 +148,7 @@ Public Class TcBlocksInserter
             Catch
             End Try
         Else
-            oEnvSB.Increment(, "Processing " & ceX.FullName & "...")
+            oEnvSB.Increment(1, "Processing " & ceX.FullName & "...")
             tdText = Nothing
             Try
                 tdText = CType(dteMain.ActiveDocument.Object(), EnvDTE.TextDocument)
@@ -160,7 +160,7 @@ Public Class TcBlocksInserter
 
             ' Documents that fail IsDocLangOK are left unchanged. The language check below then
             ' chooses VB or C# syntax.
-            If oDTESupport.IsDocLangOK(dteMain.ActiveDocument, CyvaTor.EDocLanguage.EDLCSharp, False) Then
+            If oDTESupport.IsDocLangOK(dteMain.ActiveDocument, CyvaTor.EDocLanguage.dlCsharp, False) Then
 
                 tpStart = ceX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartBody)
                 tpEnd = ceX.GetEndPoint(EnvDTE.vsCMPart.vsCMPartBody)
