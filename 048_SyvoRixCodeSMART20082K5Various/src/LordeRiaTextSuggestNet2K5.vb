@@ -25,7 +25,9 @@ Namespace Global.LordeRiaTextSuggestNet2K5
     Public Delegate Sub __CAutoText_HideHighlightingEventHandler()
     Public Delegate Sub __CAutoText_ShowAutoTextManagerEventHandler()
 
-    <ComEventInterface(GetType(__CAutoText), GetType(Object))> _
+    ' The managed events of __CAutoText, which the component's object (here its stand-in) raises; for Mono, which asks
+    ' the object for this interface when a handler is added, it carries a new GUID.
+    <Guid("61C4B7D2-CBA6-4ADC-9473-315329FD0912")> _
     Public Interface __CAutoText_Event
         Event HideHighlighting As __CAutoText_HideHighlightingEventHandler
         Event ShowAutoTextManager As __CAutoText_ShowAutoTextManagerEventHandler
@@ -66,8 +68,28 @@ Namespace Global.LordeRiaTextSuggestNet2K5
             End Get
         End Property
 
-        Public Event HideHighlighting As __CAutoText_HideHighlightingEventHandler Implements __CAutoText_Event.HideHighlighting
-        Public Event ShowAutoTextManager As __CAutoText_ShowAutoTextManagerEventHandler Implements __CAutoText_Event.ShowAutoTextManager
+        Public Custom Event HideHighlighting As __CAutoText_HideHighlightingEventHandler Implements __CAutoText_Event.HideHighlighting
+            <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+            AddHandler(ByVal value As __CAutoText_HideHighlightingEventHandler)
+            End AddHandler
+            <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+            RemoveHandler(ByVal value As __CAutoText_HideHighlightingEventHandler)
+            End RemoveHandler
+            <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+            RaiseEvent()
+            End RaiseEvent
+        End Event
+        Public Custom Event ShowAutoTextManager As __CAutoText_ShowAutoTextManagerEventHandler Implements __CAutoText_Event.ShowAutoTextManager
+            <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+            AddHandler(ByVal value As __CAutoText_ShowAutoTextManagerEventHandler)
+            End AddHandler
+            <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+            RemoveHandler(ByVal value As __CAutoText_ShowAutoTextManagerEventHandler)
+            End RemoveHandler
+            <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+            RaiseEvent()
+            End RaiseEvent
+        End Event
     End Class
 
 End Namespace

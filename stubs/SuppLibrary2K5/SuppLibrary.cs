@@ -201,7 +201,8 @@ namespace SuppLibrary2K5StandIn
 
         public bool IsProjLangOK(ref Project oProject, ref EDocLanguage DocLanguage, ref bool ShowMsgBox) => throw new NotImplementedException();
         public string LangLineCommentPrefix(ref Document oDocument) => throw new NotImplementedException();
-        public EFileType FileType(Document doc) => throw new NotImplementedException();
+        /// <summary>The document's language as a file type; none for another language.</summary>
+        public EFileType FileType(Document doc) => doc.Language == "Basic" ? EFileType.EFile_Basic : doc.Language == "CSharp" ? EFileType.EFile_CSharp : 0;
         public MemberInfo GetMemberInfo(ref TextDocument tdX, ref EditPoint epX) => throw new NotImplementedException();
         public MemberInfo GetCurrentMemberInfo(ref DTE dteX) => throw new NotImplementedException();
         public ClassInfo GetCurrentClassInfo(ref DTE dteX) => throw new NotImplementedException();
@@ -443,7 +444,16 @@ namespace SuppLibrary2K5StandIn
         public string GetProjectName() => throw new NotImplementedException();
         public string GetSolutionName() => throw new NotImplementedException();
         public string GetUserName() => throw new NotImplementedException();
-        public void Init2(DTE dteX, CCodeEngine oCodeEngine) => throw new NotImplementedException();
-        public string ParseInDocument(ref string Code, ref TextDocument TextDoc, ref bool bIgnorePrompt, ref bool bIgnoreCodeReposition) => throw new NotImplementedException();
+        public void Init2(DTE dteX, CCodeEngine oCodeEngine) => dte = dteX;
+
+        /// <summary>The code with its document's parameters filled in (no class or member: those stay as they are).</summary>
+        public string ParseInDocument(ref string Code, ref TextDocument TextDoc, ref bool bIgnorePrompt, ref bool bIgnoreCodeReposition)
+        {
+            Document document = TextDoc.Parent;
+            return (Code ?? "").Replace("{DocumentName}", document.Name)
+                .Replace("{ProjectName}", document.ProjectItem?.ContainingProject?.Name ?? "")
+                .Replace("{UserName}", Environment.UserName)
+                .Replace("{ComputerName}", Environment.MachineName);
+        }
     }
 }

@@ -48,7 +48,7 @@ namespace CyvaTor
         string ParseCodeFunction([MarshalAs(UnmanagedType.BStr)] ref string Code, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030011)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        string ParseInDocument([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument TextDoc, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
+        string ParseInDocument([MarshalAs(UnmanagedType.BStr)] ref string Code, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument TextDoc, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
     }
 
     [ComImport, Guid("BF35850C-538F-41EE-A8C1-D2F85948C751"), CoClass(typeof(CParamParserClass))]
@@ -95,6 +95,6 @@ namespace CyvaTor
         public virtual extern string ParseCodeFunction([MarshalAs(UnmanagedType.BStr)] ref string Code, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030011)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string ParseInDocument([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument TextDoc, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
+        public virtual extern string ParseInDocument([MarshalAs(UnmanagedType.BStr)] ref string Code, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument TextDoc, [In, Out] ref bool bIgnorePrompt, [In, Out] ref bool bIgnoreCodeReposition);
     }
 }

@@ -1,0 +1,130 @@
+Imports System.ComponentModel.Design
+Imports System.IO
+Imports SyvoRix.CodeSMART2008_2K5.Globals
+Imports SyvoRix.CodeSMART2008_2K5.Various
+Imports SyvoRix.CodeSMART2008_2K5.Various.SubsystemAutoText
+Imports SyvoRix.CodeSMART2008_2K5.Various.SubsystemDifferences
+Imports VisualStudioStandIn
+Imports Xunit
+
+''' <summary>
+''' Part 048 (SyvoRix.CodeSMART2008_2K5.Various) on the stand-in IDE: AutoText over the personal database made from its
+''' template, the differences viewer, and the quick controls renamer on a designer.
+''' </summary>
+Public Class SyvoRixCodeSMART20082K5VariousTests
+    Implements IDisposable
+
+    Private ReadOnly m_sFolder As String = Path.Combine(Path.GetTempPath(), "cs2k5various_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_oSettings As CyvaTor.CAppSettings
+    Private ReadOnly m_aSurfaces As New List(Of DesignSurface)
+
+    Public Sub New()
+        ComStandIns.ComStandIns.Register()
+        Directory.CreateDirectory(m_sFolder)
+        ' A settings branch of its own, so no choice saved by another run changes the tools' options.
+        m_oSettings = New CyvaTor.CAppSettings
+        m_oSettings.Init("SyvoRix Tests", Path.GetFileName(m_sFolder))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_aSurfaces.ForEach(Sub(o) o.Dispose())
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\SyvoRix Tests\" & Path.GetFileName(m_sFolder), False)
+    End Sub
+
+    ''' <summary>The code databases made from their templates, with one more VB item of two lines in the personal one.</summary>
+    Private Function NewDbServer() As DbServer
+        Dim sTemplates As String = Path.GetDirectoryName(GetType(Utils).Assembly.Location)
+        Assert.True(Utils.CreateDatabaseFromDtd(False, sTemplates, m_sFolder))
+        Assert.True(Utils.CreateDatabaseFromDtd(True, sTemplates, m_sFolder))
+        Dim ws As DAO.Workspace = New DAO.DBEngine().CreateWorkspace("CodeSMART", "admin", "")
+        Dim db As DAO.Database = ws.OpenDatabase(Path.Combine(m_sFolder, "Personal.mdb"))
+        Dim rs As DAO.Recordset = db.OpenRecordset("MacroDefs", DAO.RecordsetTypeEnum.dbOpenTable)
+        rs.AddNew()
+        rs.Fields("LangID").Value = 1
+        rs.Fields("Alias").Value = "ife"
+        rs.Fields("Code").Value = "If  Then" & vbCrLf & "End If"
+        rs.Fields("Enabled").Value = True
+        rs.Update()
+        rs.Close()
+        Dim oServer As New DbServer
+        oServer.gDbCode = db
+        oServer.gDbTeam = ws.OpenDatabase(Path.Combine(m_sFolder, "Team.mdb"))
+        Return oServer
+    End Function
+
+    Private Function OpenIde(ByVal sFileName As String, ByVal sText As String) As StandInIde
+        Dim sFile As String = Path.Combine(m_sFolder, sFileName)
+        File.WriteAllText(sFile, sText)
+        Return StandInIde.Open(sFile)
+    End Function
+
+    <Fact>
+    Public Sub AutoTextExpandsTheAliasBeforeTheCaretIndentedAsItsLine()
+        Dim ide = OpenIde("Module1.vb", "Module Module1" & vbCrLf & "    Sub Main()" & vbCrLf & "        ife" & vbCrLf & "    End Sub" & vbCrLf & "End Module" & vbCrLf)
+        Dim oAutoText As New AutoText(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, NewDbServer(), Nothing, Nothing, Nothing, Nothing)
+        Dim tdX = CType(ide.Dte.ActiveDocument.Object("TextDocument"), EnvDTE.TextDocument)
+
+        ide.MoveTo(3, 12)
+        Assert.True(oAutoText.GetLastWordEx(tdX))
+        Dim iMacroID As Integer
+        Dim sBody As String = oAutoText.GetAutoTextBodyIfAny(ide.Dte.ActiveDocument, iMacroID)
+        Assert.True(iMacroID > 0)
+        ' The connector puts the formatted body in place of the alias.
+        Dim sCode As String = oAutoText.FormatCodeStringEx(sBody)
+        Dim ep As EnvDTE.EditPoint = tdX.Selection.ActivePoint.CreateEditPoint()
+        ep.Delete(-oAutoText.LastWord.Length)
+        ep.Insert(sCode)
+
+        Assert.Equal("Module Module1" & vbCrLf & "    Sub Main()" & vbCrLf & "        If  Then" & vbCrLf & "        End If" & vbCrLf & "    End Sub" & vbCrLf & "End Module" & vbCrLf, ide.ActiveText)
+        oAutoText.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub DifferencesShowTheSavedAndTheEditedVersionsOfTheActiveFile()
+        Dim ide = OpenIde("Class1.cs", "class C" & vbCrLf & "{" & vbCrLf & "    int a;" & vbCrLf & "}" & vbCrLf)
+        ide.Select(3, 9, 3, 10)
+        ide.Type("b")
+
+        Dim oDifferences As New Differences(CType(ide.Dte, EnvDTE.DTE), m_oSettings)
+        oDifferences.Init()
+        Dim oWindow As Form = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "ShowDiff")
+        Assert.Equal({"  class C", "  {", "-     int a;", "+     int b;", "  }"}, CType(oWindow.Controls("lstDifferences"), ListBox).Items.Cast(Of String)())
+
+        ' Shut down twice: the second does nothing.
+        oDifferences.Shutdown()
+        oDifferences.Shutdown()
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(f) f.Name = "ShowDiff")
+    End Sub
+
+    <Fact>
+    Public Sub QuickControlsRenamerNamesTheListedControlsAfterTheirTexts()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oSurface As New DesignSurface(GetType(Form))
+        m_aSurfaces.Add(oSurface)
+        Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+        oHost.RootComponent.Site.Name = "Form1"
+        Dim aControls() As Control = {oHost.CreateComponent(GetType(Button), "Button1"), oHost.CreateComponent(GetType(Label), "Label1"),
+                                      oHost.CreateComponent(GetType(Label), "Label2")}
+        aControls(0).Text = "&Save as file..."
+        aControls(1).Text = "First name, last"
+        aControls(2).Text = "first name"
+        CType(oHost.RootComponent, Form).Controls.AddRange(aControls)
+
+        ' The dialog is answered with its Rename button, as the user would.
+        Dim tmrAnswer As New Timer With {.Interval = 50}
+        AddHandler tmrAnswer.Tick, Sub()
+                                       Dim oDialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Name = "QuickControlsRenamer")
+                                       If oDialog Is Nothing Then Return
+                                       tmrAnswer.Stop()
+                                       CType(oDialog.Controls.Find("btnRename", True)(0), Button).PerformClick()
+                                       If oDialog.Visible Then oDialog.Close()
+                                   End Sub
+        tmrAnswer.Start()
+        Dim oRenamer As New QuickControlsRenamer(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"), 0)
+        oRenamer.RenameControls()
+        tmrAnswer.Dispose()
+
+        ' Two words at most, in title case, after the prefix of the control's type; a name taken gets a number.
+        Assert.Equal({"btnSave_As", "lblFirst_Name", "lblFirst_Name1"}, aControls.Select(Function(c) c.Site.Name).ToArray())
+    End Sub
+End Class
