@@ -111,20 +111,53 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
         CType(oHost.RootComponent, Form).Controls.AddRange(aControls)
 
         ' The dialog is answered with its Rename button, as the user would.
-        Dim tmrAnswer As New Timer With {.Interval = 50}
-        AddHandler tmrAnswer.Tick, Sub()
-                                       Dim oDialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Name = "QuickControlsRenamer")
-                                       If oDialog Is Nothing Then Return
-                                       tmrAnswer.Stop()
-                                       CType(oDialog.Controls.Find("btnRename", True)(0), Button).PerformClick()
-                                       If oDialog.Visible Then oDialog.Close()
-                                   End Sub
-        tmrAnswer.Start()
+        Dim tmrAnswer = Answer("QuickControlsRenamer", Sub(f) CType(f.Controls.Find("btnRename", True)(0), Button).PerformClick())
         Dim oRenamer As New QuickControlsRenamer(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"), 0)
         oRenamer.RenameControls()
         tmrAnswer.Dispose()
 
         ' Two words at most, in title case, after the prefix of the control's type; a name taken gets a number.
         Assert.Equal({"btnSave_As", "lblFirst_Name", "lblFirst_Name1"}, aControls.Select(Function(c) c.Site.Name).ToArray())
+    End Sub
+    ''' <summary>
+    ''' Acts on the next modal dialog of the name once it shows (its modal loop runs the timer), and closes it if it is
+    ''' still open.
+    ''' </summary>
+    Private Shared Function Answer(ByVal sForm As String, ByVal oAction As Action(Of Form)) As Timer
+        Dim tmrAnswer As New Timer With {.Interval = 50}
+        AddHandler tmrAnswer.Tick, Sub()
+                                       Dim oDialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Name = sForm)
+                                       If oDialog Is Nothing Then Return
+                                       tmrAnswer.Stop()
+                                       oAction(oDialog)
+                                       If oDialog.Visible Then oDialog.Close()
+                                   End Sub
+        tmrAnswer.Start()
+        Return tmrAnswer
+    End Function
+
+    <Fact>
+    Public Sub SortProceduresSortsTheActiveDocumentsMembers()
+        Dim ide = OpenIde("Class1.vb", "Public Class Class1" & vbCrLf & _
+                          "    Public Sub Zeta()" & vbCrLf & "    End Sub" & vbCrLf & vbCrLf & _
+                          "    Private m_iCount As Integer" & vbCrLf & vbCrLf & _
+                          "    Public Sub Alpha()" & vbCrLf & "    End Sub" & vbCrLf & _
+                          "End Class" & vbCrLf)
+        ide.MoveTo(2, 10)
+        ' The options dialog is answered with the active document as the scope.
+        Using tmrAnswer = Answer("SortProcedures", Sub(f)
+                                                       CType(f.Controls("cboScope"), ComboBox).SelectedIndex = 1
+                                                       CType(f.Controls("cmdOK"), Button).PerformClick()
+                                                   End Sub)
+            Dim oSort As New CSortProcedures(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, Nothing, Nothing, Nothing, Nothing)
+            oSort.GetOptions()
+        End Using
+
+        ' By scope, then type, then name, as the default order says.
+        Assert.Equal("Public Class Class1" & vbCrLf & vbCrLf & _
+                     "    Public Sub Alpha()" & vbCrLf & "    End Sub" & vbCrLf & _
+                     "    Public Sub Zeta()" & vbCrLf & "    End Sub" & vbCrLf & vbCrLf & _
+                     "    Private m_iCount As Integer" & vbCrLf & _
+                     "End Class" & vbCrLf, ide.ActiveText)
     End Sub
 End Class
