@@ -160,4 +160,64 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
                      "    Private m_iCount As Integer" & vbCrLf & _
                      "End Class" & vbCrLf, ide.ActiveText)
     End Sub
+
+    Private Function Setting(ByVal sSection As String, ByVal sKey As String) As Integer
+        Return CInt(m_oSettings.GetSetting(sSection, sKey, -1))
+    End Function
+
+    <Fact>
+    Public Sub ShowCoordinatesOptionsKeepWhatOkConfirmsOnly()
+        Dim ide = OpenIde("Form1.vb", "")
+        Using tmrAnswer = Answer("ShowCoordinatesForm", Sub(f)
+                                                            CType(f.Controls.Find("chkEnableCoord", True)(0), CheckBox).Checked = False
+                                                            CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                                        End Sub)
+            Call New ShowCoordinatesForm(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings).GetOption()
+        End Using
+        Assert.Equal(0, Setting("Designer Tools\Helpers", "EnableCoordinates"))
+        Assert.Equal(1, Setting("Designer Tools\Helpers", "EnableSizer"))
+
+        ' Cancel keeps nothing.
+        Using tmrAnswer = Answer("ShowCoordinatesForm", Sub(f)
+                                                            CType(f.Controls.Find("chkEnableSizer", True)(0), CheckBox).Checked = False
+                                                            CType(f.Controls.Find("cmdCancel", True)(0), Button).PerformClick()
+                                                        End Sub)
+            Call New ShowCoordinatesForm(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings).GetOption()
+        End Using
+        Assert.Equal(1, Setting("Designer Tools\Helpers", "EnableSizer"))
+    End Sub
+
+    <Fact>
+    Public Sub CodeViewAssistantOptionsSayWhetherOkChangedThem()
+        Dim ide = OpenIde("Class1.cs", "")
+        Using tmrAnswer = Answer("FCVAOptions", Sub(f)
+                                                    CType(f.Controls.Find("chkEOL", True)(0), CheckBox).Checked = False
+                                                    CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                                                End Sub)
+            Dim frmOptions As New FCVAOptions(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, CType(ide.Dte, EnvDTE.DTE))
+            Assert.True(frmOptions.GetOption())
+            Assert.True(frmOptions.SettingsChanged)
+        End Using
+        Assert.Equal(0, Setting("CVA", "ShowEolDetails"))
+
+        ' OK with nothing changed says so.
+        Using tmrAnswer = Answer("FCVAOptions", Sub(f) CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick())
+            Dim frmSame As New FCVAOptions(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, CType(ide.Dte, EnvDTE.DTE))
+            Assert.True(frmSame.GetOption())
+            Assert.False(frmSame.SettingsChanged)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub XmlPreviewShowsTheCommentOfTheMemberAtTheCaret()
+        Dim ide = OpenIde("Class1.cs", "class C" & vbCrLf & "{" & vbCrLf & "    /// <summary>Adds two numbers.</summary>" & vbCrLf & _
+                          "    int Add(int a, int b) { return a + b; }" & vbCrLf & "}" & vbCrLf)
+        ide.MoveTo(4, 10)
+        Dim oPreview As New SubsystemPreviewXML.PreviewXML(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, Nothing, Nothing)
+        oPreview.ShowResults()
+        Assert.True(oPreview.IsVisible())
+        Assert.Equal("Adds two numbers.", ide.ToolWindowsMade.Single().Form.Controls(0).Controls("txtPreview").Text)
+        oPreview.Shutdown()
+        Assert.False(oPreview.IsCreated())
+    End Sub
 End Class
