@@ -220,4 +220,33 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
         oPreview.Shutdown()
         Assert.False(oPreview.IsCreated())
     End Sub
+
+    <Fact>
+    Public Sub CodeLibraryInsertsTheSelectedItemAtTheCaret()
+        Dim ide = OpenIde("Module1.vb", "Module Module1" & vbCrLf & "    " & vbCrLf & "End Module" & vbCrLf)
+        Dim oServer = NewDbServer()
+        Dim oLibrary As New CodeLibrary(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, oServer, Nothing)
+        oLibrary.ShowWindow()
+        ' A folder and an item in it, as the library keeps them.
+        Dim rs As DAO.Recordset = oServer.gDbCode.OpenRecordset("CodeLibrary", DAO.RecordsetTypeEnum.dbOpenTable)
+        For Each aRow In {New Object() {1, 0, "Sounds", DBNull.Value}, New Object() {2, 1, "Beep", "Beep()"}}
+            rs.AddNew()
+            rs.Fields("ItemID").Value = aRow(0)
+            rs.Fields("ParentID").Value = aRow(1)
+            rs.Fields("Name").Value = aRow(2)
+            rs.Fields("Code").Value = aRow(3)
+            rs.Update()
+        Next
+        rs.Close()
+        Assert.True(oLibrary.HandleCommand("CodeLibrary_Refresh"))
+
+        Dim tvwLibrary = CType(ide.ToolWindowsMade.Single().Form.Controls(0).Controls("tvwLibrary"), TreeView)
+        tvwLibrary.SelectedNode = tvwLibrary.Nodes(0).Nodes(0)
+        ide.MoveTo(2, 5)
+        Assert.True(oLibrary.HandleCommand("CodeLibrary_InsertInCode"))
+        Assert.Equal("Module Module1" & vbCrLf & "    Beep()" & vbCrLf & "End Module" & vbCrLf, ide.ActiveText)
+        ' A command of another tool is left to it.
+        Assert.False(oLibrary.HandleCommand("ExtendedFind"))
+        oLibrary.Shutdown()
+    End Sub
 End Class

@@ -13,7 +13,7 @@ namespace BelveTor
     public interface _CCodeLibraryManager
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
         void Create();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
@@ -24,11 +24,11 @@ namespace BelveTor
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030004)]
         void Shutdown();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030005)]
-        void RefreshContents([In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        void RefreshContents([MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030006)]
-        void InsertInCode([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Text);
+        void InsertInCode([MarshalAs(UnmanagedType.BStr)] ref string Name, [MarshalAs(UnmanagedType.BStr)] ref string Text);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
-        bool HandleCommand([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CommandName);
+        bool HandleCommand([MarshalAs(UnmanagedType.BStr)] ref string CommandName);
     }
 
     /// <summary>
@@ -43,7 +43,7 @@ namespace BelveTor
     public class CCodeLibraryManagerClass : _CCodeLibraryManager, CCodeLibraryManager, __CCodeLibraryManager_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
         public virtual extern void Create();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
@@ -54,11 +54,11 @@ namespace BelveTor
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030004)]
         public virtual extern void Shutdown();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030005)]
-        public virtual extern void RefreshContents([In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        public virtual extern void RefreshContents([MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030006)]
-        public virtual extern void InsertInCode([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Text);
+        public virtual extern void InsertInCode([MarshalAs(UnmanagedType.BStr)] ref string Name, [MarshalAs(UnmanagedType.BStr)] ref string Text);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
-        public virtual extern bool HandleCommand([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CommandName);
+        public virtual extern bool HandleCommand([MarshalAs(UnmanagedType.BStr)] ref string CommandName);
         [method: MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern event __CCodeLibraryManager_InsertIterativeCodeAskedEventHandler InsertIterativeCodeAsked;
         [method: MethodImpl(MethodImplOptions.InternalCall)]
@@ -88,6 +88,7 @@ namespace BelveTor
     /// __CCodeLibraryManager_EventProvider.
     /// </summary>
     [ComEventInterface(typeof(__CCodeLibraryManager), typeof(__CCodeLibraryManager_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [Guid("3477CB78-BA01-4B51-B7EE-8065C34580BD")]
     public interface __CCodeLibraryManager_Event
     {
         event __CCodeLibraryManager_InsertIterativeCodeAskedEventHandler InsertIterativeCodeAsked;

@@ -1,0 +1,138 @@
+// Stand-in for the Code Library Explorer of the 2K5 edition's code library COM component
+// (BelveTor.CCodeLibraryManagerClass, declared in 056), which can't be had; ComStandIns (stubs/ole32) creates it for
+// `New CCodeLibraryManager`. Create makes its tool window, a tree (tvwLibrary) of the library kept in the personal
+// database's table CodeLibrary (ItemID, ParentID, Name, Code; made empty on the first use; a row without code is a
+// folder, ParentID 0 is the top). Its commands: InsertInCode puts the selected item's code at the caret of the
+// active document, CopyToClipboard copies it, Refresh reads the table again; the others (new folder or item, rename,
+// delete, iterative code, split style) need the component's own dialogs and are not handled. The tree asks for no
+// popup menu and no iterative code.
+using System;
+using System.Runtime.InteropServices;
+using System.Windows.Forms;
+using BelveTor;
+using EnvDTE;
+
+namespace CodeLibraryStandIn
+{
+    [Guid("01E0C75E-A06F-4540-810E-2B12D47AEC0A"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CCodeLibraryManager : _CCodeLibraryManager, __CCodeLibraryManager_Event
+    {
+        private const string Table = "CodeLibrary";
+
+        private DTE dte;
+        private AddIn addIn;
+        private DAO.Database database;
+        private Window window;
+        private CodeLibraryPane pane;
+
+        public event __CCodeLibraryManager_InsertIterativeCodeAskedEventHandler InsertIterativeCodeAsked { add { } remove { } }
+        public event __CCodeLibraryManager_MenuPopupAskedEventHandler MenuPopupAsked { add { } remove { } }
+
+        public void Init(ref DTE DTEObject, ref AddIn AddInObject, ref CyvaTor.CAppSettings AppSettingsObject_HKCU, ref CyvaTor.CAppSettings AppSettingsObject_HKLM, ref DAO.Database oPersonalDb, ref DAO.Database oTeamDb, ref DAO.Workspace csWorkspace)
+        {
+            dte = DTEObject;
+            addIn = AddInObject;
+            database = oPersonalDb;
+        }
+
+        public void Create()
+        {
+            object control = null;
+            window = ((EnvDTE80.Windows2)dte.Windows).CreateToolWindow2(addIn, typeof(CodeLibraryPane).Assembly.Location, typeof(CodeLibraryPane).FullName,
+                "Code Library Explorer - by CodeSMART", "{" + typeof(CodeLibraryPane).GUID + "}", ref control);
+            pane = (CodeLibraryPane)control;
+            Load();
+        }
+
+        public Window WindowObject() => window;
+
+        public void ShowToolWindow() => window.Visible = true;
+
+        public void Shutdown()
+        {
+            window?.Close(vsSaveChanges.vsSaveChangesNo);
+            window = null;
+            pane = null;
+        }
+
+        public void RefreshContents(ref DAO.Database oPersonalDb, ref DAO.Database oTeamDb, ref DAO.Workspace csWorkspace)
+        {
+            database = oPersonalDb;
+            Load();
+        }
+
+        public void InsertInCode(ref string Name, ref string Text)
+        {
+            ((TextDocument)dte.ActiveDocument.Object("TextDocument")).Selection.Insert(Text, (int)vsInsertFlags.vsInsertFlagsCollapseToEnd);
+        }
+
+        public bool HandleCommand(ref string CommandName)
+        {
+            TreeNode node = pane?.Tree.SelectedNode;
+            string code = node?.Tag as string;
+            switch (CommandName.Substring(CommandName.LastIndexOf('.') + 1))
+            {
+                case "CodeLibrary_InsertInCode":
+                    if (code != null && dte.ActiveDocument != null)
+                    {
+                        string name = node.Text;
+                        InsertInCode(ref name, ref code);
+                    }
+                    return true;
+                case "CodeLibrary_CopyToClipboard":
+                    if (code != null)
+                        Clipboard.SetText(code);
+                    return true;
+                case "CodeLibrary_Refresh":
+                    Load();
+                    return true;
+                default:
+                    return false;
+            }
+        }
+
+        // The table's rows as a tree, each folder's items under it.
+        private void Load()
+        {
+            if (pane == null)
+                return;
+            try
+            {
+                database.TableDefs[Table].ToString();
+            }
+            catch (COMException)
+            {
+                DAO.TableDef table = database.CreateTableDef(Table);
+                table.Fields.Append(table.CreateField("ItemID", DAO.DataTypeEnum.dbLong));
+                table.Fields.Append(table.CreateField("ParentID", DAO.DataTypeEnum.dbLong));
+                table.Fields.Append(table.CreateField("Name", DAO.DataTypeEnum.dbText, 255));
+                table.Fields.Append(table.CreateField("Code", DAO.DataTypeEnum.dbMemo));
+                database.TableDefs.Append(table);
+            }
+            var nodes = new System.Collections.Generic.Dictionary<int, TreeNode>();
+            var parents = new System.Collections.Generic.Dictionary<TreeNode, int>();
+            DAO.Recordset rows = database.OpenRecordset(Table, DAO.RecordsetTypeEnum.dbOpenTable);
+            for (; !rows.EOF; rows.MoveNext())
+            {
+                object code = rows.Fields["Code"].Value;
+                var node = new TreeNode(Convert.ToString(rows.Fields["Name"].Value)) { Tag = code is string ? code : null };
+                nodes[Convert.ToInt32(rows.Fields["ItemID"].Value)] = node;
+                parents[node] = Convert.ToInt32(rows.Fields["ParentID"].Value);
+            }
+            rows.Close();
+            pane.Tree.Nodes.Clear();
+            foreach (var item in parents)
+                (nodes.TryGetValue(item.Value, out TreeNode parent) ? parent.Nodes : pane.Tree.Nodes).Add(item.Key);
+        }
+    }
+
+    public class CodeLibraryPane : UserControl
+    {
+        public readonly TreeView Tree = new TreeView { Name = "tvwLibrary", Dock = DockStyle.Fill, HideSelection = false };
+
+        public CodeLibraryPane()
+        {
+            Controls.Add(Tree);
+        }
+    }
+}
