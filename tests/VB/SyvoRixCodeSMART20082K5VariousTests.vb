@@ -120,13 +120,13 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
         Assert.Equal({"btnSave_As", "lblFirst_Name", "lblFirst_Name1"}, aControls.Select(Function(c) c.Site.Name).ToArray())
     End Sub
     ''' <summary>
-    ''' Acts on the next modal dialog of the name once it shows (its modal loop runs the timer), and closes it if it is
+    ''' Acts on the next modal dialog of the name (or caption, as a message box's) once it shows (its modal loop runs the timer), and closes it if it is
     ''' still open.
     ''' </summary>
     Private Shared Function Answer(ByVal sForm As String, ByVal oAction As Action(Of Form)) As Timer
         Dim tmrAnswer As New Timer With {.Interval = 50}
         AddHandler tmrAnswer.Tick, Sub()
-                                       Dim oDialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Name = sForm)
+                                       Dim oDialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso (f.Name = sForm OrElse f.Text = sForm))
                                        If oDialog Is Nothing Then Return
                                        tmrAnswer.Stop()
                                        oAction(oDialog)
@@ -248,5 +248,49 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
         ' A command of another tool is left to it.
         Assert.False(oLibrary.HandleCommand("ExtendedFind"))
         oLibrary.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub ControlSpyNamesTheSelectedControlAfterTheTextTypedAndRefusesATakenName()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oSurface As New DesignSurface(GetType(Form))
+        m_aSurfaces.Add(oSurface)
+        Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+        oHost.RootComponent.Site.Name = "Form1"
+        Dim btnX = CType(oHost.CreateComponent(GetType(Button), "Button1"), Button)
+        CType(oHost.RootComponent, Form).Controls.AddRange({btnX, CType(oHost.CreateComponent(GetType(TextBox), "TextBox1"), Control)})
+        Dim oSpy As New NewControlSpy(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"))
+        CType(btnX.Site.GetService(GetType(ISelectionService)), ISelectionService).SetSelectedComponents({btnX})
+
+        ' The name made from the first two words of the text, as Name << Text makes it.
+        Using tmrAnswer = Answer("NewControlSpyForm", Sub(f)
+                                                          CType(f.Controls.Find("rdbNoAutoFill", True)(0), RadioButton).Checked = True
+                                                          CType(f.Controls.Find("chkUseOnlyTextFirstWords", True)(0), CheckBox).Checked = True
+                                                          f.Controls.Find("txtWords", True)(0).Text = "2"
+                                                          f.Controls.Find("txtText", True)(0).Text = "&Save the file"
+                                                          CType(f.Controls.Find("btnSyncName", True)(0), Button).PerformClick()
+                                                          CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                                                      End Sub)
+            oSpy.HandleSelectedControl(True)
+        End Using
+        Assert.Equal("btnSaveThe", btnX.Site.Name)
+        Assert.Equal("&Save the file", btnX.Text)
+
+        ' A name that another control has is refused with a message: the dialog stays until cancelled.
+        Dim bStayed As Boolean
+        Using tmrAnswer = Answer("NewControlSpyForm", Sub(f)
+                                                          f.Controls.Find("txtName", True)(0).Text = "TextBox1"
+                                                          Using tmrMessage = Answer("CodeSMART", Sub(m)
+                                                                                                 End Sub)
+                                                              CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                                                          End Using
+                                                          bStayed = f.Visible
+                                                          CType(f.Controls.Find("btnCancel", True)(0), Button).PerformClick()
+                                                      End Sub)
+            oSpy.HandleSelectedControl(True)
+        End Using
+        Assert.True(bStayed)
+        Assert.Equal("btnSaveThe", btnX.Site.Name)
+        oSpy.Shutdown()
     End Sub
 End Class
