@@ -293,4 +293,30 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
         Assert.Equal("btnSaveThe", btnX.Site.Name)
         oSpy.Shutdown()
     End Sub
+
+    <Fact>
+    Public Sub AutoBracketsCloseTheBracketTypedAtTheEndOfALineOnly()
+        Dim ide = OpenIde("Module1.vb", "Module Module1" & vbCrLf & "    Sub Main()" & vbCrLf & "        Foo" & vbCrLf & "        ' Bar" & vbCrLf & "    End Sub" & vbCrLf & "End Module" & vbCrLf)
+        For Each sKey In {"EnableAutoBrackets", "EnableRound"}
+            m_oSettings.SaveSetting("AutoBrackets", sKey, 1)
+        Next
+        Dim oBrackets As New AutoBrackets(CType(ide.Dte, EnvDTE.DTE), m_oSettings)
+        oBrackets.LoadOptions()
+        Dim tdX = CType(ide.Dte.ActiveDocument.Object("TextDocument"), EnvDTE.TextDocument)
+
+        ide.MoveTo(3, 12)
+        Dim iKey As Short = 57
+        oBrackets.HandleBracket(tdX, "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}", iKey, True)
+        Assert.Equal(0S, iKey)
+        ide.Type("x")
+        Assert.Contains(vbCrLf & "        Foo(x)" & vbCrLf, ide.ActiveText)
+
+        ' In a comment, and mid-line, the key is left to the editor.
+        For Each aAt In {New Integer() {4, 14}, New Integer() {3, 10}}
+            ide.MoveTo(aAt(0), aAt(1))
+            iKey = 57
+            oBrackets.HandleBracket(tdX, "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}", iKey, True)
+            Assert.Equal(57S, iKey)
+        Next
+    End Sub
 End Class

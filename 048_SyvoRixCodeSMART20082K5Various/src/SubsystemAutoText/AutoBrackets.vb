@@ -9,7 +9,8 @@ Namespace SubsystemAutoText
 
 #Region " Used APIs "
 
-		Private Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As Integer, ByVal hWnd2 As Integer, ByVal lpsz1 As String, ByVal lpsz2 As String) As Integer
+		' Mono can't hand over Nothing for a ByVal String of a Declare; as LPStr it goes as a null pointer.
+		Private Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As Integer, ByVal hWnd2 As Integer, ByVal lpsz1 As String, <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpsz2 As String) As Integer
 		Private Declare Function IsWindowVisible Lib "user32" (ByVal hwnd As Integer) As Integer
 
 #End Region
