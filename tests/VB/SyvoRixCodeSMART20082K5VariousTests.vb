@@ -52,6 +52,15 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
         Return oServer
     End Function
 
+    ''' <summary>Form1 on Mono's design surface (which leaves the form unnamed).</summary>
+    Private Function NewDesigner() As IDesignerHost
+        Dim oSurface As New DesignSurface(GetType(Form))
+        m_aSurfaces.Add(oSurface)
+        Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+        oHost.RootComponent.Site.Name = "Form1"
+        Return oHost
+    End Function
+
     Private Function OpenIde(ByVal sFileName As String, ByVal sText As String) As StandInIde
         Dim sFile As String = Path.Combine(m_sFolder, sFileName)
         File.WriteAllText(sFile, sText)
@@ -99,10 +108,7 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
     <Fact>
     Public Sub QuickControlsRenamerNamesTheListedControlsAfterTheirTexts()
         Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
-        Dim oSurface As New DesignSurface(GetType(Form))
-        m_aSurfaces.Add(oSurface)
-        Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
-        oHost.RootComponent.Site.Name = "Form1"
+        Dim oHost = NewDesigner()
         Dim aControls() As Control = {oHost.CreateComponent(GetType(Button), "Button1"), oHost.CreateComponent(GetType(Label), "Label1"),
                                       oHost.CreateComponent(GetType(Label), "Label2")}
         aControls(0).Text = "&Save as file..."
@@ -253,10 +259,7 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
     <Fact>
     Public Sub ControlSpyNamesTheSelectedControlAfterTheTextTypedAndRefusesATakenName()
         Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
-        Dim oSurface As New DesignSurface(GetType(Form))
-        m_aSurfaces.Add(oSurface)
-        Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
-        oHost.RootComponent.Site.Name = "Form1"
+        Dim oHost = NewDesigner()
         Dim btnX = CType(oHost.CreateComponent(GetType(Button), "Button1"), Button)
         CType(oHost.RootComponent, Form).Controls.AddRange({btnX, CType(oHost.CreateComponent(GetType(TextBox), "TextBox1"), Control)})
         Dim oSpy As New NewControlSpy(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"))
@@ -318,5 +321,67 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
             oBrackets.HandleBracket(tdX, "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}", iKey, True)
             Assert.Equal(57S, iKey)
         Next
+    End Sub
+
+    Private Shared Function Listed(ByVal oForm As Form, ByVal sList As String) As String()
+        Return CType(oForm.Controls.Find(sList, True)(0), ListBox).Items.Cast(Of Object)().Select(Function(o) o.ToString()).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub TabOrderDesignerSetsTheTabOrderChosenInItsList()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = NewDesigner()
+        Dim aControls() As Control = {oHost.CreateComponent(GetType(TextBox), "txtName"), oHost.CreateComponent(GetType(Button), "btnOK")}
+        aControls(1).Text = "OK"
+        CType(oHost.RootComponent, Form).Controls.AddRange(aControls)
+
+        ' A control moved up in the list; Apply sets the order.
+        Dim asListed() As String = Nothing
+        Using tmrAnswer = Answer("TabOrderDesigner", Sub(f)
+                                                         asListed = Listed(f, "lstOrder")
+                                                         CType(f.Controls.Find("lstOrder", True)(0), ListBox).SelectedIndex = 1
+                                                         CType(f.Controls.Find("btnUp", True)(0), Button).PerformClick()
+                                                         CType(f.Controls.Find("btnApply", True)(0), Button).PerformClick()
+                                                     End Sub)
+            Dim oTabOrder As New SubsystemDesigner.TabOrder(CType(ide.Dte, EnvDTE.DTE), m_oSettings, ide.OpenDesigner(oHost, "Form1.vb [Design]"), 0)
+            oTabOrder.SetTabOrder()
+            oTabOrder.ShutDown()
+        End Using
+        Assert.Equal({"txtName (txtName)", "btnOK (OK)"}, asListed)
+        Assert.Equal({1, 0}, aControls.Select(Function(c) c.TabIndex).ToArray())
+
+        ' A designer with nothing on it has no list (a message says so).
+        Dim bListed As Boolean
+        Using tmrMessage = Answer("CodeSMART", Sub(m)
+                                               End Sub), tmrList = Answer("TabOrderDesigner", Sub(f) bListed = True)
+            Call New SubsystemDesigner.TabOrder(CType(ide.Dte, EnvDTE.DTE), m_oSettings, ide.OpenDesigner(NewDesigner(), "Form2.vb [Design]"), 0).SetTabOrder()
+        End Using
+        Assert.False(bListed)
+    End Sub
+
+    <Fact>
+    Public Sub HotKeysAreGivenToTheCaptionsOfTheDesignersControls()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = NewDesigner()
+        Dim aControls() As Control = {oHost.CreateComponent(GetType(Button), "btnOK"), oHost.CreateComponent(GetType(Button), "btnOpen"),
+                                      oHost.CreateComponent(GetType(TextBox), "txtName")}
+        aControls(0).Text = "OK"
+        aControls(1).Text = "Open"
+        aControls(2).Text = "Jane"
+        CType(oHost.RootComponent, Form).Controls.AddRange(aControls)
+
+        ' Text boxes are left out; Assign and Apply write the hot keys into the captions.
+        Dim asListed() As String = Nothing
+        Using tmrAnswer = Answer("HotKeySupp", Sub(f)
+                                                   asListed = Listed(f, "lstControls")
+                                                   CType(f.Controls.Find("btnAssign", True)(0), Button).PerformClick()
+                                                   CType(f.Controls.Find("btnApply", True)(0), Button).PerformClick()
+                                               End Sub)
+            Dim oHotKey As New SubsystemDesigner.HotKey(CType(ide.Dte, EnvDTE.DTE), m_oSettings, ide.OpenDesigner(oHost, "Form1.vb [Design]"), NewDbServer(), Nothing, 0)
+            oHotKey.SetHotKey()
+            oHotKey.ShutDown()
+        End Using
+        Assert.Equal({"btnOK: OK", "btnOpen: Open"}, asListed)
+        Assert.Equal({"&OK", "O&pen", "Jane"}, aControls.Select(Function(c) c.Text).ToArray())
     End Sub
 End Class

@@ -15,9 +15,9 @@ namespace CytaTra
         [DispId(0x60030000)]
         object Controls { [MethodImpl(MethodImplOptions.InternalCall)] [return: MarshalAs(UnmanagedType.IDispatch)] get; }
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
-        void AddControl([In, Out, MarshalAs(UnmanagedType.Interface)] ref CControl Control);
+        void AddControl([MarshalAs(UnmanagedType.Interface)] ref CControl Control);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030003)]
         bool GetOption();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030004)]
@@ -37,7 +37,7 @@ namespace CytaTra
     /// The managed events of the source interface __CHotKeySupp; the runtime hands each
     /// subscription to __CHotKeySupp_EventProvider.
     /// </summary>
-    [ComEventInterface(typeof(__CHotKeySupp), typeof(__CHotKeySupp_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [ComEventInterface(typeof(__CHotKeySupp), typeof(__CHotKeySupp_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("E7490970-83A6-464D-A334-F03B75468135")]
     public interface __CHotKeySupp_Event
     {
         event __CHotKeySupp_ChangeCaptionEventHandler ChangeCaption;
@@ -49,9 +49,9 @@ namespace CytaTra
         [DispId(0x60030000)]
         public virtual extern object Controls { [MethodImpl(MethodImplOptions.InternalCall)] [return: MarshalAs(UnmanagedType.IDispatch)] get; }
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
-        public virtual extern void AddControl([In, Out, MarshalAs(UnmanagedType.Interface)] ref CControl Control);
+        public virtual extern void AddControl([MarshalAs(UnmanagedType.Interface)] ref CControl Control);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030003)]
         public virtual extern bool GetOption();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030004)]

@@ -16,7 +16,7 @@ namespace CytaTra
     /// The managed events of the source interface __CTabOrderDesigner; the runtime hands each
     /// subscription to __CTabOrderDesigner_EventProvider.
     /// </summary>
-    [ComEventInterface(typeof(__CTabOrderDesigner), typeof(__CTabOrderDesigner_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [ComEventInterface(typeof(__CTabOrderDesigner), typeof(__CTabOrderDesigner_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("B810AB94-1622-4D4B-BC77-CE2B6A85DF00")]
     public interface __CTabOrderDesigner_Event
     {
         event __CTabOrderDesigner_SelectControlEventHandler SelectControl;
@@ -34,15 +34,15 @@ namespace CytaTra
         [DispId(0x60030000)]
         public virtual extern bool HasNoControls { [MethodImpl(MethodImplOptions.InternalCall)] get; }
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
-        public virtual extern void AddItemToList([In, Out] ref bool TabStop, [In, Out] ref bool NoTabIndex, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string SignificantProperty, [In, Out] ref short Index, [In, Out] ref int Left, [In, Out] ref int Top);
+        public virtual extern void AddItemToList(ref bool TabStop, ref bool NoTabIndex, [MarshalAs(UnmanagedType.BStr)] ref string Name, [MarshalAs(UnmanagedType.BStr)] ref string SignificantProperty, ref short Index, ref int Left, ref int Top);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
         public virtual extern void FinishedAdding();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030003)]
-        public virtual extern void GetNewOrder([In, Out] ref short Position, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ControlName, [In, Out] ref short Index, [In, Out] ref bool TabStop);
+        public virtual extern void GetNewOrder(ref short Position, [MarshalAs(UnmanagedType.BStr)] ref string ControlName, ref short Index, ref bool TabStop);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030004)]
         public virtual extern bool GetOption();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030005)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030006)]
         public virtual extern short ListCount();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]

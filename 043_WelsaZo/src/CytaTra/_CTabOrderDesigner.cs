@@ -21,7 +21,7 @@ namespace CytaTra
         /// variables.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
-        void AddItemToList([In, Out] ref bool TabStop, [In, Out] ref bool NoTabIndex, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string SignificantProperty, [In, Out] ref short Index, [In, Out] ref int Left, [In, Out] ref int Top);
+        void AddItemToList(ref bool TabStop, ref bool NoTabIndex, [MarshalAs(UnmanagedType.BStr)] ref string Name, [MarshalAs(UnmanagedType.BStr)] ref string SignificantProperty, ref short Index, ref int Left, ref int Top);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
         void FinishedAdding();
         /// <summary>
@@ -29,7 +29,7 @@ namespace CytaTra
         /// arguments receive its values.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030003)]
-        void GetNewOrder([In, Out] ref short Position, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ControlName, [In, Out] ref short Index, [In, Out] ref bool TabStop);
+        void GetNewOrder(ref short Position, [MarshalAs(UnmanagedType.BStr)] ref string ControlName, ref short Index, ref bool TabStop);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030004)]
         bool GetOption();
         /// <summary>
@@ -37,7 +37,7 @@ namespace CytaTra
         /// by-reference interface and BStr arguments.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030005)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE oDTE, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref DTE oDTE, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030006)]
         short ListCount();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
