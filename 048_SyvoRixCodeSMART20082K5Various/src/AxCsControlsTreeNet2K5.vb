@@ -44,14 +44,28 @@ Namespace Global.AxCsControlsTreeNet2K5
         Sub AddComponent(ByVal AssemblyName As String, ByVal ClassName As String, ByVal ControlType As String, ByVal ParentKey As String, ByVal Key As String, ByVal NodeText As String, ByVal TabStop As Boolean, ByVal IsControl As Boolean, ByVal Component As Object)
     End Interface
 
-    <ComImport(), Guid("281D4C9E-3007-4E61-B89A-F4BBB386EE91"), CoClass(GetType(CControlsTreeClass))> _
-    Public Interface CControlsTree
-        Inherits _CControlsTree
+    ' The tree's own commands, handed to DesignerExplorer to carry out (the source interface and its managed events; for
+    ' Mono, which asks the object for the events interface when a handler is added, that one carries a new GUID).
+    <ComImport(), Guid("633654B8-7DC2-4F28-AAC5-EFD3A2210CD1"), InterfaceType(ComInterfaceType.InterfaceIsIDispatch)> _
+    Public Interface __CControlsTree
+        <DispId(1)> Sub ExecuteCommandAsked(ByRef CommandID As Short, ByRef ExtraArgs As String)
     End Interface
 
-    <ComImport(), Guid("9F2FA644-3A8A-461B-8621-4BD14AE98D98"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate)> _
+    Public Delegate Sub __CControlsTree_ExecuteCommandAskedEventHandler(ByRef CommandID As Short, ByRef ExtraArgs As String)
+
+    <Guid("661AEED7-7E1C-4D97-9230-782CE302E9A3")> _
+    Public Interface __CControlsTree_Event
+        Event ExecuteCommandAsked As __CControlsTree_ExecuteCommandAskedEventHandler
+    End Interface
+
+    <ComImport(), Guid("281D4C9E-3007-4E61-B89A-F4BBB386EE91"), CoClass(GetType(CControlsTreeClass))> _
+    Public Interface CControlsTree
+        Inherits _CControlsTree, __CControlsTree_Event
+    End Interface
+
+    <ComImport(), Guid("9F2FA644-3A8A-461B-8621-4BD14AE98D98"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate), ComSourceInterfaces("AxCsControlsTreeNet2K5.__CControlsTree")> _
     Public Class CControlsTreeClass
-        Implements _CControlsTree, CControlsTree
+        Implements _CControlsTree, CControlsTree, __CControlsTree_Event
 
         Public Overridable Property ProjectItem() As EnvDTE.ProjectItem Implements _CControlsTree.ProjectItem
             <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
@@ -109,6 +123,17 @@ Namespace Global.AxCsControlsTreeNet2K5
         <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
         Public Overridable Sub AddComponent(ByVal AssemblyName As String, ByVal ClassName As String, ByVal ControlType As String, ByVal ParentKey As String, ByVal Key As String, ByVal NodeText As String, ByVal TabStop As Boolean, ByVal IsControl As Boolean, ByVal Component As Object) Implements _CControlsTree.AddComponent
         End Sub
+        Public Custom Event ExecuteCommandAsked As __CControlsTree_ExecuteCommandAskedEventHandler Implements __CControlsTree_Event.ExecuteCommandAsked
+            <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+            AddHandler(ByVal value As __CControlsTree_ExecuteCommandAskedEventHandler)
+            End AddHandler
+            <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+            RemoveHandler(ByVal value As __CControlsTree_ExecuteCommandAskedEventHandler)
+            End RemoveHandler
+            <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+            RaiseEvent(ByRef CommandID As Short, ByRef ExtraArgs As String)
+            End RaiseEvent
+        End Event
     End Class
 
 End Namespace

@@ -384,4 +384,27 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
         Assert.Equal({"btnOK: OK", "btnOpen: Open"}, asListed)
         Assert.Equal({"&OK", "O&pen", "Jane"}, aControls.Select(Function(c) c.Text).ToArray())
     End Sub
+
+    Private Shared Function Lines(ByVal aNodes As TreeNodeCollection, Optional ByVal sIndent As String = "") As IEnumerable(Of String)
+        Return aNodes.Cast(Of TreeNode)().SelectMany(Function(n) {sIndent & n.Text}.Concat(Lines(n.Nodes, sIndent & "  ")))
+    End Function
+
+    <Fact>
+    Public Sub DesignerExplorerShowsTheComponentsOfTheActiveDesignerAsATree()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = NewDesigner()
+        Dim grpX = CType(oHost.CreateComponent(GetType(GroupBox), "grpOptions"), GroupBox)
+        grpX.Text = "Options"
+        Dim btnX = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
+        btnX.Text = "&OK"
+        grpX.Controls.Add(btnX)
+        CType(oHost.RootComponent, Form).Controls.Add(grpX)
+        Dim wndDesigner = ide.OpenDesigner(oHost, "Form1.vb [Design]", ide.Dte.ActiveDocument.FullName)
+
+        Dim oExplorer As New SubsystemDesigner.DesignerExplorer(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, NewDbServer(), Nothing)
+        oExplorer.NewWindowActivated(wndDesigner, Nothing)
+        oExplorer.ShowWindow()
+        Assert.Equal({"... [Form1] Form", "  Options [grpOptions] GroupBox", "    OK [btnOK] Button"}, Lines(CType(ide.ToolWindowsMade.Last().Form.Controls(0), TreeView).Nodes).ToArray())
+        oExplorer.Shutdown()
+    End Sub
 End Class

@@ -663,7 +663,7 @@ Public Class DesignerExplorer
 #End Region
 
 #Region "Dispatch commands to functions"
-  Private Sub m_oDesignerExplorerCOM_ExecuteCommandAsked(ByRef CommandID As Int16, ByRef ExtraArgs As String)
+  Private Sub m_oDesignerExplorerCOM_ExecuteCommandAsked(ByRef CommandID As Int16, ByRef ExtraArgs As String) Handles m_oDesignerExplorerCOM.ExecuteCommandAsked
     ExecuteCommand(CommandID, ExtraArgs)
   End Sub
 
