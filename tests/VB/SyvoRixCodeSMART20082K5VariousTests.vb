@@ -254,6 +254,10 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
         ' A command of another tool is left to it.
         Assert.False(oLibrary.HandleCommand("ExtendedFind"))
         oLibrary.Shutdown()
+
+        ' The add-in names the library's commands, those without an image too.
+        Call New CodeLibrary(CType(ide.Dte, EnvDTE.DTE), ide.AddAddIn("AxtCs2008_2K5.Connect", Nothing)).UISetup_AddCommands()
+        Assert.Equal(9, ide.CommandNames.Count(Function(n) n.StartsWith("AxtCs2008_2K5.Connect.CodeLibrary_")))
     End Sub
 
     <Fact>
