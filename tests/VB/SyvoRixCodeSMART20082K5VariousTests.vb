@@ -17,6 +17,7 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
     Private ReadOnly m_sFolder As String = Path.Combine(Path.GetTempPath(), "cs2k5various_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly m_oSettings As CyvaTor.CAppSettings
     Private ReadOnly m_aSurfaces As New List(Of DesignSurface)
+    Private Shared ReadOnly s_aDialogs As New List(Of Form)
 
     Public Sub New()
         ComStandIns.ComStandIns.Register()
@@ -27,7 +28,10 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The dialogs answered are disposed here: their finalizers would fail at exit.
         m_aSurfaces.ForEach(Sub(o) o.Dispose())
+        s_aDialogs.ForEach(Sub(o) o.Dispose())
+        s_aDialogs.Clear()
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\SyvoRix Tests\" & Path.GetFileName(m_sFolder), False)
     End Sub
 
@@ -85,6 +89,12 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
         ep.Insert(sCode)
 
         Assert.Equal("Module Module1" & vbCrLf & "    Sub Main()" & vbCrLf & "        If  Then" & vbCrLf & "        End If" & vbCrLf & "    End Sub" & vbCrLf & "End Module" & vbCrLf, ide.ActiveText)
+
+        ' A word that is no alias has no body.
+        ide.MoveTo(6, 11)
+        Assert.True(oAutoText.GetLastWordEx(tdX))
+        Assert.Equal("", oAutoText.GetAutoTextBodyIfAny(ide.Dte.ActiveDocument, iMacroID))
+        Assert.Equal(0, iMacroID)
         oAutoText.Shutdown()
     End Sub
 
@@ -116,11 +126,15 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
         aControls(2).Text = "first name"
         CType(oHost.RootComponent, Form).Controls.AddRange(aControls)
 
-        ' The dialog is answered with its Rename button, as the user would.
-        Dim tmrAnswer = Answer("QuickControlsRenamer", Sub(f) CType(f.Controls.Find("btnRename", True)(0), Button).PerformClick())
-        Dim oRenamer As New QuickControlsRenamer(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"), 0)
-        oRenamer.RenameControls()
-        tmrAnswer.Dispose()
+        Dim wndDesigner = ide.OpenDesigner(oHost, "Form1.vb [Design]")
+        Dim oServer = NewDbServer()
+        ' Cancelled, the dialog renames nothing; answered with its Rename button, as the user would, it renames.
+        For Each sButton In {"btnCancel", "btnRename"}
+            Using tmrAnswer = Answer("QuickControlsRenamer", Sub(f) CType(f.Controls.Find(sButton, True)(0), Button).PerformClick())
+                Call New QuickControlsRenamer(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, oServer, Nothing, wndDesigner, 0).RenameControls()
+            End Using
+            If sButton = "btnCancel" Then Assert.Equal({"Button1", "Label1", "Label2"}, aControls.Select(Function(c) c.Site.Name).ToArray())
+        Next
 
         ' Two words at most, in title case, after the prefix of the control's type; a name taken gets a number.
         Assert.Equal({"btnSave_As", "lblFirst_Name", "lblFirst_Name1"}, aControls.Select(Function(c) c.Site.Name).ToArray())
@@ -135,6 +149,7 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
                                        Dim oDialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso (f.Name = sForm OrElse f.Text = sForm))
                                        If oDialog Is Nothing Then Return
                                        tmrAnswer.Stop()
+                                       s_aDialogs.Add(oDialog)
                                        oAction(oDialog)
                                        If oDialog.Visible Then oDialog.Close()
                                    End Sub
@@ -150,6 +165,12 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
                           "    Public Sub Alpha()" & vbCrLf & "    End Sub" & vbCrLf & _
                           "End Class" & vbCrLf)
         ide.MoveTo(2, 10)
+        Dim sBefore As String = ide.ActiveText
+        ' Cancelled, the options dialog sorts nothing.
+        Using tmrAnswer = Answer("SortProcedures", Sub(f) CType(f.Controls("cmdCancel"), Button).PerformClick())
+            Call New CSortProcedures(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, Nothing, Nothing, Nothing, Nothing).GetOptions()
+        End Using
+        Assert.Equal(sBefore, ide.ActiveText)
         ' The options dialog is answered with the active document as the scope.
         Using tmrAnswer = Answer("SortProcedures", Sub(f)
                                                        CType(f.Controls("cboScope"), ComboBox).SelectedIndex = 1
