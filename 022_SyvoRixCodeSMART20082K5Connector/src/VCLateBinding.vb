@@ -100,3 +100,12 @@ Module VCLateBinding
     End Function
 
 End Module
+
+''' <summary>
+''' Where a VC++ code element's point lies, as the VC code model's EndPointOf/StartPointOf take it (its vsCMWhere).
+''' </summary>
+Public Enum EVCWhere
+    vsCMWhereDefault = 0
+    vsCMWhereDeclaration = 1
+    vsCMWhereDefinition = 2
+End Enum
