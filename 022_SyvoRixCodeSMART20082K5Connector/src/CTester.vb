@@ -24,7 +24,7 @@ Friend Class CTester
         Try
 
             Select Case Scope
-                Case ScopeCombo.ActiveSelectionSelected
+                Case ScopeCombo.eCurrentElement
 
                     ' Throws if there is no active document or code model; the outer handler
                     ' reports it.
@@ -32,7 +32,7 @@ Friend Class CTester
 
                     Dim cs As New CSuppGlobal
                     Dim ce As EnvDTE.CodeElement
-                    ce = cs.CEFP(g_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.FunctionItem)
+                    ce = cs.CEFP(g_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.depthMethods)
                     cs = Nothing
 
                     If ce Is Nothing Then Exit Select
@@ -41,11 +41,11 @@ Friend Class CTester
                     b = ((ce.Kind = vsCMElement.vsCMElementFunction) Or
                           (ce.Kind = vsCMElement.vsCMElementVariable))
 
-                Case ScopeCombo.ActiveSelectionAll
+                Case ScopeCombo.eCurrentDoc
 
                     sMethodName = g_dteMain.ActiveDocument.ProjectItem.FileCodeModel.Language
 
-                Case ScopeCombo.ActiveProjectSelected
+                Case ScopeCombo.eCurrentProject
                     Dim prjX As EnvDTE.Project
                     Dim oProjArray As Array
 
@@ -73,7 +73,7 @@ Friend Class CTester
 
                     sMethodName = prjX.CodeModel.Language
 
-                Case ScopeCombo.ActiveSelectionLine
+                Case ScopeCombo.eWholeSolution
                     Dim prjX As EnvDTE.Project
                     prjX = Nothing
 

@@ -53,7 +53,7 @@ Friend Class CodeFlow
                 ' A tab image failure is caught on its own, so the window and COM object
                 ' created above are kept.
                 Try
-                    SyvoRix.CodeSMART2008_2K5.Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndCodeFlow, SyvoRix.CodeSMART2008_2K5.Globals.EResImage.CodeFlow)
+                    SyvoRix.CodeSMART2008_2K5.Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndCodeFlow, SyvoRix.CodeSMART2008_2K5.Globals.EResImage.eciCodeFlow)
                 Catch ex As Exception
                     Globals.Utils.ExceptionMessage("Exception while setting the 'Code Flow' tab image.", ex)
                 End Try

@@ -249,10 +249,10 @@ Public Sub OnConnection(ByVal application As Object, ByVal connectMode As Extens
         '
     Catch iErr As SyvoRixException
         ' SyvoRixException is passed on to the caller. Every other exception is shown through
-        ' Utils.ExceptionMessage and never reaches the IDE.
+        ' Globals.Utils.ExceptionMessage and never reaches the IDE.
         Throw
     Catch iEx As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.Connect.IDTExtensibility2_OnConnection (System.Object, Extensibility.ext_ConnectMode, System.Object, System.Array)", iEx)
     End Try
     '
@@ -326,7 +326,7 @@ Public Sub OnStartupComplete(ByRef custom As System.Array) Implements Extensibil
     Catch iErr As SyvoRixException
         Throw
     Catch iEx As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.Connect.IDTExtensibility2_OnStartupComplete (System.Array)", iEx)
     End Try
 End Sub
@@ -347,7 +347,7 @@ Public Sub OnAddInsUpdate(ByRef custom As System.Array) Implements Extensibility
     Catch iErr As SyvoRixException
         Throw
     Catch iEx As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.Connect.IDTExtensibility2_OnAddInsUpdate (System.Array)", iEx)
     End Try
 End Sub
@@ -464,7 +464,7 @@ Public Sub OnDisconnection(ByVal RemoveMode As Extensibility.ext_DisconnectMode,
     Catch iErr As SyvoRixException
         Throw
     Catch iEx As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.Connect.IDTExtensibility2_OnDisconnection (Extensibility.ext_DisconnectMode, System.Array)", iEx)
     End Try
 End Sub
@@ -566,7 +566,7 @@ Private Sub CallOnDisconnection()
     Catch iErr As SyvoRixException
         Throw
     Catch iEx As Exception
-        Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+        Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.Connect.CallOnDisconnection", iEx)
     End Try
     '
@@ -622,7 +622,7 @@ Partial Private Class CCsAddin
         '
         Try
             '
-            Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.eSaveClipboard)
+            Globals.Utils.SaveRestoreClipboard(Globals.Utils.SaveRestoreClipboardOperation.Save)
             '
             InitAppSettingsObjects() 'AppSettingsObjects
             InitAppPath() 'AppPath
@@ -642,10 +642,10 @@ Partial Private Class CCsAddin
             g_oXmlCommentsInserter = New SyvoRix.CodeSMART2008_2K5.XmlComments.XmlCommentsInserter(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, Nothing, True)
             '
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while initializing the main CodeSMART engine.", ex)
+            Globals.Utils.ExceptionMessage("Exception while initializing the main CodeSMART engine.", ex)
         Finally
             '
-            Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.eRestoreClipboard)
+            Globals.Utils.SaveRestoreClipboard(Globals.Utils.SaveRestoreClipboardOperation.Restore)
             '
         End Try
         '
@@ -687,7 +687,7 @@ Partial Private Class CCsAddin
 
             '
             'CommandBar menu bitmaps ----------------------------
-            Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.eSaveClipboard)
+            Globals.Utils.SaveRestoreClipboard(Globals.Utils.SaveRestoreClipboardOperation.Save)
             '
             InitAppSettingsObjects() 'AppSettingsObjects
             SaveDTEInfoInRegistry() 'SaveDTEInfoInRegistry
@@ -707,10 +707,10 @@ Partial Private Class CCsAddin
             SyvoRix.CodeSMART2008_2K5.Globals.CbrButtonInitializer.CommandbarFaceCopierEngine_Process()
 
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while initializing the main CodeSMART engine.", ex)
+            Globals.Utils.ExceptionMessage("Exception while initializing the main CodeSMART engine.", ex)
         Finally
             '
-            Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.eRestoreClipboard)
+            Globals.Utils.SaveRestoreClipboard(Globals.Utils.SaveRestoreClipboardOperation.Restore)
             '
         End Try
         '
@@ -1175,8 +1175,8 @@ Partial Private Class CCsAddin
                     ' After a fallback, Personal.mdb is created in the default folder only if
                     ' it is not already there. A failure is only logged.
                     If IO.File.Exists(sDatabasesPath & "Personal.mdb") = False Then
-                        If Utils.CreateDatabaseFromDtd(False, g_sAppPath, sDatabasesPath) = False Then
-                            Utils.LogOnly("Could not create default offline database at default location (1).")
+                        If Globals.Utils.CreateDatabaseFromDtd(False, g_sAppPath, sDatabasesPath) = False Then
+                            Globals.Utils.LogOnly("Could not create default offline database at default location (1).")
                         End If
                     End If
 
@@ -1186,7 +1186,7 @@ Partial Private Class CCsAddin
 
         Else
             'If offline personal database does not exist try to create it
-            If Utils.CreateDatabaseFromDtd(False, g_sAppPath, sDatabasesPath) = False Then
+            If Globals.Utils.CreateDatabaseFromDtd(False, g_sAppPath, sDatabasesPath) = False Then
                 'If Offline was not on default - possibly we could not access new location - revert to default
                 If sDatabasesPath.ToLower.Equals(sTemplate.ToLower) = False Then
                     g_oAppSettings_HKCU.SaveSetting("Databases\Offline", "OfflineDBPath", sTemplate)
@@ -1204,8 +1204,8 @@ Partial Private Class CCsAddin
                     End If
 
                     If IO.File.Exists(sDatabasesPath & "Personal.mdb") = False Then
-                        If Utils.CreateDatabaseFromDtd(False, g_sAppPath, sDatabasesPath) = False Then
-                            Utils.LogOnly("Could not create default offline database at default location (2).")
+                        If Globals.Utils.CreateDatabaseFromDtd(False, g_sAppPath, sDatabasesPath) = False Then
+                            Globals.Utils.LogOnly("Could not create default offline database at default location (2).")
                         End If
                     End If
 
@@ -1218,8 +1218,8 @@ Partial Private Class CCsAddin
         ' above skips this step.
         If IO.File.Exists(sDatabasesPath & "Team.mdb") Then
         Else
-            If Utils.CreateDatabaseFromDtd(True, g_sAppPath, sDatabasesPath) = False Then
-                Utils.LogOnly("Could not create default offline team database.")
+            If Globals.Utils.CreateDatabaseFromDtd(True, g_sAppPath, sDatabasesPath) = False Then
+                Globals.Utils.LogOnly("Could not create default offline team database.")
             End If
         End If
         '
@@ -1271,7 +1271,7 @@ Partial Private Class CCsAddin
                     Else
                         ' If the default database cannot be created, nothing is recorded. The
                         ' check then repeats on the next start.
-                        If Utils.CreateDatabaseFromDtd(bIsTeamDb, g_sAppPath, sTemplate) Then
+                        If Globals.Utils.CreateDatabaseFromDtd(bIsTeamDb, g_sAppPath, sTemplate) Then
                             g_oAppSettings_HKCU.SaveSetting("Databases", sWhichOne & "DbPath", sTemplate)
                             g_oAppSettings_HKCU.SaveSetting("Databases", sWhichOne & "DbPathAlreadyVerified", "Done")
                         End If
@@ -1282,7 +1282,7 @@ Partial Private Class CCsAddin
         Else
             ' With no stored path, the database is created from the DTD in the default folder.
             ' The settings are written only if that succeeds.
-            If Utils.CreateDatabaseFromDtd(bIsTeamDb, g_sAppPath, sTemplate) Then
+            If Globals.Utils.CreateDatabaseFromDtd(bIsTeamDb, g_sAppPath, sTemplate) Then
                 g_oAppSettings_HKCU.SaveSetting("Databases", sWhichOne & "DbPath", sTemplate)
 
                 g_oAppSettings_HKCU.SaveSetting("Databases", sWhichOne & "DbPathAlreadyVerified", "Done")
@@ -1661,7 +1661,7 @@ Partial Private Class CCsAddin
             g_oAppSettings_HKCU.SaveSetting("Settings", "AppPath", g_sAppPath)
             '
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception initializing the application path.", ex)
+            Globals.Utils.ExceptionMessage("Exception initializing the application path.", ex)
         End Try
     End Sub
     '
@@ -1847,7 +1847,7 @@ Partial Private Class CCsAddin
                          g_oPreviewXML = New SyvoRix.CodeSMART2008_2K5.Various.SubsystemPreviewXML.PreviewXML(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oCodeWindowHook, g_oCodeEngine)
             '
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while initializing the CodeSMART toolwindows.", ex)
+            Globals.Utils.ExceptionMessage("Exception while initializing the CodeSMART toolwindows.", ex)
         End Try
     End Sub
 
@@ -1857,7 +1857,7 @@ Partial Private Class CCsAddin
             m_oMainCommandbar = New SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar
             m_oMainCommandbar.Initialize()
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while initializing the CodeSMART commandbars.", ex)
+            Globals.Utils.ExceptionMessage("Exception while initializing the CodeSMART commandbars.", ex)
         End Try
     End Sub
 
@@ -1872,7 +1872,7 @@ Partial Private Class CCsAddin
                 m_oMainCommandbar = Nothing
             End If
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while cleaning the CodeSMART commandbars.", ex)
+            Globals.Utils.ExceptionMessage("Exception while cleaning the CodeSMART commandbars.", ex)
         End Try
     End Sub
 
@@ -1885,7 +1885,7 @@ Partial Private Class CCsAddin
             Try
                 g_oSolExp.Shutdown()
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Code Explorer.", ex)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Code Explorer.", ex)
             End Try
 
             g_oSolExp = Nothing
@@ -1895,7 +1895,7 @@ Partial Private Class CCsAddin
             Try
                 g_oExtFind.Shutdown()
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Extended Find.", ex)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Extended Find.", ex)
             End Try
 
             g_oExtFind = Nothing
@@ -1905,7 +1905,7 @@ Partial Private Class CCsAddin
             Try
                 g_oXRefs.Shutdown()
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Find References.", ex)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Find References.", ex)
             End Try
 
             g_oXRefs = Nothing
@@ -1915,7 +1915,7 @@ Partial Private Class CCsAddin
             Try
                 g_oRevStr.Shutdown()
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Strings Review.", ex)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Strings Review.", ex)
             End Try
 
             g_oRevStr = Nothing
@@ -1925,7 +1925,7 @@ Partial Private Class CCsAddin
             Try
                 g_oXMLAnalyzer.Shutdown()
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Code Commenting Analyzer.", ex)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Code Commenting Analyzer.", ex)
             End Try
 
             g_oXMLAnalyzer = Nothing
@@ -1935,7 +1935,7 @@ Partial Private Class CCsAddin
             Try
                 g_oPreviewXML.Shutdown()
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception while shutting down the XML Comments Preview.", ex)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the XML Comments Preview.", ex)
             End Try
 
             g_oPreviewXML = Nothing
@@ -1945,7 +1945,7 @@ Partial Private Class CCsAddin
             Try
                 g_oBmk.Shutdown()
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Bookmarks.", ex)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Bookmarks.", ex)
             End Try
 
             g_oBmk = Nothing
@@ -1956,7 +1956,7 @@ Partial Private Class CCsAddin
             Try
                 g_oCodeFlow.Shutdown()
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Code Flow.", ex)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Code Flow.", ex)
             End Try
 
             g_oCodeFlow = Nothing
@@ -1966,7 +1966,7 @@ Partial Private Class CCsAddin
             Try
                 g_oDesignerExplorer.Shutdown()
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Designer Explorer.", ex)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Designer Explorer.", ex)
             End Try
 
             g_oDesignerExplorer = Nothing
@@ -1976,7 +1976,7 @@ Partial Private Class CCsAddin
             Try
                 g_oSpChecker.Shutdown()
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Spelling Checker.", ex)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Spelling Checker.", ex)
             End Try
 
             g_oSpChecker = Nothing
@@ -1986,7 +1986,7 @@ Partial Private Class CCsAddin
             Try
                 g_oCodeAnalyzer.Shutdown()
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Code Analyzer.", ex)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Code Analyzer.", ex)
             End Try
 
             g_oCodeAnalyzer = Nothing
@@ -1996,7 +1996,7 @@ Partial Private Class CCsAddin
             Try
                 g_oDesignerAnalyzer.Shutdown()
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Designer Analyzer.", ex)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Designer Analyzer.", ex)
             End Try
 
             g_oDesignerAnalyzer = Nothing
@@ -2006,7 +2006,7 @@ Partial Private Class CCsAddin
             Try
                 g_oCodeLibrary.Shutdown()
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception while shutting down the Code Library Explorer.", ex)
+                Globals.Utils.ExceptionMessage("Exception while shutting down the Code Library Explorer.", ex)
             End Try
 
             g_oCodeLibrary = Nothing
@@ -2051,7 +2051,7 @@ Partial Private Class CCsAddin
                 oWebUpdate.GetInformation()
 
                 Dim oUpdate As SyvoRix.CodeSMART2008_2K5.WebUpdate.Process = New _
-                    SyvoRix.CodeSMART2008_2K5.WebUpdate.Process(AddressOf oWebUpdate.GetUpdateInformation, g_dteMain)
+                    SyvoRix.CodeSMART2008_2K5.WebUpdate.Process(oWebUpdate.GetUpdateInformation, g_dteMain)
                 oUpdate.Analyze()
 
                 oUpdate = Nothing
@@ -2110,7 +2110,7 @@ Partial Private Class CCsAddin
                 Case Microsoft.VisualStudio.VSConstants.VSStd97CmdID.Cut, Microsoft.VisualStudio.VSConstants.VSStd97CmdID.Paste
                     ' Only a multi-line cut or paste in a code document sets up the window for
                     ' CVA again.
-                    If g_WindowHandler.ActiveEditorWindowType = ActiveEditorWindowTypeEnum.eCodeDocument Then
+                    If g_WindowHandler.ActiveEditorWindowType = ActiveEditorWindowTypeEnum.wtTextDocument Then
                         If MultilineClipboardText() = True Then
                             If Not g_oCvaEngine Is Nothing Then
                                 ' Runs only while g_oCvaEngine exists, which is between the
@@ -2148,7 +2148,7 @@ Partial Private Class CCsAddin
     ''' bManualUpdateActivated is cleared before the update check runs.
     ''' </summary>
     Private Sub tmrSplash_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles tmrSplash.Elapsed
-        Utils.bManualUpdateActivated = False
+        Globals.Utils.bManualUpdateActivated = False
         CheckIfUpdatesAreAvailable()
     End Sub
 
@@ -2220,7 +2220,7 @@ Partial Private Class CCsAddin
             Throw
 
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.Connect.CCsAddin.ClearToolwindowInformation()", ex)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.Connect.CCsAddin.ClearToolwindowInformation()", ex)
         End Try
 
     End Sub

@@ -52,15 +52,15 @@ Friend Class CvaEngine
         If _bMarkersEnabled_AtLeastOne Then
             If _bMarkersMethod Then
                 _oMarkerServerEngineMethods = New MarkerServer.Engine
-                _oMarkerServerEngineMethods.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csFunctionName)
+                _oMarkerServerEngineMethods.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesMethods)
             End If
             If _bMarkersType Then
                 _oMarkerServerEngineTypes = New MarkerServer.Engine
-                _oMarkerServerEngineTypes.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csTypeName)
+                _oMarkerServerEngineTypes.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesTypes)
             End If
             If _bMarkersNamespace Then
                 _oMarkerServerEngineNamespaces = New MarkerServer.Engine
-                _oMarkerServerEngineNamespaces.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csNamespaceName)
+                _oMarkerServerEngineNamespaces.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesNamespaces)
             End If
         End If
 
@@ -138,7 +138,7 @@ Friend Class CvaEngine
                 If Not (_oMarkerServerEngineMethods Is Nothing) Then _oMarkerServerEngineMethods.ClearAllMarkers() : _oMarkerServerEngineMethods = Nothing
                 If _oMarkerServerEngineMethods Is Nothing Then
                     _oMarkerServerEngineMethods = New MarkerServer.Engine
-                    _oMarkerServerEngineMethods.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csFunctionName)
+                    _oMarkerServerEngineMethods.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesMethods)
                 End If
             ElseIf Not (_oMarkerServerEngineMethods Is Nothing) Then
                 _oMarkerServerEngineMethods.ClearAllMarkers()
@@ -148,7 +148,7 @@ Friend Class CvaEngine
                 If Not (_oMarkerServerEngineTypes Is Nothing) Then _oMarkerServerEngineTypes.ClearAllMarkers() : _oMarkerServerEngineTypes = Nothing
                 If _oMarkerServerEngineTypes Is Nothing Then
                     _oMarkerServerEngineTypes = New MarkerServer.Engine
-                    _oMarkerServerEngineTypes.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csTypeName)
+                    _oMarkerServerEngineTypes.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesTypes)
                 End If
             ElseIf Not (_oMarkerServerEngineTypes Is Nothing) Then
                 _oMarkerServerEngineTypes.ClearAllMarkers()
@@ -159,7 +159,7 @@ Friend Class CvaEngine
                 If Not (_oMarkerServerEngineNamespaces Is Nothing) Then _oMarkerServerEngineNamespaces.ClearAllMarkers() : _oMarkerServerEngineNamespaces = Nothing
                 If _oMarkerServerEngineNamespaces Is Nothing Then
                     _oMarkerServerEngineNamespaces = New MarkerServer.Engine
-                    _oMarkerServerEngineNamespaces.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csNamespaceName)
+                    _oMarkerServerEngineNamespaces.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesNamespaces)
                 End If
             ElseIf Not (_oMarkerServerEngineNamespaces Is Nothing) Then
                 _oMarkerServerEngineNamespaces.ClearAllMarkers()
@@ -212,7 +212,7 @@ Friend Class CvaEngine
                 End If
                 If _oMarkerServerEngineMethods Is Nothing Then
                     _oMarkerServerEngineMethods = New MarkerServer.Engine
-                    _oMarkerServerEngineMethods.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csFunctionName)
+                    _oMarkerServerEngineMethods.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesMethods)
                 End If
             ElseIf Not (_oMarkerServerEngineMethods Is Nothing) Then
                 _oMarkerServerEngineMethods.ClearAllMarkers()
@@ -225,7 +225,7 @@ Friend Class CvaEngine
                 End If
                 If _oMarkerServerEngineTypes Is Nothing Then
                     _oMarkerServerEngineTypes = New MarkerServer.Engine
-                    _oMarkerServerEngineTypes.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csTypeName)
+                    _oMarkerServerEngineTypes.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesTypes)
                 End If
             ElseIf Not (_oMarkerServerEngineTypes Is Nothing) Then
                 _oMarkerServerEngineTypes.ClearAllMarkers()
@@ -238,7 +238,7 @@ Friend Class CvaEngine
                 End If
                 If _oMarkerServerEngineNamespaces Is Nothing Then
                     _oMarkerServerEngineNamespaces = New MarkerServer.Engine
-                    _oMarkerServerEngineNamespaces.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csNamespaceName)
+                    _oMarkerServerEngineNamespaces.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesNamespaces)
                 End If
             ElseIf Not (_oMarkerServerEngineNamespaces Is Nothing) Then
                 _oMarkerServerEngineNamespaces.ClearAllMarkers()
@@ -255,7 +255,7 @@ Friend Class CvaEngine
         Dim oRegistry As cyvator.CRegistry
         _bAutoSyncPI = g_oAppSettings_HKCU.GetSetting("Solution Explorer", "AutosyncPI", 1)
         oRegistry = New cyvator.CRegistryClass
-        oRegistry.Init(cyvator.ERegRoot.erUser)
+        oRegistry.Init(cyvator.ERegRoot.eRegRoot_HKeyCurrentUser)
         ' This is read from the environment's own registry root, not the add-in settings,
         ' defaulting to 1.
         _bTrackActiveItemVsSetting = CBool(oRegistry.GetValue(g_dteMain.RegistryRoot & "\General\", "TrackSelCtxInSlnExp", 1))
@@ -659,7 +659,7 @@ Friend Class CvaEngine
                                 _methodsTDCached = False
                                 _typesTDCached = False
                                 _namespacesTDCached = False
-                                Dim iCount As Int32 = occe.Count
+                                Dim iCount As Int32 = occe.Cast(Of Object)().Count()
                                 For i As Int32 = 1 To iCount
                                     Dim CE As cyvator.CCodeEl = Nothing
                                     Try

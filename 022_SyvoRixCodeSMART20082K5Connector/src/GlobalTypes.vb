@@ -382,13 +382,13 @@ Module GlobalTypes
         ' is cleared. Under Resume Next each later step runs even if an earlier one fails.
         g_oCodeEngine.ClearAll()
         g_oCodeEngine.Suspended = False
-        g_oCodeEngine.Refresh()
+        g_oCodeEngine.Refresh(g_dteMain.ActiveDocument)
         If Not g_oCvaEngine Is Nothing Then
             g_oCvaEngine.Suspended = False
             ' The window object is updated before the highlight refresh, so the refresh works
             ' on the updated window object.
             g_oCvaEngine.UpdateCurrentWindowObject()
-            g_oCvaEngine.RefreshHighlightSettings()
+            g_oCvaEngine.RefreshHighlightSettings(False)
         End If
     End Sub
 

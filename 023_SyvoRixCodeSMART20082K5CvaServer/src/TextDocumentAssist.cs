@@ -36,6 +36,18 @@ namespace SyvoRix.CodeSMART2008_2K5.CvaServer
         }
 
         /// <summary>
+        /// Stops watching the windows and drops the cached views (the connector calls it when the engine stops).
+        /// </summary>
+        public void Shutdown()
+        {
+            windowEventsSink.WindowClosing -= windowEventsSink_WindowClosing;
+            windowEventsSink.Shutdown();
+            _cache.Clear();
+            _lastWindow = null;
+            _lastVsTextView = null;
+        }
+
+        /// <summary>
         /// Executed when some window is being closed.
         /// </summary>
         /// <param name="window"></param>

@@ -10,6 +10,8 @@ Namespace Global.AxCsFormatterNet2K5
     Public Interface _CFormatter
         Sub Init(ByVal DTEObject As EnvDTE.DTE, ByVal AddInObject As EnvDTE.AddIn, ByVal AppSettings_HKCU As CyvaTor.CAppSettings, ByVal AppSettings_HKLM As CyvaTor.CAppSettings, ByVal WorkspaceObject As DAO.Workspace, ByVal DbTeam As DAO.Database, ByVal DBEngineObject As DAO.DBEngine)
         Function SortProcedures() As Boolean
+        Sub ReformatCode()
+        Sub ReformatCodeUnattended()
     End Interface
 
     <ComImport(), Guid("D97F81F4-087A-43C1-BA56-F97767853A86"), CoClass(GetType(CFormatterClass))> _
@@ -28,6 +30,14 @@ Namespace Global.AxCsFormatterNet2K5
         <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
         Public Overridable Function SortProcedures() As Boolean Implements _CFormatter.SortProcedures
         End Function
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub ReformatCode() Implements _CFormatter.ReformatCode
+        End Sub
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub ReformatCodeUnattended() Implements _CFormatter.ReformatCodeUnattended
+        End Sub
     End Class
 
 End Namespace

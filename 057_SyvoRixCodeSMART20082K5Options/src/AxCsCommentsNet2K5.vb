@@ -2,7 +2,7 @@ Imports System.Runtime.CompilerServices
 Imports System.Runtime.InteropServices
 
 ' Interop declaration of the CComments class of the product's COM library AxCsCommentsNet2K5, which is not in
-' the repository: only the members that the Standard Comments option pane calls.
+' the repository: only the members that the Standard Comments option pane and the connector's commenting tools call.
 ' The files name no IIDs or CLSIDs, so the GUIDs are new.
 Namespace Global.AxCsCommentsNet2K5
 
@@ -11,6 +11,9 @@ Namespace Global.AxCsCommentsNet2K5
     Public Interface _CComments
         Sub Init(ByVal DTEObject As EnvDTE.DTE, ByVal AddInObject As EnvDTE.AddIn, ByVal AppSettings_HKCU As CyvaTor.CAppSettings, ByVal AppSettings_HKLM As CyvaTor.CAppSettings, ByVal DbCode As DAO.Database, ByVal DbTeam As DAO.Database, ByVal WorkspaceObject As DAO.Workspace)
         Sub CustomizeTemplates()
+        Sub InsertComment(ByVal CommentType As ECmt_type)
+        Sub InsertEmbraceCustomComment()
+        Sub InsertRightComment()
         Sub Shutdown()
     End Interface
 
@@ -32,8 +35,32 @@ Namespace Global.AxCsCommentsNet2K5
         End Sub
 
         <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub InsertComment(ByVal CommentType As ECmt_type) Implements _CComments.InsertComment
+        End Sub
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub InsertEmbraceCustomComment() Implements _CComments.InsertEmbraceCustomComment
+        End Sub
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub InsertRightComment() Implements _CComments.InsertRightComment
+        End Sub
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
         Public Overridable Sub Shutdown() Implements _CComments.Shutdown
         End Sub
     End Class
+
+    '' The kind of comment that InsertComment inserts (the files name no values, so the numbers are new).
+    Public Enum ECmt_type
+        SC_CMT_DOCUMENT_HEADER = 0
+        SC_CMT_CLASS_HEADER = 1
+        SC_CMT_INTERFACE_HEADER = 2
+        SC_CMT_MODULE_HEADER = 3
+        SC_CMT_MEMBER_HEADER = 4
+        SC_CMT_EMBRACE_ADDED_BY = 5
+        SC_CMT_EMBRACE_MODIFIED_BY = 6
+        SC_CMT_EMBRACE_REMOVED_BY = 7
+    End Enum
 
 End Namespace

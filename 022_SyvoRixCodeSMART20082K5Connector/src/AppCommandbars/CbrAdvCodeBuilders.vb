@@ -81,7 +81,7 @@ Namespace AppCommandbars
 					"InsertCustomExceptionClass", _
 					"Insert Custom Exception Class", _
 					"Opens the 'Insert Custom Exception Class' wizard", _
-					EResImage.CustExcpClass_icon)
+					EResImage.eciInsertCustomExceptionClass)
 
 			' InsertCustomFormatterClass
 			CmbUtils.AddButton( _
@@ -96,7 +96,7 @@ Namespace AppCommandbars
 					"InsertStronglyTypedCollectionClass", _
 					"Insert Strongly Typed Collection Class", _
 					"Opens the 'Insert Strongly Typed Collection Class' wizard", _
-					EResImage.Library_icon, , True)
+					EResImage.eciCodeLibraryFolder, , True)
 
 			' Module-Level menu 'Implement Advanced Code'
 			'========================================================================================================
@@ -113,7 +113,7 @@ Namespace AppCommandbars
 					"ImplementInterface", _
 					"Implement Interface", _
 					"Opens the 'Implement Interface' wizard", _
-					EResImage.ImplementInterface_icon)
+					EResImage.eciImplementInterface)
 
 			' ImplementObjectConstructionAndDestruction
 			CmbUtils.AddButton( _
@@ -149,7 +149,7 @@ Namespace AppCommandbars
 					"ImplementCSharpEventDefinitionCode", _
 					"Implement C# Event Definition Code", _
 					"Opens the 'Implement C# Event Definition Code' wizard", _
-					EResImage.ImplementCSharpEventDefinitionCode_icon)
+					EResImage.eciImplementCSharpEventDefinition)
 
 		End Sub 'UISetup_AddToMenu
 
@@ -174,7 +174,7 @@ Namespace AppCommandbars
 					"InsertCustomExceptionClass", _
 					"Insert Custom Exception Class", _
 					"Opens the 'Insert Custom Exception Class' wizard", _
-					EResImage.CustExcpClass_icon)
+					EResImage.eciInsertCustomExceptionClass)
 
 			' InsertCustomFormatterClass
 			CmbUtils.AddCommand( _
@@ -189,7 +189,7 @@ Namespace AppCommandbars
 					"InsertStronglyTypedCollectionClass", _
 					"Insert Strongly Typed Collection Class", _
 					"Opens the 'Insert Strongly Typed Collection Class' wizard", _
-					EResImage.Library_icon)
+					EResImage.eciCodeLibraryFolder)
 
 			' ImplementInterface
 			CmbUtils.AddCommand( _
@@ -197,7 +197,7 @@ Namespace AppCommandbars
 					"ImplementInterface", _
 					"Implement Interface", _
 					"Opens the 'Implement Interface' wizard", _
-					EResImage.ImplementInterface_icon)
+					EResImage.eciImplementInterface)
 
 			' ImplementObjectConstructionAndDestruction
 			CmbUtils.AddCommand( _
@@ -233,7 +233,7 @@ Namespace AppCommandbars
 					"ImplementCSharpEventDefinitionCode", _
 					"Implement C# Event Definition Code", _
 					"Opens the 'Implement C# Event Definition Code' wizard", _
-					EResImage.ImplementCSharpEventDefinitionCode_icon)
+					EResImage.eciImplementCSharpEventDefinition)
 
 		End Sub 'UISetup_AddCommands
 
@@ -259,7 +259,7 @@ Namespace AppCommandbars
 					"InsertNewClass", _
 					"Simple Class", _
 					"Opens the 'Insert New Class' wizard", _
-					EResImage.Class_icon)
+					EResImage.eciInsertClass)
 
 			CmbUtils.AddButton( _
 					g_dteMain, g_addinMain, oCmbNewClass, _
@@ -272,7 +272,7 @@ Namespace AppCommandbars
 					"InsertCustomExceptionClass", _
 					"Custom Exception Class", _
 					"Opens the 'Insert Custom Exception Class' wizard", _
-					EResImage.CustExcpClass_icon)
+					EResImage.eciInsertCustomExceptionClass)
 
 			CmbUtils.AddButton( _
 					g_dteMain, g_addinMain, oCmbNewClass, _
@@ -285,7 +285,7 @@ Namespace AppCommandbars
 					"InsertStronglyTypedCollectionClass", _
 					"Strongly Typed Collection Class", _
 					"Opens the 'Insert Strongly Typed Collection Class' wizard", _
-					EResImage.Library_icon, , True)
+					EResImage.eciCodeLibraryFolder, , True)
 
 			' Implement...
 			oCmbAdvCodeBuilders = _
@@ -298,7 +298,7 @@ Namespace AppCommandbars
 				"ImplementInterface", _
 				"Interface", _
 				"Opens the 'Implement Interface' wizard", _
-				EResImage.ImplementInterface_icon)
+				EResImage.eciImplementInterface)
 
 			CmbUtils.AddButton( _
 					g_dteMain, g_addinMain, oCmbAdvCodeBuilders, _
@@ -329,7 +329,7 @@ Namespace AppCommandbars
 					"ImplementCSharpEventDefinitionCode", _
 					"C# Event Definition Code", _
 					"Opens the 'Implement C# Event Definition Code' wizard", _
-					EResImage.ImplementCSharpEventDefinitionCode_icon)
+					EResImage.eciImplementCSharpEventDefinition)
 
 		End Sub 'UISetup_AddToToolbar
 
@@ -417,13 +417,13 @@ Namespace AppCommandbars
 
 				' Only a source editor window proceeds. Any other active window gets the standard
 				' no-document message.
-				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.SrcWindow Then
+				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
 
-				' This wizard accepts only documents of ELanguageType.VBS.
-				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBS) Then
+				' This wizard accepts only documents of ELanguageType.eltVBasic.
+				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -481,12 +481,12 @@ Namespace AppCommandbars
 					Exit Sub
 				End If
 
-				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.SrcWindow Then
+				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
 
-				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBS) Then
+				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -536,12 +536,12 @@ Namespace AppCommandbars
 					Exit Sub
 				End If
 
-				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.SrcWindow Then
+				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
 
-				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBS) Then
+				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -592,12 +592,12 @@ Namespace AppCommandbars
 					Exit Sub
 				End If
 
-				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.SrcWindow Then
+				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
 
-				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBS) Then
+				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -647,12 +647,12 @@ Namespace AppCommandbars
 					Exit Sub
 				End If
 
-				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.SrcWindow Then
+				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
 
-				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBS) Then
+				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -703,12 +703,12 @@ Namespace AppCommandbars
 					Exit Sub
 				End If
 
-				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.SrcWindow Then
+				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
 
-				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBS) Then
+				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -758,12 +758,12 @@ Namespace AppCommandbars
 					Exit Sub
 				End If
 
-				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.SrcWindow Then
+				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
 
-				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBS) Then
+				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -813,12 +813,12 @@ Namespace AppCommandbars
 					Exit Sub
 				End If
 
-				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.SrcWindow Then
+				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
 
-				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBS) Then
+				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -870,14 +870,14 @@ Namespace AppCommandbars
 
 				' This wizard passes True to StdNoDocActiveMessage on both rejections, unlike the
 				' other wizards, which pass nothing.
-				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.SrcWindow Then
+				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage(True)
 					Exit Sub
 				End If
 
-				' The only wizard here that requires ELanguageType.CSH instead of VBS. A VB
+				' The only wizard here that requires ELanguageType.eltCSharp instead of VBS. A VB
 				' document is rejected with the same message as a non-source window.
-				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.CSH) Then
+				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltCSharp) Then
 					StdNoDocActiveMessage(True)
 					Exit Sub
 				End If
@@ -927,12 +927,12 @@ Namespace AppCommandbars
 					Exit Sub
 				End If
 
-				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.SrcWindow Then
+				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
 
-				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBS) Then
+				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
@@ -969,12 +969,12 @@ Namespace AppCommandbars
 					Exit Sub
 				End If
 
-				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.SrcWindow Then
+				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
 
-				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBS) Then
+				If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If

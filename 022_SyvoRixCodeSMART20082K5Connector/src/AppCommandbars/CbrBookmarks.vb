@@ -30,19 +30,19 @@ Namespace AppCommandbars
 
             CmbUtils.AddButton(g_dteMain, g_addinMain, MyCommandbar, _
                 "InsertBookmark", "Insert &Bookmark", "Inserts a new Bookmark at the current line", _
-                EResImage.BookmarkToggle, "", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                EResImage.eciInsertBookmark, "", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
             CmbUtils.AddButton(g_dteMain, g_addinMain, MyCommandbar, _
                 "InsertCSBookmarks", "&Insert Control Statement Bookmarks...", "Opens the 'Insert Control Statement Bookmarks' dialog box", _
-                EResImage.NoImage, "", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                EResImage.eciNone, "", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
             CmbUtils.AddButton(g_dteMain, g_addinMain, MyCommandbar, _
                 "RemoveCSBookmarks", "&Remove Control Statement Bookmarks...", "Opens the 'Remove Control Statement Bookmarks' dialog box", _
-                EResImage.NoImage, "", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                EResImage.eciNone, "", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
             CmbUtils.AddButton(g_dteMain, g_addinMain, MyCommandbar, _
                 "FindBookmarks", "&Find Bookmarks and Task List tokens...", "Searches for CodeSMART bookmarks and VS Task List tokens...", _
-                EResImage.TaskList, "", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                EResImage.eciFindBookmarks, "", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
         End Sub
 
@@ -54,16 +54,16 @@ Namespace AppCommandbars
         Public Sub UISetup_AddCommands()
 
             CmbUtils.AddCommand(g_dteMain, g_addinMain, _
-                "InsertBookmark", "Insert &Bookmark", "Inserts a new Bookmark at the current line", EResImage.BookmarkToggle, "")
+                "InsertBookmark", "Insert &Bookmark", "Inserts a new Bookmark at the current line", EResImage.eciInsertBookmark, "")
 
             CmbUtils.AddCommand(g_dteMain, g_addinMain, _
-                "InsertCSBookmarks", "&Insert Control Statement Bookmarks...", "Opens the 'Insert Control Statement Bookmarks' dialog box", EResImage.NoImage, "")
+                "InsertCSBookmarks", "&Insert Control Statement Bookmarks...", "Opens the 'Insert Control Statement Bookmarks' dialog box", EResImage.eciNone, "")
 
             CmbUtils.AddCommand(g_dteMain, g_addinMain, _
-                "RemoveCSBookmarks", "&Remove Control Statement Bookmarks...", "Opens the 'Remove Control Statement Bookmarks' dialog box", EResImage.NoImage, "")
+                "RemoveCSBookmarks", "&Remove Control Statement Bookmarks...", "Opens the 'Remove Control Statement Bookmarks' dialog box", EResImage.eciNone, "")
 
             CmbUtils.AddCommand(g_dteMain, g_addinMain, _
-                "FindBookmarks", "&Find Bookmarks and Task List tokens...", "Searches for CodeSMART bookmarks and VS Task List tokens...", EResImage.TaskList, "")
+                "FindBookmarks", "&Find Bookmarks and Task List tokens...", "Searches for CodeSMART bookmarks and VS Task List tokens...", EResImage.eciFindBookmarks, "")
 
         End Sub
 
@@ -76,22 +76,22 @@ Namespace AppCommandbars
 
         End Sub
 
-        Private Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As Microsoft.VisualStudio.CommandBars.CommandBar)
+        Friend Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As Microsoft.VisualStudio.CommandBars.CommandBar)
 
             ' Either bar may be Nothing, in which case it is skipped, so a missing bar does not
             ' stop the other bar from getting its buttons.
             If ParentCommandbar Is Nothing Then Exit Sub
 
             CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
-                "InsertBookmark", "Insert &Bookmark", "Inserts a new Bookmark at the current line", EResImage.BookmarkToggle, "CodeSMART_D_8", True, _
+                "InsertBookmark", "Insert &Bookmark", "Inserts a new Bookmark at the current line", EResImage.eciInsertBookmark, "CodeSMART_D_8", True, _
                 Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
             CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
-                "InsertCSBookmarks", "&Insert Control Statement Bookmarks", "Opens the 'Insert Control Statement Bookmarks' dialog box", EResImage.NoImage, "CodeSMART_D_9", False, _
+                "InsertCSBookmarks", "&Insert Control Statement Bookmarks", "Opens the 'Insert Control Statement Bookmarks' dialog box", EResImage.eciNone, "CodeSMART_D_9", False, _
                 Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
             CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
-                "RemoveCSBookmarks", "&Remove Control Statement Bookmarks", "Opens the 'Remove Control Statement Bookmarks' dialog box", EResImage.NoImage, "CodeSMART_D_10", False, _
+                "RemoveCSBookmarks", "&Remove Control Statement Bookmarks", "Opens the 'Remove Control Statement Bookmarks' dialog box", EResImage.eciNone, "CodeSMART_D_10", False, _
                 Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
         End Sub
@@ -136,21 +136,21 @@ Namespace AppCommandbars
 
                 ' The checks run in this order: open project, then text editor window, then
                 ' supported language. Each failing check exits before a CBookmark is created.
-                If (Utils.IsProjectOpen(g_dteMain, False)) = False Then Exit Sub
-                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.TextWindow) = True Then
-                    Utils.StdNoDocActiveMessage(False)
+                If (Globals.Utils.IsProjectOpen(g_dteMain, False)) = False Then Exit Sub
+                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) = True Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
                 ' The language types are OR-ed into one set of flags; any of these languages is
                 ' accepted.
-                If (Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VB6 Or ELanguageType.VB7Plus Or ELanguageType.JSharp Or ELanguageType.CSharp Or ELanguageType.GenericSource)) = False Then
-                    Utils.StdNoDocActiveMessage(False)
+                If (Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltVBasic Or ELanguageType.eltOther Or ELanguageType.eltCSharp Or ELanguageType.eltOther)) = False Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
                 ' A new CBookmark is created and initialised for every invocation; no instance is
                 ' kept between commands.
-                Dim f As New CBookmark
+                Dim f As New DalroTo.CBookmark
                 f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
                 f.InsertCSBookmarks(False)
                 f = Nothing
@@ -160,7 +160,7 @@ Namespace AppCommandbars
                 ' are reported to the user and swallowed below.
                 Throw
             Catch ex2 As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.CbrBookmarks.InsertCSBookmarks", ex2)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.CbrBookmarks.InsertCSBookmarks", ex2)
             End Try
 
         End Sub
@@ -169,17 +169,17 @@ Namespace AppCommandbars
 
             Try
 
-                If (Utils.IsProjectOpen(g_dteMain, False)) = False Then Exit Sub
-                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.TextWindow) = True Then
-                    Utils.StdNoDocActiveMessage(False)
+                If (Globals.Utils.IsProjectOpen(g_dteMain, False)) = False Then Exit Sub
+                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) = True Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
-                If (Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VB6 Or ELanguageType.VB7Plus Or ELanguageType.JSharp Or ELanguageType.CSharp Or ELanguageType.GenericSource)) = False Then
-                    Utils.StdNoDocActiveMessage(False)
+                If (Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltVBasic Or ELanguageType.eltOther Or ELanguageType.eltCSharp Or ELanguageType.eltOther)) = False Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
-                Dim f As New CBookmark
+                Dim f As New DalroTo.CBookmark
                 f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
                 f.RemoveCSBookmarks(False)
                 f = Nothing
@@ -187,7 +187,7 @@ Namespace AppCommandbars
             Catch ex1 As SyvoRixException
                 Throw
             Catch ex2 As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.CbrBookmarks.RemoveCSBookmarks", ex2)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.CbrBookmarks.RemoveCSBookmarks", ex2)
             End Try
 
         End Sub
@@ -196,17 +196,17 @@ Namespace AppCommandbars
 
             Try
 
-                If (Utils.IsProjectOpen(g_dteMain, False)) = False Then Exit Sub
-                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.TextWindow) = True Then
-                    Utils.StdNoDocActiveMessage(False)
+                If (Globals.Utils.IsProjectOpen(g_dteMain, False)) = False Then Exit Sub
+                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) = True Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
-                If (Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VB6 Or ELanguageType.VB7Plus Or ELanguageType.JSharp Or ELanguageType.CSharp Or ELanguageType.GenericSource)) = False Then
-                    Utils.StdNoDocActiveMessage(False)
+                If (Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltVBasic Or ELanguageType.eltOther Or ELanguageType.eltCSharp Or ELanguageType.eltOther)) = False Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
-                Dim f As New CBookmark
+                Dim f As New DalroTo.CBookmark
                 f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
                 f.InsertBookmark()
                 f = Nothing
@@ -214,7 +214,7 @@ Namespace AppCommandbars
             Catch ex1 As SyvoRixException
                 Throw
             Catch ex2 As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.CbrBookmarks.InsertBookmark", ex2)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.CbrBookmarks.InsertBookmark", ex2)
             End Try
 
         End Sub
@@ -242,7 +242,7 @@ Namespace AppCommandbars
             Catch ex1 As SyvoRixException
                 Throw
             Catch ex2 As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.CbrBookmarks.FindBookmarks", ex2)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.CbrBookmarks.FindBookmarks", ex2)
 
             Finally
                 ' Runs whether the search returns, exits early or throws, so the flag can never
@@ -262,17 +262,17 @@ Namespace AppCommandbars
 
             Try
 
-                If (Utils.IsProjectOpen(g_dteMain, False)) = False Then Exit Sub
-                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.TextWindow) Then
-                    Utils.StdNoDocActiveMessage(False)
+                If (Globals.Utils.IsProjectOpen(g_dteMain, False)) = False Then Exit Sub
+                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
-                If (Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VB6 Or ELanguageType.VB7Plus Or ELanguageType.JSharp Or ELanguageType.CSharp Or ELanguageType.GenericSource)) = False Then
-                    Utils.StdNoDocActiveMessage(False)
+                If (Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltVBasic Or ELanguageType.eltOther Or ELanguageType.eltCSharp Or ELanguageType.eltOther)) = False Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
-                Dim f As New CBookmark
+                Dim f As New DalroTo.CBookmark
                 f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
                 ' The code-window handlers pass True to CBookmark, while the command and menu path
                 ' passes False; keep these values distinct between the two paths.
@@ -282,7 +282,7 @@ Namespace AppCommandbars
             Catch ex1 As SyvoRixException
                 Throw
             Catch ex2 As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.CbrBookmarks.cbeInsertCSBookmarks_cw_Click", ex2)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.CbrBookmarks.cbeInsertCSBookmarks_cw_Click", ex2)
             End Try
 
         End Sub
@@ -295,17 +295,17 @@ Namespace AppCommandbars
 
             Try
 
-                If (Utils.IsProjectOpen(g_dteMain, False)) = False Then Exit Sub
-                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.TextWindow) Then
-                    Utils.StdNoDocActiveMessage(False)
+                If (Globals.Utils.IsProjectOpen(g_dteMain, False)) = False Then Exit Sub
+                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
-                If (Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VB6 Or ELanguageType.VB7Plus Or ELanguageType.JSharp Or ELanguageType.CSharp Or ELanguageType.GenericSource)) = False Then
-                    Utils.StdNoDocActiveMessage(False)
+                If (Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltVBasic Or ELanguageType.eltOther Or ELanguageType.eltCSharp Or ELanguageType.eltOther)) = False Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
-                Dim f As New CBookmark
+                Dim f As New DalroTo.CBookmark
                 f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
                 f.RemoveCSBookmarks(True)
                 f = Nothing
@@ -313,7 +313,7 @@ Namespace AppCommandbars
             Catch ex1 As SyvoRixException
                 Throw
             Catch ex2 As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.CbrBookmarks.cbeRemoveCSBookmarks_cw_Click", ex2)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.CbrBookmarks.cbeRemoveCSBookmarks_cw_Click", ex2)
             End Try
 
         End Sub

@@ -17,24 +17,24 @@ Friend Class CbrCloseWindows
 #Region " Public methods and properties "
     Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
         'Close All Code Windows
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllCodeWindows", "Close All &Code Windows", "Closes all open code windows", Globals.EResImage.CloseCodeWindows_Png, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllCodeWindows", "Close All &Code Windows", "Closes all open code windows", Globals.EResImage.eciCloseAllButActive, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
         'Close All Designer Windows
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllDesignerWindows", "Close All &Designer Windows", "Closes all open designer windows", Globals.EResImage.CloseDesignerWindows_Png, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllDesignerWindows", "Close All &Designer Windows", "Closes all open designer windows", Globals.EResImage.eciCloseDesignerWindows, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
         'Close All Document Windows Except the Active One
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllDocumentWindowsExceptActive", "Close All Document &Windows Except the Active One", "Closes all open document windows, except the active one", Globals.EResImage.None, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllDocumentWindowsExceptActive", "Close All Document &Windows Except the Active One", "Closes all open document windows, except the active one", Globals.EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
     End Sub
 
     Public Sub UISetup_AddCommands()
         ' The command names here must match the names given to AddButton and the cases in
         ' HandleCommand.
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CloseAllCodeWindows", "Close All &Code Windows", "Closes all open code windows", Globals.EResImage.CloseCodeWindows_Png, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CloseAllDesignerWindows", "Close All &Designer Windows", "Closes all open designer windows", Globals.EResImage.CloseDesignerWindows_Png, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CloseAllDocumentWindowsExceptActive", "Close All Document &Windows Except the Active One", "Closes all open document windows, except the active one", Globals.EResImage.None, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CloseAllCodeWindows", "Close All &Code Windows", "Closes all open code windows", Globals.EResImage.eciCloseAllButActive, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CloseAllDesignerWindows", "Close All &Designer Windows", "Closes all open designer windows", Globals.EResImage.eciCloseDesignerWindows, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CloseAllDocumentWindowsExceptActive", "Close All Document &Windows Except the Active One", "Closes all open document windows, except the active one", Globals.EResImage.eciNone, "")
     End Sub
 
     Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllCodeWindows", "Close All &Code Windows", "Closes all open code windows", Globals.EResImage.CloseCodeWindows_Png, "A_8", True, MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllDesignerWindows", "Close All &Designer Windows", "Closes all open designer windows", Globals.EResImage.CloseDesignerWindows_Png, "A_9", False, MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllCodeWindows", "Close All &Code Windows", "Closes all open code windows", Globals.EResImage.eciCloseAllButActive, "A_8", True, MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllDesignerWindows", "Close All &Designer Windows", "Closes all open designer windows", Globals.EResImage.eciCloseDesignerWindows, "A_9", False, MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
     End Sub
 
     Public Sub SetToolbarButtonsVisibility()

@@ -30,17 +30,17 @@ Namespace AppCommandbars
             ' The command names here must match those in UISetup_AddCommands and the Case labels
             ' in HandleCommand, because HandleCommand dispatches on the name alone.
             CmbUtils.AddButton(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, oCmdBar, "InsertNewClass", _
-                            "Insert New &Class...", "Opens the 'Insert New Class' wizard", EResImage.imgSelem)
+                            "Insert New &Class...", "Opens the 'Insert New Class' wizard", EResImage.eciInsertClass)
             ' Only the property and method entries get a shortcut string. It comes from
             ' g_oKeybShortcuts, so the menu shows the same key as the registered command.
             CmbUtils.AddButton(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, oCmdBar, "AddNewProperty", _
-                            "Add New &Property...", "Opens the 'Add New Property' wizard", EResImage.imgProperty, , True, , _
+                            "Add New &Property...", "Opens the 'Add New Property' wizard", EResImage.eciNewProp, , True, , _
                             GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewProperty))
             CmbUtils.AddButton(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, oCmdBar, "AddNewMethod", _
-                            "Add New &Method...", "Opens the 'Add New Method' wizard", EResImage.imgMethod, , , , _
+                            "Add New &Method...", "Opens the 'Add New Method' wizard", EResImage.eciNewMeth, , , , _
                             GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewMethod))
             CmbUtils.AddButton(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, oCmdBar, "SwitchAssignmentValues", _
-                            "&Switch Assignment Values", "Switches values around the '=' character", EResImage.imgSwitchAssignments, , True)
+                            "&Switch Assignment Values", "Switches values around the '=' character", EResImage.eciSwitchAssignmentValues, , True)
 
         End Sub
 
@@ -50,15 +50,15 @@ Namespace AppCommandbars
             ' Registers the same four names, captions and images as the menu. The shortcut strings
             ' are looked up in the same way, so command and menu show the same key.
             CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, "InsertNewClass", "Insert New &Class...", _
-                            "Opens the 'Insert New Class' wizard", EResImage.imgSelem)
+                            "Opens the 'Insert New Class' wizard", EResImage.eciInsertClass)
             CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, "AddNewProperty", "Add New &Property...", _
-                            "Opens the 'Add New Property' wizard", EResImage.imgProperty, _
+                            "Opens the 'Add New Property' wizard", EResImage.eciNewProp, _
                             GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewProperty))
             CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, "AddNewMethod", "Add New &Method...", _
-                            "Opens the 'Add New Method' wizard", EResImage.imgMethod, _
+                            "Opens the 'Add New Method' wizard", EResImage.eciNewMeth, _
                             GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewMethod))
             CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, "SwitchAssignmentValues", "&Switch Assignment Values", _
-                            "Switches values around the '=' character", EResImage.imgSwitchAssignments)
+                            "Switches values around the '=' character", EResImage.eciSwitchAssignmentValues)
 
         End Sub
 
@@ -67,10 +67,10 @@ Namespace AppCommandbars
 
             ' The toolbar carries only the property and method wizards, as icon-only buttons.
             CmbUtils.AddButton(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, ParentCommandbar, "AddNewProperty", "Add New &Property...", _
-                                              "Opens the 'Add New Property' wizard", EResImage.imgProperty, "B_1", True, MsoButtonStyle.msoButtonIcon, _
+                                              "Opens the 'Add New Property' wizard", EResImage.eciNewProp, "B_1", True, MsoButtonStyle.msoButtonIcon, _
                                               GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewProperty))
             CmbUtils.AddButton(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, ParentCommandbar, "AddNewMethod", "Add New &Method...", _
-                                              "Opens the 'Add New Method' wizard", EResImage.imgMethod, "B_2", , MsoButtonStyle.msoButtonIcon, _
+                                              "Opens the 'Add New Method' wizard", EResImage.eciNewMeth, "B_2", , MsoButtonStyle.msoButtonIcon, _
                                               GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewMethod))
 
         End Sub
@@ -94,7 +94,7 @@ Namespace AppCommandbars
         End Sub
 
         '*************************************************************************
-        Private Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
+        Friend Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
 
             ' A missing bar is skipped rather than passed to CmbUtils.AddButton.
             If ParentCommandbar Is Nothing Then
@@ -102,7 +102,7 @@ Namespace AppCommandbars
             End If
 
             CmbUtils.AddButton(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, ParentCommandbar, "SwitchAssignmentValues", "&Switch Assignment Values", _
-                                              "Switches values around the '=' character", EResImage.imgSwitchAssignments, "CodeSMART_D_1", True)
+                                              "Switches values around the '=' character", EResImage.eciSwitchAssignmentValues, "CodeSMART_D_1", True)
 
         End Sub
 
@@ -170,12 +170,12 @@ Namespace AppCommandbars
 
                 If Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) = False Then Exit Sub
 
-                If GlobalTypes.g_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.TextTypeEditorEnum Then
+                If GlobalTypes.g_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
                     Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
-                If Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, ELanguageType.VB) = False Then
+                If Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, ELanguageType.eltVBasic) = False Then
                     Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
@@ -222,12 +222,12 @@ Namespace AppCommandbars
 
                 If Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) = False Then Exit Sub
 
-                If GlobalTypes.g_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.TextTypeEditorEnum Then
+                If GlobalTypes.g_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
                     Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
-                If Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, ELanguageType.VB) = False Then
+                If Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, ELanguageType.eltVBasic) = False Then
                     Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
@@ -258,12 +258,12 @@ Namespace AppCommandbars
 
                 If Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) = False Then Exit Sub
 
-                If GlobalTypes.g_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.TextTypeEditorEnum Then
+                If GlobalTypes.g_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
                     Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
-                If Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, ELanguageType.VB) = False Then
+                If Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, ELanguageType.eltVBasic) = False Then
                     Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
@@ -300,12 +300,12 @@ Namespace AppCommandbars
 
                 If Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) = False Then Exit Sub
 
-                If GlobalTypes.g_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.TextTypeEditorEnum Then
+                If GlobalTypes.g_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
                     Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
-                If Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, ELanguageType.VB) = False Then
+                If Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, ELanguageType.eltVBasic) = False Then
                     Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
@@ -336,12 +336,12 @@ Namespace AppCommandbars
 
                 If Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) = False Then Exit Sub
 
-                If GlobalTypes.g_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.TextTypeEditorEnum Then
+                If GlobalTypes.g_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
                     Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
-                If Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, ELanguageType.VB) = False Then
+                If Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, ELanguageType.eltVBasic) = False Then
                     Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If

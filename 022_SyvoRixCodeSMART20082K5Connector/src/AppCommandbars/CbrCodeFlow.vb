@@ -18,14 +18,14 @@ Namespace AppCommandbars
             ' "ShowCodeFlowWindow" must match the name in UISetup_AddCommands and the Case label
             ' in HandleCommand.
             CmbUtils.AddButton(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, ParentCommandbar, "ShowCodeFlowWindow", "Co&de Flow Explorer", _
-                                                "Opens the 'Code Flow Explorer' window", EResImage.imgCodeFlow, "AXCS060")
+                                                "Opens the 'Code Flow Explorer' window", EResImage.eciCodeFlow, "AXCS060")
 
         End Sub
 
         '*************************************************************************
         Public Sub UISetup_AddCommands()
 
-            CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, "ShowCodeFlowWindow", "Co&de Flow Explorer", "Opens the 'Code Flow Explorer' window", EResImage.imgCodeFlow)
+            CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, "ShowCodeFlowWindow", "Co&de Flow Explorer", "Opens the 'Code Flow Explorer' window", EResImage.eciCodeFlow)
             ' The parse command is registered without an image, and its code window button also
             ' passes none.
             CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, "ParseMethodInCodeFlowExplorer", "&Parse Method in Code Flow Explorer", "Parses the current method in the Code Flow Explorer window")
@@ -43,7 +43,7 @@ Namespace AppCommandbars
         End Sub
 
         '*************************************************************************
-        Private Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
+        Friend Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
 
             If ParentCommandbar Is Nothing Then
                 Exit Sub
@@ -66,7 +66,7 @@ Namespace AppCommandbars
         Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
 
             CmbUtils.AddButton(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, ParentCommandbar, "ShowCodeFlowWindow", "Code &Flow Explorer", _
-                                                "Opens the 'Code Flow Explorer' window", EResImage.imgCodeFlow, "A_12", , MsoButtonStyle.msoButtonIcon)
+                                                "Opens the 'Code Flow Explorer' window", EResImage.eciCodeFlow, "A_12", , MsoButtonStyle.msoButtonIcon)
 
         End Sub
 
@@ -119,12 +119,12 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                If GlobalTypes.g_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.TextTypeEditorEnum Then
+                If GlobalTypes.g_WindowHandler.ActiveEditorWindowType() <> Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
                     Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
-                If Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, ELanguageType.VB) = False Then
+                If Utils.IsActiveDocumentLanguageSupported(GlobalTypes.g_dteMain, ELanguageType.eltVBasic) = False Then
                     Utils.StdNoDocActiveMessage(False)
                     Exit Sub
                 End If

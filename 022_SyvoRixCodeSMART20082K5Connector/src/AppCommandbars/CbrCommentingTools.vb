@@ -64,7 +64,7 @@ Namespace AppCommandbars
                        "InsertDocumentHeader", _
                        "Insert &Document Header", _
                        "Inserts a document header comment", _
-                       EResImage.resCsResImage_NONE, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                       EResImage.eciNone, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -73,7 +73,7 @@ Namespace AppCommandbars
                                "InsertClassHeader", _
                                "Insert &Type Header", _
                                "Inserts a class header comment", _
-                               EResImage.resCsResImage_NONE, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -82,7 +82,7 @@ Namespace AppCommandbars
                                "InsertMemberHeader", _
                                "Insert M&ember Header", _
                                "Inserts a member comment", _
-                               EResImage.resCsResImage_NONE, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -91,7 +91,7 @@ Namespace AppCommandbars
                                "InsertEmbraceCommentAddedby", _
                                "Embrace Comment <&Added by... at... on...>", _
                                "Inserts an 'Added by' comment", _
-                               EResImage.resCsResImage_NONE, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
             CmbUtils.AddButton(g_dteMain, _
                                g_addinMain, _
@@ -99,7 +99,7 @@ Namespace AppCommandbars
                                "InsertEmbraceCommentModifiedby", _
                                "Embrace Comment <&Modified by... at... on...>", _
                                "Inserts an 'Modified by' comment", _
-                               EResImage.resCsResImage_NONE, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -108,7 +108,7 @@ Namespace AppCommandbars
                                "InsertEmbraceCommentRemovedby", _
                                "Embrace Comment <&Removed by... at... on...>", _
                                "Inserts an 'Removed by' comment", _
-                               EResImage.resCsResImage_NONE, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             ' The accelerator is on O because C is already taken by &Comment Block in this same
@@ -119,7 +119,7 @@ Namespace AppCommandbars
                                "InsertEmbraceCommentCustom", _
                                "Embrace Comment <Cust&om>", _
                                "Inserts a custom embrace comment", _
-                               EResImage.resCsResImage_NONE, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
 
@@ -129,7 +129,7 @@ Namespace AppCommandbars
                                "AddInlineComment", _
                                "Add an &Inline Comment", _
                                "Adds an inline comment", _
-                               EResImage.resCsResImage_NONE, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -138,7 +138,7 @@ Namespace AppCommandbars
                                "CommentBlock", _
                                "&Comment Block", _
                                "Comments the selected block", _
-                               EResImage.resCsResImage_LANG_COMMENT_XPM, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciCommentBlock, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -147,7 +147,7 @@ Namespace AppCommandbars
                                "UncommentBlock", _
                                "&Uncomment Block", _
                                "Uncomments the selected block", _
-                               EResImage.resCsResImage_LANG_UNCOMMENT_XPM, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciUncommentBlock, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -156,7 +156,7 @@ Namespace AppCommandbars
                                "CustomizeStandardCommentTemplates", _
                                "Customize the &Regular Comment Templates...", _
                                "Opens the 'Regular Comment Templates Manager'", _
-                               EResImage.resCsResImage_TEMPLATE_MANAGER_SMALL_BMP, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciCommentTemplates, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
         End Sub
         ''' <summary>
@@ -177,13 +177,13 @@ Namespace AppCommandbars
                                "InsertDocumentHeader", _
                                "Insert &Document Header", _
                                "Inserts a document header comment", _
-                               EResImage.resCsResImage_NONE, "")
+                               EResImage.eciNone, "")
             CmbUtils.AddCommand(g_dteMain, _
                                 g_addinMain, _
                                 "InsertClassHeader", _
                                 "Insert &Type Header", _
                                 "Inserts a class header comment", _
-                                EResImage.resCsResImage_NONE, "")
+                                EResImage.eciNone, "")
 
 
             CmbUtils.AddCommand(g_dteMain, _
@@ -191,7 +191,7 @@ Namespace AppCommandbars
                                "InsertMemberHeader", _
                                "Insert M&ember Header", _
                                "Inserts a member comment", _
-                               EResImage.resCsResImage_NONE, "")
+                               EResImage.eciNone, "")
 
 
             CmbUtils.AddCommand(g_dteMain, _
@@ -199,7 +199,7 @@ Namespace AppCommandbars
                                "InsertEmbraceCommentAddedby", _
                                "Embrace Comment <&Added by... at... on...>", _
                                "Inserts an 'Added by' comment", _
-                               EResImage.resCsResImage_NONE, "")
+                               EResImage.eciNone, "")
 
 
             CmbUtils.AddCommand(g_dteMain, _
@@ -207,7 +207,7 @@ Namespace AppCommandbars
                                "InsertEmbraceCommentModifiedby", _
                                "Embrace Comment <&Modified by... at... on...>", _
                                "Inserts an 'Modified by' comment", _
-                               EResImage.resCsResImage_NONE, "")
+                               EResImage.eciNone, "")
 
 
             CmbUtils.AddCommand(g_dteMain, _
@@ -215,7 +215,7 @@ Namespace AppCommandbars
                                "InsertEmbraceCommentRemovedby", _
                                "Embrace Comment <&Removed by... at... on...>", _
                                "Inserts an 'Removed by' comment", _
-                               EResImage.resCsResImage_NONE, "")
+                               EResImage.eciNone, "")
 
 
             CmbUtils.AddCommand(g_dteMain, _
@@ -223,7 +223,7 @@ Namespace AppCommandbars
                                "InsertEmbraceCommentCustom", _
                                "Embrace Comment <Cust&om>", _
                                "Inserts a custom embrace comment", _
-                               EResImage.resCsResImage_NONE, "")
+                               EResImage.eciNone, "")
 
 
             CmbUtils.AddCommand(g_dteMain, _
@@ -231,7 +231,7 @@ Namespace AppCommandbars
                                "AddInlineComment", _
                                "Add an &Inline Comment", _
                                "Adds an inline comment", _
-                               EResImage.resCsResImage_NONE, "")
+                               EResImage.eciNone, "")
 
 
             CmbUtils.AddCommand(g_dteMain, _
@@ -239,7 +239,7 @@ Namespace AppCommandbars
                                "CommentBlock", _
                                "&Comment Block", _
                                "Comments the selected block", _
-                               EResImage.resCsResImage_LANG_COMMENT_XPM, "")
+                               EResImage.eciCommentBlock, "")
 
 
             CmbUtils.AddCommand(g_dteMain, _
@@ -247,7 +247,7 @@ Namespace AppCommandbars
                                "UncommentBlock", _
                                "&Uncomment Block", _
                                "Uncomments the selected block", _
-                               EResImage.resCsResImage_LANG_UNCOMMENT_XPM, "")
+                               EResImage.eciUncommentBlock, "")
 
 
             CmbUtils.AddCommand(g_dteMain, _
@@ -255,7 +255,7 @@ Namespace AppCommandbars
                                "CustomizeStandardCommentTemplates", _
                                "Customize the &Regular Comment Templates...", _
                                "Opens the 'Regular Comment Templates Manager'", _
-                               EResImage.resCsResImage_TEMPLATE_MANAGER_SMALL_BMP, "")
+                               EResImage.eciCommentTemplates, "")
 
         End Sub
 
@@ -276,7 +276,7 @@ Namespace AppCommandbars
                                "InsertDocumentHeader", _
                                "Insert &Document Header", _
                                "Inserts a document header comment", _
-                               EResImage.resCsResImage_NONE, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -285,7 +285,7 @@ Namespace AppCommandbars
                                "InsertClassHeader", _
                                "Insert &Type Header", _
                                "Inserts a class header comment", _
-                               EResImage.resCsResImage_NONE, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -294,7 +294,7 @@ Namespace AppCommandbars
                                "InsertMemberHeader", _
                                "Insert M&ember Header", _
                                "Inserts a member comment", _
-                               EResImage.resCsResImage_NONE, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -303,7 +303,7 @@ Namespace AppCommandbars
                                "InsertEmbraceCommentAddedby", _
                                "Embrace Comment <&Added by... at... on...>", _
                                "Embrace Comment <Added by... at... on...>", _
-                               EResImage.resCsResImage_NONE, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
             CmbUtils.AddButton(g_dteMain, _
                                g_addinMain, _
@@ -311,7 +311,7 @@ Namespace AppCommandbars
                                "InsertEmbraceCommentModifiedby", _
                                "Embrace Comment <&Modified by... at... on...>", _
                                "Embrace Comment <Modified by... at... on...>", _
-                               EResImage.resCsResImage_NONE, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -320,7 +320,7 @@ Namespace AppCommandbars
                                "InsertEmbraceCommentRemovedby", _
                                "Embrace Comment <&Removed by... at... on...>", _
                                "Embrace Comment <Removed by... at... on...>", _
-                               EResImage.resCsResImage_NONE, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             ' On the toolbar the custom embrace caption marks C as the accelerator, while the menu
@@ -331,7 +331,7 @@ Namespace AppCommandbars
                                "InsertEmbraceCommentCustom", _
                                "Embrace Comment <&Custom>", _
                                "Embrace Comment <Custom>", _
-                               EResImage.resCsResImage_NONE, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -340,7 +340,7 @@ Namespace AppCommandbars
                                "AddInlineComment", _
                                "Add an &Inline Comment", _
                                "Add an Inline Comment", _
-                               EResImage.resCsResImage_NONE, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciNone, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -349,7 +349,7 @@ Namespace AppCommandbars
                                "CommentBlock", _
                                "&Comment Block", _
                                "Comment Block", _
-                               EResImage.resCsResImage_LANG_COMMENT_XPM, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciCommentBlock, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -358,7 +358,7 @@ Namespace AppCommandbars
                                "UncommentBlock", _
                                "&Uncomment Block", _
                                "Uncomment Block", _
-                               EResImage.resCsResImage_LANG_UNCOMMENT_XPM, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciUncommentBlock, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
 
             CmbUtils.AddButton(g_dteMain, _
@@ -367,7 +367,7 @@ Namespace AppCommandbars
                                "CustomizeStandardCommentTemplates", _
                                "Customize the &Regular Comment Templates...", _
                                "Opens the 'Regular Comment Templates Manager'", _
-                               EResImage.resCsResImage_TEMPLATE_MANAGER_SMALL_BMP, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+                               EResImage.eciCommentTemplates, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
         End Sub
 
@@ -459,23 +459,23 @@ Namespace AppCommandbars
             Try
                 Try
                     ' make sure that a project is open
-                    If Not Utils.IsProjectOpen(g_dteMain, False) Then Return
+                    If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Return
 
                     ' make sure that an open code window is the active window (fix 072205fc)
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeWindow Then
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                         ' Reached when the active window is not a code window. The user gets the
                         ' standard message, whereas a missing project above returns without
                         ' calling StdNoDocActiveMessage.
-                        Utils.StdNoDocActiveMessage(False)
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
                     ' only activate this command if the current document is engine supported
-                    If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.lanVB) Then
+                    If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
                         ' An unsupported document language gets the same
                         ' StdNoDocActiveMessage(False) as a non-code window, so the two refusals
                         ' look alike to the user.
-                        Utils.StdNoDocActiveMessage(False)
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
@@ -501,14 +501,14 @@ Namespace AppCommandbars
 
                 Catch ex As Exception
 
-                    Utils.ExceptionMessage("Exception while inserting type header comment.", ex)
+                    Globals.Utils.ExceptionMessage("Exception while inserting type header comment.", ex)
 
                 End Try
 
             Catch axe As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: " & _
                  "SyvoRix.CodeSMART2008_2K5.Connector." & _
                  "AppCommandbars.CbrCommentingTools.InsertTypeHeader", ex)
@@ -532,17 +532,17 @@ Namespace AppCommandbars
             Try
                 Try
                     ' make sure that a project is open
-                    If Not Utils.IsProjectOpen(g_dteMain, False) Then Return
+                    If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Return
 
                     ' make sure that an open code window is the active window (fix 072205fc)
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
                     ' only activate this command if the current document is engine supported
-                    If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.lanVB) Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
@@ -567,19 +567,19 @@ Namespace AppCommandbars
                     ' The language is read again here, with lanVB as the second argument just as
                     ' in the support check above. The result chooses which element kinds get a
                     ' header.
-                    lan = Utils.GetActiveDocumentLanguageType _
-                    (g_dteMain, ELanguageType.lanVB)
+                    lan = Globals.Utils.GetActiveDocumentLanguageType _
+                    (g_dteMain, ELanguageType.eltVBasic)
                     ' Looks up the code element with Nothing as the second argument and
                     ' CEFP_Everywhere as the depth. The result may be Nothing, which each language
                     ' branch below checks before reading Kind.
                     Dim code_elem_CEFP As EnvDTE.CodeElement = _
                     oSupp.CEFP(EnvDTE_TxtDoc.Parent, _
                                Nothing, _
-                               CEFP_MaxDepth.CEFP_Everywhere)
+                               CEFP_MaxDepth.depthFields)
                     ' lanCS accepts class, interface and module elements, while lanCSharp accepts
                     ' only class and interface. Any other element kind, a Nothing element, or any
                     ' other language inserts nothing and shows no message.
-                    If (lan = ELanguageType.lanCS) Then
+                    If (lan = ELanguageType.eltVBasic) Then
                         If (Not code_elem_CEFP Is Nothing) Then
                             Select Case code_elem_CEFP.Kind
                                 Case EnvDTE.vsCMElement.vsCMElementClass
@@ -593,7 +593,7 @@ Namespace AppCommandbars
                                     oCmts.InsertComment(ECmt_type.SC_CMT_MODULE_HEADER)
                             End Select
                         End If
-                    ElseIf (lan = ELanguageType.lanCSharp) Then
+                    ElseIf (lan = ELanguageType.eltCSharp) Then
                         If (Not code_elem_CEFP Is Nothing) Then
                             Select Case code_elem_CEFP.Kind
                                 Case EnvDTE.vsCMElement.vsCMElementClass
@@ -613,14 +613,14 @@ Namespace AppCommandbars
 
                 Catch ex As Exception
 
-                    Utils.ExceptionMessage("Exception while inserting type header comment.", ex)
+                    Globals.Utils.ExceptionMessage("Exception while inserting type header comment.", ex)
 
                 End Try
 
             Catch axe As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: " & _
                  "SyvoRix.CodeSMART2008_2K5.Connector." & _
                  "AppCommandbars.CbrCommentingTools.InsertTypeHeader", ex)
@@ -643,17 +643,17 @@ Namespace AppCommandbars
             Try
                 Try
                     ' make sure that a project is open
-                    If Not Utils.IsProjectOpen(g_dteMain, False) Then Return
+                    If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Return
 
                     ' make sure that an open code window is the active window (fix 072205fc)
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
                     ' only activate this command if the current document is engine supported
-                    If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.lanVB) Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
@@ -674,14 +674,14 @@ Namespace AppCommandbars
 
                 Catch ex As Exception
 
-                    Utils.ExceptionMessage("Exception while inserting member header comment.", ex)
+                    Globals.Utils.ExceptionMessage("Exception while inserting member header comment.", ex)
 
                 End Try
 
             Catch axe As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: " & _
                  "SyvoRix.CodeSMART2008_2K5.Connector." & _
                  "AppCommandbars.CbrCommentingTools.InsertMemberHeader", ex)
@@ -704,17 +704,17 @@ Namespace AppCommandbars
             Try
                 Try
                     ' make sure that a project is open
-                    If Not Utils.IsProjectOpen(g_dteMain, False) Then Return
+                    If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Return
 
                     ' make sure that an open code window is the active window (fix 072205fc)
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
                     ' only activate this command if the current document is engine supported
-                    If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.lanVB) Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
@@ -734,7 +734,7 @@ Namespace AppCommandbars
 
                 Catch ex As Exception
 
-                    Utils.ExceptionMessage("Exception while inserting 'added by' embrace comment.", ex)
+                    Globals.Utils.ExceptionMessage("Exception while inserting 'added by' embrace comment.", ex)
 
                 End Try
 
@@ -742,7 +742,7 @@ Namespace AppCommandbars
             Catch axe As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: " & _
                  "SyvoRix.CodeSMART2008_2K5.Connector." & _
                  "AppCommandbars.CbrCommentingTools.EmbraceCommentAddedBy", ex)
@@ -765,17 +765,17 @@ Namespace AppCommandbars
             Try
                 Try
                     ' make sure that a project is open
-                    If Not Utils.IsProjectOpen(g_dteMain, False) Then Return
+                    If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Return
 
                     ' make sure that an open code window is the active window (fix 072205fc)
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
                     ' only activate this command if the current document is engine supported
-                    If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.lanVB) Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
                     oCmts = New AxCsCommentsNet2K5.CCommentsClass
@@ -793,7 +793,7 @@ Namespace AppCommandbars
 
                 Catch ex As Exception
 
-                    Utils.ExceptionMessage("Exception while inserting 'modified by' embrace comment.", ex)
+                    Globals.Utils.ExceptionMessage("Exception while inserting 'modified by' embrace comment.", ex)
 
                 End Try
 
@@ -801,7 +801,7 @@ Namespace AppCommandbars
             Catch axe As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: " & _
                  "SyvoRix.CodeSMART2008_2K5.Connector." & _
                  "AppCommandbars.CbrCommentingTools.EmbraceCommentModifiedBy", ex)
@@ -824,17 +824,17 @@ Namespace AppCommandbars
             Try
                 Try
                     ' make sure that a project is open
-                    If Not Utils.IsProjectOpen(g_dteMain, False) Then Return
+                    If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Return
 
                     ' make sure that an open code window is the active window (fix 072205fc)
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
                     ' only activate this command if the current document is engine supported
-                    If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.lanVB) Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
@@ -853,7 +853,7 @@ Namespace AppCommandbars
 
                 Catch ex As Exception
 
-                    Utils.ExceptionMessage("Exception while inserting 'removed by' embrace comment.", ex)
+                    Globals.Utils.ExceptionMessage("Exception while inserting 'removed by' embrace comment.", ex)
 
                 End Try
 
@@ -861,7 +861,7 @@ Namespace AppCommandbars
             Catch axe As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: " & _
                  "SyvoRix.CodeSMART2008_2K5.Connector." & _
                  "AppCommandbars.CbrCommentingTools.EmbraceCommentRemovedBy", ex)
@@ -884,17 +884,17 @@ Namespace AppCommandbars
             Try
                 Try
                     ' make sure that a project is open
-                    If Not Utils.IsProjectOpen(g_dteMain, False) Then Return
+                    If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Return
 
                     ' make sure that an open code window is the active window (fix 072205fc)
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
                     ' only activate this command if the current document is engine supported
-                    If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.lanVB) Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
@@ -915,7 +915,7 @@ Namespace AppCommandbars
 
                 Catch ex As Exception
 
-                    Utils.ExceptionMessage("Exception while inserting custom embrace comment.", ex)
+                    Globals.Utils.ExceptionMessage("Exception while inserting custom embrace comment.", ex)
 
                 End Try
 
@@ -923,7 +923,7 @@ Namespace AppCommandbars
             Catch axe As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: " & _
                  "SyvoRix.CodeSMART2008_2K5.Connector." & _
                  "AppCommandbars.CbrCommentingTools.EmbraceCommentCustom", ex)
@@ -946,17 +946,17 @@ Namespace AppCommandbars
             Try
                 Try
                     ' make sure that a project is open
-                    If Not Utils.IsProjectOpen(g_dteMain, False) Then Return
+                    If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Return
 
                     ' make sure that an open code window is the active window (fix 072205fc)
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
                     ' only activate this command if the current document is engine supported
-                    If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.lanVB) Then
-                        Utils.StdNoDocActiveMessage(False)
+                    If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
+                        Globals.Utils.StdNoDocActiveMessage(False)
                         Return
                     End If
 
@@ -977,7 +977,7 @@ Namespace AppCommandbars
 
                 Catch ex As Exception
 
-                    Utils.ExceptionMessage("Exception while inserting inline comment.", ex)
+                    Globals.Utils.ExceptionMessage("Exception while inserting inline comment.", ex)
 
                 End Try
 
@@ -985,7 +985,7 @@ Namespace AppCommandbars
             Catch axe As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: " & _
                  "SyvoRix.CodeSMART2008_2K5.Connector." & _
                  "AppCommandbars.CbrCommentingTools.CommentInline", ex)
@@ -1007,17 +1007,17 @@ Namespace AppCommandbars
             Try
 
                 ' make sure that a project is open
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Return
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Return
 
                 ' make sure that an open code window is the active window (fix 072205fc)
-                If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                    Utils.StdNoDocActiveMessage(False)
+                If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Return
                 End If
 
                 ' only activate this command if the current document is engine supported
-                If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.lanVB) Then
-                    Utils.StdNoDocActiveMessage(False)
+                If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Return
                 End If
 
@@ -1053,7 +1053,7 @@ Namespace AppCommandbars
                 Throw
             Catch ex As Exception
 
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: " & _
                                          "SyvoRix.CodeSMART2008_2K5.Connector." & _
                                          "AppCommandbars.CbrCommentingTools.CommentBlock", ex)
@@ -1073,17 +1073,17 @@ Namespace AppCommandbars
             Try
 
                 ' make sure that a project is open
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Return
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Return
 
                 ' make sure that an open code window is the active window (fix 072205fc)
-                If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeWindow Then
-                    Utils.StdNoDocActiveMessage(False)
+                If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Return
                 End If
 
                 ' only activate this command if the current document is engine supported
-                If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.lanVB) Then
-                    Utils.StdNoDocActiveMessage(False)
+                If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Return
                 End If
 
@@ -1112,7 +1112,7 @@ Namespace AppCommandbars
                 Throw
             Catch ex As Exception
 
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: " & _
                                          "SyvoRix.CodeSMART2008_2K5.Connector." & _
                                          "AppCommandbars.CbrCommentingTools.UnCommentBlock", ex)
@@ -1157,7 +1157,7 @@ Namespace AppCommandbars
                 Throw
             Catch ex As Exception
 
-                Utils.ExceptionMessage _
+                Globals.Utils.ExceptionMessage _
                 ("Exception caught by the generic procedure handler in: " & _
                  "SyvoRix.CodeSMART2008_2K5.Connector." & _
                  "AppCommandbars.CbrCommentingTools.CustomizeCommentTemplatesBlock", ex)

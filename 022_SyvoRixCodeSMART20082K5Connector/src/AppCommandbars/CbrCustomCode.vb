@@ -37,8 +37,8 @@ Namespace AppCommandbars
             oCbrIterativeCode = CmbUtils.AddPopupMenu(g_dteMain, ParentCommandbar, "&Iterative Code", "AXCS160", False, 0)
 
             '--- Add command buttons.
-            CmbUtils.AddButton(g_dteMain, g_addinMain, oCbrIterativeCode, "InsertIterativeCode", "Iterative Code &Inserter...", "Opens the 'Insert Iterative Code' dialog box", EResImage.eImage_Plausi_New, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, oCbrIterativeCode, "RemoveIterativeCode", "Iterative Code &Remover...", "Opens the 'Remove Iterative Code' dialog box", EResImage.eImage_None, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, oCbrIterativeCode, "InsertIterativeCode", "Iterative Code &Inserter...", "Opens the 'Insert Iterative Code' dialog box", EResImage.eciCustomCodeInsert, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, oCbrIterativeCode, "RemoveIterativeCode", "Iterative Code &Remover...", "Opens the 'Remove Iterative Code' dialog box", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
         End Sub
 
         ''' -----------------------------------------------------------------------------------------------
@@ -53,10 +53,10 @@ Namespace AppCommandbars
         ''' -----------------------------------------------------------------------------------------------
         Public Sub UISetup_AddCommands()
             '--- Add commands to the Command collection.
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertIterativeCode", "Iterative Code &Inserter...", "Opens the 'Insert Iterative Code' dialog box", EResImage.eImage_Plausi_New, "")
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertIterativeCode", "Iterative Code &Inserter...", "Opens the 'Insert Iterative Code' dialog box", EResImage.eciCustomCodeInsert, "")
             ' Each name registered here needs a matching Case in HandleCommand. A name without one
             ' makes HandleCommand return False for it.
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "RemoveIterativeCode", "Iterative Code &Remover...", "Opens the 'Remove Iterative Code' dialog box", EResImage.eImage_None, "")
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "RemoveIterativeCode", "Iterative Code &Remover...", "Opens the 'Remove Iterative Code' dialog box", EResImage.eciNone, "")
         End Sub
 
         ''' -----------------------------------------------------------------------------------------------
@@ -120,7 +120,7 @@ Namespace AppCommandbars
         ''' <summary>
         ''' Opens the insert dialog through a new ErrorHandling object. The in-process flag stops a
         ''' second call that arrives while one is still running. A SyvoRixException passes on to
-        ''' the caller. Any other exception is shown through Utils.ExceptionMessage and not
+        ''' the caller. Any other exception is shown through Globals.Utils.ExceptionMessage and not
         ''' rethrown.
         ''' </summary>
         Private Sub CustomCodeInsert()
@@ -139,10 +139,10 @@ Namespace AppCommandbars
 
                 ' The command needs an open project and a supported project in the solution.
                 ' Otherwise it returns before any timer is stopped or the dialog is opened.
-                If Utils.IsProjectOpen(g_dteMain, False) = False Then
+                If Globals.Utils.IsProjectOpen(g_dteMain, False) = False Then
                     Exit Sub
                 End If
-                If Utils.IsSupportedProjectInSolution(g_dteMain, False) = False Then
+                If Globals.Utils.IsSupportedProjectInSolution(g_dteMain, False) = False Then
                     Exit Sub
                 End If
 
@@ -169,7 +169,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
                 '--- Put some extended information in front of the exception itself.
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrCustomCode.CustomCodeInsert", ex)
             Finally
                 '********************************************************
@@ -212,10 +212,10 @@ Namespace AppCommandbars
                 End If
 
 
-                If Utils.IsProjectOpen(g_dteMain, False) = False Then
+                If Globals.Utils.IsProjectOpen(g_dteMain, False) = False Then
                     Exit Sub
                 End If
-                If Utils.IsSupportedProjectInSolution(g_dteMain, False) = False Then
+                If Globals.Utils.IsSupportedProjectInSolution(g_dteMain, False) = False Then
                     Exit Sub
                 End If
 
@@ -241,7 +241,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
                 '--- Put some extended information in front of the exception itself.
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrCustomCode.CustomCodeRemove", ex)
             Finally
                 '********************************************************

@@ -44,17 +44,17 @@ Namespace AppCommandbars
             '--- Add commandbar and button(s).
             '--- Every menu item must be done into global code to have 
             '--- the command name in the same internal format!
-            oBtn = CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "TabOrderDesigner", "&Tab Order Designer...", "Opens the 'Tab Order Designer' window", EResImage.eImage_TabOrder, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
-            oBtn = CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "HotKeyDesigner", "&HotKey Designer...", "Opens the 'HotKey Designer' window", EResImage.eImage_Shortcut, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            oBtn = CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "TabOrderDesigner", "&Tab Order Designer...", "Opens the 'Tab Order Designer' window", EResImage.eciTabOrderDesigner, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            oBtn = CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "HotKeyDesigner", "&HotKey Designer...", "Opens the 'HotKey Designer' window", EResImage.eciHotKeyDesigner, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
             '--- The menu entry must be exist in case of user toolbar customizing.
-            oBtn = CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "BulkControlsRenamer", "&Bulk Controls Renamer...", "Opens the Bulk Controls Renamer dialog box", EResImage.eImage_None, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            oBtn = CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "BulkControlsRenamer", "&Bulk Controls Renamer...", "Opens the Bulk Controls Renamer dialog box", EResImage.eciNone, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
             ' The button is created but hidden, so the command still exists when the user
             ' customises toolbars. ShowHideObsoleteCommands shows it when the ShowBulkCR setting
             ' is True. AddButton can return Nothing, so the result is checked before it is used.
             If Not (oBtn Is Nothing) Then oBtn.Visible = False '--- BOOL
 
-            oBtn = CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ChangeNameAndTextProperties", "&Change Name and Text Properties...", "Prompts for Name and Text properties of the selected control", EResImage.eImage_QuickSpy, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            oBtn = CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ChangeNameAndTextProperties", "&Change Name and Text Properties...", "Prompts for Name and Text properties of the selected control", EResImage.eciChangeNameAndText, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
             ' Hidden in the same way. Its visibility follows the ShowChangeNT setting.
             If Not (oBtn Is Nothing) Then oBtn.Visible = False '--- BOOL
 
@@ -72,14 +72,14 @@ Namespace AppCommandbars
         ''' -----------------------------------------------------------------------------------------------
         Public Sub UISetup_AddCommands()
             '--- Add commands to the Command collection.
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "TabOrderDesigner", "&Tab Order Designer...", "Opens the 'Tab Order Designer' window", EResImage.eImage_TabOrder, "")
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "HotKeyDesigner", "&HotKey Designer...", "Opens the 'HotKey Designer' window", EResImage.eImage_Shortcut, "")
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "TabOrderDesigner", "&Tab Order Designer...", "Opens the 'Tab Order Designer' window", EResImage.eciTabOrderDesigner, "")
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "HotKeyDesigner", "&HotKey Designer...", "Opens the 'HotKey Designer' window", EResImage.eciHotKeyDesigner, "")
 
             ' Registered even though its menu button starts hidden, so the command can still be
             ' placed by the user and dispatched by HandleCommand.
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "BulkControlsRenamer", "&Bulk Controls Renamer...", "Opens the Bulk Controls Renamer dialog box", EResImage.eImage_None, "")
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "BulkControlsRenamer", "&Bulk Controls Renamer...", "Opens the Bulk Controls Renamer dialog box", EResImage.eciNone, "")
 
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "ChangeNameAndTextProperties", "&Change Name and Text Properties...", "Prompts for Name and Text properties of the selected control", EResImage.eImage_QuickSpy, "")
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "ChangeNameAndTextProperties", "&Change Name and Text Properties...", "Prompts for Name and Text properties of the selected control", EResImage.eciChangeNameAndText, "")
 
         End Sub
 
@@ -100,12 +100,12 @@ Namespace AppCommandbars
         Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As Microsoft.VisualStudio.CommandBars.CommandBar)
             '--- Add commandbar and button(s).
             '--- Order and caption are given from other toolbar control usage.
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "TabOrderDesigner", "&Tab Order Designer...", "Opens the 'Tab Order Designer' window", EResImage.eImage_TabOrder, "E_1", True, MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "HotKeyDesigner", "&HotKey Designer...", "Opens the 'HotKey Designer' window", EResImage.eImage_Shortcut, "E_2", False, MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "TabOrderDesigner", "&Tab Order Designer...", "Opens the 'Tab Order Designer' window", EResImage.eciTabOrderDesigner, "E_1", True, MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "HotKeyDesigner", "&HotKey Designer...", "Opens the 'HotKey Designer' window", EResImage.eciHotKeyDesigner, "E_2", False, MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
 
             ' The tooltip differs from the menu entry's tooltip. Only the command name ties this
             ' button to the same handler.
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ChangeNameAndTextProperties", "&Change Name and Text Properties...", "Opens the 'Change Name and Text Properties' window", EResImage.eImage_QuickSpy, "E_3", True, MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ChangeNameAndTextProperties", "&Change Name and Text Properties...", "Opens the 'Change Name and Text Properties' window", EResImage.eciChangeNameAndText, "E_3", True, MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
         End Sub
 
         ''' -----------------------------------------------------------------------------------------------
@@ -186,7 +186,7 @@ Namespace AppCommandbars
             Dim oBtn As Microsoft.VisualStudio.CommandBars.CommandBarButton
 
             '--- Add button(s).
-            oBtn = CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ChangeNameAndTextProperties", "C&hange Name and Text Properties...", "Prompts for Name and Text properties of the selected control", EResImage.eImage_QuickSpy, "CodeSMART_", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            oBtn = CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ChangeNameAndTextProperties", "C&hange Name and Text Properties...", "Prompts for Name and Text properties of the selected control", EResImage.eciChangeNameAndText, "CodeSMART_", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
         End Sub
 
 #Region " Commands (DesignerTools associated) "
@@ -230,14 +230,14 @@ Namespace AppCommandbars
                     End If
                 End If
 
-                If Utils.IsProjectOpen(g_dteMain, False) = False Then
+                If Globals.Utils.IsProjectOpen(g_dteMain, False) = False Then
                     Exit Sub
                 End If
 
                 ' The active window is handed to the designer object, so it must be a designer
                 ' window. Otherwise the standard message is shown and nothing else runs.
                 If g_WindowHandler.IsActiveWindowADesignerWindow = False Then
-                    Utils.StdNoDesActiveMessage()
+                    Globals.Utils.StdNoDesActiveMessage()
                     Exit Sub
                 End If
 
@@ -270,7 +270,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
                 '--- Put some extended information in front of the exception itself.
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrDesignerTools.TabOrderDesigner", ex)
             Finally
                 m_TabOrderDesigner_InProcess = False
@@ -305,12 +305,12 @@ Namespace AppCommandbars
                     End If
                 End If
 
-                If Utils.IsProjectOpen(g_dteMain, False) = False Then
+                If Globals.Utils.IsProjectOpen(g_dteMain, False) = False Then
                     Exit Sub
                 End If
 
                 If g_WindowHandler.IsActiveWindowADesignerWindow = False Then
-                    Utils.StdNoDesActiveMessage()
+                    Globals.Utils.StdNoDesActiveMessage()
                     Exit Sub
                 End If
 
@@ -329,7 +329,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
                 '--- Put some extended information in front of the exception itself.
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrDesignerTools.BulkControlsRenamer", ex)
 
             End Try
@@ -361,12 +361,12 @@ Namespace AppCommandbars
                     m_ChangeNameAndText_InProcess = True
                 End If
 
-                If Utils.IsProjectOpen(g_dteMain, False) = False Then
+                If Globals.Utils.IsProjectOpen(g_dteMain, False) = False Then
                     Exit Sub
                 End If
 
                 If g_WindowHandler.IsActiveWindowADesignerWindow = False Then
-                    Utils.StdNoDesActiveMessage()
+                    Globals.Utils.StdNoDesActiveMessage()
                     Exit Sub
                 End If
 
@@ -392,7 +392,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
                 '--- Put some extended information in front of the exception itself.
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrDesignerTools.ChangeNameAndText", ex)
 
             Finally
@@ -428,7 +428,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
                 '--- Put some extended information in front of the exception itself.
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrDesignerTools.DesignerHelper_m", ex)
             End Try
         End Sub
@@ -486,12 +486,12 @@ Namespace AppCommandbars
                     End If
                 End If
 
-                If Utils.IsProjectOpen(g_dteMain, False) = False Then
+                If Globals.Utils.IsProjectOpen(g_dteMain, False) = False Then
                     Exit Sub
                 End If
 
                 If g_WindowHandler.IsActiveWindowADesignerWindow = False Then
-                    Utils.StdNoDesActiveMessage()
+                    Globals.Utils.StdNoDesActiveMessage()
                     Exit Sub
                 End If
 
@@ -520,7 +520,7 @@ Namespace AppCommandbars
 
             Catch ex As Exception
                 '--- Put some extended information in front of the exception itself.
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrDesignerTools.HotKeyDesigner", ex)
 
             Finally

@@ -31,13 +31,13 @@ Namespace AppCommandbars
 
             CmbUtils.AddButton(g_dteMain, g_addinMain, CodeErrorHandlingPopup, "EncloseSelectionInDefaultTryCatch", "Enclose Selection in &Default 'Try...Catch'", "Encloses the selected code into the default 'Try..Catch' block", CType(-1, EResImage), "", False, MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInDefaultTryCatch), 0, False, Nothing)
 
-            CmbUtils.AddButton(g_dteMain, g_addinMain, CodeErrorHandlingPopup, "EncloseSelectionInSpecificTryCatch", "Enclose Selection in &Specific 'Try...Catch'", "Encloses the selected code into a specific 'Try..Catch' block", EResImage.AppCommandbar_Sub_Add, "", False, MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInSpecificTryCatch), 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, CodeErrorHandlingPopup, "EncloseSelectionInSpecificTryCatch", "Enclose Selection in &Specific 'Try...Catch'", "Encloses the selected code into a specific 'Try..Catch' block", EResImage.eciTryCatchManager, "", False, MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInSpecificTryCatch), 0, False, Nothing)
 
             CmbUtils.AddButton(g_dteMain, g_addinMain, CodeErrorHandlingPopup, "EncloseEachLineInDefaultTryCatch", "Enclose &Each Line in Default 'Try...Catch'", "Encloses each line in the selected code into the default 'Try..Catch' block", CType(-1, EResImage), "", True, MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineInDefaultTryCatch), 0, False, Nothing)
 
             CmbUtils.AddButton(g_dteMain, g_addinMain, CodeErrorHandlingPopup, "EncloseEachLineInSpecificTryCatch", "Enclose E&ach Line in Specific 'Try...Catch'", "Encloses each line in the selected code into a specific 'Try..Catch' block", CType(-1, EResImage), "", False, MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineInSpecificTryCatch), 0, False, Nothing)
 
-            CmbUtils.AddButton(g_dteMain, g_addinMain, CodeErrorHandlingPopup, "InsertTryCatchMemberBlocks", "&Insert 'Try...Catch' Member Block(s)...", "Inserts 'Try...Catch' Member Block(s) at a specified scope", EResImage.AppCommandbar_ErrorH_Insert, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, CodeErrorHandlingPopup, "InsertTryCatchMemberBlocks", "&Insert 'Try...Catch' Member Block(s)...", "Inserts 'Try...Catch' Member Block(s) at a specified scope", EResImage.eciTryCatchBulk, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
             CmbUtils.AddButton(g_dteMain, g_addinMain, CodeErrorHandlingPopup, "RemoveTryCatchMemberBlocks", "&Remove 'Try...Catch' Member Block(s)...", "Removes 'Try...Catch' Member Block(s) from a specified scope", CType(-1, EResImage), "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
@@ -45,7 +45,7 @@ Namespace AppCommandbars
 
             CmbUtils.AddButton(g_dteMain, g_addinMain, CodeErrorHandlingPopup, "RemoveLineNumbers", "Remo&ve Line Numbers...", "Removes Line Numbers from a specified scope", CType(-1, EResImage), "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
-            CmbUtils.AddButton(g_dteMain, g_addinMain, CodeErrorHandlingPopup, "CustomizeTryCatchTemplates", "&Customize the 'Try...Catch' Templates...", "Opens the 'Try..Catch' Templates Manager", EResImage.AppCommandbar_ErrorH_TemplateManager, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, CodeErrorHandlingPopup, "CustomizeTryCatchTemplates", "&Customize the 'Try...Catch' Templates...", "Opens the 'Try..Catch' Templates Manager", EResImage.eciTryCatchManager, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
         End Sub
 
         ''' <summary>
@@ -56,15 +56,15 @@ Namespace AppCommandbars
             'add commands for usage in keyboard customization settings
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "EncloseSelectionInDefaultTryCatch", "Enclose Selection in &Default 'Try...Catch'", "Encloses the selected code into the default 'Try..Catch' block", CType(-1, EResImage), g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInDefaultTryCatch))
 
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "EncloseSelectionInSpecificTryCatch", "Enclose Selection in &Specific 'Try...Catch'", "Encloses the selected code into a specific 'Try..Catch' block", EResImage.AppCommandbar_Sub_Add, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInSpecificTryCatch))
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "EncloseSelectionInSpecificTryCatch", "Enclose Selection in &Specific 'Try...Catch'", "Encloses the selected code into a specific 'Try..Catch' block", EResImage.eciTryCatchManager, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInSpecificTryCatch))
 
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "EncloseEachLineInDefaultTryCatch", "Enclose &Each Line in Default 'Try...Catch'", "Encloses each line in the selected code into the default 'Try..Catch' block", CType(-1, EResImage), g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineInDefaultTryCatch))
 
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "EncloseEachLineInSpecificTryCatch", "Enclose E&ach Line in Specific 'Try...Catch'", "Encloses each line in the selected code into a specific 'Try..Catch' block", CType(-1, EResImage), g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineInSpecificTryCatch))
 
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertTryCatchMemberBlocks", "&Insert 'Try...Catch' Member Block(s)...", "Inserts 'Try...Catch' Member Block(s) at a specified scope", EResImage.AppCommandbar_ErrorH_Insert, "")
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertTryCatchMemberBlocks", "&Insert 'Try...Catch' Member Block(s)...", "Inserts 'Try...Catch' Member Block(s) at a specified scope", EResImage.eciTryCatchBulk, "")
 
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertTryCatchMemberBlocksCW", "&Insert 'Try...Catch' Member Block(s)", "Inserts 'Try...Catch' member block(s) in the current method/class/namespace or full document", EResImage.AppCommandbar_ErrorH_Insert, "")
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertTryCatchMemberBlocksCW", "&Insert 'Try...Catch' Member Block(s)", "Inserts 'Try...Catch' member block(s) in the current method/class/namespace or full document", EResImage.eciTryCatchBulk, "")
 
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "RemoveTryCatchMemberBlocks", "&Remove 'Try...Catch' Member Block(s)...", "Removes 'Try...Catch' Member Block(s) from a specified scope", CType(-1, EResImage), "")
 
@@ -74,7 +74,7 @@ Namespace AppCommandbars
 
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "RemoveLineNumbers", "Remo&ve Line Numbers...", "Removes Line Numbers from a specified scope", CType(-1, EResImage), "")
 
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "CustomizeTryCatchTemplates", "&Customize the 'Try...Catch' Templates...", "Opens the 'Try..Catch' Templates Manager", EResImage.AppCommandbar_ErrorH_TemplateManager, "")
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "CustomizeTryCatchTemplates", "&Customize the 'Try...Catch' Templates...", "Opens the 'Try..Catch' Templates Manager", EResImage.eciTryCatchManager, "")
         End Sub
 
         ' ®®®®®®®®®®®®®®®®®®®®®®®®®
@@ -82,9 +82,9 @@ Namespace AppCommandbars
         Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
 
             'Add !Error Handling Menu to the toolbar 
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "EncloseSelectionInSpecificTryCatch", "Enclose Selection in a &Specific 'Try...Catch'", "Encloses the selected code into a specific 'Try..Catch' block", EResImage.AppCommandbar_Sub_Add, "B_5", True, MsoButtonStyle.msoButtonIcon, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInSpecificTryCatch), 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "EncloseSelectionInSpecificTryCatch", "Enclose Selection in a &Specific 'Try...Catch'", "Encloses the selected code into a specific 'Try..Catch' block", EResImage.eciTryCatchManager, "B_5", True, MsoButtonStyle.msoButtonIcon, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInSpecificTryCatch), 0, False, Nothing)
 
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertTryCatchMemberBlocks", "&Insert 'Try...Catch' Member Block(s)...", "Inserts 'Try..Catch' Member Block(s) at a specified scope", EResImage.AppCommandbar_ErrorH_Insert, "B_6", False, MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertTryCatchMemberBlocks", "&Insert 'Try...Catch' Member Block(s)...", "Inserts 'Try..Catch' Member Block(s) at a specified scope", EResImage.eciTryCatchBulk, "B_6", False, MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
 
         End Sub
 
@@ -110,13 +110,13 @@ Namespace AppCommandbars
 
         ' ®®®®®®®®®®®®®®®®®®®®®®®®®
 
-        Private Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
+        Friend Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
             ' Skips a bar that does not exist, so one missing bar does not stop the other from
             ' being filled.
             If ParentCommandbar Is Nothing Then Exit Sub
 
             'Add button to the CodeWindow
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertTryCatchMemberBlocksCW", "&Insert 'Try...Catch' Member Block(s)", "Inserts 'Try...Catch' member block(s) in the current method/class/namespace or full document", EResImage.AppCommandbar_ErrorH_Insert, "CodeSMART_D_2", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertTryCatchMemberBlocksCW", "&Insert 'Try...Catch' Member Block(s)", "Inserts 'Try...Catch' member block(s) in the current method/class/namespace or full document", EResImage.eciTryCatchBulk, "CodeSMART_D_2", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
             'Add button to the CodeWindow
             CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "RemoveTryCatchMemberBlocksCW", "&Remove 'Try...Catch' Member Block(s)", "Removes 'Try...Catch' member block(s) from the current method/class/namespace or full document", CType(-1, EResImage), "CodeSMART_D_7", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
@@ -192,8 +192,8 @@ Namespace AppCommandbars
 
                 ' Line-number commands check the active document against VB_NET. If the check
                 ' fails, the no-document message is shown and nothing else happens.
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VB_NET) = False Then
-                    Utils.StdNoDocActiveMessage(False)
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Return
                 End If
 
@@ -211,7 +211,7 @@ Namespace AppCommandbars
                 ' through ExceptionMessage and then dropped.
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.InsertLineNumbers", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.InsertLineNumbers", ex)
             End Try
         End Sub
 
@@ -219,8 +219,8 @@ Namespace AppCommandbars
             Dim oEH As AxCsEHNet2K5.CEH
             Try
 
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VB_NET) = False Then
-                    Utils.StdNoDocActiveMessage(False)
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Return
                 End If
 
@@ -233,7 +233,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.RemoveLineNumbers", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.RemoveLineNumbers", ex)
             End Try
         End Sub
 
@@ -243,8 +243,8 @@ Namespace AppCommandbars
             Try
 
                 ' The enclose and template commands check the active document against VBA.
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBA) = False Then
-                    Utils.StdNoDocActiveMessage(False)
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Return
                 End If
 
@@ -258,7 +258,7 @@ Namespace AppCommandbars
                 Throw
             Catch ex As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.EncloseSelectionInDefaultTryCatch", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.EncloseSelectionInDefaultTryCatch", ex)
             End Try
         End Sub
 
@@ -283,8 +283,8 @@ Namespace AppCommandbars
                     System.Windows.Forms.Application.DoEvents()
                 End If
 
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBA) = False Then
-                    Utils.StdNoDocActiveMessage(False)
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Return
                 End If
 
@@ -296,7 +296,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.EncloseSelectionInSpecificTryCatch", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.EncloseSelectionInSpecificTryCatch", ex)
             Finally
                 ' This runs on every exit, including the early Return when the language check
                 ' fails, so the command never stays locked.
@@ -331,7 +331,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.TryCatchTemplatesManager", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.TryCatchTemplatesManager", ex)
             Finally
                 ' Cleared on every exit, so the manager can be opened again afterwards.
                 m_blnIsWorking_TryCatchTemplatesManager = False
@@ -355,7 +355,7 @@ Namespace AppCommandbars
                     m_blnIsWorking_InsertTryCatchBulk = True
                 End If
 
-                If Utils.IsProjectOpen(g_dteMain, False) = False Then
+                If Globals.Utils.IsProjectOpen(g_dteMain, False) = False Then
                     Exit Sub
                 End If
 
@@ -368,7 +368,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.InsertTryCatchBulk_Menu", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.InsertTryCatchBulk_Menu", ex)
             Finally
                 ' Clears the flag and restarts the timers whether the insert finished, failed or
                 ' was skipped.
@@ -385,8 +385,8 @@ Namespace AppCommandbars
             Dim oEH As ErrorHandling.BulkProcessor
 
             Try
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBA) = False Then
-                    Utils.StdNoDocActiveMessage(False)
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Return
                 End If
 
@@ -395,7 +395,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.InsertTryCatchBlocks_CW", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.InsertTryCatchBlocks_CW", ex)
             End Try
         End Sub
 
@@ -405,7 +405,7 @@ Namespace AppCommandbars
             Dim oInstance As ErrorHandling.BulkProcessor
 
             Try
-                If Utils.IsProjectOpen(g_dteMain, False) = False Then
+                If Globals.Utils.IsProjectOpen(g_dteMain, False) = False Then
                     Exit Sub
                 End If
 
@@ -420,7 +420,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.RemoveTryCatchBulk_Menu", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.RemoveTryCatchBulk_Menu", ex)
             Finally
                 Timers_StartIfNecessary(False, True, False)
             End Try
@@ -433,7 +433,7 @@ Namespace AppCommandbars
             Dim oEH As ErrorHandling.BulkProcessor
 
             Try
-                If Utils.IsProjectOpen(g_dteMain, False) = False Then
+                If Globals.Utils.IsProjectOpen(g_dteMain, False) = False Then
                     Exit Sub
                 End If
 
@@ -445,7 +445,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.RemoveTryCatchBulk_CW", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.RemoveTryCatchBulk_CW", ex)
             Finally
                 Timers_StartIfNecessary(False, True, False)
             End Try
@@ -461,8 +461,8 @@ Namespace AppCommandbars
 
             Try
 
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBA) = False Then
-                    Utils.StdNoDocActiveMessage(False)
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Return
                 End If
 
@@ -476,7 +476,7 @@ Namespace AppCommandbars
                 Throw
             Catch ex As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.EncloseEachLineInDefaultTryCatch_Menu", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.EncloseEachLineInDefaultTryCatch_Menu", ex)
 
             End Try
         End Sub
@@ -500,8 +500,8 @@ Namespace AppCommandbars
 
                 End If
 
-                If Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBA) = False Then
-                    Utils.StdNoDocActiveMessage(False)
+                If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
+                    Globals.Utils.StdNoDocActiveMessage(False)
                     Return
                 End If
 
@@ -514,7 +514,7 @@ Namespace AppCommandbars
                 Throw
             Catch ex As Exception
 
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.EncloseEachLineInSpecificTryCatch_Menu_", ex)
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrErrorHandling.EncloseEachLineInSpecificTryCatch_Menu_", ex)
             Finally
                 ' Cleared on every exit, including the Return after a failed language check.
                 m_blnIsWorking_EncloseEachLineInSpecificTryCatch = False

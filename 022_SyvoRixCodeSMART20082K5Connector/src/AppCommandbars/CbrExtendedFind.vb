@@ -44,7 +44,7 @@ Namespace AppCommandbars
             "FindAndReplace", _
             sCaptionFind, _
             "Opens the 'Extended Find and Replace' dialog box", _
-            EResImage.imExtendedFind, _
+            EResImage.eciExtendedFind, _
             "AXCS080", _
             True, _
             MsoButtonStyle.msoButtonIconAndCaption, _
@@ -62,7 +62,7 @@ Namespace AppCommandbars
             "FindLocally", _
             sCaptionFindLocally, _
             "Find the currently selected text in the active document (unattended)", _
-            EResImage.imFindLoc, _
+            EResImage.eciExtendedFindLocally, _
             "AXCS081", _
             False, _
             MsoButtonStyle.msoButtonIconAndCaption, _
@@ -79,7 +79,7 @@ Namespace AppCommandbars
             "FindReferences", _
             sCaptionCodeCrossref, _
             "Finds the current code element's references in code", _
-            EResImage.imFindCodeXref, _
+            EResImage.eciFindTypeRefs, _
             "AXCS085", _
             False, _
             MsoButtonStyle.msoButtonIconAndCaption, _
@@ -105,7 +105,7 @@ Namespace AppCommandbars
                 GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
                 "FindAndReplace", "Extended &Find and Replace...", _
                 "Opens the 'Extended Find and Replace' dialog box", _
-                EResImage.imExtendedFind, _
+                EResImage.eciExtendedFind, _
                 GlobalTypes.g_oKeybShortcuts.GetShortcutString( _
                     KeyboardShortcuts.CommandsWithShortcuts.m_eExtFind))
 
@@ -113,14 +113,14 @@ Namespace AppCommandbars
                 GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
                 "FindLocally", "Local &Find", _
                 "Find the currently selected text in the active component code (unattended)", _
-                EResImage.imFindLoc, _
+                EResImage.eciExtendedFindLocally, _
                 GlobalTypes.g_oKeybShortcuts.GetShortcutString( _
                     KeyboardShortcuts.CommandsWithShortcuts.m_eFindLoc))
 
             CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
                 "FindReferences", "Find &References in Code...", _
                 "Finds the current code element's references in code", _
-                EResImage.imFindCodeXref, _
+                EResImage.eciFindTypeRefs, _
                 "")
 
             ' A separate command shares the icon of "FindReferences". It is dispatched to
@@ -128,7 +128,7 @@ Namespace AppCommandbars
             CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
                 "FindReferencesCW", "&Find References in Code", _
                 "Find current code element references in code", _
-                EResImage.imFindCodeXref, _
+                EResImage.eciFindTypeRefs, _
                 "")
 
             ' ----------------------------------------
@@ -139,7 +139,7 @@ Namespace AppCommandbars
             CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
                 "FindReplace1Pane", "Find and Replace Results &1", _
                 "Shows or sets the focus to the Extended Find and Replace Pane 1", _
-                EResImage.imPane1, _
+                EResImage.eciExtendedFind1, _
                 "")
 
             ' Pane numbers 1 and 2 map to ShowResults(1) with Window1 and ShowResults(2) with
@@ -147,19 +147,19 @@ Namespace AppCommandbars
             CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
                 "FindReplace2Pane", "Find and Replace Results &2", _
                 "Shows or sets the focus to the Extended Find and Replace Pane 2", _
-                EResImage.imPane2, _
+                EResImage.eciExtendedFind2, _
                 "")
 
             CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
                 "FindReferencesPane", "Find &References Results", _
                 "Shows or sets the focus to the Find References results window", _
-                EResImage.imFindCodeXref, _
+                EResImage.eciFindTypeRefs, _
                 "")
 
             CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
                 "FindBookmarksPane", "Find &Bookmarks Results", _
                 "Shows or sets the focus to the Find Bookmarks results window", _
-                EResImage.imFindBmks, _
+                EResImage.eciFindBookmarks, _
                 "")
 
             ' ----------------------------------------
@@ -171,7 +171,7 @@ Namespace AppCommandbars
             GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
             "FindAndReplace1", "&New Find and Replace...", _
             "Opens the 'Extended Find and Replace' dialog box", _
-            EResImage.imPane1, _
+            EResImage.eciExtendedFind1, _
             "")
 
             ' Used for navigating the Pane2's results history
@@ -179,7 +179,7 @@ Namespace AppCommandbars
             GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
             "FindAndReplace2", "&New Find and Replace...", _
             "Opens the 'Extended Find and Replace' dialog box", _
-            EResImage.imPane2, _
+            EResImage.eciExtendedFind2, _
             "")
 
         End Sub
@@ -199,7 +199,7 @@ Namespace AppCommandbars
             "FindAndReplace", _
             "Perform a &Find and Replace...", _
             "Opens the 'Extended Find and Replace' dialog box", _
-            EResImage.imExtendedFind, _
+            EResImage.eciExtendedFind, _
             "A_3", _
             True, _
             MsoButtonStyle.msoButtonIcon, _
@@ -215,7 +215,7 @@ Namespace AppCommandbars
             "FindLocally", _
             "Perform a &Local Find", _
             "Find the currently selected text in the active document code (unattended)", _
-            EResImage.imFindLoc, _
+            EResImage.eciExtendedFindLocally, _
             "A_15", _
             False, _
             MsoButtonStyle.msoButtonIcon, _
@@ -231,7 +231,7 @@ Namespace AppCommandbars
             "FindReferences", _
             "Find &References in Code...", _
             "Finds the current code element's references in code", _
-            EResImage.imFindCodeXref, _
+            EResImage.eciFindTypeRefs, _
             "A_4", _
             False, _
             MsoButtonStyle.msoButtonIcon, _
@@ -248,7 +248,7 @@ Namespace AppCommandbars
             "FindBookmarks", _
             "Find &Bookmarks and Task List tokens...", _
             "Find bookmarks and Task List tokens in code at a specified scope", _
-            EResImage.imFindBmks, _
+            EResImage.eciFindBookmarks, _
             "A_14", _
             False, _
             MsoButtonStyle.msoButtonIcon, _
@@ -269,7 +269,7 @@ Namespace AppCommandbars
                         "FindReplace1Pane", _
                         "Find and Replace Results &1", _
                         "Shows or sets the focus to the Extended Find and Replace Pane 1", _
-                        EResImage.imPane1, _
+                        EResImage.eciExtendedFind1, _
                         "", _
                         False, _
                         MsoButtonStyle.msoButtonIconAndCaption, _
@@ -284,7 +284,7 @@ Namespace AppCommandbars
                         "FindReplace2Pane", _
                         "Find and Replace Results &2", _
                         "Shows or sets the focus to the Extended Find and Replace Pane 2", _
-                        EResImage.imPane2, _
+                        EResImage.eciExtendedFind2, _
                         "", _
                         False, _
                         MsoButtonStyle.msoButtonIconAndCaption, _
@@ -299,7 +299,7 @@ Namespace AppCommandbars
                 "FindReferencesPane", _
                 "Find &References Results", _
                 "Shows or sets the focus to the Find References results window", _
-                EResImage.imFindCodeXref, _
+                EResImage.eciFindTypeRefs, _
                 "", _
                 True, _
                 MsoButtonStyle.msoButtonIconAndCaption, _
@@ -314,7 +314,7 @@ Namespace AppCommandbars
                 "FindBookmarksPane", _
                 "Find &Bookmarks Results", _
                 "Shows or sets the focus to the Find Bookmarks results window", _
-                EResImage.imFindBmks, _
+                EResImage.eciFindBookmarks, _
                 "", _
                 False, _
                 MsoButtonStyle.msoButtonIconAndCaption, _
@@ -407,7 +407,7 @@ Namespace AppCommandbars
             Catch exc As Utility.SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrExtendedFind.ShowPane1", _
                     ex)
@@ -421,7 +421,7 @@ Namespace AppCommandbars
             Catch exc As Utility.SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrExtendedFind.ShowPane2", _
                     ex)
@@ -444,13 +444,13 @@ Namespace AppCommandbars
                 ' for instance through a message pumped during its UI. A request made after the
                 ' previous one has finished always goes ahead.
                 m_bFindLocalStarted = True
-                If Not Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) Then Exit Sub
 
                 GlobalTypes.g_oExtFind.FindLocally()
             Catch exc As Utility.SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrExtendedFind.PerformFindLocally", _
                     ex)
@@ -475,14 +475,14 @@ Namespace AppCommandbars
                 ' project is open or ShowFindDialog throws. Only a request arriving while the
                 ' dialog call is still on the stack is ignored.
                 m_bFindReplaceStarted = True
-                If Not Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) Then Exit Sub
 
                 GlobalTypes.g_oExtFind.ShowFindDialog()
 
             Catch exc As Utility.SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrExtendedFind.PerformFindReplace", _
                     ex)
@@ -505,7 +505,7 @@ Namespace AppCommandbars
             Catch exc As Utility.SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrExtendedFind.FindTypeRefs", _
                     ex)
@@ -518,7 +518,7 @@ Namespace AppCommandbars
             Catch exc As Utility.SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrExtendedFind.FindTypeRefsCW", _
                     ex)
@@ -543,7 +543,7 @@ Namespace AppCommandbars
                 Throw
 
             Catch ex As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in:" & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrExtendedFind.ShowCrossRefPane", _
                     ex)
@@ -565,7 +565,7 @@ Namespace AppCommandbars
             Catch exc As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.CbrExtendedFind.m_cbeFindBookmarks_Toolbar", _
                     ex)
@@ -586,7 +586,7 @@ Namespace AppCommandbars
                 Throw
 
             Catch ex As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.CbrExtendedFind.m_cbeShowBookmarksPane_Toolbar", _
                     ex)
@@ -607,7 +607,7 @@ Namespace AppCommandbars
 
         End Sub
 
-        Private Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
+        Friend Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
 
             ' Either bar may be Nothing. Skipping it lets the other bar still get its button.
             If ParentCommandbar Is Nothing Then Exit Sub
@@ -617,7 +617,7 @@ Namespace AppCommandbars
                         "FindReferencesCW", _
                         "&Find References in Code", _
                         "Find current code element references in code", _
-                        EResImage.imFindCodeXref, _
+                        EResImage.eciFindTypeRefs, _
                         "CodeSMART_D_11", _
                         True, _
                         MsoButtonStyle.msoButtonIconAndCaption, _
@@ -644,7 +644,7 @@ Namespace AppCommandbars
             Catch exc As Utility.SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrExtendedFind.Differences", _
                     ex)

@@ -14,27 +14,27 @@ Namespace AppCommandbars
         ''' </summary>
         Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As Microsoft.VisualStudio.CommandBars.CommandBar)
             'Add buttons to Menu (View -> Other SyvoRix windows\)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AutoTextManager", "&AutoText Manager...", "Opens the 'AutoText Manager' window", EResImage.AutoText_Manager, "AXCS100b", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "SmartCompleteManager", "S&martComplete Manager...", "Opens the 'SmartComplete Manager' window", EResImage.CodeSuggest_Manager, "AXCS109", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AutoTextManager", "&AutoText Manager...", "Opens the 'AutoText Manager' window", EResImage.eciAutoTextManager, "AXCS100b", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "SmartCompleteManager", "S&martComplete Manager...", "Opens the 'SmartComplete Manager' window", EResImage.eciTextSuggest, "AXCS109", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
             ' Only the Code Library entry carries a keyboard shortcut, taken from the shared
             ' shortcut table.
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CodeLibraryManager", "Code &Library Explorer", "Opens the 'Code Library Explorer' window", EResImage.CodeLibrary_Manager, "AXCS110", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.csConn_CodeLibrary), 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CodeLibraryManager", "Code &Library Explorer", "Opens the 'Code Library Explorer' window", EResImage.eciCodeLibraryManager, "AXCS110", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.csConn_CodeLibrary), 0, False, Nothing)
         End Sub
 
         Public Sub UISetup_AddCommands()
             'Note: most of these are just aliases. Common commands are added in CAppConnector class.
             'AutoText related
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "AutoTextManager", "&AutoText Manager...", "Opens the 'AutoText Manager' window", EResImage.AutoText_Manager, "")
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "AutoTextManager", "&AutoText Manager...", "Opens the 'AutoText Manager' window", EResImage.eciAutoTextManager, "")
             'SmartComplete related
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "SmartCompleteManager", "S&martComplete Manager...", "Opens the 'SmartComplete Manager' window", EResImage.CodeSuggest_Manager, "")
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeLibraryManager", "Code &Library Explorer", "Opens the 'Code Library Explorer' window", EResImage.CodeLibrary_Manager, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.csConn_CodeLibrary))
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "SmartCompleteManager", "S&martComplete Manager...", "Opens the 'SmartComplete Manager' window", EResImage.eciTextSuggest, "")
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeLibraryManager", "Code &Library Explorer", "Opens the 'Code Library Explorer' window", EResImage.eciCodeLibraryManager, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.csConn_CodeLibrary))
         End Sub
 
         Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As Microsoft.VisualStudio.CommandBars.CommandBar)
             'Add buttons to Standard toolbar
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AutoTextManager", "&AutoText Manager...", "Opens the 'AutoText Manager' window", EResImage.AutoText_Manager, "C_1", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "SmartCompleteManager", "S&martComplete Manager...", "Opens the 'SmartComplete Manager' window", EResImage.CodeSuggest_Manager, "C_7", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CodeLibraryManager", "Code &Library Explorer", "Opens the 'Code Library Explorer' window", EResImage.CodeLibrary_Manager, "C_2", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AutoTextManager", "&AutoText Manager...", "Opens the 'AutoText Manager' window", EResImage.eciAutoTextManager, "C_1", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "SmartCompleteManager", "S&martComplete Manager...", "Opens the 'SmartComplete Manager' window", EResImage.eciTextSuggest, "C_7", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CodeLibraryManager", "Code &Library Explorer", "Opens the 'Code Library Explorer' window", EResImage.eciCodeLibraryManager, "C_2", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIcon, "", 0, False, Nothing)
         End Sub
 
         Public Sub SetToolbarButtonsVisibility()

@@ -21,7 +21,7 @@ Namespace AppCommandbars
 				 "ViewMultipleCopyAndPasteBuffers", _
 				 "Multiple Copy-and-Paste Buffers &View...", _
 				 "Shows the 'Multiple Copy && Paste Buffers' dialog box", _
-				 EResImage.BMP_VIEW_MUL_COP_PAS_BUFF, "", True, MsoButtonStyle.msoButtonIconAndCaption, _
+				 EResImage.eciMultipleCopyAndPaste, "", True, MsoButtonStyle.msoButtonIconAndCaption, _
 				 "", 0, False, Nothing)
 
 		End Sub
@@ -31,71 +31,71 @@ Namespace AppCommandbars
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
 			  "ViewMultipleCopyAndPasteBuffers", _
 			  "Multiple Copy-and-Paste Buffers &View...", _
-			  "Shows the 'Multiple Copy && Paste Buffers' dialog box", EResImage.BMP_VIEW_MUL_COP_PAS_BUFF, "")
+			  "Shows the 'Multiple Copy && Paste Buffers' dialog box", EResImage.eciMultipleCopyAndPaste, "")
 
 			' Names CopyBuffer0 to CopyBuffer9 map to buffer indexes 0 to 9 through their final
 			' digit.
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "CopyBuffer0", "Copy Buffer &0...", "Copy Buffer 0", EResImage.NO_IMAGE, _
+			   "CopyBuffer0", "Copy Buffer &0...", "Copy Buffer 0", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrCopyMemoryBuffer0))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "CopyBuffer1", "Copy Buffer &1...", "Copy Buffer 1", EResImage.NO_IMAGE, _
+			   "CopyBuffer1", "Copy Buffer &1...", "Copy Buffer 1", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrCopyMemoryBuffer1))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "CopyBuffer2", "Copy Buffer &2...", "Copy Buffer 2", EResImage.NO_IMAGE, _
+			   "CopyBuffer2", "Copy Buffer &2...", "Copy Buffer 2", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrCopyMemoryBuffer2))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "CopyBuffer3", "Copy Buffer &3...", "Copy Buffer 3", EResImage.NO_IMAGE, _
+			   "CopyBuffer3", "Copy Buffer &3...", "Copy Buffer 3", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrCopyMemoryBuffer3))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "CopyBuffer4", "Copy Buffer &4...", "Copy Buffer 4", EResImage.NO_IMAGE, _
+			   "CopyBuffer4", "Copy Buffer &4...", "Copy Buffer 4", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrCopyMemoryBuffer4))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "CopyBuffer5", "Copy Buffer &5...", "Copy Buffer 5", EResImage.NO_IMAGE, _
+			   "CopyBuffer5", "Copy Buffer &5...", "Copy Buffer 5", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrCopyMemoryBuffer5))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "CopyBuffer6", "Copy Buffer &6...", "Copy Buffer 6", EResImage.NO_IMAGE, _
+			   "CopyBuffer6", "Copy Buffer &6...", "Copy Buffer 6", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrCopyMemoryBuffer6))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "CopyBuffer7", "Copy Buffer &7...", "Copy Buffer 7", EResImage.NO_IMAGE, _
+			   "CopyBuffer7", "Copy Buffer &7...", "Copy Buffer 7", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrCopyMemoryBuffer7))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "CopyBuffer8", "Copy Buffer &8...", "Copy Buffer 8", EResImage.NO_IMAGE, _
+			   "CopyBuffer8", "Copy Buffer &8...", "Copy Buffer 8", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrCopyMemoryBuffer8))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "CopyBuffer9", "Copy Buffer &9...", "Copy Buffer 9", EResImage.NO_IMAGE, _
+			   "CopyBuffer9", "Copy Buffer &9...", "Copy Buffer 9", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrCopyMemoryBuffer9))
 
 			' Paste command names follow the same final-digit rule as the copy commands.
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "PasteBuffer0", "Paste Buffer &0...", "Paste Buffer 0", EResImage.NO_IMAGE, _
+			   "PasteBuffer0", "Paste Buffer &0...", "Paste Buffer 0", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrPasteMemoryBuffer0))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "PasteBuffer1", "Paste Buffer &1...", "Paste Buffer 1", EResImage.NO_IMAGE, _
+			   "PasteBuffer1", "Paste Buffer &1...", "Paste Buffer 1", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrPasteMemoryBuffer1))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "PasteBuffer2", "Paste Buffer &2...", "Paste Buffer 2", EResImage.NO_IMAGE, _
+			   "PasteBuffer2", "Paste Buffer &2...", "Paste Buffer 2", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrPasteMemoryBuffer2))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "PasteBuffer3", "Paste Buffer &3...", "Paste Buffer 3", EResImage.NO_IMAGE, _
+			   "PasteBuffer3", "Paste Buffer &3...", "Paste Buffer 3", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrPasteMemoryBuffer3))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "PasteBuffer4", "Paste Buffer &4...", "Paste Buffer 4", EResImage.NO_IMAGE, _
+			   "PasteBuffer4", "Paste Buffer &4...", "Paste Buffer 4", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrPasteMemoryBuffer4))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "PasteBuffer5", "Paste Buffer &5...", "Paste Buffer 5", EResImage.NO_IMAGE, _
+			   "PasteBuffer5", "Paste Buffer &5...", "Paste Buffer 5", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrPasteMemoryBuffer5))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "PasteBuffer6", "Paste Buffer &6...", "Paste Buffer 6", EResImage.NO_IMAGE, _
+			   "PasteBuffer6", "Paste Buffer &6...", "Paste Buffer 6", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrPasteMemoryBuffer6))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "PasteBuffer7", "Paste Buffer &7...", "Paste Buffer 7", EResImage.NO_IMAGE, _
+			   "PasteBuffer7", "Paste Buffer &7...", "Paste Buffer 7", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrPasteMemoryBuffer7))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "PasteBuffer8", "Paste Buffer &8...", "Paste Buffer 8", EResImage.NO_IMAGE, _
+			   "PasteBuffer8", "Paste Buffer &8...", "Paste Buffer 8", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrPasteMemoryBuffer8))
 			CmbUtils.AddCommand(GlobalTypes.g_dteMain, GlobalTypes.g_addinMain, _
-			   "PasteBuffer9", "Paste Buffer &9...", "Paste Buffer 9", EResImage.NO_IMAGE, _
+			   "PasteBuffer9", "Paste Buffer &9...", "Paste Buffer 9", EResImage.eciNone, _
 				  GlobalTypes.g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CbrPasteMemoryBuffer9))
 
 		End Sub

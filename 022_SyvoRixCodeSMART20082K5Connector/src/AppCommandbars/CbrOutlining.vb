@@ -27,13 +27,13 @@ Namespace AppCommandbars
             ' the same HandleCommand cases.
             oPopup = AddPopupMenu(g_dteMain, ParentCommandbar, "Code O&utlining", "AXCS075", False, 0)
 
-            AddButton(g_dteMain, g_addinMain, oPopup, "CollapseDefinitions", "Collapse &Definitions", "Collapses Definitions", EResImage.None, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            AddButton(g_dteMain, g_addinMain, oPopup, "CollapseDefinitions", "Collapse &Definitions", "Collapses Definitions", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
-            AddButton(g_dteMain, g_addinMain, oPopup, "CollapseRegions", "Collapse R&egions", "Collapses all 'Region' definitions in the current document", EResImage.None, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
-            AddButton(g_dteMain, g_addinMain, oPopup, "CollapseZones", "Collapse Z&ones", "Collapses all 'Zone' definitions in the current document", EResImage.None, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            AddButton(g_dteMain, g_addinMain, oPopup, "CollapseRegions", "Collapse R&egions", "Collapses all 'Region' definitions in the current document", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            AddButton(g_dteMain, g_addinMain, oPopup, "CollapseZones", "Collapse Z&ones", "Collapses all 'Zone' definitions in the current document", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
-            AddButton(g_dteMain, g_addinMain, oPopup, "CreateRegionFromSelection", "Create &Region From Selection...", "Creates a new 'Region' based on the current selection", EResImage.CodeOutlineRegion, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
-            AddButton(g_dteMain, g_addinMain, oPopup, "CreateZoneFromSelection", "Create &Zone From Selection...", "Creates a new 'Zone' based on the current selection", EResImage.CodeOutlineZone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            AddButton(g_dteMain, g_addinMain, oPopup, "CreateRegionFromSelection", "Create &Region From Selection...", "Creates a new 'Region' based on the current selection", EResImage.eciCreateRegion, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            AddButton(g_dteMain, g_addinMain, oPopup, "CreateZoneFromSelection", "Create &Zone From Selection...", "Creates a new 'Zone' based on the current selection", EResImage.eciCreateZone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
         End Sub
 
@@ -43,11 +43,11 @@ Namespace AppCommandbars
         ''' </summary>
         Public Sub UISetup_AddCommands()
 
-            AddCommand(g_dteMain, g_addinMain, "CollapseDefinitions", "Collapse &Definitions", "Collapses Definitions", EResImage.None, "")
-            AddCommand(g_dteMain, g_addinMain, "CollapseRegions", "Collapse R&egions", "Collapses all 'Region' definitions in the current document", EResImage.None, "")
-            AddCommand(g_dteMain, g_addinMain, "CollapseZones", "Collapse Z&ones", "Collapses all 'Zone' definitions in the current document", EResImage.None, "")
-            AddCommand(g_dteMain, g_addinMain, "CreateRegionFromSelection", "Create &Region From Selection...", "Creates a new 'Region' based on the current selection", EResImage.CodeOutlineRegion, "")
-            AddCommand(g_dteMain, g_addinMain, "CreateZoneFromSelection", "Create &Zone From Selection...", "Creates a new 'Zone' based on the current selection", EResImage.CodeOutlineZone, "")
+            AddCommand(g_dteMain, g_addinMain, "CollapseDefinitions", "Collapse &Definitions", "Collapses Definitions", EResImage.eciNone, "")
+            AddCommand(g_dteMain, g_addinMain, "CollapseRegions", "Collapse R&egions", "Collapses all 'Region' definitions in the current document", EResImage.eciNone, "")
+            AddCommand(g_dteMain, g_addinMain, "CollapseZones", "Collapse Z&ones", "Collapses all 'Zone' definitions in the current document", EResImage.eciNone, "")
+            AddCommand(g_dteMain, g_addinMain, "CreateRegionFromSelection", "Create &Region From Selection...", "Creates a new 'Region' based on the current selection", EResImage.eciCreateRegion, "")
+            AddCommand(g_dteMain, g_addinMain, "CreateZoneFromSelection", "Create &Zone From Selection...", "Creates a new 'Zone' based on the current selection", EResImage.eciCreateZone, "")
         End Sub
 
         Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
@@ -57,13 +57,13 @@ Namespace AppCommandbars
 
             oPopup = AddPopupMenu(g_dteMain, ParentCommandbar, "Outlining", "A_7", True, 0)
 
-            AddButton(g_dteMain, g_addinMain, oPopup, "CollapseDefinitions", "Collapse &Definitions", "Collapses Definitions", EResImage.None, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            AddButton(g_dteMain, g_addinMain, oPopup, "CollapseDefinitions", "Collapse &Definitions", "Collapses Definitions", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
-            AddButton(g_dteMain, g_addinMain, oPopup, "CollapseRegions", "Collapse R&egions", "Collapses all 'Region' definitions in the current document", EResImage.None, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
-            AddButton(g_dteMain, g_addinMain, oPopup, "CollapseZones", "Collapse Z&ones", "Collapses all 'Zone' definitions in the current document", EResImage.None, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            AddButton(g_dteMain, g_addinMain, oPopup, "CollapseRegions", "Collapse R&egions", "Collapses all 'Region' definitions in the current document", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            AddButton(g_dteMain, g_addinMain, oPopup, "CollapseZones", "Collapse Z&ones", "Collapses all 'Zone' definitions in the current document", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
-            AddButton(g_dteMain, g_addinMain, oPopup, "CreateRegionFromSelection", "Create &Region From Selection...", "Creates a new 'Region' based on the current selection", EResImage.CodeOutlineRegion, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
-            AddButton(g_dteMain, g_addinMain, oPopup, "CreateZoneFromSelection", "Create &Zone From Selection...", "Creates a new 'Zone' based on the current selection", EResImage.CodeOutlineZone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            AddButton(g_dteMain, g_addinMain, oPopup, "CreateRegionFromSelection", "Create &Region From Selection...", "Creates a new 'Region' based on the current selection", EResImage.eciCreateRegion, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            AddButton(g_dteMain, g_addinMain, oPopup, "CreateZoneFromSelection", "Create &Zone From Selection...", "Creates a new 'Zone' based on the current selection", EResImage.eciCreateZone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
         End Sub
 
@@ -103,13 +103,13 @@ Namespace AppCommandbars
             UISetup_AddToCodeWindowMenu(PopupCommandbar)
         End Sub
 
-        Private Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
+        Friend Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
 
             ' Either bar may be absent, and a missing bar is skipped without adding anything.
             If ParentCommandbar Is Nothing Then Exit Sub
 
-            AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CreateRegionFromSelection", "Create &Region From Selection", "Create a new 'Region' based on the current selection", EResImage.CodeOutlineRegion, "CodeSMART_D_3", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
-            AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CreateZoneFromSelection", "Create &Zone From Selection", "Create a new 'Zone' based on the current selection", EResImage.CodeOutlineZone, "CodeSMART_D_4", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CreateRegionFromSelection", "Create &Region From Selection", "Create a new 'Region' based on the current selection", EResImage.eciCreateRegion, "CodeSMART_D_3", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
+            AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CreateZoneFromSelection", "Create &Zone From Selection", "Create a new 'Zone' based on the current selection", EResImage.eciCreateZone, "CodeSMART_D_4", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, Nothing)
 
         End Sub
 
@@ -135,13 +135,13 @@ Namespace AppCommandbars
                     ' The project check comes first and exits silently. The editor and language
                     ' checks after it both show the same no-document message.
                     If IsProjectOpen(g_dteMain, False) = False Then Exit Sub
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditor Then
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
 
                     ' Only VB.NET documents are accepted; any other language stops here.
-                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBNET) Then
+                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
@@ -178,12 +178,12 @@ Namespace AppCommandbars
                 Try
 
                     If IsProjectOpen(g_dteMain, False) = False Then Exit Sub
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditor Then
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
 
-                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBNET) Then
+                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
@@ -218,12 +218,12 @@ Namespace AppCommandbars
                 Try
 
                     If IsProjectOpen(g_dteMain, False) = False Then Exit Sub
-                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditor Then
+                    If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
 
-                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBNET) Then
+                    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
                         StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
@@ -256,12 +256,12 @@ Namespace AppCommandbars
             Try
 
                 If IsProjectOpen(g_dteMain, False) = False Then Exit Sub
-                If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditor Then
+                If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                     StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
-                If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBNET) Then
+                If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
                     StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
@@ -299,12 +299,12 @@ Namespace AppCommandbars
             Try
 
                 If IsProjectOpen(g_dteMain, False) = False Then Exit Sub
-                If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.CodeEditor Then
+                If g_WindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                     StdNoDocActiveMessage(False)
                     Exit Sub
                 End If
 
-                If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VBNET) Then
+                If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
                     StdNoDocActiveMessage(False)
                     Exit Sub
                 End If

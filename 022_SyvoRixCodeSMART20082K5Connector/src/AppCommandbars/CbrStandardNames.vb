@@ -20,7 +20,7 @@ Friend Class CbrStandardNames
         CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "NamingStandardsManager", _
             "&Naming Standards Manager...", _
             "Opens the 'Naming Standards Manager' window", _
-            EResImage.Ax_NamingManager, "AXCS112", False)
+            EResImage.eciStandardsManager, "AXCS112", False)
 
     End Sub
 
@@ -29,7 +29,7 @@ Friend Class CbrStandardNames
         CmbUtils.AddCommand(g_dteMain, g_addinMain, "NamingStandardsManager", _
             "&Naming Standards Manager...", _
             "Opens the 'Naming Standards Manager' window", _
-            EResImage.Ax_NamingManager)
+            EResImage.eciStandardsManager)
 
     End Sub
 

@@ -16,8 +16,8 @@ Friend Class CbrWindowLayouts
 
         oButton = CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "WindowLayoutsManager", _
             "Window Layouts &Manager...", "Opens the 'Window Layouts Manager' dialog box", _
-            Globals.EResImage.Ax_NoImage, _
-            vBeginGroup:=True)
+            Globals.EResImage.eciNone, _
+            BeginGroup:=True)
 
         ' The entry is created hidden. Of the code shown, only ShowHideObsoleteCommands makes it
         ' visible again.
@@ -29,7 +29,7 @@ Friend Class CbrWindowLayouts
 
         CmbUtils.AddCommand(g_dteMain, g_addinMain, "WindowLayoutsManager", _
             "Window Layouts &Manager...", "Opens the 'Window Layouts Manager' dialog box", _
-            Globals.EResImage.Ax_NoImage)
+            Globals.EResImage.eciNone)
 
     End Sub
 

@@ -12,28 +12,28 @@ Friend Class CbrXMLComments
 
         Dim cbMenu As Microsoft.VisualStudio.CommandBars.CommandBar
 
-        ' This submenu holds four entries. vBeginGroup:=True starts a new group before the Preview
+        ' This submenu holds four entries. BeginGroup:=True starts a new group before the Preview
         ' entry and before the Customize entry.
         cbMenu = CmbUtils.AddPopupMenu(g_dteMain, ParentCommandbar, "&XML Comments", "AXCS170b")
 
         CmbUtils.AddButton(g_dteMain, g_addinMain, cbMenu, "InsertXMLComment", _
             "Insert &XML Comment", "Inserts an XML comment for the current item", _
-            Globals.EResImage.Ax_NoImage, vBeginGroup:=False)
+            Globals.EResImage.eciNone, BeginGroup:=False)
 
         CmbUtils.AddButton(g_dteMain, g_addinMain, cbMenu, _
             "XMLPreview", "XML Comments &Preview Window", _
             "XML Preview comment for the current code element", _
-            Globals.EResImage.Ax_Add_XMLComment, vBeginGroup:=True)
+            Globals.EResImage.eciPreviewXML, BeginGroup:=True)
 
         CmbUtils.AddButton(g_dteMain, g_addinMain, cbMenu, "BuildWebCommentPages", _
             "Build &Web Comment Pages", "Builds solution web pages containing XML comments", _
-            Globals.EResImage.Ax_NoImage, vBeginGroup:=False)
+            Globals.EResImage.eciNone, BeginGroup:=False)
 
         CmbUtils.AddButton(g_dteMain, g_addinMain, cbMenu, _
             "CustomizeXMLCommentTemplates", "Customize the XML Comment &Templates...", _
             "Opens the 'XML Comment Templates Manager'", _
-            Globals.EResImage.Ax_Options, _
-            vBeginGroup:=True)
+            Globals.EResImage.eciOptions, _
+            BeginGroup:=True)
 
     End Sub
 
@@ -41,19 +41,19 @@ Friend Class CbrXMLComments
 
         CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertXMLComment", _
             "Insert &XML Comment", "Inserts an XML comment for the current item", _
-            Globals.EResImage.Ax_NoImage)
+            Globals.EResImage.eciNone)
 
         CmbUtils.AddCommand(g_dteMain, g_addinMain, "XMLPreview", _
             "XML Comments &Preview Window", "XML Preview comment for the current code element", _
-            Globals.EResImage.Ax_Add_XMLComment)
+            Globals.EResImage.eciPreviewXML)
 
         CmbUtils.AddCommand(g_dteMain, g_addinMain, "BuildWebCommentPages", _
             "Build &Web Comment Pages", "Builds solution web pages containing XML comments", _
-            Globals.EResImage.Ax_NoImage)
+            Globals.EResImage.eciNone)
 
         CmbUtils.AddCommand(g_dteMain, g_addinMain, "CustomizeXMLCommentTemplates", _
             "Customize the XML Comment &Templates...", "Opens the 'XML Comment Templates Manager'", _
-            Globals.EResImage.Ax_Options)
+            Globals.EResImage.eciOptions)
 
 
     End Sub
@@ -66,20 +66,20 @@ Friend Class CbrXMLComments
 
 
         CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertXMLComment", _
-            "Insert &XML comment", "Inserts an XML Comment", Globals.EResImage.Ax_NoImage)
+            "Insert &XML comment", "Inserts an XML Comment", Globals.EResImage.eciNone)
 
         CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "XMLPreview", _
             "XML Comments &Preview Window", "XML Preview comment for the current code element", _
-            Globals.EResImage.Ax_Add_XMLComment, vBeginGroup:=True)
+            Globals.EResImage.eciPreviewXML, BeginGroup:=True)
 
         CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
             "BuildWebCommentPages", "Build &Web Comment Pages", _
-            "Builds solution web pages containing XML comments", Globals.EResImage.Ax_NoImage)
+            "Builds solution web pages containing XML comments", Globals.EResImage.eciNone)
 
         CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
             "CustomizeXMLCommentTemplates", "Customize the XML Comment &Templates...", _
             "Opens the 'XML Comment Templates Manager'", _
-            Globals.EResImage.Ax_Options, vBeginGroup:=True)
+            Globals.EResImage.eciOptions, BeginGroup:=True)
 
     End Sub
 

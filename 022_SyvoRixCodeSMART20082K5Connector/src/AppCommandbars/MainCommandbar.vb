@@ -62,7 +62,7 @@ Namespace AppCommandbars
             'inhibit Visual Studio IDE updating commands on the CodeSMART commandbars...
             'Note: this feature affects only Visual Studio with a version which permits commandbar
             '      items to automatically be removed (that is, VS 2008 and upper versions).
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "Fake", "fake", "", EResImage.NoImage)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "Fake", "fake", "", EResImage.eciNone)
             ' The button below is placed by the name of the command registered just above, so that
             ' call must stay first. AreFakeCommandbarObjectsOkay and IsFakeCommandOK look these
             ' objects up by the same bar name, popup caption and command name, so the names must
@@ -72,7 +72,7 @@ Namespace AppCommandbars
             oFakeCmbr = Globals.CmbUtils.GetCommandbar(g_dteMain, "Fake - by CodeSMART", True)
             oFakePopup = Globals.CmbUtils.AddPopupMenu(g_dteMain, oFakeCmbr, "Fake")
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oFakePopup, _
-                                       "Fake", "Fake", "", EResImage.NoImage)
+                                       "Fake", "Fake", "", EResImage.eciNone)
         End Sub
         ''' <summary>
         ''' Returns True only when DTE knows a command named ProgID plus ".Fake". Commands.Item
@@ -252,25 +252,25 @@ Namespace AppCommandbars
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             'Add-in specific commands:
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeExplorer", "&Code Explorer", "Open the 'Code Explorer' window", _
-                            EResImage.SolExplorer_MainMenu, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CodeExplorer))
+                            EResImage.eciCodeExplorer, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CodeExplorer))
             ' Each name registered here is the name HandleCommand receives after the ProgID prefix
             ' is cut off, and the name the bar methods pass to AddButton. Renaming one means
             ' renaming it in all three places.
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "SynchronizeInCodeExplorer", "&Synchronize in CodeSMART Code Explorer", "Synchronize the selection with the CodeSMART 'Code Explorer'", _
-                            EResImage.SolExplorer_MainMenu, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.SelectInCodeExplorer))
+                            EResImage.eciCodeExplorer, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.SelectInCodeExplorer))
             ' XAML and JScript get their own commands, each placed only on its own editor's
             ' context menu. HandleCommand routes all three Synchronize names to the same handler.
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "SynchronizeInCodeExplorerXAML", "&Synchronize XAML in CodeSMART Code Explorer", "Synchronize the selection with the CodeSMART 'Code Explorer'", _
-                            EResImage.SolExplorer_MainMenu)
+                            EResImage.eciCodeExplorer)
 
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "SynchronizeInCodeExplorerJScript", "&Synchronize JScript in CodeSMART Code Explorer", "Synchronize the selection with the CodeSMART 'Code Explorer'", _
-                            EResImage.SolExplorer_MainMenu)
+                            EResImage.eciCodeExplorer)
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "DesignerExplorer", "De&signer Explorer", "Open the 'Designer Explorer' window", _
-                            EResImage.DesignerExplorer)
+                            EResImage.eciDesignerExplorer)
             oCbrCodeFlow.UISetup_AddCommands()
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeViewAssistant", "Code View Assista&nt...", "Open the 'Code View Assistant' dialog option", _
-                            EResImage.CVAssist)
+                            EResImage.eciCodeViewAssistant)
             '
             oCbrBookmarks.UISetup_AddCommands()
             oCbrOutlining.UISetup_AddCommands()
@@ -286,51 +286,51 @@ Namespace AppCommandbars
             oCbrXMLComments.UISetup_AddCommands()
             '
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeFormatter", "Code Fo&rmatter...", "Open the 'Code Formatter' wizard", _
-                            EResImage.CodeFormatter)
+                            EResImage.eciCodeReformatter)
             ' HandleCommand sends CodeFormatterCW to ReformatCode_CW_Click, which calls
             ' ReformatCodeUnattended, while CodeFormatter goes through ReformatCode.
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeFormatterCW", "&Reformat Code", "Reformat the current method or document", _
-                            EResImage.CodeFormatter)
+                            EResImage.eciCodeReformatter)
 
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "SortProcedures", "S&ort Procedures...", "Sort procedures by name and scope", _
-                            EResImage.SortProcedures)
+                            EResImage.eciProcedureSorter)
             oCbrDesignerTools.UISetup_AddCommands()
 
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeAnalyzer", "&Code Analyzer...", "Perform a code analysis", _
-                            EResImage.CodeAnal)
+                            EResImage.eciCodeAnalyzer)
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "DesignerAnalyzer", "&Designer Analyzer...", "Perform a designer analysis", _
-                            EResImage.DesignerAnalyzer)
+                            EResImage.eciDesignerAnalyzer)
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "SpellingChecker", "Spelling C&hecker...", "Check spelling at a specified scope", _
-                            EResImage.SpellingChk)
+                            EResImage.eciSpellingChecker)
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ReviewStrings", "Strings &Review...", "Review strings at a specified scope", _
-                            EResImage.ReviewStrings)
+                            EResImage.eciReviewStrings)
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Check definition and in-method comments at a specified scope", _
-                            EResImage.XMLAnalyzer)
+                            EResImage.eciXMLAnalyzer)
 
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "Statistics", "Stat&istics...", "Calculate code statistics", _
-                            EResImage.Statistics)
+                            EResImage.eciCodeStatistics)
 
             oCbrCloseWindows.UISetup_AddCommands()
             oCbrWindowLayouts.UISetup_AddCommands()
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ControlPanel", "CodeSMART Control &Panel...", "Open the CodeSMART Control Panel", _
-                            EResImage.ControlPanel)
+                            EResImage.eciOptions)
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "OnlineDocumentation", "Online Documentation", "Open the online documentation", _
-                            EResImage.OnlineDocumentation)
+                            EResImage.eciHelp)
             '
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeAnalyzerPane", "&Code Analyzer Results", "Show or set focus to the 'Code Analyzer' result pane", _
-                            EResImage.CodeAnal)
+                            EResImage.eciCodeAnalyzer)
             ' The *Pane commands only show an existing result pane. The names without the suffix
             ' start a new run.
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "DesignerAnalyzerPane", "&Designer Analyzer Results", "Show or set focus to the 'Designer Analyzer' result pane", _
-                            EResImage.DesignerAnalyzer)
+                            EResImage.eciDesignerAnalyzer)
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "SpellingCheckerPane", "&Spelling Checker Results", "Show or set focus to the 'Spelling Checker' result pane", _
-                            EResImage.SpellingChk)
+                            EResImage.eciSpellingChecker)
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ReviewStringsPane", "Strings Re&view Results", "Show or set focus to the 'Strings Review' result pane", _
-                            EResImage.ReviewStrings)
+                            EResImage.eciReviewStrings)
             Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeCommentingAnalyzerPane", "Co&de Commenting Analyzer Results", "Show or set focus to the 'Code Commenting Analyzer' result pane", _
-                            EResImage.XMLAnalyzer)
+                            EResImage.eciXMLAnalyzer)
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         End Sub
 
@@ -361,19 +361,19 @@ Namespace AppCommandbars
         ''' the same spelling in both methods.
         ''' </summary>
         Private Sub UISetup_AddResultPanesCommands()
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_BrowseInCode", "Bro&wse In Code", "Browse In Code", EResImage.NoImage)
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_OpenAll", "&Open All", "Open All", EResImage.NoImage)
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_LoadFile", "&Load From File", "Load From File", EResImage.NoImage)
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_SaveFile", "Save &To File...", "Save To File...", EResImage.NoImage)
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Refresh", "&Refresh", "Refresh", EResImage.Refresh)
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Clear", "&Clear Results", "Clear Results", EResImage.NoImage)
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Print", "&Print Preview", "Print Preview", EResImage.Print)
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_GroupByField", "&Group By This Field", "Group By This Field", EResImage.GroupByThisField)
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_GrouByBox", "Group &By Box", "Group By Box", EResImage.GroupBy)
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_ShowFields", "Show &Fields...", "Show Fields...", EResImage.NoImage)
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_GroupBy", "Gr&oup By...", "Group By...", EResImage.NoImage)
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_SortBy", "Sor&t By...", "Sort By...", EResImage.NoImage)
-            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Hide", "&Hide", "Hide", EResImage.NoImage)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_BrowseInCode", "Bro&wse In Code", "Browse In Code", EResImage.eciNone)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_OpenAll", "&Open All", "Open All", EResImage.eciNone)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_LoadFile", "&Load From File", "Load From File", EResImage.eciNone)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_SaveFile", "Save &To File...", "Save To File...", EResImage.eciNone)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Refresh", "&Refresh", "Refresh", EResImage.eciRefresh)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Clear", "&Clear Results", "Clear Results", EResImage.eciNone)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Print", "&Print Preview", "Print Preview", EResImage.eciPrint)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_GroupByField", "&Group By This Field", "Group By This Field", EResImage.eciGroupByThisField)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_GrouByBox", "Group &By Box", "Group By Box", EResImage.eciGroupByBox)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_ShowFields", "Show &Fields...", "Show Fields...", EResImage.eciNone)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_GroupBy", "Gr&oup By...", "Group By...", EResImage.eciNone)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_SortBy", "Sor&t By...", "Sort By...", EResImage.eciNone)
+            Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Hide", "&Hide", "Hide", EResImage.eciNone)
         End Sub
         ''' <summary>
         ''' One shared menu serves every result pane, and HandleCommand_ResultPanes routes each
@@ -387,48 +387,48 @@ Namespace AppCommandbars
             If (oCmbr Is Nothing) Then Return
             '
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "FindAndReplace1", "&New Find and Replace...", "New Find and Replace...", EResImage.FindAndReplace, "", True)
+                        "FindAndReplace1", "&New Find and Replace...", "New Find and Replace...", EResImage.eciExtendedFind, "", True)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "FindAndReplace2", "New Fi&nd and Replace...", "New Find and Replace...", EResImage.FindAndReplace2, "", _
+                        "FindAndReplace2", "New Fi&nd and Replace...", "New Find and Replace...", EResImage.eciExtendedFind2, "", _
                         True, , , , True)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "FindBookmarks", "&New Bookmarks Search...", "New Bookmarks Search...", EResImage.FindBmk, "", True)
+                        "FindBookmarks", "&New Bookmarks Search...", "New Bookmarks Search...", EResImage.eciFindBookmarks, "", True)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "CodeAnalyzer", "&New Code Analysis...", "New Code Analysis...", EResImage.CodeAnal, "", True)
+                        "CodeAnalyzer", "&New Code Analysis...", "New Code Analysis...", EResImage.eciCodeAnalyzer, "", True)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "DesignerAnalyzer", "&New Designer Analysis...", "New Designer Analysis...", EResImage.DesignerAnalyzer, "", True)
+                        "DesignerAnalyzer", "&New Designer Analysis...", "New Designer Analysis...", EResImage.eciDesignerAnalyzer, "", True)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "SpellingChecker", "&New Spelling Check...", "New Spelling Check...", EResImage.SpellingChk, "", True)
+                        "SpellingChecker", "&New Spelling Check...", "New Spelling Check...", EResImage.eciSpellingChecker, "", True)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ReviewStrings", "&New Strings Review...", "New Strings Review...", EResImage.ReviewStrings, "", True)
+                        "ReviewStrings", "&New Strings Review...", "New Strings Review...", EResImage.eciReviewStrings, "", True)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "CodeCommentingAnalyzer", "&New Code Commenting Analysis...", "New Code Commenting Analysis...", EResImage.XMLAnalyzer, "", True)
+                        "CodeCommentingAnalyzer", "&New Code Commenting Analysis...", "New Code Commenting Analysis...", EResImage.eciXMLAnalyzer, "", True)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ResultPane_BrowseInCode", "Bro&wse In Code", "Browse In Code", EResImage.NoImage, "", False, , , 1)
+                        "ResultPane_BrowseInCode", "Bro&wse In Code", "Browse In Code", EResImage.eciNone, "", False, , , 1)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ResultPane_OpenAll", "&Open All", "Open All", EResImage.NoImage, "", True, , , 2)
+                        "ResultPane_OpenAll", "&Open All", "Open All", EResImage.eciNone, "", True, , , 2)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ResultPane_LoadFile", "&Load From File...", "Load From File...", EResImage.NoImage)
+                        "ResultPane_LoadFile", "&Load From File...", "Load From File...", EResImage.eciNone)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ResultPane_SaveFile", "Save &To File...", "Save To File...", EResImage.NoImage)
+                        "ResultPane_SaveFile", "Save &To File...", "Save To File...", EResImage.eciNone)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ResultPane_Refresh", "&Refresh", "Refresh", EResImage.Refresh, "", True)
+                        "ResultPane_Refresh", "&Refresh", "Refresh", EResImage.eciRefresh, "", True)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ResultPane_Clear", "&Clear Results", "Clear Results", EResImage.NoImage)
+                        "ResultPane_Clear", "&Clear Results", "Clear Results", EResImage.eciNone)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ResultPane_Print", "&Print Preview", "Print Preview", EResImage.Print, "", True)
+                        "ResultPane_Print", "&Print Preview", "Print Preview", EResImage.eciPrint, "", True)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ResultPane_GroupByField", "&Group By This Field", "Group By This Field", EResImage.GroupByThisField, "", True)
+                        "ResultPane_GroupByField", "&Group By This Field", "Group By This Field", EResImage.eciGroupByThisField, "", True)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ResultPane_GrouByBox", "Group &By Box", "Group By Box", EResImage.GroupBy)
+                        "ResultPane_GrouByBox", "Group &By Box", "Group By Box", EResImage.eciGroupByBox)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ResultPane_ShowFields", "Show &Fields...", "Show Fields...", EResImage.NoImage, "", True)
+                        "ResultPane_ShowFields", "Show &Fields...", "Show Fields...", EResImage.eciNone, "", True)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ResultPane_GroupBy", "Gr&oup By...", "Group By...", EResImage.NoImage)
+                        "ResultPane_GroupBy", "Gr&oup By...", "Group By...", EResImage.eciNone)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ResultPane_SortBy", "Sor&t By...", "Sort By...", EResImage.NoImage)
+                        "ResultPane_SortBy", "Sor&t By...", "Sort By...", EResImage.eciNone)
             Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
-                        "ResultPane_Hide", "&Hide", "Hide", EResImage.NoImage, "", True)
+                        "ResultPane_Hide", "&Hide", "Hide", EResImage.eciNone, "", True)
         End Sub
         ''' <summary>
         ''' Uses the same short-lived instances as UISetup_AddSpecificCommands, this time to build
@@ -466,16 +466,16 @@ Namespace AppCommandbars
                 If (oCmbr Is Nothing) Then Return
                 '
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, "CodeExplorer", "&Code Explorer", "Opens the 'Code Explorer' window", _
-                                           EResImage.SolExplorer_MainMenu, "AXCS050", False, MsoButtonStyle.msoButtonIconAndCaption, _
+                                           EResImage.eciCodeExplorer, "AXCS050", False, MsoButtonStyle.msoButtonIconAndCaption, _
                                            g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CodeExplorer))
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
                                            "DesignerExplorer", "De&signer Explorer", "Opens the 'Designer Explorer' window", _
-                                           EResImage.DesignerExplorer, "AXCS061", False, MsoButtonStyle.msoButtonIconAndCaption)
+                                           EResImage.eciDesignerExplorer, "AXCS061", False, MsoButtonStyle.msoButtonIconAndCaption)
                 oCbrCodeFlow.UISetup_AddToMenu(oCmbr)
                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
                                            "CodeViewAssistant", "Code View Assista&nt...", "Opens the 'Code View Assistant' dialog option", _
-                                           EResImage.CVAssist, "AXCS420", True)
+                                           EResImage.eciCodeViewAssistant, "AXCS420", True)
                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 oCbrBookmarks.UISetup_AddToMenu(oCmbr)
                 oCbrOutlining.UISetup_AddToMenu(oCmbr)
@@ -494,32 +494,32 @@ Namespace AppCommandbars
                 oCbrXMLComments.UISetup_AddToMenu(oCmbr)
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
                                            "CodeFormatter", "Code Fo&rmatter...", "Opens the 'Code Formatter' wizard", _
-                                           EResImage.CodeFormatter, "AXCS200b", True)
+                                           EResImage.eciCodeReformatter, "AXCS200b", True)
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
                                            "SortProcedures", "S&ort Procedures...", "Sort procedures by name and scope", _
-                                           EResImage.SortProcedures, "AXCS210")
+                                           EResImage.eciProcedureSorter, "AXCS210")
                 oCbrDesignerTools.UISetup_AddToMenu(oCmbr)
                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 oPopup = Globals.CmbUtils.AddPopupMenu(g_dteMain, oCmbr, "R&eview and Analysis Tools", "AXCS310", True)
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                            "CodeAnalyzer", "&Code Analyzer...", "Performs Code Analysis", _
-                                           EResImage.CodeAnal, "AXCS325", True)
+                                           EResImage.eciCodeAnalyzer, "AXCS325", True)
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                            "DesignerAnalyzer", "&Designer Analyzer...", "Opens the Designer Analyzer", _
-                                           EResImage.DesignerAnalyzer, "AXCS329")
+                                           EResImage.eciDesignerAnalyzer, "AXCS329")
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                            "SpellingChecker", "Spelling C&hecker...", "Checks Spelling at a Specified Scope", _
-                                           EResImage.SpellingChk, "AXCS330b", True)
+                                           EResImage.eciSpellingChecker, "AXCS330b", True)
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                            "ReviewStrings", "&Strings Review...", "Review Strings at a Specified Scope", _
-                                           EResImage.ReviewStrings, "AXCS332", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, , _
+                                           EResImage.eciReviewStrings, "AXCS332", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, , _
                                            "&Review Strings...")
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                            "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Check definition and in-method comments for a Specified Scope", _
-                                           EResImage.XMLAnalyzer, "AXCS336", , MsoButtonStyle.msoButtonIconAndCaption)
+                                           EResImage.eciXMLAnalyzer, "AXCS336", , MsoButtonStyle.msoButtonIconAndCaption)
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                            "Statistics", "Stat&istics...", "Calculates Code Statistics", _
-                                           EResImage.Statistics, "AXCS340b", True)
+                                           EResImage.eciCodeStatistics, "AXCS340b", True)
                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 Dim oPopupW As Microsoft.VisualStudio.CommandBars.CommandBar
                 oPopupW = Globals.CmbUtils.AddPopupMenu(g_dteMain, oCmbr, "&Windows", "AXCS370", True)
@@ -528,15 +528,15 @@ Namespace AppCommandbars
                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
                                            "ControlPanel", "CodeSMART Control &Panel...", "Opens the CodeSMART Control Panel", _
-                                           EResImage.ControlPanel, "AXCS390b", True)
+                                           EResImage.eciOptions, "AXCS390b", True)
                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, _
                                            "OnlineDocumentation", "Online Documentation", "Opens the online documentation", _
-                                           EResImage.OnlineDocumentation, "AXCS410")
+                                           EResImage.eciHelp, "AXCS410")
                 ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 oCmbr.Protection = Microsoft.VisualStudio.CommandBars.MsoBarProtection.msoBarNoCustomize
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception while creating the main menu.", ex)
+                Globals.Utils.ExceptionMessage("Exception while creating the main menu.", ex)
             End Try
         End Sub
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -601,10 +601,10 @@ Namespace AppCommandbars
                 '==========================
                 '
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, "SynchronizeInCodeExplorerXAML", "&Synchronize in CodeSMART Code Explorer", "Synchronize the selection with the CodeSMART 'Code Explorer'", _
-                            EResImage.SolExplorer_MainMenu, "CodeSMART_D_5", True)
+                            EResImage.eciCodeExplorer, "CodeSMART_D_5", True)
 
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception while creating the XAML editor commandbar buttons.", ex)
+                Globals.Utils.ExceptionMessage("Exception while creating the XAML editor commandbar buttons.", ex)
             End Try
         End Sub
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -658,10 +658,10 @@ Namespace AppCommandbars
                 '==========================
                 '
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr, "SynchronizeInCodeExplorerJScript", "&Synchronize in CodeSMART Code Explorer", "Synchronize the selection with the CodeSMART 'Code Explorer'", _
-                           EResImage.SolExplorer_MainMenu, "CodeSMART_D_5", True)
+                           EResImage.eciCodeExplorer, "CodeSMART_D_5", True)
 
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception while creating the JScript editor commandbar buttons.", ex)
+                Globals.Utils.ExceptionMessage("Exception while creating the JScript editor commandbar buttons.", ex)
             End Try
         End Sub
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -728,18 +728,18 @@ Namespace AppCommandbars
                 oCbrCodeFlow.UISetup_AddToCodeWindowMenu(oPopup)
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                            "SynchronizeInCodeExplorer", "&Synchronize in CodeSMART Code Explorer", "Synchronize the selection with the CodeSMART 'Code Explorer'", _
-                                           EResImage.SolExplorer_MainMenu, "CodeSMART_D_5", True, , g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.SelectInCodeExplorer))
+                                           EResImage.eciCodeExplorer, "CodeSMART_D_5", True, , g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.SelectInCodeExplorer))
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                             "CodeExp_AddToWorkbenchCW", "&Add to Workbench", "Adds the current code element to Workbench", _
-                                            EResImage.CodeWorkbench, "CodeSMART_D_15", False)
+                                            EResImage.eciWorkbench, "CodeSMART_D_15", False)
                 oCbrCodeBuilders.UISetup_AddToCodeWindowMenu(oPopup)
                 Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                             "CodeFormatterCW", "&Reformat Code", "Reformats the current method or document", _
-                                            EResImage.CodeFormatter, "CodeSMART_D_6", True)
+                                            EResImage.eciCodeReformatter, "CodeSMART_D_6", True)
                 oCbrErrorHandling.UISetup_AddToCodeWindowMenu(oPopup)
                 oCbrOutlining.UISetup_AddToCodeWindowMenu(oPopup)
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception while creating the code window commandbar buttons.", ex)
+                Globals.Utils.ExceptionMessage("Exception while creating the code window commandbar buttons.", ex)
             End Try
         End Sub
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -753,7 +753,7 @@ Namespace AppCommandbars
                 oCmbr = oCmbrs.Item("Selection")
                 oCbrDesignerTools.UISetup_AddToDesignerMenu(oCmbr)
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception while creating the designer window commandbar buttons.", ex)
+                Globals.Utils.ExceptionMessage("Exception while creating the designer window commandbar buttons.", ex)
             End Try
         End Sub
 
@@ -773,10 +773,10 @@ Namespace AppCommandbars
                 If (Not oCmbr4 Is Nothing) Then
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr4, _
                                                 "CodeExplorer", "&Code Explorer", "Opens the 'Code Explorer' window", _
-                                                EResImage.SolExplorer_MainMenu, "A_1", False, MsoButtonStyle.msoButtonIcon)
+                                                EResImage.eciCodeExplorer, "A_1", False, MsoButtonStyle.msoButtonIcon)
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr4, _
                                                 "DesignerExplorer", "&Designer Explorer", "Opens the 'Designer Explorer' window", _
-                                                EResImage.DesignerExplorer, "A_13", False, MsoButtonStyle.msoButtonIcon)
+                                                EResImage.eciDesignerExplorer, "A_13", False, MsoButtonStyle.msoButtonIcon)
                     oCbrCodeFlow.UISetup_AddToToolbar(oCmbr4)
                     oCbrExtendedFind.UISetup_AddToToolbar(oCmbr4)
                     oCbrOutlining.UISetup_AddToToolbar(oCmbr4)
@@ -788,10 +788,10 @@ Namespace AppCommandbars
                     oCbrAdvCodeBuilders.UISetup_AddToToolbar(oCmbr3)
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr3, _
                                                 "CodeFormatter", "Code Fo&rmatter...", "Opens the 'Code Formatter' wizard", _
-                                                EResImage.CodeFormatter, "B_10", True, MsoButtonStyle.msoButtonIcon)
+                                                EResImage.eciCodeReformatter, "B_10", True, MsoButtonStyle.msoButtonIcon)
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbr3, _
                                                 "SortProcedures", "S&ort Procedures...", "Opens the 'Sort Procedures' wizard", _
-                                                EResImage.SortProcedures, "B_11", False, MsoButtonStyle.msoButtonIcon)
+                                                EResImage.eciProcedureSorter, "B_11", False, MsoButtonStyle.msoButtonIcon)
                     oCbrErrorHandling.UISetup_AddToToolbar(oCmbr3)
                     Dim oPopup As Microsoft.VisualStudio.CommandBars.CommandBar
                     ' The Comment popup on the code edit toolbar holds both the XML comment
@@ -808,40 +808,40 @@ Namespace AppCommandbars
                     Dim oPopup As Microsoft.VisualStudio.CommandBars.CommandBar = Globals.CmbUtils.AddPopupMenu(g_dteMain, oCmbr2, "Reviews", "C_5", True)
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                                 "CodeAnalyzer", "&Code Analyzer...", "Performs Code Analysis", _
-                                                EResImage.CodeAnal, "", False)
+                                                EResImage.eciCodeAnalyzer, "", False)
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                                 "DesignerAnalyzer", "&Designer Analyzer...", "Opens the Designer Analyzer", _
-                                                EResImage.DesignerAnalyzer, "", False)
+                                                EResImage.eciDesignerAnalyzer, "", False)
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                                 "SpellingChecker", "&Spelling Checker...", "Checks Spelling at a Specified Scope", _
-                                                EResImage.SpellingChk, "", True)
+                                                EResImage.eciSpellingChecker, "", True)
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                                 "ReviewStrings", "&Strings Review...", "Review Strings at a Specified Scope", _
-                                                EResImage.ReviewStrings, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, _
+                                                EResImage.eciReviewStrings, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False, _
                                                 "&Review Strings...")
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                                 "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Code Commenting Analyzer", _
-                                                EResImage.XMLAnalyzer, "", False)
+                                                EResImage.eciXMLAnalyzer, "", False)
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                                 "Statistics", "Stat&istics...", "Calculates Code Statistics", _
-                                                EResImage.Statistics, "", True)
+                                                EResImage.eciCodeStatistics, "", True)
                     '
                     oPopup = Globals.CmbUtils.AddPopupMenu(g_dteMain, oCmbr2, "Results", "C_6")
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                                 "CodeAnalyzerPane", "&Code Analyzer Results", "Shows or sets the focus to the 'Code Analyzer' Pane", _
-                                                EResImage.CodeAnal, "", False)
+                                                EResImage.eciCodeAnalyzer, "", False)
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                                 "DesignerAnalyzerPane", "&Designer Analyzer Results", "Shows or sets the focus to the 'Designer Analyzer' Pane", _
-                                                EResImage.DesignerAnalyzer, "", False)
+                                                EResImage.eciDesignerAnalyzer, "", False)
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                                 "SpellingCheckerPane", "&Spelling Checker Results", "Shows or sets the focus to the 'Spelling Checker' Pane", _
-                                                EResImage.SpellingChk, "", True)
+                                                EResImage.eciSpellingChecker, "", True)
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                                 "ReviewStringsPane", "Strings Re&view Results", "Shows or sets the focus to the 'Strings Review' Pane", _
-                                                EResImage.ReviewStrings, "", False)
+                                                EResImage.eciReviewStrings, "", False)
                     Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                                                 "CodeCommentingAnalyzerPane", "Co&de Commenting Analyzer Results", "Shows or sets the focus to the 'Code Commenting Analyzer' Pane", _
-                                                EResImage.XMLAnalyzer, "", False)
+                                                EResImage.eciXMLAnalyzer, "", False)
                 End If
                 '
                 If (Not oCmbr1 Is Nothing) Then
@@ -853,7 +853,7 @@ Namespace AppCommandbars
                 FinishToolbarCreation(oCmbr3)
                 FinishToolbarCreation(oCmbr4)
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception while creating toolbars.", ex)
+                Globals.Utils.ExceptionMessage("Exception while creating toolbars.", ex)
             End Try
         End Sub
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -898,9 +898,9 @@ Namespace AppCommandbars
                 End If
             Catch ex As System.Exception
                 If bCreatedNew Then
-                    Utils.MyExceptionMessage("Error while creating toolbar: " & ToolbarName, ex)
+                    Globals.Utils.MyExceptionMessage("Error while creating toolbar: " & ToolbarName, ex)
                 Else
-                    Utils.MyExceptionMessage("Error while retrieving toolbar: " & ToolbarName, ex)
+                    Globals.Utils.MyExceptionMessage("Error while retrieving toolbar: " & ToolbarName, ex)
                 End If
             End Try
             Return oCmbr
@@ -934,9 +934,9 @@ Namespace AppCommandbars
                 End If
             Catch ex As System.Exception
                 If bCreatedNew Then
-                    Utils.MyExceptionMessage("Error while creating the CodeSMART menu.", ex)
+                    Globals.Utils.MyExceptionMessage("Error while creating the CodeSMART menu.", ex)
                 Else
-                    Utils.MyExceptionMessage("Error while retrieving the CodeSMART menu.", ex)
+                    Globals.Utils.MyExceptionMessage("Error while retrieving the CodeSMART menu.", ex)
                 End If
             End Try
             Return oCmbr
@@ -975,7 +975,7 @@ Namespace AppCommandbars
             Catch
             End Try
             '
-            If Utils.AtLeastOneCmbrError Then
+            If Globals.Utils.AtLeastOneCmbrError Then
                 ' This is checked after all setup steps, so one message covers every bar that
                 ' failed.
                 MsgBox("CodeSMART failed adding one or more custom commandbars to " & _
@@ -1039,7 +1039,7 @@ Namespace AppCommandbars
                     End If
                 Next
             Catch ex As System.Exception
-                Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
+                Globals.Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
             End Try
             oCmcbr = Nothing
             Dim sKeyName As String = ""
@@ -1064,7 +1064,7 @@ Namespace AppCommandbars
                     End If
                 End If
             Catch ex As System.Exception
-                Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
+                Globals.Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
             End Try
             Try
                 sCmbrx = "(Managers and Review Tools - by CodeSMART)"
@@ -1079,7 +1079,7 @@ Namespace AppCommandbars
                     End If
                 End If
             Catch ex As System.Exception
-                Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
+                Globals.Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
             End Try
             Try
                 sCmbrx = "(Designer Edit Tools - by CodeSMART)"
@@ -1094,7 +1094,7 @@ Namespace AppCommandbars
                     End If
                 End If
             Catch ex As System.Exception
-                Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
+                Globals.Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
             End Try
             Try
                 sCmbrx = "(Code Edit Tools - by CodeSMART)"
@@ -1109,7 +1109,7 @@ Namespace AppCommandbars
                     End If
                 End If
             Catch ex As System.Exception
-                Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
+                Globals.Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
             End Try
             Try
                 sCmbrx = "(Code Window menu entries)"
@@ -1124,7 +1124,7 @@ Namespace AppCommandbars
                     End If
                 Next
             Catch ex As System.Exception
-                Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
+                Globals.Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
             End Try
             Try
                 sCmbrx = "(Designer menu entries)"
@@ -1135,7 +1135,7 @@ Namespace AppCommandbars
                     End If
                 Next
             Catch ex As System.Exception
-                Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
+                Globals.Utils.ExceptionMessage(sBaseError & sCmbrx & ".", ex, bThrowException)
             End Try
         End Sub
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -1376,13 +1376,13 @@ Namespace AppCommandbars
                 ' Timers_StartIfNecessary, including after the early Return. Exceptions of the
                 ' first caught type are rethrown unchanged; any other is reported and not
                 ' rethrown. The click handlers below follow the same pattern.
-                If Not Utils.IsProjectOpen(g_dteMain) Then Return
+                If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Return
                 Timers_FullStop(, True)
-                g_oDesignerAnalyzer.DoAnalysis()
+                g_oDesignerAnalyzer.DoAnalysis(False)
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.DesignerAnalyzer_Click ()", ex)
             Finally
                 Timers_StartIfNecessary(, True)
@@ -1391,13 +1391,13 @@ Namespace AppCommandbars
         Private Sub CodeAnalysis_Click()
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             Try
-                If Not Utils.IsProjectOpen(g_dteMain) Then Return
+                If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Return
                 Timers_FullStop(, True)
-                g_oCodeAnalyzer.DoAnalysis()
+                g_oCodeAnalyzer.DoAnalysis(False)
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.CodeAnalysis_Click ()", ex)
             Finally
                 Timers_StartIfNecessary(, True)
@@ -1413,13 +1413,13 @@ Namespace AppCommandbars
             Try
                 If (bCheckingSpelling) Then Return
                 bCheckingSpelling = True
-                If Not Utils.IsProjectOpen(g_dteMain) Then Return
+                If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Return
                 Timers_FullStop(, True)
                 g_oSpChecker.DoSpelling()
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.CheckSpelling_Click ()", ex)
             Finally
                 Timers_StartIfNecessary(, True)
@@ -1463,7 +1463,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.CodeViewAssistant_Click ()", ex)
             Finally
                 Timers_StartIfNecessary(, True)
@@ -1477,7 +1477,7 @@ Namespace AppCommandbars
             Try
                 If bCodeStatistics_Click Then Return
                 bCodeStatistics_Click = True
-                If Not Utils.IsProjectOpen(g_dteMain) Then Return
+                If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Return
                 oStats = New AxCsStatsNet2K5.CStatistics
                 oStats.Init(g_dteMain, 0, g_oAppSettings_HKCU)
                 If oStats.GetOption Then
@@ -1491,7 +1491,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.cbeCodeStatistics_Click ()", ex)
             Finally
                 Timers_StartIfNecessary(, True)
@@ -1505,8 +1505,8 @@ Namespace AppCommandbars
             Dim bUsePrivDbEngine As Boolean
             Dim oStatusBar As CyvaTor.CEnvStatusBar
             Try
-                If Not Utils.IsProjectOpen(g_dteMain) Then Return
-                If Not Utils.IsSupportedProjectInSolution(g_dteMain) Then Return
+                If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Return
+                If Not Globals.Utils.IsSupportedProjectInSolution(g_dteMain) Then Return
                 '
                 oStatusBar = New CyvaTor.CEnvStatusBar
                 oStatusBar.Init(g_dteMain, 0, "")
@@ -1529,7 +1529,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.cbeCodeReformatter_Click ()", ex)
             Finally
                 Timers_StartIfNecessary(, True)
@@ -1547,7 +1547,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.cbeOnlineDocumentation_Click ()", ex)
             End Try
         End Sub
@@ -1569,7 +1569,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.cbeAutoSaveBackup_Click ()", ex)
             End Try
         End Sub
@@ -1667,7 +1667,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                      "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.cbeControlPanel_Click ()", ex)
             Finally
                 Timers_StartIfNecessary(, True)
@@ -1684,8 +1684,8 @@ Namespace AppCommandbars
             Dim bUsePrivDBEngine As Boolean
             Dim oSortProcedures As Various.CSortProcedures
             Try
-                If Not Utils.IsProjectOpen(g_dteMain) Then Return
-                If Not Utils.IsSupportedProjectInSolution(g_dteMain) Then Return
+                If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Return
+                If Not Globals.Utils.IsSupportedProjectInSolution(g_dteMain) Then Return
                 '
                 Try
                     Timers_FullStop(, True)
@@ -1707,7 +1707,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.cbeSortProcedures_Click ()", ex)
             End Try
         End Sub
@@ -1719,7 +1719,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.cbeCodeExplorer_Click ()", ex)
             End Try
         End Sub
@@ -1730,7 +1730,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.CbrDesignerTools.cbeControlsTree_m_Click", ex)
             End Try
         End Sub
@@ -1742,7 +1742,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.cbeSelectInCodeExplorer_CW_Click ()", ex)
             End Try
         End Sub
@@ -1761,7 +1761,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.ReviewStrings_Click ()", ex)
             Finally
                 Timers_StartIfNecessary(, True)
@@ -1781,7 +1781,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.ShowPane1_Click ()", ex)
             End Try
         End Sub
@@ -1794,7 +1794,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.ShowPane2_Click ()", ex)
             End Try
         End Sub
@@ -1807,7 +1807,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in:" & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in:" & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.ShowCrossRefPane_Click ()", ex)
             End Try
         End Sub
@@ -1820,7 +1820,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.cbeShowPane_m_Click", ex)
             End Try
         End Sub
@@ -1828,12 +1828,12 @@ Namespace AppCommandbars
         Private Sub cbePaneCodeAnalyzer_t_Click()
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             Try
-                g_oCodeAnalyzer.ShowResults()
+                g_oCodeAnalyzer.ShowResults(False)
                 g_oToolWindows.AdjustSizeIfNull(g_oCodeAnalyzer.Window)
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.cbePaneCodeAnalyzer_t_Click ()", ex)
             End Try
         End Sub
@@ -1841,12 +1841,12 @@ Namespace AppCommandbars
         Private Sub cbePaneDesignerAnalyzer_t_Click()
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             Try
-                g_oDesignerAnalyzer.ShowResults()
+                g_oDesignerAnalyzer.ShowResults(False)
                 g_oToolWindows.AdjustSizeIfNull(g_oDesignerAnalyzer.Window)
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.cbePaneDesignerAnalyzer_t_Click ()", ex)
             End Try
         End Sub
@@ -1859,7 +1859,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.cbeShowSpellingResults_Click ()", ex)
             End Try
         End Sub
@@ -1872,7 +1872,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.MainCommandbar.ShowReviewStringsResults_Click", ex)
             End Try
         End Sub
@@ -1891,7 +1891,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.PreviewXML_Click ()", ex)
             Finally
                 Timers_StartIfNecessary(, True)
@@ -1913,7 +1913,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.XMLAnalyzer_Click", ex)
             Finally
                 Timers_StartIfNecessary(, True)
@@ -1929,7 +1929,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.MainCommandbar.cbePanePreviewXML_Menu_Click", ex)
             End Try
         End Sub
@@ -1960,7 +1960,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.MainCommandbar.cbeCodeReformatter_Click (System.Object, System.Boolean, System.Boolean)", ex)
             End Try
         End Sub
@@ -1974,7 +1974,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As System.Exception
-                Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+                Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.MainCommandbar.cbePaneXMLAnalyzer_Menu_Click", ex)
             End Try
         End Sub

@@ -107,7 +107,7 @@ Namespace KeyboardHook
             If m_tdActiveTextDocument Is Nothing Then Return
             If Not m_bLangIsOK Then Return
 
-            If (GlobalTypes.g_WindowHandler.ActiveEditorWindowType <> Utility.ActiveEditorWindowTypeEnum.CodeWindow) Then Return
+            If (GlobalTypes.g_WindowHandler.ActiveEditorWindowType <> Utility.ActiveEditorWindowTypeEnum.wtTextDocument) Then Return
 
             ' The global AutoText is attached lazily, so its ShowAutoTextManager event is handled
             ' once it exists.
