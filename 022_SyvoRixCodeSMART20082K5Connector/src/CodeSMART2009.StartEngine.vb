@@ -29,7 +29,12 @@ Partial Public Class Connect
 
                 m_IdeStatusBar = New IdeStatusBar()
                 m_IdeStatusBar.InitSimple(g_dteMain)
-                g_oTextDocumentAssist = New SyvoRix.CodeSMART2008_2K5.CvaServer.TextDocumentAssist(g_dteMain)
+                Try
+                    ' Its VS shell service provider needs WPF, which Mono lacks: without it the engine starts on.
+                    g_oTextDocumentAssist = New SyvoRix.CodeSMART2008_2K5.CvaServer.TextDocumentAssist(g_dteMain)
+                Catch ex As Exception
+                    Globals.Utils.ExceptionMessage("Exception while initializing the text document assistant.", ex, True)
+                End Try
                 g_oKeybShortcuts = New KeyboardShortcuts(g_oAppSettings_HKCU)
                 g_oKeybShortcuts.LoadShortcuts()
 

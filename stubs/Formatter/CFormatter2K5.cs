@@ -2,7 +2,8 @@
 // can't be had; ComStandIns (stubs/ole32) creates it for `New CFormatter`. SortProcedures is its sort options dialog, a
 // plain window "Sort Procedures" holding the scope (cboScope: class at the caret, active document, active project,
 // current solution folder, entire solution; the last one chosen first) and OK/Cancel: OK keeps the scope in the HKCU
-// setting SortProcedures\LastSortingScope, which the sorter reads, and answers True; Cancel answers False.
+// setting SortProcedures\LastSortingScope, which the sorter reads, and answers True; Cancel answers False. ReformatCode
+// (and ReformatCodeUnattended, without a window) lays out the active document again by the IDE's own smart format.
 using System;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
@@ -17,10 +18,23 @@ namespace FormatterStandIn
         private static readonly ScopeCombo[] Scopes = { ScopeCombo.eCurrentElement, ScopeCombo.eCurrentDoc, ScopeCombo.eCurrentProject, ScopeCombo.eCurrentSolutionFolder, ScopeCombo.eWholeSolution };
 
         private CAppSettings settings;
+        private EnvDTE.DTE dte;
 
         public void Init(EnvDTE.DTE DTEObject, EnvDTE.AddIn AddInObject, CAppSettings AppSettings_HKCU, CAppSettings AppSettings_HKLM, DAO.Workspace WorkspaceObject, DAO.Database DbTeam, DAO.DBEngine DBEngineObject)
         {
             settings = AppSettings_HKCU;
+            dte = DTEObject;
+        }
+
+        public void ReformatCode()
+        {
+            var document = (EnvDTE.TextDocument)dte.ActiveDocument.Object("TextDocument");
+            document.StartPoint.CreateEditPoint().SmartFormat(document.EndPoint);
+        }
+
+        public void ReformatCodeUnattended()
+        {
+            ReformatCode();
         }
 
         public bool SortProcedures()

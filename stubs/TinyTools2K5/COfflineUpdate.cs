@@ -1,6 +1,7 @@
 // Stand-in for the offline update of the 2K5 tiny-tools COM component (AxCsTinyToolsNet2K5.COfflineUpdateClass,
 // declared in 026), created by 026's CodeAutomation.UpdateOfflineDatabases (the Options dialog's Update now): the VS 2003
-// stand-in's copy (COfflineUpdate2K3.cs) over the 2K5 settings. The timed update (StartIfNecessary, FullStop) isn't there.
+// stand-in's copy (COfflineUpdate2K3.cs) over the 2K5 settings. The timed update that 022's start asks for
+// (StartIfNecessary, FullStop) isn't run: no setting of the files gives it a time.
 using System;
 using System.Runtime.InteropServices;
 
@@ -21,8 +22,8 @@ namespace TinyTools2K5StandIn
             COfflineUpdate2K3.Update((section, key) => { object empty = ""; return settings.GetSetting(ref section, ref key, ref empty); });
         }
 
-        public void StartIfNecessary() { throw new NotImplementedException(); }
+        public void StartIfNecessary() { }
 
-        public void FullStop() { throw new NotImplementedException(); }
+        public void FullStop() { }
     }
 }

@@ -2,7 +2,7 @@ Imports System.Runtime.CompilerServices
 Imports System.Runtime.InteropServices
 
 ' Interop declaration of the product's COM library AxCsDummyWndNet2K5 (the connector's window handler), which is not in the repository: only the
-' members that the connector calls. The files name no IIDs or CLSIDs, so the GUIDs are new.
+' member that the connector (022) calls. The files name no IIDs or CLSIDs, so the GUIDs are new.
 Namespace Global.AxCsDummyWndNet2K5
 
     <ComImport(), Guid("D566657C-4153-4B4C-9C61-050358AF31D4"), TypeLibType(TypeLibTypeFlags.FDual Or TypeLibTypeFlags.FDispatchable)> _
