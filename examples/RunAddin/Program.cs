@@ -41,8 +41,8 @@ static class Program
         var target = (EnvDTE.IDTCommandTarget)connect;
         Array custom = new object[0];
         string textBefore = ide.ActiveText;
-        extensibility.OnConnection(ide.Dte, Extensibility.ext_ConnectMode.ext_cm_Startup, addin, ref custom);
-        extensibility.OnStartupComplete(ref custom);
+        AnsweringWindows(() => extensibility.OnConnection(ide.Dte, Extensibility.ext_ConnectMode.ext_cm_Startup, addin, ref custom));
+        AnsweringWindows(() => extensibility.OnStartupComplete(ref custom));
         Console.WriteLine("Command bars: " + string.Join(", ", ide.CommandBarNames.Distinct()));
         Console.WriteLine("Commands: " + string.Join(", ", ide.CommandNames));
 
