@@ -39,7 +39,7 @@ ProgId("AxtCs2008_2K3.Connect")> Public Class Connect
             ' The clipboard is saved first and restored in Finally, so anything the startup steps
             ' put on it is undone even when startup fails.
             Try
-                Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.SaveClipboard)
+                Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.Save)
 
                 ' Order matters. InitAppPath reads AppPath from the HKCU settings.
                 ' InsureOfflineIsValid and InsurePhysicalFileExists need g_sAppPath, and they open
@@ -63,7 +63,7 @@ ProgId("AxtCs2008_2K3.Connect")> Public Class Connect
             Catch oExc As Exception
                 Utils.ExceptionMessage("Exception while initializing the main CodeSMART engine.", oExc)
             Finally
-                Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.RestoreClipboard)
+                Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.Restore)
             End Try
 
         End Sub
@@ -186,7 +186,7 @@ ProgId("AxtCs2008_2K3.Connect")> Public Class Connect
                 ' below.
                 DeleteOlderCommands()
 
-                Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.SaveClipboard)
+                Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.Save)
 
                 InitAppSettingsObjects()
 
@@ -207,7 +207,7 @@ ProgId("AxtCs2008_2K3.Connect")> Public Class Connect
             Catch oExc As Exception
                 Utils.ExceptionMessage("Exception while initializing the main CodeSMART engine.", oExc)
             Finally
-                Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.RestoreClipboard)
+                Utils.SaveRestoreClipboard(Utils.SaveRestoreClipboardOperation.Restore)
             End Try
 
         End Sub
@@ -877,7 +877,7 @@ ProgId("AxtCs2008_2K3.Connect")> Public Class Connect
                 Dim oWebUpdate As New SyvoRix.CodeSMART2008_2K3.WebUpdate.ConnectToServer(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM)
                 If oWebUpdate.IsEnabled Then
                     oWebUpdate.GetInformation()
-                    Dim oProcess As New SyvoRix.CodeSMART2008_2K3.WebUpdate.Process(AddressOf oWebUpdate.GetUpdateInformation)
+                    Dim oProcess As New SyvoRix.CodeSMART2008_2K3.WebUpdate.Process(oWebUpdate.GetUpdateInformation)
                     oProcess.Analyze()
                     oProcess = Nothing
                 End If

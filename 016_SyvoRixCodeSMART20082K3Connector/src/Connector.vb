@@ -22,7 +22,7 @@ Friend Class CodeManagers
     ''' </summary>
     Public Sub ShowCodeLibraryExplorer()
         Dim StatusBar As SolvaRen.CEnvStatusBar = New SolvaRen.CEnvStatusBarClass
-        StatusBar.Init(g_dteMain)
+        StatusBar.InitSimple(g_dteMain)
         StatusBar.SetText("Loading the Code Library Explorer...")
 
         If g_oCA.InitCodeAutomation() Then
@@ -57,7 +57,7 @@ Friend Class CodeManagers
     Public Sub ShowAutotextManager()
         Dim oAutoTextManager As AlveNex.CAutoTextManager
         Dim StatusBar As SolvaRen.CEnvStatusBar = New SolvaRen.CEnvStatusBarClass
-        StatusBar.Init(g_dteMain)
+        StatusBar.InitSimple(g_dteMain)
         StatusBar.SetText("Loading the AutoText Manager...")
 
         If g_oCA.InitCodeAutomation() Then
@@ -80,7 +80,7 @@ Friend Class CodeManagers
             g_oTextSuggest.Hide()
         End If
 
-        StatusBar.Init(g_dteMain)
+        StatusBar.InitSimple(g_dteMain)
         StatusBar.SetText("Loading the SmartComplete Manager...")
 
         If g_oCA.InitCodeAutomation() Then

@@ -2,7 +2,7 @@ Imports System.Runtime.CompilerServices
 Imports System.Runtime.InteropServices
 
 ' Interop declaration of the CComments class of the product's COM library AxCsCommentsNet2K3, which is not in
-' the repository: only the members that the Standard Comments option pane calls.
+' the repository: only the members that the Standard Comments option pane and the connector (016) call.
 ' The files name no IIDs or CLSIDs, so the GUIDs are new.
 Namespace Global.AxCsCommentsNet2K3
 
@@ -12,6 +12,9 @@ Namespace Global.AxCsCommentsNet2K3
         Sub Init(ByVal DTEObject As EnvDTE.DTE, ByVal AddInObject As EnvDTE.AddIn, ByVal AppSettings_HKCU As SolvaRen.CAppSettings, ByVal AppSettings_HKLM As SolvaRen.CAppSettings, ByVal DbCode As DAO.Database, ByVal DbTeam As DAO.Database, ByVal WorkspaceObject As DAO.Workspace)
         Sub CustomizeTemplates()
         Sub Shutdown()
+        Sub InsertComment(ByVal CommentType As Integer)
+        Sub InsertRightComment()
+        Sub InsertEmbraceCustomComment()
     End Interface
 
     <ComImport(), Guid("C3D69FF5-B324-4306-90BE-7D906F597272"), CoClass(GetType(CCommentsClass))> _
@@ -33,6 +36,18 @@ Namespace Global.AxCsCommentsNet2K3
 
         <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
         Public Overridable Sub Shutdown() Implements _CComments.Shutdown
+        End Sub
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub InsertComment(ByVal CommentType As Integer) Implements _CComments.InsertComment
+        End Sub
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub InsertRightComment() Implements _CComments.InsertRightComment
+        End Sub
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub InsertEmbraceCustomComment() Implements _CComments.InsertEmbraceCustomComment
         End Sub
     End Class
 

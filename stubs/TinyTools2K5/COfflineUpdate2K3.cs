@@ -26,6 +26,11 @@ namespace TinyTools2K5StandIn
             Update((section, key) => { object empty = ""; return settings.GetSetting(ref section, ref key, ref empty); });
         }
 
+        // The product repeats the copy on a timer; here it is made only when UpdateOfflineDatabases is called, so
+        // there is no timer to start or stop.
+        public void StartIfNecessary() { }
+        public void FullStop() { }
+
         /// <summary>The copy, with the settings read through Setting(section, key); the 2K5 stand-in shares it.</summary>
         internal static void Update(Func<string, string, object> Setting)
         {

@@ -384,6 +384,8 @@ namespace VisualStudioStandIn
 
         public int Height { get; set; }
 
+        public MsoBarProtection Protection { get; set; }
+
         public MsoBarType Type
         {
             get { return Popup != null ? MsoBarType.msoBarTypePopup : MsoBarType.msoBarTypeNormal; }

@@ -38,8 +38,9 @@ namespace SolvaRen
     {
     }
 
+    // Mono has no event providers: it calls the component's own implementation of this interface, found by the Guid.
     [ComEventInterface(typeof(__CKeyboardEvents), typeof(__CKeyboardEvents_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("18B0BD82-B653-43FD-B98F-2DDFE3D4DFFB")]
     public interface __CKeyboardEvents_Event
     {
         event __CKeyboardEvents_KeyDownExEventHandler KeyDownEx;

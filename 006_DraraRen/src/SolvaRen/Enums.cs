@@ -32,6 +32,7 @@ namespace SolvaRen
     public enum ESettingsRoot
     {
         HKEY_CURRENT_USER = -2147483647,
+        HKEY_LOCAL_MACHINE = -2147483646,
     }
 
     public enum ESysMetric

@@ -49,7 +49,7 @@ Namespace AppCommandbars
                                 ParentCommandbar, "ChangeNameAndTextProperties", _
                                 "C&hange Name and Text Properties...", _
                                 "Prompts for Name and Text properties of the selected control", _
-                                EResImage.eresChangeNameAndText, _
+                                EResImage.eciChangeNameAndText, _
                                 "CodeSMART_", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
         End Sub
 
@@ -96,21 +96,21 @@ Namespace AppCommandbars
                                 ParentCommandbar, "TabOrderDesigner", _
                                 "&Tab Order Designer...", _
                                 "Opens the 'Tab Order Designer' window", _
-                                EResImage.eresTabOrderDesigner, _
+                                EResImage.eciTabOrderDesigner, _
                                 "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
             oButton = CmbUtils.AddButton(g_dteMain, g_addinMain, _
                                 ParentCommandbar, "HotKeyDesigner", _
                                 "&HotKey Designer...", _
                                 "Opens the 'HotKey Designer' window", _
-                                EResImage.eresHotKeyDesigner, _
+                                EResImage.eciHotKeyDesigner, _
                                 "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
             oButton = CmbUtils.AddButton(g_dteMain, g_addinMain, _
                                 ParentCommandbar, "BulkControlsRenamer", _
                                 "&Bulk Controls Renamer...", _
                                 "Opens the Bulk Controls Renamer dialog box", _
-                                EResImage.eresNone, _
+                                EResImage.eciNone, _
                                 "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
             ' Added hidden. ShowHideObsoleteCommands shows it only when the ShowBulkCR setting is
             ' nonzero.
@@ -122,7 +122,7 @@ Namespace AppCommandbars
                                 ParentCommandbar, "ChangeNameAndTextProperties", _
                                 "&Change Name and Text Properties...", _
                                 "Prompts for Name and Text properties of the selected control", _
-                                EResImage.eresChangeNameAndText, _
+                                EResImage.eciChangeNameAndText, _
                                 "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
             ' Added hidden. ShowHideObsoleteCommands shows it only when the ShowChangeNT setting
             ' is nonzero.
@@ -134,7 +134,7 @@ Namespace AppCommandbars
                                 ParentCommandbar, "DesignerAssistant", _
                                 "Designer &Assistant...", _
                                 "Configure the CodeSMART Designer Assistant", _
-                                EResImage.eresDesignerAssistant, _
+                                EResImage.eciDesignerAssistant, _
                                 "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
         End Sub
@@ -147,15 +147,15 @@ Namespace AppCommandbars
 
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "TabOrderDesigner", "&Tab Order Designer...", _
                                 "Opens the 'Tab Order Designer' window", _
-                                EResImage.eresTabOrderDesigner, "")
+                                EResImage.eciTabOrderDesigner, "")
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "HotKeyDesigner", "&HotKey Designer...", _
-                                "Opens the 'HotKey Designer' window", EResImage.eresHotKeyDesigner, "")
+                                "Opens the 'HotKey Designer' window", EResImage.eciHotKeyDesigner, "")
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "BulkControlsRenamer", "&Bulk Controls Renamer...", _
-                                "Opens the Bulk Controls Renamer dialog box", EResImage.eresNone, "")
+                                "Opens the Bulk Controls Renamer dialog box", EResImage.eciNone, "")
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "ChangeNameAndTextProperties", "&Change Name and Text Properties...", _
-                                            "Prompts for Name and Text properties of the selected control", EResImage.eresChangeNameAndText, "")
+                                            "Prompts for Name and Text properties of the selected control", EResImage.eciChangeNameAndText, "")
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "DesignerAssistant", "Designer &Assistant...", _
-                                "Configure the CodeSMART Designer Assistant", EResImage.eresDesignerAssistant, "")
+                                "Configure the CodeSMART Designer Assistant", EResImage.eciDesignerAssistant, "")
 
         End Sub
 
@@ -176,21 +176,21 @@ Namespace AppCommandbars
                                 ParentCommandbar, "TabOrderDesigner", _
                                 "&Tab Order Designer...", _
                                 "Opens the 'Tab Order Designer' window", _
-                                EResImage.eresTabOrderDesigner, _
+                                EResImage.eciTabOrderDesigner, _
                                 "E_1", True, MsoButtonStyle.msoButtonIcon, "", 0, False)
 
             oButton = CmbUtils.AddButton(g_dteMain, g_addinMain, _
                                 ParentCommandbar, "HotKeyDesigner", _
                                 "&HotKey Designer...", _
                                 "Opens the 'HotKey Designer' window", _
-                                EResImage.eresHotKeyDesigner, _
+                                EResImage.eciHotKeyDesigner, _
                                 "E_2", False, MsoButtonStyle.msoButtonIcon, "", 0, False)
 
             oButton = CmbUtils.AddButton(g_dteMain, g_addinMain, _
                                 ParentCommandbar, "ChangeNameAndTextProperties", _
                                 "&Change Name and Text Properties...", _
                                 "Opens the 'Change Name and Text Properties' window", _
-                                EResImage.eresChangeNameAndText, _
+                                EResImage.eciChangeNameAndText, _
                                 "E_3", True, MsoButtonStyle.msoButtonIcon, "", 0, False)
 
         End Sub
@@ -272,10 +272,10 @@ Namespace AppCommandbars
 
                 ' Each designer tool needs an open project and an active designer window, and
                 ' stops here without running otherwise.
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
                 If Not g_WindowHandler.IsActiveWindowADesignerWindow Then
-                    Utils.StdNoDesActiveMessage()
+                    Globals.Utils.StdNoDesActiveMessage()
                     Exit Sub
                 End If
 
@@ -301,7 +301,7 @@ Namespace AppCommandbars
                 ' normally.
                 Throw
             Catch oEx As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrDesignerTools.TabOrderDesigner", oEx)
             Finally
@@ -341,10 +341,10 @@ Namespace AppCommandbars
 
         Startup:
 
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
                 If Not g_WindowHandler.IsActiveWindowADesignerWindow Then
-                    Utils.StdNoDesActiveMessage()
+                    Globals.Utils.StdNoDesActiveMessage()
                     Exit Sub
                 End If
 
@@ -361,7 +361,7 @@ Namespace AppCommandbars
             Catch oAxEx As SyvoRixException
                 Throw
             Catch oEx As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrDesignerTools.BulkControlsRenamer", oEx)
             End Try
@@ -386,10 +386,10 @@ Namespace AppCommandbars
                 If m_bChangeNTIsActive Then Exit Sub
                 m_bChangeNTIsActive = True
 
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
                 If Not g_WindowHandler.IsActiveWindowADesignerWindow Then
-                    Utils.StdNoDesActiveMessage()
+                    Globals.Utils.StdNoDesActiveMessage()
                     Exit Sub
                 End If
 
@@ -406,7 +406,7 @@ Namespace AppCommandbars
             Catch oAxEx As SyvoRixException
                 Throw
             Catch oEx As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrDesignerTools.ChangeNameAndText", oEx)
             Finally
@@ -438,7 +438,7 @@ Namespace AppCommandbars
             Catch oAxEx As SyvoRixException
                 Throw
             Catch oEx As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrDesignerTools.DesignerHelper_m", oEx)
             End Try
@@ -488,10 +488,10 @@ Namespace AppCommandbars
 
         Startup:
 
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
                 If Not g_WindowHandler.IsActiveWindowADesignerWindow Then
-                    Utils.StdNoDesActiveMessage()
+                    Globals.Utils.StdNoDesActiveMessage()
                     Exit Sub
                 End If
 
@@ -518,7 +518,7 @@ Namespace AppCommandbars
             Catch oAxEx As SyvoRixException
                 Throw
             Catch oEx As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrDesignerTools.HotKeyDesigner", oEx)
             Finally
@@ -587,18 +587,18 @@ Namespace AppCommandbars
 
         Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
 
-            Dim cbrIterativeMenu As Microsoft.Office.Core.CommandBar = _
+            Dim cbrIterativeMenu As CommandBar = _
                 CmbUtils.AddPopupMenu(g_dteMain, ParentCommandbar, "&Iterative Code", "AXCS160", False, 0)
 
             CmbUtils.AddButton(g_dteMain, g_addinMain, cbrIterativeMenu, _
                                     "InsertIterativeCode", "Iterative Code &Inserter...", _
                                     "Opens the 'Insert Iterative Code' dialog box", _
-                                    EResImage.eresInsertIterativeCode, _
+                                    EResImage.eciCodeLibraryItem, _
                                     "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
             CmbUtils.AddButton(g_dteMain, g_addinMain, cbrIterativeMenu, _
                                     "RemoveIterativeCode", "Iterative Code &Remover...", _
                                     "Opens the 'Remove Iterative Code' dialog box", _
-                                    EResImage.eresNone, _
+                                    EResImage.eciNone, _
                                     "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
         End Sub
@@ -610,9 +610,9 @@ Namespace AppCommandbars
         Sub UISetup_AddCommands()
 
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertIterativeCode", "Iterative Code &Inserter...", _
-                                "Opens the 'Insert Iterative Code' dialog box", EResImage.eresInsertIterativeCode, "")
+                                "Opens the 'Insert Iterative Code' dialog box", EResImage.eciCodeLibraryItem, "")
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "RemoveIterativeCode", "Iterative Code &Remover...", _
-                                "Opens the 'Remove Iterative Code' dialog box", EResImage.eresNone, "")
+                                "Opens the 'Remove Iterative Code' dialog box", EResImage.eciNone, "")
 
         End Sub
 
@@ -663,8 +663,8 @@ Namespace AppCommandbars
 
                 ' Both commands need an open project and a supported project in the solution, and
                 ' stop here without editing code otherwise.
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
-                If Not Utils.IsSupportedProjectInSolution(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsSupportedProjectInSolution(g_dteMain, False) Then Exit Sub
 
                 ' Timers are stopped before the code is edited. Finally calls
                 ' Timers_StartIfNecessary with the same three arguments on every exit, including
@@ -677,7 +677,7 @@ Namespace AppCommandbars
             Catch oAxEx As SyvoRixException
                 Throw
             Catch oEx As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrCustomCode.CustomCodeInsert", oEx)
             Finally
@@ -702,8 +702,8 @@ Namespace AppCommandbars
                 If m_bRemoveIterativeCodeIsActive Then Exit Sub
                 m_bRemoveIterativeCodeIsActive = True
 
-                If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
-                If Not Utils.IsSupportedProjectInSolution(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+                If Not Globals.Utils.IsSupportedProjectInSolution(g_dteMain, False) Then Exit Sub
 
                 ' Timers are stopped before the code is edited. Finally calls
                 ' Timers_StartIfNecessary with the same three arguments on every exit, including
@@ -716,7 +716,7 @@ Namespace AppCommandbars
             Catch oAxEx As SyvoRixException
                 Throw
             Catch oEx As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrCustomCode.CustomCodeRemove", oEx)
             Finally

@@ -18,28 +18,28 @@ Namespace AppCommandbars
 
 #Region " Callbacks "
 
-		Sub UISetup_AddToMenu(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+		Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
 
 			'Add the AutoText Manager button ========================================================================
 			'
 			CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
 								 "AutoTextManager", _
 								 "&AutoText Manager...", _
-								 "Opens the 'AutoText Manager' window", EResImage.General_AutoText, "AXCS100b", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+								 "Opens the 'AutoText Manager' window", EResImage.eciAutoTextManager, "AXCS100b", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
 			'Add the SmartComplete Manager button ===================================================================
 			'
 			CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
 								 "SmartCompleteManager", _
 								 "S&martComplete Manager...", _
-								 "Opens the 'SmartComplete Manager' window", EResImage.VB_KeywordSmartComplete, "AXCS109", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+								 "Opens the 'SmartComplete Manager' window", EResImage.eciNone, "AXCS109", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
 			'Add the CodeLibraryExplorer button =====================================================================
 			'
 			CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
 								 "CodeLibraryExplorer", _
 								 "Code &Library Explorer", _
-								 "Opens the 'Code Library Explorer' window", EResImage.Coding_Web, "AXCS110", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.ccbOpen_Solution_Explorer), 0, False)
+								 "Opens the 'Code Library Explorer' window", EResImage.eciCodeLibraryManager, "AXCS110", False, MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CodeLibraryManager), 0, False)
 		End Sub
 
 		''' <summary>
@@ -52,40 +52,40 @@ Namespace AppCommandbars
 			CmbUtils.AddCommand(g_dteMain, g_addinMain, _
 								"AutoTextManager", _
 								"&AutoText Manager...", _
-								"Opens the 'AutoText Manager' window", EResImage.General_AutoText, "")
+								"Opens the 'AutoText Manager' window", EResImage.eciAutoTextManager, "")
 
 			'Add the SmartComplete Manager command
 			CmbUtils.AddCommand(g_dteMain, g_addinMain, _
 								"SmartCompleteManager", _
 								"S&martComplete Manager...", _
-								"Opens the 'SmartComplete Manager' window", EResImage.VB_KeywordSmartComplete, "")
+								"Opens the 'SmartComplete Manager' window", EResImage.eciNone, "")
 
 			'Add the CodeLibraryExplorer command
 			CmbUtils.AddCommand(g_dteMain, g_addinMain, _
 								"CodeLibraryExplorer", _
 								"Code &Library Explorer", _
-								"Opens the 'Code Library Explorer' window", EResImage.Coding_Web, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.ccbOpen_Solution_Explorer))
+								"Opens the 'Code Library Explorer' window", EResImage.eciCodeLibraryManager, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CodeLibraryManager))
 		End Sub
 
-		Sub UISetup_AddToToolbar(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+		Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
 
 			'Add the AutoTextManager command
 			CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
 								 "AutoTextManager", _
 								 "&AutoText Manager...", _
-								 "Opens the 'AutoText Manager' window", EResImage.General_AutoText, "C_1", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIcon, "", 0, False)
+								 "Opens the 'AutoText Manager' window", EResImage.eciAutoTextManager, "C_1", False, MsoButtonStyle.msoButtonIcon, "", 0, False)
 
 			'Add the SmartComplete Manager command
 			CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
 								 "SmartCompleteManager", _
 								 "S&martComplete Manager...", _
-								 "Opens the 'SmartComplete Manager' window", EResImage.VB_KeywordSmartComplete, "C_7", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIcon, "", 0, False)
+								 "Opens the 'SmartComplete Manager' window", EResImage.eciNone, "C_7", False, MsoButtonStyle.msoButtonIcon, "", 0, False)
 
 			'Add the CodeLibraryExplorer command
 			CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
 								 "CodeLibraryExplorer", _
 								 "Code &Library Explorer", _
-								 "Opens the 'Code Library Explorer' window", EResImage.Coding_Web, "C_2", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIcon, "", 0, False)
+								 "Opens the 'Code Library Explorer' window", EResImage.eciCodeLibraryManager, "C_2", False, MsoButtonStyle.msoButtonIcon, "", 0, False)
 
 		End Sub
 
@@ -143,7 +143,7 @@ Namespace AppCommandbars
 				' here and not rethrown.
 				Throw
 			Catch ex As Exception
-				Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+				Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
 						"SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrManagers.TextSuggest", ex)
 			Finally
 				' This runs on every exit path, including the early Exit Sub and a rethrow, so the
@@ -173,7 +173,7 @@ Namespace AppCommandbars
 			Catch axE As SyvoRixException
 				Throw
 			Catch ex As Exception
-				Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+				Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
 						"SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrManagers.AutoText", ex)
 			Finally
 				m_fDoingAutoText = False
@@ -197,7 +197,7 @@ Namespace AppCommandbars
 			Catch axE As SyvoRixException
 				Throw
 			Catch ex As Exception
-				Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
+				Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
 						"SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrManagers.CodeLibraryExplorer", ex)
 			Finally
 				m_fDoingSolutionLib = False

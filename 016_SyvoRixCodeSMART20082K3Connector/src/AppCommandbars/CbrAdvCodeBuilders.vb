@@ -72,7 +72,7 @@ Friend Class CbrAdvCodeBuilders
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _
                          "InsertCustomExceptionClass", "Insert Custom Exception Class", _
                          "Opens the 'Insert Custom Exception Class' wizard", _
-                          EResImage.ertCustomExceptionClass)
+                          EResImage.eciInsertCustomExceptionClass)
 
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _
                          "InsertCustomFormatterClass", "Insert Custom Formatter Class", _
@@ -81,7 +81,7 @@ Friend Class CbrAdvCodeBuilders
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _
                          "InsertStronglyTypedCollectionClass", "Insert Strongly Typed Collection Class", _
                          "Opens the 'Insert Strongly Typed Collection Class' wizard", _
-                          EResImage.ertCollectionClass, , True)
+                          EResImage.eciCollClass, , True)
 
       ' Reassigning oNewPopupMenu moves every following button into the second popup. The order of
       ' the calls below is the order the entries appear in.
@@ -92,7 +92,7 @@ Friend Class CbrAdvCodeBuilders
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _
                          "ImplementInterface", "Implement Interface", _
                          "Opens the 'Implement Interface' wizard", _
-                          EResImage.ertInterfaceCode)
+                          EResImage.eciImplementInterface)
 
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _ 
                          "ImplementObjectConstructionAndDestruction", "Implement Object Construction and Destruction", _
@@ -112,7 +112,7 @@ Friend Class CbrAdvCodeBuilders
 
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _
                          "ImplementCSharpEventDefinitionCode", "Implement C# Event Definition Code", _
-                         "Opens the 'Implement C# Event Definition Code' wizard", EResImage.ertCsEventDefinitionCode)
+                         "Opens the 'Implement C# Event Definition Code' wizard", EResImage.eciImplementCSharpEventDefinition)
 
    End Sub
 
@@ -127,16 +127,16 @@ Friend Class CbrAdvCodeBuilders
                           "Opens the 'Insert Custom Attribute Class' wizard")
 
       CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertCustomExceptionClass", "Insert Custom Exception Class", _
-                          "Opens the 'Insert Custom Exception Class' wizard", EResImage.ertCustomExceptionClass)
+                          "Opens the 'Insert Custom Exception Class' wizard", EResImage.eciInsertCustomExceptionClass)
 
       CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertCustomFormatterClass", "Insert Custom Formatter Class", _
                           "Opens the 'Insert Custom Formatter Class' wizard")
 
       CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertStronglyTypedCollectionClass", "Insert Strongly Typed Collection Class", _
-                          "Opens the 'Insert Strongly Typed Collection Class' wizard", EResImage.ertCollectionClass)
+                          "Opens the 'Insert Strongly Typed Collection Class' wizard", EResImage.eciCollClass)
 
       CmbUtils.AddCommand(g_dteMain, g_addinMain, "ImplementInterface", _
-                          "Implement Interface", "Opens the 'Implement Interface' wizard", EResImage.ertInterfaceCode)
+                          "Implement Interface", "Opens the 'Implement Interface' wizard", EResImage.eciImplementInterface)
 
       CmbUtils.AddCommand(g_dteMain, g_addinMain, "ImplementObjectConstructionAndDestruction", "Implement Object Construction and Destruction", _
                           "Opens the 'Implement Object Construction and Destruction' wizard")
@@ -151,7 +151,7 @@ Friend Class CbrAdvCodeBuilders
                           "Opens the 'Implement Object Serialization and Deserialization' wizard")
 
       CmbUtils.AddCommand(g_dteMain, g_addinMain, "ImplementCSharpEventDefinitionCode", "Implement C# Event Definition Code", _
-                          "Opens the 'Implement C# Event Definition Code' wizard", EResImage.ertCsEventDefinitionCode)
+                          "Opens the 'Implement C# Event Definition Code' wizard", EResImage.eciImplementCSharpEventDefinition)
 
 
    End Sub
@@ -169,19 +169,19 @@ Friend Class CbrAdvCodeBuilders
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _
                          "InsertNewClass", "Simple Class", _
                          "Opens the 'Insert New Class' wizard", _
-                          EResImage.ertClass)
+                          EResImage.eciInsertClass)
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _
                          "InsertCustomAttributeClass", "Custom Attribute Class", _
                          "Opens the 'Insert Custom Attribute Class' wizard", , , True)
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _
                          "InsertCustomExceptionClass", "Custom Exception Class", _
-                         "Opens the 'Insert Custom Exception Class' wizard", EResImage.ertCustomExceptionClass)
+                         "Opens the 'Insert Custom Exception Class' wizard", EResImage.eciInsertCustomExceptionClass)
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _
                          "InsertCustomFormatterClass", "Custom Formatter Class", _
                          "Opens the 'Insert Custom Formatter Class' wizard")
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _
                          "InsertStronglyTypedCollectionClass", "Strongly Typed Collection Class", _
-                         "Opens the 'Insert Strongly Typed Collection Class' wizard", EResImage.ertCollectionClass, , True)
+                         "Opens the 'Insert Strongly Typed Collection Class' wizard", EResImage.eciCollClass, , True)
 
       ' The second toolbar popup reuses oNewPopupMenu, so all buttons after this line go into the
       ' Implement group.
@@ -190,7 +190,7 @@ Friend Class CbrAdvCodeBuilders
       ' add buttons to the group implement popup
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _
                          "ImplementInterface", "Interface", _
-                         "Opens the 'Implement Interface' wizard", EResImage.ertInterfaceCode)
+                         "Opens the 'Implement Interface' wizard", EResImage.eciImplementInterface)
 
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _ 
                          "ImplementObjectConstructionAndDestruction", "Object Construction and Destruction", _
@@ -210,7 +210,7 @@ Friend Class CbrAdvCodeBuilders
 
       CmbUtils.AddButton(g_dteMain, g_addinMain, oNewPopupMenu, _
                          "ImplementCSharpEventDefinitionCode", "C# Event Definition Code", _
-                         "Opens the 'Implement C# Event Definition Code' wizard", EResImage.ertCsEventDefinitionCode)
+                         "Opens the 'Implement C# Event Definition Code' wizard", EResImage.eciImplementCSharpEventDefinition)
 
    End Sub
 
@@ -303,7 +303,7 @@ Friend Class CbrAdvCodeBuilders
          ' counted or any project check runs.
          If g_oAppSettings_HKLM.LastApiError = 0 Then
             Dim o As New CSuppGlobal
-            o.ShowWarning()
+            o.ShowWarning("")
             Exit Sub
          End If
 
@@ -316,16 +316,16 @@ Friend Class CbrAdvCodeBuilders
          End If
 
          ' This method itself shows nothing when no project is open; it just returns.
-         If Not Utils.IsProjectOpen(g_dteMain) Then Exit Sub
+         If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
          ' The same message covers both exits: an active editor window type other than awt_None,
          ' and a document whose language is neither C# nor VB.NET.
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.awt_None Then
-            Utils.StdNoDocActiveMessage()
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+            Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
-            If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.ltCsAndVbNet) Then
-               Utils.StdNoDocActiveMessage()
+            If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp) Then
+               Globals.Utils.StdNoDocActiveMessage()
                Exit Sub
             End If
          End If
@@ -347,7 +347,7 @@ Friend Class CbrAdvCodeBuilders
       Catch ex As Exception
          ' The text names this method so the report shows which command failed. Keep it in step if
          ' the method is renamed.
-         Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.ImplementInterface", ex)
+         Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.ImplementInterface", ex)
       End Try
    End Sub
 
@@ -370,7 +370,7 @@ Friend Class CbrAdvCodeBuilders
       Try
          If g_oAppSettings_HKLM.LastApiError = 0 Then
             Dim o As New CSuppGlobal
-            o.ShowWarning()
+            o.ShowWarning("")
             Exit Sub
          End If
 
@@ -380,14 +380,14 @@ Friend Class CbrAdvCodeBuilders
             If m_iImplCommonObjOps_BtnMsgPriority < 30 Then m_iImplCommonObjOps_BtnMsgPriority += 10
          End If
 
-         If Not Utils.IsProjectOpen(g_dteMain) Then Exit Sub
+         If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.awt_None Then
-            Utils.StdNoDocActiveMessage()
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+            Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
-            If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.ltCsAndVbNet) Then
-               Utils.StdNoDocActiveMessage()
+            If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp) Then
+               Globals.Utils.StdNoDocActiveMessage()
                Exit Sub
             End If
          End If
@@ -405,7 +405,7 @@ Friend Class CbrAdvCodeBuilders
          Throw
 
       Catch ex As Exception
-         Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.ImplementCommonObjOps", ex)
+         Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.ImplementCommonObjOps", ex)
       End Try
    End Sub
 
@@ -425,7 +425,7 @@ Friend Class CbrAdvCodeBuilders
       Try
          If g_oAppSettings_HKLM.LastApiError = 0 Then
             Dim o As New CSuppGlobal
-            o.ShowWarning()
+            o.ShowWarning("")
             Exit Sub
          End If
 
@@ -433,14 +433,14 @@ Friend Class CbrAdvCodeBuilders
          If m_iInsCustAttrib_Clicks > 2 Then
             If m_iInsCustAttrib_BtnMsgPriority < 30 Then m_iInsCustAttrib_BtnMsgPriority += 10
          End If
-         If Not Utils.IsProjectOpen(g_dteMain) Then Exit Sub
+         If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.awt_None Then
-            Utils.StdNoDocActiveMessage()
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+            Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
-            If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.ltCsAndVbNet) Then
-               Utils.StdNoDocActiveMessage()
+            If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp) Then
+               Globals.Utils.StdNoDocActiveMessage()
                Exit Sub
             End If
          End If
@@ -456,7 +456,7 @@ Friend Class CbrAdvCodeBuilders
          Throw
 
       Catch ex As Exception
-         Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.InsertCustomAttributeClass", ex)
+         Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.InsertCustomAttributeClass", ex)
       End Try
    End Sub
 
@@ -476,7 +476,7 @@ Friend Class CbrAdvCodeBuilders
       Try
          If g_oAppSettings_HKLM.LastApiError = 0 Then
             Dim o As New CSuppGlobal
-            o.ShowWarning()
+            o.ShowWarning("")
             Exit Sub
          End If
 
@@ -484,14 +484,14 @@ Friend Class CbrAdvCodeBuilders
          If m_iInsCustForm_Clicks > 2 Then
             If m_iInsCustForm_BtnMsgPriority < 30 Then m_iInsCustForm_BtnMsgPriority += 10
          End If
-         If Not Utils.IsProjectOpen(g_dteMain) Then Exit Sub
+         If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.awt_None Then
-            Utils.StdNoDocActiveMessage()
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+            Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
-            If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.ltCsAndVbNet) Then
-               Utils.StdNoDocActiveMessage()
+            If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp) Then
+               Globals.Utils.StdNoDocActiveMessage()
                Exit Sub
             End If
          End If
@@ -507,7 +507,7 @@ Friend Class CbrAdvCodeBuilders
          Throw
 
       Catch ex As Exception
-         Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.InsertCustomFormatterClass", ex)
+         Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.InsertCustomFormatterClass", ex)
       End Try
    End Sub
 
@@ -527,7 +527,7 @@ Friend Class CbrAdvCodeBuilders
       Try
          If g_oAppSettings_HKLM.LastApiError = 0 Then
             Dim o As New CSuppGlobal
-            o.ShowWarning()
+            o.ShowWarning("")
             Exit Sub
          End If
 
@@ -535,14 +535,14 @@ Friend Class CbrAdvCodeBuilders
          If m_iImplObjSerDeser_Clicks > 2 Then
             If m_iImplObjSerDeser_BtnMsgPriority < 30 Then m_iImplObjSerDeser_BtnMsgPriority += 10
          End If
-         If Not Utils.IsProjectOpen(g_dteMain) Then Exit Sub
+         If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.awt_None Then
-            Utils.StdNoDocActiveMessage()
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+            Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
-            If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.ltCsAndVbNet) Then
-               Utils.StdNoDocActiveMessage()
+            If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp) Then
+               Globals.Utils.StdNoDocActiveMessage()
                Exit Sub
             End If
          End If
@@ -558,7 +558,7 @@ Friend Class CbrAdvCodeBuilders
          Throw
 
       Catch ex As Exception
-         Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.ImplementObjSerDeser", ex)
+         Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.ImplementObjSerDeser", ex)
       End Try
    End Sub
 
@@ -578,7 +578,7 @@ Friend Class CbrAdvCodeBuilders
       Try
          If g_oAppSettings_HKLM.LastApiError = 0 Then
             Dim o As New CSuppGlobal
-            o.ShowWarning()
+            o.ShowWarning("")
             Exit Sub
          End If
 
@@ -586,14 +586,14 @@ Friend Class CbrAdvCodeBuilders
          If m_iImplObjConstrDestr_Clicks > 2 Then
             If m_iImplObjConstrDestr_BtnMsgPriority < 30 Then m_iImplObjConstrDestr_BtnMsgPriority += 10
          End If
-         If Not Utils.IsProjectOpen(g_dteMain) Then Exit Sub
+         If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.awt_None Then
-            Utils.StdNoDocActiveMessage()
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+            Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
-            If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.ltCsAndVbNet) Then
-               Utils.StdNoDocActiveMessage()
+            If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp) Then
+               Globals.Utils.StdNoDocActiveMessage()
                Exit Sub
             End If
          End If
@@ -609,7 +609,7 @@ Friend Class CbrAdvCodeBuilders
          Throw
 
       Catch ex As Exception
-         Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.ImplementObjConstrDestr", ex)
+         Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.ImplementObjConstrDestr", ex)
       End Try
    End Sub
 
@@ -629,7 +629,7 @@ Friend Class CbrAdvCodeBuilders
       Try
          If g_oAppSettings_HKLM.LastApiError = 0 Then
             Dim o As New CSuppGlobal
-            o.ShowWarning()
+            o.ShowWarning("")
             Exit Sub
          End If
 
@@ -637,14 +637,14 @@ Friend Class CbrAdvCodeBuilders
          If m_iInsCollClass_Clicks > 2 Then
             If m_iInsCollClass_BtnMsgPriority < 30 Then m_iInsCollClass_BtnMsgPriority += 10
          End If
-         If Not Utils.IsProjectOpen(g_dteMain) Then Exit Sub
+         If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.awt_None Then
-            Utils.StdNoDocActiveMessage()
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+            Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
-            If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.ltCsAndVbNet) Then
-               Utils.StdNoDocActiveMessage()
+            If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp) Then
+               Globals.Utils.StdNoDocActiveMessage()
                Exit Sub
             End If
          End If
@@ -659,7 +659,7 @@ Friend Class CbrAdvCodeBuilders
          Throw
 
       Catch ex As Exception
-         Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.InsertCollClass", ex)
+         Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.InsertCollClass", ex)
       End Try
    End Sub
 
@@ -679,7 +679,7 @@ Friend Class CbrAdvCodeBuilders
       Try
          If g_oAppSettings_HKLM.LastApiError = 0 Then
             Dim o As New CSuppGlobal
-            o.ShowWarning()
+            o.ShowWarning("")
             Exit Sub
          End If
 
@@ -687,14 +687,14 @@ Friend Class CbrAdvCodeBuilders
          If m_iInsCusExcep_Clicks > 2 Then
             If m_iInsCusExcep_BtnMsgPriority < 30 Then m_iInsCusExcep_BtnMsgPriority += 10
          End If
-         If Not Utils.IsProjectOpen(g_dteMain) Then Exit Sub
+         If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.awt_None Then
-            Utils.StdNoDocActiveMessage()
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+            Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
-            If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.ltCsAndVbNet) Then
-               Utils.StdNoDocActiveMessage()
+            If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp) Then
+               Globals.Utils.StdNoDocActiveMessage()
                Exit Sub
             End If
          End If
@@ -710,7 +710,7 @@ Friend Class CbrAdvCodeBuilders
          Throw
 
       Catch ex As Exception
-         Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.InsertCustomExceptionClass", ex)
+         Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.InsertCustomExceptionClass", ex)
       End Try
    End Sub
 
@@ -732,7 +732,7 @@ Friend Class CbrAdvCodeBuilders
       Try
          If g_oAppSettings_HKLM.LastApiError = 0 Then
             Dim o As New CSuppGlobal
-            o.ShowWarning()
+            o.ShowWarning("")
             Exit Sub
          End If
 
@@ -740,17 +740,17 @@ Friend Class CbrAdvCodeBuilders
          If m_iImplCsharpEvDef_Clicks > 2 Then
             If m_iImplCsharpEvDef_BtnMsgPriority < 30 Then m_iImplCsharpEvDef_BtnMsgPriority += 10
          End If
-         If Not Utils.IsProjectOpen(g_dteMain) Then Exit Sub
+         If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.awt_None Then
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
             ' Only this handler passes True to StdNoDocActiveMessage, on both of its exits.
-            Utils.StdNoDocActiveMessage(True)
+            Globals.Utils.StdNoDocActiveMessage(True)
             Exit Sub
          Else
             ' This is the one check that differs from the shared pattern. Widening it to
             ' ltCsAndVbNet would let the C# event wizard start on a VB.NET document.
-            If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.ltCs) Then
-               Utils.StdNoDocActiveMessage(True)
+            If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltCSharp) Then
+               Globals.Utils.StdNoDocActiveMessage(True)
                Exit Sub
             End If
          End If
@@ -767,7 +767,7 @@ Friend Class CbrAdvCodeBuilders
          Throw
 
       Catch ex As Exception
-         Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.ImplementCsEventDefCode", ex)
+         Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.ImplementCsEventDefCode", ex)
       End Try
    End Sub
 
@@ -787,7 +787,7 @@ Friend Class CbrAdvCodeBuilders
       Try
          If g_oAppSettings_HKLM.LastApiError = 0 Then
             Dim o As New CSuppGlobal
-            o.ShowWarning()
+            o.ShowWarning("")
             Exit Sub
          End If
 
@@ -796,14 +796,14 @@ Friend Class CbrAdvCodeBuilders
             If m_iImplMemberOverride_BtnMsgPriority < 30 Then m_iImplMemberOverride_BtnMsgPriority += 10
          End If
 
-         If Not Utils.IsProjectOpen(g_dteMain) Then Exit Sub
+         If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.awt_None Then
-            Utils.StdNoDocActiveMessage()
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+            Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
-            If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.ltCsAndVbNet) Then
-               Utils.StdNoDocActiveMessage()
+            If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp) Then
+               Globals.Utils.StdNoDocActiveMessage()
                Exit Sub
             End If
          End If
@@ -819,7 +819,7 @@ Friend Class CbrAdvCodeBuilders
          Throw
 
       Catch ex As Exception
-         Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.ImplementMemberOverride", ex)
+         Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.ImplementMemberOverride", ex)
       End Try
    End Sub
 
@@ -839,14 +839,14 @@ Friend Class CbrAdvCodeBuilders
 
       Try
          ' Returns silently when no project is open, like the wizard handlers.
-         If Not Utils.IsProjectOpen(g_dteMain) Then Exit Sub
+         If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.awt_None Then
-            Utils.StdNoDocActiveMessage()
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+            Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
-            If Not Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.ltCsAndVbNet) Then
-               Utils.StdNoDocActiveMessage()
+            If Not Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp) Then
+               Globals.Utils.StdNoDocActiveMessage()
                Exit Sub
             End If
          End If
@@ -863,7 +863,7 @@ Friend Class CbrAdvCodeBuilders
          Throw
 
       Catch ex As Exception
-         Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.InsertSimpleClass_Toolbar", ex)
+         Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrAdvCodeBuilders.InsertSimpleClass_Toolbar", ex)
       End Try
 
    End Sub

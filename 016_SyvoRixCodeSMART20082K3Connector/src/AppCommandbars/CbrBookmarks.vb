@@ -49,7 +49,7 @@ Friend Class CbrBookmarks
         '
         AxGlobals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopupMenu, _
                         "InsertBookmark", "Insert &Bookmark", _
-                        "Inserts a new Bookmark at the current line", AxGlobals.EResImage.GrayInsertBookmarks)
+                        "Inserts a new Bookmark at the current line", AxGlobals.EResImage.eciInsertBookmark)
 
         AxGlobals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopupMenu, _
                         "InsertCSBookmarks", "&Insert Control Statement Bookmarks...", _
@@ -62,7 +62,7 @@ Friend Class CbrBookmarks
         AxGlobals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopupMenu, _
                         "FindBookmarks", "&Find Bookmarks and Task List tokens...", _
                         "Searches for CodeSMART bookmarks and VS Task List tokens...", _
-                        AxGlobals.EResImage.GrayFindBookmarks, , True)
+                        AxGlobals.EResImage.eciFindBookmarks, , True)
     End Sub
 
     ''' <summary>
@@ -73,7 +73,7 @@ Friend Class CbrBookmarks
 
         AxGlobals.CmbUtils.AddCommand(g_dteMain, g_addinMain, _
                         "InsertBookmark", "Insert &Bookmark", _
-                        "Inserts a new Bookmark at the current line", AxGlobals.EResImage.GrayInsertBookmarks)
+                        "Inserts a new Bookmark at the current line", AxGlobals.EResImage.eciInsertBookmark)
 
         AxGlobals.CmbUtils.AddCommand(g_dteMain, g_addinMain, _
                         "InsertCSBookmarks", "&Insert Control Statement Bookmarks...", _
@@ -85,7 +85,7 @@ Friend Class CbrBookmarks
 
         AxGlobals.CmbUtils.AddCommand(g_dteMain, g_addinMain, _
                         "FindBookmarks", "&Find Bookmarks and Task List tokens...", _
-                        "Searches for CodeSMART bookmarks and VS Task List tokens...", AxGlobals.EResImage.GrayFindBookmarks)
+                        "Searches for CodeSMART bookmarks and VS Task List tokens...", AxGlobals.EResImage.eciFindBookmarks)
     End Sub
 
     ''' <summary>
@@ -111,7 +111,7 @@ Friend Class CbrBookmarks
         '
         AxGlobals.CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                         "InsertBookmark", "Insert &Bookmark", _
-                        "Inserts a new Bookmark at the current line", AxGlobals.EResImage.GrayInsertBookmarks, _
+                        "Inserts a new Bookmark at the current line", AxGlobals.EResImage.eciInsertBookmark, _
                         "CodeSMART_D_8", True)
 
         AxGlobals.CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
@@ -191,7 +191,7 @@ Friend Class CbrBookmarks
             'Is there a document open in VS?
             '------------------
             If g_WindowHandler.ActiveEditorWindowType _
-                <> ActiveEditorWindowTypeEnum.adotDocumentWindow Then
+                <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 
                 AxGlobals.Utils.StdNoDocActiveMessage()
                 Exit Sub
@@ -200,7 +200,7 @@ Friend Class CbrBookmarks
             '------------------
             'Is active document VB/C# ???
             '------------------
-            If Not AxGlobals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, AxGlobals.ELanguageType.CscLanguage) Then
+            If Not AxGlobals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, AxGlobals.ELanguageType.eltCSharp) Then
 
                 AxGlobals.Utils.StdNoDocActiveMessage()
                 Exit Sub
@@ -246,7 +246,7 @@ Friend Class CbrBookmarks
             'Is there a document open in VS?
             '------------------
             If g_WindowHandler.ActiveEditorWindowType _
-                <> ActiveEditorWindowTypeEnum.adotDocumentWindow Then
+                <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 
                 AxGlobals.Utils.StdNoDocActiveMessage()
                 Exit Sub
@@ -255,7 +255,7 @@ Friend Class CbrBookmarks
             '------------------
             'Is active document VB/C# ???
             '------------------
-            If Not AxGlobals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, AxGlobals.ELanguageType.CscLanguage) Then
+            If Not AxGlobals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, AxGlobals.ELanguageType.eltCSharp) Then
 
                 AxGlobals.Utils.StdNoDocActiveMessage()
                 Exit Sub
@@ -304,7 +304,7 @@ Friend Class CbrBookmarks
             'Is there a document open in VS?
             '------------------
             If g_WindowHandler.ActiveEditorWindowType _
-                <> ActiveEditorWindowTypeEnum.adotDocumentWindow Then
+                <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 
                 AxGlobals.Utils.StdNoDocActiveMessage()
                 Exit Sub
@@ -313,7 +313,7 @@ Friend Class CbrBookmarks
             '------------------
             'Is active document VB/C# ???
             '------------------
-            If Not AxGlobals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, AxGlobals.ELanguageType.CscLanguage) Then
+            If Not AxGlobals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, AxGlobals.ELanguageType.eltCSharp) Then
 
                 AxGlobals.Utils.StdNoDocActiveMessage()
                 Exit Sub
@@ -414,7 +414,7 @@ Friend Class CbrBookmarks
             'Is there a document open in VS?
             '------------------
             If g_WindowHandler.ActiveEditorWindowType _
-                <> ActiveEditorWindowTypeEnum.adotDocumentWindow Then
+                <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 
                 AxGlobals.Utils.StdNoDocActiveMessage()
                 Exit Sub
@@ -423,7 +423,7 @@ Friend Class CbrBookmarks
             '------------------
             'Is active document VB/C# ???
             '------------------
-            If Not AxGlobals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, AxGlobals.ELanguageType.CscLanguage) Then
+            If Not AxGlobals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, AxGlobals.ELanguageType.eltCSharp) Then
 
                 AxGlobals.Utils.StdNoDocActiveMessage()
                 Exit Sub
@@ -477,7 +477,7 @@ Friend Class CbrBookmarks
             'Is there a document open in VS?
             '------------------
             If g_WindowHandler.ActiveEditorWindowType _
-                <> ActiveEditorWindowTypeEnum.adotDocumentWindow Then
+                <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 
                 AxGlobals.Utils.StdNoDocActiveMessage()
                 Exit Sub
@@ -486,7 +486,7 @@ Friend Class CbrBookmarks
             '------------------
             'Is active document VB/C# ???
             '------------------
-            If Not AxGlobals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, AxGlobals.ELanguageType.CscLanguage) Then
+            If Not AxGlobals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, AxGlobals.ELanguageType.eltCSharp) Then
 
                 AxGlobals.Utils.StdNoDocActiveMessage()
                 Exit Sub

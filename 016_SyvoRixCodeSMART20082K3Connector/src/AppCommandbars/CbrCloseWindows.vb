@@ -23,32 +23,32 @@ Namespace AppCommandbars
 #Region "    UI setup procedures     "
 
         'UPGRADE_NOTE: Object ParentCommandbar may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
-        Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+        Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
             ' The command names must be the same strings used in UISetup_AddCommands and
             ' HandleCommand, or the buttons will not be dispatched.
-            With CmbUtils
-                .AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllCodeWindows", "Close All &Code Windows", "Closes all open code windows", EResImage.ImCloseAllCode, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
-                .AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllDesignerWindows", "Close All &Designer Windows", "Closes all open designer windows", EResImage.ImCloseAllDesigner, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
-                .AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllDocumentWindowsExceptActive", "Close All Document &Windows Except the Active One", "Closes all open document windows, except the active one", EResImage.NoImage, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+            With New CmbUtils
+                .AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllCodeWindows", "Close All &Code Windows", "Closes all open code windows", EResImage.eciCloseCodeWindows, "", False, MsoButtonStyle.msoButtonIconAndCaption)
+                .AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllDesignerWindows", "Close All &Designer Windows", "Closes all open designer windows", EResImage.eciCloseDesignerWindows, "", False, MsoButtonStyle.msoButtonIconAndCaption)
+                .AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllDocumentWindowsExceptActive", "Close All Document &Windows Except the Active One", "Closes all open document windows, except the active one", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption)
             End With
         End Sub
 
         Public Sub UISetup_AddCommands()
             ' 3- add the command to VS
-            With CmbUtils
-                .AddCommand(g_dteMain, g_addinMain, "CloseAllCodeWindows", "Close All &Code Windows", "Closes all open code windows", EResImage.ImCloseAllCode)
-                .AddCommand(g_dteMain, g_addinMain, "CloseAllDesignerWindows", "Close All &Designer Windows", "Closes all open designer windows", EResImage.ImCloseAllDesigner)
-                .AddCommand(g_dteMain, g_addinMain, "CloseAllDocumentWindowsExceptActive", "Close All Document &Windows Except the Active One", "Closes all open document windows, except the active one", EResImage.NoImage)
+            With New CmbUtils
+                .AddCommand(g_dteMain, g_addinMain, "CloseAllCodeWindows", "Close All &Code Windows", "Closes all open code windows", EResImage.eciCloseCodeWindows)
+                .AddCommand(g_dteMain, g_addinMain, "CloseAllDesignerWindows", "Close All &Designer Windows", "Closes all open designer windows", EResImage.eciCloseDesignerWindows)
+                .AddCommand(g_dteMain, g_addinMain, "CloseAllDocumentWindowsExceptActive", "Close All Document &Windows Except the Active One", "Closes all open document windows, except the active one", EResImage.eciNone)
             End With
         End Sub
 
         'UPGRADE_NOTE: Object ParentCommandbar may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
-        Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
-            With CmbUtils
+        Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
+            With New CmbUtils
                 ' Only the first two commands get toolbar buttons. The except-active command is
                 ' reachable from the menu only.
-                .AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllCodeWindows", "Close All &Code Windows", "Closes all open code windows", EResImage.ImCloseAllCode, "A_8", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIcon)
-                .AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllDesignerWindows", "Close All &Designer Windows", "Closes all open designer windows", EResImage.ImCloseAllDesigner, "A_9", , Microsoft.Office.Core.MsoButtonStyle.msoButtonIcon)
+                .AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllCodeWindows", "Close All &Code Windows", "Closes all open code windows", EResImage.eciCloseCodeWindows, "A_8", True, MsoButtonStyle.msoButtonIcon)
+                .AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CloseAllDesignerWindows", "Close All &Designer Windows", "Closes all open designer windows", EResImage.eciCloseDesignerWindows, "A_9", , MsoButtonStyle.msoButtonIcon)
             End With
         End Sub
 

@@ -28,19 +28,19 @@ Namespace AppCommandbars
         ''' </summary>
         ''' -----------------------------------------------------------------------------
         Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
-            Dim oPopupMenu As Microsoft.Office.Core.CommandBar
+            Dim oPopupMenu As CommandBar
 
             '0- popup menu
             oPopupMenu = CmbUtils.AddPopupMenu(g_dteMain, ParentCommandbar, "Simple Code &Builders", "AXCS132")
             ' Each button binds to its command by name. These names must match UISetup_AddCommands
             ' and the Case labels in HandleCommand, or the click is reported as not handled.
-            Call CmbUtils.AddButton(g_dteMain, g_addinMain, oPopupMenu, "InsertNewClass", "Insert New &Class...", "Opens the 'Insert New Class' wizard", EResImage.Resource1_258)
+            Call CmbUtils.AddButton(g_dteMain, g_addinMain, oPopupMenu, "InsertNewClass", "Insert New &Class...", "Opens the 'Insert New Class' wizard", EResImage.eciInsertClass)
             ' The shortcut text comes from the keyboard-shortcut settings. UISetup_AddCommands and
             ' UISetup_AddToToolbar use the same lookup, so the menu, the command and the toolbar
             ' all show the same shortcut.
-            Call CmbUtils.AddButton(g_dteMain, g_addinMain, oPopupMenu, "AddNewProperty", "Add New &Property...", "Opens the 'Add New Property' wizard", EResImage.Resource1_230, , True, MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PropertyBuilderAdd))
-            Call CmbUtils.AddButton(g_dteMain, g_addinMain, oPopupMenu, "AddNewMethod", "Add New &Method...", "Opens the 'Add New Method' wizard", EResImage.Resource1_231, , False, MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.MethodBuilderAdd))
-            Call CmbUtils.AddButton(g_dteMain, g_addinMain, oPopupMenu, "SwitchAssignmentValues", "&Switch Assignment Values", "Switches values around the '=' character", EResImage.Resource1_234, , True)
+            Call CmbUtils.AddButton(g_dteMain, g_addinMain, oPopupMenu, "AddNewProperty", "Add New &Property...", "Opens the 'Add New Property' wizard", EResImage.eciNewProp, , True, MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewProperty))
+            Call CmbUtils.AddButton(g_dteMain, g_addinMain, oPopupMenu, "AddNewMethod", "Add New &Method...", "Opens the 'Add New Method' wizard", EResImage.eciNewMeth, , False, MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewMethod))
+            Call CmbUtils.AddButton(g_dteMain, g_addinMain, oPopupMenu, "SwitchAssignmentValues", "&Switch Assignment Values", "Switches values around the '=' character", EResImage.eciSwitchAssignmentValues, , True)
 
         End Sub
 
@@ -51,11 +51,11 @@ Namespace AppCommandbars
         ''' -----------------------------------------------------------------------------
         Public Sub UISetup_AddCommands()
 
-            Call CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertNewClass", "Insert New &Class...", "Opens the 'Insert New Class' wizard", EResImage.Resource1_258)
+            Call CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertNewClass", "Insert New &Class...", "Opens the 'Insert New Class' wizard", EResImage.eciInsertClass)
 
-            Call CmbUtils.AddCommand(g_dteMain, g_addinMain, "AddNewProperty", "Add New &Property...", "Opens the 'Add New Property' wizard", EResImage.Resource1_230, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PropertyBuilderAdd))
-            Call CmbUtils.AddCommand(g_dteMain, g_addinMain, "AddNewMethod", "Add New &Method...", "Opens the 'Add New Method' wizard", EResImage.Resource1_231, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.MethodBuilderAdd))
-            Call CmbUtils.AddCommand(g_dteMain, g_addinMain, "SwitchAssignmentValues", "&Switch Assignment Values", "Switches values around the '=' character", EResImage.Resource1_234)
+            Call CmbUtils.AddCommand(g_dteMain, g_addinMain, "AddNewProperty", "Add New &Property...", "Opens the 'Add New Property' wizard", EResImage.eciNewProp, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewProperty))
+            Call CmbUtils.AddCommand(g_dteMain, g_addinMain, "AddNewMethod", "Add New &Method...", "Opens the 'Add New Method' wizard", EResImage.eciNewMeth, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewMethod))
+            Call CmbUtils.AddCommand(g_dteMain, g_addinMain, "SwitchAssignmentValues", "&Switch Assignment Values", "Switches values around the '=' character", EResImage.eciSwitchAssignmentValues)
 
         End Sub
 
@@ -68,8 +68,8 @@ Namespace AppCommandbars
 
             ' Only the property and method builders get toolbar buttons. Class insertion and
             ' assignment switching are reached through the menus.
-            Call CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AddNewProperty", "Add New &Property...", "Opens the 'Add New Property' wizard", EResImage.Resource1_230, "B_1", True, MsoButtonStyle.msoButtonIcon, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PropertyBuilderAdd))
-            Call CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AddNewMethod", "Add New &Method...", "Opens the 'Add New Method' wizard", EResImage.Resource1_231, "B_2", False, MsoButtonStyle.msoButtonIcon, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.MethodBuilderAdd))
+            Call CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AddNewProperty", "Add New &Property...", "Opens the 'Add New Property' wizard", EResImage.eciNewProp, "B_1", True, MsoButtonStyle.msoButtonIcon, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewProperty))
+            Call CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AddNewMethod", "Add New &Method...", "Opens the 'Add New Method' wizard", EResImage.eciNewMeth, "B_2", False, MsoButtonStyle.msoButtonIcon, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewMethod))
 
         End Sub
 
@@ -104,7 +104,7 @@ Namespace AppCommandbars
             If ParentCommandbar Is Nothing Then Exit Sub
 
             'Insert New Class should not be included into this menu
-            Call CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "SwitchAssignmentValues", "&Switch Assignment Values", "Switches values around the '=' character", EResImage.Resource1_234, "CodeSMART_D_1", True)
+            Call CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "SwitchAssignmentValues", "&Switch Assignment Values", "Switches values around the '=' character", EResImage.eciSwitchAssignmentValues, "CodeSMART_D_1", True)
         End Sub
 
         ''' -----------------------------------------------------------------------------
@@ -185,12 +185,12 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.TextWindowActive Then
+                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
 
-                If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.vi_Basic) = False Then
+                If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
@@ -245,12 +245,12 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.TextWindowActive Then
+                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
 
-                If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.vi_Basic) = False Then
+                If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
@@ -294,14 +294,14 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.TextWindowActive Then
+                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
 
                 ' The switch is applied only when the active text document is in a supported Basic
                 ' language. Otherwise the standard no-document message is shown.
-                If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.vi_Basic) = False Then
+                If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
@@ -349,12 +349,12 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.TextWindowActive Then
+                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
 
-                If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.vi_Basic) = False Then
+                If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
@@ -394,12 +394,12 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.TextWindowActive Then
+                If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
 
-                If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.vi_Basic) = False Then
+                If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If

@@ -33,7 +33,7 @@ Namespace AppCommandbars
 
 			' The button is bound to its command by the name "ShowCodeFlowWindow". That name must
 			' match the one registered in UISetup_AddCommands and the Case label in HandleCommand.
-			Call CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ShowCodeFlowWindow", "Co&de Flow Explorer", "Opens the 'Code Flow Explorer' window", EResImage.Resource1_302, "AXCS060")
+			Call CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ShowCodeFlowWindow", "Co&de Flow Explorer", "Opens the 'Code Flow Explorer' window", EResImage.eciCodeFlow, "AXCS060")
 			
 		End Sub
 
@@ -46,7 +46,7 @@ Namespace AppCommandbars
 
 			' Both names registered here are the ones HandleCommand dispatches on. A name added
 			' here without a matching Case falls to Case Else and is reported as not handled.
-			Call CmbUtils.AddCommand(g_dteMain, g_addinMain, "ShowCodeFlowWindow", "Co&de Flow Explorer", "Opens the 'Code Flow Explorer' window", EResImage.Resource1_302)
+			Call CmbUtils.AddCommand(g_dteMain, g_addinMain, "ShowCodeFlowWindow", "Co&de Flow Explorer", "Opens the 'Code Flow Explorer' window", EResImage.eciCodeFlow)
 
 			Call CmbUtils.AddCommand(g_dteMain, g_addinMain, "ParseMethodInCodeFlowExplorer", "&Parse Method in Code Flow Explorer", "Parses the current method in the Code Flow Explorer window")
 		
@@ -70,7 +70,7 @@ Namespace AppCommandbars
 		Private Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
 			If ParentCommandbar Is Nothing Then Exit Sub
 			
-			Call CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ParseMethodInCodeFlowExplorer", "&Parse Method in Code Flow Explorer",  "Parses the current method in the Code Flow Explorer window", EResImage.ImageResourceNotDefined, "CodeSMART_D_11", True)
+			Call CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ParseMethodInCodeFlowExplorer", "&Parse Method in Code Flow Explorer",  "Parses the current method in the Code Flow Explorer window", EResImage.eciNone, "CodeSMART_D_11", True)
 		End Sub
 		
 		''' -----------------------------------------------------------------------------
@@ -92,7 +92,7 @@ Namespace AppCommandbars
 		''' -----------------------------------------------------------------------------
 		Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
 
-			Call CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ShowCodeFlowWindow", "Code &Flow Explorer",  "Opens the 'Code Flow Explorer' window", EResImage.Resource1_302, "A_12", False, MsoButtonStyle.msoButtonIcon)
+			Call CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "ShowCodeFlowWindow", "Code &Flow Explorer",  "Opens the 'Code Flow Explorer' window", EResImage.eciCodeFlow, "A_12", False, MsoButtonStyle.msoButtonIcon)
 			
 		End Sub
 		
@@ -156,12 +156,12 @@ Namespace AppCommandbars
 					Exit Sub
 				End If
 
-				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.TextWindowActive Then
+				If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If
 
-				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.vi_Basic) = False Then
+				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
 					StdNoDocActiveMessage()
 					Exit Sub
 				End If

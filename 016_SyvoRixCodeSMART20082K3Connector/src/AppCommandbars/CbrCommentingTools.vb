@@ -22,38 +22,38 @@ Friend Class CbrCommentingTools
     ''' Builds a popup under ParentCommandbar and fills it with one button per command. Each button
     ''' name must match a command from UISetup_AddCommands and a case in HandleCommand.
     ''' </summary>
-    Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
-        Dim oCmbContextMenu As Microsoft.Office.Core.CommandBar
+    Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
+        Dim oCmbContextMenu As CommandBar
         ' Every button below is added to this popup, not to ParentCommandbar. True is passed on
         ' the first button of each group (headers, embrace comments, inline comment, block
         ' commands, templates) and False on the rest; keep that pattern when adding a button.
         oCmbContextMenu = CmbUtils.AddPopupMenu(g_dteMain, ParentCommandbar, "Regular Co&mments", "AXCS180", True)
 
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertDocumentHeader", "Insert &Document Header", "Inserts a document header comment", , , True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertDocumentHeader", "Insert &Document Header", "Inserts a document header comment", , , True, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertClassHeader", "Insert &Type Header", "Inserts a class header comment", , , False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertClassHeader", "Insert &Type Header", "Inserts a class header comment", , , False, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertMemberHeader", "Insert M&ember Header", "Inserts a member comment", , , False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertMemberHeader", "Insert M&ember Header", "Inserts a member comment", , , False, MsoButtonStyle.msoButtonIconAndCaption)
  
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertEmbraceCommentAddedby", "Embrace Comment <&Added by... at... on...>", "Inserts an 'Added by' comment", , , True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertEmbraceCommentAddedby", "Embrace Comment <&Added by... at... on...>", "Inserts an 'Added by' comment", , , True, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertEmbraceCommentModifiedby", "Embrace Comment <&Modified by... at... on...>", "Inserts an 'Modified by' comment", , , False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertEmbraceCommentModifiedby", "Embrace Comment <&Modified by... at... on...>", "Inserts an 'Modified by' comment", , , False, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertEmbraceCommentRemovedby", "Embrace Comment <&Removed by... at... on...>", "Inserts an 'Removed by' comment", , , False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertEmbraceCommentRemovedby", "Embrace Comment <&Removed by... at... on...>", "Inserts an 'Removed by' comment", , , False, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertEmbraceCommentCustom", "Embrace Comment <Cust&om>", "Inserts a custom embrace comment", , , False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "InsertEmbraceCommentCustom", "Embrace Comment <Cust&om>", "Inserts a custom embrace comment", , , False, MsoButtonStyle.msoButtonIconAndCaption)
  
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "AddInlineComment", "Add an &Inline Comment", "Adds an inline comment", , , True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "AddInlineComment", "Add an &Inline Comment", "Adds an inline comment", , , True, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "CommentBlock", "&Comment Block", "Comments the selected block", EResImage.IDB_AXCS35_COMMENT, , True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "CommentBlock", "&Comment Block", "Comments the selected block", EResImage.eciCommentBlock, , True, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "UncommentBlock", "&Uncomment Block", "Uncomments the selected block", EResImage.IDB_AXCS36_UNCOMMENT, , False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "UncommentBlock", "&Uncomment Block", "Uncomments the selected block", EResImage.eciUncommentBlock, , False, MsoButtonStyle.msoButtonIconAndCaption)
 
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "CustomizeStandardCommentTemplates", "Customize the &Regular Comment Templates...", "Opens the 'Regular Comment Templates Manager'", EResImage.IDB_MANAGETEMPLATES, , True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCmbContextMenu, "CustomizeStandardCommentTemplates", "Customize the &Regular Comment Templates...", "Opens the 'Regular Comment Templates Manager'", EResImage.eciCommentTemplates, , True, MsoButtonStyle.msoButtonIconAndCaption)
 
     End Sub
 
@@ -74,42 +74,42 @@ Friend Class CbrCommentingTools
 
         CmbUtils.AddCommand(g_dteMain, g_addinMain, "AddInlineComment", "Add an &Inline Comment", "Adds an inline comment")
 
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CommentBlock", "&Comment Block", "Comments the selected block", EResImage.IDB_AXCS35_COMMENT)
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "UncommentBlock", "&Uncomment Block", "Uncomments the selected block", EResImage.IDB_AXCS36_UNCOMMENT)
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CustomizeStandardCommentTemplates", "Customize the &Regular Comment Templates...", "Opens the 'Regular Comment Templates Manager'", EResImage.IDB_MANAGETEMPLATES)
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CommentBlock", "&Comment Block", "Comments the selected block", EResImage.eciCommentBlock)
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "UncommentBlock", "&Uncomment Block", "Uncomments the selected block", EResImage.eciUncommentBlock)
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CustomizeStandardCommentTemplates", "Customize the &Regular Comment Templates...", "Opens the 'Regular Comment Templates Manager'", EResImage.eciCommentTemplates)
 
     End Sub
     ''' <summary>
     ''' Adds the same buttons straight onto ParentCommandbar with no popup, using the same grouping
     ''' flags as the menu. Names must stay in step with UISetup_AddToMenu and HandleCommand.
     ''' </summary>
-    Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+    Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
 
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertDocumentHeader", "Insert &Document Header", "Inserts a document header comment", , , True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertDocumentHeader", "Insert &Document Header", "Inserts a document header comment", , , True, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertClassHeader", "Insert &Type Header", "Inserts a class header comment", , , False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertClassHeader", "Insert &Type Header", "Inserts a class header comment", , , False, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertMemberHeader", "Insert M&ember Header", "Inserts a member comment", , , False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertMemberHeader", "Insert M&ember Header", "Inserts a member comment", , , False, MsoButtonStyle.msoButtonIconAndCaption)
 
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertEmbraceCommentAddedby", "Embrace Comment <&Added by... at... on...>", "Embrace Comment <Added by... at... on...>", , , True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertEmbraceCommentAddedby", "Embrace Comment <&Added by... at... on...>", "Embrace Comment <Added by... at... on...>", , , True, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertEmbraceCommentModifiedby", "Embrace Comment <&Modified by... at... on...>", "Embrace Comment <Modified by... at... on...>", , , False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertEmbraceCommentModifiedby", "Embrace Comment <&Modified by... at... on...>", "Embrace Comment <Modified by... at... on...>", , , False, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertEmbraceCommentRemovedby", "Embrace Comment <&Removed by... at... on...>", "Embrace Comment <Removed by... at... on...>", , , False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertEmbraceCommentRemovedby", "Embrace Comment <&Removed by... at... on...>", "Embrace Comment <Removed by... at... on...>", , , False, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertEmbraceCommentCustom", "Embrace Comment <&Custom>", "Embrace Comment <Custom>", , , False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertEmbraceCommentCustom", "Embrace Comment <&Custom>", "Embrace Comment <Custom>", , , False, MsoButtonStyle.msoButtonIconAndCaption)
 
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AddInlineComment", "Add an &Inline Comment", "Add an Inline Comment", , , True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "AddInlineComment", "Add an &Inline Comment", "Add an Inline Comment", , , True, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CommentBlock", "&Comment Block", "Comment Block", EResImage.IDB_AXCS35_COMMENT, , True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CommentBlock", "&Comment Block", "Comment Block", EResImage.eciCommentBlock, , True, MsoButtonStyle.msoButtonIconAndCaption)
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "UncommentBlock", "&Uncomment Block", "Uncomment Block", EResImage.IDB_AXCS36_UNCOMMENT, , False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "UncommentBlock", "&Uncomment Block", "Uncomment Block", EResImage.eciUncommentBlock, , False, MsoButtonStyle.msoButtonIconAndCaption)
 
         'menu buttons:
-        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CustomizeStandardCommentTemplates", "Customize the &Regular Comment Templates...", "Opens the 'Regular Comment Templates Manager'", EResImage.IDB_MANAGETEMPLATES, , True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CustomizeStandardCommentTemplates", "Customize the &Regular Comment Templates...", "Opens the 'Regular Comment Templates Manager'", EResImage.eciCommentTemplates, , True, MsoButtonStyle.msoButtonIconAndCaption)
 
     End Sub
 
@@ -186,14 +186,14 @@ Friend Class CbrCommentingTools
 
                 If (IsProjectOpen(g_dteMain) = False) Then Exit Sub
 
-                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.A_E_W_Code) Then
+                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
 
                 'proceed if we are on a code window...:
                 'the command and the related menu to be enabled if the code language type is VB, Cs or C/C++
-                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.E_AlsoXMLorHTML) = False) Then
+                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp Or ELanguageType.eltOther) = False) Then
                     'if the language is not supported, exit:
                     Call StdNoDocActiveMessage()
                     Exit Sub
@@ -248,14 +248,14 @@ Friend Class CbrCommentingTools
 
                 If (IsProjectOpen(g_dteMain) = False) Then Exit Sub
 
-                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.A_E_W_Code) Then
+                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
 
                 'proceed if we are on a code window...:
                 'the command and the related menu to be enabled if the code language type is VB, Cs or C/C++
-                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.E_AlsoXMLorHTML) = False) Then
+                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp Or ELanguageType.eltOther) = False) Then
                     'if the language is not supported, exit:
                     Call StdNoDocActiveMessage()
                     Exit Sub
@@ -283,7 +283,7 @@ Friend Class CbrCommentingTools
                 oCodeElement = oSupp.CEFP(oTextDoc.Parent)
                 ' Only VB and C# documents get a type header. Any other language that passed the
                 ' support check above falls through both branches and inserts nothing.
-                If (oCurrLanguage = ELanguageType.E_VB) Then
+                If (oCurrLanguage = ELanguageType.eltVBasic) Then
 
                     If (oCodeElement Is Nothing = False) Then
                         ' Kinds other than class, interface and module are ignored without a
@@ -299,7 +299,7 @@ Friend Class CbrCommentingTools
                         End Select
                     End If
 
-                ElseIf (oCurrLanguage = ELanguageType.E_CSHARP) Then
+                ElseIf (oCurrLanguage = ELanguageType.eltCSharp) Then
 
                     If (oCodeElement Is Nothing = False) Then
                         ' C# has no module case, so code 8 is only ever passed for VB documents.
@@ -348,14 +348,14 @@ Friend Class CbrCommentingTools
 
                 If (IsProjectOpen(g_dteMain) = False) Then Exit Sub
 
-                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.A_E_W_Code) Then
+                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
 
                 'proceed if we are on a code window...:
                 'the command and the related menu to be enabled if the code language type is VB, Cs or C/C++
-                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.E_AlsoXMLorHTML) = False) Then
+                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp Or ELanguageType.eltOther) = False) Then
                     'if the language is not supported, exit:
                     Call StdNoDocActiveMessage()
                     Exit Sub
@@ -400,14 +400,14 @@ Friend Class CbrCommentingTools
 
                 If (IsProjectOpen(g_dteMain) = False) Then Exit Sub
 
-                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.A_E_W_Code) Then
+                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
 
                 'proceed if we are on a code window...:
                 'the command and the related menu to be enabled if the code language type is VB, Cs or C/C++
-                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.E_AlsoXMLorHTML) = False) Then
+                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp Or ELanguageType.eltOther) = False) Then
                     'if the language is not supported, exit:
                     Call StdNoDocActiveMessage()
                     Exit Sub
@@ -452,14 +452,14 @@ Friend Class CbrCommentingTools
 
                 If (IsProjectOpen(g_dteMain) = False) Then Exit Sub
 
-                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.A_E_W_Code) Then
+                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
 
                 'proceed if we are on a code window...:
                 'the command and the related menu to be enabled if the code language type is VB, Cs or C/C++
-                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.E_AlsoXMLorHTML) = False) Then
+                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp Or ELanguageType.eltOther) = False) Then
                     'if the language is not supported, exit:
                     Call StdNoDocActiveMessage()
                     Exit Sub
@@ -504,14 +504,14 @@ Friend Class CbrCommentingTools
 
                 If (IsProjectOpen(g_dteMain) = False) Then Exit Sub
 
-                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.A_E_W_Code) Then
+                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
 
                 'proceed if we are on a code window...:
                 'the command and the related menu to be enabled if the code language type is VB, Cs or C/C++
-                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.E_AlsoXMLorHTML) = False) Then
+                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp Or ELanguageType.eltOther) = False) Then
                     'if the language is not supported, exit:
                     Call StdNoDocActiveMessage()
                     Exit Sub
@@ -556,14 +556,14 @@ Friend Class CbrCommentingTools
 
                 If (IsProjectOpen(g_dteMain) = False) Then Exit Sub
 
-                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.A_E_W_Code) Then
+                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
 
                 'proceed if we are on a code window...:
                 'the command and the related menu to be enabled if the code language type is VB, Cs or C/C++
-                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.E_AlsoXMLorHTML) = False) Then
+                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp Or ELanguageType.eltOther) = False) Then
                     'if the language is not supported, exit:
                     Call StdNoDocActiveMessage()
                     Exit Sub
@@ -609,14 +609,14 @@ Friend Class CbrCommentingTools
 
                 If (IsProjectOpen(g_dteMain) = False) Then Exit Sub
 
-                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.A_E_W_Code) Then
+                If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) Then
                     StdNoDocActiveMessage()
                     Exit Sub
                 End If
 
                 'proceed if we are on a code window...:
                 'the command and the related menu to be enabled if the code language type is VB, Cs or C/C++
-                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.E_AlsoXMLorHTML) = False) Then
+                If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp Or ELanguageType.eltOther) = False) Then
                     'if the language is not supported, exit:
                     Call StdNoDocActiveMessage()
                     Exit Sub
@@ -659,14 +659,14 @@ Friend Class CbrCommentingTools
 
             If (IsProjectOpen(g_dteMain) = False) Then Exit Sub
 
-            If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.A_E_W_Code) Then
+            If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) Then
                 StdNoDocActiveMessage()
                 Exit Sub
             End If
 
             'proceed if we are on a code window...:
             'the command and the related menu to be enabled if the code language type is VB, Cs or C/C++
-            If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.E_AlsoXMLorHTML) = False) Then
+            If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp Or ELanguageType.eltOther) = False) Then
                 'if the language is not supported, exit:
                 Call StdNoDocActiveMessage()
                 Exit Sub
@@ -714,14 +714,14 @@ Friend Class CbrCommentingTools
         Try
             If (IsProjectOpen(g_dteMain) = False) Then Exit Sub
 
-            If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.A_E_W_Code) Then
+            If (g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument) Then
                 StdNoDocActiveMessage()
                 Exit Sub
             End If
 
             'proceed if we are on a code window...:
             'the command and the related menu to be enabled if the code language type is VB, Cs or C/C++
-            If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.E_AlsoXMLorHTML) = False) Then
+            If (IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic Or ELanguageType.eltCSharp Or ELanguageType.eltOther) = False) Then
                 'if the language is not supported, exit:
                 Call StdNoDocActiveMessage()
                 Exit Sub

@@ -34,9 +34,9 @@ Friend Class CbrErrorHandling
     ''' The command names passed to AddButton are the keys HandleCommand selects on. Renaming one
     ''' means changing UISetup_AddCommands, HandleCommand and ShowHideObsoleteCommands to match.
     ''' </summary>
-    Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+    Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
 
-        Dim oPopup As Microsoft.Office.Core.CommandBar
+        Dim oPopup As CommandBar
 
 		'Get/Add command with popup menu
 		oPopup = Globals.CmbUtils.AddPopupMenu(g_dteMain, ParentCommandbar, "'Try...Catch' Excep&tion Blocks", "AXCS162b", True)
@@ -47,56 +47,56 @@ Friend Class CbrErrorHandling
                         "EncloseSelectionInDefaultTryCatch", _
                         "Enclose Selection in &Default 'Try...Catch'", _
                         "Encloses the selected code into the default 'Try..Catch' block", , , False, _
-                        Office.MsoButtonStyle.msoButtonIconAndCaption, _
-                        g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionDefTC))
+                        MsoButtonStyle.msoButtonIconAndCaption, _
+                        g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInDefaultTryCatch))
 
         Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                         "EncloseSelectionInSpecificTryCatch", _
                         "Enclose Selection in &Specific 'Try...Catch'", _
-                        "Encloses the selected code into a specific 'Try..Catch' block", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.ENCLOSE_EDITCOMMAND_REGIONS, , False, _
-                        Office.MsoButtonStyle.msoButtonIconAndCaption, _
-                        g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionSpecTC))
+                        "Encloses the selected code into a specific 'Try..Catch' block", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciTryCatch, , False, _
+                        MsoButtonStyle.msoButtonIconAndCaption, _
+                        g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInSpecificTryCatch))
 
         Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                         "EncloseEachLineInDefaultTryCatch", _
                         "Enclose &Each Line in Default 'Try...Catch'", _
                         "Encloses each line in the selected code into the default 'Try..Catch' block", , , True, _
-                        Office.MsoButtonStyle.msoButtonIconAndCaption, _
-                        g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineDefTC))
+                        MsoButtonStyle.msoButtonIconAndCaption, _
+                        g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineInDefaultTryCatch))
 
         Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                         "EncloseEachLineInSpecificTryCatch", _
                         "Enclose E&ach Line in Specific 'Try...Catch'", _
                         "Encloses each line in the selected code into a specific 'Try..Catch' block", , , False, _
-                        Office.MsoButtonStyle.msoButtonIconAndCaption, _
-                        g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineSpecTC))
+                        MsoButtonStyle.msoButtonIconAndCaption, _
+                        g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineInSpecificTryCatch))
                         
         Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                         "InsertTryCatchMemberBlocks", _
                         "&Insert 'Try...Catch' Member Block(s)...", _
                         "Inserts 'Try...Catch' Member Block(s) at a specified scope", _
-                        SyvoRix.CodeSMART2008_2K3.Globals.EResImage.INSERT_TRYCATCH_MEMBER_BLOCKS, , True, Office.MsoButtonStyle.msoButtonIconAndCaption)
+                        SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciTryCatchBulk, , True, MsoButtonStyle.msoButtonIconAndCaption)
 
         Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
                         "RemoveTryCatchMemberBlocks", _
                         "&Remove 'Try...Catch' Member Block(s)...", _
-                        "Removes 'Try...Catch' Member Block(s) from a specified scope", , , False, Office.MsoButtonStyle.msoButtonIconAndCaption)
+                        "Removes 'Try...Catch' Member Block(s) from a specified scope", , , False, MsoButtonStyle.msoButtonIconAndCaption)
 
 		Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
 						"InsertLineNumbers", _
 						"Insert &Line Numbers...", _
-						"Inserts Line Numbers at a specified scope", , , True, Office.MsoButtonStyle.msoButtonIconAndCaption)
+						"Inserts Line Numbers at a specified scope", , , True, MsoButtonStyle.msoButtonIconAndCaption)
 
 		Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
 						"RemoveLineNumbers", _
 						"Remo&ve Line Numbers...", _
-						"Removes Line Numbers from a specified scope", , , False, Office.MsoButtonStyle.msoButtonIconAndCaption)
+						"Removes Line Numbers from a specified scope", , , False, MsoButtonStyle.msoButtonIconAndCaption)
 
 
 		Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oPopup, _
 						"CustomizeTryCatchTemplates", _
 						"&Customize the 'Try...Catch' Templates...", _
-                        "Opens the 'Try..Catch' Templates Manager", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.CODETEMPLATES, , True, Office.MsoButtonStyle.msoButtonIconAndCaption)
+                        "Opens the 'Try..Catch' Templates Manager", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciTryCatchManager, , True, MsoButtonStyle.msoButtonIconAndCaption)
 
     End Sub ' UISetup_AddToMenu
 
@@ -110,30 +110,30 @@ Friend Class CbrErrorHandling
         Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "EncloseSelectionInDefaultTryCatch", _
                     "Enclose Selection in &Default 'Try...Catch'", _
                     "Encloses the selected code into the default 'Try..Catch' block", , _
-                    g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionDefTC))
+                    g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInDefaultTryCatch))
 
         Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "EncloseSelectionInSpecificTryCatch", _
                         "Enclose Selection in &Specific 'Try...Catch'", _
-                        "Encloses the selected code into a specific 'Try..Catch' block", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.ENCLOSE_EDITCOMMAND_REGIONS, _
-                        g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionSpecTC))
+                        "Encloses the selected code into a specific 'Try..Catch' block", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciTryCatch, _
+                        g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInSpecificTryCatch))
 
         Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "EncloseEachLineInDefaultTryCatch", _
                     "Enclose &Each Line in Default 'Try...Catch'", _
                     "Encloses each line in the selected code into the default 'Try..Catch' block", , _
-                    g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineDefTC))
+                    g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineInDefaultTryCatch))
 
         Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "EncloseEachLineInSpecificTryCatch", _
                         "Enclose E&ach Line in Specific 'Try...Catch'", _
                         "Encloses each line in the selected code into a specific 'Try..Catch' block", , _
-                       g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineSpecTC))
+                       g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineInSpecificTryCatch))
 
         Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertTryCatchMemberBlocks", _
                         "&Insert 'Try...Catch' Member Block(s)...", _
-                        "Inserts 'Try...Catch' Member Block(s) at a specified scope", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.INSERT_TRYCATCH_MEMBER_BLOCKS, "")
+                        "Inserts 'Try...Catch' Member Block(s) at a specified scope", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciTryCatchBulk, "")
 
         Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "InsertTryCatchMemberBlocksCW", _
                         "&Insert 'Try...Catch' Member Block(s)", _
-                        "Inserts 'Try...Catch' member block(s) in the current method/class/namespace or full document", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.INSERT_TRYCATCH_MEMBER_BLOCKS, "")
+                        "Inserts 'Try...Catch' member block(s) in the current method/class/namespace or full document", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciTryCatchBulk, "")
 
         Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "RemoveTryCatchMemberBlocks", _
                         "&Remove 'Try...Catch' Member Block(s)...", _
@@ -153,26 +153,26 @@ Friend Class CbrErrorHandling
 
 		Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CustomizeTryCatchTemplates", _
 						"&Customize the 'Try...Catch' Templates...", _
-                        "Opens the 'Try..Catch' Templates Manager", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.CODETEMPLATES, "")
+                        "Opens the 'Try..Catch' Templates Manager", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciTryCatchManager, "")
 
     End Sub ' UISetup_AddCommands
 
 
-    Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+    Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
 
         'Add command to toolbar
 		Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                     "EncloseSelectionInSpecificTryCatch", _
                     "Enclose Selection in a &Specific 'Try...Catch'", _
                     "Encloses the selected code into a specific 'Try..Catch' block", _
-                    SyvoRix.CodeSMART2008_2K3.Globals.EResImage.ENCLOSE_EDITCOMMAND_REGIONS, "B_5", True, Office.MsoButtonStyle.msoButtonIcon, _
-                    g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionSpecTC))
+                    SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciTryCatch, "B_5", True, MsoButtonStyle.msoButtonIcon, _
+                    g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInSpecificTryCatch))
 
 		Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
 					"InsertTryCatchMemberBlocks", _
 					"&Insert 'Try...Catch' Member Block(s)...", _
 					"Inserts 'Try..Catch' Member Block(s) at a specified scope", _
-                    SyvoRix.CodeSMART2008_2K3.Globals.EResImage.INSERT_TRYCATCH_MEMBER_BLOCKS, "B_6", False, Office.MsoButtonStyle.msoButtonIcon)
+                    SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciTryCatchBulk, "B_6", False, MsoButtonStyle.msoButtonIcon)
 
     End Sub ' UISetup_AddToToolbar
 
@@ -189,15 +189,15 @@ Friend Class CbrErrorHandling
     ''' Either bar may be Nothing, because the private overload returns early for it. The other bar
     ''' still gets its buttons.
     ''' </summary>
-    Public Sub UISetup_AddToCodeWindowMenu(ByVal CodeWindowCommandbar As Microsoft.Office.Core.CommandBar, _
-                    ByVal PopupCommandbar As Microsoft.Office.Core.CommandBar)
+    Public Sub UISetup_AddToCodeWindowMenu(ByVal CodeWindowCommandbar As CommandBar, _
+                    ByVal PopupCommandbar As CommandBar)
 
         UISetup_AddToCodeWindowMenu(CodeWindowCommandbar)
         UISetup_AddToCodeWindowMenu(PopupCommandbar)
 
     End Sub 'UISetup_AddToCodeWindowMenu
 
-    Private Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+    Private Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
 
         ' A missing bar is skipped quietly instead of failing the whole setup.
         If ParentCommandbar Is Nothing Then Exit Sub
@@ -206,13 +206,13 @@ Friend Class CbrErrorHandling
                     "InsertTryCatchMemberBlocksCW", _
                     "&Insert 'Try...Catch' Member Block(s)", _
                     "Inserts 'Try...Catch' member block(s) in the current method/class/namespace or full document", _
-                    EResImage.INSERT_TRYCATCH_MEMBER_BLOCKS, "CodeSMART_D_2", True, Office.MsoButtonStyle.msoButtonIconAndCaption)
+                    EResImage.eciTryCatchBulk, "CodeSMART_D_2", True, MsoButtonStyle.msoButtonIconAndCaption)
 
         Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                     "RemoveTryCatchMemberBlocksCW", _
                     "&Remove 'Try...Catch' Member Block(s)", _
                     "Removes 'Try...Catch' member block(s) from the current method/class/namespace or full document", _
-                    , "CodeSMART_D_7", False, Office.MsoButtonStyle.msoButtonIconAndCaption)
+                    , "CodeSMART_D_7", False, MsoButtonStyle.msoButtonIconAndCaption)
 
     End Sub 'UISetup_AddToCodeWindowMenu
 
@@ -296,7 +296,7 @@ Friend Class CbrErrorHandling
 		Try
 
 			'Check if there is an available active document and if it is supported
-			If IsActiveDocumentLanguageSupported(g_dteMain, CodeSMART2008_2K3.Globals.ELanguageType.CPP) = False Then
+			If IsActiveDocumentLanguageSupported(g_dteMain, CodeSMART2008_2K3.Globals.ELanguageType.eltVBasic) = False Then
 				StdNoDocActiveMessage()
 				Exit Sub
 			End If
@@ -335,7 +335,7 @@ Friend Class CbrErrorHandling
 		Try
 
 			'Check if there is an available active document and if it is supported
-			If IsActiveDocumentLanguageSupported(g_dteMain, CodeSMART2008_2K3.Globals.ELanguageType.CPP) = False Then
+			If IsActiveDocumentLanguageSupported(g_dteMain, CodeSMART2008_2K3.Globals.ELanguageType.eltVBasic) = False Then
 				StdNoDocActiveMessage()
 				Exit Sub
 			End If
@@ -378,7 +378,7 @@ Friend Class CbrErrorHandling
 
         Try                                                                                     ' Enclose selected code blocks with default Try..Catch block
 
-            If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VB) = False Then
+            If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
 
                 StdNoDocActiveMessage()
 
@@ -426,7 +426,7 @@ Friend Class CbrErrorHandling
             'Allow the UI to refresh
             Application.DoEvents()
 
-            If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VB) = False Then
+            If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
 
                 StdNoDocActiveMessage()
 
@@ -568,7 +568,7 @@ Friend Class CbrErrorHandling
 		Try
 
 			'Check if there is an available active document and if it is supported
-			If IsActiveDocumentLanguageSupported(g_dteMain, CodeSMART2008_2K3.Globals.ELanguageType.VB) = False Then
+			If IsActiveDocumentLanguageSupported(g_dteMain, CodeSMART2008_2K3.Globals.ELanguageType.eltVBasic) = False Then
 				StdNoDocActiveMessage()
 				Exit Sub
 			End If
@@ -687,7 +687,7 @@ Friend Class CbrErrorHandling
 
         Try
 
-            If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VB) = False Then
+            If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
 
                 StdNoDocActiveMessage()
 
@@ -732,7 +732,7 @@ Friend Class CbrErrorHandling
             ' still covers the span until the Finally clears it.
             m_bInProcessELTC2 = True
 
-            If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.VB) = False Then
+            If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
 
                 StdNoDocActiveMessage()
 
@@ -771,11 +771,11 @@ Friend Class CbrErrorHandling
 	''' Shows or hides only the Insert/Remove Line Numbers buttons inside the 'Try...Catch' popup.
 	''' Every other control keeps its current visibility.
 	''' </summary>
-	Public Sub ShowHideObsoleteCommands(ByVal oDTE As EnvDTE.DTE, ByVal oAddin As EnvDTE.AddIn, ByVal cbMain As Microsoft.Office.Core.CommandBar)
+	Public Sub ShowHideObsoleteCommands(ByVal oDTE As EnvDTE.DTE, ByVal oAddin As EnvDTE.AddIn, ByVal cbMain As CommandBar)
 
 		Dim bShowLN As Boolean
-		Dim oCtrl, oButton As Microsoft.Office.Core.CommandBarControl
-		Dim oTcPopup As Microsoft.Office.Core.CommandBarPopup
+		Dim oCtrl, oButton As CommandBarControl
+		Dim oTcPopup As CommandBarPopup
 
 		' With Resume Next, any failing statement is skipped and the loop goes on. If the setting
 		' read fails, bShowLN stays False and the line-number buttons are hidden.
@@ -792,8 +792,8 @@ Friend Class CbrErrorHandling
 			' This name has to track the popup caption set in UISetup_AddToMenu. If no control
 			' matches, nothing is shown or hidden and no error is raised. The Type test keeps a
 			' plain button with the same name from being cast to a popup.
-			If oButton.accName = "'Try...Catch' Exception Blocks" And oButton.Type = Microsoft.Office.Core.MsoControlType.msoControlPopup Then
-				oTcPopup = CType(oButton, Microsoft.Office.Core.CommandBarPopup)
+			If oButton.accName = "'Try...Catch' Exception Blocks" And oButton.Type = MsoControlType.msoControlPopup Then
+				oTcPopup = CType(oButton, CommandBarPopup)
 				For Each oCtrl In oTcPopup.Controls
 					' The command name is resolved from the control, not from its caption.
 					' Captions can therefore change without breaking the match, as long as the
@@ -816,12 +816,12 @@ Friend Class CbrErrorHandling
 #Region "CodeSMART 2007 Initial Beta2 Update Code"
 
 	'This is a temporary upgrade fix to beta 2
-	Public Sub CodeSMART2007Beta2Update(ByVal cbMain As Microsoft.Office.Core.CommandBar)
+	Public Sub CodeSMART2007Beta2Update(ByVal cbMain As CommandBar)
 
 		' Registers the two line-number commands and adds their buttons to an existing
 		' 'Try...Catch' popup. Any exception ends the method silently through the empty Catch.
-		Dim button As Microsoft.Office.Core.CommandBarControl
-		Dim oTcPopup As Microsoft.Office.Core.CommandBarPopup
+		Dim button As CommandBarControl
+		Dim oTcPopup As CommandBarPopup
 
 		Try
 
@@ -836,8 +836,8 @@ Friend Class CbrErrorHandling
 										"Removes Line Numbers from a specified scope", , "")
 
 			For Each button In cbMain.Controls
-				If button.accName = "'Try...Catch' Exception Blocks" And button.Type = Microsoft.Office.Core.MsoControlType.msoControlPopup Then
-					oTcPopup = CType(button, Microsoft.Office.Core.CommandBarPopup)
+				If button.accName = "'Try...Catch' Exception Blocks" And button.Type = MsoControlType.msoControlPopup Then
+					oTcPopup = CType(button, CommandBarPopup)
 					Exit For
 				End If
 			Next
@@ -847,12 +847,12 @@ Friend Class CbrErrorHandling
 			Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oTcPopup.CommandBar, _
 										"InsertLineNumbers", _
 										"Insert &Line Numbers...", _
-										"Inserts Line Numbers at a specified scope", , , True, Office.MsoButtonStyle.msoButtonIconAndCaption)
+										"Inserts Line Numbers at a specified scope", , , True, MsoButtonStyle.msoButtonIconAndCaption)
 
 			Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, oTcPopup.CommandBar, _
 										"RemoveLineNumbers", _
 										"Remo&ve Line Numbers...", _
-										"Removes Line Numbers from a specified scope", , , False, Office.MsoButtonStyle.msoButtonIconAndCaption)
+										"Removes Line Numbers from a specified scope", , , False, MsoButtonStyle.msoButtonIconAndCaption)
 
 		Catch  oEx As Exception
 

@@ -27,17 +27,17 @@ Namespace AppCommandbars
     Friend Class CbrXMLComments
 
         'XML Comments for Generic code elements...
-        Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+        Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
             ' Each command name in this popup must match a name registered in UISetup_AddCommands
             ' and a Case label in HandleCommand. Otherwise the button has no command behind it or
             ' nothing handles it.
-            Dim cbrNew As Microsoft.Office.Core.CommandBar = CmbUtils.AddPopupMenu(g_dteMain, ParentCommandbar, "&XML Comments", "AXCS170b", False)
+            Dim cbrNew As CommandBar = CmbUtils.AddPopupMenu(g_dteMain, ParentCommandbar, "&XML Comments", "AXCS170b", False)
             CmbUtils.AddButton(g_dteMain, g_addinMain, cbrNew, "InsertXMLComment", "Insert &XML Comment", "Inserts an XML comment for the current item")
             CmbUtils.AddButton(g_dteMain, g_addinMain, cbrNew, "GenerateXMLCommentsFileForProject", "Generate XML Comments File for the Current &Project", "Generates XML comments file for the current project", , "", True)
             CmbUtils.AddButton(g_dteMain, g_addinMain, cbrNew, "GenerateXMLCommentsFileForSolution", "Generate XML Comments File for the Entire &Solution", "Generates XML comments file for the entire solution")
             CmbUtils.AddButton(g_dteMain, g_addinMain, cbrNew, "BuildCommentWebPages", "&Build Comment Web Pages...", "Build Comment Web Pages", , "", True)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbrNew, "XMLPreview", "XML Comments &Preview Window", "XML Preview comment for the current code element", EResImage.axIMG_PREVIEWCOMMENT, "", True)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbrNew, "CustomizeXMLCommentTemplates", "Customize the XML Comment &Templates...", "Opens the 'XML Comment Templates Manager'", EResImage.axIMG_APPICON, "", True)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbrNew, "XMLPreview", "XML Comments &Preview Window", "XML Preview comment for the current code element", EResImage.eciPreviewXML, "", True)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbrNew, "CustomizeXMLCommentTemplates", "Customize the XML Comment &Templates...", "Opens the 'XML Comment Templates Manager'", EResImage.eciCommentTemplates, "", True)
         End Sub
 
         ''' <summary>
@@ -49,18 +49,18 @@ Namespace AppCommandbars
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "GenerateXMLCommentsFileForProject", "Generate XML Comments File for the Current &Project", "Generates XML comments file for the current project")
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "GenerateXMLCommentsFileForSolution", "Generate XML Comments File for the Entire &Solution", "Generates XML comments file for the entire solution")
             CmbUtils.AddCommand(g_dteMain, g_addinMain, "BuildCommentWebPages", "&Build Comment Web Pages...", "Build Comment Web Pages")
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "XMLPreview", "XML Comments &Preview Window", "XML Preview comment for the current code element", EResImage.axIMG_PREVIEWCOMMENT)
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "CustomizeXMLCommentTemplates", "Customize the XML Comment &Templates...", "Opens the 'XML Comment Templates Manager'", EResImage.axIMG_APPICON)
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "XMLPreview", "XML Comments &Preview Window", "XML Preview comment for the current code element", EResImage.eciPreviewXML)
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "CustomizeXMLCommentTemplates", "Customize the XML Comment &Templates...", "Opens the 'XML Comment Templates Manager'", EResImage.eciCommentTemplates)
         End Sub
 
         ''' <summary>
         ''' The toolbar carries only three of the six XML comment commands. The project-wide,
         ''' solution-wide and web page commands stay on the menu only.
         ''' </summary>
-        Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+        Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
             CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "InsertXMLComment", "Insert &XML comment", "Inserts an XML Comment")
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "XMLPreview", "XML Comments &Preview Window", "XML Preview comment for the current code element", EResImage.axIMG_PREVIEWCOMMENT)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CustomizeXMLCommentTemplates", "Customize the XML Comment &Templates...", "Opens the 'XML Comment Templates Manager'", EResImage.axIMG_APPICON, "", True)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "XMLPreview", "XML Comments &Preview Window", "XML Preview comment for the current code element", EResImage.eciPreviewXML)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CustomizeXMLCommentTemplates", "Customize the XML Comment &Templates...", "Opens the 'XML Comment Templates Manager'", EResImage.eciCommentTemplates, "", True)
         End Sub
 
         'Hub Method
@@ -100,7 +100,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                g_oUtils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrXMLComments.InsertXmlComment (System.Object, System.Boolean, System.Boolean)", ex)
             End Try
@@ -123,7 +123,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                g_oUtils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrXMLComments.GenerateXmlComments (System.Object, System.Boolean, System.Boolean)", ex)
             End Try
@@ -146,7 +146,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                g_oUtils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrXMLComments.GenerateXmlCommentsSol (System.Object, System.Boolean, System.Boolean)", ex)
             End Try
@@ -169,7 +169,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                g_oUtils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrXMLComments.m_CreateWebComments_Menu (System.Object, System.Boolean, System.Boolean)", ex)
             End Try
@@ -192,7 +192,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                g_oUtils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrXMLComments.m_ConfigureXmlCommentTemplates_Menu (System.Object, System.Boolean, System.Boolean)", ex)
             End Try
@@ -211,8 +211,8 @@ Namespace AppCommandbars
     Friend Class CbrWindowLayouts
 
         'Window Layouts
-        Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
-            Dim cbrButton As Microsoft.Office.Core.CommandBarButton
+        Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
+            Dim cbrButton As CommandBarButton
             cbrButton = CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "WindowLayoutsManager", "Window Layouts &Manager...", "Opens the 'Window Layouts Manager' dialog box", , "", True)
             If Not cbrButton Is Nothing Then
                 ' The button is created hidden. Only ShowHideObsoleteCommands makes it visible
@@ -260,7 +260,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                g_oUtils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrWindowLayouts.WindowLayoutsManager", ex)
             Finally
@@ -279,7 +279,7 @@ Namespace AppCommandbars
         ''' </summary>
         Public Sub ShowHideObsoleteCommands(ByVal oDTE As EnvDTE.DTE, _
                                             ByVal oAddin As EnvDTE.AddIn, _
-                                            ByVal cbMain As Microsoft.Office.Core.CommandBar)
+                                            ByVal cbMain As CommandBar)
 
             ' A failing statement is skipped and the loop moves on, so one bad control or an
             ' unreadable setting does not stop the pass over the bar.
@@ -289,13 +289,13 @@ Namespace AppCommandbars
                 ' hides the entry, and any nonzero value into True.
                 Dim bState As Boolean = CBool(g_oAppSettings_HKCU.GetSetting("Settings\Toolbars", "ShowWindows", 0))
 
-                For Each cbr As Microsoft.Office.Core.CommandBarControl In cbMain.Controls
+                For Each cbr As CommandBarControl In cbMain.Controls
                     ' Both tests are always evaluated because And does not short-circuit. Only a
                     ' popup named "Windows" is searched, and Exit For stops at the first one
                     ' found.
-                    If cbr.accName = "Windows" And cbr.Type = Microsoft.Office.Core.MsoControlType.msoControlPopup Then
-                        With CType(cbr, Microsoft.Office.Core.CommandBarPopup)
-                            For Each oControl As Microsoft.Office.Core.CommandBarControl In .Controls
+                    If cbr.accName = "Windows" And cbr.Type = MsoControlType.msoControlPopup Then
+                        With CType(cbr, CommandBarPopup)
+                            For Each oControl As CommandBarControl In .Controls
                                 ' Only the WindowLayoutsManager entry changes visibility. Every
                                 ' other control in the popup keeps its current state.
                                 Select Case CmbUtils.GetCommandNameFromControl(oDTE, oAddin, oControl)
@@ -322,15 +322,15 @@ Namespace AppCommandbars
     Friend Class CbrStandardNames
 
         'Standard Names...
-        Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "NamingStandardsManager", "&Naming Standards Manager...", "Opens the 'Naming Standards Manager' window", EResImage.axIMG_NAMINGSTANDARDSMANAGER, "AXCS112")
+        Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "NamingStandardsManager", "&Naming Standards Manager...", "Opens the 'Naming Standards Manager' window", EResImage.eciStandardsManager, "AXCS112")
         End Sub
 
         Public Sub UISetup_AddCommands()
-            CmbUtils.AddCommand(g_dteMain, g_addinMain, "NamingStandardsManager", "&Naming Standards Manager...", "Opens the 'Naming Standards Manager' window", EResImage.axIMG_NAMINGSTANDARDSMANAGER)
+            CmbUtils.AddCommand(g_dteMain, g_addinMain, "NamingStandardsManager", "&Naming Standards Manager...", "Opens the 'Naming Standards Manager' window", EResImage.eciStandardsManager)
         End Sub
 
-        Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+        Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
         End Sub
 
         Public Sub SetToolbarButtonsVisibility()
@@ -383,7 +383,7 @@ Namespace AppCommandbars
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                g_oUtils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                     "Exception caught by the generic procedure handler in: " & _
                     "SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrStandardNames.StandardsManager", ex)
             Finally
@@ -397,7 +397,7 @@ Namespace AppCommandbars
         ''' </summary>
         Public Sub ShowHideObsoleteCommands(ByVal oDTE As EnvDTE.DTE, _
                                             ByVal oAddin As EnvDTE.AddIn, _
-                                            ByVal cbMain As Microsoft.Office.Core.CommandBar)
+                                            ByVal cbMain As CommandBar)
 
             On Error Resume Next
             If Not cbMain Is Nothing Then
@@ -407,7 +407,7 @@ Namespace AppCommandbars
 
                 ' Only the direct controls of cbMain are scanned, so a NamingStandardsManager
                 ' button inside a popup is not reached.
-                For Each oControl As Microsoft.Office.Core.CommandBarControl In cbMain.Controls
+                For Each oControl As CommandBarControl In cbMain.Controls
                     Select Case CmbUtils.GetCommandNameFromControl(oDTE, oAddin, oControl)
                         Case "NamingStandardsManager" : oControl.Visible = bState
                     End Select

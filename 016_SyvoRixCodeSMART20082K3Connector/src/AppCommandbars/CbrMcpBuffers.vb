@@ -19,14 +19,14 @@ Namespace AppCommandbars
 Friend Class CbrMcpBuffers
 
     'initializing our command bars - pass our parent command bars to this.
-    Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+    Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
         ' The name given here must match the command name registered in UISetup_AddCommands and
         ' handled in HandleCommand.
         Globals.CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, _
                                                             "ViewMultipleCopyAndPasteBuffers", _
                                                             "Multiple Copy-and-Paste Buffers &View...", _
                                                             "Shows the 'Multiple Copy && Paste Buffers' dialog box", _
-                                                            Globals.EResImage.EMcpBuffersBig, _
+                                                            Globals.EResImage.eciMultipleCopyAndPaste, _
                                                             "", _
                                                             True, _
                                                             MsoButtonStyle.msoButtonIconAndCaption, _
@@ -44,31 +44,31 @@ Friend Class CbrMcpBuffers
                                     "ViewMultipleCopyAndPasteBuffers", _
                                     "Multiple Copy-and-Paste Buffers &View...", _
                                     "Shows the 'Multiple Copy && Paste Buffers' dialog box", _
-                                    Globals.EResImage.EMcpBuffersBig, _
+                                    Globals.EResImage.eciMultipleCopyAndPaste, _
                                     "")
 
         ' The digit at the end of each name is read back by CopyBuffer and PasteBuffer as the
         ' buffer index, so it must stay the last character.
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer0", "Copy Buffer &0...", "Copy Buffer 0", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.ECopyBufffer0))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer1", "Copy Buffer &1...", "Copy Buffer 1", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.ECopyBufffer1))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer2", "Copy Buffer &2...", "Copy Buffer 2", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.ECopyBufffer2))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer3", "Copy Buffer &3...", "Copy Buffer 3", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.ECopyBufffer3))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer4", "Copy Buffer &4...", "Copy Buffer 4", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.ECopyBufffer4))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer5", "Copy Buffer &5...", "Copy Buffer 5", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.ECopyBufffer5))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer6", "Copy Buffer &6...", "Copy Buffer 6", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.ECopyBufffer6))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer7", "Copy Buffer &7...", "Copy Buffer 7", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.ECopyBufffer7))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer8", "Copy Buffer &8...", "Copy Buffer 8", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.ECopyBufffer8))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer9", "Copy Buffer &9...", "Copy Buffer 9", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.ECopyBufffer9))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer0", "Paste Buffer &0...", "Paste Buffer 0", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.EPasteBufffer0))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer1", "Paste Buffer &1...", "Paste Buffer 1", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.EPasteBufffer1))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer2", "Paste Buffer &2...", "Paste Buffer 2", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.EPasteBufffer2))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer3", "Paste Buffer &3...", "Paste Buffer 3", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.EPasteBufffer3))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer4", "Paste Buffer &4...", "Paste Buffer 4", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.EPasteBufffer4))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer5", "Paste Buffer &5...", "Paste Buffer 5", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.EPasteBufffer5))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer6", "Paste Buffer &6...", "Paste Buffer 6", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.EPasteBufffer6))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer7", "Paste Buffer &7...", "Paste Buffer 7", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.EPasteBufffer7))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer8", "Paste Buffer &8...", "Paste Buffer 8", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.EPasteBufffer8))
-        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer9", "Paste Buffer &9...", "Paste Buffer 9", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.EPasteBufffer9))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer0", "Copy Buffer &0...", "Copy Buffer 0", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer0))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer1", "Copy Buffer &1...", "Copy Buffer 1", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer1))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer2", "Copy Buffer &2...", "Copy Buffer 2", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer2))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer3", "Copy Buffer &3...", "Copy Buffer 3", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer3))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer4", "Copy Buffer &4...", "Copy Buffer 4", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer4))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer5", "Copy Buffer &5...", "Copy Buffer 5", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer5))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer6", "Copy Buffer &6...", "Copy Buffer 6", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer6))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer7", "Copy Buffer &7...", "Copy Buffer 7", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer7))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer8", "Copy Buffer &8...", "Copy Buffer 8", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer8))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "CopyBuffer9", "Copy Buffer &9...", "Copy Buffer 9", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer9))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer0", "Paste Buffer &0...", "Paste Buffer 0", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer0))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer1", "Paste Buffer &1...", "Paste Buffer 1", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer1))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer2", "Paste Buffer &2...", "Paste Buffer 2", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer2))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer3", "Paste Buffer &3...", "Paste Buffer 3", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer3))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer4", "Paste Buffer &4...", "Paste Buffer 4", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer4))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer5", "Paste Buffer &5...", "Paste Buffer 5", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer5))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer6", "Paste Buffer &6...", "Paste Buffer 6", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer6))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer7", "Paste Buffer &7...", "Paste Buffer 7", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer7))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer8", "Paste Buffer &8...", "Paste Buffer 8", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer8))
+        Globals.CmbUtils.AddCommand(g_dteMain, g_addinMain, "PasteBuffer9", "Paste Buffer &9...", "Paste Buffer 9", -1, g_oKeybShortcuts.GetShortcutString(Globals.KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer9))
     End Sub
 
     Public Sub Initialize()

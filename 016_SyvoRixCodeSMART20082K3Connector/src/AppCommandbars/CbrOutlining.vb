@@ -22,9 +22,9 @@ End Sub
 'UI Setup - Commandbars
 '====================================================================
 
-Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
 'Add the commandbar controls
-Dim cbrMenu As Microsoft.Office.Core.CommandBar
+Dim cbrMenu As CommandBar
 
 ' The popup is placed on the parent bar given by the caller. An ampersand in a caption marks the
 ' access key.
@@ -32,20 +32,20 @@ cbrMenu = CmbUtils.AddPopupMenu(g_dteMain, ParentCommandbar, "Code O&utlining", 
     "AXCS075", False, 0)
 
 CmbUtils.AddButton(g_dteMain, g_addinMain, cbrMenu, "CollapseDefinitions", _
-    "Collapse &Definitions", "Collapses Definitions", EResImage.eNone, "", False, _
-    Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+    "Collapse &Definitions", "Collapses Definitions", EResImage.eciNone, "", False, _
+    MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 CmbUtils.AddButton(g_dteMain, g_addinMain, cbrMenu, "CollapseRegions", _
-    "Collapse R&egions", "Collapses all 'Region' definitions in the current document", EResImage.eNone, "", False, _
-    Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+    "Collapse R&egions", "Collapses all 'Region' definitions in the current document", EResImage.eciNone, "", False, _
+    MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 CmbUtils.AddButton(g_dteMain, g_addinMain, cbrMenu, "CollapseZones", _
-    "Collapse Z&ones", "Collapses all 'Zone' definitions in the current document", EResImage.eNone, "", False, _
-    Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+    "Collapse Z&ones", "Collapses all 'Zone' definitions in the current document", EResImage.eciNone, "", False, _
+    MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 CmbUtils.AddButton(g_dteMain, g_addinMain, cbrMenu, "CreateRegionFromSelection", _
-    "Create &Region From Selection...", "Creates a new 'Region' based on the current selection", EResImage.eCreateRegion, "", True, _
-    Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+    "Create &Region From Selection...", "Creates a new 'Region' based on the current selection", EResImage.eciCreateRegion, "", True, _
+    MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 CmbUtils.AddButton(g_dteMain, g_addinMain, cbrMenu, "CreateZoneFromSelection", _
-    "Create &Zone From Selection...", "Creates a new 'Zone' based on the current selection", EResImage.eCreateZone, "", False, _
-    Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+    "Create &Zone From Selection...", "Creates a new 'Zone' based on the current selection", EResImage.eciCreateZone, "", False, _
+    MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
 End Sub
 
@@ -55,40 +55,40 @@ End Sub
 ''' </summary>
 Public Sub UISetup_AddCommands()
 CmbUtils.AddCommand(g_dteMain, g_addinMain, "CollapseDefinitions", _
-    "Collapse &Definitions", "Collapses Definitions", EResImage.eNone, "")
+    "Collapse &Definitions", "Collapses Definitions", EResImage.eciNone, "")
 CmbUtils.AddCommand(g_dteMain, g_addinMain, "CollapseRegions", _
-    "Collapse R&egions", "Collapses all 'Region' definitions in the current document", EResImage.eNone, "")
+    "Collapse R&egions", "Collapses all 'Region' definitions in the current document", EResImage.eciNone, "")
 CmbUtils.AddCommand(g_dteMain, g_addinMain, "CollapseZones", _
-    "Collapse Z&ones", "Collapses all 'Zone' definitions in the current document", EResImage.eNone, "")
+    "Collapse Z&ones", "Collapses all 'Zone' definitions in the current document", EResImage.eciNone, "")
 CmbUtils.AddCommand(g_dteMain, g_addinMain, "CreateRegionFromSelection", _
-    "Create &Region From Selection...", "Creates a new 'Region' based on the current selection", EResImage.eCreateRegion, "")
+    "Create &Region From Selection...", "Creates a new 'Region' based on the current selection", EResImage.eciCreateRegion, "")
 CmbUtils.AddCommand(g_dteMain, g_addinMain, "CreateZoneFromSelection", _
-    "Create &Zone From Selection...", "Creates a new 'Zone' based on the current selection", EResImage.eCreateZone, "")
+    "Create &Zone From Selection...", "Creates a new 'Zone' based on the current selection", EResImage.eciCreateZone, "")
 End Sub
 
-Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
 ' Add the commandbar controls
-Dim cbrMenu As Microsoft.Office.Core.CommandBar
+Dim cbrMenu As CommandBar
 
 cbrMenu = CmbUtils.AddPopupMenu(g_dteMain, ParentCommandbar, "Outlining", _
     "A_7", True, 0)
 
 CmbUtils.AddButton(g_dteMain, g_addinMain, cbrMenu, "CollapseDefinitions", _
-    "Collapse &Definitions", "Collapses Definitions", EResImage.eNone, "", False, _
-    Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+    "Collapse &Definitions", "Collapses Definitions", EResImage.eciNone, "", False, _
+    MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 CmbUtils.AddButton(g_dteMain, g_addinMain, cbrMenu, "CollapseRegions", _
-    "Collapse R&egions", "Collapses all 'Region' definitions in the current document", EResImage.eNone, "", False, _
-    Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+    "Collapse R&egions", "Collapses all 'Region' definitions in the current document", EResImage.eciNone, "", False, _
+    MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 CmbUtils.AddButton(g_dteMain, g_addinMain, cbrMenu, "CollapseZones", _
-    "Collapse Z&ones", "Collapses all 'Zone' definitions in the current document", EResImage.eNone, "", False, _
-    Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+    "Collapse Z&ones", "Collapses all 'Zone' definitions in the current document", EResImage.eciNone, "", False, _
+    MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 'BEGIN Create new Zones From Selection
 CmbUtils.AddButton(g_dteMain, g_addinMain, cbrMenu, "CreateRegionFromSelection", _
-    "Create &Region From Selection...", "Creates a new 'Region' based on the current selection", EResImage.eCreateRegion, "", True, _
-    Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+    "Create &Region From Selection...", "Creates a new 'Region' based on the current selection", EResImage.eciCreateRegion, "", True, _
+    MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 CmbUtils.AddButton(g_dteMain, g_addinMain, cbrMenu, "CreateZoneFromSelection", _
-    "Create &Zone From Selection...", "Creates a new 'Zone' based on the current selection", EResImage.eCreateZone, "", False, _
-    Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+    "Create &Zone From Selection...", "Creates a new 'Zone' based on the current selection", EResImage.eciCreateZone, "", False, _
+    MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 '   END
 End Sub
 
@@ -130,26 +130,26 @@ End Function
 ''' Adds the same two create buttons to both bars. The private overload skips a bar that is Nothing,
 ''' so either argument may be missing.
 ''' </summary>
-Public Sub UISetup_AddToCodeWindowMenu(ByVal CodeWindowCommandbar As Microsoft.Office.Core.CommandBar, ByVal PopupCommandbar As Microsoft.Office.Core.CommandBar)
+Public Sub UISetup_AddToCodeWindowMenu(ByVal CodeWindowCommandbar As CommandBar, ByVal PopupCommandbar As CommandBar)
   UISetup_AddToCodeWindowMenu(CodeWindowCommandbar)
   UISetup_AddToCodeWindowMenu(PopupCommandbar)
 End Sub
 
-Private Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As Microsoft.Office.Core.CommandBar)
+Private Sub UISetup_AddToCodeWindowMenu(ByVal ParentCommandbar As CommandBar)
 ' A missing bar is skipped quietly rather than raising an error.
 If ParentCommandbar Is Nothing Then Exit Sub
 
 '   BEGIN Create new Zones From Selection
   CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CreateRegionFromSelection", _
                                 "Create &Region From Selection", _
-                                "Create a new 'Region' based on the current selection", EResImage.eCreateRegion, _
+                                "Create a new 'Region' based on the current selection", EResImage.eciCreateRegion, _
                                 "CodeSMART_D_3", True, _
-                                Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                                MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
   CmbUtils.AddButton(g_dteMain, g_addinMain, ParentCommandbar, "CreateZoneFromSelection", _
                                 "Create &Zone From Selection", _
-                                "Create a new 'Zone' based on the current selection", EResImage.eCreateZone, _
+                                "Create a new 'Zone' based on the current selection", EResImage.eciCreateZone, _
                                 "CodeSMART_D_4", False, _
-                                Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                                MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 '   END
 
 End Sub
@@ -181,12 +181,12 @@ Try
       Exit Try
     End If
 
-    If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.eNoneEditorSelection Then
+    If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtNone Then
       StdNoDocActiveMessage(False)
       Exit Try
     End If
 
-    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eVisualBasic) Then
+    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
       StdNoDocActiveMessage(False)
       Exit Try
     End If
@@ -228,12 +228,12 @@ Try
       Exit Try
     End If
 
-    If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.eNoneEditorSelection Then
+    If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtNone Then
       StdNoDocActiveMessage(False)
       Exit Try
     End If
 
-    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eVisualBasic) Then
+    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
       StdNoDocActiveMessage(False)
       Exit Try
     End If
@@ -270,12 +270,12 @@ Try
       Exit Try
     End If
 
-    If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.eNoneEditorSelection Then
+    If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtNone Then
       StdNoDocActiveMessage(False)
       Exit Try
     End If
 
-    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eVisualBasic) Then
+    If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
       StdNoDocActiveMessage(False)
       Exit Try
     End If
@@ -316,12 +316,12 @@ Try
     Exit Try
   End If
 
-  If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.eNoneEditorSelection Then
+  If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtNone Then
     StdNoDocActiveMessage(False)
     Exit Try
   End If
 
-  If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eVisualBasic) Then
+  If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
     StdNoDocActiveMessage(False)
     Exit Try
   End If
@@ -368,12 +368,12 @@ Try
     Exit Try
   End If
 
-  If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.eNoneEditorSelection Then
+  If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtNone Then
     StdNoDocActiveMessage(False)
     Exit Try
   End If
 
-  If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eVisualBasic) Then
+  If Not IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) Then
     StdNoDocActiveMessage(False)
     Exit Try
   End If

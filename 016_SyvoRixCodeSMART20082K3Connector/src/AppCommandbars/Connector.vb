@@ -27,35 +27,35 @@ Friend Class CbrExtendedFind
 
     Public Sub UISetup_AddToMenu(ByVal ParentCommandbar As CommandBar)
 
-        g_cmbUtils.AddButton(g_dteMain, g_addinMain, _
+        CmbUtils.AddButton(g_dteMain, g_addinMain, _
                    ParentCommandbar, "FindAndReplace", _
                    "Extended &Find and Replace...", _
                    "Opens the 'Extended Find and Replace' dialog box", _
-                   Globals.EResImage.bmpFindDialog, _
+                   Globals.EResImage.eciExtendedFind, _
                    "AXCS080", True, MsoButtonStyle.msoButtonIconAndCaption, _
-                   g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.ExtFind), 0, False)
+                   g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.FindAndReplace), 0, False)
 
-        g_cmbUtils.AddButton(g_dteMain, g_addinMain, _
+        CmbUtils.AddButton(g_dteMain, g_addinMain, _
                             ParentCommandbar, "FindLocally", _
                             "Find Selection &Locally", _
                             "Find the currently selected text in the active document (unattended)", _
-                            Globals.EResImage.bmpFindLocally, _
+                            Globals.EResImage.eciFindLocally, _
                             "AXCS081", False, MsoButtonStyle.msoButtonIconAndCaption, _
-                            g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.ExtFindLocally), 0, False)
+                            g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.FindLocally), 0, False)
 
-        g_cmbUtils.AddButton(g_dteMain, g_addinMain, _
+        CmbUtils.AddButton(g_dteMain, g_addinMain, _
                     ParentCommandbar, "FindReferences", _
                     "Find &References in Code...", _
                     "Finds the current code element's references in code", _
-                    Globals.EResImage.bmpFindRefs, _
+                    Globals.EResImage.eciFindMemberRefs, _
                     "AXCS085", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
 
-        g_cmbUtils.AddButton(g_dteMain, g_addinMain, _
+        CmbUtils.AddButton(g_dteMain, g_addinMain, _
                                 ParentCommandbar, "ShowDifferences", _
                                 "&Show Differences...", _
                                 "Opens the 'Show Differences' window", _
-                                Globals.EResImage.bmpShowDiff, _
+                                Globals.EResImage.eciShowDifferences, _
                                 "AXCS090", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
     End Sub
@@ -65,81 +65,81 @@ Friend Class CbrExtendedFind
     ''' here means renaming it there too.
     ''' </summary>
     Public Sub UISetup_AddCommands()
-        g_cmbUtils.AddCommand(g_dteMain, g_addinMain, "FindAndReplace", "Extended &Find and Replace...", "Opens the 'Extended Find and Replace' dialog box", Globals.EResImage.bmpFindDialog, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.ExtFind))
-        g_cmbUtils.AddCommand(g_dteMain, g_addinMain, "FindLocally", "Locally &Find", "Find the currently selected text in the active component code (unattended)", Globals.EResImage.bmpFindLocally, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.ExtFindLocally))
-        g_cmbUtils.AddCommand(g_dteMain, g_addinMain, "FindReferences", "Find &References in Code...", "Finds the current code element's references in code", Globals.EResImage.bmpFindRefs, "")
-        g_cmbUtils.AddCommand(g_dteMain, g_addinMain, "FindReferencesCW", "&Find References in Code", "Find current code element references in code", Globals.EResImage.bmpFindRefs, "")
-        g_cmbUtils.AddCommand(g_dteMain, g_addinMain, "ShowDifferences", "&Show Differences...", "Opens the 'Show Differences' window", Globals.EResImage.bmpShowDiff, "")
-        g_cmbUtils.AddCommand(g_dteMain, g_addinMain, "FindReplace1Pane", "Find and Replace Results &1", "Shows or sets the focus to the Extended Find and Replace Pane 1", Globals.EResImage.bmpFindDialogPane1, "")
-        g_cmbUtils.AddCommand(g_dteMain, g_addinMain, "FindReplace2Pane", "Find and Replace Results &2", "Shows or sets the focus to the Extended Find and Replace Pane 2", Globals.EResImage.bmpFindDialogPane2, "")
-        g_cmbUtils.AddCommand(g_dteMain, g_addinMain, "FindReferencesPane", "Find &References Results", "Shows or sets the focus to the Find References results window", Globals.EResImage.bmpFindRefs, "")
-        g_cmbUtils.AddCommand(g_dteMain, g_addinMain, "FindBookmarksPane", "Find &Bookmarks Results", "Shows or sets the focus to the Find Bookmarks results window", Globals.EResImage.bmpFindBkmks, "")
-        g_cmbUtils.AddCommand(g_dteMain, g_addinMain, "ShowDifferences", "&Show Differences...", "Opens the 'Show Differences' window", Globals.EResImage.bmpShowDiff, "")
-        g_cmbUtils.AddCommand(g_dteMain, g_addinMain, "FindAndReplace1", "&New Find and Replace...", "Opens the 'Extended Find and Replace' dialog box", Globals.EResImage.bmpFindDialogPane1, "")
-        g_cmbUtils.AddCommand(g_dteMain, g_addinMain, "FindAndReplace2", "&New Find and Replace...", "Opens the 'Extended Find and Replace' dialog box", Globals.EResImage.bmpFindDialogPane2, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "FindAndReplace", "Extended &Find and Replace...", "Opens the 'Extended Find and Replace' dialog box", Globals.EResImage.eciExtendedFind, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.FindAndReplace))
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "FindLocally", "Locally &Find", "Find the currently selected text in the active component code (unattended)", Globals.EResImage.eciFindLocally, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.FindLocally))
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "FindReferences", "Find &References in Code...", "Finds the current code element's references in code", Globals.EResImage.eciFindMemberRefs, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "FindReferencesCW", "&Find References in Code", "Find current code element references in code", Globals.EResImage.eciFindMemberRefs, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ShowDifferences", "&Show Differences...", "Opens the 'Show Differences' window", Globals.EResImage.eciShowDifferences, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "FindReplace1Pane", "Find and Replace Results &1", "Shows or sets the focus to the Extended Find and Replace Pane 1", Globals.EResImage.eciExtendedFind1, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "FindReplace2Pane", "Find and Replace Results &2", "Shows or sets the focus to the Extended Find and Replace Pane 2", Globals.EResImage.eciExtendedFind2, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "FindReferencesPane", "Find &References Results", "Shows or sets the focus to the Find References results window", Globals.EResImage.eciFindMemberRefs, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "FindBookmarksPane", "Find &Bookmarks Results", "Shows or sets the focus to the Find Bookmarks results window", Globals.EResImage.eciFindBookmarks, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ShowDifferences", "&Show Differences...", "Opens the 'Show Differences' window", Globals.EResImage.eciShowDifferences, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "FindAndReplace1", "&New Find and Replace...", "Opens the 'Extended Find and Replace' dialog box", Globals.EResImage.eciExtendedFind1, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "FindAndReplace2", "&New Find and Replace...", "Opens the 'Extended Find and Replace' dialog box", Globals.EResImage.eciExtendedFind2, "")
     End Sub
 
     Public Sub UISetup_AddToToolbar(ByVal ParentCommandbar As CommandBar)
 
-        g_cmbUtils.AddButton(g_dteMain, g_addinMain, _
+        CmbUtils.AddButton(g_dteMain, g_addinMain, _
                                ParentCommandbar, "FindAndReplace", _
                                "Perform a &Find and Replace...", _
                                "Opens the 'Extended Find and Replace' dialog box", _
-                               Globals.EResImage.bmpFindDialog, _
+                               Globals.EResImage.eciExtendedFind, _
                                "A_3", True, MsoButtonStyle.msoButtonIcon, "", 0, False)
 
-        g_cmbUtils.AddButton(g_dteMain, g_addinMain, _
+        CmbUtils.AddButton(g_dteMain, g_addinMain, _
                            ParentCommandbar, "FindLocally", _
                            "Perform a &Local Find", _
                            "Find the currently selected text in the active document code (unattended)", _
-                           Globals.EResImage.bmpFindLocally, _
+                           Globals.EResImage.eciFindLocally, _
                            "A_15", False, MsoButtonStyle.msoButtonIcon, "", 0, False)
 
-        g_cmbUtils.AddButton(g_dteMain, g_addinMain, _
+        CmbUtils.AddButton(g_dteMain, g_addinMain, _
             ParentCommandbar, "FindReferences", _
             "Find &References in Code...", _
             "Finds the current code element's references in code", _
-            Globals.EResImage.bmpFindRefs, _
+            Globals.EResImage.eciFindMemberRefs, _
             "A_4", False, MsoButtonStyle.msoButtonIcon, "", 0, False)
 
-        g_cmbUtils.AddButton(g_dteMain, g_addinMain, _
+        CmbUtils.AddButton(g_dteMain, g_addinMain, _
                ParentCommandbar, "FindBookmarks", _
                "Find &Bookmarks and Task List tokens...", _
                "Find bookmarks and Task List tokens in code at a specified scope", _
-               Globals.EResImage.bmpFindBkmks, _
+               Globals.EResImage.eciFindBookmarks, _
                "A_14", False, MsoButtonStyle.msoButtonIcon, "", 0, False)
 
         ' The result pane buttons below are placed in this popup, not directly on the toolbar. A
         ' caller must pass cbpResultsMW rather than ParentCommandbar to keep them grouped.
-        Dim cbpResultsMW As CommandBar = g_cmbUtils.AddPopupMenu( _
+        Dim cbpResultsMW As CommandBar = CmbUtils.AddPopupMenu( _
             g_dteMain, ParentCommandbar, "Results", "A_6", _
             False, 0)
 
         ' An empty tag string is passed for the popup items, unlike the toolbar buttons above,
         ' which carry tags.
-        g_cmbUtils.AddButton(g_dteMain, g_addinMain, _
+        CmbUtils.AddButton(g_dteMain, g_addinMain, _
                                 cbpResultsMW, "FindReplace1Pane", _
                                 "Find and Replace Results &1", _
                                 "Shows or sets the focus to the Extended Find and Replace Pane 1", _
-                                Globals.EResImage.bmpFindDialogPane1, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                                Globals.EResImage.eciExtendedFind1, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
-        g_cmbUtils.AddButton(g_dteMain, g_addinMain, _
+        CmbUtils.AddButton(g_dteMain, g_addinMain, _
                             cbpResultsMW, "FindReplace2Pane", _
                             "Find and Replace Results &2", _
                             "Shows or sets the focus to the Extended Find and Replace Pane 2", _
-                            Globals.EResImage.bmpFindDialogPane2, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                            Globals.EResImage.eciExtendedFind2, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
-        g_cmbUtils.AddButton(g_dteMain, g_addinMain, _
+        CmbUtils.AddButton(g_dteMain, g_addinMain, _
                             cbpResultsMW, "FindReferencesPane", _
                             "Find &References Results", _
                             "Shows or sets the focus to the Find References results window", _
-                            Globals.EResImage.bmpFindRefs, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                            Globals.EResImage.eciFindMemberRefs, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
-        g_cmbUtils.AddButton(g_dteMain, g_addinMain, _
+        CmbUtils.AddButton(g_dteMain, g_addinMain, _
                             cbpResultsMW, "FindBookmarksPane", _
                             "Find &Bookmarks Results", _
                             "Shows or sets the focus to the Find Bookmarks results window", _
-                            Globals.EResImage.bmpFindBkmks, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                            Globals.EResImage.eciFindBookmarks, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
     End Sub
 
     Public Sub SetToolbarButtonsVisibility()
@@ -398,11 +398,11 @@ Friend Class CbrExtendedFind
         ' Nothing.
         If ParentCommandbar Is Nothing Then Exit Sub
 
-        g_cmbUtils.AddButton(g_dteMain, g_addinMain, _
+        CmbUtils.AddButton(g_dteMain, g_addinMain, _
                  ParentCommandbar, "FindReferencesCW", _
                  "&Find References in Code", _
                  "Find current code element references in code", _
-                 Globals.EResImage.bmpFindRefs, _
+                 Globals.EResImage.eciFindMemberRefs, _
                  "CodeSMART_D_11", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
     End Sub

@@ -99,7 +99,7 @@ Friend Class MainCommandbar
         ' Best effort: any error here is swallowed, including GetMainCommandbar failing to find or
         ' create the menu, so the visibility restore below still runs.
         Try
-            Dim oCbMain As Microsoft.Office.Core.CommandBar
+            Dim oCbMain As CommandBar
             oCbMain = GetMainCommandbar()
 
             oCbrDesignerTools.ShowHideObsoleteCommands(g_dteMain, g_addinMain, oCbMain)
@@ -127,9 +127,9 @@ Friend Class MainCommandbar
     ''' the failing step in the message.
     ''' </summary>
     Private Sub SaveRestoreCSCommandbarsVisibility(ByVal bShow As Boolean)
-        Dim ccX As Microsoft.Office.Core.CommandBarControl
+        Dim ccX As CommandBarControl
         Dim sExpMsg As String
-        Dim cbXX As Microsoft.Office.Core.CommandBar
+        Dim cbXX As CommandBar
         Dim sKey As String
 
         sExpMsg = String.Empty
@@ -231,7 +231,7 @@ Friend Class MainCommandbar
             Next
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception while restoring CodeSMART commandbars visibility " & sExpMsg & ".", oExc)
+            Globals.Utils.ExceptionMessage("Exception while restoring CodeSMART commandbars visibility " & sExpMsg & ".", oExc)
         End Try
 
     End Sub
@@ -333,15 +333,15 @@ Friend Class MainCommandbar
     ''' </summary>
     Private Sub UISetup_CreateFakeObjects()
         Dim oCmd As EnvDTE.Command
-        Dim oCbX As Microsoft.Office.Core.CommandBar
-        Dim oCbxp As Microsoft.Office.Core.CommandBar
+        Dim oCbX As CommandBar
+        Dim oCbxp As CommandBar
 
-        oCmd = CmbUtils.AddCommand(g_dteMain, g_addinMain, "Fake2", "fake2", "", EResImage.UNUSED_AXCSDB_NO_IMAGE, "")
+        oCmd = CmbUtils.AddCommand(g_dteMain, g_addinMain, "Fake2", "fake2", "", EResImage.eciNone, "")
 
         oCbX = CmbUtils.GetCommandbar(g_dteMain, "Fake2" & " - by " & "CodeSMART")
 
         oCbxp = CmbUtils.AddPopupMenu(g_dteMain, oCbX, "Fake2", "", False, 0)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbxp, "Fake2", "Fake2", "", EResImage.UNUSED_AXCSDB_NO_IMAGE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbxp, "Fake2", "Fake2", "", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
     End Sub
 
@@ -351,8 +351,8 @@ Friend Class MainCommandbar
     ''' therefore already returns True, so the caller must act on the first result.
     ''' </summary>
     Public Function AreFakeObjectsOkay() As Boolean
-        Dim cbx As Microsoft.Office.Core.CommandBar
-        Dim cbxp As Microsoft.Office.Core.CommandBar
+        Dim cbx As CommandBar
+        Dim cbxp As CommandBar
 
         cbx = CmbUtils.GetCommandbar(g_dteMain, "Fake2" & " - by " & "CodeSMART")
         ' This uses the same command bar name and popup caption as UISetup_CreateFakeObjects, so
@@ -361,7 +361,7 @@ Friend Class MainCommandbar
 
         If cbxp.Controls.Count = 0 Then
             If Not cbxp.Enabled Then cbxp.Enabled = True
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "Fake2", "Fake2", "", EResImage.UNUSED_AXCSDB_NO_IMAGE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "Fake2", "Fake2", "", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
             Return False
         End If
 
@@ -393,9 +393,9 @@ Friend Class MainCommandbar
     ''' </summary>
     Private Sub UISetup_AddGeneralCommands()
         'Explorers
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeExplorer", "&Code Explorer", "Opens the 'Code Explorer' window", EResImage.PRJCTEXP, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CodeExplorer))
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "SynchronizeInCodeExplorer", "&Synchronize in CodeSMART Code Explorer", "Synchronize the selection with the CodeSMART 'Code Explorer'", EResImage.PRJCTEXP, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.SynchronizeInCodeExplorer))
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "DesignerExplorer", "De&signer Explorer", "Opens the 'Designer Explorer' window", EResImage.CONTROLSTREE, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeExplorer", "&Code Explorer", "Opens the 'Code Explorer' window", EResImage.eciCodeExplorer, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CodeExplorer))
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "SynchronizeInCodeExplorer", "&Synchronize in CodeSMART Code Explorer", "Synchronize the selection with the CodeSMART 'Code Explorer'", EResImage.eciCodeExplorer, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.SelectInCodeExplorer))
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "DesignerExplorer", "De&signer Explorer", "Opens the 'Designer Explorer' window", EResImage.eciDesignerExplorer, "")
 
         'Commandbars starting the same way
         oCbrCodeFlow.UISetup_AddCommands()
@@ -415,33 +415,33 @@ Friend Class MainCommandbar
         oCbrXMLComments.UISetup_AddCommands()
 
         'Code Formatters
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeFormatter", "Code Fo&rmatter...", "Opens the 'Code Formatter' wizard", EResImage.CODEFORMATTER, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeFormatterCW", "&Reformat Code", "Reformats the current method or document", EResImage.CODEFORMATTER, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeFormatter", "Code Fo&rmatter...", "Opens the 'Code Formatter' wizard", EResImage.eciCodeReformatter, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeFormatterCW", "&Reformat Code", "Reformats the current method or document", EResImage.eciCodeReformatter, "")
         'Procedure sort
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "SortProcedures", "S&ort Procedures...", "Sort procedures by name and scope", EResImage.SORTPROC, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "SortProcedures", "S&ort Procedures...", "Sort procedures by name and scope", EResImage.eciProcedureSorter, "")
 
         oCbrDesignerTools.UISetup_AddCommands()
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeAnalyzer", "&Code Analyzer...", "Performs Code Analysis", EResImage.S_CAPANE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "DesignerAnalyzer", "&Designer Analyzer...", "Opens the Designer Analyzer", EResImage.S_DAPANE, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeAnalyzer", "&Code Analyzer...", "Performs Code Analysis", EResImage.eciCodeAnalyzer, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "DesignerAnalyzer", "&Designer Analyzer...", "Opens the Designer Analyzer", EResImage.eciDesignerAnalyzer, "")
 
 
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "SpellingChecker", "Spelling C&hecker...", "Checks Spelling at a Specified Scope", EResImage.SPELLING, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ReviewStrings", "Strings &Review...", "Review Strings at a Specified Scope", EResImage.S_RSPANE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Check definition and in-method comments for a Specified Scope", EResImage.S_XAPANE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "Statistics", "Stat&istics...", "Calculates Code Statistics", EResImage.STATISTICS, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "SpellingChecker", "Spelling C&hecker...", "Checks Spelling at a Specified Scope", EResImage.eciSpellingChecker, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ReviewStrings", "Strings &Review...", "Review Strings at a Specified Scope", EResImage.eciReviewStrings, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Check definition and in-method comments for a Specified Scope", EResImage.eciCodeCommentingConformity, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "Statistics", "Stat&istics...", "Calculates Code Statistics", EResImage.eciCodeStatistics, "")
         oCbrCloseWindows.UISetup_AddCommands()
 
         oCbrWindowLayouts.UISetup_AddCommands()
 
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ControlPanel", "CodeSMART Control &Panel...", "Opens the CodeSMART Control Panel", EResImage.MAINAPP, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "OnlineDocumentation", "Online Documentation", "Opens the online documentation", EResImage.HELP, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ControlPanel", "CodeSMART Control &Panel...", "Opens the CodeSMART Control Panel", EResImage.eciOptions, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "OnlineDocumentation", "Online Documentation", "Opens the online documentation", EResImage.eciHelp, "")
 
         'Results panes
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeAnalyzerPane", "&Code Analyzer Results", "Shows or sets the focus to the 'Code Analyzer' Pane", EResImage.S_CAPANE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "DesignerAnalyzerPane", "&Designer Analyzer Results", "Shows or sets the focus to the 'Designer Analyzer' Pane", EResImage.S_DAPANE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "SpellingCheckerPane", "&Spelling Checker Results", "Shows or sets the focus to the 'Spelling Checker' Pane", EResImage.SPELLING, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ReviewStringsPane", "Strings Re&view Results", "Shows or sets the focus to the 'Strings Review' Pane", EResImage.S_RSPANE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeCommentingAnalyzerPane", "Co&de Commenting Analyzer Results", "Shows or sets the focus to the 'Code Commenting Analyzer' Pane", EResImage.S_XAPANE, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeAnalyzerPane", "&Code Analyzer Results", "Shows or sets the focus to the 'Code Analyzer' Pane", EResImage.eciCodeAnalyzer, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "DesignerAnalyzerPane", "&Designer Analyzer Results", "Shows or sets the focus to the 'Designer Analyzer' Pane", EResImage.eciDesignerAnalyzer, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "SpellingCheckerPane", "&Spelling Checker Results", "Shows or sets the focus to the 'Spelling Checker' Pane", EResImage.eciSpellingChecker, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ReviewStringsPane", "Strings Re&view Results", "Shows or sets the focus to the 'Strings Review' Pane", EResImage.eciReviewStrings, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "CodeCommentingAnalyzerPane", "Co&de Commenting Analyzer Results", "Shows or sets the focus to the 'Code Commenting Analyzer' Pane", EResImage.eciCodeCommentingConformity, "")
 
     End Sub
 
@@ -478,19 +478,19 @@ Friend Class MainCommandbar
     Private Sub UISetup_AddResultPanesCommands()
 
         'Results panes
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_BrowseInCode", "Bro&wse In Code", "Browse In Code", EResImage.UNUSED_AXCSDB_NO_IMAGE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_OpenAll", "&Open All", "Open All", EResImage.UNUSED_AXCSDB_NO_IMAGE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_LoadFile", "&Load From File...", "Load From File...", EResImage.UNUSED_AXCSDB_NO_IMAGE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_SaveFile", "Save &To File...", "Save To File...", EResImage.UNUSED_AXCSDB_NO_IMAGE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Refresh", "&Refresh", "Refresh", EResImage.REVIEW, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Clear", "&Clear Results", "Clear Results", EResImage.UNUSED_AXCSDB_NO_IMAGE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Print", "&Print Preview", "Print Preview", EResImage.PRINTPREV, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_GroupByField", "&Group By This Field", "Group By This Field", EResImage.ACTIVEGRP, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_GrouByBox", "Group &By Box", "Group By Box", EResImage.GROUPBOX, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_ShowFields", "Show &Fields...", "Show Fields...", EResImage.UNUSED_AXCSDB_NO_IMAGE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_GroupBy", "Gr&oup By...", "Group By...", EResImage.UNUSED_AXCSDB_NO_IMAGE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_SortBy", "Sor&t By...", "Sort By...", EResImage.UNUSED_AXCSDB_NO_IMAGE, "")
-        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Hide", "&Hide", "Hide", EResImage.UNUSED_AXCSDB_NO_IMAGE, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_BrowseInCode", "Bro&wse In Code", "Browse In Code", EResImage.eciNone, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_OpenAll", "&Open All", "Open All", EResImage.eciNone, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_LoadFile", "&Load From File...", "Load From File...", EResImage.eciNone, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_SaveFile", "Save &To File...", "Save To File...", EResImage.eciNone, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Refresh", "&Refresh", "Refresh", EResImage.eciRefresh, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Clear", "&Clear Results", "Clear Results", EResImage.eciNone, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Print", "&Print Preview", "Print Preview", EResImage.eciPrint, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_GroupByField", "&Group By This Field", "Group By This Field", EResImage.eciGroupByThisField, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_GrouByBox", "Group &By Box", "Group By Box", EResImage.eciGroupByBox, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_ShowFields", "Show &Fields...", "Show Fields...", EResImage.eciNone, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_GroupBy", "Gr&oup By...", "Group By...", EResImage.eciNone, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_SortBy", "Sor&t By...", "Sort By...", EResImage.eciNone, "")
+        CmbUtils.AddCommand(g_dteMain, g_addinMain, "ResultPane_Hide", "&Hide", "Hide", EResImage.eciNone, "")
 
     End Sub
 
@@ -500,48 +500,48 @@ Friend Class MainCommandbar
     ''' command bar cannot be obtained, the menu is left as it is.
     ''' </summary>
     Private Sub UISetup_CreateResultPanesCommandbars()
-        Dim oCbr As Microsoft.Office.Core.CommandBar
+        Dim oCbr As CommandBar
 
         oCbr = CmbUtils.GetCommandbar(g_dteMain, "Result Pane Menu" & " - by " & "CodeSMART" & "")
         If oCbr Is Nothing Then Exit Sub
 
         'Find and Replace
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "FindAndReplace1", "&New Find and Replace...", "New Find and Replace...", EResImage.EXTFIND, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "FindAndReplace1", "&New Find and Replace...", "New Find and Replace...", EResImage.eciExtendedFind, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
         ' The two Find and Replace panes need distinct command names so each opens its own pane.
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "FindAndReplace2", "New Fi&nd and Replace...", "New Find and Replace...", EResImage.XtrFind, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, True)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "FindAndReplace2", "New Fi&nd and Replace...", "New Find and Replace...", EResImage.eciExtendedFind, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, True)
 
         'Find bookmarks
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "FindBookmarks", "&New Bookmarks Search...", "New Bookmarks Search...", EResImage.FIND_BOOKMARK, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "FindBookmarks", "&New Bookmarks Search...", "New Bookmarks Search...", EResImage.eciFindBookmarks, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
         'Code Analyzer
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "CodeAnalyzer", "&New Code Analysis...", "New Code Analysis...", EResImage.S_CAPANE, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "CodeAnalyzer", "&New Code Analysis...", "New Code Analysis...", EResImage.eciCodeAnalyzer, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
         'Designer Analyzer
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "DesignerAnalyzer", "&New Designer Analysis...", "New Designer Analysis...", EResImage.S_DAPANE, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "DesignerAnalyzer", "&New Designer Analysis...", "New Designer Analysis...", EResImage.eciDesignerAnalyzer, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
         'Spelling
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "SpellingChecker", "&New Spelling Check...", "New Spelling Check...", EResImage.SPELLING, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "SpellingChecker", "&New Spelling Check...", "New Spelling Check...", EResImage.eciSpellingChecker, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
         'Review Strings
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ReviewStrings", "&New Strings Review...", "New Strings Review...", EResImage.S_RSPANE, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ReviewStrings", "&New Strings Review...", "New Strings Review...", EResImage.eciReviewStrings, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
         'Comments Analysis
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "CodeCommentingAnalyzer", "&New Code Commenting Analysis...", "New Code Commenting Analysis...", EResImage.S_XAPANE, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "CodeCommentingAnalyzer", "&New Code Commenting Analysis...", "New Code Commenting Analysis...", EResImage.eciCodeCommentingConformity, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
         'Common options
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_BrowseInCode", "Bro&wse In Code", "Browse In Code", EResImage.UNUSED_AXCSDB_NO_IMAGE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 1, False)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_OpenAll", "&Open All", "Open All", EResImage.UNUSED_AXCSDB_NO_IMAGE, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 2, False)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_LoadFile", "&Load From File...", "Load From File...", EResImage.UNUSED_AXCSDB_NO_IMAGE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_SaveFile", "Save &To File...", "Save To File...", EResImage.UNUSED_AXCSDB_NO_IMAGE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_Refresh", "&Refresh", "Refresh", EResImage.REVIEW, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_Clear", "&Clear Results", "Clear Results", EResImage.UNUSED_AXCSDB_NO_IMAGE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_Print", "&Print Preview", "Print Preview", EResImage.PRINTPREV, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_GroupByField", "&Group By This Field", "Group By This Field", EResImage.ACTIVEGRP, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_GrouByBox", "Group &By Box", "Group By Box", EResImage.GROUPBOX, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_ShowFields", "Show &Fields...", "Show Fields...", EResImage.UNUSED_AXCSDB_NO_IMAGE, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_GroupBy", "Gr&oup By...", "Group By...", EResImage.UNUSED_AXCSDB_NO_IMAGE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_SortBy", "Sor&t By...", "Sort By...", EResImage.UNUSED_AXCSDB_NO_IMAGE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_Hide", "&Hide", "Hide", EResImage.UNUSED_AXCSDB_NO_IMAGE, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_BrowseInCode", "Bro&wse In Code", "Browse In Code", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 1, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_OpenAll", "&Open All", "Open All", EResImage.eciNone, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 2, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_LoadFile", "&Load From File...", "Load From File...", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_SaveFile", "Save &To File...", "Save To File...", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_Refresh", "&Refresh", "Refresh", EResImage.eciRefresh, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_Clear", "&Clear Results", "Clear Results", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_Print", "&Print Preview", "Print Preview", EResImage.eciPrint, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_GroupByField", "&Group By This Field", "Group By This Field", EResImage.eciGroupByThisField, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_GrouByBox", "Group &By Box", "Group By Box", EResImage.eciGroupByBox, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_ShowFields", "Show &Fields...", "Show Fields...", EResImage.eciNone, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_GroupBy", "Gr&oup By...", "Group By...", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_SortBy", "Sor&t By...", "Sort By...", EResImage.eciNone, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+        CmbUtils.AddButton(g_dteMain, g_addinMain, oCbr, "ResultPane_Hide", "&Hide", "Hide", EResImage.eciNone, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
     End Sub
 
@@ -700,14 +700,14 @@ Friend Class MainCommandbar
 
 #Region "CodeSMART's top menu here"
 
-            Dim cbx As Microsoft.Office.Core.CommandBar
-            Dim cbxp As Microsoft.Office.Core.CommandBar
+            Dim cbx As CommandBar
+            Dim cbxp As CommandBar
 
             cbx = GetMainCommandbar()
 
             'Explorers
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbx, "CodeExplorer", "&Code Explorer", "Opens the 'Code Explorer' window", EResImage.PRJCTEXP, "AXCS050", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CodeExplorer), 0, False)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbx, "DesignerExplorer", "De&signer Explorer", "Opens the 'Designer Explorer' window", EResImage.CONTROLSTREE, "AXCS061", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbx, "CodeExplorer", "&Code Explorer", "Opens the 'Code Explorer' window", EResImage.eciCodeExplorer, "AXCS050", False, MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CodeExplorer), 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbx, "DesignerExplorer", "De&signer Explorer", "Opens the 'Designer Explorer' window", EResImage.eciDesignerExplorer, "AXCS061", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
             'Commandbars
             oCbrCodeFlow.UISetup_AddToMenu(cbx)
@@ -730,22 +730,22 @@ Friend Class MainCommandbar
             oCbrXMLComments.UISetup_AddToMenu(cbx)
 
             'Code Formatters
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbx, "CodeFormatter", "Code Fo&rmatter...", "Opens the 'Code Formatter' wizard", EResImage.CODEFORMATTER, "AXCS200b", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbx, "CodeFormatter", "Code Fo&rmatter...", "Opens the 'Code Formatter' wizard", EResImage.eciCodeReformatter, "AXCS200b", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
             'Procedure sort
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbx, "SortProcedures", "S&ort Procedures...", "Sort procedures by name and scope", EResImage.SORTPROC, "AXCS210", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbx, "SortProcedures", "S&ort Procedures...", "Sort procedures by name and scope", EResImage.eciProcedureSorter, "AXCS210", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
             'Designer Editing Tools
             oCbrDesignerTools.UISetup_AddToMenu(cbx)
 
             'Reviews
             cbxp = CmbUtils.AddPopupMenu(g_dteMain, cbx, "R&eview and Analysis Tools", "AXCS310", True, 0)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "CodeAnalyzer", "&Code Analyzer...", "Performs Code Analysis", EResImage.S_CAPANE, "AXCS325", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "DesignerAnalyzer", "&Designer Analyzer...", "Opens the Designer Analyzer", EResImage.S_DAPANE, "AXCS329", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "SpellingChecker", "Spelling C&hecker...", "Checks Spelling at a Specified Scope", EResImage.SPELLING, "AXCS330b", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "ReviewStrings", "Strings &Review...", "Review Strings at a Specified Scope", EResImage.S_RSPANE, "AXCS332", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Check definition and in-method comments for a Specified Scope", EResImage.S_XAPANE, "AXCS336", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "Statistics", "Stat&istics...", "Calculates Code Statistics", EResImage.STATISTICS, "AXCS340b", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "CodeAnalyzer", "&Code Analyzer...", "Performs Code Analysis", EResImage.eciCodeAnalyzer, "AXCS325", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "DesignerAnalyzer", "&Designer Analyzer...", "Opens the Designer Analyzer", EResImage.eciDesignerAnalyzer, "AXCS329", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "SpellingChecker", "Spelling C&hecker...", "Checks Spelling at a Specified Scope", EResImage.eciSpellingChecker, "AXCS330b", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "ReviewStrings", "Strings &Review...", "Review Strings at a Specified Scope", EResImage.eciReviewStrings, "AXCS332", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Check definition and in-method comments for a Specified Scope", EResImage.eciCodeCommentingConformity, "AXCS336", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxp, "Statistics", "Stat&istics...", "Calculates Code Statistics", EResImage.eciCodeStatistics, "AXCS340b", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
 
             'Windows
@@ -753,27 +753,27 @@ Friend Class MainCommandbar
             oCbrCloseWindows.UISetup_AddToMenu(cbxp)
             oCbrWindowLayouts.UISetup_AddToMenu(cbxp)
 
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbx, "ControlPanel", "CodeSMART Control &Panel...", "Opens the CodeSMART Control Panel", EResImage.MAINAPP, "AXCS390b", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbx, "OnlineDocumentation", "Online Documentation", "Opens the online documentation", EResImage.HELP, "AXCS410", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbx, "ControlPanel", "CodeSMART Control &Panel...", "Opens the CodeSMART Control Panel", EResImage.eciOptions, "AXCS390b", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbx, "OnlineDocumentation", "Online Documentation", "Opens the online documentation", EResImage.eciHelp, "AXCS410", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
             ' This is set after all controls are added; msoBarNoCustomize stops the user from
             ' customizing the menu.
-            cbx.Protection = Microsoft.Office.Core.MsoBarProtection.msoBarNoCustomize
+            cbx.Protection = MsoBarProtection.msoBarNoCustomize
 
 #End Region
 
         Catch oExc As Exception
             ' A failure leaves the menu partly built, and the rest of UISetup continues because
             ' the exception is reported and swallowed here.
-            Utils.ExceptionMessage("Exception while creating the main menu.", oExc)
+            Globals.Utils.ExceptionMessage("Exception while creating the main menu.", oExc)
         End Try
 
     End Sub
 
     Private Sub ReArrangeMainMenu()
-        Dim ccM As Microsoft.Office.Core.CommandBarPopup
-        Dim ccX As Microsoft.Office.Core.CommandBarControl
-        Dim cbX As Microsoft.Office.Core.CommandBar, cbars As Microsoft.Office.Core.CommandBars
+        Dim ccM As CommandBarPopup
+        Dim ccX As CommandBarControl
+        Dim cbX As CommandBar, cbars As CommandBars
         Dim iX As Integer
 
         cbars = g_dteMain.CommandBars
@@ -803,7 +803,7 @@ Friend Class MainCommandbar
                 ccX.Move(, iX + 1)
             Next
         Catch ex As Exception
-            Utils.ExceptionMessage("Exception while moving commandbardcontrol (rearrange main menu).", ex)
+            Globals.Utils.ExceptionMessage("Exception while moving commandbardcontrol (rearrange main menu).", ex)
         End Try
 
         For iX = iLast To 0 Step -1
@@ -829,11 +829,11 @@ Friend Class MainCommandbar
     Private Sub UISetup_CreateCodeWindowCommandbars()
 #Region "CodeSMART's Code Editor commandbar button here"
 
-        Dim cbars As Microsoft.Office.Core.CommandBars
-        Dim cbarCw As Microsoft.Office.Core.CommandBar
-        Dim cbarM As Microsoft.Office.Core.CommandBar
-        Dim cbxSub As Microsoft.Office.Core.CommandBar
-        Dim ppX As Microsoft.Office.Core.CommandBarControl
+        Dim cbars As CommandBars
+        Dim cbarCw As CommandBar
+        Dim cbarM As CommandBar
+        Dim cbxSub As CommandBar
+        Dim ppX As CommandBarControl
         Dim iX As Integer
 
         Try
@@ -893,18 +893,18 @@ Friend Class MainCommandbar
             oCbrBookmarks.UISetup_AddToCodeWindowMenu(cbxSub, Nothing)
             oCbrCodeFlow.UISetup_AddToCodeWindowMenu(cbxSub, Nothing)
 
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxSub, "SynchronizeInCodeExplorer", "&Synchronize in CodeSMART Code Explorer", "Synchronize the selection with the CodeSMART 'Code Explorer'", EResImage.PRJCTEXP, "CodeSMART_D_5", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.SynchronizeInCodeExplorer), 0, False)
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxSub, "CodeExp_AddToWorkbenchCW", "&Add to Workbench", "Adds the current code element to Workbench", EResImage.WBENCH, "CodeSMART_D_15", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxSub, "SynchronizeInCodeExplorer", "&Synchronize in CodeSMART Code Explorer", "Synchronize the selection with the CodeSMART 'Code Explorer'", EResImage.eciCodeExplorer, "CodeSMART_D_5", True, MsoButtonStyle.msoButtonIconAndCaption, g_oKeybShortcuts.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.SelectInCodeExplorer), 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxSub, "CodeExp_AddToWorkbenchCW", "&Add to Workbench", "Adds the current code element to Workbench", EResImage.eciWorkbench, "CodeSMART_D_15", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
             oCbrCodeBuilders.UISetup_AddToCodeWindowMenu(cbxSub, Nothing)
 
-            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxSub, "CodeFormatterCW", "&Reformat Code", "Reformats the current method or document", EResImage.CODEFORMATTER, "CodeSMART_D_6", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            CmbUtils.AddButton(g_dteMain, g_addinMain, cbxSub, "CodeFormatterCW", "&Reformat Code", "Reformats the current method or document", EResImage.eciCodeReformatter, "CodeSMART_D_6", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
             oCbrErrorHandling.UISetup_AddToCodeWindowMenu(cbxSub, Nothing)
             oCbrOutlining.UISetup_AddToCodeWindowMenu(cbxSub, Nothing)
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception while creating the code window commandbar buttons.", oExc)
+            Globals.Utils.ExceptionMessage("Exception while creating the code window commandbar buttons.", oExc)
         End Try
 
 #End Region
@@ -913,8 +913,8 @@ Friend Class MainCommandbar
 
     Private Sub UISetup_CreateDesignerCommandbars()
         Try
-            Dim cbars As Microsoft.Office.Core.CommandBars
-            Dim cbarD As Microsoft.Office.Core.CommandBar
+            Dim cbars As CommandBars
+            Dim cbarD As CommandBar
 
             cbars = g_dteMain.CommandBars
             ' "Selection" is the command bar this class uses as the designer context menu, the
@@ -924,7 +924,7 @@ Friend Class MainCommandbar
             oCbrDesignerTools.UISetup_AddToDesignerMenu(cbarD)
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception while creating the designer window commandbar buttons.", oExc)
+            Globals.Utils.ExceptionMessage("Exception while creating the designer window commandbar buttons.", oExc)
         End Try
     End Sub
 
@@ -935,9 +935,9 @@ Friend Class MainCommandbar
     ''' </summary>
     Private Sub UISetup_CreateToolbars(ByVal IsUISetupLoadingMode As Boolean)
         Try
-            Dim cbGlobal As Microsoft.Office.Core.CommandBar
-            Dim cbDesigner As Microsoft.Office.Core.CommandBar, cbManagers As Microsoft.Office.Core.CommandBar, cbCodeEditor As Microsoft.Office.Core.CommandBar
-            Dim cbXX As Microsoft.Office.Core.CommandBar, cbXX2 As Microsoft.Office.Core.CommandBar
+            Dim cbGlobal As CommandBar
+            Dim cbDesigner As CommandBar, cbManagers As CommandBar, cbCodeEditor As CommandBar
+            Dim cbXX As CommandBar, cbXX2 As CommandBar
 
 #Region "CodeSMART's global toolbar here"
 
@@ -952,8 +952,8 @@ Friend Class MainCommandbar
             If Not cbGlobal Is Nothing Then
 
                 'Explorers
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbGlobal, "CodeExplorer", "&Code Explorer", "Opens the 'Code Explorer' window", EResImage.PRJCTEXP, "A_1", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIcon, "", 0, False)
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbGlobal, "DesignerExplorer", "&Designer Explorer", "Opens the 'Designer Explorer' window", EResImage.CONTROLSTREE, "A_13", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIcon, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbGlobal, "CodeExplorer", "&Code Explorer", "Opens the 'Code Explorer' window", EResImage.eciCodeExplorer, "A_1", False, MsoButtonStyle.msoButtonIcon, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbGlobal, "DesignerExplorer", "&Designer Explorer", "Opens the 'Designer Explorer' window", EResImage.eciDesignerExplorer, "A_13", False, MsoButtonStyle.msoButtonIcon, "", 0, False)
 
                 'Commandbars 
                 oCbrCodeFlow.UISetup_AddToToolbar(cbGlobal)
@@ -970,10 +970,10 @@ Friend Class MainCommandbar
                 oCbrAdvCodeBuilders.UISetup_AddToToolbar(cbCodeEditor)
 
                 'CodeFormatters
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbCodeEditor, "CodeFormatter", "Code Fo&rmatter...", "Opens the 'Code Formatter' wizard", EResImage.CODEFORMATTER, "B_10", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIcon, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbCodeEditor, "CodeFormatter", "Code Fo&rmatter...", "Opens the 'Code Formatter' wizard", EResImage.eciCodeReformatter, "B_10", True, MsoButtonStyle.msoButtonIcon, "", 0, False)
 
                 'Procedure sort
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbCodeEditor, "SortProcedures", "S&ort Procedures...", "Opens the 'Sort Procedures' wizard", EResImage.SORTPROC, "B_11", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIcon, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbCodeEditor, "SortProcedures", "S&ort Procedures...", "Opens the 'Sort Procedures' wizard", EResImage.eciProcedureSorter, "B_11", False, MsoButtonStyle.msoButtonIcon, "", 0, False)
 
                 'ErrorHandling
                 oCbrErrorHandling.UISetup_AddToToolbar(cbCodeEditor)
@@ -990,20 +990,20 @@ Friend Class MainCommandbar
                 oCbrStandards.UISetup_AddToToolbar(cbManagers)
 
                 cbXX2 = CmbUtils.AddPopupMenu(g_dteMain, cbManagers, "Reviews", "C_5", True, 0)
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "CodeAnalyzer", "&Code Analyzer...", "Performs Code Analysis", EResImage.S_CAPANE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "DesignerAnalyzer", "&Designer Analyzer...", "Opens the Designer Analyzer", EResImage.S_DAPANE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "SpellingChecker", "&Spelling Checker...", "Checks Spelling at a Specified Scope", EResImage.SPELLING, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "ReviewStrings", "Strings &Review...", "Review Strings at a Specified Scope", EResImage.S_RSPANE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Code Commenting Analyzer", EResImage.S_XAPANE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "Statistics", "Stat&istics...", "Calculates Code Statistics", EResImage.STATISTICS, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "CodeAnalyzer", "&Code Analyzer...", "Performs Code Analysis", EResImage.eciCodeAnalyzer, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "DesignerAnalyzer", "&Designer Analyzer...", "Opens the Designer Analyzer", EResImage.eciDesignerAnalyzer, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "SpellingChecker", "&Spelling Checker...", "Checks Spelling at a Specified Scope", EResImage.eciSpellingChecker, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "ReviewStrings", "Strings &Review...", "Review Strings at a Specified Scope", EResImage.eciReviewStrings, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "CodeCommentingAnalyzer", "Co&de Commenting Analyzer...", "Code Commenting Analyzer", EResImage.eciCodeCommentingConformity, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "Statistics", "Stat&istics...", "Calculates Code Statistics", EResImage.eciCodeStatistics, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
                 'Results panes
                 cbXX2 = CmbUtils.AddPopupMenu(g_dteMain, cbManagers, "Results", "C_6", False, 0)
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "CodeAnalyzerPane", "&Code Analyzer Results", "Shows or sets the focus to the 'Code Analyzer' Pane", EResImage.S_CAPANE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "DesignerAnalyzerPane", "&Designer Analyzer Results", "Shows or sets the focus to the 'Designer Analyzer' Pane", EResImage.S_DAPANE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "SpellingCheckerPane", "&Spelling Checker Results", "Shows or sets the focus to the 'Spelling Checker' Pane", EResImage.SPELLING, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "ReviewStringsPane", "Strings Re&view Results", "Shows or sets the focus to the 'Strings Review' Pane", EResImage.S_RSPANE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "CodeCommentingAnalyzerPane", "Co&de Commenting Analyzer Results", "Shows or sets the focus to the 'Code Commenting Analyzer' Pane", EResImage.S_XAPANE, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "CodeAnalyzerPane", "&Code Analyzer Results", "Shows or sets the focus to the 'Code Analyzer' Pane", EResImage.eciCodeAnalyzer, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "DesignerAnalyzerPane", "&Designer Analyzer Results", "Shows or sets the focus to the 'Designer Analyzer' Pane", EResImage.eciDesignerAnalyzer, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "SpellingCheckerPane", "&Spelling Checker Results", "Shows or sets the focus to the 'Spelling Checker' Pane", EResImage.eciSpellingChecker, "", True, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "ReviewStringsPane", "Strings Re&view Results", "Shows or sets the focus to the 'Strings Review' Pane", EResImage.eciReviewStrings, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+                CmbUtils.AddButton(g_dteMain, g_addinMain, cbXX2, "CodeCommentingAnalyzerPane", "Co&de Commenting Analyzer Results", "Shows or sets the focus to the 'Code Commenting Analyzer' Pane", EResImage.eciCodeCommentingConformity, "", False, MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
 
             End If
 
@@ -1021,7 +1021,7 @@ Friend Class MainCommandbar
 #End Region
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception while creating toolbars.", oExc)
+            Globals.Utils.ExceptionMessage("Exception while creating toolbars.", oExc)
         End Try
     End Sub
 
@@ -1029,12 +1029,12 @@ Friend Class MainCommandbar
     ''' On Error Resume Next makes each assignment independent, so a Position the host rejects still
     ''' lets RowIndex and Visible be set. A Nothing toolbar is ignored.
     ''' </summary>
-    Private Sub FinishToolbarCreation(ByVal toolbar As Microsoft.Office.Core.CommandBar)
+    Private Sub FinishToolbarCreation(ByVal toolbar As CommandBar)
         On Error Resume Next
         If toolbar Is Nothing Then Exit Sub
 
         With toolbar
-            .Position = Microsoft.Office.Core.MsoBarPosition.msoBarTop
+            .Position = MsoBarPosition.msoBarTop
             .RowIndex = 3
             .Visible = True
         End With
@@ -1045,8 +1045,8 @@ Friend Class MainCommandbar
     ''' may be Nothing. With True, a missing bar is created as a toolbar, and a bar that still
     ''' cannot be obtained raises an exception instead.
     ''' </summary>
-    Private Function GetToolbarCommandbar(ByVal ToolbarName As String, Optional ByVal CreateItIfMissing As Boolean = True) As Microsoft.Office.Core.CommandBar
-        Dim oCbX As Microsoft.Office.Core.CommandBar, oCbX2 As Microsoft.Office.Core.CommandBar
+    Private Function GetToolbarCommandbar(ByVal ToolbarName As String, Optional ByVal CreateItIfMissing As Boolean = True) As CommandBar
+        Dim oCbX As CommandBar, oCbX2 As CommandBar
 
         oCbX = Nothing
         'Let's find the toobar
@@ -1079,10 +1079,10 @@ Friend Class MainCommandbar
     ''' it goes in at position 9, leaving four existing menus to its right. The function never
     ''' returns Nothing; it throws instead.
     ''' </summary>
-    Private Function GetMainCommandbar() As Microsoft.Office.Core.CommandBar
-        Dim oCbsx As Microsoft.Office.Core.CommandBars
-        Dim oCbMain As Microsoft.Office.Core.CommandBar, oCbMenuBar As Microsoft.Office.Core.CommandBar
-        Dim oCbc As Microsoft.Office.Core.CommandBarControl
+    Private Function GetMainCommandbar() As CommandBar
+        Dim oCbsx As CommandBars
+        Dim oCbMain As CommandBar, oCbMenuBar As CommandBar
+        Dim oCbc As CommandBarControl
         oCbsx = g_dteMain.CommandBars
         oCbMenuBar = oCbsx.Item("MenuBar")
         oCbMain = Nothing
@@ -1092,7 +1092,7 @@ Friend Class MainCommandbar
             If oCbc.Caption = "&CodeSMART" Then
                 ' The cast throws InvalidCastException if a control with this caption is not a
                 ' popup.
-                oCbMain = CType(oCbc, Microsoft.Office.Core.CommandBarPopup).CommandBar
+                oCbMain = CType(oCbc, CommandBarPopup).CommandBar
                 Exit For
             End If
         Next
@@ -1117,7 +1117,7 @@ Friend Class MainCommandbar
     ''' and Width values under Settings\Toolbars, so renaming a toolbar orphans its stored values. A
     ''' name without the suffix keeps everything except its spaces.
     ''' </summary>
-    Private Function GetToolbarKeyName(ByVal cbx As Microsoft.Office.Core.CommandBar) As String
+    Private Function GetToolbarKeyName(ByVal cbx As CommandBar) As String
         Dim sKey As String = ""
 
         sKey = Replace(cbx.Name, " ", "")
@@ -1128,7 +1128,7 @@ Friend Class MainCommandbar
         Return sKey
     End Function
 
-    Private Function MakeToolbarSortedListKey(ByVal cbX As Microsoft.Office.Core.CommandBar) As String
+    Private Function MakeToolbarSortedListKey(ByVal cbX As CommandBar) As String
         Dim sLeft As String = ""
         Dim [sTop] As String = ""
 
@@ -1152,8 +1152,8 @@ Friend Class MainCommandbar
     ''' </summary>
     Public Sub InitToolbarsPositionAndVisibility()
         On Error Resume Next
-        Dim cbM As Microsoft.Office.Core.CommandBar, cbG As Microsoft.Office.Core.CommandBar, cbD As Microsoft.Office.Core.CommandBar, cbC As Microsoft.Office.Core.CommandBar
-        Dim cbs As Microsoft.Office.Core.CommandBars
+        Dim cbM As CommandBar, cbG As CommandBar, cbD As CommandBar, cbC As CommandBar
+        Dim cbs As CommandBars
 
         cbs = g_dteMain.CommandBars
         cbG = cbs.Item("Navigation and IDE Tools" & " - by " & "CodeSMART" & "")
@@ -1172,12 +1172,12 @@ Friend Class MainCommandbar
     ''' Applies a fixed layout regardless of saved settings: docked at the top, row 3, the given
     ''' Left, and visible.
     ''' </summary>
-    Private Sub InitToolbarPositionAndVisibility(ByVal cbX As Microsoft.Office.Core.CommandBar, ByVal iLeft As Integer)
+    Private Sub InitToolbarPositionAndVisibility(ByVal cbX As CommandBar, ByVal iLeft As Integer)
 
         If cbX Is Nothing Then Exit Sub
 
         With cbX
-            .Position = Microsoft.Office.Core.MsoBarPosition.msoBarTop
+            .Position = MsoBarPosition.msoBarTop
             .RowIndex = 3
             .Top = 49
             .Left = iLeft
@@ -1210,7 +1210,7 @@ Friend Class MainCommandbar
             bExecuting = True
 
             'Requires a Project
-            If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+            If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
             ' Timers are stopped just before the long-running work and restarted in Finally. The
             ' Finally also runs on the early Exit Sub returns, where no stop was made.
@@ -1221,12 +1221,12 @@ Friend Class MainCommandbar
         Catch oExc As SyvoRix.Utility.SyvoRixException
             ' The utility library's own exception type goes back to the caller through Throw,
             ' which keeps its stack trace. Any other exception is shown through
-            ' Utils.ExceptionMessage and ends here. The other command handlers follow the same
+            ' Globals.Utils.ExceptionMessage and ends here. The other command handlers follow the same
             ' pattern.
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeCheckSpelling_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeCheckSpelling_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         Finally
             Timers_StartIfNecessary(False, True, False)
@@ -1252,7 +1252,7 @@ Friend Class MainCommandbar
             bExecuting = True
 
             'Requires a Project
-            If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+            If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
             Dim oStats As AxCsStatsNet2K3.CStatistics
             oStats = New AxCsStatsNet2K3.CStatisticsClass
             oStats.Init(g_dteMain, 0, g_oAppSettings_HKCU)
@@ -1266,7 +1266,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeCodeStatistics_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeCodeStatistics_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         Finally
             Timers_StartIfNecessary(False, True, False)
@@ -1289,8 +1289,8 @@ Friend Class MainCommandbar
             Dim bFormatterUG As Boolean
 
             'Requires a Project
-            If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
-            If Not Utils.IsSupportedProjectInSolution(g_dteMain, False) Then Exit Sub
+            If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+            If Not Globals.Utils.IsSupportedProjectInSolution(g_dteMain, False) Then Exit Sub
 
             Dim oSb As SolvaRen.CEnvStatusBar : oSb = New SolvaRen.CEnvStatusBarClass
             oSb.Init(g_dteMain, 0, "")
@@ -1314,7 +1314,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeCodeReformatter_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeCodeReformatter_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         Finally
             Timers_StartIfNecessary(False, True, False)
@@ -1340,7 +1340,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeOnlineDocumentation_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeOnlineDocumentation_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         End Try
     End Sub
@@ -1363,7 +1363,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeAutoSaveBackup_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeAutoSaveBackup_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         End Try
     End Sub
@@ -1385,7 +1385,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeFeedback_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeFeedback_Click (System.Object, System.Boolean, System.Boolean)", oExc)
         End Try
     End Sub
 
@@ -1400,7 +1400,7 @@ Friend Class MainCommandbar
         End Try
 
         Try
-            Dim cbXX As Microsoft.Office.Core.CommandBar
+            Dim cbXX As CommandBar
 
             g_dteMain.StatusBar.Text = "Loading the CodeSMART Control Panel..."
 
@@ -1470,7 +1470,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeControlPanel_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeControlPanel_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         Finally
             Timers_StartIfNecessary(False, True, False)
@@ -1492,8 +1492,8 @@ Friend Class MainCommandbar
             Dim oSort As SyvoRix.CodeSMART2008_2K3.Various.CSortProcedures
 
             'Requires a Project
-            If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
-            If Not Utils.IsSupportedProjectInSolution(g_dteMain, False) Then Exit Sub
+            If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+            If Not Globals.Utils.IsSupportedProjectInSolution(g_dteMain, False) Then Exit Sub
             Try
                 Timers_FullStop(False, True, False)
                 bFormatterUG = Not g_oAppSettings_HKCU.GetSetting("Settings", "DontUsePrivDBEngine", 0)
@@ -1514,7 +1514,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeSortProcedures_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeSortProcedures_Click (System.Object, System.Boolean, System.Boolean)", oExc)
         End Try
     End Sub
 
@@ -1531,7 +1531,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeCodeExplorer_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeCodeExplorer_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         End Try
     End Sub
@@ -1550,7 +1550,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.G2.Connector.AppCommandbars.MainCommandbar.PreviewXML_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.G2.Connector.AppCommandbars.MainCommandbar.PreviewXML_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         Finally
             Timers_StartIfNecessary(False, True, False)
@@ -1565,7 +1565,7 @@ Friend Class MainCommandbar
 
         Try
             'Requires a Project
-            If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+            If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
             Timers_FullStop(False, True, False)
             g_oDesignerAnalyzer.DoAnalysis(False)
@@ -1574,7 +1574,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.DesignerAnalyzer_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.DesignerAnalyzer_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         Finally
             Timers_StartIfNecessary(False, True, False)
@@ -1590,7 +1590,7 @@ Friend Class MainCommandbar
 
         Try
             'Requires a Project
-            If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+            If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
             Timers_FullStop(False, True, False)
             g_oCodeAnalyzer.DoAnalysis(False)
@@ -1599,7 +1599,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.CodeAnalyzer_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.CodeAnalyzer_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         Finally
             Timers_StartIfNecessary(False, True, False)
@@ -1629,7 +1629,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.XMLAnalyzer_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.XMLAnalyzer_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         Finally
             Timers_StartIfNecessary(False, True, False)
@@ -1650,7 +1650,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.CbrDesignerTools.cbeControlsTree_m_Click", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.CbrDesignerTools.cbeControlsTree_m_Click", oExc)
         End Try
 
     End Sub
@@ -1668,7 +1668,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeSelectInCodeExplorer_CW_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeSelectInCodeExplorer_CW_Click (System.Object, System.Boolean, System.Boolean)", oExc)
         End Try
     End Sub
 
@@ -1695,7 +1695,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.ReviewStrings_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.ReviewStrings_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         Finally
             Timers_StartIfNecessary(False, True, False)
@@ -1736,7 +1736,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeCodeReformatter_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeCodeReformatter_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         End Try
 
@@ -1759,7 +1759,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.ShowPane1_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.ShowPane1_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         End Try
     End Sub
@@ -1781,7 +1781,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.ShowPane2_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.ShowPane2_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         End Try
     End Sub
@@ -1800,7 +1800,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in:SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.ShowCrossRefPane_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in:SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.ShowCrossRefPane_Click (System.Object, System.Boolean, System.Boolean)", oExc)
         End Try
     End Sub
 
@@ -1817,7 +1817,7 @@ Friend Class MainCommandbar
         Catch oExc As SyvoRix.Utility.SyvoRixException
             Throw
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.MainCommandbar.cbePanePreviewXML_Menu_Click", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.MainCommandbar.cbePanePreviewXML_Menu_Click", oExc)
         End Try
     End Sub
 
@@ -1833,7 +1833,7 @@ Friend Class MainCommandbar
         Catch oExc As SyvoRix.Utility.SyvoRixException
             Throw
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.MainCommandbar.cbePaneDesignerAnalyzer_Menu_Click", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.MainCommandbar.cbePaneDesignerAnalyzer_Menu_Click", oExc)
         End Try
     End Sub
 
@@ -1849,7 +1849,7 @@ Friend Class MainCommandbar
         Catch oExc As SyvoRix.Utility.SyvoRixException
             Throw
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.MainCommandbar.cbePaneCodeAnalyzer_Menu_Click", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.MainCommandbar.cbePaneCodeAnalyzer_Menu_Click", oExc)
         End Try
     End Sub
 
@@ -1865,7 +1865,7 @@ Friend Class MainCommandbar
         Catch oExc As SyvoRix.Utility.SyvoRixException
             Throw
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.MainCommandbar.cbePaneXMLAnalyzer_Menu_Click", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.MainCommandbar.cbePaneXMLAnalyzer_Menu_Click", oExc)
         End Try
     End Sub
 
@@ -1883,7 +1883,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeShowPane_m_Click", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeShowPane_m_Click", oExc)
 
         End Try
     End Sub
@@ -1893,7 +1893,7 @@ Friend Class MainCommandbar
     ''' left alone.
     ''' </summary>
     Public Sub SaveAllToolbarsPosition()
-        Dim cbX As Microsoft.Office.Core.CommandBar
+        Dim cbX As CommandBar
         For Each cbX In g_dteMain.CommandBars
             If cbX.Name = "Navigation and IDE Tools" & " - by " & "CodeSMART" & "" OrElse _
                 cbX.Name = "Code Edit Tools" & " - by " & "CodeSMART" & "" OrElse _
@@ -1908,7 +1908,7 @@ Friend Class MainCommandbar
     ''' Position is stored as its integer value. Width is written only for a floating bar, so a
     ''' docked bar leaves any earlier stored width unchanged.
     ''' </summary>
-    Private Sub SaveSingleToolbarPosition(ByVal cbX As Microsoft.Office.Core.CommandBar)
+    Private Sub SaveSingleToolbarPosition(ByVal cbX As CommandBar)
         Dim sTbKey As String = ""
 
         sTbKey = GetToolbarKeyName(cbX)
@@ -1919,7 +1919,7 @@ Friend Class MainCommandbar
             g_oAppSettings_HKCU.SaveSetting("Settings\Toolbars", sTbKey & "Left", .Left)
             g_oAppSettings_HKCU.SaveSetting("Settings\Toolbars", sTbKey & "Top", .Top)
 
-            If .Position = Microsoft.Office.Core.MsoBarPosition.msoBarFloating Then
+            If .Position = MsoBarPosition.msoBarFloating Then
                 g_oAppSettings_HKCU.SaveSetting("Settings\Toolbars", sTbKey & "Width", .Width)
             End If
         End With
@@ -1939,7 +1939,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeShowSpellingResults_Click (System.Object, System.Boolean, System.Boolean)", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbeShowSpellingResults_Click (System.Object, System.Boolean, System.Boolean)", oExc)
 
         End Try
     End Sub
@@ -1958,7 +1958,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.MainCommandbar.ShowReviewStringsResults_Click", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.MainCommandbar.ShowReviewStringsResults_Click", oExc)
 
         End Try
     End Sub
@@ -1976,7 +1976,7 @@ Friend Class MainCommandbar
 
         Try
             'Requires a Project
-            If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
+            If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
 
             Timers_FullStop(False, True, False)
             g_oCodeAnalyzer.DoAnalysis(False)
@@ -1985,7 +1985,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.CodeAnalysis_Click ()", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.CodeAnalysis_Click ()", oExc)
 
         Finally
             Timers_StartIfNecessary(False, True, False)
@@ -2011,7 +2011,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbePaneCodeAnalyzer_t_Click ()", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbePaneCodeAnalyzer_t_Click ()", oExc)
 
         End Try
     End Sub
@@ -2030,7 +2030,7 @@ Friend Class MainCommandbar
             Throw
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbePaneDesignerAnalyzer_t_Click ()", oExc)
+            Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.MainCommandbar.cbePaneDesignerAnalyzer_t_Click ()", oExc)
 
         End Try
     End Sub
@@ -2060,14 +2060,14 @@ Friend Class MainCommandbar
             oKbs.AssignShortcut("AddNewMethod", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewMethod))
             oKbs.AssignShortcut("AddNewProperty", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.AddNewProperty))
             oKbs.AssignShortcut("CodeExplorer", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CodeExplorer))
-            oKbs.AssignShortcut("CodeLibraryExplorer", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CodeLibraryExplorer))
+            oKbs.AssignShortcut("CodeLibraryExplorer", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CodeLibraryManager))
             oKbs.AssignShortcut("EncloseEachLineInDefaultTryCatch", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineInDefaultTryCatch))
             oKbs.AssignShortcut("EncloseEachLineInSpecificTryCatch", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseEachLineInSpecificTryCatch))
             oKbs.AssignShortcut("EncloseSelectionInDefaultTryCatch", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInDefaultTryCatch))
             oKbs.AssignShortcut("EncloseSelectionInSpecificTryCatch", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.EncloseSelectionInSpecificTryCatch))
             oKbs.AssignShortcut("FindAndReplace", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.FindAndReplace))
             oKbs.AssignShortcut("FindLocally", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.FindLocally))
-            oKbs.AssignShortcut("SynchronizeInCodeExplorer", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.SynchronizeInCodeExplorer))
+            oKbs.AssignShortcut("SynchronizeInCodeExplorer", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.SelectInCodeExplorer))
 
             oKbs.AssignShortcut("CopyBuffer0", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer0))
             oKbs.AssignShortcut("CopyBuffer1", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.CopyBuffer1))
@@ -2091,7 +2091,7 @@ Friend Class MainCommandbar
             oKbs.AssignShortcut("PasteBuffer9", oKbs.GetShortcutString(KeyboardShortcuts.CommandsWithShortcuts.PasteBuffer9))
 
         Catch oExc As Exception
-            Utils.ExceptionMessage("Exception while re-setting the CodeSMART command shortcuts.", oExc)
+            Globals.Utils.ExceptionMessage("Exception while re-setting the CodeSMART command shortcuts.", oExc)
         Finally
             oKbs = Nothing
             ' This runs in Finally, so the "done" message appears even after an exception was

@@ -104,7 +104,7 @@ Friend Class EnvKeyboardEvents
         ' An empty language string marks a document type the add-in does not handle.
         If dType.Trim.Length = 0 Then Exit Sub
 
-        If g_WindowHandler.ActiveEditorWindowType = ActiveEditorWindowTypeEnum.acwCODE_EDITOR Then
+        If g_WindowHandler.ActiveEditorWindowType = ActiveEditorWindowTypeEnum.wtTextDocument Then
 
             ' The layout translation is done only for keys that the Alphas, Space and Del/Bksp
             ' levels do not claim. On failure the -1 values keep the catch-all branch below from
@@ -324,7 +324,7 @@ Friend Class EnvKeyboardEvents
 
             End If
 
-        ElseIf g_WindowHandler.ActiveEditorWindowType = ActiveEditorWindowTypeEnum.acwFORM_EDITOR Then
+        ElseIf g_WindowHandler.ActiveEditorWindowType = ActiveEditorWindowTypeEnum.wtDesigner Then
             If g_oFormDesignerHook IsNot Nothing Then
                 ' Arrow keys are only redirected when Ctrl, Shift or both are held. Plain arrows
                 ' reach the designer unchanged.
@@ -379,13 +379,13 @@ Friend Class EnvKeyboardEvents
 
                 If dType.Trim.Length > 0 Then
 
-                    If KeyIsAlpha(KeyCode, Shift) Then
+                    If KeyAnalyzer.KeyIsAlpha(KeyCode, Shift) Then
                         ' Code 0 is passed so nothing is appended. The key is already in the
                         ' document at key-up, so the last word is read as it stands.
                         Call GetAutoTextAliasAndBody(0, 0, m_sAutoTextAlias, m_sAutoTextBody)
                         g_oTextSuggest.ProcessKey(KeyCode, Shift, m_sAutoTextAlias, m_sAutoTextBody)
 
-                    ElseIf KeyIsDelBksp(KeyCode, Shift) Then
+                    ElseIf KeyAnalyzer.KeyIsDelBksp(KeyCode, Shift) Then
                         Call GetAutoTextAliasAndBody(0, 0, m_sAutoTextAlias, m_sAutoTextBody)
 
                     End If
@@ -780,7 +780,7 @@ Friend Class EnvKeyboardEvents
 
     Private Sub GoToNextCodeFunction(ByVal tdX As TextDocument)
 
-        If Not Utils.IsDocLangOK(tdX.Parent, True) Then Exit Sub
+        If Not Globals.Utils.IsDocLangOK(tdX.Parent, True) Then Exit Sub
 
         Dim pt As EditPoint
         Dim iLastLine As Integer
@@ -796,7 +796,7 @@ Friend Class EnvKeyboardEvents
 
         supp = New CSuppGlobal
 
-        oCf = supp.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.CEFP_MAXDEPTH_MAXDEPH)
+        oCf = supp.CEFP(tdX.Parent, tdX.Selection.ActivePoint, CEFP_MaxDepth.depthFields)
 
         If Not oCf Is Nothing Then
             Try
@@ -813,7 +813,7 @@ Friend Class EnvKeyboardEvents
         ' reached.
         If pt Is Nothing Then pt = tdX.Selection.ActivePoint.CreateEditPoint
 
-        oCf = supp.CEFP_FirstBelow(tdX.Parent, eArrow, pt.CreateEditPoint, CEFP_MaxDepth.CEFP_MAXDEPTH_MAXDEPH)
+        oCf = supp.CEFP_FirstBelow(tdX.Parent, eArrow, pt.CreateEditPoint, CEFP_MaxDepth.depthFields)
 
         If Not oCf Is Nothing Then
 

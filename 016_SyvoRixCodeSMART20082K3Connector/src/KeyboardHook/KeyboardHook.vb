@@ -88,7 +88,7 @@ Namespace KeyboardHook
                 ' swallowed, so one failed key does not stop later key events.
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                 "Exception caught by the generic procedure handler in: " & _
                 "SyvoRix.CodeSMART2008_2K3.Connector.KeyboardHook.KeyboardHook.oKeyboardEvents_KeyDownEx (System.Int16, System.Int16)", ex)
             End Try
@@ -107,7 +107,7 @@ Namespace KeyboardHook
             Catch ex As SyvoRixException
                 Throw
             Catch ex As Exception
-                Utils.ExceptionMessage( _
+                Globals.Utils.ExceptionMessage( _
                 "Exception caught by the generic procedure handler in: " & _
                 "SyvoRix.CodeSMART2008_2K3.Connector.KeyboardHook.KeyboardHook.oKeyboardEvents_KeyUpEx (System.Int16, System.Int16)", ex)
             End Try

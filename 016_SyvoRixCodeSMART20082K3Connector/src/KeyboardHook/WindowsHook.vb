@@ -17,7 +17,7 @@ Namespace KeyboardHook
             m_bAutoSyncPI = g_oAppSettings_HKCU.GetSetting("Solution Explorer", "AutosyncPI", 1)
             If g_dteMain.DTE.Version.Equals("7.10") = True Then
                 Dim CSReg As SolvaRen.CRegistry = New SolvaRen.CRegistryClass
-                CSReg.Init(SolvaRen.ERegRoot.HKEY_CURRENT_USER)
+                CSReg.Init(SolvaRen.ERegRoot.eRegRoot_HKeyCurrentUser)
                 ' The IDE's own track-active-item option is read only when the DTE version is
                 ' "7.10". A missing value counts as 1, and any other version is treated as
                 ' tracking on.

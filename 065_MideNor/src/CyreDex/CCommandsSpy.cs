@@ -14,9 +14,10 @@ namespace CyreDex
 
     /// <summary>
     /// The managed events of the source interface __CCommandsSpy; the runtime hands each
-    /// subscription to __CCommandsSpy_EventProvider.
+    /// subscription to __CCommandsSpy_EventProvider. Mono has no event providers: it calls the
+    /// component's own implementation of this interface, found by the Guid.
     /// </summary>
-    [ComEventInterface(typeof(__CCommandsSpy), typeof(__CCommandsSpy_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [ComEventInterface(typeof(__CCommandsSpy), typeof(__CCommandsSpy_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("F076D38F-8BAC-45B8-B785-BF341FF3AF5D")]
     public interface __CCommandsSpy_Event
     {
         event __CCommandsSpy_BeforeExecuteEventHandler BeforeExecute;

@@ -18,10 +18,10 @@ namespace CyreDex{
         /// </summary>
         [DispId(0x60030000), MethodImpl(MethodImplOptions.InternalCall)]
         void Init(
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, 
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, 
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, 
-            [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM);
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, 
+            [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, 
+            [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, 
+            [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM);
         
         /// <summary>
         /// Called with no arguments, the all-zero GUID and ID 0 are sent, which the description
@@ -30,8 +30,8 @@ namespace CyreDex{
         /// </summary>
         [DispId(0x60030001), MethodImpl(MethodImplOptions.InternalCall)]
         void SpyCommand(
-            [In, Out, Optional, DefaultParameterValue("{00000000-0000-0000-0000-000000000000}"), MarshalAs(UnmanagedType.BStr)] ref string Guid, 
-            [In, Out, Optional, DefaultParameterValue(0)] ref int ID);
+            [Optional, DefaultParameterValue("{00000000-0000-0000-0000-000000000000}"), MarshalAs(UnmanagedType.BStr)] ref string Guid, 
+            [Optional, DefaultParameterValue(0)] ref int ID);
         
         /// <summary>
         /// Pairs with Init; after it, no further Before and After reports should be expected.
@@ -76,14 +76,14 @@ namespace CyreDex{
         ///<para>DISPID 1610809344</para>
         ///</summary>
         [DispId(0x60030000), MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM);
 
         /// <summary>
         ///Dispatch interface _CCommandsSpy Member SpyCommand
         ///<para>DISPID 1610809345</para>
         ///</summary>
         [DispId(0x60030001), MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern void SpyCommand([In, Out, Optional, DefaultParameterValue("{00000000-0000-0000-0000-000000000000}"), MarshalAs(UnmanagedType.BStr)] ref string Guid, [In, Out, Optional, DefaultParameterValue(0)] ref int ID);
+        public virtual extern void SpyCommand([Optional, DefaultParameterValue("{00000000-0000-0000-0000-000000000000}"), MarshalAs(UnmanagedType.BStr)] ref string Guid, [Optional, DefaultParameterValue(0)] ref int ID);
 
         /// <summary>
         ///Dispatch interface _CCommandsSpy Member Shutdown
