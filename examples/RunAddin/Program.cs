@@ -17,6 +17,7 @@ static class Program
     static readonly Dictionary<string, string> SettingsBranch = new Dictionary<string, string>
     {
         { "AxtCS10.Connect", @"Software\SyvoRix\CodeSMART 10" },
+        { "AxtCs2008_2K3.Connect", @"Software\SyvoRix\CodeSMART 2009 for VS.NET" },
     };
 
     static int Main(string[] args)
