@@ -2,7 +2,7 @@
 // be had; ComStandIns (stubs/ole32) creates it for `New SolvaRen.CSuppGlobal`. Only the members that the jobs call do
 // work: MyCsDocsFolder (the user's CodeSMART documents folder, which holds the Databases folder), AppDataFolder (the
 // user's CodeSMART application data folder), ProcessError (writes the error to Errors.log in the documents folder and
-// shows it in a message box unless bNoMsgBox is set), and the code element at or first below a point and whether a document
+// shows it in a message box unless bNoMsgBox is set), ShowWarning (the evaluation version's warning in a message box), and the code element at or first below a point and whether a document
 // may be changed, handed on to the 2K5 support library's stand-in (the help viewer isn't rebuilt: InitHtmlHelp has nothing
 // to prepare). The rest of the COM interface throws NotImplementedException: a class can't implement an interface in
 // part.
@@ -51,6 +51,12 @@ namespace SuppGlobalStandIn
                 MessageBox.Show(text, "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Error);
         }
 
+        /// <summary>The evaluation version's warning, with the caller's detail under it.</summary>
+        public void ShowWarning(ref string DetailText)
+        {
+            MessageBox.Show("This feature is not available in the evaluation version." + (string.IsNullOrEmpty(DetailText) ? "" : Environment.NewLine + DetailText), "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+        }
+
         short _CSuppGlobal.CreatePath(string completeDirectory) => throw new NotImplementedException();
         bool _CSuppGlobal.AreGraphicsVisible() => throw new NotImplementedException();
         /// <summary>The first code element on or below the point's line, else the enclosing one (as the 2K5 stand-in).</summary>
@@ -84,7 +90,6 @@ namespace SuppGlobalStandIn
         string _CSuppGlobal.GetGridVisibleColumns(ref object oGrid) => throw new NotImplementedException();
         short _CSuppGlobal.GetStdAsciiCode(ref short HookedKeyCode) => throw new NotImplementedException();
         void _CSuppGlobal.ShowWarningT(ref string DetailText, ref short T) => throw new NotImplementedException();
-        void _CSuppGlobal.ShowWarning(ref string DetailText) => throw new NotImplementedException();
         string _CSuppGlobal.get_FileVersion() => throw new NotImplementedException();
         string _CSuppGlobal.get_VSVersion() => throw new NotImplementedException();
         void _CSuppGlobal.set_VSVersion(ref string p0) => throw new NotImplementedException();

@@ -25,7 +25,7 @@ namespace VisualStudioStandIn
         {
             Documents = new Documents(this);
             Windows = new Windows(this, windows);
-            MainWindow = new Window(this, null, null, "Microsoft Visual Studio");
+            MainWindow = new Window(this, null, null, "Microsoft Visual Studio") { ObjectKind = EnvDTE.Constants.vsWindowKindMainWindow };
             windows.Add(MainWindow);
             activeWindow = MainWindow;
             StatusBar = new StatusBar(this);

@@ -61,6 +61,17 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Return aShown
     End Function
 
+    ''' <summary>Runs the command as the IDE does; gives the modal windows that it shows (see Shown).</summary>
+    Private Function Exec(ByVal sCommand As String) As List(Of String)
+        Dim bHandled As Boolean
+        Dim aShown = Shown(Sub()
+                               Dim oIn As Object = Nothing, oOut As Object = Nothing
+                               m_oConnect.Exec(S_PROGID & sCommand, EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, oIn, oOut, bHandled)
+                           End Sub)
+        Assert.True(bHandled)
+        Return aShown
+    End Function
+
     Private Sub Shutdown()
         If m_oConnect Is Nothing Then Return
         Dim aCustom As Array = New Object() {}
@@ -96,6 +107,27 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
 
         Assert.Equal("SyvoRix CodeSMART 2009 for VS.NET was successfully unloaded.", m_oIde.Dte.StatusBar.Text)
         Assert.Null(GlobalField("g_oToolWindows").GetValue(Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub AGatedCommandThroughExecShowsTheEvaluationWarningAndLeavesTheDocument()
+        Start("Sample.vb", S_VB)
+
+        Dim aShown = Exec("ImplementInterface")
+
+        Assert.True(aShown.Count = 1 AndAlso aShown(0).Contains("evaluation version"), String.Join(vbLf, aShown))
+        Assert.Equal(S_VB, m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub CloseAllCodeWindowsClosesTheCodeDocuments()
+        Start("Sample.vb", S_VB)
+        Assert.Contains(m_oIde.Dte.Windows.Cast(Of EnvDTE.Window)(), Function(w) w.Visible AndAlso w.Caption = "Sample.vb")
+
+        Dim aShown = Exec("CloseAllCodeWindows")
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+
+        Assert.DoesNotContain(m_oIde.Dte.Windows.Cast(Of EnvDTE.Window)(), Function(w) w.Visible AndAlso w.Caption = "Sample.vb")
     End Sub
 
 End Class

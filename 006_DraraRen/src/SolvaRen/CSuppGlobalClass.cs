@@ -118,7 +118,7 @@ namespace SolvaRen
     /// </summary>
     [DispId(0x6003007a)]
     public extern virtual void ShowWarningT([In, Out, MarshalAs(UnmanagedType.BStr)] ref string DetailText, [In, Out] ref short T);
-    [DispId(0x6003007b)]
+    [DispId(0x6003007b), MethodImpl(MethodImplOptions.InternalCall)]
     public extern virtual void ShowWarning([In, Out, MarshalAs(UnmanagedType.BStr)] ref string DetailText);
     [return: MarshalAs(UnmanagedType.BStr)]
     [SpecialName]
