@@ -22,6 +22,8 @@ Partial Public Class Connect
 
                 g_oDbServer = New Globals.DbServer()
                 g_oCA = New Globals.CodeAutomation(g_dteMain, g_oAppSettings_HKCU, g_oDbServer, g_oWorkspace)
+                g_oAutoBrackets = New Various.SubsystemAutoText.AutoBrackets(g_dteMain, g_oAppSettings_HKCU)
+                g_oAutoBrackets.LoadOptions()
                 g_oDbServer.SetCaObject(g_oCA)
                 MakeSureDatabaseHasAllLanguages(False)
                 MakeSureDatabaseHasAllLanguages(True)
