@@ -279,7 +279,7 @@ Friend Class MainCommandbar
         End Try
 
         'If it's too soon, exit
-        If Date.Now.Second - dLastUISetup.Second < 5 Then Exit Sub
+        If (Date.Now - dLastUISetup).TotalSeconds < 5 Then Exit Sub
 
         UISetup_CreateFakeObjects()
 
