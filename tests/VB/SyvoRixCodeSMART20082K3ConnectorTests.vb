@@ -130,4 +130,15 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Assert.DoesNotContain(m_oIde.Dte.Windows.Cast(Of EnvDTE.Window)(), Function(w) w.Visible AndAlso w.Caption = "Sample.vb")
     End Sub
 
+    <Fact>
+    Public Sub InsertLineNumbersNumbersTheMethodsLines()
+        Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(3, 1)
+
+        Dim aShown = Exec("InsertLineNumbers")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Contains("10:        Dim a As Integer = 1", m_oIde.ActiveText)
+    End Sub
+
 End Class
