@@ -141,4 +141,15 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Assert.Contains("10:        Dim a As Integer = 1", m_oIde.ActiveText)
     End Sub
 
+    <Fact>
+    Public Sub SwitchAssignmentValuesSwapsTheSelectedAssignment()
+        Start("Sample.vb", S_VB.Replace("        Dim a As Integer = 1", "        Dim a, b As Integer" & vbCrLf & "        a = b"))
+        m_oIde.Select(4, 1, 4, 14)
+
+        Dim aShown = Exec("SwitchAssignmentValues")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Contains("        b = a" & vbCrLf, m_oIde.ActiveText)
+    End Sub
+
 End Class
