@@ -86,7 +86,7 @@ Friend Class NewControlSpyForm
         m_oSupport.InitHtmlHelp()
 
         'Designers and control types for which the standards are not implemented, insofar are in a project using another language
-        m_bStdNotSupportedInThisDesigner = (Not Utils.IsActiveDocumentLanguageSupported(DTEObject, Globals.ELanguageType.eltOther Or Globals.ELanguageType.eltVbNetCBoth))
+        m_bStdNotSupportedInThisDesigner = (Not Utils.IsActiveDocumentLanguageSupported(DTEObject, Globals.ELanguageType.eltVbNetCBoth))
 
         m_sPrevName = "'" : m_sPrevText = ""
 
