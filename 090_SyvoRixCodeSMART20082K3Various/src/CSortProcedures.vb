@@ -151,11 +151,11 @@ Public Class CSortProcedures
                     End Try
                     ' must set order
                     Dim tmpVBSettings As stLanguageSettings
-                    Dim oSortSettings As New CSortSettings(oAppSettings_HKCU, Globals.ELanguageType.VB)
+                    Dim oSortSettings As New CSortSettings(oAppSettings_HKCU, Globals.ELanguageType.eltVBasic)
                     m_SortSettings = oSortSettings.GetSortSettings()
                     oSortSettings = Nothing
                     tmpVBSettings = m_SortSettings.VBSettings
-                    oSortSettings = New CSortSettings(oAppSettings_HKCU, Globals.ELanguageType.CSharp)
+                    oSortSettings = New CSortSettings(oAppSettings_HKCU, Globals.ELanguageType.eltCSharp)
                     m_SortSettings = oSortSettings.GetSortSettings()
                     oSortSettings = Nothing
                     m_SortSettings.VBSettings = tmpVBSettings
@@ -325,11 +325,11 @@ Public Class CSortProcedures
     Private Function GetLanguageType(ByVal LanguageName As String) As Globals.ELanguageType
         Select Case LanguageName
             Case CodeModelLanguageConstants.vsCMLanguageVB
-                Return Globals.ELanguageType.VB
+                Return Globals.ELanguageType.eltVBasic
             Case CodeModelLanguageConstants.vsCMLanguageCSharp
-                Return Globals.ELanguageType.CSharp
+                Return Globals.ELanguageType.eltCSharp
             Case Else
-                Return Globals.ELanguageType.Other
+                Return Globals.ELanguageType.eltOther
         End Select
     End Function
 
@@ -337,17 +337,17 @@ Public Class CSortProcedures
         'determine if a string starts with a REM, "'" in vb or "//" in c#
         Dim bIsCommentLine As Boolean = False
         Select Case eltLanguageType
-            Case Globals.ELanguageType.VB
+            Case Globals.ELanguageType.eltVBasic
                 ' REM counts only when followed by a space, so a line holding just "REM" is not a
                 ' comment. For other languages no line counts as a comment.
                 If Left(s.Trim(), 1).Equals("'") Or Left(s.Trim().ToUpper(), 4).Equals("REM ") Then
                     bIsCommentLine = True
                 End If
-            Case Globals.ELanguageType.CSharp
+            Case Globals.ELanguageType.eltCSharp
                 If Left(s.Trim(), 2).Equals("//") Then
                     bIsCommentLine = True
                 End If
-            Case Globals.ELanguageType.Other
+            Case Globals.ELanguageType.eltOther
         End Select
         Return bIsCommentLine
     End Function
@@ -523,10 +523,10 @@ Public Class CSortProcedures
         Dim sBegin As String = ""
         Dim sEnd As String = ""
         Dim sSubStr As String = ""
-        If m_LanguageType = Globals.ELanguageType.VB Then
+        If m_LanguageType = Globals.ELanguageType.eltVBasic Then
             sBegin = S_VB_IF
             sEnd = S_VB_ENDIF
-        ElseIf m_LanguageType = Globals.ELanguageType.CSharp Then
+        ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
             sBegin = S_CS_IF
             sEnd = S_CS_ENDIF
         End If
@@ -555,9 +555,9 @@ Public Class CSortProcedures
                         epTemp = tdX.StartPoint.CreateEditPoint
                     End If
                     epTemp.MoveToLineAndOffset(ep.Line, 1)
-                    If m_LanguageType = Globals.ELanguageType.VB Then
+                    If m_LanguageType = Globals.ELanguageType.eltVBasic Then
                         VBGetFirstLine(epTemp)
-                    ElseIf m_LanguageType = Globals.ELanguageType.CSharp Then
+                    ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
                         CSGetFirstLine(epTemp)
                     End If
                     Directive.StartLine = epTemp.Line
@@ -618,9 +618,9 @@ Public Class CSortProcedures
                     End Try
                     ' Don't look the CodeEl if is inside a directive, if yes, skip it.
                     If IsLineInsideDirective(epStart.Line, DirectiveList) = False Then
-                        If m_LanguageType = Globals.ELanguageType.VB Then
+                        If m_LanguageType = Globals.ELanguageType.eltVBasic Then
                             VBGetFirstLine(epStart)
-                        ElseIf m_LanguageType = Globals.ELanguageType.CSharp Then
+                        ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
                             CSGetFirstLine(epStart)
                         End If
                         ' if CodeEl is before first line
@@ -636,7 +636,7 @@ Public Class CSortProcedures
                             'If the Code to be sorted is a VB property with the closing clause
                             'on a different line than the end of the remarks section (or it's comments)
                             'move the editpoint to the closing clause
-                            If m_LanguageType = Globals.ELanguageType.VB And ceX.Kind = vsCMElement.vsCMElementProperty Then
+                            If m_LanguageType = Globals.ELanguageType.eltVBasic And ceX.Kind = vsCMElement.vsCMElementProperty Then
                                 VBGetEndLine(epEnd)
                             End If
                             Dim popiX As New CItem(ceX, epStart.Line, _
@@ -721,12 +721,12 @@ Public Class CSortProcedures
         iEndLength = 0
         sEnd = ""
         iBeginLength = 0
-        If m_LanguageType = Globals.ELanguageType.VB Then
+        If m_LanguageType = Globals.ELanguageType.eltVBasic Then
             sBegin = S_VB_REGION
             iBeginLength = S_VB_REGION.Length
             sEnd = S_VB_ENDREG
             iEndLength = S_VB_ENDREG.Length
-        ElseIf m_LanguageType = Globals.ELanguageType.CSharp Then
+        ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
             sBegin = S_CS_REGION
             iBeginLength = S_CS_REGION.Length
             sEnd = S_CS_ENDREG
@@ -793,9 +793,9 @@ Public Class CSortProcedures
                             ' Region lines inside a conditional block are left in place and are
                             ' not treated as regions.
                             If IsLineInsideDirective(epTemp.Line, DirectiveList) = False Then
-                                If m_LanguageType = Globals.ELanguageType.VB Then
+                                If m_LanguageType = Globals.ELanguageType.eltVBasic Then
                                     VBGetFirstLine(epTemp)
-                                ElseIf m_LanguageType = Globals.ELanguageType.CSharp Then
+                                ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
                                     CSGetFirstLine(epTemp)
                                 End If
                                 tmpItemToDelete.StartLine = epTemp.Line
@@ -837,9 +837,9 @@ Public Class CSortProcedures
                             End If
                             epTemp.MoveToLineAndOffset(ep.Line, 1)
                             If IsLineInsideDirective(epTemp.Line, DirectiveList) = False Then
-                                If m_LanguageType = Globals.ELanguageType.VB Then
+                                If m_LanguageType = Globals.ELanguageType.eltVBasic Then
                                     VBGetFirstLine(epTemp)
-                                ElseIf m_LanguageType = Globals.ELanguageType.CSharp Then
+                                ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
                                     CSGetFirstLine(epTemp)
                                 End If
                                 Dim tmpItemToDelete2 As stItemToDelete
@@ -942,9 +942,9 @@ Public Class CSortProcedures
         Try
             iLine = epX.Line
             sLineOriginal = epX.GetLines(iLine, iLine + 1)
-            If m_LanguageType = Globals.ELanguageType.VB Then
+            If m_LanguageType = Globals.ELanguageType.eltVBasic Then
                 sCommentStart = "'"
-            ElseIf m_LanguageType = Globals.ELanguageType.CSharp Then
+            ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
                 sCommentStart = "//"
             End If
             iPos = sLineOriginal.IndexOf(sCommentStart)
@@ -1038,10 +1038,10 @@ Public Class CSortProcedures
         sEndKey = ""
         sBegin = ""
         sEnd = ""
-        If m_LanguageType = Globals.ELanguageType.VB Then
+        If m_LanguageType = Globals.ELanguageType.eltVBasic Then
             sBegin = S_VB_REGION
             sEnd = S_VB_ENDREG
-        ElseIf m_LanguageType = Globals.ELanguageType.CSharp Then
+        ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
             sBegin = S_CS_REGION
             sEnd = S_CS_ENDREG
         End If
@@ -1201,7 +1201,7 @@ Public Class CSortProcedures
         ' SmartFormat runs here only for a whole VB document. For a class, SortCodeEL formats the
         ' element itself when asked to.
         If CodeEl Is Nothing = True Then
-            If m_LanguageType = Globals.ELanguageType.VB Then
+            If m_LanguageType = Globals.ELanguageType.eltVBasic Then
                 epStart.SmartFormat(epInsert)
             End If
         End If
@@ -1314,13 +1314,13 @@ Public Class CSortProcedures
             Dim iReturn As Integer = 0
             For Each ceX In ceXs
                 If Me.CanSortCodeElement(ceX, False) Then
-                    If m_LanguageType = Globals.ELanguageType.VB Then
-                        epStart = Me.Get_StartPoint(ceX, Globals.ELanguageType.VB)
+                    If m_LanguageType = Globals.ELanguageType.eltVBasic Then
+                        epStart = Me.Get_StartPoint(ceX, Globals.ELanguageType.eltVBasic)
                         VBGetFirstLine(epStart)
                         iReturn = epStart.Line
                         Exit For
-                    ElseIf m_LanguageType = Globals.ELanguageType.CSharp Then
-                        epStart = Me.Get_StartPoint(ceX, Globals.ELanguageType.CSharp)
+                    ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
+                        epStart = Me.Get_StartPoint(ceX, Globals.ELanguageType.eltCSharp)
                         CSGetFirstLine(epStart)
                         iReturn = epStart.Line
                         Exit For
@@ -1419,7 +1419,7 @@ Public Class CSortProcedures
         If fcmX Is Nothing Then Exit Sub
         m_LanguageType = GetLanguageType(fcmX.Language)
         ' Files without a VB or C# code model are skipped.
-        If m_LanguageType = Globals.ELanguageType.Other Then Exit Sub
+        If m_LanguageType = Globals.ELanguageType.eltOther Then Exit Sub
         Try
             docX = piX.Document
         Catch e As Exception
@@ -1447,7 +1447,7 @@ Public Class CSortProcedures
         End If
         If Not tdX Is Nothing Then
             With New SolvaRen.CDTESupport
-                If .IsDocLangOK(tdX.Parent, SolvaRen.EDocLanguage.enmLang_OK, False) = False Then Exit Sub
+                If .IsDocLangOK(tdX.Parent, SolvaRen.EDocLanguage.dlVbOrCsharp, False) = False Then Exit Sub
             End With
             SortDocument(tdX)
             ' A changed document is never closed here, because closing with vsSaveChangesNo would
@@ -1673,13 +1673,13 @@ Public Class CSortProcedures
         ''' the fields set so far, and Key and Body are still built.
         ''' </summary>
         Public Sub GetSortFields()
-            Dim bLanguageIsVB As Boolean = (m_LanguageType = Globals.ELanguageType.VB)
+            Dim bLanguageIsVB As Boolean = (m_LanguageType = Globals.ELanguageType.eltVBasic)
             m_Name = m_CE.Name
             Try
                 Select Case m_CE.Kind
                     Case vsCMElement.vsCMElementFunction
                         Dim cfX As CodeFunction = CType(m_CE, CodeFunction)
-                        If m_LanguageType = Globals.ELanguageType.VB Then
+                        If m_LanguageType = Globals.ELanguageType.eltVBasic Then
                             m_Signature = GetSignatureKey(cfX.Prototype(vsCMPrototype.vsCMPrototypeParamTypes).ToString, _
                                 cfX.Prototype(vsCMPrototype.vsCMPrototypeType).ToString)
                             If cfX.FunctionKind = vsCMFunction.vsCMFunctionConstructor Then
@@ -1689,7 +1689,7 @@ Public Class CSortProcedures
                             Else
                                 m_Type = GetTypeKey("Method")
                             End If
-                        ElseIf m_LanguageType = Globals.ELanguageType.CSharp Then
+                        ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
                             If cfX.FunctionKind = vsCMFunction.vsCMFunctionOperator Then
                                 ' C# operators use their unique signature as the name and a blank
                                 ' signature.
@@ -1835,7 +1835,7 @@ Public Class CSortProcedures
             Dim sKey As String
             Dim sLocalScope As String = ""
             Dim sScope As String = ""
-            Dim bVB As Boolean = m_LanguageType = Globals.ELanguageType.VB
+            Dim bVB As Boolean = m_LanguageType = Globals.ELanguageType.eltVBasic
             sKey = ""
             Try
                 Select Case vsScope
@@ -1852,11 +1852,11 @@ Public Class CSortProcedures
                     Case Else
                         sScope = "z"
                 End Select
-                If m_LanguageType = Globals.ELanguageType.VB Then
+                If m_LanguageType = Globals.ELanguageType.eltVBasic Then
                     ' IndexOfValue returns -1 for a keyword that is not in the list. GetKey then
                     ' throws, and the Catch gives "z".
                     sLocalScope = m_SortSettings.VBSettings.ScopesSList.GetKey(m_SortSettings.VBSettings.ScopesSList.IndexOfValue(sScope))
-                ElseIf m_LanguageType = Globals.ELanguageType.CSharp Then
+                ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
                     sLocalScope = m_SortSettings.CSSettings.ScopesSList.GetKey(m_SortSettings.CSSettings.ScopesSList.IndexOfValue(sScope))
                 End If
                 sLocalScope = sLocalScope.Trim
@@ -1916,9 +1916,9 @@ Public Class CSortProcedures
         Private Function GetTypeKey(ByVal sType As String) As String
             Dim sKey As String
             ' I'm locating by the type name then I'ts order
-            If m_LanguageType = Globals.ELanguageType.VB Then
+            If m_LanguageType = Globals.ELanguageType.eltVBasic Then
                 sKey = m_SortSettings.VBSettings.TypesSList.GetKey(m_SortSettings.VBSettings.TypesSList.IndexOfValue(sType))
-            ElseIf m_LanguageType = Globals.ELanguageType.CSharp Then
+            ElseIf m_LanguageType = Globals.ELanguageType.eltCSharp Then
                 sKey = m_SortSettings.CSSettings.TypesSList.GetKey(m_SortSettings.CSSettings.TypesSList.IndexOfValue(sType))
             End If
             Return sKey
@@ -2082,9 +2082,9 @@ Public Class CSortProcedures
                     ByVal LanguageType As Globals.ELanguageType)
             mm_oAppSettings_HKCU = AppSettings_HKCU
             mm_LanguageType = LanguageType
-            If mm_LanguageType = Globals.ELanguageType.VB Then
+            If mm_LanguageType = Globals.ELanguageType.eltVBasic Then
                 LNG = __VB
-            ElseIf mm_LanguageType = Globals.ELanguageType.CSharp Then
+            ElseIf mm_LanguageType = Globals.ELanguageType.eltCSharp Then
                 LNG = __CS
             Else
                 ' LNG -1 never indexes the arrays, because GetSortSettings reads the lists only
@@ -2137,10 +2137,10 @@ Public Class CSortProcedures
             Settings.SortOrder = GetSortOrder()
             GetSignatureCriteria(Settings.SignatureIsAscending, _
                                        Settings.SignatureIsCaseSensitive)
-            If mm_LanguageType = Globals.ELanguageType.VB Then
+            If mm_LanguageType = Globals.ELanguageType.eltVBasic Then
                 Settings.VBSettings.TypesSList = GetTypesOrder()
                 Settings.VBSettings.ScopesSList = GetScopesOrder()
-            ElseIf mm_LanguageType = Globals.ELanguageType.CSharp Then
+            ElseIf mm_LanguageType = Globals.ELanguageType.eltCSharp Then
                 Settings.CSSettings.TypesSList = GetTypesOrder()
                 Settings.CSSettings.ScopesSList = GetScopesOrder()
             End If

@@ -80,7 +80,7 @@ Public Class NewControlSpy
 
             Catch ex As Exception
 
-                Utils.ExceptionMessage("Exception while processing the newly added control.", ex)
+                SyvoRix.CodeSMART2008_2K3.Globals.Utils.ExceptionMessage("Exception while processing the newly added control.", ex)
 
             End Try
         End If
@@ -141,7 +141,7 @@ Public Class NewControlSpy
 
         Catch ex As Exception
 
-            Utils.ExceptionMessage("Exception while processing the selected control.", ex)
+            SyvoRix.CodeSMART2008_2K3.Globals.Utils.ExceptionMessage("Exception while processing the selected control.", ex)
 
         End Try
 

@@ -98,7 +98,7 @@ Public Class NewControlSpyForm
 
         ' Standard names are built only for VB.NET and C# documents; elsewhere the current name is
         ' kept.
-        m_bStdNotSupportedInThisDesigner = Not Utils.IsActiveDocumentLanguageSupported(DTEObject, ELanguageType.eltVBNetCSharp)
+        m_bStdNotSupportedInThisDesigner = Not Utils.IsActiveDocumentLanguageSupported(DTEObject, ELanguageType.eltVBasic Or ELanguageType.eltCSharp)
 
         m_sPrevName = "'"
         m_sPrevText = ""

@@ -119,7 +119,7 @@ Public Class CodeLibrary
                    ' A failure while setting the tab image is caught on its own, so the window
                    ' created above is still kept.
                    Try
-                       SyvoRix.CodeSMART2008_2K3.Globals.CbrButtonInitializer.SetWindowTabPicture( m_wndCodeLibrary, SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgCodeLibrary16x16 )
+                       SyvoRix.CodeSMART2008_2K3.Globals.CbrButtonInitializer.SetWindowTabPicture( m_wndCodeLibrary, SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciCodeLibraryManager )
                    Catch ex As Exception
                        SyvoRix.CodeSMART2008_2K3.Globals.Utils.ExceptionMessage( "Exception while setting the 'Code Library Explorer' tab image.", ex )
                    End Try
@@ -249,10 +249,10 @@ Public Class CodeLibrary
 	''' </summary>
 	Private Sub m_oCodeLibraryCOM_MenuPopupAsked( ByVal IsCodeNode As Boolean, ByVal IsCCBranch As Boolean, ByVal IsMCPNode As Boolean, ByVal IsTest1 As Boolean, ByVal IsTest2 As Boolean, ByVal IsTest3 As Boolean ) Handles m_oCodeLibraryCOM.MenuPopupAsked
 
-           Dim oCBar As Microsoft.Office.Core.CommandBar = SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.GetCommandbar( m_dteMain, "Code Library Explorer - by CodeSMART" )
+           Dim oCBar As Microsoft.VisualStudio.CommandBars.CommandBar = SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.GetCommandbar( m_dteMain, "Code Library Explorer - by CodeSMART" )
            If oCBar Is Nothing Then Return
 
-           Dim oCtl As Microsoft.Office.Core.CommandBarControl
+           Dim oCtl As Microsoft.VisualStudio.CommandBars.CommandBarControl
 
            For Each oCtl In oCBar.Controls
 
@@ -340,32 +340,32 @@ Friend Class CodeLibraryCommandbars
 	End Sub
 
        Public Sub UISetup_AddCommands()
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_NewFolder", "New &Folder", "Create a new folder", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgCodeLibrary_NewFolder, "" )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_NewItem", "New Code &Item", "Create a new code item", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgCodeLibrary_NewItem, "" )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_InsertInCode", "&Insert Item in Code", "Insert current item in the code window", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgNone, "" )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_InsertIterativeCode", "Insert I&terative Code Item", "Opens the 'Iterative Code Inserter' dialog box", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgIteratives, "" )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_CopyToClipboard", "&Copy to Clipboard", "Copy the current item code to Clipboard", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgNone, "" )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_Rename", "Rena&me", "Rename item", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgNone, "" )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_Delete", "&Delete", "Delete item", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgCodeLibrary_Delete, "" )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_Refresh", "&Refresh", "Refresh the code library", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgCodeLibrary_Refresh, "" )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_ChangeSplit", "Change Split St&yle", "Change Split Style", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgNone, "" )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_NewFolder", "New &Folder", "Create a new folder", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciCodeLibraryFolder, "" )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_NewItem", "New Code &Item", "Create a new code item", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciCodeLibraryItem, "" )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_InsertInCode", "&Insert Item in Code", "Insert current item in the code window", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciNone, "" )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_InsertIterativeCode", "Insert I&terative Code Item", "Opens the 'Iterative Code Inserter' dialog box", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciCodeLibraryItem, "" )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_CopyToClipboard", "&Copy to Clipboard", "Copy the current item code to Clipboard", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciNone, "" )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_Rename", "Rena&me", "Rename item", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciNone, "" )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_Delete", "&Delete", "Delete item", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciDelete, "" )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_Refresh", "&Refresh", "Refresh the code library", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciRefresh, "" )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_ChangeSplit", "Change Split St&yle", "Change Split Style", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciNone, "" )
        End Sub
 
        Public Sub UISetup_AddCommandbars()
 
-           Dim oCommandbar As Microsoft.Office.Core.CommandBar = SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.GetCommandbar( m_dteMain, "Code Library Explorer - by CodeSMART" )
+           Dim oCommandbar As Microsoft.VisualStudio.CommandBars.CommandBar = SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.GetCommandbar( m_dteMain, "Code Library Explorer - by CodeSMART" )
            ' If that command bar is not found, no buttons are added and no error is raised.
            If oCommandbar Is Nothing Then Return
 
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_NewFolder", "New &Folder", "Create a new folder", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgCodeLibrary_NewFolder, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_NewItem", "New Code &Item", "Create a new item", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgCodeLibrary_NewItem, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_InsertInCode", "&Insert Item in Code", "Insert current item in the code window", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgNone, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_InsertIterativeCode", "Insert I&terative Code Item", "Opens the 'Iterative Code Inserter' dialog box", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgIteratives, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_CopyToClipboard", "&Copy to Clipboard", "Copy the current item code to Clipboard", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgNone, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_Rename", "Rena&me", "Rename item", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgNone, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_Delete", "&Delete", "Delete item", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgCodeLibrary_Delete, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_Refresh", "&Refresh", "Refresh the code library", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgCodeLibrary_Refresh, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
-           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_ChangeSplit", "Change Split St&yle", "Change Split Style", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.imgNone, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_NewFolder", "New &Folder", "Create a new folder", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciCodeLibraryFolder, "", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_NewItem", "New Code &Item", "Create a new item", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciCodeLibraryItem, "", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_InsertInCode", "&Insert Item in Code", "Insert current item in the code window", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciNone, "", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_InsertIterativeCode", "Insert I&terative Code Item", "Opens the 'Iterative Code Inserter' dialog box", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciCodeLibraryItem, "", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_CopyToClipboard", "&Copy to Clipboard", "Copy the current item code to Clipboard", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciNone, "", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_Rename", "Rena&me", "Rename item", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciNone, "", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_Delete", "&Delete", "Delete item", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciDelete, "", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_Refresh", "&Refresh", "Refresh the code library", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciRefresh, "", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
+           SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCommandbar, "CodeLibrary_ChangeSplit", "Change Split St&yle", "Change Split Style", SyvoRix.CodeSMART2008_2K3.Globals.EResImage.eciNone, "", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False )
 
        End Sub
 

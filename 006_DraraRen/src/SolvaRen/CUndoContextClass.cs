@@ -25,5 +25,7 @@ namespace SolvaRen
     public extern virtual void SetAborted();
     [DispId(0x60030017)]
     public extern virtual void CloseContext();
+    [DispId(0x60030018)]
+    public extern virtual bool IsOpen { get; }
   }
 }

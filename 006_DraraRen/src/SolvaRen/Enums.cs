@@ -47,8 +47,21 @@ namespace SolvaRen
     {
     }
 
+    // The members that 090's sort procedures names, at the values of DraraRen's ScopeCombo (Support.cs).
     public enum ScopeCombo
     {
+        enmScope_activeDocument = 1,
+        enmScope_activeProject = 3,
+        enmScope_activeSolution = 4,
+        enmScope_classAtCursor = 5,
+    }
+
+    // The scopes that 090's try/catch inserter hands CDTESupport.MemberCount; no file gives their values.
+    public enum ECodeLocationScope
+    {
+        clsCodeLocationScope_CurrentMember = 0,
+        clsCodeLocationScope_CurrentClass = 1,
+        clsCodeLocationScope_CurrentComponent = 2,
     }
 
     [StructLayout(LayoutKind.Sequential, Pack = 4)]

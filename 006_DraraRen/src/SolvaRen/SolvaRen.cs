@@ -148,6 +148,8 @@ namespace SolvaRen
         void SetAborted();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60030017)]
         void CloseContext();
+        [DispId(0x60030018)]
+        bool IsOpen { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
     }
 
     [ComImport, TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable), Guid("FF4DFBA7-D8B1-4EE0-8767-20FF17F47E19")]

@@ -741,7 +741,7 @@ lExit:
 				'- Get class info
 				sClassName = ""
 				Try
-					cdeX = suppGlobal.CEFP(m_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.CEFP_Class)
+					cdeX = suppGlobal.CEFP(m_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.depthClasses)
 					ccX = CType(cdeX, EnvDTE.CodeClass)
 					sClassName = ccX.Name
 				Catch ex As System.Exception
@@ -755,7 +755,7 @@ lExit:
 				sMemberName = ""
 				sMemberType = ""
 				Try
-					cdeX = suppGlobal.CEFP(m_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.CEFP_Function)
+					cdeX = suppGlobal.CEFP(m_dteMain.ActiveDocument, Nothing, CEFP_MaxDepth.depthMethods)
 				Catch ex As System.Exception
 				End Try
 

@@ -412,13 +412,13 @@ Public Class DesignerExplorer
         ''' </summary>
         ''' <remarks></remarks>
         Public Sub UISetup_AddCommands()
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "DesignerExplorer_GoToControl", "Go To Component", "Go to component on Designer", Globals.EResImage.it_GoToSource, "")
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "DesignerExplorer_ShowProperties", "Show Properties Window", "Show Properties window", Globals.EResImage.it_NoImage, "")
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "DesignerExplorer_ChangeNameAndText", "Change Name and Text", "Change Name and Text properties", Globals.EResImage.it_ChangeNameOrText, "")
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_Refresh", "Refresh", "Refresh Designer Explorer", Globals.EResImage.it_RefreshTree, "")
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "DesignerExplorer_BringToFront", "Bring To Front", "Bring to Front", Globals.EResImage.it_NoImage, "")
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "DesignerExplorer_SendToBack", "Send To Back", "Send to Back", Globals.EResImage.it_NoImage, "")
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_Delete", "Delete", "Delete Component", Globals.EResImage.it_DeleteItem, "")
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "DesignerExplorer_GoToControl", "Go To Component", "Go to component on Designer", Globals.EResImage.eciGoToControl, "")
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "DesignerExplorer_ShowProperties", "Show Properties Window", "Show Properties window", Globals.EResImage.eciNone, "")
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "DesignerExplorer_ChangeNameAndText", "Change Name and Text", "Change Name and Text properties", Globals.EResImage.eciChangeNameAndText, "")
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_Refresh", "Refresh", "Refresh Designer Explorer", Globals.EResImage.eciRefresh, "")
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "DesignerExplorer_BringToFront", "Bring To Front", "Bring to Front", Globals.EResImage.eciNone, "")
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "DesignerExplorer_SendToBack", "Send To Back", "Send to Back", Globals.EResImage.eciNone, "")
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddCommand(m_dteMain, m_addInMain, "CodeLibrary_Delete", "Delete", "Delete Component", Globals.EResImage.eciDelete, "")
         End Sub
 
         ''' <summary>
@@ -426,18 +426,18 @@ Public Class DesignerExplorer
         ''' </summary>
         ''' <remarks></remarks>
         Public Sub UISetup_AddCommandbars()
-            Dim oCbr As Microsoft.Office.Core.CommandBar
+            Dim oCbr As Microsoft.VisualStudio.CommandBars.CommandBar
 
             oCbr = SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.GetCommandbar(m_dteMain, CMB_DesignerExplorer)
             If oCbr Is Nothing Then Exit Sub
 
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "DesignerExplorer_GoToControl", "Go To Component", "Go to component on Designer", Globals.EResImage.it_GoToSource, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "DesignerExplorer_ShowProperties", "Show Properties Window", "Show Properties window", Globals.EResImage.it_NoImage, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "DesignerExplorer_ChangeNameAndText", "Change Name and Text", "Change Name and Text properties", Globals.EResImage.it_ChangeNameOrText, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "CodeLibrary_Refresh", "Refresh", "Refresh Designer Explorer", Globals.EResImage.it_RefreshTree, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "DesignerExplorer_BringToFront", "Bring To Front", "Bring to Front", Globals.EResImage.it_NoImage, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "DesignerExplorer_SendToBack", "Send To Back", "Send to Back", Globals.EResImage.it_NoImage, "", False, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
-            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "CodeLibrary_Delete", "Delete", "Delete Component", Globals.EResImage.it_DeleteItem, "", True, Microsoft.Office.Core.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "DesignerExplorer_GoToControl", "Go To Component", "Go to component on Designer", Globals.EResImage.eciGoToControl, "", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "DesignerExplorer_ShowProperties", "Show Properties Window", "Show Properties window", Globals.EResImage.eciNone, "", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "DesignerExplorer_ChangeNameAndText", "Change Name and Text", "Change Name and Text properties", Globals.EResImage.eciChangeNameAndText, "", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "CodeLibrary_Refresh", "Refresh", "Refresh Designer Explorer", Globals.EResImage.eciRefresh, "", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "DesignerExplorer_BringToFront", "Bring To Front", "Bring to Front", Globals.EResImage.eciNone, "", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "DesignerExplorer_SendToBack", "Send To Back", "Send to Back", Globals.EResImage.eciNone, "", False, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
+            SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.AddButton(m_dteMain, m_addInMain, oCbr, "CodeLibrary_Delete", "Delete", "Delete Component", Globals.EResImage.eciDelete, "", True, Microsoft.VisualStudio.CommandBars.MsoButtonStyle.msoButtonIconAndCaption, "", 0, False)
         End Sub
     End Class
 #End Region
@@ -696,7 +696,7 @@ Public Class DesignerExplorer
             Me.m_wndDesignerExplorer = m_oDesignerExplorerCOM.WindowObject()
             If (Me.m_wndDesignerExplorer Is Nothing) = False Then
                 Try
-                    SyvoRix.CodeSMART2008_2K3.Globals.CbrButtonInitializer.SetWindowTabPicture(Me.m_wndDesignerExplorer, Globals.EResImage.it_Class)
+                    SyvoRix.CodeSMART2008_2K3.Globals.CbrButtonInitializer.SetWindowTabPicture(Me.m_wndDesignerExplorer, Globals.EResImage.eciDesignerExplorer)
                 Catch ex As Exception
                     SyvoRix.CodeSMART2008_2K3.Globals.Utils.ExceptionMessage("Exception while setting the 'Designer Explorer' window image.", ex)
                 End Try
@@ -973,10 +973,10 @@ Public Class DesignerExplorer
         ' The first character of Args decides whether Bring to Front, Send to Back and Delete are
         ' shown, with "0" hiding them. Args must not be empty.
         Dim bEnabledSpecialCmd As Boolean = Args.Substring(0, 1) <> "0"
-        Dim oCbr As Microsoft.Office.Core.CommandBar = SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.GetCommandbar(m_dteMain, S_DesignerExplorer)
+        Dim oCbr As Microsoft.VisualStudio.CommandBars.CommandBar = SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.GetCommandbar(m_dteMain, S_DesignerExplorer)
         If oCbr Is Nothing Then Exit Sub
 
-        Dim oCmd As Microsoft.Office.Core.CommandBarControl
+        Dim oCmd As Microsoft.VisualStudio.CommandBars.CommandBarControl
         Dim sCmdName As String
         For Each oCmd In oCbr.Controls
             sCmdName = SyvoRix.CodeSMART2008_2K3.Globals.CmbUtils.GetCommandNameFromControl(m_dteMain, m_addinMain, oCmd)

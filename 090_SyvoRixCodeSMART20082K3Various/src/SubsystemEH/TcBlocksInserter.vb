@@ -232,7 +232,7 @@ Public Class TcBlocksInserter
             '----
             If (tdX Is Nothing) Then Exit Sub
             '----
-            If (oDTEX.IsDocLangOK(dteMain.ActiveDocument, SolvaRen.EDocLanguage.clsDocLangCSharp, False)) Then
+            If (oDTEX.IsDocLangOK(dteMain.ActiveDocument, SolvaRen.EDocLanguage.dlCsharp, False)) Then
                 '----
                 tpY = ceX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartBody)
                 tpX = ceX.GetEndPoint(EnvDTE.vsCMPart.vsCMPartBody)

@@ -7,7 +7,7 @@ Imports Microsoft.VisualBasic
 
 Imports EnvDTE
 
-Imports SolvaRen._CCodeWndHandler
+Imports SolvaRen
 
 Imports SyvoRix.CodeSMART2008_2K3.Globals.Utils
 Imports SyvoRix.CodeSMART2008_2K3.Various.SubsystemTextSuggest.TextSuggest
@@ -191,7 +191,7 @@ Public Class PreviewXML
                 Try
                     ' A failure here only loses the tab icon. The outer Try still keeps the
                     ' created preview object.
-                    m_wndXML.SetTabPicture(oTabImages.GetTabImage(AxCsTinyToolsNet2K3.ETabPicture.pXMLPreview))
+                    m_wndXML.SetTabPicture(oTabImages.GetTabImage(AxCsTinyToolsNet2K3.ETabPicture.etpPreview))
                 Catch E As Exception
                     ExceptionMessage("Exception while setting the 'XML Comments Preview' tab image.", E)
                 End Try
