@@ -1,0 +1,126 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Windows.Forms
+Imports SyvoRix.CodeSMART2008_2K3.Globals
+Imports SyvoRix.CodeSMART2008_2K3.Various.SubsystemAutoText
+Imports SyvoRix.CodeSMART2008_2K3.Various.SubsystemDifferences
+Imports Xunit
+Imports StandInIde = VisualStudioStandIn.StandInIde
+
+''' <summary>
+''' Part 090 (SyvoRix.CodeSMART2008_2K3.Various), the VS 2003 edition's smaller features, on the stand-in IDE: AutoText
+''' over the personal database made from its template, and the differences viewer over the stand-in of its COM class.
+''' </summary>
+Public Class SyvoRixCodeSMART20082K3VariousTests
+    Implements IDisposable
+
+    Private ReadOnly m_aFolders As New List(Of String)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each sFolder In m_aFolders
+            Try
+                Directory.Delete(sFolder, True)
+            Catch
+            End Try
+        Next
+    End Sub
+
+    ''' <summary>The add-in's settings, kept in memory.</summary>
+    Private NotInheritable Class Settings
+        Implements SolvaRen.CAppSettings
+
+        Public ReadOnly Values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+
+        Public Property RootKey As SolvaRen.ESettingsRoot Implements SolvaRen._CAppSettings.RootKey
+        Public Property MainBranch As String Implements SolvaRen._CAppSettings.MainBranch
+        Public Property CompanyName As String Implements SolvaRen._CAppSettings.CompanyName
+        Public Property AppName As String Implements SolvaRen._CAppSettings.AppName
+        Public ReadOnly Property LastApiError As Integer Implements SolvaRen._CAppSettings.LastApiError
+
+        Public Sub Init(ByRef CompanyName As String, ByRef AppName As String) Implements SolvaRen._CAppSettings.Init
+        End Sub
+
+        Public Function GetSetting(ByRef Section As String, ByRef Key As String, Optional ByRef [Default] As Object = Nothing) As Object Implements SolvaRen._CAppSettings.GetSetting
+            Dim oValue As Object = Nothing
+            Return If(Values.TryGetValue(Section & "\" & Key, oValue), oValue, [Default])
+        End Function
+
+        Public Sub SaveSetting(ByRef Section As String, ByRef Key As String, ByRef Setting As Object) Implements SolvaRen._CAppSettings.SaveSetting
+            Values(Section & "\" & Key) = Setting
+        End Sub
+    End Class
+
+    Private Function NewFolder() As String
+        Dim sFolder As String = Path.Combine(Path.GetTempPath(), "cs2k3various_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sFolder)
+        m_aFolders.Add(sFolder)
+        Return sFolder
+    End Function
+
+    Private Function OpenIde(ByVal sFileName As String, ByVal sText As String) As StandInIde
+        Dim sFile As String = Path.Combine(NewFolder(), sFileName)
+        File.WriteAllText(sFile, sText)
+        Return StandInIde.Open(sFile)
+    End Function
+
+    ''' <summary>The personal and team databases made from their templates beside the Globals part.</summary>
+    Private Function NewDbServer() As DbServer
+        Dim sDest As String = NewFolder()
+        Dim sTemplates As String = Path.GetDirectoryName(GetType(Utils).Assembly.Location)
+        Assert.True(Utils.CreateDatabaseFromDtd(False, sTemplates, sDest))
+        Assert.True(Utils.CreateDatabaseFromDtd(True, sTemplates, sDest))
+        Dim ws As DAO.Workspace = New DAO.DBEngine().CreateWorkspace("CodeSMART", "admin", "")
+        Dim oServer As New DbServer
+        oServer.gDbCode = ws.OpenDatabase(Path.Combine(sDest, "Personal.mdb"))
+        oServer.gDbTeam = ws.OpenDatabase(Path.Combine(sDest, "Team.mdb"))
+        Return oServer
+    End Function
+
+    Private Shared Function ActiveTextDocument(ByVal ide As StandInIde) As EnvDTE.TextDocument
+        Return CType(ide.Dte.ActiveDocument.Object("TextDocument"), EnvDTE.TextDocument)
+    End Function
+
+    <Fact>
+    Public Sub AutoTextExpandsTheAliasBeforeTheCaretIndentedAsItsLine()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Module1.vb", "Module Module1" & vbCrLf & "    Sub Main()" & vbCrLf & "        msg" & vbCrLf & "    End Sub" & vbCrLf & "End Module" & vbCrLf)
+        Dim oAutoText As New AutoText(ide.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing)
+
+        ide.MoveTo(3, 12)
+        oAutoText.GetLastWordEx(ActiveTextDocument(ide))
+        Assert.Equal("msg", oAutoText.LastWord)
+        Dim iMacroID As Integer
+        Dim sBody As String = oAutoText.CheckForAutoCode(ide.Dte.ActiveDocument, iMacroID)
+        Assert.True(iMacroID > 0)
+        ' The connector puts the formatted body in place of the alias.
+        Dim sCode As String = oAutoText.FormatCodeStringEx(sBody)
+        Dim ep As EnvDTE.EditPoint = ActiveTextDocument(ide).Selection.ActivePoint.CreateEditPoint()
+        ep.Delete(-oAutoText.LastWord.Length)
+        ep.Insert(sCode)
+
+        Assert.Equal("Module Module1" & vbCrLf & "    Sub Main()" & vbCrLf & "        MsgBox("""")" & vbCrLf & "    End Sub" & vbCrLf & "End Module" & vbCrLf, ide.ActiveText)
+    End Sub
+
+    Private Shared Function DifferencesWindow() As Form
+        Return Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Name = "ShowDiff")
+    End Function
+
+    <Fact>
+    Public Sub DifferencesShowTheSavedAndTheEditedVersionsOfTheActiveFile()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Class1.cs", "class C" & vbCrLf & "{" & vbCrLf & "    int a;" & vbCrLf & "}" & vbCrLf)
+        ide.Select(3, 9, 3, 10)
+        ide.Type("b")
+
+        Dim oDifferences As New Differences(ide.Dte, New Settings)
+        oDifferences.Init()
+        Dim oWindow As Form = DifferencesWindow()
+        Assert.NotNull(oWindow)
+        Assert.Equal({"  class C", "  {", "-     int a;", "+     int b;", "  }"}, CType(oWindow.Controls("lstDifferences"), ListBox).Items.Cast(Of String)().ToArray())
+
+        ' Shutdown closes the viewer; a second one does nothing.
+        oDifferences.Shutdown()
+        Assert.Null(DifferencesWindow())
+        oDifferences.Shutdown()
+    End Sub
+End Class
