@@ -1,7 +1,8 @@
 // Stand-in for the support library's global object (SolvaRen.CSuppGlobalClass) of the VS 2003 edition, which can't
 // be had; ComStandIns (stubs/ole32) creates it for `New SolvaRen.CSuppGlobal`. Only the members that the jobs call do
-// work: MyCsDocsFolder (the user's CodeSMART documents folder, which holds the Databases folder) and ProcessError
-// (writes the error to Errors.log in that folder and shows it in a message box unless bNoMsgBox is set). The rest of
+// work: MyCsDocsFolder (the user's CodeSMART documents folder, which holds the Databases folder), ProcessError
+// (writes the error to Errors.log in that folder and shows it in a message box unless bNoMsgBox is set) and
+// InsureDocumentIsModifiable (the document isn't read-only). The rest of
 // the COM interface throws NotImplementedException: a class can't implement an interface in part.
 using System;
 using System.IO;
@@ -29,6 +30,12 @@ namespace SuppGlobalStandIn
                 MessageBox.Show(text, "CodeSMART", MessageBoxButtons.OK, MessageBoxIcon.Error);
         }
 
+        /// <summary>Whether the document may be changed: it isn't read-only (there is no source control here).</summary>
+        public bool InsureDocumentIsModifiable(DTE DTEObject, Document docX)
+        {
+            return !docX.ReadOnly;
+        }
+
         short _CSuppGlobal.CreatePath(string completeDirectory) => throw new NotImplementedException();
         bool _CSuppGlobal.AreGraphicsVisible() => throw new NotImplementedException();
         bool _CSuppGlobal.CanModifySingleDocument(ref Document docX, ref bool DisplayMessage) => throw new NotImplementedException();
@@ -45,7 +52,6 @@ namespace SuppGlobalStandIn
         void _CSuppGlobal.set_FileVersion(ref string p0) => throw new NotImplementedException();
         void _CSuppGlobal.InitHtmlHelp() => throw new NotImplementedException();
         void _CSuppGlobal.InitSuppLibrary(ref CAppSettings AppSettings_HKCU) => throw new NotImplementedException();
-        bool _CSuppGlobal.InsureDocumentIsModifiable(DTE DTEObject, Document docX) => throw new NotImplementedException();
         bool _CSuppGlobal.InsureFileIsModifiable(ref DTE DTEObject, ref string FileName) => throw new NotImplementedException();
         bool _CSuppGlobal.IsGrayColor() => throw new NotImplementedException();
         bool _CSuppGlobal.IsInClass(ref Document docX, ref VirtualPoint vpX) => throw new NotImplementedException();

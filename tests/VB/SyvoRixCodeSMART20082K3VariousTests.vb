@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Linq
 Imports System.Windows.Forms
 Imports SyvoRix.CodeSMART2008_2K3.Globals
+Imports SyvoRix.CodeSMART2008_2K3.Various
 Imports SyvoRix.CodeSMART2008_2K3.Various.SubsystemAutoText
 Imports SyvoRix.CodeSMART2008_2K3.Various.SubsystemDifferences
 Imports Xunit
@@ -122,5 +123,48 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
         oDifferences.Shutdown()
         Assert.Null(DifferencesWindow())
         oDifferences.Shutdown()
+    End Sub
+
+    ''' <summary>
+    ''' Acts on the next modal dialog of the name once it shows (its modal loop runs the timer), and closes it if it
+    ''' is still open.
+    ''' </summary>
+    Private Shared Function Answer(ByVal sForm As String, ByVal oAction As Action(Of Form)) As Timer
+        Dim tmrAnswer As New Timer With {.Interval = 50}
+        AddHandler tmrAnswer.Tick, Sub()
+                                       Dim oDialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso (f.Name = sForm OrElse f.Text = sForm))
+                                       If oDialog Is Nothing Then Return
+                                       tmrAnswer.Dispose()
+                                       Try
+                                           oAction(oDialog)
+                                       Finally
+                                           If oDialog.Visible Then oDialog.Close()
+                                       End Try
+                                   End Sub
+        tmrAnswer.Start()
+        Return tmrAnswer
+    End Function
+
+    Private Shared Function Find(Of TControl As Control)(ByVal oForm As Form, ByVal sName As String) As TControl
+        Return CType(oForm.Controls.Find(sName, True)(0), TControl)
+    End Function
+
+    <Fact>
+    Public Sub SortProceduresSortsTheMembersOfTheActiveDocumentByName()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Class1.vb", "Public Class Class1" & vbCrLf & "    Public Sub Zeta()" & vbCrLf & "    End Sub" & vbCrLf & vbCrLf & "    Public Sub Alpha()" & vbCrLf & "    End Sub" & vbCrLf & "End Class" & vbCrLf)
+        Dim oSettings As New Settings
+        ' The sort options dialog is answered with the active document's scope.
+        Answer("SortProcedures", Sub(f)
+                                     Find(Of ComboBox)(f, "cboScope").SelectedIndex = 1
+                                     Find(Of Button)(f, "cmdOK").PerformClick()
+                                 End Sub)
+        Dim oSorter As New CSortProcedures(ide.Dte, Nothing, oSettings, New Settings, Nothing, Nothing, Nothing)
+        oSorter.GetOptions()
+
+        Assert.Equal(1, CInt(oSettings.Values("SortProcedures\LastSortingScope")))
+        ' The members are put back in their new order, each ended by the system's line break (a line feed here).
+        Assert.Equal({"Public Class Class1", "    Public Sub Alpha()", "    End Sub", "    Public Sub Zeta()", "    End Sub", "End Class"},
+                     ide.ActiveText.Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries))
     End Sub
 End Class

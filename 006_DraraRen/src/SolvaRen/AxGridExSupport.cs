@@ -294,7 +294,7 @@ namespace SolvaRen
     /// Takes the automation object whose output window the pane writes to.
     /// </summary>
     [DispId(1610809357)]
-    void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
+    void Init([MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
 
     [DispId(1610809358)]
     void Activate();

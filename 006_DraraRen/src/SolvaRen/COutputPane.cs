@@ -7,7 +7,7 @@ namespace SolvaRen
     using EnvDTE;
 
     // The coclass of _COutputPane that the callers create. The CLSID is not in the files, so the class
-    // GUID is new.
+    // GUID is new. Init's ref carries no [In, Out]: Mono hands a managed stand-in null through it.
 
     [ComImport, Guid("EE14BB0E-5C05-47F6-99D7-C2C8C4D768E2"), CoClass(typeof(COutputPaneClass))]
     public interface COutputPane : _COutputPane
@@ -18,7 +18,7 @@ namespace SolvaRen
     public class COutputPaneClass : _COutputPane, COutputPane
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809357)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809358)]
         public virtual extern void Activate();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809359)]

@@ -70,6 +70,7 @@ namespace SolvaRen
     /// Unlike its neighbours, this method takes its arguments by value and marks them [In] only, so
     /// nothing is written back.
     /// </summary>
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x60030066)]
     public extern virtual bool InsureDocumentIsModifiable([In, MarshalAs(UnmanagedType.Interface)] EnvDTE.DTE DTEObject, [In, MarshalAs(UnmanagedType.Interface)] EnvDTE.Document docX);
     [DispId(0x60030067)]
