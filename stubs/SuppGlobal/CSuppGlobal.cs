@@ -2,7 +2,7 @@
 // be had; ComStandIns (stubs/ole32) creates it for `New SolvaRen.CSuppGlobal`. Only the members that the jobs call do
 // work: MyCsDocsFolder (the user's CodeSMART documents folder, which holds the Databases folder), ProcessError
 // (writes the error to Errors.log in that folder and shows it in a message box unless bNoMsgBox is set) and
-// InsureDocumentIsModifiable (the document isn't read-only). The rest of
+// InsureDocumentIsModifiable (the document isn't read-only); InitHtmlHelp does nothing, as the help viewer isn't rebuilt. The rest of
 // the COM interface throws NotImplementedException: a class can't implement an interface in part.
 using System;
 using System.IO;
@@ -36,6 +36,11 @@ namespace SuppGlobalStandIn
             return !docX.ReadOnly;
         }
 
+        /// <summary>The help viewer isn't rebuilt: there is nothing to prepare.</summary>
+        public void InitHtmlHelp()
+        {
+        }
+
         short _CSuppGlobal.CreatePath(string completeDirectory) => throw new NotImplementedException();
         bool _CSuppGlobal.AreGraphicsVisible() => throw new NotImplementedException();
         bool _CSuppGlobal.CanModifySingleDocument(ref Document docX, ref bool DisplayMessage) => throw new NotImplementedException();
@@ -50,7 +55,6 @@ namespace SuppGlobalStandIn
         int _CSuppGlobal.get_hMainWnd() => throw new NotImplementedException();
         void _CSuppGlobal.set_hMainWnd(ref int p0) => throw new NotImplementedException();
         void _CSuppGlobal.set_FileVersion(ref string p0) => throw new NotImplementedException();
-        void _CSuppGlobal.InitHtmlHelp() => throw new NotImplementedException();
         void _CSuppGlobal.InitSuppLibrary(ref CAppSettings AppSettings_HKCU) => throw new NotImplementedException();
         bool _CSuppGlobal.InsureFileIsModifiable(ref DTE DTEObject, ref string FileName) => throw new NotImplementedException();
         bool _CSuppGlobal.IsGrayColor() => throw new NotImplementedException();

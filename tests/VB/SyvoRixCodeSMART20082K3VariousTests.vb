@@ -1,3 +1,4 @@
+Imports System.ComponentModel.Design
 Imports System.IO
 Imports System.Linq
 Imports System.Windows.Forms
@@ -166,5 +167,31 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
         ' The members are put back in their new order, each ended by the system's line break (a line feed here).
         Assert.Equal({"Public Class Class1", "    Public Sub Alpha()", "    End Sub", "    Public Sub Zeta()", "    End Sub", "End Class"},
                      ide.ActiveText.Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries))
+    End Sub
+
+    <Fact>
+    Public Sub QuickControlsRenamerNamesTheListedControlsAfterTheirTexts()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Using oSurface As New DesignSurface(GetType(Form))
+            Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+            oHost.RootComponent.Site.Name = "Form1"
+            Dim aControls() As Control = {oHost.CreateComponent(GetType(Button), "Button1"), oHost.CreateComponent(GetType(Label), "Label1"),
+                                          oHost.CreateComponent(GetType(Label), "Label2"), oHost.CreateComponent(GetType(TextBox), "TextBox1")}
+            aControls(0).Text = "&Save as file..."
+            aControls(1).Text = "First name, last"
+            aControls(2).Text = "first name"
+            aControls(3).Text = "Some text"
+            CType(oHost.RootComponent, Form).Controls.AddRange(aControls)
+
+            ' The dialog is answered with its Rename button, as the user would.
+            Answer("QuickControlsRenamer", Sub(f) Find(Of Button)(f, "btnRename").PerformClick())
+            Dim oRenamer As New QuickControlsRenamer(ide.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"), 0)
+            oRenamer.RenameControls()
+
+            ' Two words at most, in title case, spaces and commas as underscores, after the type's standard prefix; a name
+            ' taken gets a number; a text box's text names nothing.
+            Assert.Equal({"btnSave_As", "lblFirst_Name", "lblFirst_Name1", "TextBox1"}, aControls.Select(Function(c) c.Site.Name).ToArray())
+        End Using
     End Sub
 End Class

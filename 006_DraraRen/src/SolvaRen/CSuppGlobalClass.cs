@@ -62,6 +62,7 @@ namespace SolvaRen
     [SpecialName]
     [DispId(0x68030055)]
     public extern virtual void set_FileVersion([In, Out, MarshalAs(UnmanagedType.BStr)] ref string p0);
+    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(0x60030064)]
     public extern virtual void InitHtmlHelp();
     [DispId(0x60030065)]
