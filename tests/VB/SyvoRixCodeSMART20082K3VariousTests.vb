@@ -103,6 +103,24 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
         Assert.Equal("Module Module1" & vbCrLf & "    Sub Main()" & vbCrLf & "        MsgBox("""")" & vbCrLf & "    End Sub" & vbCrLf & "End Module" & vbCrLf, ide.ActiveText)
     End Sub
 
+    <Fact>
+    Public Sub AutoTextExpandsNoUnknownWordAndNoWordInAString()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Module1.vb", "Module Module1" & vbCrLf & "    Sub Main()" & vbCrLf & "        msgx" & vbCrLf & "        s = ""a msg" & vbCrLf & "    End Sub" & vbCrLf & "End Module" & vbCrLf)
+        Dim oAutoText As New AutoText(ide.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing)
+        Dim iMacroID As Integer = -1
+
+        ide.MoveTo(3, 13)
+        oAutoText.GetLastWordEx(ActiveTextDocument(ide))
+        Assert.Equal("", oAutoText.CheckForAutoCode(ide.Dte.ActiveDocument, iMacroID))
+        Assert.Equal(0, iMacroID)
+        ' A known alias inside a string is read, and the keyboard handler leaves it as it is.
+        ide.MoveTo(4, 21)
+        oAutoText.GetLastWordEx(ActiveTextDocument(ide))
+        Assert.Equal("msg", oAutoText.LastWord)
+        Assert.True(oAutoText.IsInString)
+    End Sub
+
     Private Shared Function DifferencesWindow() As Form
         Return Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Name = "ShowDiff")
     End Function
@@ -122,6 +140,17 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
 
         ' Shutdown closes the viewer; a second one does nothing.
         oDifferences.Shutdown()
+        Assert.Null(DifferencesWindow())
+        oDifferences.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub DifferencesShowNothingWithNoDocumentOpen()
+        ComStandIns.ComStandIns.Register()
+        Dim oDifferences As New Differences(StandInIde.Open(NewFolder()).Dte, New Settings)
+        ' A shutdown before Init does nothing; with no document there is nothing to compare.
+        oDifferences.Shutdown()
+        oDifferences.Init()
         Assert.Null(DifferencesWindow())
         oDifferences.Shutdown()
     End Sub
@@ -170,7 +199,26 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
     End Sub
 
     <Fact>
-    Public Sub QuickControlsRenamerNamesTheListedControlsAfterTheirTexts()
+    Public Sub SortProceduresCancelledChangeNeitherTheTextNorTheScope()
+        ComStandIns.ComStandIns.Register()
+        Dim sText As String = "Public Class Class1" & vbCrLf & "    Public Sub Zeta()" & vbCrLf & "    End Sub" & vbCrLf & "    Public Sub Alpha()" & vbCrLf & "    End Sub" & vbCrLf & "End Class" & vbCrLf
+        Dim ide = OpenIde("Class1.vb", sText)
+        Dim oSettings As New Settings
+        Answer("SortProcedures", Sub(f)
+                                     Find(Of ComboBox)(f, "cboScope").SelectedIndex = 1
+                                     Find(Of Button)(f, "cmdCancel").PerformClick()
+                                 End Sub)
+        Dim oSorter As New CSortProcedures(ide.Dte, Nothing, oSettings, New Settings, Nothing, Nothing, Nothing)
+        oSorter.GetOptions()
+
+        Assert.Empty(oSettings.Values)
+        Assert.Equal(sText, ide.ActiveText)
+    End Sub
+
+    ''' <summary>
+    ''' The names of four controls of a designer's form after the quick renamer's dialog is answered with the button.
+    ''' </summary>
+    Private Function RenameOnDesigner(ByVal sButton As String) As String()
         ComStandIns.ComStandIns.Register()
         Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
         Using oSurface As New DesignSurface(GetType(Form))
@@ -184,14 +232,22 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
             aControls(3).Text = "Some text"
             CType(oHost.RootComponent, Form).Controls.AddRange(aControls)
 
-            ' The dialog is answered with its Rename button, as the user would.
-            Answer("QuickControlsRenamer", Sub(f) Find(Of Button)(f, "btnRename").PerformClick())
+            Answer("QuickControlsRenamer", Sub(f) Find(Of Button)(f, sButton).PerformClick())
             Dim oRenamer As New QuickControlsRenamer(ide.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"), 0)
             oRenamer.RenameControls()
-
-            ' Two words at most, in title case, spaces and commas as underscores, after the type's standard prefix; a name
-            ' taken gets a number; a text box's text names nothing.
-            Assert.Equal({"btnSave_As", "lblFirst_Name", "lblFirst_Name1", "TextBox1"}, aControls.Select(Function(c) c.Site.Name).ToArray())
+            Return aControls.Select(Function(c) c.Site.Name).ToArray()
         End Using
+    End Function
+
+    <Fact>
+    Public Sub QuickControlsRenamerNamesTheListedControlsAfterTheirTexts()
+        ' Two words at most, in title case, spaces and commas as underscores, after the type's standard prefix; a name
+        ' taken gets a number; a text box's text names nothing.
+        Assert.Equal({"btnSave_As", "lblFirst_Name", "lblFirst_Name1", "TextBox1"}, RenameOnDesigner("btnRename"))
+    End Sub
+
+    <Fact>
+    Public Sub QuickControlsRenamerCancelledRenamesNothing()
+        Assert.Equal({"Button1", "Label1", "Label2", "TextBox1"}, RenameOnDesigner("btnCancel"))
     End Sub
 End Class
