@@ -6,6 +6,7 @@ Imports SyvoRix.CodeSMART2008_2K3.Globals
 Imports SyvoRix.CodeSMART2008_2K3.Various
 Imports SyvoRix.CodeSMART2008_2K3.Various.SubsystemAutoText
 Imports SyvoRix.CodeSMART2008_2K3.Various.SubsystemDifferences
+Imports SyvoRix.CodeSMART2008_2K3.Various.SubsystemPreviewXML
 Imports Xunit
 Imports StandInIde = VisualStudioStandIn.StandInIde
 
@@ -153,6 +154,28 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
         oDifferences.Init()
         Assert.Null(DifferencesWindow())
         oDifferences.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub XmlPreviewShowsTheCommentOfTheMemberAtTheCaretWhileVisible()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Class1.cs", "class C" & vbCrLf & "{" & vbCrLf & "    /// <summary>Adds two numbers.</summary>" & vbCrLf & _
+                          "    int Add(int a, int b) { return a + b; }" & vbCrLf & "    /// <summary>Broken</sumary>" & vbCrLf & "    void M() { }" & vbCrLf & "}" & vbCrLf)
+        Dim oPreview As New PreviewXML(ide.Dte, Nothing, New Settings, New Settings, Nothing)
+
+        ide.MoveTo(4, 10)
+        oPreview.ShowResults()
+        Assert.True(oPreview.IsVisible())
+        Dim txtPreview As Control = ide.ToolWindowsMade.Single().Form.Controls(0).Controls("txtPreview")
+        Assert.Equal("Adds two numbers.", txtPreview.Text)
+
+        ' Hidden, the preview is left as it is.
+        oPreview.Window.Visible = False
+        ide.MoveTo(6, 10)
+        oPreview.Update()
+        Assert.Equal("Adds two numbers.", txtPreview.Text)
+        oPreview.Shutdown()
+        Assert.False(oPreview.IsCreated())
     End Sub
 
     ''' <summary>
