@@ -154,7 +154,7 @@ Public Class NewControlSpyForm
                 m_oDesignerHost = oDesignerHost
                 ' Text is offered only when the property exists and is browsable. Otherwise the
                 ' text box and sync buttons stay disabled and the text is not written back.
-                m_bEnableText = (m_oDesignerHelper.HasProperty(m_Control, "Text") AndAlso m_oDesignerHelper.IsPropertyBrowsable(m_Control, "Text") = True)
+                m_bEnableText = (m_oDesignerHelper.HasProperty(m_Control, "Text") AndAlso m_oDesignerHelper.IsPropertyBrowsable(m_Control, "Text") = 1)
                 If m_bEnableText Then m_sPrevText = m_oDesignerHelper.PropertyValue(m_Control, "Text")
 
                 btnSyncName.Enabled = m_bEnableText
@@ -260,7 +260,7 @@ Public Class NewControlSpyForm
             m_sPrevName = m_oDesignerHelper.PropertyValue(m_Control, "Name")
             If m_sPrevName.Length = 0 Then Exit Function
 
-            m_bEnableText = (m_oDesignerHelper.HasProperty(m_Control, "Text") AndAlso m_oDesignerHelper.IsPropertyBrowsable(m_Control, "Text") = True)
+            m_bEnableText = (m_oDesignerHelper.HasProperty(m_Control, "Text") AndAlso m_oDesignerHelper.IsPropertyBrowsable(m_Control, "Text") = 1)
             If m_bEnableText Then m_sPrevText = m_oDesignerHelper.PropertyValue(m_Control, "Text")
             If m_bEnableText Then Call SetTextFont(Control)
 

@@ -273,4 +273,55 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
     Public Sub QuickControlsRenamerCancelledRenamesNothing()
         Assert.Equal({"Button1", "Label1", "Label2", "TextBox1"}, RenameOnDesigner("btnCancel"))
     End Sub
+
+    <Fact>
+    Public Sub ControlSpyNamesTheSelectedControlAfterTheTextTyped()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Using oSurface As New DesignSurface(GetType(Form))
+            Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+            oHost.RootComponent.Site.Name = "Form1"
+            Dim btnX = CType(oHost.CreateComponent(GetType(Button), "Button1"), Button)
+            btnX.Text = "Button1"
+            CType(oHost.RootComponent, Form).Controls.AddRange({btnX, CType(oHost.CreateComponent(GetType(TextBox), "TextBox1"), Control)})
+            Dim oSpy As New NewControlSpy(ide.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"))
+            CType(btnX.Site.GetService(GetType(ISelectionService)), ISelectionService).SetSelectedComponents({btnX})
+
+            ' The name made from the first two words of the text, as Name << Text makes it.
+            Answer("NewControlSpyForm", Sub(f)
+                                            Find(Of RadioButton)(f, "rdbNoAutoFill").Checked = True
+                                            Find(Of CheckBox)(f, "chkUseOnlyTextFirstWords").Checked = True
+                                            Find(Of TextBox)(f, "txtWords").Text = "2"
+                                            Find(Of TextBox)(f, "txtText").Text = "&Save the file"
+                                            Find(Of Button)(f, "btnSyncName").PerformClick()
+                                            Find(Of Button)(f, "btnOK").PerformClick()
+                                        End Sub)
+            oSpy.HandleSelectedControl(True)
+            Assert.Equal("&Save the file", btnX.Text)
+            Assert.Equal("btnSaveThe", btnX.Site.Name)
+            oSpy.Shutdown()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DesignerAssistantOptionsKeepWhatOkConfirmsOnly()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = StandInIde.Open(NewFolder())
+        Dim oSettings As New Settings
+        Answer("ShowCoordinatesForm", Sub(f)
+                                           Find(Of CheckBox)(f, "chkEnableCoord").Checked = False
+                                           Find(Of Button)(f, "cmdOK").PerformClick()
+                                       End Sub)
+        Call New ShowCoordinatesForm(ide.Dte, Nothing, oSettings).GetOption()
+        Assert.Equal(0, oSettings.Values("Designer Tools\Helpers\EnableCoordinates"))
+        Assert.Equal(1, oSettings.Values("Designer Tools\Helpers\EnableSizer"))
+
+        ' Cancel keeps nothing.
+        Answer("ShowCoordinatesForm", Sub(f)
+                                           Find(Of CheckBox)(f, "chkEnableSizer").Checked = False
+                                           Find(Of Button)(f, "cmdCancel").PerformClick()
+                                       End Sub)
+        Call New ShowCoordinatesForm(ide.Dte, Nothing, oSettings).GetOption()
+        Assert.Equal(1, oSettings.Values("Designer Tools\Helpers\EnableSizer"))
+    End Sub
 End Class
