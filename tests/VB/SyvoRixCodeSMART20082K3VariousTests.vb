@@ -324,4 +324,38 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
         Call New ShowCoordinatesForm(ide.Dte, Nothing, oSettings).GetOption()
         Assert.Equal(1, oSettings.Values("Designer Tools\Helpers\EnableSizer"))
     End Sub
+
+    <Fact>
+    Public Sub TabOrderDesignerSetsTheTabOrderChosenInItsList()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Using oSurface As New DesignSurface(GetType(Form))
+            Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+            oHost.RootComponent.Site.Name = "Form1"
+            Dim txtX = CType(oHost.CreateComponent(GetType(TextBox), "txtName"), TextBox)
+            Dim btnX = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
+            Dim lblX = CType(oHost.CreateComponent(GetType(Label), "lblName"), Label)
+            txtX.TabIndex = 0
+            btnX.TabIndex = 1
+            lblX.TabIndex = 2
+            btnX.Text = "OK"
+            lblX.Text = "Name:"
+            CType(oHost.RootComponent, Form).Controls.AddRange({txtX, btnX, lblX})
+
+            ' The button is moved up in the list; Apply sets the order.
+            Dim asListed() As String = Nothing
+            Answer("TabOrderDesigner", Sub(f)
+                                           Dim lstOrder = Find(Of ListBox)(f, "lstOrder")
+                                           asListed = lstOrder.Items.Cast(Of Object)().Select(Function(o) o.ToString()).ToArray()
+                                           lstOrder.SelectedIndex = 1
+                                           Find(Of Button)(f, "btnUp").PerformClick()
+                                           Find(Of Button)(f, "btnApply").PerformClick()
+                                       End Sub)
+            Dim oTabOrder As New SyvoRix.CodeSMART2008_2K3.Various.SubsystemDesigner.TabOrder(ide.Dte, New Settings, ide.OpenDesigner(oHost, "Form1.vb [Design]"), 0)
+            oTabOrder.SetTabOrder()
+            oTabOrder.ShutDown()
+            Assert.Equal({"txtName (txtName)", "btnOK (OK)", "lblName (Name:)"}, asListed)
+            Assert.Equal({1, 0, 2}, {txtX.TabIndex, btnX.TabIndex, lblX.TabIndex})
+        End Using
+    End Sub
 End Class

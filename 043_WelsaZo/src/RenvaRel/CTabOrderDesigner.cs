@@ -14,9 +14,12 @@ namespace RenvaRel
 
     /// <summary>
     /// The managed events of the source interface __CTabOrderDesigner; the runtime hands each
-    /// subscription to __CTabOrderDesigner_EventProvider.
+    /// subscription to __CTabOrderDesigner_EventProvider. Mono has no event providers: it calls the
+    /// component's own implementation of this interface, found by the Guid. The refs of AddItemToList,
+    /// GetNewOrder and Init (here and in RenvaRel.cs) carry no [In, Out]: Mono hands nothing in through them.
     /// </summary>
     [ComEventInterface(typeof(__CTabOrderDesigner), typeof(__CTabOrderDesigner_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [Guid("5C2E9A17-8B34-4F0D-A6E1-93D7B0C4F812")]
     public interface __CTabOrderDesigner_Event
     {
         event __CTabOrderDesigner_SelectControlEventHandler SelectControl;
@@ -32,15 +35,15 @@ namespace RenvaRel
     public class CTabOrderDesignerClass : _CTabOrderDesigner, CTabOrderDesigner, __CTabOrderDesigner_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020000)]
-        public virtual extern void AddItemToList([In, Out] ref bool TabStop, [In, Out] ref bool NoTabIndex, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string SignificantProperty, [In, Out] ref short Index, [In, Out] ref int Left, [In, Out] ref int Top);
+        public virtual extern void AddItemToList(ref bool TabStop, ref bool NoTabIndex, [MarshalAs(UnmanagedType.BStr)] ref string Name, [MarshalAs(UnmanagedType.BStr)] ref string SignificantProperty, ref short Index, ref int Left, ref int Top);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020001)]
         public virtual extern void FinishedAdding();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020002)]
-        public virtual extern void GetNewOrder([In, Out] ref short Position, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ControlName, [In, Out] ref short Index, [In, Out] ref bool TabStop);
+        public virtual extern void GetNewOrder(ref short Position, [MarshalAs(UnmanagedType.BStr)] ref string ControlName, ref short Index, ref bool TabStop);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020003)]
         public virtual extern bool GetOption();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020004)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020005)]
         public virtual extern short ListCount();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020006)]

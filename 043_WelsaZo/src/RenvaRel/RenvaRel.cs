@@ -18,16 +18,9 @@ namespace RenvaRel
         /// </summary>
         [System.Runtime.InteropServices.DispIdAttribute(0x60020000)]
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        void AddItemToList([System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        ref bool TabStop, [System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        ref bool NoTabIndex, [System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)]
-        ref string Name, [System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)]
-        ref string SignificantProperty, [System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        ref short Index, [System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        ref int Left, [System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        ref int Top);
+        void AddItemToList(ref bool TabStop, ref bool NoTabIndex, [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)]
+        ref string Name, [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)]
+        ref string SignificantProperty, ref short Index, ref int Left, ref int Top);
         
         [System.Runtime.InteropServices.DispIdAttribute(0x60020001)]
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
@@ -35,12 +28,8 @@ namespace RenvaRel
         
         [System.Runtime.InteropServices.DispIdAttribute(0x60020002)]
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        void GetNewOrder([System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        ref short Position, [System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)]
-        ref string ControlName, [System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        ref short Index, [System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        ref bool TabStop);
+        void GetNewOrder(ref short Position, [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)]
+        ref string ControlName, ref short Index, ref bool TabStop);
         
         [System.Runtime.InteropServices.DispIdAttribute(0x60020003)]
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
@@ -52,12 +41,9 @@ namespace RenvaRel
         /// </summary>
         [System.Runtime.InteropServices.DispIdAttribute(0x60020004)]
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        void Init([System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
-        ref EnvDTE.DTE oDTE, [System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
-        ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [System.Runtime.InteropServices.InAttribute(), System.Runtime.InteropServices.OutAttribute()]
-        [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)]
+        void Init([System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
+        ref EnvDTE.DTE oDTE, [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
+        ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)]
         ref string DesignerName);
         
         /// <summary>
