@@ -358,4 +358,31 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
             Assert.Equal({1, 0, 2}, {txtX.TabIndex, btnX.TabIndex, lblX.TabIndex})
         End Using
     End Sub
+
+    <Fact>
+    Public Sub HotKeysAreGivenToTheCaptionsOfTheDesignersControls()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Using oSurface As New DesignSurface(GetType(Form))
+            Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+            oHost.RootComponent.Site.Name = "Form1"
+            Dim aControls() As Control = {oHost.CreateComponent(GetType(Button), "btnOK"), oHost.CreateComponent(GetType(Button), "btnOpen"),
+                                          oHost.CreateComponent(GetType(Label), "lblName"), oHost.CreateComponent(GetType(TextBox), "txtName")}
+            aControls(0).Text = "OK"
+            aControls(1).Text = "Open"
+            aControls(2).Text = "&Name:"
+            aControls(3).Text = "Jane"
+            CType(oHost.RootComponent, Form).Controls.AddRange(aControls)
+
+            ' Text boxes are left out; Assign and Apply write the hot keys into the captions.
+            Answer("HotKeySupp", Sub(f)
+                                     Find(Of Button)(f, "btnAssign").PerformClick()
+                                     Find(Of Button)(f, "btnApply").PerformClick()
+                                 End Sub)
+            Dim oHotKey As New SyvoRix.CodeSMART2008_2K3.Various.SubsystemDesigner.HotKey(ide.Dte, New Settings, ide.OpenDesigner(oHost, "Form1.vb [Design]"), NewDbServer(), Nothing, 0)
+            oHotKey.SetHotKey()
+            oHotKey.ShutDown()
+            Assert.Equal({"&OK", "O&pen", "&Name:", "Jane"}, aControls.Select(Function(c) c.Text).ToArray())
+        End Using
+    End Sub
 End Class

@@ -15,9 +15,9 @@ namespace RenvaRel
         [DispId(0x60020000)]
         object Controls { [MethodImpl(MethodImplOptions.InternalCall)] [return: MarshalAs(UnmanagedType.IDispatch)] get; }
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020001)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020002)]
-        void AddControl([In, Out, MarshalAs(UnmanagedType.Interface)] ref CControl Control);
+        void AddControl([MarshalAs(UnmanagedType.Interface)] ref CControl Control);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020003)]
         bool GetOption();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020004)]
@@ -36,8 +36,11 @@ namespace RenvaRel
     /// <summary>
     /// The managed events of the source interface __CHotKeySupp; the runtime hands each
     /// subscription to __CHotKeySupp_EventProvider.
+    /// Mono has no event providers: it calls the component's own implementation of this interface,
+    /// found by the Guid. Init's and AddControl's refs carry no [In, Out]: Mono hands nothing in through them.
     /// </summary>
     [ComEventInterface(typeof(__CHotKeySupp), typeof(__CHotKeySupp_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [Guid("A3D61F80-2C97-4B5E-9E14-7F08C2B5D693")]
     public interface __CHotKeySupp_Event
     {
         event __CHotKeySupp_ChangeCaptionEventHandler ChangeCaption;
@@ -49,9 +52,9 @@ namespace RenvaRel
         [DispId(0x60020000)]
         public virtual extern object Controls { [MethodImpl(MethodImplOptions.InternalCall)] [return: MarshalAs(UnmanagedType.IDispatch)] get; }
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020001)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE oDTE, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace, [MarshalAs(UnmanagedType.BStr)] ref string DesignerName);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020002)]
-        public virtual extern void AddControl([In, Out, MarshalAs(UnmanagedType.Interface)] ref CControl Control);
+        public virtual extern void AddControl([MarshalAs(UnmanagedType.Interface)] ref CControl Control);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020003)]
         public virtual extern bool GetOption();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60020004)]
