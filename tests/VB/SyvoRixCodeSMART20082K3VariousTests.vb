@@ -385,4 +385,42 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
             Assert.Equal({"&OK", "O&pen", "&Name:", "Jane"}, aControls.Select(Function(c) c.Text).ToArray())
         End Using
     End Sub
+
+    Private Shared Function Lines(ByVal aNodes As TreeNodeCollection, Optional ByVal sIndent As String = "") As IEnumerable(Of String)
+        Return aNodes.Cast(Of TreeNode)().SelectMany(Function(n) {sIndent & n.Text}.Concat(Lines(n.Nodes, sIndent & "  ")))
+    End Function
+
+    <Fact>
+    Public Sub DesignerExplorerShowsTheComponentsOfTheActiveDesignerAsATree()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Using oSurface As New DesignSurface(GetType(Form))
+            Dim oHost = CType(oSurface.GetService(GetType(IDesignerHost)), IDesignerHost)
+            oHost.RootComponent.Site.Name = "Form1"
+            Dim grpX = CType(oHost.CreateComponent(GetType(GroupBox), "grpOptions"), GroupBox)
+            grpX.Text = "Options"
+            grpX.Location = New Drawing.Point(10, 40)
+            Dim btnX = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
+            btnX.Text = "&OK"
+            grpX.Controls.Add(btnX)
+            Dim lblX = CType(oHost.CreateComponent(GetType(Label), "lblZip"), Label)
+            lblX.Text = "Zip:"
+            lblX.Location = New Drawing.Point(10, 10)
+            CType(oHost.RootComponent, Form).Controls.AddRange({grpX, lblX})
+            Dim wndDesigner = ide.OpenDesigner(oHost, "Form1.vb [Design]", ide.Dte.ActiveDocument.FullName)
+
+            ' The add-in's button faces are set up at its start; the tool window takes its tab picture from them.
+            Dim oAddIn As EnvDTE.AddIn = ide.AddAddIn("AxtCs2008_2K3.Connect", Nothing)
+            CbrButtonInitializer.CommandbarFaceCopierEngine_Init(ide.Dte, oAddIn, New Settings)
+
+            ' By name; each node "text [name] type", a parent's children under it.
+            Dim oSettings As New Settings
+            oSettings.Values("DesignerExplorer\SortType") = 1
+            Dim oExplorer As New SyvoRix.CodeSMART2008_2K3.Various.SubsystemDesigner.DesignerExplorer(ide.Dte, oAddIn, oSettings, New Settings, NewDbServer(), Nothing)
+            oExplorer.NewWindowActivated(wndDesigner, Nothing)
+            oExplorer.ShowWindow()
+            Assert.Equal({"... [Form1] Form", "  Options [grpOptions] GroupBox", "    OK [btnOK] Button", "  Zip: [lblZip] Label"}, Lines(CType(ide.ToolWindowsMade.Last().Form.Controls(0), TreeView).Nodes).ToArray())
+            oExplorer.Shutdown()
+        End Using
+    End Sub
 End Class
