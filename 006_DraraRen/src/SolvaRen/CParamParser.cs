@@ -16,6 +16,21 @@ namespace SolvaRen
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030010)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string ParseCodeFunction([MarshalAs(UnmanagedType.BStr)] ref string Code, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, ref bool bIgnorePrompt, ref bool bIgnoreCodeReposition);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030011)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        string ParseInDocument([MarshalAs(UnmanagedType.BStr)] ref string Code, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument TextDoc, ref bool bIgnorePrompt, ref bool bIgnoreCodeReposition);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030005)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        string GetComputerName();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000d)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        string GetUserName();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030006)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        string GetCurrentDate();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        string GetCurrentTime();
     }
 
     [ComImport, Guid("5D1E8B47-2C93-4A6F-B8E0-7F31C4A9D625"), CoClass(typeof(CParamParserClass))]
@@ -31,5 +46,20 @@ namespace SolvaRen
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030010)]
         [return: MarshalAs(UnmanagedType.BStr)]
         public virtual extern string ParseCodeFunction([MarshalAs(UnmanagedType.BStr)] ref string Code, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.CodeFunction cfX, ref bool bIgnorePrompt, ref bool bIgnoreCodeReposition);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030011)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        public virtual extern string ParseInDocument([MarshalAs(UnmanagedType.BStr)] ref string Code, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument TextDoc, ref bool bIgnorePrompt, ref bool bIgnoreCodeReposition);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030005)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        public virtual extern string GetComputerName();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000d)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        public virtual extern string GetUserName();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030006)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        public virtual extern string GetCurrentDate();
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        public virtual extern string GetCurrentTime();
     }
 }
