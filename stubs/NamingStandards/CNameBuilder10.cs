@@ -3,7 +3,7 @@
 // CNameBuilder.cs). The component's own rules (prefixes by type, kept in the code databases) are not known here:
 // it applies none, so a name follows the standards when it is a valid identifier, and the name asked for comes back
 // made into one (characters that can't stand in an identifier dropped, a leading digit preceded by '_').
-// Customize has no customisation screen to open.
+// Customize opens the 2K5 stand-in's window of control prefixes (CNameBuilder.cs).
 using System.Linq;
 using System.Runtime.InteropServices;
 using AxCsNamingStandardsNet10;
@@ -20,6 +20,9 @@ namespace NamingStandardsStandIn
 
         public void Customize()
         {
+            var builder = new CNameBuilder();
+            builder.Init(null, null, null, null, null, null, null);
+            builder.Customize();
         }
 
         public string GetStdVariableName(string VariableName, string VariableTypeFullName, short VarPosition, EFileType CurrentLanguage)

@@ -116,6 +116,15 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         "    End Sub" & vbCrLf & _
         "End Class" & vbCrLf
 
+    Private Const S_CS As String = "namespace Shop" & vbCrLf & _
+        "{" & vbCrLf & _
+        "    public class Order" & vbCrLf & _
+        "    {" & vbCrLf & _
+        "        private int number;" & vbCrLf & _
+        vbCrLf & _
+        "    }" & vbCrLf & _
+        "}" & vbCrLf
+
     <Fact>
     Public Sub StartupMakesTheBarsCommandsSettingsAndDatabasesAndShutdownUnloads()
         Start("Sample.vb", S_VB, False)
@@ -205,6 +214,45 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Exec("FindBookmarks")
 
         Assert.Equal({"Sample.vb:5:TODO:check b"}, Rows("Find Bookmarks"))
+    End Sub
+
+    <Fact>
+    Public Sub ManagersOpenTheUIStandardPropertiesManager()
+        Start("Sample.vb", S_VB)
+
+        Assert.Equal({"UI Standard Properties Manager"}, Exec("UIStdPropsManager"))
+    End Sub
+
+    <Fact>
+    Public Sub StandardNamesOpenTheNamingStandardsManager()
+        Start("Sample.vb", S_VB)
+
+        Assert.Equal({"Naming Standards Manager"}, Exec("NamingStandardsManager"))
+    End Sub
+
+    <Fact>
+    Public Sub AdvancedCodeBuildersWriteTheCustomAttributeClassNamedInTheWizard()
+        Start("Order.cs", S_CS)
+
+        Dim aShown = Exec("InsertCustomAttributeClass", 6, 1,
+            Sub(f)
+                CType(f.Controls.Find("txtClassName", True)(0), TextBox).Text = "AuditAttribute"
+                CType(f.Controls.Find("cmdInsert", True)(0), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({"Insert Custom Attribute Class"}, aShown)
+        Assert.Contains("        public class AuditAttribute : System.Attribute" & vbLf, m_oIde.ActiveText.Replace(vbCr, ""))
+    End Sub
+
+    <Fact>
+    Public Sub McpBuffersPasteTheTextCopiedIntoABuffer()
+        Start("Sample.vb", S_VB)
+        m_oIde.Select(5, 9, 5, 14)
+
+        Exec("CopyBuffer3")
+        Exec("PasteBuffer3", 3, 1)
+
+        Assert.Equal(S_VB.Replace("        Dim a", "a = b        Dim a"), m_oIde.ActiveText)
     End Sub
 
 End Class

@@ -14,12 +14,12 @@ namespace DraraRen
     {
         [DispId(0x60010000), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        string GetMCPBuffer([In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, [In, Out] ref short Index);
+        string GetMCPBuffer([MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, ref short Index);
         /// <summary>
         /// Returns a VARIANT, so callers must check its runtime type before using it.
         /// </summary>
         [DispId(0x60010001), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.Struct)]
-        object LetMCPBuffer([In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, [In, Out] ref short Index, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code);
+        object LetMCPBuffer([MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, ref short Index, [In, MarshalAs(UnmanagedType.BStr)] ref string Code);
     }
 }

@@ -150,7 +150,7 @@ namespace DraraRen
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030000)]
 		[return: MarshalAs(UnmanagedType.BStr)]
-		public virtual	extern string GetMCPBuffer([In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, [In, Out] ref short Index);
+		public virtual	extern string GetMCPBuffer([MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, ref short Index);
 
 		/// <summary>
 		/// The result comes back as a VARIANT (Struct), so callers receive an untyped object and
@@ -159,7 +159,7 @@ namespace DraraRen
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030001)]
 		[return: MarshalAs(UnmanagedType.Struct)]
-		public virtual	extern object LetMCPBuffer([In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, [In, Out] ref short Index, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code);
+		public virtual	extern object LetMCPBuffer([MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, ref short Index, [In, MarshalAs(UnmanagedType.BStr)] ref string Code);
 	}
 	///<summary>
 	///Прокси-класс для активного класса CMultiMonitors
