@@ -203,26 +203,6 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
     End Sub
 
     <Fact>
-    Public Sub CustomAttributeClassIsWrittenWithItsUsageAndConstructor()
-        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
-        Dim aMessages As List(Of String) = WhenShown("FCustomAttribute",
-            Sub(f)
-                Control(Of TextBox)(f, "txtClassName").Text = "AuditAttribute"
-                Control(Of Button)(f, "cmdInsert").PerformClick()
-            End Sub)
-
-        NewEngine(oIde).InsertCustomAttributeClass()
-
-        ' The code is written with the line breaks of the machine the add-in runs on.
-        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
-        Assert.Empty(aMessages)
-        Assert.Contains("        [AttributeUsage(AttributeTargets.All, AllowMultiple = true, Inherited = true)]" & vbLf &
-                        "        public class AuditAttribute : System.Attribute" & vbLf, sText)
-        Assert.Contains("            public AuditAttribute()" & vbLf, sText)
-        Assert.EndsWith("#endregion //('AuditAttribute' custom attribute class)" & vbLf & vbLf & "    }" & vbLf & "}" & vbLf, sText)
-    End Sub
-
-    <Fact>
     Public Sub ObjectSerializationWritesGetObjectDataAndTheDeserializationConstructorForEachField()
         Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
         Dim aMessages As List(Of String) = WhenShown("FObjectSerialization", Sub(f) Control(Of Button)(f, "cmdInsert").PerformClick())

@@ -1,3 +1,4 @@
+Imports System.ComponentModel.Design
 Imports System.IO
 Imports SyvoRix.CodeSMART10.Connector
 Imports VisualStudioStandIn
@@ -168,7 +169,7 @@ Public Class SyvoRixCodeSMART10ConnectorTests
 
         Assert.Empty(Exec("InsertLineNumbers", 3))
 
-        Assert.Contains("10:", m_oIde.ActiveText)
+        Assert.Contains("        10: Dim a As Integer = 1" & vbCrLf & "        20: Dim b As Integer = 2", m_oIde.ActiveText)
     End Sub
 
     <Fact>
@@ -181,12 +182,12 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     End Sub
 
     <Fact>
-    Public Sub XmlCommentsInsertTheMemberComment()
+    Public Sub XmlCommentsWriteTheTemplateAboveTheMethodAtTheCaret()
         Start("Sample.vb", S_VB)
 
-        Exec("InsertXMLComment", 2, 16)
+        Assert.Empty(Exec("InsertXMLComment", 3, 9))
 
-        Assert.Contains("    ''' <summary>", m_oIde.ActiveText)
+        Assert.Equal(S_VB.Replace("    Public Sub Run()", "    ''' <summary>" & vbCrLf & "    '''     " & vbCrLf & "    ''' </summary>" & vbCrLf & "    Public Sub Run()"), m_oIde.ActiveText)
     End Sub
 
     <Fact>
@@ -240,8 +241,13 @@ Public Class SyvoRixCodeSMART10ConnectorTests
                 CType(f.Controls.Find("cmdInsert", True)(0), Button).PerformClick()
             End Sub)
 
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = m_oIde.ActiveText.Replace(vbCr, "")
         Assert.Equal({"Insert Custom Attribute Class"}, aShown)
-        Assert.Contains("        public class AuditAttribute : System.Attribute" & vbLf, m_oIde.ActiveText.Replace(vbCr, ""))
+        Assert.Contains("        [AttributeUsage(AttributeTargets.All, AllowMultiple = true, Inherited = true)]" & vbLf &
+                        "        public class AuditAttribute : System.Attribute" & vbLf, sText)
+        Assert.Contains("            public AuditAttribute()" & vbLf, sText)
+        Assert.EndsWith("#endregion //('AuditAttribute' custom attribute class)" & vbLf & vbLf & "    }" & vbLf & "}" & vbLf, sText)
     End Sub
 
     <Fact>
@@ -253,6 +259,25 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Exec("PasteBuffer3", 3, 1)
 
         Assert.Equal(S_VB.Replace("        Dim a", "a = b        Dim a"), m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub DesignerToolsSetTheTabOrderChosenInTheTabOrderDesigner()
+        Start("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = CType(m_oIde.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object, IDesignerHost)
+        oHost.RootComponent.Site.Name = "Form1"
+        Dim txtX = CType(oHost.CreateComponent(GetType(TextBox), "txtName"), TextBox)
+        Dim btnX = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
+        CType(oHost.RootComponent, Form).Controls.AddRange({txtX, btnX})
+        CType(btnX.Site.GetService(GetType(ISelectionService)), ISelectionService).SetSelectedComponents({btnX})
+
+        ' The control selected on the designer is moved up in the list; Apply sets the order.
+        Exec("TabOrderDesigner", Answer:=Sub(f)
+                                             CType(f.Controls.Find("btnUp", True)(0), Button).PerformClick()
+                                             CType(f.Controls.Find("btnApply", True)(0), Button).PerformClick()
+                                         End Sub)
+
+        Assert.Equal({1, 0}, {txtX.TabIndex, btnX.TabIndex})
     End Sub
 
 End Class

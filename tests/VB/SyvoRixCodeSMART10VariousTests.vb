@@ -570,7 +570,7 @@ Public Class SyvoRixCodeSMART10VariousTests
     End Sub
 
     <Fact>
-    Public Sub TabOrderDesignerSetsTheTabOrderChosenInItsList()
+    Public Sub TabOrderDesignerListsNoLabelsWhereSetAndNothingForAnEmptyDesigner()
         ComStandIns.ComStandIns.Register()
         Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
         Dim oHost = NewDesigner()
@@ -587,20 +587,9 @@ Public Class SyvoRixCodeSMART10VariousTests
         SelectOnDesigner(btnX)
         Dim wndDesigner = ide.OpenDesigner(oHost, "Form1.vb [Design]")
 
-        ' The control selected on the designer is moved up in the list; Apply sets the order.
         Dim asListed() As String = Nothing
-        Answer("TabOrderDesigner", Sub(f)
-                                       asListed = Find(Of ListBox)(f, "lstOrder").Items.Cast(Of Object)().Select(Function(o) o.ToString()).ToArray()
-                                       Click(f, "btnUp")
-                                       Click(f, "btnApply")
-                                   End Sub)
-        Dim oTabOrder As New SubsystemDesigner.TabOrder(ide.Dte, New Settings, wndDesigner, 0)
-        oTabOrder.SetTabOrder()
-        oTabOrder.ShutDown()
-        Assert.Equal({"txtName (N/A)", "btnOK (OK)", "lblName (Name:)"}, asListed)
-        Assert.Equal({1, 0, 2}, {txtX.TabIndex, btnX.TabIndex, lblX.TabIndex})
-
-        ' Without the labels; a designer with nothing on it (as a message says) has no list.
+        ' Without the labels (the job itself is tried through the connector, 049); a designer with nothing on it (as a
+        ' message says) has no list.
         Dim oSettings As New Settings
         oSettings.Values("Designer Tools\TabDesigner\ShowLabels") = 0
         Answer("TabOrderDesigner", Sub(f) asListed = Find(Of ListBox)(f, "lstOrder").Items.Cast(Of Object)().Select(Function(o) o.ToString()).ToArray())

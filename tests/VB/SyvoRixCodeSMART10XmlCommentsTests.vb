@@ -136,28 +136,6 @@ Public Class SyvoRixCodeSMART10XmlCommentsTests
         Return aMessages
     End Function
 
-    <Fact>
-    Public Sub InsertXmlCommentWritesTheTemplateAboveTheVbMethodAtTheCaret()
-        Dim oIde As StandInIde = OpenIde("Order.vb", S_VB_CLASS, 3, 9)
-        Dim aMessages As List(Of String) = WhenShown("", Nothing)
-
-        NewCommands(oIde).InsertXmlComment()
-
-        Assert.Empty(aMessages)
-        Assert.Equal(
-            "Public Class Order" & vbCrLf &
-            "    ''' <summary>" & vbCrLf &
-            "    '''     " & vbCrLf &
-            "    ''' </summary>" & vbCrLf &
-            "    ''' <param name=""count""></param>" & vbCrLf &
-            "    ''' <param name=""price""></param>" & vbCrLf &
-            "    ''' <returns></returns>" & vbCrLf &
-            "    Public Function Total(ByVal count As Integer, ByVal price As Decimal) As Decimal" & vbCrLf &
-            "        Return count * price" & vbCrLf &
-            "    End Function" & vbCrLf &
-            "End Class" & vbCrLf, oIde.ActiveText)
-    End Sub
-
 
     <Fact>
     Public Sub InsertXmlCommentWritesTheTemplateAboveTheCSharpMethodAtTheCaret()
