@@ -278,6 +278,22 @@ Public Class SyvoRixCodeSMART10ConnectorTests
                                          End Sub)
 
         Assert.Equal({1, 0}, {txtX.TabIndex, btnX.TabIndex})
+        ' The design surface goes now: its finalizer fails under Mono.
+        CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub OutliningPutsTheSelectedLinesInARegionNamedInItsWindow()
+        Start("Sample.vb", S_VB)
+        m_oIde.Select(3, 1, 4, 29)
+
+        Dim aShown = Exec("CreateRegionFromSelection", Answer:=Sub(f)
+                                                                   CType(f.Controls.Find("txtName", True)(0), TextBox).Text = "Locals"
+                                                                   CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                                                               End Sub)
+
+        Assert.Equal({"Create Region From Selection"}, aShown)
+        Assert.Equal(S_VB.Replace("        Dim a", "        #Region ""Locals""" & vbCrLf & "        Dim a").Replace("= 2" & vbCrLf, "= 2" & vbCrLf & "        #End Region" & vbCrLf), m_oIde.ActiveText)
     End Sub
 
 End Class

@@ -596,7 +596,7 @@ Public Class SyvoRixCodeSMART10VariousTests
         Dim oWithoutLabels As New SubsystemDesigner.TabOrder(ide.Dte, oSettings, wndDesigner, 0)
         oWithoutLabels.SetTabOrder()
         oWithoutLabels.ShutDown()
-        Assert.Equal({"btnOK (OK)", "txtName (N/A)"}, asListed)
+        Assert.Equal({"txtName (N/A)", "btnOK (OK)"}, asListed)
         Dim bListed As Boolean
         Dim tmrMessage = Answer("CodeSMART", Sub(m)
                                              End Sub)

@@ -1,0 +1,73 @@
+// Stand-in for CodeSMART 10's outlining COM component (AxCsOutliningNet10.COutliningClass), which can't be had;
+// ComStandIns (stubs/ole32) creates it for `New COutliningClass` in 049's outlining commands. On the active VB or C#
+// document: CreateRegionFromSelection puts the selected lines in a region (#Region "name" ... #End Region, or
+// #region name ... #endregion) named in a plain window (OK/Cancel); CollapseDefinitions runs the IDE's own
+// Edit.CollapseToDefinitions. The IDE here has no outlining to collapse regions with, and the zones' markers aren't
+// known: CollapseAllRegions, CollapseAllXRegions and CreateXRegionFromSelection throw NotImplementedException.
+using System;
+using System.Runtime.InteropServices;
+using System.Windows.Forms;
+using AxCsOutliningNet10;
+using EnvDTE;
+
+namespace OutliningStandIn
+{
+    [Guid("2D0567C1-1255-4644-B03C-9DB12208AFD8"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class COutlining : _COutlining
+    {
+        private EnvDTE80.DTE2 dte;
+
+        public void Init(EnvDTE80.DTE2 DTEObject, AddIn AddInObject, DraraRen.CAppSettings AppSettings_HKCU, DraraRen.CAppSettings AppSettings_HKLM, DAO.Database DbCode, DAO.Database DbTeam, DAO.Workspace WorkspaceObject)
+        {
+            dte = DTEObject;
+        }
+
+        public void CollapseDefinitions()
+        {
+            dte.ExecuteCommand("Edit.CollapseToDefinitions", "");
+        }
+
+        public void CollapseAllRegions() => throw new NotImplementedException();
+
+        public void CollapseAllXRegions() => throw new NotImplementedException();
+
+        public void CreateXRegionFromSelection() => throw new NotImplementedException();
+
+        public void CreateRegionFromSelection()
+        {
+            var selection = (TextSelection)dte.ActiveDocument.Selection;
+            int top = selection.TopLine, bottom = selection.BottomLine;
+            string name = AskName();
+            if (name == null)
+                return;
+            bool vb = dte.ActiveDocument.Language == "Basic";
+            var document = (TextDocument)dte.ActiveDocument.Object("TextDocument");
+            var start = document.CreateEditPoint(null);
+            start.MoveToLineAndOffset(top, 1);
+            string line = start.GetLines(top, top + 1);
+            string indent = line.Substring(0, line.Length - line.TrimStart().Length);
+            var end = document.CreateEditPoint(null);
+            end.MoveToLineAndOffset(bottom, 1);
+            end.EndOfLine();
+            end.Insert("\r\n" + indent + (vb ? "#End Region" : "#endregion"));
+            start.Insert(indent + (vb ? "#Region \"" + name + "\"" : "#region " + name) + "\r\n");
+        }
+
+        // The region's name, or null when the window is cancelled or left empty.
+        private static string AskName()
+        {
+            using (var form = new Form { Text = "Create Region From Selection", Width = 360, Height = 120 })
+            {
+                var text = new TextBox { Name = "txtName", Dock = DockStyle.Top };
+                var ok = new Button { Name = "btnOK", Text = "OK", DialogResult = DialogResult.OK };
+                var cancel = new Button { Name = "btnCancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Left = ok.Width + 8 };
+                var buttons = new Panel { Dock = DockStyle.Bottom, Height = ok.Height + 8 };
+                buttons.Controls.AddRange(new Control[] { ok, cancel });
+                form.Controls.AddRange(new Control[] { text, buttons });
+                form.AcceptButton = ok;
+                form.CancelButton = cancel;
+                return form.ShowDialog() == DialogResult.OK && text.Text.Trim().Length > 0 ? text.Text.Trim() : null;
+            }
+        }
+    }
+}
