@@ -296,4 +296,18 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Assert.Equal(S_VB.Replace("        Dim a", "        #Region ""Locals""" & vbCrLf & "        Dim a").Replace("= 2" & vbCrLf, "= 2" & vbCrLf & "        #End Region" & vbCrLf), m_oIde.ActiveText)
     End Sub
 
+    <Fact>
+    Public Sub CodeFlowShowsTheFlowOfTheMethodAtTheCaret()
+        Start("Flow.vb", "Public Class Flow" & vbCrLf & "    Public Sub Run(ByVal n As Integer)" & vbCrLf & "        If n > 0 Then" & vbCrLf &
+              "            Return" & vbCrLf & "        End If" & vbCrLf & "    End Sub" & vbCrLf & "End Class" & vbCrLf)
+
+        Assert.Empty(Exec("ParseMethodInCodeFlowExplorer", 3, 9))
+
+        Dim oPane = CType(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption = "Code Flow").Object, Control)
+        Dim oRoot = CType(oPane.Controls.Find("tvwFlow", True).Single(), TreeView).Nodes.Cast(Of TreeNode)().Single()
+        Assert.Equal("Run", oRoot.Text)
+        Assert.Equal("3: If n > 0 Then", oRoot.Nodes(0).Text)
+        Assert.Equal("4: Return", oRoot.Nodes(0).Nodes(0).Text)
+    End Sub
+
 End Class
