@@ -310,4 +310,21 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Assert.Equal("4: Return", oRoot.Nodes(0).Nodes(0).Text)
     End Sub
 
+    <Fact>
+    Public Sub WindowLayoutsKeepTheLayoutSavedInTheManager()
+        Start("Sample.vb", S_VB)
+        Dim asListed() As String = Nothing
+
+        Dim aShown = Exec("WindowLayoutsManager", Answer:=Sub(f)
+                                                              CType(f.Controls.Find("txtName", True)(0), TextBox).Text = "Coding"
+                                                              CType(f.Controls.Find("btnSave", True)(0), Button).PerformClick()
+                                                              asListed = CType(f.Controls.Find("lstLayouts", True)(0), ListBox).Items.Cast(Of String)().ToArray()
+                                                          End Sub)
+
+        Assert.Equal({"Window Layouts Manager"}, aShown)
+        Assert.Contains("Coding", asListed)
+        Dim oHKCU = CType(GlobalField("g_oAppSettings_HKCU").GetValue(Nothing), DraraRen.CAppSettings)
+        Assert.Contains("Coding", CStr(oHKCU.GetSetting("WindowLayouts", "Names", "")).Split("|"c))
+    End Sub
+
 End Class
