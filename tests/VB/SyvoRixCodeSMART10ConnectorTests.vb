@@ -1,3 +1,4 @@
+Imports System.ComponentModel.Design
 Imports System.IO
 Imports SyvoRix.CodeSMART10.Connector
 Imports VisualStudioStandIn
@@ -116,6 +117,15 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         "    End Sub" & vbCrLf & _
         "End Class" & vbCrLf
 
+    Private Const S_CS As String = "namespace Shop" & vbCrLf & _
+        "{" & vbCrLf & _
+        "    public class Order" & vbCrLf & _
+        "    {" & vbCrLf & _
+        "        private int number;" & vbCrLf & _
+        vbCrLf & _
+        "    }" & vbCrLf & _
+        "}" & vbCrLf
+
     <Fact>
     Public Sub StartupMakesTheBarsCommandsSettingsAndDatabasesAndShutdownUnloads()
         Start("Sample.vb", S_VB, False)
@@ -159,7 +169,7 @@ Public Class SyvoRixCodeSMART10ConnectorTests
 
         Assert.Empty(Exec("InsertLineNumbers", 3))
 
-        Assert.Contains("10:", m_oIde.ActiveText)
+        Assert.Contains("        10: Dim a As Integer = 1" & vbCrLf & "        20: Dim b As Integer = 2", m_oIde.ActiveText)
     End Sub
 
     <Fact>
@@ -172,12 +182,12 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     End Sub
 
     <Fact>
-    Public Sub XmlCommentsInsertTheMemberComment()
+    Public Sub XmlCommentsWriteTheTemplateAboveTheMethodAtTheCaret()
         Start("Sample.vb", S_VB)
 
-        Exec("InsertXMLComment", 2, 16)
+        Assert.Empty(Exec("InsertXMLComment", 3, 9))
 
-        Assert.Contains("    ''' <summary>", m_oIde.ActiveText)
+        Assert.Equal(S_VB.Replace("    Public Sub Run()", "    ''' <summary>" & vbCrLf & "    '''     " & vbCrLf & "    ''' </summary>" & vbCrLf & "    Public Sub Run()"), m_oIde.ActiveText)
     End Sub
 
     <Fact>
@@ -205,6 +215,116 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Exec("FindBookmarks")
 
         Assert.Equal({"Sample.vb:5:TODO:check b"}, Rows("Find Bookmarks"))
+    End Sub
+
+    <Fact>
+    Public Sub ManagersOpenTheUIStandardPropertiesManager()
+        Start("Sample.vb", S_VB)
+
+        Assert.Equal({"UI Standard Properties Manager"}, Exec("UIStdPropsManager"))
+    End Sub
+
+    <Fact>
+    Public Sub StandardNamesOpenTheNamingStandardsManager()
+        Start("Sample.vb", S_VB)
+
+        Assert.Equal({"Naming Standards Manager"}, Exec("NamingStandardsManager"))
+    End Sub
+
+    <Fact>
+    Public Sub AdvancedCodeBuildersWriteTheCustomAttributeClassNamedInTheWizard()
+        Start("Order.cs", S_CS)
+
+        Dim aShown = Exec("InsertCustomAttributeClass", 6, 1,
+            Sub(f)
+                CType(f.Controls.Find("txtClassName", True)(0), TextBox).Text = "AuditAttribute"
+                CType(f.Controls.Find("cmdInsert", True)(0), Button).PerformClick()
+            End Sub)
+
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = m_oIde.ActiveText.Replace(vbCr, "")
+        Assert.Equal({"Insert Custom Attribute Class"}, aShown)
+        Assert.Contains("        [AttributeUsage(AttributeTargets.All, AllowMultiple = true, Inherited = true)]" & vbLf &
+                        "        public class AuditAttribute : System.Attribute" & vbLf, sText)
+        Assert.Contains("            public AuditAttribute()" & vbLf, sText)
+        Assert.EndsWith("#endregion //('AuditAttribute' custom attribute class)" & vbLf & vbLf & "    }" & vbLf & "}" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub McpBuffersPasteTheTextCopiedIntoABuffer()
+        Start("Sample.vb", S_VB)
+        m_oIde.Select(5, 9, 5, 14)
+
+        Exec("CopyBuffer3")
+        Exec("PasteBuffer3", 3, 1)
+
+        Assert.Equal(S_VB.Replace("        Dim a", "a = b        Dim a"), m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub DesignerToolsSetTheTabOrderChosenInTheTabOrderDesigner()
+        Start("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = CType(m_oIde.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object, IDesignerHost)
+        oHost.RootComponent.Site.Name = "Form1"
+        Dim txtX = CType(oHost.CreateComponent(GetType(TextBox), "txtName"), TextBox)
+        Dim btnX = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
+        CType(oHost.RootComponent, Form).Controls.AddRange({txtX, btnX})
+        CType(btnX.Site.GetService(GetType(ISelectionService)), ISelectionService).SetSelectedComponents({btnX})
+
+        ' The control selected on the designer is moved up in the list; Apply sets the order.
+        Exec("TabOrderDesigner", Answer:=Sub(f)
+                                             CType(f.Controls.Find("btnUp", True)(0), Button).PerformClick()
+                                             CType(f.Controls.Find("btnApply", True)(0), Button).PerformClick()
+                                         End Sub)
+
+        Assert.Equal({1, 0}, {txtX.TabIndex, btnX.TabIndex})
+        ' The design surface goes now: its finalizer fails under Mono.
+        CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub OutliningPutsTheSelectedLinesInARegionNamedInItsWindow()
+        Start("Sample.vb", S_VB)
+        m_oIde.Select(3, 1, 4, 29)
+
+        Dim aShown = Exec("CreateRegionFromSelection", Answer:=Sub(f)
+                                                                   CType(f.Controls.Find("txtName", True)(0), TextBox).Text = "Locals"
+                                                                   CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                                                               End Sub)
+
+        Assert.Equal({"Create Region From Selection"}, aShown)
+        Assert.Equal(S_VB.Replace("        Dim a", "        #Region ""Locals""" & vbCrLf & "        Dim a").Replace("= 2" & vbCrLf, "= 2" & vbCrLf & "        #End Region" & vbCrLf), m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub CodeFlowShowsTheFlowOfTheMethodAtTheCaret()
+        Start("Flow.vb", "Public Class Flow" & vbCrLf & "    Public Sub Run(ByVal n As Integer)" & vbCrLf & "        If n > 0 Then" & vbCrLf &
+              "            Return" & vbCrLf & "        End If" & vbCrLf & "    End Sub" & vbCrLf & "End Class" & vbCrLf)
+
+        Assert.Empty(Exec("ParseMethodInCodeFlowExplorer", 3, 9))
+
+        Dim oPane = CType(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption = "Code Flow").Object, Control)
+        Dim oRoot = CType(oPane.Controls.Find("tvwFlow", True).Single(), TreeView).Nodes.Cast(Of TreeNode)().Single()
+        Assert.Equal("Run", oRoot.Text)
+        Assert.Equal("3: If n > 0 Then", oRoot.Nodes(0).Text)
+        Assert.Equal("4: Return", oRoot.Nodes(0).Nodes(0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub WindowLayoutsKeepTheLayoutSavedInTheManager()
+        Start("Sample.vb", S_VB)
+        Dim asListed() As String = Nothing
+
+        Dim aShown = Exec("WindowLayoutsManager", Answer:=Sub(f)
+                                                              CType(f.Controls.Find("txtName", True)(0), TextBox).Text = "Coding"
+                                                              CType(f.Controls.Find("btnSave", True)(0), Button).PerformClick()
+                                                              asListed = CType(f.Controls.Find("lstLayouts", True)(0), ListBox).Items.Cast(Of String)().ToArray()
+                                                          End Sub)
+
+        Assert.Equal({"Window Layouts Manager"}, aShown)
+        Assert.Contains("Coding", asListed)
+        Dim oHKCU = CType(GlobalField("g_oAppSettings_HKCU").GetValue(Nothing), DraraRen.CAppSettings)
+        Assert.Contains("Coding", CStr(oHKCU.GetSetting("WindowLayouts", "Names", "")).Split("|"c))
     End Sub
 
 End Class
