@@ -10,7 +10,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer {
     using System.Resources;
 
     using DAO;
-    public class UIStdProps : System.Windows.Forms.Form {
+    public class UIStdPropsForm : System.Windows.Forms.Form {
 
         System.Windows.Forms.Button btnOK;
         System.Windows.Forms.TreeView tvwControls;
@@ -36,7 +36,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer {
         const string S_PFX_ROOT = "R_";
         const string S_PFX_FOLD = "A_";
         const string S_PFX_ITEM = "B_";
-        public UIStdProps() {
+        public UIStdPropsForm() {
             this.InitializeComponent();
         }
 

@@ -225,7 +225,7 @@ Namespace AppCommandbars
         ''' </summary>
         Private Sub UIStdProps()
             Try
-                Dim oUIStdProps As New SyvoRix.CodeSMART10.DesignerAnalyzer.UIStdProps
+                Dim oUIStdProps As New SyvoRix.CodeSMART10.DesignerAnalyzer.UIStdPropsForm
                 If oUIStdProps.Init(GlobalTypes.g_dteMain, GlobalTypes.g_oAppSettings_HKCU, _
                 GlobalTypes.g_oDBEngine, GlobalTypes.g_oWorkspace, GlobalTypes.g_oDbServer.gDbTeam) Then
                     oUIStdProps.ShowForm()
