@@ -6,61 +6,26 @@ Imports Xunit
 
 ''' <summary>
 ''' Part 049 (SyvoRix.CodeSMART10.Connector), the CodeSMART 10 add-in, as Visual Studio runs it on the stand-in IDE:
-''' OnConnection at startup and OnStartupComplete, one command of each command bar through Connect.Exec, then
-''' OnBeginShutdown and OnDisconnection. The commands run behind the evaluation check: the test hands the add-in a
-''' HKLM settings object whose loader error (LastApiError) is set.
+''' OnConnection at startup and OnStartupComplete, then OnBeginShutdown and OnDisconnection. The evaluation check stays
+''' in force: a command through Connect.Exec shows the unregistered warning, and each command bar's test begins behind
+''' the check, calling the member that the bar's dispatch reaches for the command once the check is passed.
 ''' </summary>
 Public Class SyvoRixCodeSMART10ConnectorTests
     Implements IDisposable
 
     Private Const S_PROGID As String = "AxtCS10.Connect."
+    Private Const F_PRIVATE As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
 
     Private m_oIde As StandInIde
     Private m_oConnect As Connect
 
-    ''' <summary>
-    ''' The HKLM settings as the installed product's loader leaves them: the add-in's own store, with the loader's
-    ''' error set.
-    ''' </summary>
-    Private NotInheritable Class LoadedSettings
-        Implements DraraRen.CAppSettings
-
-        Private ReadOnly m_oStore As DraraRen.CAppSettings
-
-        Public Sub New(ByVal oStore As DraraRen.CAppSettings)
-            m_oStore = oStore
-        End Sub
-
-        Public Property RootKey As DraraRen.ESettingsRoot Implements DraraRen._CAppSettings.RootKey
-        Public Property MainBranch As String Implements DraraRen._CAppSettings.MainBranch
-        Public Property CompanyName As String Implements DraraRen._CAppSettings.CompanyName
-        Public Property AppName As String Implements DraraRen._CAppSettings.AppName
-
-        Public ReadOnly Property LastApiError As Integer Implements DraraRen._CAppSettings.LastApiError
-            Get
-                Return 1
-            End Get
-        End Property
-
-        Public Sub Init(ByRef CompanyName As String, ByRef AppName As String) Implements DraraRen._CAppSettings.Init
-        End Sub
-
-        Public Function GetSetting(ByRef Section As String, ByRef Key As String, Optional ByRef [Default] As Object = Nothing) As Object Implements DraraRen._CAppSettings.GetSetting
-            Return m_oStore.GetSetting(Section, Key, [Default])
-        End Function
-
-        Public Sub SaveSetting(ByRef Section As String, ByRef Key As String, ByRef Setting As Object) Implements DraraRen._CAppSettings.SaveSetting
-            m_oStore.SaveSetting(Section, Key, Setting)
-        End Sub
-    End Class
-
-    ''' <summary>The add-in's globals (module GlobalTypes), as the test reads and hands them.</summary>
+    ''' <summary>The add-in's globals (module GlobalTypes), as the test reads them.</summary>
     Private Shared Function GlobalField(ByVal sName As String) As Reflection.FieldInfo
         Return GetType(Connect).Assembly.GetType("SyvoRix.CodeSMART10.Connector.GlobalTypes").GetField(sName)
     End Function
 
     ''' <summary>Visual Studio starting with the add-in over a file of the given text.</summary>
-    Private Sub Start(ByVal sFileName As String, ByVal sText As String, Optional ByVal bLoaded As Boolean = True)
+    Private Sub Start(ByVal sFileName As String, ByVal sText As String)
         ComStandIns.ComStandIns.Register()
         Dim sFolder As String = IdeFolder(sFileName, sText)
         m_oIde = StandInIde.Open(Path.Combine(sFolder, sFileName))
@@ -69,7 +34,6 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Dim aCustom As Array = New Object() {}
         m_oConnect.OnConnection(m_oIde.Dte, Extensibility.ext_ConnectMode.ext_cm_Startup, oAddIn, aCustom)
         m_oConnect.OnStartupComplete(aCustom)
-        If bLoaded Then GlobalField("g_oAppSettings_HKLM").SetValue(Nothing, New LoadedSettings(CType(GlobalField("g_oAppSettings_HKLM").GetValue(Nothing), DraraRen.CAppSettings)))
     End Sub
 
     Private Sub Shutdown()
@@ -85,28 +49,36 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     End Sub
 
     ''' <summary>
-    ''' Runs the command as the IDE does, from the caret at the line and column given; each modal window that it shows is
-    ''' handed to Answer (if given) and closed. Gives the windows' titles and, for a message box, its text.
+    ''' Runs the command; each modal window that it shows is handed to Answer (if given) and closed. Gives the windows'
+    ''' titles and, for a message box, its text.
     ''' </summary>
-    Private Function Exec(ByVal sCommand As String, Optional ByVal iLine As Integer = 0, Optional ByVal iColumn As Integer = 1, Optional ByVal Answer As Action(Of Form) = Nothing) As List(Of String)
-        If iLine > 0 Then m_oIde.MoveTo(iLine, iColumn)
+    Private Function Shown(ByVal Command As Action, Optional ByVal Answer As Action(Of Form) = Nothing) As List(Of String)
         Dim aShown As New List(Of String)
         Dim oTimer As New Timer With {.Interval = 50}
         AddHandler oTimer.Tick, Sub()
                                     Dim oForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
                                     If oForm Is Nothing Then Return
-                                    Dim oText = oForm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                    Dim oText = oForm.GetType().GetField("msgbox_text", F_PRIVATE)
                                     aShown.Add(oForm.Text & If(oText Is Nothing, "", ": " & CStr(oText.GetValue(oForm))))
                                     If Answer IsNot Nothing Then Answer(oForm)
                                     If oForm.Visible Then oForm.Close()
                                 End Sub
         oTimer.Start()
-        Dim oIn As Object = Nothing, oOut As Object = Nothing
-        Dim bHandled As Boolean
-        m_oConnect.Exec(S_PROGID & sCommand, EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, oIn, oOut, bHandled)
+        Command()
         oTimer.Dispose()
-        Assert.True(bHandled)
         Return aShown
+    End Function
+
+    ''' <summary>
+    ''' Runs, behind the evaluation check, the member that the command bar (a field of the add-in's SubsystemCommandbars)
+    ''' calls for a command once the check is passed.
+    ''' </summary>
+    Private Function Run(ByVal sBar As String, ByVal sMember As String, Optional ByVal Answer As Action(Of Form) = Nothing, Optional ByVal aArgs() As Object = Nothing) As List(Of String)
+        Dim oAddin As Object = GetType(Connect).GetField("_csAddin", F_PRIVATE).GetValue(m_oConnect)
+        Dim oSystem As Object = oAddin.GetType().GetField("m_oMainCommandbar", F_PRIVATE).GetValue(oAddin)
+        Dim oBars As Object = oSystem.GetType().GetField("_cbrs", F_PRIVATE).GetValue(oSystem)
+        Dim oBar As Object = oBars.GetType().GetField(sBar).GetValue(oBars)
+        Return Shown(Sub() oBar.GetType().GetMethod(sMember, F_PRIVATE).Invoke(oBar, aArgs), Answer)
     End Function
 
     Private Const S_VB As String = "Public Class Sample" & vbCrLf & _
@@ -128,7 +100,7 @@ Public Class SyvoRixCodeSMART10ConnectorTests
 
     <Fact>
     Public Sub StartupMakesTheBarsCommandsSettingsAndDatabasesAndShutdownUnloads()
-        Start("Sample.vb", S_VB, False)
+        Start("Sample.vb", S_VB)
 
         Assert.Contains("CodeSMART Code Edit Tools", m_oIde.CommandBarNames)
         Assert.Contains("CodeSMART Result Pane Menu", m_oIde.CommandBarNames)
@@ -155,10 +127,24 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     End Function
 
     <Fact>
+    Public Sub CommandsBehindTheEvaluationCheckShowTheWarningAndChangeNothing()
+        Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(5, 1)
+        Dim bHandled As Boolean
+
+        Dim aShown = Shown(Sub() m_oConnect.Exec(S_PROGID & "SwitchAssignmentValues", EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, Nothing, Nothing, bHandled))
+
+        Assert.True(bHandled)
+        Assert.Equal({"CodeSMART: This feature is not available in the unregistered version."}, aShown)
+        Assert.Equal(S_VB, m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
     Public Sub CodeBuildersSwitchTheAssignmentAtTheCaret()
         Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(5, 1)
 
-        Assert.Empty(Exec("SwitchAssignmentValues", 5))
+        Assert.Empty(Run("oCbrCodeBuilders", "cbeSwitchAssignmentValues_Click", aArgs:={Nothing, False, False}))
 
         Assert.Equal(S_VB.Replace("        a = b", "        b = a"), m_oIde.ActiveText)
     End Sub
@@ -166,8 +152,9 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     <Fact>
     Public Sub ErrorHandlingNumbersTheLinesOfTheMember()
         Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(3, 1)
 
-        Assert.Empty(Exec("InsertLineNumbers", 3))
+        Assert.Empty(Run("oCbrErrorHandling", "InsertLineNumbers"))
 
         Assert.Contains("        10: Dim a As Integer = 1" & vbCrLf & "        20: Dim b As Integer = 2", m_oIde.ActiveText)
     End Sub
@@ -175,8 +162,9 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     <Fact>
     Public Sub CommentingToolsCommentTheSelectionThroughTheEditor()
         Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(3, 1)
 
-        Exec("CommentBlock", 3)
+        Run("oCbrCommentingTools", "CommentBlock")
 
         Assert.Equal({"Edit.CommentSelection"}, m_oIde.ExecutedCommands)
     End Sub
@@ -184,8 +172,9 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     <Fact>
     Public Sub XmlCommentsWriteTheTemplateAboveTheMethodAtTheCaret()
         Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(3, 9)
 
-        Assert.Empty(Exec("InsertXMLComment", 3, 9))
+        Assert.Empty(Run("oCbrXMLComments", "InsertXmlComment"))
 
         Assert.Equal(S_VB.Replace("    Public Sub Run()", "    ''' <summary>" & vbCrLf & "    '''     " & vbCrLf & "    ''' </summary>" & vbCrLf & "    Public Sub Run()"), m_oIde.ActiveText)
     End Sub
@@ -194,7 +183,7 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     Public Sub CloseWindowsClosesTheCodeWindows()
         Start("Sample.vb", S_VB)
 
-        Assert.Empty(Exec("CloseAllCodeWindows"))
+        Assert.Empty(Run("oCbrCloseWindows", "CloseCodeWindows"))
 
         Assert.Equal(0, m_oIde.Dte.Documents.Count)
     End Sub
@@ -202,8 +191,9 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     <Fact>
     Public Sub ExtendedFindListsTheWordAtTheCaret()
         Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(5, 9)
 
-        Assert.Empty(Exec("FindLocally", 5, 9))
+        Assert.Empty(Run("oCbrExtendedFind", "PerformFindLocally", aArgs:={False, 1S}))
 
         Assert.Equal({"Sample.vb:3:13:Dim a As Integer = 1", "Sample.vb:5:9:a = b"}, Rows("Find & Replace 1"))
     End Sub
@@ -212,7 +202,7 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     Public Sub BookmarksListTheBookmarkComments()
         Start("Sample.vb", S_VB.Replace("        a = b", "        ' TODO: check b" & vbCrLf & "        a = b"))
 
-        Exec("FindBookmarks")
+        Run("oCbrBookmarks", "FindBookmarks")
 
         Assert.Equal({"Sample.vb:5:TODO:check b"}, Rows("Find Bookmarks"))
     End Sub
@@ -221,21 +211,22 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     Public Sub ManagersOpenTheUIStandardPropertiesManager()
         Start("Sample.vb", S_VB)
 
-        Assert.Equal({"UI Standard Properties Manager"}, Exec("UIStdPropsManager"))
+        Assert.Equal({"UI Standard Properties Manager"}, Run("oCbrManagers", "UIStdProps"))
     End Sub
 
     <Fact>
     Public Sub StandardNamesOpenTheNamingStandardsManager()
         Start("Sample.vb", S_VB)
 
-        Assert.Equal({"Naming Standards Manager"}, Exec("NamingStandardsManager"))
+        Assert.Equal({"Naming Standards Manager"}, Run("oCbrStandards", "StandardsManager"))
     End Sub
 
     <Fact>
     Public Sub AdvancedCodeBuildersWriteTheCustomAttributeClassNamedInTheWizard()
         Start("Order.cs", S_CS)
+        m_oIde.MoveTo(6, 1)
 
-        Dim aShown = Exec("InsertCustomAttributeClass", 6, 1,
+        Dim aShown = Run("oCbrAdvCodeBuilders", "InsertCustomAttributeClass",
             Sub(f)
                 CType(f.Controls.Find("txtClassName", True)(0), TextBox).Text = "AuditAttribute"
                 CType(f.Controls.Find("cmdInsert", True)(0), Button).PerformClick()
@@ -255,8 +246,9 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Start("Sample.vb", S_VB)
         m_oIde.Select(5, 9, 5, 14)
 
-        Exec("CopyBuffer3")
-        Exec("PasteBuffer3", 3, 1)
+        Run("oCbrMcpBuffers", "CopyBuffer", aArgs:={"CopyBuffer3"})
+        m_oIde.MoveTo(3, 1)
+        Run("oCbrMcpBuffers", "PasteBuffer", aArgs:={"PasteBuffer3"})
 
         Assert.Equal(S_VB.Replace("        Dim a", "a = b        Dim a"), m_oIde.ActiveText)
     End Sub
@@ -272,10 +264,11 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         CType(btnX.Site.GetService(GetType(ISelectionService)), ISelectionService).SetSelectedComponents({btnX})
 
         ' The control selected on the designer is moved up in the list; Apply sets the order.
-        Exec("TabOrderDesigner", Answer:=Sub(f)
-                                             CType(f.Controls.Find("btnUp", True)(0), Button).PerformClick()
-                                             CType(f.Controls.Find("btnApply", True)(0), Button).PerformClick()
-                                         End Sub)
+        Run("oCbrDesignerTools", "TabOrderDesigner",
+            Sub(f)
+                CType(f.Controls.Find("btnUp", True)(0), Button).PerformClick()
+                CType(f.Controls.Find("btnApply", True)(0), Button).PerformClick()
+            End Sub)
 
         Assert.Equal({1, 0}, {txtX.TabIndex, btnX.TabIndex})
         ' The design surface goes now: its finalizer fails under Mono.
@@ -287,10 +280,11 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Start("Sample.vb", S_VB)
         m_oIde.Select(3, 1, 4, 29)
 
-        Dim aShown = Exec("CreateRegionFromSelection", Answer:=Sub(f)
-                                                                   CType(f.Controls.Find("txtName", True)(0), TextBox).Text = "Locals"
-                                                                   CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
-                                                               End Sub)
+        Dim aShown = Run("oCbrOutlining", "CreateRegion",
+            Sub(f)
+                CType(f.Controls.Find("txtName", True)(0), TextBox).Text = "Locals"
+                CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
+            End Sub)
 
         Assert.Equal({"Create Region From Selection"}, aShown)
         Assert.Equal(S_VB.Replace("        Dim a", "        #Region ""Locals""" & vbCrLf & "        Dim a").Replace("= 2" & vbCrLf, "= 2" & vbCrLf & "        #End Region" & vbCrLf), m_oIde.ActiveText)
@@ -300,8 +294,9 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     Public Sub CodeFlowShowsTheFlowOfTheMethodAtTheCaret()
         Start("Flow.vb", "Public Class Flow" & vbCrLf & "    Public Sub Run(ByVal n As Integer)" & vbCrLf & "        If n > 0 Then" & vbCrLf &
               "            Return" & vbCrLf & "        End If" & vbCrLf & "    End Sub" & vbCrLf & "End Class" & vbCrLf)
+        m_oIde.MoveTo(3, 9)
 
-        Assert.Empty(Exec("ParseMethodInCodeFlowExplorer", 3, 9))
+        Assert.Empty(Run("oCbrCodeFlow", "ParseMethod_Click"))
 
         Dim oPane = CType(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption = "Code Flow").Object, Control)
         Dim oRoot = CType(oPane.Controls.Find("tvwFlow", True).Single(), TreeView).Nodes.Cast(Of TreeNode)().Single()
@@ -315,11 +310,12 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Start("Sample.vb", S_VB)
         Dim asListed() As String = Nothing
 
-        Dim aShown = Exec("WindowLayoutsManager", Answer:=Sub(f)
-                                                              CType(f.Controls.Find("txtName", True)(0), TextBox).Text = "Coding"
-                                                              CType(f.Controls.Find("btnSave", True)(0), Button).PerformClick()
-                                                              asListed = CType(f.Controls.Find("lstLayouts", True)(0), ListBox).Items.Cast(Of String)().ToArray()
-                                                          End Sub)
+        Dim aShown = Run("oCbrWindowLayouts", "WindowLayoutsManager",
+            Sub(f)
+                CType(f.Controls.Find("txtName", True)(0), TextBox).Text = "Coding"
+                CType(f.Controls.Find("btnSave", True)(0), Button).PerformClick()
+                asListed = CType(f.Controls.Find("lstLayouts", True)(0), ListBox).Items.Cast(Of String)().ToArray()
+            End Sub)
 
         Assert.Equal({"Window Layouts Manager"}, aShown)
         Assert.Contains("Coding", asListed)
