@@ -1,3 +1,4 @@
+Imports System.ComponentModel.Design
 Imports System.IO
 Imports SyvoRix.CodeSMART10.Connector
 Imports VisualStudioStandIn
@@ -5,61 +6,26 @@ Imports Xunit
 
 ''' <summary>
 ''' Part 049 (SyvoRix.CodeSMART10.Connector), the CodeSMART 10 add-in, as Visual Studio runs it on the stand-in IDE:
-''' OnConnection at startup and OnStartupComplete, one command of each command bar through Connect.Exec, then
-''' OnBeginShutdown and OnDisconnection. The commands run behind the evaluation check: the test hands the add-in a
-''' HKLM settings object whose loader error (LastApiError) is set.
+''' OnConnection at startup and OnStartupComplete, then OnBeginShutdown and OnDisconnection. The evaluation check stays
+''' in force: a command through Connect.Exec shows the unregistered warning, and each command bar's test begins behind
+''' the check, calling the member that the bar's dispatch reaches for the command once the check is passed.
 ''' </summary>
 Public Class SyvoRixCodeSMART10ConnectorTests
     Implements IDisposable
 
     Private Const S_PROGID As String = "AxtCS10.Connect."
+    Private Const F_PRIVATE As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
 
     Private m_oIde As StandInIde
     Private m_oConnect As Connect
 
-    ''' <summary>
-    ''' The HKLM settings as the installed product's loader leaves them: the add-in's own store, with the loader's
-    ''' error set.
-    ''' </summary>
-    Private NotInheritable Class LoadedSettings
-        Implements DraraRen.CAppSettings
-
-        Private ReadOnly m_oStore As DraraRen.CAppSettings
-
-        Public Sub New(ByVal oStore As DraraRen.CAppSettings)
-            m_oStore = oStore
-        End Sub
-
-        Public Property RootKey As DraraRen.ESettingsRoot Implements DraraRen._CAppSettings.RootKey
-        Public Property MainBranch As String Implements DraraRen._CAppSettings.MainBranch
-        Public Property CompanyName As String Implements DraraRen._CAppSettings.CompanyName
-        Public Property AppName As String Implements DraraRen._CAppSettings.AppName
-
-        Public ReadOnly Property LastApiError As Integer Implements DraraRen._CAppSettings.LastApiError
-            Get
-                Return 1
-            End Get
-        End Property
-
-        Public Sub Init(ByRef CompanyName As String, ByRef AppName As String) Implements DraraRen._CAppSettings.Init
-        End Sub
-
-        Public Function GetSetting(ByRef Section As String, ByRef Key As String, Optional ByRef [Default] As Object = Nothing) As Object Implements DraraRen._CAppSettings.GetSetting
-            Return m_oStore.GetSetting(Section, Key, [Default])
-        End Function
-
-        Public Sub SaveSetting(ByRef Section As String, ByRef Key As String, ByRef Setting As Object) Implements DraraRen._CAppSettings.SaveSetting
-            m_oStore.SaveSetting(Section, Key, Setting)
-        End Sub
-    End Class
-
-    ''' <summary>The add-in's globals (module GlobalTypes), as the test reads and hands them.</summary>
+    ''' <summary>The add-in's globals (module GlobalTypes), as the test reads them.</summary>
     Private Shared Function GlobalField(ByVal sName As String) As Reflection.FieldInfo
         Return GetType(Connect).Assembly.GetType("SyvoRix.CodeSMART10.Connector.GlobalTypes").GetField(sName)
     End Function
 
     ''' <summary>Visual Studio starting with the add-in over a file of the given text.</summary>
-    Private Sub Start(ByVal sFileName As String, ByVal sText As String, Optional ByVal bLoaded As Boolean = True)
+    Private Sub Start(ByVal sFileName As String, ByVal sText As String)
         ComStandIns.ComStandIns.Register()
         Dim sFolder As String = IdeFolder(sFileName, sText)
         m_oIde = StandInIde.Open(Path.Combine(sFolder, sFileName))
@@ -68,7 +34,6 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Dim aCustom As Array = New Object() {}
         m_oConnect.OnConnection(m_oIde.Dte, Extensibility.ext_ConnectMode.ext_cm_Startup, oAddIn, aCustom)
         m_oConnect.OnStartupComplete(aCustom)
-        If bLoaded Then GlobalField("g_oAppSettings_HKLM").SetValue(Nothing, New LoadedSettings(CType(GlobalField("g_oAppSettings_HKLM").GetValue(Nothing), DraraRen.CAppSettings)))
     End Sub
 
     Private Sub Shutdown()
@@ -84,28 +49,36 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     End Sub
 
     ''' <summary>
-    ''' Runs the command as the IDE does, from the caret at the line and column given; each modal window that it shows is
-    ''' handed to Answer (if given) and closed. Gives the windows' titles and, for a message box, its text.
+    ''' Runs the command; each modal window that it shows is handed to Answer (if given) and closed. Gives the windows'
+    ''' titles and, for a message box, its text.
     ''' </summary>
-    Private Function Exec(ByVal sCommand As String, Optional ByVal iLine As Integer = 0, Optional ByVal iColumn As Integer = 1, Optional ByVal Answer As Action(Of Form) = Nothing) As List(Of String)
-        If iLine > 0 Then m_oIde.MoveTo(iLine, iColumn)
+    Private Function Shown(ByVal Command As Action, Optional ByVal Answer As Action(Of Form) = Nothing) As List(Of String)
         Dim aShown As New List(Of String)
         Dim oTimer As New Timer With {.Interval = 50}
         AddHandler oTimer.Tick, Sub()
                                     Dim oForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
                                     If oForm Is Nothing Then Return
-                                    Dim oText = oForm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                    Dim oText = oForm.GetType().GetField("msgbox_text", F_PRIVATE)
                                     aShown.Add(oForm.Text & If(oText Is Nothing, "", ": " & CStr(oText.GetValue(oForm))))
                                     If Answer IsNot Nothing Then Answer(oForm)
                                     If oForm.Visible Then oForm.Close()
                                 End Sub
         oTimer.Start()
-        Dim oIn As Object = Nothing, oOut As Object = Nothing
-        Dim bHandled As Boolean
-        m_oConnect.Exec(S_PROGID & sCommand, EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, oIn, oOut, bHandled)
+        Command()
         oTimer.Dispose()
-        Assert.True(bHandled)
         Return aShown
+    End Function
+
+    ''' <summary>
+    ''' Runs, behind the evaluation check, the member that the command bar (a field of the add-in's SubsystemCommandbars)
+    ''' calls for a command once the check is passed.
+    ''' </summary>
+    Private Function Run(ByVal sBar As String, ByVal sMember As String, Optional ByVal Answer As Action(Of Form) = Nothing, Optional ByVal aArgs() As Object = Nothing) As List(Of String)
+        Dim oAddin As Object = GetType(Connect).GetField("_csAddin", F_PRIVATE).GetValue(m_oConnect)
+        Dim oSystem As Object = oAddin.GetType().GetField("m_oMainCommandbar", F_PRIVATE).GetValue(oAddin)
+        Dim oBars As Object = oSystem.GetType().GetField("_cbrs", F_PRIVATE).GetValue(oSystem)
+        Dim oBar As Object = oBars.GetType().GetField(sBar).GetValue(oBars)
+        Return Shown(Sub() oBar.GetType().GetMethod(sMember, F_PRIVATE).Invoke(oBar, aArgs), Answer)
     End Function
 
     Private Const S_VB As String = "Public Class Sample" & vbCrLf & _
@@ -116,9 +89,18 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         "    End Sub" & vbCrLf & _
         "End Class" & vbCrLf
 
+    Private Const S_CS As String = "namespace Shop" & vbCrLf & _
+        "{" & vbCrLf & _
+        "    public class Order" & vbCrLf & _
+        "    {" & vbCrLf & _
+        "        private int number;" & vbCrLf & _
+        vbCrLf & _
+        "    }" & vbCrLf & _
+        "}" & vbCrLf
+
     <Fact>
     Public Sub StartupMakesTheBarsCommandsSettingsAndDatabasesAndShutdownUnloads()
-        Start("Sample.vb", S_VB, False)
+        Start("Sample.vb", S_VB)
 
         Assert.Contains("CodeSMART Code Edit Tools", m_oIde.CommandBarNames)
         Assert.Contains("CodeSMART Result Pane Menu", m_oIde.CommandBarNames)
@@ -145,10 +127,24 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     End Function
 
     <Fact>
+    Public Sub CommandsBehindTheEvaluationCheckShowTheWarningAndChangeNothing()
+        Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(5, 1)
+        Dim bHandled As Boolean
+
+        Dim aShown = Shown(Sub() m_oConnect.Exec(S_PROGID & "SwitchAssignmentValues", EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, Nothing, Nothing, bHandled))
+
+        Assert.True(bHandled)
+        Assert.Equal({"CodeSMART: This feature is not available in the unregistered version."}, aShown)
+        Assert.Equal(S_VB, m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
     Public Sub CodeBuildersSwitchTheAssignmentAtTheCaret()
         Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(5, 1)
 
-        Assert.Empty(Exec("SwitchAssignmentValues", 5))
+        Assert.Empty(Run("oCbrCodeBuilders", "cbeSwitchAssignmentValues_Click", aArgs:={Nothing, False, False}))
 
         Assert.Equal(S_VB.Replace("        a = b", "        b = a"), m_oIde.ActiveText)
     End Sub
@@ -156,35 +152,38 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     <Fact>
     Public Sub ErrorHandlingNumbersTheLinesOfTheMember()
         Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(3, 1)
 
-        Assert.Empty(Exec("InsertLineNumbers", 3))
+        Assert.Empty(Run("oCbrErrorHandling", "InsertLineNumbers"))
 
-        Assert.Contains("10:", m_oIde.ActiveText)
+        Assert.Contains("        10: Dim a As Integer = 1" & vbCrLf & "        20: Dim b As Integer = 2", m_oIde.ActiveText)
     End Sub
 
     <Fact>
     Public Sub CommentingToolsCommentTheSelectionThroughTheEditor()
         Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(3, 1)
 
-        Exec("CommentBlock", 3)
+        Run("oCbrCommentingTools", "CommentBlock")
 
         Assert.Equal({"Edit.CommentSelection"}, m_oIde.ExecutedCommands)
     End Sub
 
     <Fact>
-    Public Sub XmlCommentsInsertTheMemberComment()
+    Public Sub XmlCommentsWriteTheTemplateAboveTheMethodAtTheCaret()
         Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(3, 9)
 
-        Exec("InsertXMLComment", 2, 16)
+        Assert.Empty(Run("oCbrXMLComments", "InsertXmlComment"))
 
-        Assert.Contains("    ''' <summary>", m_oIde.ActiveText)
+        Assert.Equal(S_VB.Replace("    Public Sub Run()", "    ''' <summary>" & vbCrLf & "    '''     " & vbCrLf & "    ''' </summary>" & vbCrLf & "    Public Sub Run()"), m_oIde.ActiveText)
     End Sub
 
     <Fact>
     Public Sub CloseWindowsClosesTheCodeWindows()
         Start("Sample.vb", S_VB)
 
-        Assert.Empty(Exec("CloseAllCodeWindows"))
+        Assert.Empty(Run("oCbrCloseWindows", "CloseCodeWindows"))
 
         Assert.Equal(0, m_oIde.Dte.Documents.Count)
     End Sub
@@ -192,8 +191,9 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     <Fact>
     Public Sub ExtendedFindListsTheWordAtTheCaret()
         Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(5, 9)
 
-        Assert.Empty(Exec("FindLocally", 5, 9))
+        Assert.Empty(Run("oCbrExtendedFind", "PerformFindLocally", aArgs:={False, 1S}))
 
         Assert.Equal({"Sample.vb:3:13:Dim a As Integer = 1", "Sample.vb:5:9:a = b"}, Rows("Find & Replace 1"))
     End Sub
@@ -202,9 +202,125 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     Public Sub BookmarksListTheBookmarkComments()
         Start("Sample.vb", S_VB.Replace("        a = b", "        ' TODO: check b" & vbCrLf & "        a = b"))
 
-        Exec("FindBookmarks")
+        Run("oCbrBookmarks", "FindBookmarks")
 
         Assert.Equal({"Sample.vb:5:TODO:check b"}, Rows("Find Bookmarks"))
+    End Sub
+
+    <Fact>
+    Public Sub ManagersOpenTheUIStandardPropertiesManager()
+        Start("Sample.vb", S_VB)
+
+        Assert.Equal({"UI Standard Properties Manager"}, Run("oCbrManagers", "UIStdProps"))
+    End Sub
+
+    <Fact>
+    Public Sub StandardNamesOpenTheNamingStandardsManager()
+        Start("Sample.vb", S_VB)
+
+        Assert.Equal({"Naming Standards Manager"}, Run("oCbrStandards", "StandardsManager"))
+    End Sub
+
+    <Fact>
+    Public Sub AdvancedCodeBuildersWriteTheCustomAttributeClassNamedInTheWizard()
+        Start("Order.cs", S_CS)
+        m_oIde.MoveTo(6, 1)
+
+        Dim aShown = Run("oCbrAdvCodeBuilders", "InsertCustomAttributeClass",
+            Sub(f)
+                CType(f.Controls.Find("txtClassName", True)(0), TextBox).Text = "AuditAttribute"
+                CType(f.Controls.Find("cmdInsert", True)(0), Button).PerformClick()
+            End Sub)
+
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = m_oIde.ActiveText.Replace(vbCr, "")
+        Assert.Equal({"Insert Custom Attribute Class"}, aShown)
+        Assert.Contains("        [AttributeUsage(AttributeTargets.All, AllowMultiple = true, Inherited = true)]" & vbLf &
+                        "        public class AuditAttribute : System.Attribute" & vbLf, sText)
+        Assert.Contains("            public AuditAttribute()" & vbLf, sText)
+        Assert.EndsWith("#endregion //('AuditAttribute' custom attribute class)" & vbLf & vbLf & "    }" & vbLf & "}" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub McpBuffersPasteTheTextCopiedIntoABuffer()
+        Start("Sample.vb", S_VB)
+        m_oIde.Select(5, 9, 5, 14)
+
+        Run("oCbrMcpBuffers", "CopyBuffer", aArgs:={"CopyBuffer3"})
+        m_oIde.MoveTo(3, 1)
+        Run("oCbrMcpBuffers", "PasteBuffer", aArgs:={"PasteBuffer3"})
+
+        Assert.Equal(S_VB.Replace("        Dim a", "a = b        Dim a"), m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub DesignerToolsSetTheTabOrderChosenInTheTabOrderDesigner()
+        Start("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = CType(m_oIde.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object, IDesignerHost)
+        oHost.RootComponent.Site.Name = "Form1"
+        Dim txtX = CType(oHost.CreateComponent(GetType(TextBox), "txtName"), TextBox)
+        Dim btnX = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
+        CType(oHost.RootComponent, Form).Controls.AddRange({txtX, btnX})
+        CType(btnX.Site.GetService(GetType(ISelectionService)), ISelectionService).SetSelectedComponents({btnX})
+
+        ' The control selected on the designer is moved up in the list; Apply sets the order.
+        Run("oCbrDesignerTools", "TabOrderDesigner",
+            Sub(f)
+                CType(f.Controls.Find("btnUp", True)(0), Button).PerformClick()
+                CType(f.Controls.Find("btnApply", True)(0), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({1, 0}, {txtX.TabIndex, btnX.TabIndex})
+        ' The design surface goes now: its finalizer fails under Mono.
+        CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub OutliningPutsTheSelectedLinesInARegionNamedInItsWindow()
+        Start("Sample.vb", S_VB)
+        m_oIde.Select(3, 1, 4, 29)
+
+        Dim aShown = Run("oCbrOutlining", "CreateRegion",
+            Sub(f)
+                CType(f.Controls.Find("txtName", True)(0), TextBox).Text = "Locals"
+                CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({"Create Region From Selection"}, aShown)
+        Assert.Equal(S_VB.Replace("        Dim a", "        #Region ""Locals""" & vbCrLf & "        Dim a").Replace("= 2" & vbCrLf, "= 2" & vbCrLf & "        #End Region" & vbCrLf), m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub CodeFlowShowsTheFlowOfTheMethodAtTheCaret()
+        Start("Flow.vb", "Public Class Flow" & vbCrLf & "    Public Sub Run(ByVal n As Integer)" & vbCrLf & "        If n > 0 Then" & vbCrLf &
+              "            Return" & vbCrLf & "        End If" & vbCrLf & "    End Sub" & vbCrLf & "End Class" & vbCrLf)
+        m_oIde.MoveTo(3, 9)
+
+        Assert.Empty(Run("oCbrCodeFlow", "ParseMethod_Click"))
+
+        Dim oPane = CType(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption = "Code Flow").Object, Control)
+        Dim oRoot = CType(oPane.Controls.Find("tvwFlow", True).Single(), TreeView).Nodes.Cast(Of TreeNode)().Single()
+        Assert.Equal("Run", oRoot.Text)
+        Assert.Equal("3: If n > 0 Then", oRoot.Nodes(0).Text)
+        Assert.Equal("4: Return", oRoot.Nodes(0).Nodes(0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub WindowLayoutsKeepTheLayoutSavedInTheManager()
+        Start("Sample.vb", S_VB)
+        Dim asListed() As String = Nothing
+
+        Dim aShown = Run("oCbrWindowLayouts", "WindowLayoutsManager",
+            Sub(f)
+                CType(f.Controls.Find("txtName", True)(0), TextBox).Text = "Coding"
+                CType(f.Controls.Find("btnSave", True)(0), Button).PerformClick()
+                asListed = CType(f.Controls.Find("lstLayouts", True)(0), ListBox).Items.Cast(Of String)().ToArray()
+            End Sub)
+
+        Assert.Equal({"Window Layouts Manager"}, aShown)
+        Assert.Contains("Coding", asListed)
+        Dim oHKCU = CType(GlobalField("g_oAppSettings_HKCU").GetValue(Nothing), DraraRen.CAppSettings)
+        Assert.Contains("Coding", CStr(oHKCU.GetSetting("WindowLayouts", "Names", "")).Split("|"c))
     End Sub
 
 End Class
