@@ -2,7 +2,9 @@
 // can't be had; ComStandIns (stubs/ole32) creates it for `New CFormatter`. SortProcedures is its sort options dialog, a
 // plain window "Sort Procedures" holding the scope (cboScope: class at the caret, active document, active project,
 // entire solution; the last one chosen first) and OK/Cancel: OK keeps the scope in the HKCU setting
-// SortProcedures\LastSortingScope, which the sorter reads, and answers True; Cancel answers False.
+// SortProcedures\LastSortingScope, which the sorter reads, and answers True; Cancel answers False. ReformatCode and
+// ReformatCodeUnattended lay out the active document with the IDE's own formatter (SmartFormat); the wizard that
+// ReformatCode opens in the product isn't rebuilt.
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using AxCsFormatterNet2K3;
@@ -16,10 +18,20 @@ namespace FormatterStandIn
         private static readonly ScopeCombo[] Scopes = { ScopeCombo.enmScope_classAtCursor, ScopeCombo.enmScope_activeDocument, ScopeCombo.enmScope_activeProject, ScopeCombo.enmScope_activeSolution };
 
         private CAppSettings settings;
+        private EnvDTE.DTE dte;
 
         public void Init(EnvDTE.DTE DTEObject, EnvDTE.AddIn AddInObject, CAppSettings AppSettings_HKCU, CAppSettings AppSettings_HKLM, DAO.Workspace WorkspaceObject, DAO.Database DbTeam, DAO.DBEngine DBEngineObject)
         {
             settings = AppSettings_HKCU;
+            dte = DTEObject;
+        }
+
+        public void ReformatCode() => ReformatCodeUnattended();
+
+        public void ReformatCodeUnattended()
+        {
+            if (dte.ActiveDocument?.Object("TextDocument") is EnvDTE.TextDocument text)
+                text.StartPoint.CreateEditPoint().SmartFormat(text.EndPoint);
         }
 
         public bool SortProcedures()
