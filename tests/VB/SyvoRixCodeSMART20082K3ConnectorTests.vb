@@ -152,4 +152,15 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Assert.Contains("        b = a" & vbCrLf, m_oIde.ActiveText)
     End Sub
 
+    <Fact>
+    Public Sub CommentBlockCommentsTheSelectionThroughTheEditor()
+        Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(3, 1)
+
+        Dim aShown = Exec("CommentBlock")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Equal({"Edit.CommentSelection"}, m_oIde.ExecutedCommands)
+    End Sub
+
 End Class
