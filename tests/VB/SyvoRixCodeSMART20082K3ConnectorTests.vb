@@ -163,4 +163,17 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Assert.Equal({"Edit.CommentSelection"}, m_oIde.ExecutedCommands)
     End Sub
 
+    <Fact>
+    Public Sub FindLocallyListsTheWordAtTheCaretInThePane()
+        Start("Sample.vb", S_VB.Replace("    End Sub", "        a = 2" & vbCrLf & "    End Sub"))
+        m_oIde.MoveTo(4, 9)
+
+        Dim aShown = Exec("FindLocally")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Dim oPane = CType(m_oIde.ToolWindowsMade.Last(Function(w) w.Caption.StartsWith("Find & Replace 1")).Object, Control)
+        Dim aRows = CType(oPane.Controls.Find("lvwResults", True).Single(), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(1).Text).ToArray()
+        Assert.Equal({"3", "4"}, aRows)
+    End Sub
+
 End Class
