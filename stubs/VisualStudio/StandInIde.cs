@@ -83,7 +83,7 @@ namespace VisualStudioStandIn
             var services = (IServiceContainer)designerHost.GetService(typeof(IServiceContainer));
             if (designerHost.GetService(typeof(INameCreationService)) == null)
                 services.AddService(typeof(INameCreationService), new NameCreationService(designerHost.Container));
-            var window = new Window(this, file == null ? null : DocumentOf(file), null, caption) { Object = designerHost };
+            var window = new Window(this, file == null ? null : DocumentOf(file), null, caption) { Object = designerHost, ObjectKind = EnvDTE.Constants.vsViewKindDesigner };
             windows.Add(window);
             return (EnvDTE.Window)window.Proxy;
         }
@@ -387,7 +387,7 @@ namespace VisualStudioStandIn
             {
                 if (document.DesignerHost == null)
                     document.DesignerHost = new System.ComponentModel.Design.DesignSurface(typeof(System.Windows.Forms.Form)).GetService(typeof(System.ComponentModel.Design.IDesignerHost));
-                document.DesignerWindow = new Window(this, document, document.DesignerHost, document.Name + " [Design]");
+                document.DesignerWindow = new Window(this, document, document.DesignerHost, document.Name + " [Design]") { ObjectKind = EnvDTE.Constants.vsViewKindDesigner };
                 windows.Add(document.DesignerWindow);
                 Events.WindowEvents.RaiseWindowCreated(document.DesignerWindow);
             }

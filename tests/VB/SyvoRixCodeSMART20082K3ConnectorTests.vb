@@ -62,12 +62,12 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
     End Function
 
     ''' <summary>Runs the command as the IDE does; gives the modal windows that it shows (see Shown).</summary>
-    Private Function Exec(ByVal sCommand As String) As List(Of String)
+    Private Function Exec(ByVal sCommand As String, Optional ByVal Answer As Action(Of Form) = Nothing) As List(Of String)
         Dim bHandled As Boolean
         Dim aShown = Shown(Sub()
                                Dim oIn As Object = Nothing, oOut As Object = Nothing
                                m_oConnect.Exec(S_PROGID & sCommand, EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, oIn, oOut, bHandled)
-                           End Sub)
+                           End Sub, Answer)
         Assert.True(bHandled)
         Return aShown
     End Function
@@ -174,6 +174,27 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Dim oPane = CType(m_oIde.ToolWindowsMade.Last(Function(w) w.Caption.StartsWith("Find & Replace 1")).Object, Control)
         Dim aRows = CType(oPane.Controls.Find("lvwResults", True).Single(), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(1).Text).ToArray()
         Assert.Equal({"3", "4"}, aRows)
+    End Sub
+
+    <Fact>
+    Public Sub TabOrderDesignerSetsTheOrderChosenInItsList()
+        Start("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = CType(m_oIde.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object, ComponentModel.Design.IDesignerHost)
+        oHost.RootComponent.Site.Name = "Form1"
+        Dim txtX = CType(oHost.CreateComponent(GetType(TextBox), "txtName"), TextBox)
+        Dim btnX = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
+        CType(oHost.RootComponent, Form).Controls.AddRange({txtX, btnX})
+
+        Exec("TabOrderDesigner",
+            Sub(f)
+                CType(f.Controls.Find("lstOrder", True)(0), ListBox).SelectedIndex = 1
+                CType(f.Controls.Find("btnUp", True)(0), Button).PerformClick()
+                CType(f.Controls.Find("btnApply", True)(0), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({1, 0}, {txtX.TabIndex, btnX.TabIndex})
+        ' The design surface goes now: its finalizer fails under Mono.
+        CType(oHost.GetService(GetType(ComponentModel.Design.DesignSurface)), ComponentModel.Design.DesignSurface).Dispose()
     End Sub
 
 End Class
