@@ -197,4 +197,17 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
         CType(oHost.GetService(GetType(ComponentModel.Design.DesignSurface)), ComponentModel.Design.DesignSurface).Dispose()
     End Sub
 
+    <Fact>
+    Public Sub McpBuffersPasteTheTextCopiedIntoABuffer()
+        Start("Sample.vb", S_VB)
+        m_oIde.Select(3, 13, 3, 29)
+
+        Exec("CopyBuffer3")
+        m_oIde.MoveTo(2, 1)
+        Dim aShown = Exec("PasteBuffer3")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Equal(S_VB.Replace("    Public Sub", "a As Integer = 1    Public Sub"), m_oIde.ActiveText)
+    End Sub
+
 End Class

@@ -158,7 +158,7 @@ namespace SolvaRen
   {
     [DispId(1610809348)]
     [return: MarshalAs(UnmanagedType.BStr)]
-    string GetMCPBuffer([In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, [In, Out] ref short Index);
+    string GetMCPBuffer([MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, ref short Index);
 
     /// <summary>
     /// The result comes back as a VARIANT, so callers receive it as a boxed object rather than a
@@ -166,7 +166,7 @@ namespace SolvaRen
     /// </summary>
     [DispId(1610809349)]
     [return: MarshalAs(UnmanagedType.Struct)]
-    object LetMCPBuffer([In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, [In, Out] ref short Index, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code);
+    object LetMCPBuffer([MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, ref short Index, [In, MarshalAs(UnmanagedType.BStr)] ref string Code);
   }
 
   [Guid("8060806C-6A28-49E9-B8D6-BC3233FBE8DD")]

@@ -18,7 +18,7 @@ namespace SolvaRen {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(1610809348)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string GetMCPBuffer([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref Database gDbCode, [In] [Out] ref short Index);
+        public virtual extern string GetMCPBuffer([MarshalAs(UnmanagedType.Interface)] ref Database gDbCode, ref short Index);
 
         /// <summary>
         /// Returns a VARIANT (UnmanagedType.Struct), so the result arrives as an object of whatever
@@ -27,6 +27,6 @@ namespace SolvaRen {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(1610809349)]
         [return: MarshalAs(UnmanagedType.Struct)]
-        public virtual extern object LetMCPBuffer([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref Database gDbCode, [In] [Out] ref short Index, [In] [Out] [MarshalAs(UnmanagedType.BStr)] ref string Code);
+        public virtual extern object LetMCPBuffer([MarshalAs(UnmanagedType.Interface)] ref Database gDbCode, ref short Index, [In] [MarshalAs(UnmanagedType.BStr)] ref string Code);
     }
 }
