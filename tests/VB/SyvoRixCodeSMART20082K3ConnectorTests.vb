@@ -210,4 +210,18 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Assert.Equal(S_VB.Replace("    Public Sub", "a As Integer = 1    Public Sub"), m_oIde.ActiveText)
     End Sub
 
+    <Fact>
+    Public Sub CodeFlowShowsTheFlowOfTheMethodAtTheCaret()
+        Start("Flow.vb", "Public Class Flow" & vbCrLf & "    Public Sub Run(ByVal n As Integer)" & vbCrLf & "        If n > 0 Then" & vbCrLf &
+              "            Return" & vbCrLf & "        End If" & vbCrLf & "    End Sub" & vbCrLf & "End Class" & vbCrLf)
+        m_oIde.MoveTo(3, 9)
+
+        Dim aShown = Exec("ParseMethodInCodeFlowExplorer")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Dim oPane = CType(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption = "Code Flow").Object, Control)
+        Dim oRoot = CType(oPane.Controls.Find("tvwFlow", True).Single(), TreeView).Nodes.Cast(Of TreeNode)().Single()
+        Assert.Equal({"Run", "3: If n > 0 Then", "4: Return"}, {oRoot.Text, oRoot.Nodes(0).Text, oRoot.Nodes(0).Nodes(0).Text})
+    End Sub
+
 End Class
