@@ -224,4 +224,16 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Assert.Equal({"Run", "3: If n > 0 Then", "4: Return"}, {oRoot.Text, oRoot.Nodes(0).Text, oRoot.Nodes(0).Nodes(0).Text})
     End Sub
 
+    <Fact>
+    Public Sub FindBookmarksListsTheBookmarkComments()
+        Start("Sample.vb", S_VB.Replace("        Dim a", "        ' TODO: check a" & vbCrLf & "        Dim a"))
+
+        Dim aShown = Exec("FindBookmarks")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Dim oPane = CType(m_oIde.ToolWindowsMade.Last(Function(w) w.Caption.StartsWith("Find Bookmarks")).Object, Control)
+        Dim aRows = CType(oPane.Controls.Find("lvwResults", True).Single(), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) String.Join(":", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Skip(1).Select(Function(c) c.Text))).ToArray()
+        Assert.Equal({"3:TODO:check a"}, aRows)
+    End Sub
+
 End Class
