@@ -81,7 +81,7 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Shutdown()
+        Shown(AddressOf Shutdown)
     End Sub
 
     Private Const S_VB As String = "Public Class Sample" & vbCrLf & _
@@ -234,6 +234,23 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Dim oPane = CType(m_oIde.ToolWindowsMade.Last(Function(w) w.Caption.StartsWith("Find Bookmarks")).Object, Control)
         Dim aRows = CType(oPane.Controls.Find("lvwResults", True).Single(), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) String.Join(":", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Skip(1).Select(Function(c) c.Text))).ToArray()
         Assert.Equal({"3:TODO:check a"}, aRows)
+    End Sub
+
+    <Fact>
+    Public Sub CodeLibraryExplorerShowsItsWindow()
+        Start("Sample.vb", S_VB)
+
+        Dim aShown = Exec("CodeLibraryExplorer")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.True(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption.StartsWith("Code Library Explorer")).Visible)
+    End Sub
+
+    <Fact>
+    Public Sub NamingStandardsManagerOpensItsWindow()
+        Start("Sample.vb", S_VB)
+
+        Assert.Equal({"Naming Standards Manager"}, Exec("NamingStandardsManager"))
     End Sub
 
 End Class

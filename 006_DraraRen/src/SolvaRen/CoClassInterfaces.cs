@@ -68,7 +68,7 @@ namespace SolvaRen
         [DispId(0x6003000C), MethodImpl(MethodImplOptions.InternalCall)]
         void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, ref int Max, [MarshalAs(UnmanagedType.BStr)] ref string Label);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000D)]
-        void InitSimple([MarshalAs(UnmanagedType.Interface), Out, In] ref EnvDTE.DTE DTEObject);
+        void InitSimple([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject);
 
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000E)]
         void Increment(ref int Step, [MarshalAs(UnmanagedType.BStr)] ref string Label);

@@ -204,7 +204,7 @@ namespace SolvaRen
         [DispId(0x6003000C), MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, ref int Max, [MarshalAs(UnmanagedType.BStr)] ref string Label);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003000D)]
-        public virtual extern void InitSimple([MarshalAs(UnmanagedType.Interface), Out, In] ref EnvDTE.DTE DTEObject);
+        public virtual extern void InitSimple([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject);
         /// <summary>
         /// Step is added to the progress so far; Increment also changes the label, while
         /// IncrementOnly keeps the current one.

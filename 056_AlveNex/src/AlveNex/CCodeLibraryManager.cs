@@ -13,7 +13,7 @@ namespace AlveNex
     public interface _CCodeLibraryManager
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
         void Create();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
@@ -43,7 +43,7 @@ namespace AlveNex
     public class CCodeLibraryManagerClass : _CCodeLibraryManager, CCodeLibraryManager, __CCodeLibraryManager_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
         public virtual extern void Create();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
@@ -87,7 +87,7 @@ namespace AlveNex
     /// The managed events of __CCodeLibraryManager; the runtime hands each subscription to
     /// __CCodeLibraryManager_EventProvider.
     /// </summary>
-    [ComEventInterface(typeof(__CCodeLibraryManager), typeof(__CCodeLibraryManager_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [ComEventInterface(typeof(__CCodeLibraryManager), typeof(__CCodeLibraryManager_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("3C7A9E52-1D84-4B6F-A2E9-8F05C6D31B74")]
     public interface __CCodeLibraryManager_Event
     {
         event __CCodeLibraryManager_InsertIterativeCodeAskedEventHandler InsertIterativeCodeAsked;
