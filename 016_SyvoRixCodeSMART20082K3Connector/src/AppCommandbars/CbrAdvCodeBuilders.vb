@@ -320,7 +320,7 @@ Friend Class CbrAdvCodeBuilders
 
          ' The same message covers both exits: an active editor window type other than awt_None,
          ' and a document whose language is neither C# nor VB.NET.
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
@@ -382,7 +382,7 @@ Friend Class CbrAdvCodeBuilders
 
          If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
@@ -435,7 +435,7 @@ Friend Class CbrAdvCodeBuilders
          End If
          If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
@@ -486,7 +486,7 @@ Friend Class CbrAdvCodeBuilders
          End If
          If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
@@ -537,7 +537,7 @@ Friend Class CbrAdvCodeBuilders
          End If
          If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
@@ -588,7 +588,7 @@ Friend Class CbrAdvCodeBuilders
          End If
          If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
@@ -639,7 +639,7 @@ Friend Class CbrAdvCodeBuilders
          End If
          If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
@@ -689,7 +689,7 @@ Friend Class CbrAdvCodeBuilders
          End If
          If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
@@ -742,7 +742,7 @@ Friend Class CbrAdvCodeBuilders
          End If
          If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             ' Only this handler passes True to StdNoDocActiveMessage, on both of its exits.
             Globals.Utils.StdNoDocActiveMessage(True)
             Exit Sub
@@ -798,7 +798,7 @@ Friend Class CbrAdvCodeBuilders
 
          If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else
@@ -841,7 +841,7 @@ Friend Class CbrAdvCodeBuilders
          ' Returns silently when no project is open, like the wizard handlers.
          If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtNone Then
+         If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             Globals.Utils.StdNoDocActiveMessage()
             Exit Sub
          Else

@@ -181,7 +181,7 @@ Try
       Exit Try
     End If
 
-    If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtNone Then
+    If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
       StdNoDocActiveMessage(False)
       Exit Try
     End If
@@ -228,7 +228,7 @@ Try
       Exit Try
     End If
 
-    If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtNone Then
+    If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
       StdNoDocActiveMessage(False)
       Exit Try
     End If
@@ -270,7 +270,7 @@ Try
       Exit Try
     End If
 
-    If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtNone Then
+    If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
       StdNoDocActiveMessage(False)
       Exit Try
     End If
@@ -316,7 +316,7 @@ Try
     Exit Try
   End If
 
-  If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtNone Then
+  If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
     StdNoDocActiveMessage(False)
     Exit Try
   End If
@@ -368,7 +368,7 @@ Try
     Exit Try
   End If
 
-  If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtNone Then
+  If g_WindowHandler.ActiveEditorWindowType() <> SyvoRix.Utility.ActiveEditorWindowTypeEnum.wtTextDocument Then
     StdNoDocActiveMessage(False)
     Exit Try
   End If
