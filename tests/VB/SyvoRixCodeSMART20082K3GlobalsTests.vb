@@ -244,15 +244,16 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
 
     <Fact>
     Public Sub ACustomCommandIsBoundToItsDefaultShortcut()
+        ' Names that no other test makes: the command cache of CbrButtonInitializer lives for the process, as in the IDE.
         Dim oIde As StandInIde = StandInIde.Open(NewFolder())
         Dim dte As EnvDTE.DTE = CType(oIde.Dte, EnvDTE.DTE)
         Dim addin As EnvDTE.AddIn = oIde.AddAddIn(PROG_ID, Nothing)
 
-        Assert.Equal("Ctrl+Shift+K", CbrButtonInitializer.AddCustomCommand(dte, addin, "InsertBookmark", "Insert Bookmark", "", 0, "Ctrl+Shift+K"))
-        Assert.Equal("", CbrButtonInitializer.AddCustomCommand(dte, addin, "FindBookmarks", "Find Bookmarks", "", 0, ""))
+        Assert.Equal("Ctrl+Shift+K", CbrButtonInitializer.AddCustomCommand(dte, addin, "SampleBoundCommand", "Sample Bound Command", "", 0, "Ctrl+Shift+K"))
+        Assert.Equal("", CbrButtonInitializer.AddCustomCommand(dte, addin, "SampleUnboundCommand", "Sample Unbound Command", "", 0, ""))
 
-        Assert.Equal({"Global::Ctrl+Shift+K"}, CType(dte.Commands.Item(PROG_ID & ".InsertBookmark", -1).Bindings, Object()))
-        Assert.Empty(CType(dte.Commands.Item(PROG_ID & ".FindBookmarks", -1).Bindings, Object()))
+        Assert.Equal({"Global::Ctrl+Shift+K"}, CType(dte.Commands.Item(PROG_ID & ".SampleBoundCommand", -1).Bindings, Object()))
+        Assert.Empty(CType(dte.Commands.Item(PROG_ID & ".SampleUnboundCommand", -1).Bindings, Object()))
     End Sub
 
     <Fact>
