@@ -18,6 +18,7 @@ static class Program
     {
         { "AxtCS10.Connect", @"Software\SyvoRix\CodeSMART 10" },
         { "AxtCs2008_2K5.Connect", @"Software\SyvoRix\CodeSMART 2009 for VS.NET" },
+        { "AxtCs2008_2K3.Connect", @"Software\SyvoRix\CodeSMART 2009 for VS.NET" },
     };
 
     static int Main(string[] args)

@@ -7,7 +7,7 @@ namespace SolvaRen
     using EnvDTE;
 
     // The coclass of _COutputPane that the callers create. The CLSID is not in the files, so the class
-    // GUID is new.
+    // GUID is new. Init's ref carries no [In, Out]: Mono hands a managed stand-in null through it.
 
     [ComImport, Guid("EE14BB0E-5C05-47F6-99D7-C2C8C4D768E2"), CoClass(typeof(COutputPaneClass))]
     public interface COutputPane : _COutputPane
