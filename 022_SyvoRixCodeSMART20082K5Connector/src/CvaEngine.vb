@@ -21,13 +21,14 @@ Friend Class CvaEngine
 
 
 #Region " Methods called by CVA Server DLL "
+    ' The names go ByVal: the DLL gets the same char* to read, and Mono marshals no ByRef (VBByRefStr) string.
     Public Declare Sub CvaProcessWindow Lib "AxtCallHandlerNET.DLL" Alias "ProcessWindow" (ByVal hwnd As Int32)
     Private Declare Sub CvaReleaseAll Lib "AxtCallHandlerNET.DLL" Alias "ReleaseAll" ()
     Private Declare Sub CvaProcessAll Lib "AxtCallHandlerNET.DLL" Alias "ProcessAll" ()
-    Private Declare Function CvaRegisterCodeElement Lib "AxtCallHandlerNET.DLL" Alias "RegisterCodeElement" (ByVal hwnd As Int32, ByRef sName As String, ByVal cbCountName As Int32, ByVal iStartLine As Int32, ByVal iStartCol As Int32, ByVal iEndLine As Int32, ByVal iEndCol As Int32) As Integer
+    Private Declare Function CvaRegisterCodeElement Lib "AxtCallHandlerNET.DLL" Alias "RegisterCodeElement" (ByVal hwnd As Int32, ByVal sName As String, ByVal cbCountName As Int32, ByVal iStartLine As Int32, ByVal iStartCol As Int32, ByVal iEndLine As Int32, ByVal iEndCol As Int32) As Integer
     Private Declare Sub CvaIsEditingLine Lib "AxtCallHandlerNET.DLL" Alias "IsEditingLine" (ByVal Line As Int32)
-    Private Declare Sub CvaInitOptions Lib "AxtCallHandlerNET.DLL" Alias "InitOptions" (ByRef lptstrEditorFontName As String, ByVal iCountEditorFontName As Int32, ByVal iEditorFontSize As Int32, ByVal iRHSCharPosition As Int32, ByVal iShowRHS As Int32, ByVal iShowHotspots As Int32, ByVal iShowEolDetails As Int32, ByVal iShowBranchLines As Int32, ByVal iTransparencyLevel As Int32, ByVal colorBk As UInt32, ByVal colorEOL As UInt32, ByVal colorHSpot As UInt32)
-    Private Declare Sub CvaResetSettings Lib "AxtCallHandlerNET.DLL" Alias "ResetSettings" (ByRef lptstrEditorFontName As String, ByVal iCountEditorFontName As Int32, ByVal iEditorFontSize As Int32, ByVal iRHSCharPosition As Int32, ByVal iShowRHS As Int32, ByVal iShowHotspots As Int32, ByVal iShowEolDetails As Int32, ByVal iShowBranchLines As Int32, ByVal iTransparencyLevel As Int32, ByVal colorBk As UInt32, ByVal colorEOL As UInt32, ByVal colorHSpot As UInt32)
+    Private Declare Sub CvaInitOptions Lib "AxtCallHandlerNET.DLL" Alias "InitOptions" (ByVal lptstrEditorFontName As String, ByVal iCountEditorFontName As Int32, ByVal iEditorFontSize As Int32, ByVal iRHSCharPosition As Int32, ByVal iShowRHS As Int32, ByVal iShowHotspots As Int32, ByVal iShowEolDetails As Int32, ByVal iShowBranchLines As Int32, ByVal iTransparencyLevel As Int32, ByVal colorBk As UInt32, ByVal colorEOL As UInt32, ByVal colorHSpot As UInt32)
+    Private Declare Sub CvaResetSettings Lib "AxtCallHandlerNET.DLL" Alias "ResetSettings" (ByVal lptstrEditorFontName As String, ByVal iCountEditorFontName As Int32, ByVal iEditorFontSize As Int32, ByVal iRHSCharPosition As Int32, ByVal iShowRHS As Int32, ByVal iShowHotspots As Int32, ByVal iShowEolDetails As Int32, ByVal iShowBranchLines As Int32, ByVal iTransparencyLevel As Int32, ByVal colorBk As UInt32, ByVal colorEOL As UInt32, ByVal colorHSpot As UInt32)
     Private Declare Sub CvaWindowClosed Lib "AxtCallHandlerNET.DLL" Alias "WindowClosed" (ByVal hwnd As Int32)
 #End Region
 

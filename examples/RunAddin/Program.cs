@@ -73,8 +73,8 @@ static class Program
         if (ide.ActiveText != textBefore)
             Console.WriteLine("Document:" + Environment.NewLine + ide.ActiveText);
 
-        extensibility.OnBeginShutdown(ref custom);
-        extensibility.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, ref custom);
+        AnsweringWindows(() => extensibility.OnBeginShutdown(ref custom));
+        AnsweringWindows(() => extensibility.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, ref custom));
         return 0;
     }
 
@@ -82,7 +82,7 @@ static class Program
     // is printed with its texts and answered by its OK button (its AcceptButton) with what it holds, else closed.
     static void AnsweringWindows(Action action)
     {
-        var timer = new System.Windows.Forms.Timer { Interval = 200 };
+        var timer = new System.Windows.Forms.Timer { Interval = 50 };
         timer.Tick += (s, e) =>
         {
             var form = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().FirstOrDefault(f => f.Modal && f.Visible);

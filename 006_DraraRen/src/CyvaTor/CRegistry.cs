@@ -17,7 +17,7 @@ namespace CyvaTor
         void Init([In, Out] ref ERegRoot RootKey);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
         [return: MarshalAs(UnmanagedType.Struct)]
-        object GetValue([In, Out, MarshalAs(UnmanagedType.BStr)] ref string KeyPath, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ValueName, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Default);
+        object GetValue([MarshalAs(UnmanagedType.BStr)] ref string KeyPath, [MarshalAs(UnmanagedType.BStr)] ref string ValueName, [Optional, MarshalAs(UnmanagedType.Struct)] ref object Default);
     }
 
     [ComImport, Guid("880DE758-2F70-4618-BEFF-859393DE72FA"), CoClass(typeof(CRegistryClass))]
@@ -32,7 +32,7 @@ namespace CyvaTor
         public virtual extern void Init([In, Out] ref ERegRoot RootKey);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
         [return: MarshalAs(UnmanagedType.Struct)]
-        public virtual extern object GetValue([In, Out, MarshalAs(UnmanagedType.BStr)] ref string KeyPath, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string ValueName, [In, Out, Optional, MarshalAs(UnmanagedType.Struct)] ref object Default);
+        public virtual extern object GetValue([MarshalAs(UnmanagedType.BStr)] ref string KeyPath, [MarshalAs(UnmanagedType.BStr)] ref string ValueName, [Optional, MarshalAs(UnmanagedType.Struct)] ref object Default);
     }
 
     public enum ERegRoot
