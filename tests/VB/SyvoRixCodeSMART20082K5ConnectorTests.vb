@@ -1,0 +1,127 @@
+Imports System.IO
+Imports SyvoRix.CodeSMART2008_2K5.Connector
+Imports VisualStudioStandIn
+Imports Xunit
+
+''' <summary>
+''' Part 022 (SyvoRix.CodeSMART2008_2K5.Connector), the VS 2005/2008 add-in, as Visual Studio runs it on the stand-in
+''' IDE: OnConnection at startup and OnStartupComplete, commands through Exec, then OnBeginShutdown and OnDisconnection.
+''' </summary>
+Public Class SyvoRixCodeSMART20082K5ConnectorTests
+    Implements IDisposable
+
+    Private Const S_PROGID As String = "AxtCs2008_2K5.Connect."
+    Private Const F_PRIVATE As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+
+    Private m_oIde As StandInIde
+    Private m_oConnect As Connect
+
+    ''' <summary>The add-in's globals (module GlobalTypes).</summary>
+    Private Shared Function GlobalField(ByVal sName As String) As Reflection.FieldInfo
+        Return GetType(Connect).Assembly.GetType("SyvoRix.CodeSMART2008_2K5.Connector.GlobalTypes").GetField(sName)
+    End Function
+
+    ''' <summary>
+    ''' Visual Studio starting with the add-in over a file of the given text. Mono can't convert a picture for COM
+    ''' (AxHost.GetIPictureDispFromPicture), so each command bar button with an image reports it in a box: those are
+    ''' left out of what the start shows.
+    ''' </summary>
+    Private Function Start(ByVal sFileName As String, ByVal sText As String) As List(Of String)
+        ComStandIns.ComStandIns.Register()
+        ' The installer's AppPath: the add-in's folder.
+        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\Settings")
+            oKey.SetValue("AppPath", Path.GetDirectoryName(GetType(Connect).Assembly.Location))
+        End Using
+        m_oIde = StandInIde.Open(Path.Combine(IdeFolder(sFileName, sText), sFileName))
+        m_oConnect = New Connect()
+        Dim oAddIn As EnvDTE.AddIn = m_oIde.AddAddIn("AxtCs2008_2K5.Connect", m_oConnect)
+        Dim aCustom As Array = New Object() {}
+        Return Shown(Sub()
+                         m_oConnect.OnConnection(m_oIde.Dte, Extensibility.ext_ConnectMode.ext_cm_Startup, oAddIn, aCustom)
+                         m_oConnect.OnStartupComplete(aCustom)
+                     End Sub).FindAll(Function(s) Not s.Contains("commandbar image."))
+    End Function
+
+    ''' <summary>
+    ''' Runs the action; each modal window that it shows is handed to Answer (if given) and closed. Gives the windows'
+    ''' titles and, for a message box, its text.
+    ''' </summary>
+    Private Shared Function Shown(ByVal Action As Action, Optional ByVal Answer As Action(Of Form) = Nothing) As List(Of String)
+        Dim aShown As New List(Of String)
+        Dim oTimer As New Timer With {.Interval = 10}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim oForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                                    If oForm Is Nothing Then Return
+                                    Dim oText = oForm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                    aShown.Add(oForm.Text & If(oText Is Nothing, "", ": " & CStr(oText.GetValue(oForm))))
+                                    If Answer IsNot Nothing Then Answer(oForm)
+                                    If oForm.Visible Then oForm.Close()
+                                End Sub
+        oTimer.Start()
+        Try
+            Action()
+        Finally
+            oTimer.Dispose()
+        End Try
+        Return aShown
+    End Function
+
+    ''' <summary>Runs the command as the IDE does; gives the modal windows that it shows (see Shown).</summary>
+    Private Function Exec(ByVal sCommand As String, Optional ByVal Answer As Action(Of Form) = Nothing) As List(Of String)
+        Dim bHandled As Boolean
+        Dim aShown = Shown(Sub()
+                               Dim oIn As Object = Nothing, oOut As Object = Nothing
+                               m_oConnect.Exec(S_PROGID & sCommand, EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, oIn, oOut, bHandled)
+                           End Sub, Answer)
+        Assert.True(bHandled)
+        Return aShown
+    End Function
+
+    Private Sub Shutdown()
+        If m_oConnect Is Nothing Then Return
+        Dim aCustom As Array = New Object() {}
+        m_oConnect.OnBeginShutdown(aCustom)
+        m_oConnect.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, aCustom)
+        m_oConnect = Nothing
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Shown(AddressOf Shutdown)
+    End Sub
+
+    Private Const S_VB As String = "Public Class Sample" & vbCrLf & _
+        "    Public Sub Run()" & vbCrLf & _
+        "        Dim a As Integer = 1" & vbCrLf & _
+        "    End Sub" & vbCrLf & _
+        "End Class" & vbCrLf
+
+    <Fact>
+    Public Sub StartupMakesTheSettingsDatabasesAndCommandsAndShutdownUnloads()
+        Dim aShown = Start("Sample.vb", S_VB)
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+
+        Dim oHKCU = CType(GlobalField("g_oAppSettings_HKCU").GetValue(Nothing), CyvaTor.CAppSettings)
+        Assert.Equal("CodeSMART 2009 for VS.NET", oHKCU.AppName)
+        Dim oDbServer = CType(GlobalField("g_oDbServer").GetValue(Nothing), SyvoRix.CodeSMART2008_2K5.Globals.DbServer)
+        Assert.True(oDbServer.InsureDbOpened(False))
+        Assert.Contains(S_PROGID & "CodeExplorer", m_oIde.CommandNames)
+        Assert.Contains("&CodeSMART", m_oIde.CommandBarNames)
+        Assert.Equal("SyvoRix CodeSMART 2009 for VS.NET was successfully loaded.", m_oIde.Dte.StatusBar.Text)
+
+        Shutdown()
+
+        Assert.Equal("SyvoRix CodeSMART 2009 for VS.NET was successfully unloaded.", m_oIde.Dte.StatusBar.Text)
+        Assert.Null(GlobalField("g_oToolWindows").GetValue(Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub AGatedCommandThroughExecShowsTheEvaluationWarningAndLeavesTheDocument()
+        Start("Sample.vb", S_VB)
+
+        Dim aShown = Exec("ImplementInterface")
+
+        Assert.True(aShown.Count = 1 AndAlso aShown(0).Contains("unregistered version"), String.Join(vbLf, aShown))
+        Assert.Equal(S_VB, m_oIde.ActiveText)
+    End Sub
+
+End Class
