@@ -21,13 +21,14 @@ Friend Class CvaEngine
 
 
 #Region " Methods called by CVA Server DLL "
+    ' The names go ByVal: the DLL gets the same char* to read, and Mono marshals no ByRef (VBByRefStr) string.
     Public Declare Sub CvaProcessWindow Lib "AxtCallHandlerNET.DLL" Alias "ProcessWindow" (ByVal hwnd As Int32)
     Private Declare Sub CvaReleaseAll Lib "AxtCallHandlerNET.DLL" Alias "ReleaseAll" ()
     Private Declare Sub CvaProcessAll Lib "AxtCallHandlerNET.DLL" Alias "ProcessAll" ()
-    Private Declare Function CvaRegisterCodeElement Lib "AxtCallHandlerNET.DLL" Alias "RegisterCodeElement" (ByVal hwnd As Int32, ByRef sName As String, ByVal cbCountName As Int32, ByVal iStartLine As Int32, ByVal iStartCol As Int32, ByVal iEndLine As Int32, ByVal iEndCol As Int32) As Integer
+    Private Declare Function CvaRegisterCodeElement Lib "AxtCallHandlerNET.DLL" Alias "RegisterCodeElement" (ByVal hwnd As Int32, ByVal sName As String, ByVal cbCountName As Int32, ByVal iStartLine As Int32, ByVal iStartCol As Int32, ByVal iEndLine As Int32, ByVal iEndCol As Int32) As Integer
     Private Declare Sub CvaIsEditingLine Lib "AxtCallHandlerNET.DLL" Alias "IsEditingLine" (ByVal Line As Int32)
-    Private Declare Sub CvaInitOptions Lib "AxtCallHandlerNET.DLL" Alias "InitOptions" (ByRef lptstrEditorFontName As String, ByVal iCountEditorFontName As Int32, ByVal iEditorFontSize As Int32, ByVal iRHSCharPosition As Int32, ByVal iShowRHS As Int32, ByVal iShowHotspots As Int32, ByVal iShowEolDetails As Int32, ByVal iShowBranchLines As Int32, ByVal iTransparencyLevel As Int32, ByVal colorBk As UInt32, ByVal colorEOL As UInt32, ByVal colorHSpot As UInt32)
-    Private Declare Sub CvaResetSettings Lib "AxtCallHandlerNET.DLL" Alias "ResetSettings" (ByRef lptstrEditorFontName As String, ByVal iCountEditorFontName As Int32, ByVal iEditorFontSize As Int32, ByVal iRHSCharPosition As Int32, ByVal iShowRHS As Int32, ByVal iShowHotspots As Int32, ByVal iShowEolDetails As Int32, ByVal iShowBranchLines As Int32, ByVal iTransparencyLevel As Int32, ByVal colorBk As UInt32, ByVal colorEOL As UInt32, ByVal colorHSpot As UInt32)
+    Private Declare Sub CvaInitOptions Lib "AxtCallHandlerNET.DLL" Alias "InitOptions" (ByVal lptstrEditorFontName As String, ByVal iCountEditorFontName As Int32, ByVal iEditorFontSize As Int32, ByVal iRHSCharPosition As Int32, ByVal iShowRHS As Int32, ByVal iShowHotspots As Int32, ByVal iShowEolDetails As Int32, ByVal iShowBranchLines As Int32, ByVal iTransparencyLevel As Int32, ByVal colorBk As UInt32, ByVal colorEOL As UInt32, ByVal colorHSpot As UInt32)
+    Private Declare Sub CvaResetSettings Lib "AxtCallHandlerNET.DLL" Alias "ResetSettings" (ByVal lptstrEditorFontName As String, ByVal iCountEditorFontName As Int32, ByVal iEditorFontSize As Int32, ByVal iRHSCharPosition As Int32, ByVal iShowRHS As Int32, ByVal iShowHotspots As Int32, ByVal iShowEolDetails As Int32, ByVal iShowBranchLines As Int32, ByVal iTransparencyLevel As Int32, ByVal colorBk As UInt32, ByVal colorEOL As UInt32, ByVal colorHSpot As UInt32)
     Private Declare Sub CvaWindowClosed Lib "AxtCallHandlerNET.DLL" Alias "WindowClosed" (ByVal hwnd As Int32)
 #End Region
 
@@ -52,15 +53,15 @@ Friend Class CvaEngine
         If _bMarkersEnabled_AtLeastOne Then
             If _bMarkersMethod Then
                 _oMarkerServerEngineMethods = New MarkerServer.Engine
-                _oMarkerServerEngineMethods.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csFunctionName)
+                _oMarkerServerEngineMethods.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesMethods)
             End If
             If _bMarkersType Then
                 _oMarkerServerEngineTypes = New MarkerServer.Engine
-                _oMarkerServerEngineTypes.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csTypeName)
+                _oMarkerServerEngineTypes.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesTypes)
             End If
             If _bMarkersNamespace Then
                 _oMarkerServerEngineNamespaces = New MarkerServer.Engine
-                _oMarkerServerEngineNamespaces.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csNamespaceName)
+                _oMarkerServerEngineNamespaces.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesNamespaces)
             End If
         End If
 
@@ -138,7 +139,7 @@ Friend Class CvaEngine
                 If Not (_oMarkerServerEngineMethods Is Nothing) Then _oMarkerServerEngineMethods.ClearAllMarkers() : _oMarkerServerEngineMethods = Nothing
                 If _oMarkerServerEngineMethods Is Nothing Then
                     _oMarkerServerEngineMethods = New MarkerServer.Engine
-                    _oMarkerServerEngineMethods.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csFunctionName)
+                    _oMarkerServerEngineMethods.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesMethods)
                 End If
             ElseIf Not (_oMarkerServerEngineMethods Is Nothing) Then
                 _oMarkerServerEngineMethods.ClearAllMarkers()
@@ -148,7 +149,7 @@ Friend Class CvaEngine
                 If Not (_oMarkerServerEngineTypes Is Nothing) Then _oMarkerServerEngineTypes.ClearAllMarkers() : _oMarkerServerEngineTypes = Nothing
                 If _oMarkerServerEngineTypes Is Nothing Then
                     _oMarkerServerEngineTypes = New MarkerServer.Engine
-                    _oMarkerServerEngineTypes.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csTypeName)
+                    _oMarkerServerEngineTypes.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesTypes)
                 End If
             ElseIf Not (_oMarkerServerEngineTypes Is Nothing) Then
                 _oMarkerServerEngineTypes.ClearAllMarkers()
@@ -159,7 +160,7 @@ Friend Class CvaEngine
                 If Not (_oMarkerServerEngineNamespaces Is Nothing) Then _oMarkerServerEngineNamespaces.ClearAllMarkers() : _oMarkerServerEngineNamespaces = Nothing
                 If _oMarkerServerEngineNamespaces Is Nothing Then
                     _oMarkerServerEngineNamespaces = New MarkerServer.Engine
-                    _oMarkerServerEngineNamespaces.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csNamespaceName)
+                    _oMarkerServerEngineNamespaces.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesNamespaces)
                 End If
             ElseIf Not (_oMarkerServerEngineNamespaces Is Nothing) Then
                 _oMarkerServerEngineNamespaces.ClearAllMarkers()
@@ -212,7 +213,7 @@ Friend Class CvaEngine
                 End If
                 If _oMarkerServerEngineMethods Is Nothing Then
                     _oMarkerServerEngineMethods = New MarkerServer.Engine
-                    _oMarkerServerEngineMethods.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csFunctionName)
+                    _oMarkerServerEngineMethods.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesMethods)
                 End If
             ElseIf Not (_oMarkerServerEngineMethods Is Nothing) Then
                 _oMarkerServerEngineMethods.ClearAllMarkers()
@@ -225,7 +226,7 @@ Friend Class CvaEngine
                 End If
                 If _oMarkerServerEngineTypes Is Nothing Then
                     _oMarkerServerEngineTypes = New MarkerServer.Engine
-                    _oMarkerServerEngineTypes.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csTypeName)
+                    _oMarkerServerEngineTypes.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesTypes)
                 End If
             ElseIf Not (_oMarkerServerEngineTypes Is Nothing) Then
                 _oMarkerServerEngineTypes.ClearAllMarkers()
@@ -238,7 +239,7 @@ Friend Class CvaEngine
                 End If
                 If _oMarkerServerEngineNamespaces Is Nothing Then
                     _oMarkerServerEngineNamespaces = New MarkerServer.Engine
-                    _oMarkerServerEngineNamespaces.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.csNamespaceName)
+                    _oMarkerServerEngineNamespaces.Init(g_dteMain, g_oTextDocumentAssist, MarkerServer.CsMarkerType.CsMarkerTypeNamesNamespaces)
                 End If
             ElseIf Not (_oMarkerServerEngineNamespaces Is Nothing) Then
                 _oMarkerServerEngineNamespaces.ClearAllMarkers()
@@ -255,7 +256,7 @@ Friend Class CvaEngine
         Dim oRegistry As cyvator.CRegistry
         _bAutoSyncPI = g_oAppSettings_HKCU.GetSetting("Solution Explorer", "AutosyncPI", 1)
         oRegistry = New cyvator.CRegistryClass
-        oRegistry.Init(cyvator.ERegRoot.erUser)
+        oRegistry.Init(cyvator.ERegRoot.eRegRoot_HKeyCurrentUser)
         ' This is read from the environment's own registry root, not the add-in settings,
         ' defaulting to 1.
         _bTrackActiveItemVsSetting = CBool(oRegistry.GetValue(g_dteMain.RegistryRoot & "\General\", "TrackSelCtxInSlnExp", 1))
@@ -659,7 +660,7 @@ Friend Class CvaEngine
                                 _methodsTDCached = False
                                 _typesTDCached = False
                                 _namespacesTDCached = False
-                                Dim iCount As Int32 = occe.Count
+                                Dim iCount As Int32 = occe.Cast(Of Object)().Count()
                                 For i As Int32 = 1 To iCount
                                     Dim CE As cyvator.CCodeEl = Nothing
                                     Try

@@ -17,6 +17,7 @@ static class Program
     static readonly Dictionary<string, string> SettingsBranch = new Dictionary<string, string>
     {
         { "AxtCS10.Connect", @"Software\SyvoRix\CodeSMART 10" },
+        { "AxtCs2008_2K5.Connect", @"Software\SyvoRix\CodeSMART 2009 for VS.NET" },
         { "AxtCs2008_2K3.Connect", @"Software\SyvoRix\CodeSMART 2009 for VS.NET" },
     };
 
@@ -41,8 +42,8 @@ static class Program
         var target = (EnvDTE.IDTCommandTarget)connect;
         Array custom = new object[0];
         string textBefore = ide.ActiveText;
-        extensibility.OnConnection(ide.Dte, Extensibility.ext_ConnectMode.ext_cm_Startup, addin, ref custom);
-        extensibility.OnStartupComplete(ref custom);
+        AnsweringWindows(() => extensibility.OnConnection(ide.Dte, Extensibility.ext_ConnectMode.ext_cm_Startup, addin, ref custom));
+        AnsweringWindows(() => extensibility.OnStartupComplete(ref custom));
         Console.WriteLine("Command bars: " + string.Join(", ", ide.CommandBarNames.Distinct()));
         Console.WriteLine("Commands: " + string.Join(", ", ide.CommandNames));
 
@@ -72,8 +73,8 @@ static class Program
         if (ide.ActiveText != textBefore)
             Console.WriteLine("Document:" + Environment.NewLine + ide.ActiveText);
 
-        extensibility.OnBeginShutdown(ref custom);
-        extensibility.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, ref custom);
+        AnsweringWindows(() => extensibility.OnBeginShutdown(ref custom));
+        AnsweringWindows(() => extensibility.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, ref custom));
         return 0;
     }
 
@@ -81,7 +82,7 @@ static class Program
     // is printed with its texts and answered by its OK button (its AcceptButton) with what it holds, else closed.
     static void AnsweringWindows(Action action)
     {
-        var timer = new System.Windows.Forms.Timer { Interval = 200 };
+        var timer = new System.Windows.Forms.Timer { Interval = 50 };
         timer.Tick += (s, e) =>
         {
             var form = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().FirstOrDefault(f => f.Modal && f.Visible);
