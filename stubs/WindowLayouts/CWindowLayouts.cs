@@ -14,15 +14,33 @@ namespace WindowLayoutsStandIn
     [Guid("0293E65B-11CE-438E-8230-BDCC7BFD5882"), ClassInterface(ClassInterfaceType.None)]
     public sealed class CWindowLayouts : _CWindowLayouts
     {
-        private const string Section = "WindowLayouts";
+        internal const string Section = "WindowLayouts";
 
-        private EnvDTE80.DTE2 dte;
-        private DraraRen.CAppSettings settings;
+        private Func<EnvDTE.Windows> windows;
+        private Func<string, string> get;
+        private Action<string, string> set;
 
         public void Init(EnvDTE80.DTE2 DTEObject, DraraRen.CAppSettings AppSettings_HKCU)
         {
-            dte = DTEObject;
-            settings = AppSettings_HKCU;
+            Init(() => DTEObject.Windows, key =>
+            {
+                string section = Section;
+                object none = "";
+                return Convert.ToString(AppSettings_HKCU.GetSetting(ref section, ref key, ref none));
+            }, (key, value) =>
+            {
+                string section = Section;
+                object setting = value;
+                AppSettings_HKCU.SaveSetting(ref section, ref key, ref setting);
+            });
+        }
+
+        /// <summary>The IDE's windows and the settings section's reading and writing, for the 2K5 edition's stand-in too.</summary>
+        internal void Init(Func<EnvDTE.Windows> ideWindows, Func<string, string> getSetting, Action<string, string> saveSetting)
+        {
+            windows = ideWindows;
+            get = getSetting;
+            set = saveSetting;
         }
 
         public void ShowManager()
@@ -63,21 +81,17 @@ namespace WindowLayoutsStandIn
 
         private System.Collections.Generic.IEnumerable<EnvDTE.Window> ToolWindows()
         {
-            return dte.Windows.Cast<EnvDTE.Window>().Where(w => w.Type == EnvDTE.vsWindowType.vsWindowTypeToolWindow).ToList();
+            return windows().Cast<EnvDTE.Window>().Where(w => w.Type == EnvDTE.vsWindowType.vsWindowTypeToolWindow).ToList();
         }
 
         private string Get(string key)
         {
-            string section = Section;
-            object none = "";
-            return Convert.ToString(settings.GetSetting(ref section, ref key, ref none));
+            return get(key);
         }
 
         private void Set(string key, string value)
         {
-            string section = Section;
-            object setting = value;
-            settings.SaveSetting(ref section, ref key, ref setting);
+            set(key, value);
         }
     }
 }

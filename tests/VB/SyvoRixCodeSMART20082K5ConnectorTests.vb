@@ -124,4 +124,56 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Assert.Equal(S_VB, m_oIde.ActiveText)
     End Sub
 
+    ' CbrManagers
+    <Fact>
+    Public Sub ManagersShowTheCodeLibraryExplorer()
+        Start("Sample.vb", S_VB)
+
+        Dim aShown = Exec("CodeLibraryManager")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.True(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption.StartsWith("Code Library Explorer")).Visible)
+    End Sub
+
+    ' CbrDesignerTools
+    <Fact>
+    Public Sub DesignerToolsSetTheTabOrderChosenInTheTabOrderDesigner()
+        Start("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = CType(m_oIde.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object, ComponentModel.Design.IDesignerHost)
+        oHost.RootComponent.Site.Name = "Form1"
+        Dim txtX = CType(oHost.CreateComponent(GetType(TextBox), "txtName"), TextBox)
+        Dim btnX = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
+        CType(oHost.RootComponent, Form).Controls.AddRange({txtX, btnX})
+
+        Exec("TabOrderDesigner",
+            Sub(f)
+                CType(f.Controls.Find("lstOrder", True)(0), ListBox).SelectedIndex = 1
+                CType(f.Controls.Find("btnUp", True)(0), Button).PerformClick()
+                CType(f.Controls.Find("btnApply", True)(0), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({1, 0}, {txtX.TabIndex, btnX.TabIndex})
+        ' The design surface goes now: its finalizer fails under Mono.
+        CType(oHost.GetService(GetType(ComponentModel.Design.DesignSurface)), ComponentModel.Design.DesignSurface).Dispose()
+    End Sub
+
+    ' CbrWindowLayouts
+    <Fact>
+    Public Sub WindowLayoutsKeepTheLayoutSavedInTheManager()
+        Start("Sample.vb", S_VB)
+        Dim asListed() As String = Nothing
+
+        Dim aShown = Exec("WindowLayoutsManager",
+            Sub(f)
+                CType(f.Controls.Find("txtName", True)(0), TextBox).Text = "Coding"
+                CType(f.Controls.Find("btnSave", True)(0), Button).PerformClick()
+                asListed = CType(f.Controls.Find("lstLayouts", True)(0), ListBox).Items.Cast(Of String)().ToArray()
+            End Sub)
+
+        Assert.Equal({"Window Layouts Manager"}, aShown)
+        Assert.Contains("Coding", asListed)
+        Dim oHKCU = CType(GlobalField("g_oAppSettings_HKCU").GetValue(Nothing), CyvaTor.CAppSettings)
+        Assert.Contains("Coding", CStr(oHKCU.GetSetting("WindowLayouts", "Names", "")).Split("|"c))
+    End Sub
+
 End Class
