@@ -2,13 +2,14 @@
 // (stubs/ole32) creates it for `new CSpCheckerClass()`. It checks the words of the active document's comments
 // and string literals against words.txt, beside this assembly (one word a line, any case), keeps the words it
 // doesn't know as its results, marks them through the marker engine it is handed, and raises SelectInCode for
-// the result that BrowseInCode asks for. It has no window and no results grid: WindowObject answers null, and
-// the grid's own commands (grouping, sorting, printing, layout files) do nothing.
+// the result that BrowseInCode asks for. Its tool window ("Spelling Checker Results", made by Init) lists the
+// results of the last check, shown by it (lvwResults: word, line); the grid's own commands (grouping, sorting, printing, layout files) do nothing.
 using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Runtime.InteropServices;
+using System.Windows.Forms;
 using EnvDTE;
 using SyvoRix.CodeSMART10.MarkerServer;
 using ZenteNia;
@@ -31,6 +32,8 @@ namespace SpCheckerStandIn
         private Engine markerServer;
         private HashSet<string> dictionary;
         private bool highlight = true;
+        private Window window;
+        private ListView list;
         private readonly List<Misspelling> results = new List<Misspelling>();
 
         public event __CSpChecker_SpellMenuPopupAskedEventHandler SpellMenuPopupAsked;
@@ -42,6 +45,10 @@ namespace SpCheckerStandIn
             this.markerServer = markerServer;
             string file = Path.Combine(Path.GetDirectoryName(typeof(CSpChecker).Assembly.Location), "words.txt");
             dictionary = new HashSet<string>(File.ReadAllLines(file).Select(w => w.Trim()).Where(w => w.Length > 0), StringComparer.OrdinalIgnoreCase);
+            object control = null;
+            window = ((EnvDTE80.Windows2)oDTE.Windows).CreateToolWindow2(oAddIn, typeof(SpellingPane).Assembly.Location, typeof(SpellingPane).FullName,
+                "Spelling Checker Results", "{" + typeof(SpellingPane).GUID + "}", ref control);
+            list = ((SpellingPane)control).Results;
         }
 
         public void ExecuteCommand(ref int CommandID)
@@ -61,6 +68,7 @@ namespace SpCheckerStandIn
                     foreach (TextDocument document in results.Select(r => r.Document).Distinct().ToList())
                         markerServer.ClearMarkers(document);
                     results.Clear();
+                    list.Items.Clear();
                     break;
             }
         }
@@ -69,6 +77,7 @@ namespace SpCheckerStandIn
         public void DoSpellingCheck(ref bool NoMsgBox)
         {
             results.Clear();
+            list.Items.Clear();
             TextDocument document = ActiveTextDocument();
             if (document == null)
                 return;
@@ -82,6 +91,8 @@ namespace SpCheckerStandIn
                         results.Add(new Misspelling { Document = document, Line = line + 1, Column = word.Key + 1, Word = word.Value });
                 }
             }
+            list.Items.AddRange(results.Select(r => new ListViewItem(new[] { r.Word, r.Line.ToString() })).ToArray());
+            window.Visible = true;
         }
 
         /// <summary>The words (by their 0-based column) of a line's string literals and of its comment, which
@@ -157,20 +168,35 @@ namespace SpCheckerStandIn
 
         public void Show()
         {
+            window.Visible = true;
         }
 
         public void Shutdown()
         {
             results.Clear();
+            window?.Close(vsSaveChanges.vsSaveChangesNo);
+            window = null;
         }
 
         public Window WindowObject()
         {
-            return null;
+            return window;
         }
 
         public void UpdateVisuals()
         {
+        }
+    }
+
+    public class SpellingPane : UserControl
+    {
+        public readonly ListView Results = new ListView { Name = "lvwResults", Dock = DockStyle.Fill, View = View.Details };
+
+        public SpellingPane()
+        {
+            Results.Columns.Add("Word");
+            Results.Columns.Add("Line");
+            Controls.Add(Results);
         }
     }
 }

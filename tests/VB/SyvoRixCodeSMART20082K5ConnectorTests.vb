@@ -176,4 +176,18 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Assert.Contains("Coding", CStr(oHKCU.GetSetting("WindowLayouts", "Names", "")).Split("|"c))
     End Sub
 
+    ' The review bars' Spelling Checker (MainCommandbar)
+    <Fact>
+    Public Sub SpellingCheckerListsTheMisspeltWordInItsResultsWindow()
+        Start("Sample.vb", S_VB.Replace("        Dim a", "        ' Sets the frist value" & vbCrLf & "        Dim a"))
+
+        Dim aShown = Exec("SpellingChecker")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Dim oWindow = m_oIde.ToolWindowsMade.Single(Function(w) w.Caption = "Spelling Checker Results")
+        Dim oList = CType(CType(oWindow.Object, Control).Controls.Find("lvwResults", True).Single(), ListView)
+        Assert.True(oWindow.Visible)
+        Assert.Equal({"frist:3"}, oList.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & ":" & i.SubItems(1).Text).ToArray())
+    End Sub
+
 End Class
