@@ -153,7 +153,7 @@ namespace VisualStudioStandIn
         /// <summary>The button image that a command bar control's CopyFace put on the clipboard.</summary>
         internal object CopiedFace { get; set; }
 
-        /// <summary>The names of the IDE's own commands that were executed (the stand-in runs none of them).</summary>
+        /// <summary>The names of the IDE's own commands that were executed (the stand-in runs only Edit.CommentSelection).</summary>
         public List<string> ExecutedCommands { get; } = new List<string>();
 
         /// <summary>A Tools/Options page, as get_Properties reads it; its values can be set here.</summary>
@@ -285,8 +285,34 @@ namespace VisualStudioStandIn
                 return;
             }
             if (!Events.CommandEvents.RaiseBeforeExecute("{5EFC7975-14BC-11CF-9B2B-00AA00573819}", 0, commandArgs))
+            {
                 ExecutedCommands.Add(commandName);
+                if (string.Equals(commandName, "Edit.CommentSelection", StringComparison.OrdinalIgnoreCase))
+                    CommentSelection();
+            }
             Events.CommandEvents.RaiseAfterExecute("{5EFC7975-14BC-11CF-9B2B-00AA00573819}", 0, commandArgs);
+        }
+
+        /// <summary>Edit.CommentSelection: the language's line comment before each non-blank line of the selection (the
+        /// caret's line where nothing is selected), at the lines' least indentation.</summary>
+        private void CommentSelection()
+        {
+            string token = activeDocument?.Language == "Basic" ? "'" : activeDocument?.Language == "CSharp" ? "//" : null;
+            if (token == null)
+                return;
+            TextBuffer buffer = activeDocument.TextDocument.Buffer;
+            TextSelection selection = activeDocument.Selection;
+            int bottom = selection.BottomLine;
+            if (!selection.IsEmpty && selection.BottomPoint.Index == buffer.LineStart(bottom))
+                bottom--;
+            var lines = Enumerable.Range(selection.TopLine, Math.Max(1, bottom - selection.TopLine + 1))
+                .Select(line => buffer.Get(buffer.LineStart(line), buffer.LineEnd(line))).ToList();
+            var indents = lines.Where(text => text.Trim().Length > 0).Select(text => text.Length - text.TrimStart().Length).ToList();
+            if (indents.Count == 0)
+                return;
+            for (int i = 0; i < lines.Count; i++)
+                if (lines[i].Trim().Length > 0)
+                    buffer.Replace(buffer.LineStart(selection.TopLine + i) + indents.Min(), buffer.LineStart(selection.TopLine + i) + indents.Min(), token);
         }
 
         public Document OpenFile(string viewKind, string fileName)

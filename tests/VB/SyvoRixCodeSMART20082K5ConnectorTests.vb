@@ -124,4 +124,61 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Assert.Equal(S_VB, m_oIde.ActiveText)
     End Sub
 
+    ' CbrCommentingTools
+    <Fact>
+    Public Sub CommentBlockCommentsTheSelectionThroughTheEditor()
+        Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(3, 1)
+
+        Dim aShown = Exec("CommentBlock")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Equal(S_VB.Replace("        Dim a", "        'Dim a"), m_oIde.ActiveText)
+    End Sub
+
+    ' CbrXMLComments
+    <Fact>
+    Public Sub InsertXmlCommentWritesTheTemplateAboveTheMethodAtTheCaret()
+        Start("Order.vb", "Public Class Order" & vbCrLf &
+                          "    Public Function Total(ByVal count As Integer) As Decimal" & vbCrLf &
+                          "    End Function" & vbCrLf &
+                          "End Class" & vbCrLf)
+        m_oIde.MoveTo(2, 5)
+
+        Dim aShown = Exec("InsertXMLComment")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Equal("Public Class Order" & vbCrLf &
+                     "    ''' <summary>" & vbCrLf &
+                     "    '''     " & vbCrLf &
+                     "    ''' </summary>" & vbCrLf &
+                     "    ''' <param name=""count""></param>" & vbCrLf &
+                     "    ''' <returns></returns>" & vbCrLf &
+                     "    Public Function Total(ByVal count As Integer) As Decimal" & vbCrLf &
+                     "    End Function" & vbCrLf &
+                     "End Class" & vbCrLf, m_oIde.ActiveText)
+    End Sub
+
+    ' CbrStandardNames
+    <Fact>
+    Public Sub NamingStandardsManagerOpensItsWindow()
+        Start("Sample.vb", S_VB)
+
+        Assert.Equal({"Naming Standards Manager"}, Exec("NamingStandardsManager"))
+    End Sub
+
+    ' CbrExtendedFind
+    <Fact>
+    Public Sub FindLocallyListsTheWordAtTheCaretInThePane()
+        Start("Sample.vb", S_VB.Replace("    End Sub", "        a = 2" & vbCrLf & "    End Sub"))
+        m_oIde.MoveTo(4, 9)
+
+        Dim aShown = Exec("FindLocally")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Dim oPane = CType(m_oIde.ToolWindowsMade.Last(Function(w) w.Caption.StartsWith("Find & Replace 1")).Object, Control)
+        Dim aRows = CType(oPane.Controls.Find("lvwResults", True).Single(), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(1).Text).ToArray()
+        Assert.Equal({"3", "4"}, aRows)
+    End Sub
+
 End Class

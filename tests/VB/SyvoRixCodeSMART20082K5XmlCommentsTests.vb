@@ -125,28 +125,6 @@ Public Class SyvoRixCodeSMART20082K5XmlCommentsTests
     End Function
 
     <Fact>
-    Public Sub InsertXmlCommentWritesTheTemplateAboveTheVbMethodAtTheCaret()
-        Dim oIde As StandInIde = OpenIde("Order.vb", S_VB_CLASS, 2, 5)
-        Dim aMessages As List(Of String) = WhenShown("", Nothing)
-
-        NewCommands(oIde).InsertXmlComment()
-
-        Assert.Empty(aMessages)
-        Assert.Equal(
-            "Public Class Order" & vbCrLf &
-            "    ''' <summary>" & vbCrLf &
-            "    '''     " & vbCrLf &
-            "    ''' </summary>" & vbCrLf &
-            "    ''' <param name=""count""></param>" & vbCrLf &
-            "    ''' <param name=""price""></param>" & vbCrLf &
-            "    ''' <returns></returns>" & vbCrLf &
-            "    Public Function Total(ByVal count As Integer, ByVal price As Decimal) As Decimal" & vbCrLf &
-            "        Return count * price" & vbCrLf &
-            "    End Function" & vbCrLf &
-            "End Class" & vbCrLf, oIde.ActiveText)
-    End Sub
-
-    <Fact>
     Public Sub InsertXmlCommentWithNoMemberAtOrBelowTheCaretSaysSoAndLeavesTheDocument()
         Dim oIde As StandInIde = OpenIde("Order.vb", S_VB_CLASS & vbCrLf, 6, 1)
         Dim aMessages As List(Of String) = WhenShown("", Nothing)
