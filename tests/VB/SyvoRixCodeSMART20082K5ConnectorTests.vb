@@ -124,4 +124,61 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Assert.Equal(S_VB, m_oIde.ActiveText)
     End Sub
 
+    ' CbrMcpBuffers
+    <Fact>
+    Public Sub McpBuffersPasteTheTextCopiedIntoABuffer()
+        Start("Sample.vb", S_VB)
+        m_oIde.Select(3, 13, 3, 29)
+
+        Exec("CopyBuffer3")
+        m_oIde.MoveTo(2, 1)
+        Dim aShown = Exec("PasteBuffer3")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Equal(S_VB.Replace("    Public Sub", "a As Integer = 1    Public Sub"), m_oIde.ActiveText)
+    End Sub
+
+    ' CbrCodeFlow
+    <Fact>
+    Public Sub CodeFlowShowsTheFlowOfTheMethodAtTheCaret()
+        Start("Flow.vb", "Public Class Flow" & vbCrLf & "    Public Sub Run(ByVal n As Integer)" & vbCrLf & "        If n > 0 Then" & vbCrLf &
+              "            Return" & vbCrLf & "        End If" & vbCrLf & "    End Sub" & vbCrLf & "End Class" & vbCrLf)
+        m_oIde.MoveTo(3, 9)
+
+        Dim aShown = Exec("ParseMethodInCodeFlowExplorer")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Dim oPane = CType(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption = "Code Flow").Object, Control)
+        Dim oRoot = CType(oPane.Controls.Find("tvwFlow", True).Single(), TreeView).Nodes.Cast(Of TreeNode)().Single()
+        Assert.Equal({"Run", "3: If n > 0 Then", "4: Return"}, {oRoot.Text, oRoot.Nodes(0).Text, oRoot.Nodes(0).Nodes(0).Text})
+    End Sub
+
+    ' CbrBookmarks
+    <Fact>
+    Public Sub InsertBookmarkPutsABookmarkCommentAboveTheCaretsLine()
+        Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(3, 13)
+
+        Dim aShown = Exec("InsertBookmark")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Equal(S_VB.Replace("        Dim a", "        ' BOOKMARK" & vbCrLf & "        Dim a"), m_oIde.ActiveText)
+    End Sub
+
+    ' CbrOutlining
+    <Fact>
+    Public Sub CreateRegionPutsTheSelectedLinesInARegionNamedInItsWindow()
+        Start("Sample.vb", S_VB)
+        m_oIde.Select(3, 1, 3, 29)
+
+        Dim aShown = Exec("CreateRegionFromSelection",
+            Sub(f)
+                CType(f.Controls.Find("txtName", True)(0), TextBox).Text = "Locals"
+                CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({"Create Region From Selection"}, aShown)
+        Assert.Equal(S_VB.Replace("        Dim a", "        #Region ""Locals""" & vbCrLf & "        Dim a").Replace("= 1" & vbCrLf, "= 1" & vbCrLf & "        #End Region" & vbCrLf), m_oIde.ActiveText)
+    End Sub
+
 End Class

@@ -95,7 +95,7 @@ namespace CyvaTor {
         [DispId(1610809344)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string GetMCPBuffer([In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, [In, Out] ref short Index);
+        public virtual extern string GetMCPBuffer([MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, ref short Index);
 
         /// <summary>
         /// The return is a VARIANT marshaled as object; Code is passed by reference and may be
@@ -104,7 +104,7 @@ namespace CyvaTor {
         [DispId(1610809345)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.Struct)]
-        public virtual extern object LetMCPBuffer([In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, [In, Out] ref short Index, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Code);
+        public virtual extern object LetMCPBuffer([MarshalAs(UnmanagedType.Interface)] ref DAO.Database gDbCode, ref short Index, [MarshalAs(UnmanagedType.BStr)] ref string Code);
     }
 
     [Guid("72E844A7-8183-476C-86AC-BED0E1AAAA29")]

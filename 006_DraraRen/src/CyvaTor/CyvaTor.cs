@@ -350,7 +350,7 @@ namespace CyvaTor
         [System.Runtime.InteropServices.DispId(1610809344)]
         [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)]
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        string GetMCPBuffer([System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)] ref DAO.Database gDbCode, [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out] ref System.Int16 Index);
+        string GetMCPBuffer([System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)] ref DAO.Database gDbCode, ref System.Int16 Index);
 
         /// <summary>
         /// LetMCPBuffer returns a VARIANT, marshalled as object, and takes the Code text as a BSTR.
@@ -358,7 +358,7 @@ namespace CyvaTor
         [System.Runtime.InteropServices.DispId(1610809345)]
         [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Struct)]
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        object LetMCPBuffer([System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)] ref DAO.Database gDbCode, [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out] ref System.Int16 Index, [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)] ref string Code);
+        object LetMCPBuffer([System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)] ref DAO.Database gDbCode, ref System.Int16 Index, [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)] ref string Code);
     }
 
     [System.Runtime.InteropServices.TypeLibType((System.Int16)(4304))]

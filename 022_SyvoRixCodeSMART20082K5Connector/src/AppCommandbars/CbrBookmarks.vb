@@ -150,7 +150,7 @@ Namespace AppCommandbars
 
                 ' A new CBookmark is created and initialised for every invocation; no instance is
                 ' kept between commands.
-                Dim f As New DalroTo.CBookmark
+                Dim f As New CBookmark
                 f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
                 f.InsertCSBookmarks(False)
                 f = Nothing
@@ -179,7 +179,7 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                Dim f As New DalroTo.CBookmark
+                Dim f As New CBookmark
                 f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
                 f.RemoveCSBookmarks(False)
                 f = Nothing
@@ -206,7 +206,7 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                Dim f As New DalroTo.CBookmark
+                Dim f As New CBookmark
                 f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
                 f.InsertBookmark()
                 f = Nothing
@@ -272,7 +272,7 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                Dim f As New DalroTo.CBookmark
+                Dim f As New CBookmark
                 f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
                 ' The code-window handlers pass True to CBookmark, while the command and menu path
                 ' passes False; keep these values distinct between the two paths.
@@ -305,7 +305,7 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                Dim f As New DalroTo.CBookmark
+                Dim f As New CBookmark
                 f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
                 f.RemoveCSBookmarks(True)
                 f = Nothing

@@ -9,7 +9,7 @@ namespace ObvaVo
     public interface _CCodeFlow
     {
         [DispId(1610809344)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM);
         [DispId(1610809345)]
         void Create();
         [DispId(1610809346)]
@@ -30,7 +30,7 @@ namespace ObvaVo
     public class CCodeFlowClass : _CCodeFlow, CCodeFlow
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809344)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809345)]
         public virtual extern void Create();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809346)]
@@ -42,5 +42,34 @@ namespace ObvaVo
         public virtual extern void Shutdown();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809349)]
         public virtual extern void Parse();
+    }
+
+    [ComImport, Guid("D8CEAF00-EC38-44AD-9AD0-6C7FE77BC6B1"), TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
+    public interface _CBookmark
+    {
+        [DispId(1610809344)]
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject);
+        [DispId(1610809345)]
+        void InsertCSBookmarks([In, Optional] bool FromCodeWindow);
+        [DispId(1610809346)]
+        void RemoveCSBookmarks([In, Optional] bool FromCodeWindow);
+        [DispId(1610809347)]
+        void InsertBookmark();
+    }
+
+    [ComImport, Guid("D8CEAF00-EC38-44AD-9AD0-6C7FE77BC6B1"), CoClass(typeof(CBookmarkClass))]
+    public interface CBookmark : _CBookmark { }
+
+    [ComImport, Guid("067DF6BC-3A73-4B96-B534-5951D7C7C8D5"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate)]
+    public class CBookmarkClass : _CBookmark, CBookmark
+    {
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809344)]
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809345)]
+        public virtual extern void InsertCSBookmarks([In, Optional] bool FromCodeWindow);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809346)]
+        public virtual extern void RemoveCSBookmarks([In, Optional] bool FromCodeWindow);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809347)]
+        public virtual extern void InsertBookmark();
     }
 }
