@@ -6,8 +6,12 @@
 // the start of the line, and takes such numbers out again. An empty selection, a document in another language and
 // a database without a scheme change nothing and say why on the status bar. Plain windows stand for the bulk
 // inserter's and remover's (the scope, and the scheme to insert) and for the templates manager (the schemes of a
-// language: header, footer and default changed, schemes added, saved on OK). The custom code and tracing
-// subsystems are not rebuilt and throw NotImplementedException.
+// language: header, footer and default changed, schemes added, saved on OK). Iterative (custom) code: in the same
+// bulk window, an item of the code library (the table CodeLibrary of the personal database, see stubs/CodeLibrary)
+// and a scope are chosen; the item's code, its parameters filled for each member, goes at the start of the body of
+// every member in the scope, and the remover takes it out again where it stands there. The flag of InsertCC changes
+// nothing: every caller's command opens that window. The tracing subsystem is not rebuilt and throws
+// NotImplementedException.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -29,17 +33,20 @@ namespace EHNet2K5StandIn
 
         private DTE dte;
         private DAO.Database dbTeam;
+        private DAO.Database dbCode;
 
         public void Init(DTE DteObject, AddIn AddinObject, CyvaTor.CAppSettings AppSettingsObject_HKCU, CyvaTor.CAppSettings AppSettingsObject_HKLM, DAO.Database DbCode, DAO.Database DbTeam)
         {
             dte = DteObject;
             dbTeam = DbTeam;
+            dbCode = DbCode;
         }
 
         public void Shutdown()
         {
             dte = null;
             dbTeam = null;
+            dbCode = null;
         }
 
         public void EncloseSelectionInTryCatchEx(bool ShowDialog) => Enclose(ShowDialog, false);
@@ -348,8 +355,138 @@ namespace EHNet2K5StandIn
             rs.Close();
         }
 
-        public void InsertCC(int Unattended, string NodeKey) => throw new NotImplementedException();
-        public void RemoveCC() => throw new NotImplementedException();
+        /// <summary>
+        /// The 'Insert Iterative Code' window: the code library's items (NodeKey's, an ItemID, chosen first) and the scope;
+        /// OK puts the item's code, its parameters filled, at the start of the body of each member in the scope.
+        /// </summary>
+        public void InsertCC(int Unattended, string NodeKey) => IterativeCode(true, NodeKey);
+
+        /// <summary>The 'Remove Iterative Code' window: OK takes the chosen item's code out of the start of each member's body.</summary>
+        public void RemoveCC() => IterativeCode(false, "");
+
+        private void IterativeCode(bool insert, string nodeKey)
+        {
+            List<string[]> items = LibraryItems(nodeKey);
+            if (items.Count == 0)
+            {
+                dte.StatusBar.Text = "The code library holds no code item.";
+                return;
+            }
+            TCBulkRet chosen = BulkWindow(insert ? "Insert Iterative Code" : "Remove Iterative Code", items, null);
+            if (chosen.Scope == -1)
+                return;
+            var parser = new SuppLibrary2K5StandIn.CParamParser();
+            parser.Init(ref dte);
+            int count = 0;
+            dte.UndoContext.Open(chosen.Scheme + (insert ? " inserted" : " removed"), false);
+            try
+            {
+                // From the last member up, so that no change moves a member still to be done.
+                foreach (CodeFunction function in Members(chosen.Scope).OrderByDescending(f => f.StartPoint.Line))
+                {
+                    EditPoint body;
+                    try { body = function.GetStartPoint(vsCMPart.vsCMPartBody).CreateEditPoint(); }
+                    catch (COMException) { continue; } // a member without a body
+                    string code = chosen.Header;
+                    CodeFunction member = function;
+                    bool ignore = true;
+                    string[] lines = parser.ParseCodeFunction(ref code, ref member, ref ignore, ref ignore).Replace("\r\n", "\n").TrimEnd('\n').Split('\n');
+                    if (insert)
+                    {
+                        string header = function.StartPoint.CreateEditPoint().GetLines(function.StartPoint.Line, function.StartPoint.Line + 1);
+                        string indent = header.Substring(0, header.Length - header.TrimStart().Length) + "    ";
+                        // The document's line break: the one before the body.
+                        EditPoint lineEnd = body.CreateEditPoint();
+                        lineEnd.LineUp(1);
+                        lineEnd.EndOfLine();
+                        string newLine = lineEnd.GetText(body).EndsWith("\r\n") ? "\r\n" : "\n";
+                        body.Insert(string.Concat(lines.Select(l => (l.Trim().Length == 0 ? "" : indent + l.TrimEnd()) + newLine)));
+                    }
+                    else
+                    {
+                        EditPoint end = body.CreateEditPoint();
+                        end.LineDown(lines.Length);
+                        if (!body.GetText(end).Replace("\r\n", "\n").TrimEnd('\n').Split('\n').Select(l => l.Trim()).SequenceEqual(lines.Select(l => l.Trim())))
+                            continue;
+                        body.Delete(end);
+                    }
+                    count++;
+                }
+            }
+            finally
+            {
+                dte.UndoContext.Close();
+            }
+            dte.StatusBar.Text = string.Format("Iterative code '{0}' {1} {2} member(s).", chosen.Scheme, insert ? "inserted in" : "removed from", count);
+        }
+
+        /// <summary>
+        /// The code library's items that hold code (its personal database's table CodeLibrary), as the bulk window lists
+        /// schemes: name, code, ItemID, and "True" for the one chosen first (NodeKey's, else the first).
+        /// </summary>
+        private List<string[]> LibraryItems(string nodeKey)
+        {
+            var items = new List<string[]>();
+            try
+            {
+                dbCode.TableDefs["CodeLibrary"].ToString();
+            }
+            catch (COMException)
+            {
+                return items;
+            }
+            DAO.Recordset rs = dbCode.OpenRecordset("CodeLibrary", DAO.RecordsetTypeEnum.dbOpenTable);
+            for (; !rs.EOF; rs.MoveNext())
+            {
+                if (rs.Fields["Code"].Value is string code)
+                    items.Add(new[] { Convert.ToString(rs.Fields["Name"].Value), code, Convert.ToString(rs.Fields["ItemID"].Value), "" });
+            }
+            rs.Close();
+            if (items.Count > 0)
+                (items.Find(i => i[2] == nodeKey) ?? items[0])[3] = "True";
+            return items;
+        }
+
+        /// <summary>
+        /// The functions and property accessors of a scope as the bulk windows number it: 0 the member at the caret, 5 its
+        /// class, 1 the active document, 3 its project (the solution where no document is active), 4 the solution.
+        /// </summary>
+        private List<CodeFunction> Members(short scope)
+        {
+            var functions = new List<CodeFunction>();
+            Document document = dte.ActiveDocument;
+            if (scope == 0 || scope == 5)
+            {
+                CodeElement element = (document?.Selection as TextSelection)?.ActivePoint.get_CodeElement(scope == 0 ? vsCMElement.vsCMElementFunction : vsCMElement.vsCMElementClass);
+                if (element != null && scope == 0)
+                    functions.Add((CodeFunction)element);
+                else if (element != null)
+                    Collect(element.Children, functions);
+            }
+            else if (scope == 1)
+            {
+                if (document?.ProjectItem?.FileCodeModel != null)
+                    Collect(document.ProjectItem.FileCodeModel.CodeElements, functions);
+            }
+            else
+            {
+                foreach (Project project in scope == 3 && document != null ? new[] { document.ProjectItem.ContainingProject } : dte.Solution.Projects.Cast<Project>())
+                    CollectItems(project.ProjectItems, functions);
+            }
+            return functions;
+        }
+
+        private static void CollectItems(ProjectItems items, List<CodeFunction> functions)
+        {
+            foreach (ProjectItem item in items)
+            {
+                if (item.FileCodeModel != null)
+                    Collect(item.FileCodeModel.CodeElements, functions);
+                if (item.ProjectItems != null)
+                    CollectItems(item.ProjectItems, functions);
+            }
+        }
+
         public void InsertTracing() => throw new NotImplementedException();
         public void RemoveTracing() => throw new NotImplementedException();
     }

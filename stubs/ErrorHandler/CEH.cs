@@ -5,7 +5,8 @@
 // it, with the template's {Name} parameters filled for the member there; it numbers the statement lines of a
 // Visual Basic document's members (10, 20, ... in each) and removes those numbers. Its windows are plain:
 // a list of the language's templates to choose from, the scope and scheme of a bulk run, and the templates
-// manager (a template's header and footer, saved on OK). Custom code (InsertCC, RemoveCC) isn't here.
+// manager (a template's header and footer, saved on OK). Custom code (InsertCC, RemoveCC) is handed on to the 2K5
+// component's stand-in (stubs/EHNet2K5), which inserts a code library item in the members of a scope and removes it.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -28,6 +29,7 @@ namespace ErrorHandlerStandIn
 
         private EnvDTE80.DTE2 dte;
         private DAO.Database dbTeam;
+        private DAO.Database dbCode;
 
         private sealed class Template
         {
@@ -40,12 +42,14 @@ namespace ErrorHandlerStandIn
         {
             dte = DTEObject;
             dbTeam = DbTeam;
+            dbCode = DbCode;
         }
 
         public void Shutdown()
         {
             dte = null;
             dbTeam = null;
+            dbCode = null;
         }
 
         public void EncloseSelectionInTryCatchEx(bool ShowDialog)
@@ -70,12 +74,20 @@ namespace ErrorHandlerStandIn
 
         public void InsertCC(bool ShowDialog, string NodeKey)
         {
-            throw new NotImplementedException();
+            IterativeCode().InsertCC(ShowDialog ? 0 : 1, NodeKey);
         }
 
         public void RemoveCC()
         {
-            throw new NotImplementedException();
+            IterativeCode().RemoveCC();
+        }
+
+        // The 2K5 component's stand-in does the iterative code's work, over the same IDE and databases.
+        private EHNet2K5StandIn.CEH IterativeCode()
+        {
+            var eh = new EHNet2K5StandIn.CEH();
+            eh.Init(dte, null, null, null, dbCode, dbTeam);
+            return eh;
         }
 
         /// <summary>The scope (-1 on Cancel) and the scheme chosen for a bulk insertion, SchemeName chosen first.</summary>

@@ -323,4 +323,33 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Assert.Contains("Coding", CStr(oHKCU.GetSetting("WindowLayouts", "Names", "")).Split("|"c))
     End Sub
 
+    <Fact>
+    Public Sub CustomCodeInsertsTheLibraryItemInEachMemberOfTheDocumentAndRemovesIt()
+        Start("Sample.vb", S_VB.Replace("End Class", "    Public Function Total() As Integer" & vbCrLf & "        Return 1" & vbCrLf & "    End Function" & vbCrLf & "End Class"))
+        ' An item of the code library, in the personal database's table where the Code Library Explorer keeps it.
+        Dim oDb = CType(GlobalField("g_oDbServer").GetValue(Nothing), SyvoRix.CodeSMART10.Globals.DbServer).gDbCode
+        If Not oDb.TableDefs.Cast(Of DAO.TableDef)().Any(Function(t) t.Name = "CodeLibrary") Then
+            Dim oTable = oDb.CreateTableDef("CodeLibrary")
+            For Each sField In {"ItemID", "ParentID", "Name", "Code"}
+                oTable.Fields.Append(oTable.CreateField(sField, If(sField.EndsWith("ID"), DAO.DataTypeEnum.dbLong, DAO.DataTypeEnum.dbMemo)))
+            Next
+            oDb.TableDefs.Append(oTable)
+        End If
+        Dim rs = oDb.OpenRecordset("CodeLibrary", DAO.RecordsetTypeEnum.dbOpenTable)
+        rs.AddNew() : rs.Fields("ItemID").Value = 1049 : rs.Fields("ParentID").Value = 0 : rs.Fields("Name").Value = "Trace entry" : rs.Fields("Code").Value = "Trace.WriteLine(""{MemberName}"")" : rs.Update() : rs.Close()
+        Dim sBefore = m_oIde.ActiveText
+
+        Dim Choose As Action(Of Form) = Sub(f)
+                                            CType(f.Controls("cboScope"), ComboBox).SelectedItem = "Current document"
+                                            CType(f.Controls("lstSchemes"), ListBox).SelectedItem = "Trace entry"
+                                            CType(f.Controls("cmdOK"), Button).PerformClick()
+                                        End Sub
+
+        Assert.Equal({"Insert Iterative Code"}, Run("oCbrCustomCode", "CustomCodeInsert", Choose))
+        Assert.Equal(sBefore.Replace("Sub Run()" & vbCrLf, "Sub Run()" & vbCrLf & "        Trace.WriteLine(""Run"")" & vbCrLf).Replace("As Integer" & vbCrLf & "        Return", "As Integer" & vbCrLf & "        Trace.WriteLine(""Total"")" & vbCrLf & "        Return"), m_oIde.ActiveText)
+
+        Assert.Equal({"Remove Iterative Code"}, Run("oCbrCustomCode", "CustomCodeRemove", Choose))
+        Assert.Equal(sBefore, m_oIde.ActiveText)
+    End Sub
+
 End Class

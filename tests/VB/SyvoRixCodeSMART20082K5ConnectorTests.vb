@@ -124,4 +124,32 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Assert.Equal(S_VB, m_oIde.ActiveText)
     End Sub
 
+    ' CbrCustomCode
+    <Fact>
+    Public Sub CustomCodeInsertsTheLibraryItemInTheMemberAtTheCaret()
+        Start("Sample.vb", S_VB)
+        ' An item of the code library, in the personal database's table where the Code Library Explorer keeps it.
+        Dim oDb = CType(GlobalField("g_oDbServer").GetValue(Nothing), SyvoRix.CodeSMART2008_2K5.Globals.DbServer).gDbCode
+        If Not oDb.TableDefs.Cast(Of DAO.TableDef)().Any(Function(t) t.Name = "CodeLibrary") Then
+            Dim oTable = oDb.CreateTableDef("CodeLibrary")
+            For Each sField In {"ItemID", "ParentID", "Name", "Code"}
+                oTable.Fields.Append(oTable.CreateField(sField, If(sField.EndsWith("ID"), DAO.DataTypeEnum.dbLong, DAO.DataTypeEnum.dbMemo)))
+            Next
+            oDb.TableDefs.Append(oTable)
+        End If
+        Dim rs = oDb.OpenRecordset("CodeLibrary", DAO.RecordsetTypeEnum.dbOpenTable)
+        rs.AddNew() : rs.Fields("ItemID").Value = 1022 : rs.Fields("ParentID").Value = 0 : rs.Fields("Name").Value = "Trace entry" : rs.Fields("Code").Value = "Trace.WriteLine(""{ClassName}.{MemberName}"")" : rs.Update() : rs.Close()
+        m_oIde.MoveTo(3, 9)
+
+        Dim aShown = Exec("InsertIterativeCode",
+            Sub(f)
+                CType(f.Controls("cboScope"), ComboBox).SelectedItem = "Current member"
+                CType(f.Controls("lstSchemes"), ListBox).SelectedItem = "Trace entry"
+                CType(f.Controls("cmdOK"), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({"Insert Iterative Code"}, aShown)
+        Assert.Equal(S_VB.Replace("Sub Run()" & vbCrLf, "Sub Run()" & vbCrLf & "        Trace.WriteLine(""Sample.Run"")" & vbCrLf), m_oIde.ActiveText)
+    End Sub
+
 End Class
