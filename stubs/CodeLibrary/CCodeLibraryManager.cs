@@ -3,9 +3,10 @@
 // `New CCodeLibraryManager`. Create makes its tool window, a tree (tvwLibrary) of the library kept in the personal
 // database's table CodeLibrary (ItemID, ParentID, Name, Code; made empty on the first use; a row without code is a
 // folder, ParentID 0 is the top). Its commands: InsertInCode puts the selected item's code at the caret of the
-// active document, CopyToClipboard copies it, Refresh reads the table again; the others (new folder or item, rename,
-// delete, iterative code, split style) need the component's own dialogs and are not handled. The tree asks for no
-// popup menu and no iterative code.
+// active document, CopyToClipboard copies it, Refresh reads the table again, InsertIterativeCode asks the add-in
+// (InsertIterativeCodeAsked) to insert the selected item, keyed by its ItemID, as iterative code; the others (new
+// folder or item, rename, delete, split style) need the component's own dialogs and are not handled. The tree asks
+// for no popup menu.
 using System;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
@@ -25,7 +26,7 @@ namespace CodeLibraryStandIn
         private Window window;
         private CodeLibraryPane pane;
 
-        public event __CCodeLibraryManager_InsertIterativeCodeAskedEventHandler InsertIterativeCodeAsked { add { } remove { } }
+        public event __CCodeLibraryManager_InsertIterativeCodeAskedEventHandler InsertIterativeCodeAsked;
         public event __CCodeLibraryManager_MenuPopupAskedEventHandler MenuPopupAsked { add { } remove { } }
 
         public void Init(ref DTE DTEObject, ref AddIn AddInObject, ref CyvaTor.CAppSettings AppSettingsObject_HKCU, ref CyvaTor.CAppSettings AppSettingsObject_HKLM, ref DAO.Database oPersonalDb, ref DAO.Database oTeamDb, ref DAO.Workspace csWorkspace)
@@ -79,6 +80,13 @@ namespace CodeLibraryStandIn
                         InsertInCode(ref name, ref code);
                     }
                     return true;
+                case "CodeLibrary_InsertIterativeCode":
+                    if (code != null)
+                    {
+                        string key = node.Name;
+                        InsertIterativeCodeAsked?.Invoke(ref key);
+                    }
+                    return true;
                 case "CodeLibrary_CopyToClipboard":
                     if (code != null)
                         Clipboard.SetText(code);
@@ -115,7 +123,7 @@ namespace CodeLibraryStandIn
             for (; !rows.EOF; rows.MoveNext())
             {
                 object code = rows.Fields["Code"].Value;
-                var node = new TreeNode(Convert.ToString(rows.Fields["Name"].Value)) { Tag = code is string ? code : null };
+                var node = new TreeNode(Convert.ToString(rows.Fields["Name"].Value)) { Name = Convert.ToString(rows.Fields["ItemID"].Value), Tag = code is string ? code : null };
                 nodes[Convert.ToInt32(rows.Fields["ItemID"].Value)] = node;
                 parents[node] = Convert.ToInt32(rows.Fields["ParentID"].Value);
             }

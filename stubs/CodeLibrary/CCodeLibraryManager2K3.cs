@@ -1,7 +1,7 @@
 // Stand-in for the Code Library Explorer of the VS 2003 edition's code library COM component
 // (AlveNex.CCodeLibraryManagerClass, declared in 056), which can't be had; ComStandIns (stubs/ole32) creates it for
 // 090's `New CCodeLibraryManager`. It hands each call on to the 2K5 edition's stand-in (CCodeLibraryManager.cs): the
-// tool window with the tree of the library kept in the personal database.
+// tool window with the tree of the library kept in the personal database, and its InsertIterativeCodeAsked event.
 using System.Runtime.InteropServices;
 using EnvDTE;
 
@@ -12,7 +12,11 @@ namespace CodeLibraryStandIn
     {
         private readonly CCodeLibraryManager library = new CCodeLibraryManager();
 
-        public event AlveNex.__CCodeLibraryManager_InsertIterativeCodeAskedEventHandler InsertIterativeCodeAsked { add { } remove { } }
+        public event AlveNex.__CCodeLibraryManager_InsertIterativeCodeAskedEventHandler InsertIterativeCodeAsked
+        {
+            add { library.InsertIterativeCodeAsked += value.Invoke; }
+            remove { library.InsertIterativeCodeAsked -= value.Invoke; }
+        }
         public event AlveNex.__CCodeLibraryManager_MenuPopupAskedEventHandler MenuPopupAsked { add { } remove { } }
 
         public void Init(ref DTE DTEObject, ref AddIn AddInObject, ref SolvaRen.CAppSettings AppSettingsObject_HKCU, ref SolvaRen.CAppSettings AppSettingsObject_HKLM, ref DAO.Database oPersonalDb, ref DAO.Database oTeamDb, ref DAO.Workspace csWorkspace)

@@ -152,4 +152,34 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Assert.Equal(S_VB.Replace("Sub Run()" & vbCrLf, "Sub Run()" & vbCrLf & "        Trace.WriteLine(""Sample.Run"")" & vbCrLf), m_oIde.ActiveText)
     End Sub
 
+    ' The Code Library Explorer's Insert Iterative Code
+    <Fact>
+    Public Sub CodeLibraryInsertsTheSelectedItemAsIterativeCode()
+        Start("Sample.vb", S_VB)
+        Exec("CodeLibraryManager")
+        Dim rs = CType(GlobalField("g_oDbServer").GetValue(Nothing), SyvoRix.CodeSMART2008_2K5.Globals.DbServer).gDbCode.OpenRecordset("CodeLibrary", DAO.RecordsetTypeEnum.dbOpenTable)
+        ' A new item: the library keeps those of earlier runs.
+        Dim iKey As Integer = 1
+        While Not rs.EOF
+            iKey = Math.Max(iKey, CInt(rs.Fields("ItemID").Value) + 1)
+            rs.MoveNext()
+        End While
+        rs.AddNew() : rs.Fields("ItemID").Value = iKey : rs.Fields("ParentID").Value = 0 : rs.Fields("Name").Value = "Halt" : rs.Fields("Code").Value = "Stop" : rs.Update() : rs.Close()
+        Exec("CodeLibrary_Refresh")
+        Dim tvwLibrary = CType(m_oIde.ToolWindowsMade.Last().Form.Controls.Find("tvwLibrary", True)(0), TreeView)
+        tvwLibrary.SelectedNode = tvwLibrary.Nodes.Find(CStr(iKey), True)(0)
+        Dim sChosen As String = Nothing
+
+        Dim aShown = Exec("CodeLibrary_InsertIterativeCode",
+            Sub(f)
+                sChosen = CStr(CType(f.Controls("lstSchemes"), ListBox).SelectedItem)
+                CType(f.Controls("cboScope"), ComboBox).SelectedItem = "Current document"
+                CType(f.Controls("cmdOK"), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({"Insert Iterative Code"}, aShown)
+        Assert.Equal("Halt", sChosen)
+        Assert.Equal(S_VB.Replace("Sub Run()" & vbCrLf, "Sub Run()" & vbCrLf & "        Stop" & vbCrLf), m_oIde.ActiveText)
+    End Sub
+
 End Class
