@@ -304,4 +304,62 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Assert.Equal(S_VB.Replace("        Dim a", "        #Region ""Locals""" & vbCrLf & "        Dim a").Replace("= 1" & vbCrLf, "= 1" & vbCrLf & "        #End Region" & vbCrLf), m_oIde.ActiveText)
     End Sub
 
+    ' CbrCustomCode
+    <Fact>
+    Public Sub CustomCodeInsertsTheLibraryItemInTheMemberAtTheCaret()
+        Start("Sample.vb", S_VB)
+        ' An item of the code library, in the personal database's table where the Code Library Explorer keeps it.
+        Dim oDb = CType(GlobalField("g_oDbServer").GetValue(Nothing), SyvoRix.CodeSMART2008_2K5.Globals.DbServer).gDbCode
+        If Not oDb.TableDefs.Cast(Of DAO.TableDef)().Any(Function(t) t.Name = "CodeLibrary") Then
+            Dim oTable = oDb.CreateTableDef("CodeLibrary")
+            For Each sField In {"ItemID", "ParentID", "Name", "Code"}
+                oTable.Fields.Append(oTable.CreateField(sField, If(sField.EndsWith("ID"), DAO.DataTypeEnum.dbLong, DAO.DataTypeEnum.dbMemo)))
+            Next
+            oDb.TableDefs.Append(oTable)
+        End If
+        Dim rs = oDb.OpenRecordset("CodeLibrary", DAO.RecordsetTypeEnum.dbOpenTable)
+        rs.AddNew() : rs.Fields("ItemID").Value = 1022 : rs.Fields("ParentID").Value = 0 : rs.Fields("Name").Value = "Trace entry" : rs.Fields("Code").Value = "Trace.WriteLine(""{ClassName}.{MemberName}"")" : rs.Update() : rs.Close()
+        m_oIde.MoveTo(3, 9)
+
+        Dim aShown = Exec("InsertIterativeCode",
+            Sub(f)
+                CType(f.Controls("cboScope"), ComboBox).SelectedItem = "Current member"
+                CType(f.Controls("lstSchemes"), ListBox).SelectedItem = "Trace entry"
+                CType(f.Controls("cmdOK"), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({"Insert Iterative Code"}, aShown)
+        Assert.Equal(S_VB.Replace("Sub Run()" & vbCrLf, "Sub Run()" & vbCrLf & "        Trace.WriteLine(""Sample.Run"")" & vbCrLf), m_oIde.ActiveText)
+    End Sub
+
+    ' The Code Library Explorer's Insert Iterative Code
+    <Fact>
+    Public Sub CodeLibraryInsertsTheSelectedItemAsIterativeCode()
+        Start("Sample.vb", S_VB)
+        Exec("CodeLibraryManager")
+        Dim rs = CType(GlobalField("g_oDbServer").GetValue(Nothing), SyvoRix.CodeSMART2008_2K5.Globals.DbServer).gDbCode.OpenRecordset("CodeLibrary", DAO.RecordsetTypeEnum.dbOpenTable)
+        ' A new item: the library keeps those of earlier runs.
+        Dim iKey As Integer = 1
+        While Not rs.EOF
+            iKey = Math.Max(iKey, CInt(rs.Fields("ItemID").Value) + 1)
+            rs.MoveNext()
+        End While
+        rs.AddNew() : rs.Fields("ItemID").Value = iKey : rs.Fields("ParentID").Value = 0 : rs.Fields("Name").Value = "Halt" : rs.Fields("Code").Value = "Stop" : rs.Update() : rs.Close()
+        Exec("CodeLibrary_Refresh")
+        Dim tvwLibrary = CType(m_oIde.ToolWindowsMade.Last().Form.Controls.Find("tvwLibrary", True)(0), TreeView)
+        tvwLibrary.SelectedNode = tvwLibrary.Nodes.Find(CStr(iKey), True)(0)
+        Dim sChosen As String = Nothing
+
+        Dim aShown = Exec("CodeLibrary_InsertIterativeCode",
+            Sub(f)
+                sChosen = CStr(CType(f.Controls("lstSchemes"), ListBox).SelectedItem)
+                CType(f.Controls("cboScope"), ComboBox).SelectedItem = "Current document"
+                CType(f.Controls("cmdOK"), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({"Insert Iterative Code"}, aShown)
+        Assert.Equal("Halt", sChosen)
+        Assert.Equal(S_VB.Replace("Sub Run()" & vbCrLf, "Sub Run()" & vbCrLf & "        Stop" & vbCrLf), m_oIde.ActiveText)
+    End Sub
+
 End Class
