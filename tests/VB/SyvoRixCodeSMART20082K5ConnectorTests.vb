@@ -124,4 +124,72 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Assert.Equal(S_VB, m_oIde.ActiveText)
     End Sub
 
+    ' CbrCloseWindows
+    <Fact>
+    Public Sub CloseAllCodeWindowsClosesTheCodeDocuments()
+        Start("Sample.vb", S_VB)
+        Assert.Contains(m_oIde.Dte.Windows.Cast(Of EnvDTE.Window)(), Function(w) w.Visible AndAlso w.Caption = "Sample.vb")
+
+        Dim aShown = Exec("CloseAllCodeWindows")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.DoesNotContain(m_oIde.Dte.Windows.Cast(Of EnvDTE.Window)(), Function(w) w.Visible AndAlso w.Caption = "Sample.vb")
+    End Sub
+
+    ' CbrErrorHandling
+    <Fact>
+    Public Sub InsertLineNumbersNumbersTheMethodsLines()
+        Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(3, 1)
+
+        Dim aShown = Exec("InsertLineNumbers")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Contains("10:        Dim a As Integer = 1", m_oIde.ActiveText)
+    End Sub
+
+    ' CbrCodeBuilders
+    <Fact>
+    Public Sub SwitchAssignmentValuesSwapsTheSelectedAssignment()
+        Start("Sample.vb", S_VB.Replace("        Dim a As Integer = 1", "        Dim a, b As Integer" & vbCrLf & "        a = b"))
+        m_oIde.Select(4, 1, 4, 14)
+
+        Dim aShown = Exec("SwitchAssignmentValues")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Contains("        b = a" & vbCrLf, m_oIde.ActiveText)
+    End Sub
+
+    ' CbrAdvCodeBuilders
+    ''' <summary>
+    ''' The bar's InsertCustomAttributeClass is behind the evaluation check; what it runs after the check, the engine
+    ''' on the add-in's own globals, writes the class named in the wizard.
+    ''' </summary>
+    <Fact>
+    Public Sub InsertCustomAttributeClassWritesTheClassNamedInTheWizard()
+        Start("Shop.vb", "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer" & vbCrLf & "End Class" & vbCrLf)
+        m_oIde.MoveTo(2, 32)
+        Dim G = Function(sName As String) GlobalField(sName).GetValue(Nothing)
+
+        Dim aShown = Shown(Sub()
+                               With New SyvoRix.CodeSMART2008_2K5.AdvCodeBuilders.AdvCodeBuildersEngine
+                                   .Init(G("g_dteMain"), G("g_addinMain"), G("g_oAppSettings_HKCU"), G("g_oAppSettings_HKLM"), G("g_oDbServer"), G("g_oWorkspace"), G("g_WindowHandler"), 0)
+                                   .InsertCustomAttributeClass()
+                                   .Shutdown()
+                               End With
+                           End Sub,
+                           Sub(f)
+                               If f.Controls.Find("txtClassName", True).Length = 0 Then Return
+                               CType(f.Controls.Find("txtClassName", True)(0), TextBox).Text = "Audited"
+                               CType(f.Controls.Find("chkEncloseTheInsertedTextInARegion", True)(0), CheckBox).Checked = True
+                               CType(f.Controls.Find("cmdInsert", True)(0), Button).PerformClick()
+                           End Sub)
+
+        ' The code is written with the line breaks of the machine the add-in runs on.
+        Dim sText As String = m_oIde.ActiveText.Replace(vbCr, "")
+        Assert.Equal({"Insert Custom Attribute Class"}, aShown)
+        Assert.Contains("    #Region ""'Audited' custom attribute class""" & vbLf, sText)
+        Assert.Contains("    Public Class Audited" & vbLf & "        Inherits System.Attribute" & vbLf, sText)
+    End Sub
+
 End Class
