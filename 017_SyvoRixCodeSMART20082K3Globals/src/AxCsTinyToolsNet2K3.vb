@@ -84,6 +84,7 @@ Namespace Global.AxCsTinyToolsNet2K3
 
     <ComImport(), Guid("4134B1C3-430B-422C-95B2-5B2BA5781654"), TypeLibType(TypeLibTypeFlags.FDual Or TypeLibTypeFlags.FDispatchable)> _
     Public Interface _CAutoSave
+        Sub Init(ByVal DTEObject As EnvDTE.DTE, ByVal AppSettings_HKCU As SolvaRen.CAppSettings)
         Sub Configure()
         Sub StartIfNecessary()
         Sub FullStop()
@@ -97,6 +98,10 @@ Namespace Global.AxCsTinyToolsNet2K3
     <ComImport(), Guid("A83969B5-25A6-47E6-BFF2-B4059FB08E9D"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate)> _
     Public Class CAutoSaveClass
         Implements _CAutoSave, CAutoSave
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub Init(ByVal DTEObject As EnvDTE.DTE, ByVal AppSettings_HKCU As SolvaRen.CAppSettings) Implements _CAutoSave.Init
+        End Sub
 
         <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
         Public Overridable Sub Configure() Implements _CAutoSave.Configure
@@ -113,6 +118,7 @@ Namespace Global.AxCsTinyToolsNet2K3
 
     <ComImport(), Guid("7B14440E-EA03-4DCC-8671-7C5820FAD8F0"), TypeLibType(TypeLibTypeFlags.FDual Or TypeLibTypeFlags.FDispatchable)> _
     Public Interface _CAutoBackup
+        Sub Init(ByVal DTEObject As EnvDTE.DTE, ByVal AppSettings_HKCU As SolvaRen.CAppSettings)
         Sub StartIfNecessary()
         Sub FullStop()
     End Interface
@@ -125,6 +131,10 @@ Namespace Global.AxCsTinyToolsNet2K3
     <ComImport(), Guid("EE621BE9-4E1C-4E22-855E-6BDDCA8A6B20"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate)> _
     Public Class CAutoBackupClass
         Implements _CAutoBackup, CAutoBackup
+
+        <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
+        Public Overridable Sub Init(ByVal DTEObject As EnvDTE.DTE, ByVal AppSettings_HKCU As SolvaRen.CAppSettings) Implements _CAutoBackup.Init
+        End Sub
 
         <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)> _
         Public Overridable Sub StartIfNecessary() Implements _CAutoBackup.StartIfNecessary

@@ -247,6 +247,31 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
     End Sub
 
     <Fact>
+    Public Sub CreateRegionFromSelectionPutsTheSelectedLinesInARegionNamedInItsWindow()
+        Start("Sample.vb", S_VB)
+        m_oIde.Select(3, 1, 3, 29)
+
+        Dim aShown = Exec("CreateRegionFromSelection",
+            Sub(f)
+                CType(f.Controls.Find("txtName", True)(0), TextBox).Text = "Locals"
+                CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({"Create Region From Selection"}, aShown)
+        Assert.Equal(S_VB.Replace("        Dim a As Integer = 1" & vbCrLf, "        #Region ""Locals""" & vbCrLf & "        Dim a As Integer = 1" & vbCrLf & "        #End Region" & vbCrLf), m_oIde.ActiveText)
+    End Sub
+
+    ''' <summary>The Control Panel's OK reloads what the options feed, the auto save and backup restarted among them.</summary>
+    <Fact>
+    Public Sub ControlPanelOKReloadsTheOptionsWithoutAnError()
+        Start("Sample.vb", S_VB)
+
+        Dim aShown = Exec("ControlPanel", Sub(f) If f.GetType().Name = "FOptions" Then CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick())
+
+        Assert.True(aShown.Count = 1, String.Join(vbLf, aShown))
+    End Sub
+
+    <Fact>
     Public Sub NamingStandardsManagerOpensItsWindow()
         Start("Sample.vb", S_VB)
 

@@ -318,7 +318,7 @@ Friend Class CbrAdvCodeBuilders
          ' This method itself shows nothing when no project is open; it just returns.
          If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Exit Sub
 
-         ' The same message covers both exits: an active editor window type other than awt_None,
+         ' The same message covers both exits: an active editor window that isn't a text document,
          ' and a document whose language is neither C# nor VB.NET.
          If g_WindowHandler.ActiveEditorWindowType() <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             Globals.Utils.StdNoDocActiveMessage()
