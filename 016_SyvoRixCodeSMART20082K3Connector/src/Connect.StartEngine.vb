@@ -4,8 +4,9 @@ Partial Public Class Connect
 
     ''' <summary>
     ''' The Visual Studio start of the engine, which OnConnection calls and StopEngine undoes: the settings
-    ''' objects, the application path, the databases, the command spy, the IDE helpers, the auto save, backup and
-    ''' offline update, the tool windows, the command bars, the keyboard hook and the solution events.
+    ''' objects, the application path, the databases, the command spy, the IDE helpers, the text suggestion, the
+    ''' auto save, backup and offline update, the tool windows, the command bars, the keyboard hook and the
+    ''' solution events.
     ''' </summary>
     Private Partial Class CCsAddin
 
@@ -40,6 +41,8 @@ Partial Public Class Connect
                 g_oCodeManagers = New CodeManagers()
                 g_oXmlCommentsInserter = New XmlComments.XmlCommentsInserter(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_WindowHandler, False, g_oCmdSpy)
                 g_oAutoText = New Various.SubsystemAutoText.AutoText(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace)
+                g_oTextSuggest = New Various.SubsystemTextSuggest.TextSuggest()
+                g_oTextSuggest.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer.gDbCode, g_oCodeWindowHook)
 
                 g_oAutoSave = New AxCsTinyToolsNet2K3.CAutoSave()
                 g_oAutoSave.Init(g_dteMain, g_oAppSettings_HKCU)

@@ -272,6 +272,19 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
     End Sub
 
     <Fact>
+    Public Sub TypingAnAutoTextAliasShowsItsBodyInTheTip()
+        Start("Sample.vb", S_VB.Replace("        Dim a As Integer = 1", "        "))
+        m_oIde.MoveTo(3, 9)
+
+        Dim aShown = Shown(Sub() DraraRenStandIn.CKeyboardEvents.Type("msg", AddressOf m_oIde.Type))
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Dim oTip = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "AutoTextTip")
+        Assert.True(oTip.Visible)
+        Assert.StartsWith("MsgBox("""")", oTip.Controls("lblTip").Text)
+    End Sub
+
+    <Fact>
     Public Sub NamingStandardsManagerOpensItsWindow()
         Start("Sample.vb", S_VB)
 

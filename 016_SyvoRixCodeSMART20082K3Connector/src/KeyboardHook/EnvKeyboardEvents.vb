@@ -33,11 +33,12 @@ Friend Class EnvKeyboardEvents
     Private m_bCanEditReadOnlyFiles As Boolean = False
 
 
+    ' Mono can't hand over Nothing for a ByVal String of a Declare; as LPStr it goes as a null pointer.
     Private Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" ( _
           ByVal hWnd1 As Integer, _
           ByVal hWnd2 As Integer, _
           ByVal lpsz1 As String, _
-          ByVal lpsz2 As String) _
+          <MarshalAs(UnmanagedType.LPStr)> ByVal lpsz2 As String) _
           As Integer
 
 
