@@ -26,7 +26,8 @@ namespace DraraRenStandIn
         }
 
         /// <summary>Raises the key events of each character of the text on the live hooks ("\n" is Enter), the
-        /// editor taking the character (typeIntoEditor) between the key's down and up, as it does in the IDE.</summary>
+        /// editor taking the character (typeIntoEditor) between the key's down and up, as it does in the IDE, unless a
+        /// hook consumed the key (set its code to 0).</summary>
         public static void Type(string text, Action<string> typeIntoEditor)
         {
             foreach (char c in text)
@@ -36,12 +37,15 @@ namespace DraraRenStandIn
                 List<CKeyboardEvents> live;
                 lock (hooks)
                     live = hooks.ConvertAll(h => h.Target as CKeyboardEvents).FindAll(h => h != null);
+                bool consumed = false;
                 foreach (var hook in live)
                 {
                     short k = key, s = shift;
                     hook.KeyDownEx?.Invoke(ref k, ref s);
+                    consumed |= k == 0;
                 }
-                typeIntoEditor(c.ToString());
+                if (!consumed)
+                    typeIntoEditor(c.ToString());
                 foreach (var hook in live)
                 {
                     short k = key, s = shift;

@@ -124,4 +124,30 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Assert.Equal(S_VB, m_oIde.ActiveText)
     End Sub
 
+    ' Typing jobs, run from the keyboard hook (KeyboardHook.oKeyboardEvents_KeyDownEx/KeyUpEx): the keys reach it through
+    ' the hook's stand-in, the editor taking each character between its key's down and up.
+    Private Function TypeAt(ByVal iLine As Integer, ByVal iColumn As Integer, ByVal sKeys As String) As List(Of String)
+        ' The hook follows the code window that gets the focus: another window is active first.
+        Dim sFile As String = m_oIde.Dte.ActiveDocument.FullName
+        File.WriteAllText(sFile & ".txt", "")
+        m_oIde.OpenDocument(sFile & ".txt")
+        m_oIde.OpenDocument(sFile)
+        m_oIde.MoveTo(iLine, iColumn)
+        Return Shown(Sub() DraraRenStandIn.CKeyboardEvents.Type(sKeys, AddressOf m_oIde.Type))
+    End Function
+
+    <Fact>
+    Public Sub TypingAnOpeningBracketAddsTheClosingOne()
+        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\AutoBrackets")
+            oKey.SetValue("EnableAutoBrackets", 1)
+            oKey.SetValue("EnableRound", 1)
+        End Using
+        Start("Sample.vb", S_VB)
+
+        Dim aShown = TypeAt(3, 29, " + Math.Abs(")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Equal(S_VB.Replace("= 1", "= 1 + Math.Abs()"), m_oIde.ActiveText)
+    End Sub
+
 End Class
