@@ -150,4 +150,19 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Assert.Equal(S_VB.Replace("= 1", "= 1 + Math.Abs()"), m_oIde.ActiveText)
     End Sub
 
+    <Fact>
+    Public Sub TypingAnAutoTextAliasAndTwoDotsInsertsItsText()
+        ' Without Shift+Tab as the key that expands, a dot typed after "alias." does.
+        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\AutoText")
+            oKey.SetValue("UseShiftTab", 0)
+        End Using
+        Start("Sample.vb", S_VB)
+
+        ' The tip window that the alias's last key shows needs the code window's handle from the text document
+        ' assistant, which Mono can't make (it needs WPF): that key reports the failure in a box.
+        TypeAt(4, 1, "        msg..")
+
+        Assert.Equal(S_VB.Replace("    End Sub", "        MsgBox("""")    End Sub"), m_oIde.ActiveText)
+    End Sub
+
 End Class

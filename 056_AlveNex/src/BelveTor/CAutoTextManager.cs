@@ -19,7 +19,7 @@ namespace BelveTor
         void Show();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        string ParseUDParameters([In, Out] ref int MacroID, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText);
+        string ParseUDParameters(ref int MacroID, [MarshalAs(UnmanagedType.BStr)] ref string sText);
     }
 
     /// <summary>
@@ -39,6 +39,6 @@ namespace BelveTor
         public virtual extern void Show();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string ParseUDParameters([In, Out] ref int MacroID, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText);
+        public virtual extern string ParseUDParameters(ref int MacroID, [MarshalAs(UnmanagedType.BStr)] ref string sText);
     }
 }
