@@ -133,6 +133,10 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         m_oIde.OpenDocument(sFile & ".txt")
         m_oIde.OpenDocument(sFile)
         m_oIde.MoveTo(iLine, iColumn)
+        Return TypeKeys(sKeys)
+    End Function
+
+    Private Function TypeKeys(ByVal sKeys As String) As List(Of String)
         Return Shown(Sub() DraraRenStandIn.CKeyboardEvents.Type(sKeys, AddressOf m_oIde.Type))
     End Function
 
@@ -163,6 +167,25 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         TypeAt(4, 1, "        msg..")
 
         Assert.Equal(S_VB.Replace("    End Sub", "        MsgBox("""")    End Sub"), m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub TypingTheStartOfAStatementListsItAndTabPutsItInTheWordsPlace()
+        Start("Sample.vb", S_VB)
+
+        TypeAt(4, 1, "        sel")
+
+        Dim oList = CType(Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "SmartComplete" AndAlso f.Visible).Controls("lstSmartComplete"), ListBox)
+        Assert.Equal({"Select Case"}, oList.Items.Cast(Of String)())
+
+        ' Tab is kept from the editor while the list shows, and the hook sends Enter to the list instead (SendKeys, to the
+        ' active window: Xvfb, without a window manager, activates none, so the Enter is given to the list here).
+        TypeKeys(vbTab)
+        Assert.Equal(S_VB.Replace("    End Sub", "        sel    End Sub"), m_oIde.ActiveText)
+        oList.GetType().GetMethod("OnKeyDown", F_PRIVATE).Invoke(oList, {New KeyEventArgs(Keys.Enter)})
+
+        Assert.False(oList.Visible)
+        Assert.Equal(S_VB.Replace("    End Sub", "        Select Case    End Sub"), m_oIde.ActiveText)
     End Sub
 
 End Class
