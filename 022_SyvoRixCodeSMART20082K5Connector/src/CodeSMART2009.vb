@@ -2252,7 +2252,7 @@ Partial Private Class CCsAddin
         Return False
     End Function
     '
-    Private Sub m_oWindowEvents_WindowActivated(ByVal GotFocus As EnvDTE.Window, ByVal LostFocus As EnvDTE.Window)
+    Private Sub m_oWindowEvents_WindowActivated(ByVal GotFocus As EnvDTE.Window, ByVal LostFocus As EnvDTE.Window) Handles m_oWindowEvents.WindowActivated
         ' With Resume Next every step below runs even if an earlier one fails. If IsCodeWindow
         ' throws, bIsCodeWindow keeps its default of False.
         On Error Resume Next
@@ -2314,7 +2314,7 @@ Partial Private Class CCsAddin
     ''' Markers are cleared for the text document being closed. The Designer Explorer and the
     ''' property tips are cleared whenever any window closes.
     ''' </summary>
-    Private Sub m_oWindowEvents_WindowClosing(ByVal Window As EnvDTE.Window)
+    Private Sub m_oWindowEvents_WindowClosing(ByVal Window As EnvDTE.Window) Handles m_oWindowEvents.WindowClosing
         On Error Resume Next
 
         Dim bIsCodeWindow As Boolean

@@ -43,7 +43,12 @@ namespace PropertyTipsStandIn
         {
             string section = "PropertyTips", key = "CloseInterval";
             object seconds = 5;
-            close.Interval = Math.Max(1, Convert.ToInt32(AppSettingsObject.GetSetting(ref section, ref key, ref seconds))) * 1000;
+            SetCloseInterval(AppSettingsObject.GetSetting(ref section, ref key, ref seconds));
+        }
+
+        internal void SetCloseInterval(object seconds)
+        {
+            close.Interval = Math.Max(1, Convert.ToInt32(seconds)) * 1000;
         }
 
         public void Shutdown()

@@ -214,12 +214,12 @@ namespace EvmeTia
 		[DispId(0x60030000)]
 		public virtual extern bool Visible();
 		/// <summary>
-		/// Parameters marked In, Out are passed by reference, so the caller sees any value the
-		/// object writes back.
+		/// Parameters are passed by reference, so the caller sees any value the object writes
+		/// back; they carry no explicit In, Out, with which Mono hands them to a managed object empty.
 		/// </summary>
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030001)]
-		public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE VBEObject, [In, Out] ref int hMainWnd);
+		public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE VBEObject, ref int hMainWnd);
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030002)]
 		public virtual extern void Shutdown();
@@ -231,10 +231,10 @@ namespace EvmeTia
 		/// </summary>
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030004)]
-		public virtual extern void AddItem([In, Out, MarshalAs(UnmanagedType.BStr)] ref string String1, [In, Out, Optional, MarshalAs(UnmanagedType.BStr)] ref string String2);
+		public virtual extern void AddItem([MarshalAs(UnmanagedType.BStr)] ref string String1, [Optional, MarshalAs(UnmanagedType.BStr)] ref string String2);
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030005)]
-		public virtual extern void ShowTipWindow([In, Out] ref int X, [In, Out] ref int Y);
+		public virtual extern void ShowTipWindow(ref int X, ref int Y);
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030006)]
 		public virtual extern void HideTipWindow();
@@ -246,6 +246,6 @@ namespace EvmeTia
 		public virtual extern void StopTimer();
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030009)]
-		public virtual extern void SetTimerInterval([In, Out] ref int iInterval);
+		public virtual extern void SetTimerInterval(ref int iInterval);
 	}
 }

@@ -17,7 +17,7 @@ namespace EvmeTia
 		bool Visible();
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030001)]
-		void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE VBEObject, [In, Out] ref int hMainWnd);
+		void Init([MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE VBEObject, ref int hMainWnd);
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030002)]
 		void Shutdown();
@@ -26,10 +26,10 @@ namespace EvmeTia
 		void RemoveItems();
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030004)]
-		void AddItem([In, Out, MarshalAs(UnmanagedType.BStr)] ref string String1, [In, Out, Optional, MarshalAs(UnmanagedType.BStr)] ref string String2);
+		void AddItem([MarshalAs(UnmanagedType.BStr)] ref string String1, [Optional, MarshalAs(UnmanagedType.BStr)] ref string String2);
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030005)]
-		void ShowTipWindow([In, Out] ref int X, [In, Out] ref int Y);
+		void ShowTipWindow(ref int X, ref int Y);
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030006)]
 		void HideTipWindow();
@@ -41,7 +41,7 @@ namespace EvmeTia
 		void StopTimer();
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(0x60030009)]
-		void SetTimerInterval([In, Out] ref int iInterval);
+		void SetTimerInterval(ref int iInterval);
 	}
 
 	// *****************************************************************************

@@ -14,9 +14,10 @@ namespace EvmeTia
 
     /// <summary>
     /// The managed events of the source interface __CPropertyTips; the runtime hands each
-    /// subscription to __CPropertyTips_EventProvider.
+    /// subscription to __CPropertyTips_EventProvider. Mono has no event providers: it calls the
+    /// component's own implementation of this interface, found by the Guid.
     /// </summary>
-    [ComEventInterface(typeof(__CPropertyTips), typeof(__CPropertyTips_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [ComEventInterface(typeof(__CPropertyTips), typeof(__CPropertyTips_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("A2F28A58-CFD7-47B4-941A-B9877222E1EA")]
     public interface __CPropertyTips_Event
     {
         event __CPropertyTips_OnTimerEventHandler OnTimer;
