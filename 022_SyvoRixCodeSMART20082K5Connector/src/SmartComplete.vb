@@ -10,7 +10,6 @@ Namespace Global.SyvoRix.CodeSMART2008_2K5.SmartComplete
         Private Shared ReadOnly S_CONTROL_STATEMENTS As String() = {"Do", "Do Until", "Do While", "Else", "ElseIf", "End If", "End Select", "End Try", "End Using", "End While", "End With", "Exit Do", "Exit For", "Exit Function", "Exit Sub", "For", "For Each", "If", "Loop", "Loop Until", "Loop While", "Next", "Return", "Select Case", "Case", "Case Else", "Catch", "Continue", "Finally", "GoTo", "SyncLock", "Throw", "Try", "Using", "While", "With"}
         Private Shared ReadOnly S_STANDARD_STATEMENTS As String() = {"AddHandler", "Class", "Const", "Dim", "End Class", "End Enum", "End Function", "End Module", "End Property", "End Structure", "End Sub", "Enum", "Event", "Friend", "Function", "Imports", "Inherits", "Implements", "Module", "MustOverride", "Namespace", "Overridable", "Overrides", "Private", "Property", "Protected", "Public", "RaiseEvent", "ReadOnly", "RemoveHandler", "Shared", "Structure", "Sub"}
 
-        Private m_bAddControlStatements, m_bAddStandardStatements, m_bAddUserDefinedStatements As Boolean
         Private ReadOnly m_aStatements As New List(Of String)
         Private WithEvents m_lstList As System.Windows.Forms.ListBox
         Private m_frmList As System.Windows.Forms.Form
@@ -21,9 +20,6 @@ Namespace Global.SyvoRix.CodeSMART2008_2K5.SmartComplete
         End Sub
 
         Public Sub RebuildOnSettingsChanged(ByVal AddControlStatements As Boolean, ByVal AddStandardStatements As Boolean, ByVal AddUserDefinedStatements As Boolean)
-            m_bAddControlStatements = AddControlStatements
-            m_bAddStandardStatements = AddStandardStatements
-            m_bAddUserDefinedStatements = AddUserDefinedStatements
             m_aStatements.Clear()
             If AddControlStatements Then m_aStatements.AddRange(S_CONTROL_STATEMENTS)
             If AddStandardStatements Then m_aStatements.AddRange(S_STANDARD_STATEMENTS)

@@ -140,13 +140,26 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Return Shown(Sub() DraraRenStandIn.CKeyboardEvents.Type(sKeys, AddressOf m_oIde.Type))
     End Function
 
+    ''' <summary>Start, with the add-in's settings of the section set to the names and values given (name, value, ...),
+    ''' which it reads at its start; they go again after it.</summary>
+    Private Sub StartWith(ByVal sFileName As String, ByVal sText As String, ByVal sSection As String, ByVal ParamArray aNamesAndValues() As Object)
+        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\" & sSection)
+            For i As Integer = 0 To aNamesAndValues.Length - 1 Step 2
+                oKey.SetValue(CStr(aNamesAndValues(i)), aNamesAndValues(i + 1))
+            Next
+            Try
+                Start(sFileName, sText)
+            Finally
+                For i As Integer = 0 To aNamesAndValues.Length - 1 Step 2
+                    oKey.DeleteValue(CStr(aNamesAndValues(i)), False)
+                Next
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TypingAnOpeningBracketAddsTheClosingOne()
-        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\AutoBrackets")
-            oKey.SetValue("EnableAutoBrackets", 1)
-            oKey.SetValue("EnableRound", 1)
-        End Using
-        Start("Sample.vb", S_VB)
+        StartWith("Sample.vb", S_VB, "AutoBrackets", "EnableAutoBrackets", 1, "EnableRound", 1)
 
         Dim aShown = TypeAt(3, 29, " + Math.Abs(")
 
@@ -157,10 +170,7 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
     <Fact>
     Public Sub TypingAnAutoTextAliasAndTwoDotsInsertsItsText()
         ' Without Shift+Tab as the key that expands, a dot typed after "alias." does.
-        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\AutoText")
-            oKey.SetValue("UseShiftTab", 0)
-        End Using
-        Start("Sample.vb", S_VB)
+        StartWith("Sample.vb", S_VB, "AutoText", "UseShiftTab", 0)
 
         ' The tip window that the alias's last key shows needs the code window's handle from the text document
         ' assistant, which Mono can't make (it needs WPF): that key reports the failure in a box.
@@ -190,11 +200,7 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
 
     <Fact>
     Public Sub SelectingAControlOnADesignerShowsItsPropertyTips()
-        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\PropertyTips")
-            oKey.SetValue("Delay", 10)
-            oKey.SetValue("Properties", "(Type);Name;Text")
-        End Using
-        Start("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        StartWith("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf, "PropertyTips", "Delay", 10, "Properties", "(Type);Name;Text")
         Dim oHost = CType(m_oIde.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object, ComponentModel.Design.IDesignerHost)
         Dim btnOK = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
         btnOK.Text = "OK"
