@@ -51,6 +51,9 @@ static class Program
         {
             if (arg.StartsWith("type="))
             {
+                // The code window is activated, as a click into it does: a keyboard hook follows the window activated.
+                ide.Dte.MainWindow.Activate();
+                ide.Dte.ActiveDocument.Activate();
                 AnsweringWindows(() => DraraRenStandIn.CKeyboardEvents.Type(arg.Substring(5).Replace("\\n", "\n"), ide.Type));
                 continue;
             }

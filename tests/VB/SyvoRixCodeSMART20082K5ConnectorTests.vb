@@ -127,11 +127,9 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
     ' Typing jobs, run from the keyboard hook (KeyboardHook.oKeyboardEvents_KeyDownEx/KeyUpEx): the keys reach it through
     ' the hook's stand-in, the editor taking each character between its key's down and up.
     Private Function TypeAt(ByVal iLine As Integer, ByVal iColumn As Integer, ByVal sKeys As String) As List(Of String)
-        ' The hook follows the code window that gets the focus: another window is active first.
-        Dim sFile As String = m_oIde.Dte.ActiveDocument.FullName
-        File.WriteAllText(sFile & ".txt", "")
-        m_oIde.OpenDocument(sFile & ".txt")
-        m_oIde.OpenDocument(sFile)
+        ' The hook follows the code window activated, as a click into it activates it.
+        m_oIde.Dte.MainWindow.Activate()
+        m_oIde.Dte.ActiveDocument.Activate()
         m_oIde.MoveTo(iLine, iColumn)
         Return TypeKeys(sKeys)
     End Function
