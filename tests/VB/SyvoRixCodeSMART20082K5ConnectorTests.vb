@@ -398,4 +398,99 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Assert.Contains("        b = a" & vbCrLf, m_oIde.ActiveText)
     End Sub
 
+    ' Typing jobs, run from the keyboard hook (KeyboardHook.oKeyboardEvents_KeyDownEx/KeyUpEx): the keys reach it through
+    ' the hook's stand-in, the editor taking each character between its key's down and up.
+    Private Function TypeAt(ByVal iLine As Integer, ByVal iColumn As Integer, ByVal sKeys As String) As List(Of String)
+        ' The hook follows the code window activated, as a click into it activates it.
+        m_oIde.Dte.MainWindow.Activate()
+        m_oIde.Dte.ActiveDocument.Activate()
+        m_oIde.MoveTo(iLine, iColumn)
+        Return TypeKeys(sKeys)
+    End Function
+
+    Private Function TypeKeys(ByVal sKeys As String) As List(Of String)
+        Return Shown(Sub() DraraRenStandIn.CKeyboardEvents.Type(sKeys, AddressOf m_oIde.Type))
+    End Function
+
+    ''' <summary>Start, with the add-in's settings of the section set to the names and values given (name, value, ...),
+    ''' which it reads at its start; they go again after it.</summary>
+    Private Sub StartWith(ByVal sFileName As String, ByVal sText As String, ByVal sSection As String, ByVal ParamArray aNamesAndValues() As Object)
+        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\" & sSection)
+            For i As Integer = 0 To aNamesAndValues.Length - 1 Step 2
+                oKey.SetValue(CStr(aNamesAndValues(i)), aNamesAndValues(i + 1))
+            Next
+            Try
+                Start(sFileName, sText)
+            Finally
+                For i As Integer = 0 To aNamesAndValues.Length - 1 Step 2
+                    oKey.DeleteValue(CStr(aNamesAndValues(i)), False)
+                Next
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TypingAnOpeningBracketAddsTheClosingOne()
+        StartWith("Sample.vb", S_VB, "AutoBrackets", "EnableAutoBrackets", 1, "EnableRound", 1)
+
+        Dim aShown = TypeAt(3, 29, " + Math.Abs(")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Equal(S_VB.Replace("= 1", "= 1 + Math.Abs()"), m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub TypingAnAutoTextAliasAndTwoDotsInsertsItsText()
+        ' Without Shift+Tab as the key that expands, a dot typed after "alias." does.
+        StartWith("Sample.vb", S_VB, "AutoText", "UseShiftTab", 0)
+
+        ' The tip window that the alias's last key shows needs the code window's handle from the text document
+        ' assistant, which Mono can't make (it needs WPF): that key reports the failure in a box.
+        TypeAt(4, 1, "        msg..")
+
+        Assert.Equal(S_VB.Replace("    End Sub", "        MsgBox("""")    End Sub"), m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub TypingTheStartOfAStatementListsItAndTabPutsItInTheWordsPlace()
+        Start("Sample.vb", S_VB)
+
+        TypeAt(4, 1, "        sel")
+
+        Dim oList = CType(Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "SmartComplete" AndAlso f.Visible).Controls("lstSmartComplete"), ListBox)
+        Assert.Equal({"Select Case"}, oList.Items.Cast(Of String)())
+
+        ' Tab is kept from the editor while the list shows, and the hook sends Enter to the list instead (SendKeys, to the
+        ' active window: Xvfb, without a window manager, activates none, so the Enter is given to the list here).
+        TypeKeys(vbTab)
+        Assert.Equal(S_VB.Replace("    End Sub", "        sel    End Sub"), m_oIde.ActiveText)
+        oList.GetType().GetMethod("OnKeyDown", F_PRIVATE).Invoke(oList, {New KeyEventArgs(Keys.Enter)})
+
+        Assert.False(oList.Visible)
+        Assert.Equal(S_VB.Replace("    End Sub", "        Select Case    End Sub"), m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub SelectingAControlOnADesignerShowsItsPropertyTips()
+        StartWith("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf, "PropertyTips", "Delay", 10, "Properties", "(Type);Name;Text")
+        Dim oHost = CType(m_oIde.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object, ComponentModel.Design.IDesignerHost)
+        Dim btnOK = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
+        btnOK.Text = "OK"
+        CType(oHost.RootComponent, Form).Controls.Add(btnOK)
+
+        CType(btnOK.Site.GetService(GetType(ComponentModel.Design.ISelectionService)), ComponentModel.Design.ISelectionService).SetSelectedComponents({btnOK})
+
+        ' The tips show once the delay is over.
+        Dim aTips As String() = Nothing
+        Dim dtEnd As Date = Date.Now.AddSeconds(3)
+        Do While aTips Is Nothing AndAlso Date.Now < dtEnd
+            Application.DoEvents()
+            Dim frmTips = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Name = "PropertyTips" AndAlso f.Visible)
+            If frmTips IsNot Nothing Then aTips = CType(frmTips.Controls("lstProperties"), ListBox).Items.Cast(Of String)().ToArray()
+        Loop
+        Assert.Equal({"(Type): System.Windows.Forms.Button", "Name: btnOK", "Text: OK"}, aTips)
+        ' The design surface goes now: its finalizer fails under Mono.
+        CType(oHost.GetService(GetType(ComponentModel.Design.DesignSurface)), ComponentModel.Design.DesignSurface).Dispose()
+    End Sub
+
 End Class
