@@ -199,12 +199,14 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     End Sub
 
     <Fact>
-    Public Sub BookmarksListTheBookmarkComments()
+    Public Sub BookmarksInsertABookmarkAndListTheBookmarkComments()
         Start("Sample.vb", S_VB.Replace("        a = b", "        ' TODO: check b" & vbCrLf & "        a = b"))
 
+        m_oIde.MoveTo(3, 9)
+        Run("oCbrBookmarks", "InsertBookmark")
         Run("oCbrBookmarks", "FindBookmarks")
 
-        Assert.Equal({"Sample.vb:5:TODO:check b"}, Rows("Find Bookmarks"))
+        Assert.Equal({"Sample.vb:3:BOOKMARK:", "Sample.vb:6:TODO:check b"}, Rows("Find Bookmarks"))
     End Sub
 
     <Fact>
