@@ -2,9 +2,12 @@
 // ComStandIns (stubs/ole32) creates it for `New COutliningClass` in 049's outlining commands. On the active VB or C#
 // document: CreateRegionFromSelection puts the selected lines in a region (#Region "name" ... #End Region, or
 // #region name ... #endregion) named in a plain window (OK/Cancel); CollapseDefinitions runs the IDE's own
-// Edit.CollapseToDefinitions. The IDE here has no outlining to collapse regions with, and the zones' markers aren't
-// known: CollapseAllRegions, CollapseAllXRegions and CreateXRegionFromSelection throw NotImplementedException.
+// Edit.CollapseToDefinitions; CollapseAllRegions collapses each region (nested ones too) from the end of its #Region
+// line to the end of its #End Region line, as an outlining section of the document. No file names the text that
+// marks a zone (an "XRegion"): CollapseAllXRegions and CreateXRegionFromSelection throw NotImplementedException.
 using System;
+using System.Collections.Generic;
+using System.Text.RegularExpressions;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using AxCsOutliningNet10;
@@ -27,7 +30,24 @@ namespace OutliningStandIn
             dte.ExecuteCommand("Edit.CollapseToDefinitions", "");
         }
 
-        public void CollapseAllRegions() => throw new NotImplementedException();
+        public void CollapseAllRegions()
+        {
+            var document = (TextDocument)dte.ActiveDocument.Object("TextDocument");
+            var point = document.StartPoint.CreateEditPoint();
+            var starts = new Stack<EditPoint>();
+            for (int line = 1, last = document.EndPoint.Line; line <= last; line++)
+            {
+                point.MoveToLineAndOffset(line, 1);
+                Match marker = Regex.Match(point.GetLines(line, line + 1), @"^\s*#\s*(end\s*)?region\b", RegexOptions.IgnoreCase);
+                if (!marker.Success)
+                    continue;
+                point.EndOfLine();
+                if (!marker.Groups[1].Success)
+                    starts.Push(point.CreateEditPoint());
+                else if (starts.Count > 0)
+                    starts.Pop().OutlineSection(point);
+            }
+        }
 
         public void CollapseAllXRegions() => throw new NotImplementedException();
 

@@ -196,6 +196,13 @@ namespace VisualStudioStandIn
             return Buffer.Get(Index, Other(pointOrCount));
         }
 
+        /// <summary>Collapses the text from here to the point (or a count of characters): the document keeps it as collapsed.</summary>
+        public void OutlineSection(object pointOrCount)
+        {
+            int other = Other(pointOrCount);
+            document.Collapsed.Add(Tuple.Create(new EditPoint(document, Math.Min(Index, other)), new EditPoint(document, Math.Max(Index, other))));
+        }
+
         public string GetLines(int start, int exclusiveEnd)
         {
             return Buffer.Get(Buffer.LineStart(start), Buffer.LineEnd(exclusiveEnd - 1));

@@ -112,6 +112,12 @@ namespace VisualStudioStandIn
             get { return activeDocument?.TextDocument.Buffer.Text; }
         }
 
+        /// <summary>The text of each collapsed outlining section of the active document.</summary>
+        public IEnumerable<string> CollapsedText
+        {
+            get { return activeDocument.TextDocument.Collapsed.Select(c => activeDocument.TextDocument.Buffer.Get(c.Item1.Index, c.Item2.Index)); }
+        }
+
         /// <summary>Makes an add-in known to the IDE; its commands run through the connect object's IDTCommandTarget.</summary>
         public EnvDTE.AddIn AddAddIn(string progId, object connect)
         {

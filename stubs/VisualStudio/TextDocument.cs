@@ -11,6 +11,9 @@ namespace VisualStudioStandIn
     {
         internal readonly TextBuffer Buffer;
 
+        /// <summary>The outlining sections collapsed (EditPoint.OutlineSection), from start to end.</summary>
+        internal readonly System.Collections.Generic.List<Tuple<EditPoint, EditPoint>> Collapsed = new System.Collections.Generic.List<Tuple<EditPoint, EditPoint>>();
+
         internal TextDocument(Document document, string text) : base(typeof(EnvDTE.TextDocument), typeof(EnvDTE.TextDocument))
         {
             Document = document;

@@ -291,4 +291,16 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Assert.Equal({"Naming Standards Manager"}, Exec("NamingStandardsManager"))
     End Sub
 
+    <Fact>
+    Public Sub CollapseRegionsCollapsesEachRegionBelowItsRegionLine()
+        Dim sText = S_VB.Replace("    Public Sub Run()", "    #Region ""Members""" & vbCrLf & "    Public Sub Run()").Replace("    End Sub" & vbCrLf, "    End Sub" & vbCrLf & "    #End Region" & vbCrLf)
+        Start("Sample.vb", sText)
+
+        Dim aShown = Exec("CollapseRegions")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Equal({vbCrLf & "    Public Sub Run()" & vbCrLf & "        Dim a As Integer = 1" & vbCrLf & "    End Sub" & vbCrLf & "    #End Region"}, m_oIde.CollapsedText)
+        Assert.Equal(sText, m_oIde.ActiveText)
+    End Sub
+
 End Class
