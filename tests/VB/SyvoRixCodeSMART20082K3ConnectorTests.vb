@@ -165,6 +165,10 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
 
     <Fact>
     Public Sub FindLocallyListsTheWordAtTheCaretInThePane()
+        ' The results go to the pane activated last (the "P2" setting): a fresh install's, the first.
+        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\ExtendedFindReplace")
+            oKey.DeleteValue("P2", False)
+        End Using
         Start("Sample.vb", S_VB.Replace("    End Sub", "        a = 2" & vbCrLf & "    End Sub"))
         m_oIde.MoveTo(4, 9)
 
@@ -289,6 +293,18 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Start("Sample.vb", S_VB)
 
         Assert.Equal({"Naming Standards Manager"}, Exec("NamingStandardsManager"))
+    End Sub
+
+    <Fact>
+    Public Sub CollapseRegionsCollapsesEachRegionBelowItsRegionLine()
+        Dim sText = S_VB.Replace("    Public Sub Run()", "    #Region ""Members""" & vbCrLf & "    Public Sub Run()").Replace("    End Sub" & vbCrLf, "    End Sub" & vbCrLf & "    #End Region" & vbCrLf)
+        Start("Sample.vb", sText)
+
+        Dim aShown = Exec("CollapseRegions")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Equal({vbCrLf & "    Public Sub Run()" & vbCrLf & "        Dim a As Integer = 1" & vbCrLf & "    End Sub" & vbCrLf & "    #End Region"}, m_oIde.CollapsedText)
+        Assert.Equal(sText, m_oIde.ActiveText)
     End Sub
 
 End Class

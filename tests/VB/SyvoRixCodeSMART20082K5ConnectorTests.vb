@@ -236,6 +236,10 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
     ' CbrExtendedFind
     <Fact>
     Public Sub FindLocallyListsTheWordAtTheCaretInThePane()
+        ' The results go to the pane activated last (the "P2" setting): a fresh install's, the first.
+        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\ExtendedFindReplace")
+            oKey.DeleteValue("P2", False)
+        End Using
         Start("Sample.vb", S_VB.Replace("    End Sub", "        a = 2" & vbCrLf & "    End Sub"))
         m_oIde.MoveTo(4, 9)
 
