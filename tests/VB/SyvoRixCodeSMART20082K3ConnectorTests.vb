@@ -291,4 +291,17 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Assert.Equal({"Naming Standards Manager"}, Exec("NamingStandardsManager"))
     End Sub
 
+    <Fact>
+    Public Sub ViewMcpBuffersShowsTheTextCopiedIntoABuffer()
+        Start("Sample.vb", S_VB)
+        m_oIde.Select(3, 13, 3, 29)
+        Exec("CopyBuffer3")
+        Dim asBuffers() As String = Nothing
+
+        Dim aShown = Exec("ViewMultipleCopyAndPasteBuffers", Sub(f) asBuffers = CType(f.Controls("lstBuffers"), ListBox).Items.Cast(Of String)().ToArray())
+
+        Assert.Equal({"Multiple Copy and Paste Buffers"}, aShown)
+        Assert.Equal("Buffer 3: a As Integer = 1", asBuffers(3))
+    End Sub
+
 End Class

@@ -493,4 +493,24 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         CType(oHost.GetService(GetType(ComponentModel.Design.DesignSurface)), ComponentModel.Design.DesignSurface).Dispose()
     End Sub
 
+    ' MainCommandbar: Statistics
+    <Fact>
+    Public Sub StatisticsCountsTheLinesAndMembersOfTheScopeChosen()
+        Start("Sample.vb", S_VB.Replace("    Public Sub Run()" & vbCrLf, "    ' Runs." & vbCrLf & "    Public Sub Run()" & vbCrLf & vbCrLf))
+        Dim asCounts() As String = Nothing
+
+        Dim aShown = Exec("Statistics",
+            Sub(f)
+                If f.Name = "CodeStatisticsScope" Then
+                    CType(f.Controls("optScope0"), RadioButton).Checked = True
+                    f.DialogResult = DialogResult.OK
+                Else
+                    asCounts = CType(f.Controls("lstCounts"), ListBox).Items.Cast(Of String)().ToArray()
+                End If
+            End Sub)
+
+        Assert.Equal({"Code Statistics", "Code Statistics - Active document"}, aShown)
+        Assert.Equal({"Files: 1", "Lines: 7", "Code lines: 5", "Comment lines: 1", "Blank lines: 1", "Types: 1", "Members: 1"}, asCounts)
+    End Sub
+
 End Class
