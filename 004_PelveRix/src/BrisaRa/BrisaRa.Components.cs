@@ -83,17 +83,17 @@ namespace BrisaRa
     public interface _CRevStr
     {
         [DispId(1610809344)]
-        void Init([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In] [Out] ref bool EmptyGrid, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServerReviewStr);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In] [Out] ref bool EmptyGrid, [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServerReviewStr);
         [DispId(1610809345)]
         void ResetHighlightSettings([In] [Out] ref bool bMarkersReviewStrings);
         [DispId(1610809346)]
-        void ClearMarkers([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+        void ClearMarkers([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
         [DispId(1610809347)]
         void Shutdown();
         [DispId(1610809349)]
         void MarkAllInActiveTextDocument();
         [DispId(1610809350)]
-        void MarkAllInTextDocument([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+        void MarkAllInTextDocument([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
         [DispId(1610809354)]
         void ExecuteCommand([In] [Out] ref int CommandID);
         [DispId(1610809356)]
@@ -112,17 +112,17 @@ namespace BrisaRa
     public class CRevStrClass : _CRevStr, CRevStr, __CRevStr_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809344)]
-        public virtual extern void Init([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In] [Out] ref bool EmptyGrid, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServerReviewStr);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref CyvaTor.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In] [Out] ref bool EmptyGrid, [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART2008_2K5.MarkerServer.Engine markerServerReviewStr);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809345)]
         public virtual extern void ResetHighlightSettings([In] [Out] ref bool bMarkersReviewStrings);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809346)]
-        public virtual extern void ClearMarkers([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+        public virtual extern void ClearMarkers([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809347)]
         public virtual extern void Shutdown();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809349)]
         public virtual extern void MarkAllInActiveTextDocument();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809350)]
-        public virtual extern void MarkAllInTextDocument([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+        public virtual extern void MarkAllInTextDocument([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809354)]
         public virtual extern void ExecuteCommand([In] [Out] ref int CommandID);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809356)]

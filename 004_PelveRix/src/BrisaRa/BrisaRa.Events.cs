@@ -166,7 +166,7 @@ namespace BrisaRa
     /// to __CRevStr_EventProvider.
     /// </summary>
     [ComEventInterface(typeof(__CRevStr), typeof(__CRevStr_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("7D3C7C1D-FCBF-466A-9B95-4CAD5369E105")]
     public interface __CRevStr_Event
     {
         event __CRevStr_FindMenuPopupAskedEventHandler FindMenuPopupAsked;

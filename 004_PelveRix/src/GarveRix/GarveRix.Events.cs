@@ -99,7 +99,7 @@ namespace GarveRix
     /// to __CRevStr_EventProvider.
     /// </summary>
     [ComEventInterface(typeof(__CRevStr), typeof(__CRevStr_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("86883B1D-2C93-4543-85B9-6D844C0F8228")]
     public interface __CRevStr_Event
     {
         event __CRevStr_FindMenuPopupAskedEventHandler FindMenuPopupAsked;

@@ -23,7 +23,7 @@ namespace GarveRix
 		/// </summary>
 		[DispId(1610809344)]
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-		void Init([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In][Out][MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In][Out][MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [In][Out][MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In][Out] ref bool EmptyGrid);
+		void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In][Out] ref bool EmptyGrid);
 
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
 		[DispId(1610809345)]

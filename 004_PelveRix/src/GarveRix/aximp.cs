@@ -96,7 +96,7 @@ namespace GarveRix
     public partial class CRevStrClass : _CRevStr, CRevStr, __CRevStr_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In, Out] ref bool EmptyGrid);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In, Out] ref bool EmptyGrid);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
         public virtual extern void Shutdown();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]

@@ -239,49 +239,49 @@ namespace PelveRix
         /// The last argument hands over the marker engine used to highlight strings; it is typed to
         /// the same engine as the reference browser but is a separate parameter.
         /// </summary>
-        [System.Runtime.InteropServices.DispId(1610809344)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall), System.Runtime.InteropServices.DispId(1610809344)]
         public virtual extern void Init(
-            [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
+            [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
             ref EnvDTE80.DTE2 DTEObject,
-            [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
+            [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
             ref EnvDTE.AddIn AddInObject,
-            [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
+            [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
             ref DraraRen.CAppSettings AppSettingsObject_HKCU,
-            [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
+            [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
             ref DraraRen.CAppSettings AppSettingsObject_HKLM, 
-            [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
+            [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
             ref DAO.Workspace WorkspaceObject, 
             [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out] ref bool EmptyGrid, 
-            [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
+            [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
             ref SyvoRix.CodeSMART10.MarkerServer.Engine markerServerReviewStr);
-        [System.Runtime.InteropServices.DispId(1610809345)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall), System.Runtime.InteropServices.DispId(1610809345)]
         public virtual extern void ResetHighlightSettings([System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out] ref bool bMarkersReviewStrings);
-        [System.Runtime.InteropServices.DispId(1610809346)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall), System.Runtime.InteropServices.DispId(1610809346)]
         public virtual extern void ClearMarkers(
-            [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
+            [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
             ref EnvDTE.TextDocument tdX);
-        [System.Runtime.InteropServices.DispId(1610809347)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall), System.Runtime.InteropServices.DispId(1610809347)]
         public virtual extern void Shutdown();
-        [System.Runtime.InteropServices.DispId(1610809348)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall), System.Runtime.InteropServices.DispId(1610809348)]
         public virtual extern bool IsVisible();
-        [System.Runtime.InteropServices.DispId(1610809349)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall), System.Runtime.InteropServices.DispId(1610809349)]
         public virtual extern void MarkAllInActiveTextDocument();
-        [System.Runtime.InteropServices.DispId(1610809350)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall), System.Runtime.InteropServices.DispId(1610809350)]
         public virtual extern void MarkAllInTextDocument(
-            [System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)] 
+            [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)] 
             ref EnvDTE.TextDocument tdX);
-        [System.Runtime.InteropServices.DispId(1610809354)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall), System.Runtime.InteropServices.DispId(1610809354)]
         public virtual extern void ExecuteCommand([System.Runtime.InteropServices.In, System.Runtime.InteropServices.Out] ref int CommandID);
-        [System.Runtime.InteropServices.DispId(1610809355)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall), System.Runtime.InteropServices.DispId(1610809355)]
         public virtual extern void RestorePositions();
-        [System.Runtime.InteropServices.DispId(1610809356)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall), System.Runtime.InteropServices.DispId(1610809356)]
         public virtual extern void ShowResults();
-        [System.Runtime.InteropServices.DispId(1610809357)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall), System.Runtime.InteropServices.DispId(1610809357)]
         [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)]
         public virtual extern EnvDTE.Window WindowObject();
-        [System.Runtime.InteropServices.DispId(1610809358)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall), System.Runtime.InteropServices.DispId(1610809358)]
         public virtual extern void BrowseStrings();
-        [System.Runtime.InteropServices.DispId(1610809362)]
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall), System.Runtime.InteropServices.DispId(1610809362)]
         public virtual extern void UpdateVisuals();
     }
 }

@@ -108,7 +108,7 @@ namespace PelveRix
     /// to __CRevStr_EventProvider.
     /// </summary>
     [ComEventInterface(typeof(__CRevStr), typeof(__CRevStr_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("4FACB3FB-483D-4CCC-8B5A-CFF3D48E51F2")]
     public interface __CRevStr_Event
     {
         event __CRevStr_FindMenuPopupAskedEventHandler FindMenuPopupAsked;

@@ -19,7 +19,7 @@ namespace PelveRix
         /// </summary>
         [DispId(1610809344)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        void Init([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In] [Out] ref bool EmptyGrid, [In] [Out] [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART10.MarkerServer.Engine markerServerReviewStr);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In] [Out] ref bool EmptyGrid, [MarshalAs(UnmanagedType.Interface)] ref SyvoRix.CodeSMART10.MarkerServer.Engine markerServerReviewStr);
         /// <summary>
         /// The flag is passed by reference, so the native side can read it and may also update it.
         /// </summary>
@@ -28,7 +28,7 @@ namespace PelveRix
         void ResetHighlightSettings([In] [Out] ref bool bMarkersReviewStrings);
         [DispId(1610809346)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        void ClearMarkers([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+        void ClearMarkers([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
         [DispId(1610809347)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         void Shutdown();
@@ -44,7 +44,7 @@ namespace PelveRix
         /// </summary>
         [DispId(1610809350)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        void MarkAllInTextDocument([In] [Out] [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
+        void MarkAllInTextDocument([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.TextDocument tdX);
         [DispId(1610809354)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         void ExecuteCommand([In] [Out] ref int CommandID);
