@@ -493,4 +493,18 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         CType(oHost.GetService(GetType(ComponentModel.Design.DesignSurface)), ComponentModel.Design.DesignSurface).Dispose()
     End Sub
 
+    ' MainCommandbar's Strings Review (the review strings component)
+    <Fact>
+    Public Sub ReviewStringsListsTheStringsOfTheDocumentInItsResultsWindow()
+        Start("Greeter.vb", "Public Class Greeter" & vbCrLf & "    Public Function Hello() As String" & vbCrLf & "        Return ""Hello, "" & ""World""" & vbCrLf & "    End Function" & vbCrLf & "End Class" & vbCrLf)
+
+        Dim aShown = Exec("ReviewStrings")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Dim oWindow = m_oIde.ToolWindowsMade.Single(Function(w) w.Caption.StartsWith("Strings Review"))
+        Dim oList = CType(CType(oWindow.Object, Control).Controls.Find("lvwResults", True).Single(), ListView)
+        Assert.True(oWindow.Visible)
+        Assert.Equal({"3:16:""Hello, """, "3:28:""World"""}, oList.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(1).Text & ":" & i.SubItems(2).Text & ":" & i.SubItems(3).Text).ToArray())
+    End Sub
+
 End Class
