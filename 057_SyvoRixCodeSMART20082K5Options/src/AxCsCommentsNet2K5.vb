@@ -51,16 +51,16 @@ Namespace Global.AxCsCommentsNet2K5
         End Sub
     End Class
 
-    '' The kind of comment that InsertComment inserts (the files name no values, so the numbers are new).
+    '' The kind of comment that InsertComment inserts: the numbers that the VS 2003 and CodeSMART 10 connectors pass.
     Public Enum ECmt_type
         SC_CMT_DOCUMENT_HEADER = 0
         SC_CMT_CLASS_HEADER = 1
-        SC_CMT_INTERFACE_HEADER = 2
-        SC_CMT_MODULE_HEADER = 3
-        SC_CMT_MEMBER_HEADER = 4
-        SC_CMT_EMBRACE_ADDED_BY = 5
-        SC_CMT_EMBRACE_MODIFIED_BY = 6
-        SC_CMT_EMBRACE_REMOVED_BY = 7
+        SC_CMT_INTERFACE_HEADER = 7
+        SC_CMT_MODULE_HEADER = 8
+        SC_CMT_MEMBER_HEADER = 2
+        SC_CMT_EMBRACE_ADDED_BY = 3
+        SC_CMT_EMBRACE_MODIFIED_BY = 4
+        SC_CMT_EMBRACE_REMOVED_BY = 5
     End Enum
 
 End Namespace
