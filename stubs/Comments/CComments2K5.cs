@@ -80,6 +80,7 @@ namespace CommentsStandIn
                 bottom--;
             EnvDTE.EditPoint point = doc.StartPoint.CreateEditPoint();
             string[] lines = point.GetLines(1, doc.EndPoint.Line + 1).Split('\n');
+            string end = lines[0].EndsWith("\r") ? "\r\n" : "\n";
             string name = "";
             int at = 1;
             if (kind == 1 || kind == 7 || kind == 8 || kind == 2)
@@ -110,13 +111,13 @@ namespace CommentsStandIn
                 at = top;
                 point.MoveToLineAndOffset(bottom, 1);
                 point.EndOfLine();
-                point.Insert(Environment.NewLine + Indent(lines[top - 1]) + mark + " " + string.Join(" ", text, 1, text.Length - 1));
+                point.Insert(end + Indent(lines[top - 1]) + mark + " " + string.Join(" ", text, 1, text.Length - 1));
                 Array.Resize(ref text, 1);
             }
             string indent = Indent(lines[at - 1]);
             point.MoveToLineAndOffset(at, 1);
             foreach (string line in text)
-                point.Insert(indent + mark + " " + line + Environment.NewLine);
+                point.Insert(indent + mark + " " + line + end);
         }
 
         private static string Indent(string line) => line.Substring(0, line.Length - line.TrimStart().Length);

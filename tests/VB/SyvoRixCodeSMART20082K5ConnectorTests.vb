@@ -493,4 +493,17 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         CType(oHost.GetService(GetType(ComponentModel.Design.DesignSurface)), ComponentModel.Design.DesignSurface).Dispose()
     End Sub
 
+    ' CbrCommentingTools, through the regular comments component
+    <Fact>
+    Public Sub InsertMemberHeaderWritesTheTemplateAboveTheMemberAtTheCaret()
+        Start("Sample.vb", S_VB)
+        m_oIde.MoveTo(3, 9)
+
+        Dim aShown = Exec("InsertMemberHeader")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.Equal(S_VB.Replace("    Public Sub Run()", "    ' Member: Run" & vbCrLf & "    ' Author: " & Environment.UserName & vbCrLf &
+                                  "    ' Created: " & Date.Now.ToShortDateString() & vbCrLf & "    Public Sub Run()"), m_oIde.ActiveText)
+    End Sub
+
 End Class
