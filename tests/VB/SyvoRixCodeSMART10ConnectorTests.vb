@@ -352,4 +352,16 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Assert.Equal(sBefore, m_oIde.ActiveText)
     End Sub
 
+    ''' <summary>The Control Panel's OK reloads what the options feed, the auto backup restarted among them.</summary>
+    <Fact>
+    Public Sub ControlPanelOKReloadsTheOptionsWithoutAnError()
+        Start("Sample.vb", S_VB)
+
+        Dim bHandled As Boolean
+        Dim aShown = Shown(Sub() m_oConnect.Exec(S_PROGID & "ControlPanel", EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, Nothing, Nothing, bHandled),
+                           Sub(f) If f.GetType().Name = "FOptions" Then CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick())
+
+        Assert.True(aShown.Count = 1, String.Join(vbLf, aShown))
+    End Sub
+
 End Class

@@ -493,4 +493,28 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         CType(oHost.GetService(GetType(ComponentModel.Design.DesignSurface)), ComponentModel.Design.DesignSurface).Dispose()
     End Sub
 
+    ''' <summary>The Code Explorer shown over an open document syncs to the document's item without an error.</summary>
+    <Fact>
+    Public Sub CodeExplorerShownOverADocumentSyncsWithoutAnError()
+        Start("Sample.vb", S_VB)
+
+        Dim aShown = Exec("CodeExplorer")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.True(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption.StartsWith("Code Explorer")).Visible)
+    End Sub
+
+    ''' <summary>The AutoText manager leaves the databases open for the Code Library Explorer that follows it.</summary>
+    <Fact>
+    Public Sub CodeLibraryExplorerShowsAfterTheAutoTextManager()
+        Start("Sample.vb", S_VB)
+        ' The manager's own window isn't rebuilt: it reports that in a box.
+        Exec("AutoTextManager")
+
+        Dim aShown = Exec("CodeLibraryManager")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.True(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption.StartsWith("Code Library Explorer")).Visible)
+    End Sub
+
 End Class

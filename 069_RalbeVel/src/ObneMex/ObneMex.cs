@@ -91,7 +91,7 @@ namespace ObneMex
         /// </summary>
         [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [global::System.Runtime.InteropServices.DispIdAttribute(1610809497)]
-        public virtual extern void ExecuteCommand(ref short CommandID, [global::System.Runtime.InteropServices.InAttribute()] [global::System.Runtime.InteropServices.OptionalAttribute()] [global::System.Runtime.InteropServices.MarshalAsAttribute(global::System.Runtime.InteropServices.UnmanagedType.IDispatch)] [global::System.Runtime.CompilerServices.IDispatchConstantAttribute()] object Data);
+        public virtual extern void ExecuteCommand(ref short CommandID, [global::System.Runtime.InteropServices.InAttribute()] [global::System.Runtime.InteropServices.OptionalAttribute()] [global::System.Runtime.InteropServices.MarshalAsAttribute(global::System.Runtime.InteropServices.UnmanagedType.IUnknown)] [global::System.Runtime.CompilerServices.IDispatchConstantAttribute()] object Data);
         
         /// <summary>
         /// The window is passed by reference and may be replaced by the control when the call
