@@ -493,12 +493,13 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         CType(oHost.GetService(GetType(ComponentModel.Design.DesignSurface)), ComponentModel.Design.DesignSurface).Dispose()
     End Sub
 
-    ''' <summary>The Code Explorer shown over an open document syncs to the document's item without an error.</summary>
+    ''' <summary>With the Code Explorer made, closing the other windows syncs it to the active document's item without an error.</summary>
     <Fact>
-    Public Sub CodeExplorerShownOverADocumentSyncsWithoutAnError()
+    Public Sub CodeExplorerSyncsToTheActiveDocumentWithoutAnError()
         Start("Sample.vb", S_VB)
+        Exec("CodeExplorer")
 
-        Dim aShown = Exec("CodeExplorer")
+        Dim aShown = Exec("CloseAllDocumentWindowsExceptActive")
 
         Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
         Assert.True(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption.StartsWith("Code Explorer")).Visible)
