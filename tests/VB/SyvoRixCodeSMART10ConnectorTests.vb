@@ -357,11 +357,18 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     Public Sub ControlPanelOKReloadsTheOptionsWithoutAnError()
         Start("Sample.vb", S_VB)
 
+        ' The handler reports its errors without a box, to the error log (and the stand-in's standard error).
+        Dim oErrors As New StringWriter(), oStdErr As TextWriter = Console.Error
+        Console.SetError(oErrors)
         Dim bHandled As Boolean
-        Dim aShown = Shown(Sub() m_oConnect.Exec(S_PROGID & "ControlPanel", EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, Nothing, Nothing, bHandled),
-                           Sub(f) If f.GetType().Name = "FOptions" Then CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick())
+        Try
+            Shown(Sub() m_oConnect.Exec(S_PROGID & "ControlPanel", EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, Nothing, Nothing, bHandled),
+                  Sub(f) If f.GetType().Name = "FOptions" Then CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick())
+        Finally
+            Console.SetError(oStdErr)
+        End Try
 
-        Assert.True(aShown.Count = 1, String.Join(vbLf, aShown))
+        Assert.DoesNotContain("Exception caught", oErrors.ToString())
     End Sub
 
 End Class
