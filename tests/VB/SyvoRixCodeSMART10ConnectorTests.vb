@@ -354,4 +354,23 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Assert.Equal(sBefore, m_oIde.ActiveText)
     End Sub
 
+    ''' <summary>The Control Panel's OK reloads what the options feed, the auto backup restarted among them.</summary>
+    <Fact>
+    Public Sub ControlPanelOKReloadsTheOptionsWithoutAnError()
+        Start("Sample.vb", S_VB)
+
+        ' The handler reports its errors without a box, to the error log (and the stand-in's standard error).
+        Dim oErrors As New StringWriter(), oStdErr As TextWriter = Console.Error
+        Console.SetError(oErrors)
+        Dim bHandled As Boolean
+        Try
+            Shown(Sub() m_oConnect.Exec(S_PROGID & "ControlPanel", EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, Nothing, Nothing, bHandled),
+                  Sub(f) If f.GetType().Name = "FOptions" Then CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick())
+        Finally
+            Console.SetError(oStdErr)
+        End Try
+
+        Assert.DoesNotContain("Exception caught", oErrors.ToString())
+    End Sub
+
 End Class

@@ -544,4 +544,29 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
                                   "    ' Created: " & Date.Now.ToShortDateString() & vbCrLf & "    Public Sub Run()"), m_oIde.ActiveText)
     End Sub
 
+    ''' <summary>With the Code Explorer made, closing the other windows syncs it to the active document's item without an error.</summary>
+    <Fact>
+    Public Sub CodeExplorerSyncsToTheActiveDocumentWithoutAnError()
+        Start("Sample.vb", S_VB)
+        Exec("CodeExplorer")
+
+        Dim aShown = Exec("CloseAllDocumentWindowsExceptActive")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.True(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption.StartsWith("Code Explorer")).Visible)
+    End Sub
+
+    ''' <summary>The AutoText manager leaves the databases open for the Code Library Explorer that follows it.</summary>
+    <Fact>
+    Public Sub CodeLibraryExplorerShowsAfterTheAutoTextManager()
+        Start("Sample.vb", S_VB)
+        ' The manager's own window isn't rebuilt: it reports that in a box.
+        Exec("AutoTextManager")
+
+        Dim aShown = Exec("CodeLibraryManager")
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.True(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption.StartsWith("Code Library Explorer")).Visible)
+    End Sub
+
 End Class
