@@ -46,6 +46,7 @@ Partial Public Class Connect
                 g_oCodeManagers = New CodeManagers()
                 g_oXmlCommentsInserter = New SyvoRix.CodeSMART2008_2K5.XmlComments.XmlCommentsInserter(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oCodeEngine, False)
                 g_oAutoText = New Various.SubsystemAutoText.AutoText(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace, g_oCodeEngine, g_oTextDocumentAssist, g_oCodeWindowHook)
+                g_oTextSuggest = New Various.SubsystemTextSuggest.TextSuggest()
                 g_oAutoBrackets = New Various.SubsystemAutoText.AutoBrackets(g_dteMain, g_oAppSettings_HKCU)
                 g_oAutoBrackets.LoadOptions()
 

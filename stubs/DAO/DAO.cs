@@ -72,6 +72,7 @@ namespace DAO
         void AddNew();
         void Edit();
         void Update(int UpdateType = 1, bool Force = false);
+        void Delete();
         void Close();
     }
 

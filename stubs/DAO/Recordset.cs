@@ -1,6 +1,6 @@
 // Stand-in for DAO/Jet over SQLite: recordsets and their fields.
 // A recordset reads its rows when it opens and moves through them in memory; AddNew/Edit and
-// Update write to SQLite at once. A recordset over one table (a table name, or a SELECT from one
+// Update, and Delete, write to SQLite at once. A recordset over one table (a table name, or a SELECT from one
 // table) keeps each row's rowid, so it can write; any other SQL gives a read-only recordset.
 using System;
 using System.Collections;
@@ -314,6 +314,16 @@ namespace DAO
                 m_rows[m_pos] = row;
             }
             m_buffer = null;
+        }
+
+        /// <summary>Deletes the current row; the row after it becomes the current one.</summary>
+        public void Delete()
+        {
+            Writable();
+            if (m_pos < 0 || m_pos >= m_rows.Count) throw NoCurrentRecord();
+            Execute("DELETE FROM " + Jet.Quote(m_table) + " WHERE _rowid_ = @p0", new List<object> { m_keys[m_pos] });
+            m_rows.RemoveAt(m_pos);
+            m_keys.RemoveAt(m_pos);
         }
 
         private void Execute(string sql, List<object> values)

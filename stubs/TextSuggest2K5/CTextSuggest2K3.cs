@@ -2,8 +2,8 @@
 // in 090), which can't be had; ComStandIns (stubs/ole32) creates it for 090's SubsystemTextSuggest, which 016's
 // keyboard hook hands each key typed in a code document. A key that ends an AutoText alias (ProcessKey given the
 // alias and its body) shows the body in the 2K5 edition's AutoText tip window (CAutoText.cs), unless the HKCU
-// setting TextSuggest\EnableTextSuggestList is 0; any other key, Hide and Shutdown take the tip away. The manager
-// window isn't rebuilt: ShowManager throws NotImplementedException.
+// setting TextSuggest\EnableTextSuggestList is 0; any other key, Hide and Shutdown take the tip away. ShowManager
+// shows the SmartComplete manager window (ManagerWindows.cs), whose OK saves that setting.
 using System;
 using System.Runtime.InteropServices;
 
@@ -14,6 +14,7 @@ namespace TextSuggest2K5StandIn
     {
         private readonly CAutoText tip = new CAutoText();
         private bool enabled;
+        private SolvaRen.CAppSettings settings;
 
         public void Init(EnvDTE.DTE DTEObject, EnvDTE.AddIn AddInObject, SolvaRen.CAppSettings AppSettings_HKCU, SolvaRen.CAppSettings AppSettings_HKLM, DAO.Database PersDBObject)
         {
@@ -21,9 +22,19 @@ namespace TextSuggest2K5StandIn
             object defaultValue = 1;
             enabled = Convert.ToString(AppSettings_HKCU.GetSetting(ref section, ref key, ref defaultValue)) != "0";
             tip.Init(DTEObject);
+            settings = AppSettings_HKCU;
         }
 
-        public void ShowManager() => throw new NotImplementedException();
+        public void ShowManager()
+        {
+            ManagerWindows.ShowSmartCompleteManager(enabled, on =>
+            {
+                string section = "TextSuggest", key = "EnableTextSuggestList";
+                object value = on ? 1 : 0;
+                settings.SaveSetting(ref section, ref key, ref value);
+                enabled = on;
+            });
+        }
 
         public void ProcessKey(ref short KeyCode, ref short Shift, string AutoTextAlias, string AutoTextBody)
         {
