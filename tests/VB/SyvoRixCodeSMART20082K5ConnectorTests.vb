@@ -493,4 +493,110 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         CType(oHost.GetService(GetType(ComponentModel.Design.DesignSurface)), ComponentModel.Design.DesignSurface).Dispose()
     End Sub
 
+    ' CbrManagers: the AutoText manager's window writes to the personal database at once.
+    <Fact>
+    Public Sub AutoTextManagerSavesTheEntriesChangedAddedAndDeleted()
+        Start("Sample.vb", S_VB)
+        Dim oDbServer = CType(GlobalField("g_oDbServer").GetValue(Nothing), SyvoRix.CodeSMART2008_2K5.Globals.DbServer)
+        Dim aSaved As List(Of Object()) = MsgEntries(oDbServer.gDbCode, False)
+        Try
+            Dim aShown = Exec("AutoTextManager", Sub(f)
+                                                     Dim lvwItems = CType(f.Controls("lvwItems"), ListView)
+                                                     lvwItems.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "msg" AndAlso i.SubItems(1).Text = "Visual Basic").Selected = True
+                                                     f.Controls("txtCode").Text = "Console.WriteLine()"
+                                                     CType(f.Controls("btnSave"), Button).PerformClick()
+                                                     f.Controls("txtAlias").Text = "cw"
+                                                     CType(f.Controls("btnAdd"), Button).PerformClick()
+                                                     lvwItems.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "msg" AndAlso i.SubItems(1).Text = "Visual C#").Selected = True
+                                                     CType(f.Controls("btnDelete"), Button).PerformClick()
+                                                 End Sub)
+
+            Assert.Equal({"AutoText Manager - by CodeSMART"}, aShown)
+            Assert.Equal({"1 msg: Console.WriteLine()", "1 cw: Console.WriteLine()"}, MsgEntries(oDbServer.gDbCode, False).Select(Function(o) o(0).ToString() & " " & CStr(o(1)) & ": " & CStr(o(2))))
+        Finally
+            ' The personal database outlives the test: its entries go back as they were.
+            MsgEntries(oDbServer.gDbCode, True)
+            Dim rs As DAO.Recordset = oDbServer.gDbCode.OpenRecordset("MacroDefs", DAO.RecordsetTypeEnum.dbOpenTable)
+            For Each aEntry In aSaved
+                rs.AddNew()
+                rs.Fields("LangID").Value = aEntry(0)
+                rs.Fields("Alias").Value = aEntry(1)
+                rs.Fields("Code").Value = aEntry(2)
+                rs.Fields("Enabled").Value = aEntry(3)
+                rs.Update()
+            Next
+            rs.Close()
+        End Try
+    End Sub
+
+    ''' <summary>The AutoText entries msg and cw (LangID, Alias, Code, Enabled); deleted if asked.</summary>
+    Private Shared Function MsgEntries(ByVal db As DAO.Database, ByVal bDelete As Boolean) As List(Of Object())
+        Dim aEntries As New List(Of Object())
+        Dim rs As DAO.Recordset = db.OpenRecordset("MacroDefs", DAO.RecordsetTypeEnum.dbOpenTable)
+        Do While Not rs.EOF
+            If {"msg", "cw"}.Contains(CStr(rs.Fields("Alias").Value)) Then
+                aEntries.Add({rs.Fields("LangID").Value, rs.Fields("Alias").Value, rs.Fields("Code").Value, rs.Fields("Enabled").Value})
+                If bDelete Then rs.Delete() Else rs.MoveNext()
+            Else
+                rs.MoveNext()
+            End If
+        Loop
+        rs.Close()
+        Return aEntries
+    End Function
+
+    ' The SmartComplete manager's OK turns the list off, which the keyboard hook learns at once.
+    <Fact>
+    Public Sub SmartCompleteManagerTurnsTheListOff()
+        Start("Sample.vb", S_VB)
+        Try
+            Dim aShown = Exec("SmartCompleteManager", Sub(f)
+                                                          CType(f.Controls("chkEnable"), CheckBox).Checked = False
+                                                          CType(f.Controls("btnOK"), Button).PerformClick()
+                                                      End Sub)
+            TypeAt(4, 1, "        sel")
+
+            Assert.Equal({"SmartComplete Manager - by CodeSMART"}, aShown)
+            Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(f) f.Name = "SmartComplete" AndAlso f.Visible)
+        Finally
+            Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\TextSuggest")
+                oKey.DeleteValue("EnableTextSuggestList", False)
+            End Using
+        End Try
+    End Sub
+
+    ' CbrXMLComments: the templates manager saves the template changed in the team database.
+    <Fact>
+    Public Sub CustomizeXmlCommentTemplatesSavesTheMethodsTemplate()
+        Start("Sample.vb", S_VB)
+        Dim oDbServer = CType(GlobalField("g_oDbServer").GetValue(Nothing), SyvoRix.CodeSMART2008_2K5.Globals.DbServer)
+        Dim rs As DAO.Recordset = oDbServer.gDbTeam.OpenRecordset("XMLComments", DAO.RecordsetTypeEnum.dbOpenTable)
+        rs.Index = "XMLCommentID"
+        rs.Seek("=", 9)
+        Dim oSaved As Object = If(rs.NoMatch, Nothing, rs.Fields("Comment").Value)
+        rs.Close()
+
+        Dim aShown = Exec("CustomizeXMLCommentTemplates", Sub(f)
+                                                                  CType(f.Controls("cboKind"), ComboBox).SelectedItem = "Method"
+                                                                  f.Controls("txtTemplate").Text = "<summary>Runs.</summary>"
+                                                                  CType(f.Controls("btnOK"), Button).PerformClick()
+                                                              End Sub)
+
+        rs = oDbServer.gDbTeam.OpenRecordset("XMLComments", DAO.RecordsetTypeEnum.dbOpenTable)
+        rs.Index = "XMLCommentID"
+        rs.Seek("=", 9)
+        Dim sComment As String = CStr(rs.Fields("Comment").Value)
+        ' The team database outlives the test: the template goes back as it was.
+        If oSaved Is Nothing Then
+            rs.Delete()
+        Else
+            rs.Edit()
+            rs.Fields("Comment").Value = oSaved
+            rs.Update()
+        End If
+        rs.Close()
+        Assert.Equal({"XML Comment Templates"}, aShown)
+        Assert.Equal("<summary>Runs.</summary>", sComment)
+    End Sub
+
 End Class
