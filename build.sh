@@ -10,6 +10,8 @@ dotnet build SyvoRix.sln -nologo -v:q -clp:ErrorsOnly -m || { echo "build failed
 packages="${NUGET_PACKAGES:-$HOME/.nuget/packages}"
 console="$packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
 mkdir -p out
+# Each test run is a clean machine: its own empty home (HKCU, the documents folders) and Mono registry (HKLM).
+rm -rf out/home out/registry && mkdir -p out/home out/registry
 passed=0; failed=0; status=0
 for dll in tests/CSharp/bin/Debug/SyvoRix.Tests.dll tests/VB/bin/Debug/SyvoRix.VbTests.dll; do
   [ -f "$dll" ] || continue
@@ -18,6 +20,7 @@ for dll in tests/CSharp/bin/Debug/SyvoRix.Tests.dll tests/VB/bin/Debug/SyvoRix.V
   # Mono finds the COM stand-ins' libole32.so (stubs/ole32) beside the tests. No test AppDomain: Mono's
   # unload of one can hang for good when it aborts the timer thread mid-sort (seen in CI). No parallel test
   # collections: Mono's WinForms hangs when two tests drive windows at once.
+  env -u XDG_CONFIG_HOME -u XDG_DATA_HOME HOME="$PWD/out/home" MONO_REGISTRY_PATH="$PWD/out/registry" \
   LD_LIBRARY_PATH="$PWD/$(dirname "$dll")" timeout 1200 xvfb-run -a mono "$console" "$dll" -noshadow -appdomains denied -parallel none -xml "$xml" || status=1
   if [ -f "$xml" ]; then
     read -r t f e s < <(python3 - "$xml" <<'PY'

@@ -27,13 +27,20 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     ''' <summary>Visual Studio starting with the add-in over a file of the given text.</summary>
     Private Sub Start(ByVal sFileName As String, ByVal sText As String)
         ComStandIns.ComStandIns.Register()
+        ' The installer's AppPath: the add-in's folder.
+        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 10\Settings")
+            oKey.SetValue("AppPath", Path.GetDirectoryName(GetType(Connect).Assembly.Location))
+        End Using
         Dim sFolder As String = IdeFolder(sFileName, sText)
         m_oIde = StandInIde.Open(Path.Combine(sFolder, sFileName))
         m_oConnect = New Connect()
         Dim oAddIn As EnvDTE.AddIn = m_oIde.AddAddIn("AxtCS10.Connect", m_oConnect)
         Dim aCustom As Array = New Object() {}
-        m_oConnect.OnConnection(m_oIde.Dte, Extensibility.ext_ConnectMode.ext_cm_Startup, oAddIn, aCustom)
-        m_oConnect.OnStartupComplete(aCustom)
+        Dim aShown = Shown(Sub()
+                               m_oConnect.OnConnection(m_oIde.Dte, Extensibility.ext_ConnectMode.ext_cm_Startup, oAddIn, aCustom)
+                               m_oConnect.OnStartupComplete(aCustom)
+                           End Sub)
+        Assert.Empty(aShown)
     End Sub
 
     Private Sub Shutdown()
