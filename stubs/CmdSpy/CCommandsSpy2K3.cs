@@ -1,8 +1,8 @@
 // Stand-in for the VS 2003 edition's command spy COM component (CyreDex.CCommandsSpyClass, declared in 065), which
 // can't be had; ComStandIns (stubs/ole32) creates it for `New CCommandsSpy` in 016's StartEngine. Init subscribes to
-// the IDE's command events (DTE.Events.CommandEvents); SpyCommand names a command (its GUID and ID) to watch, the
-// all-zero GUID every command; BeforeExecute and AfterExecute are raised for the watched commands; Shutdown
-// unsubscribes.
+// the IDE's command events (DTE.Events.CommandEvents) and watches every command, as SpyCommand's default (the all-zero
+// GUID) does; SpyCommand names a command (its GUID and ID) to watch; BeforeExecute and AfterExecute are raised for the
+// watched commands, and the users filter them; Shutdown unsubscribes.
 using System;
 using System.Collections.Generic;
 using System.Runtime.InteropServices;
@@ -29,6 +29,7 @@ namespace CmdSpyStandIn
             commandEvents = DTEObject.Events.get_CommandEvents(AllCommands, 0);
             commandEvents.BeforeExecute += OnBeforeExecute;
             commandEvents.AfterExecute += OnAfterExecute;
+            watched.Add(Key(AllCommands, 0));
         }
 
         public void SpyCommand(ref string Guid, ref int ID)

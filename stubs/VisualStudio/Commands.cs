@@ -203,11 +203,19 @@ namespace VisualStudioStandIn
         public Command Item(object index, int id)
         {
             Command command = index is string name
-                ? List.FirstOrDefault(c => string.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase) || (c.Guid == name && c.ID == id))
+                ? List.Concat(ideCommands.Values).FirstOrDefault(c => string.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase) || (c.Guid == name && c.ID == id))
                 : List.ElementAtOrDefault(Convert.ToInt32(index) - 1);
-            if (command == null && index is string ideName && IdeCommands.Contains(ideName) && !ideCommands.TryGetValue(ideName, out command))
-                ideCommands[ideName] = command = new Command(ide, null, ideName, ideName, "", null, 0);
+            if (command == null && index is string ideName && IdeCommands.Contains(ideName))
+                command = IdeCommand(ideName);
             return command ?? throw new ArgumentException("The command is not found: " + index);
+        }
+
+        /// <summary>The IDE's own command of that name, with an ID of its own in the IDE's command set.</summary>
+        internal Command IdeCommand(string name)
+        {
+            if (!ideCommands.TryGetValue(name, out Command command))
+                ideCommands[name] = command = new Command(ide, null, name, name, "", null, ideCommands.Count + 1);
+            return command;
         }
 
         public IEnumerator GetEnumerator()

@@ -290,13 +290,14 @@ namespace VisualStudioStandIn
                 Execute(command, commandArgs);
                 return;
             }
-            if (!Events.CommandEvents.RaiseBeforeExecute("{5EFC7975-14BC-11CF-9B2B-00AA00573819}", 0, commandArgs))
+            Command ideCommand = Commands.IdeCommand(commandName);
+            if (!Events.CommandEvents.RaiseBeforeExecute(ideCommand.Guid, ideCommand.ID, commandArgs))
             {
                 ExecutedCommands.Add(commandName);
                 if (string.Equals(commandName, "Edit.CommentSelection", StringComparison.OrdinalIgnoreCase))
                     CommentSelection();
             }
-            Events.CommandEvents.RaiseAfterExecute("{5EFC7975-14BC-11CF-9B2B-00AA00573819}", 0, commandArgs);
+            Events.CommandEvents.RaiseAfterExecute(ideCommand.Guid, ideCommand.ID, commandArgs);
         }
 
         /// <summary>Edit.CommentSelection: the language's line comment before each non-blank line of the selection (the
