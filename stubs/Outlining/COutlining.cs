@@ -3,10 +3,12 @@
 // document: CreateRegionFromSelection puts the selected lines in a region (#Region "name" ... #End Region, or
 // #region name ... #endregion) named in a plain window (OK/Cancel); CollapseDefinitions runs the IDE's own
 // Edit.CollapseToDefinitions; CollapseAllRegions collapses each region (nested ones too) from the end of its #Region
-// line to the end of its #End Region line, as an outlining section of the document. No file names the text that
-// marks a zone (an "XRegion"): CollapseAllXRegions and CreateXRegionFromSelection throw NotImplementedException.
+// line to the end of its #End Region line, as an outlining section of the document. A zone (an "XRegion") has no text
+// in the file: CreateXRegionFromSelection collapses the selected lines, as the IDE's hide selection does, and keeps
+// them as a zone of the document; CollapseAllXRegions collapses each zone kept for the active document.
 using System;
 using System.Collections.Generic;
+using System.Runtime.CompilerServices;
 using System.Text.RegularExpressions;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
@@ -18,6 +20,9 @@ namespace OutliningStandIn
     [Guid("2D0567C1-1255-4644-B03C-9DB12208AFD8"), ClassInterface(ClassInterfaceType.None)]
     public sealed class COutlining : _COutlining
     {
+        // The zones made in each document (its TextDocument), start and end, kept across the component's instances.
+        private static readonly ConditionalWeakTable<object, List<EditPoint[]>> zones = new ConditionalWeakTable<object, List<EditPoint[]>>();
+
         private EnvDTE80.DTE2 dte;
 
         public void Init(EnvDTE80.DTE2 DTEObject, AddIn AddInObject, DraraRen.CAppSettings AppSettings_HKCU, DraraRen.CAppSettings AppSettings_HKLM, DAO.Database DbCode, DAO.Database DbTeam, DAO.Workspace WorkspaceObject)
@@ -49,9 +54,29 @@ namespace OutliningStandIn
             }
         }
 
-        public void CollapseAllXRegions() => throw new NotImplementedException();
+        public void CollapseAllXRegions()
+        {
+            if (zones.TryGetValue(dte.ActiveDocument.Object("TextDocument"), out List<EditPoint[]> made))
+                foreach (EditPoint[] zone in made)
+                    zone[0].OutlineSection(zone[1]);
+        }
 
-        public void CreateXRegionFromSelection() => throw new NotImplementedException();
+        public void CreateXRegionFromSelection()
+        {
+            var document = (TextDocument)dte.ActiveDocument.Object("TextDocument");
+            if (document.Selection.IsEmpty)
+            {
+                dte.StatusBar.Text = "Create Zone From Selection: select the lines of the zone first.";
+                return;
+            }
+            var start = document.CreateEditPoint(null);
+            start.MoveToLineAndOffset(document.Selection.TopLine, 1);
+            var end = document.CreateEditPoint(null);
+            end.MoveToLineAndOffset(document.Selection.BottomLine, 1);
+            end.EndOfLine();
+            start.OutlineSection(end);
+            zones.GetOrCreateValue(document).Add(new[] { start, end });
+        }
 
         public void CreateRegionFromSelection()
         {
