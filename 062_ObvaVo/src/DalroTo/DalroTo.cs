@@ -52,7 +52,7 @@ namespace DalroTo
     public interface _CBookmark
     {
         [DispId(1610809344)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject);
         [DispId(1610809345)]
         void InsertCSBookmarks([In, Optional] bool FromCodeWindow);
         [DispId(1610809346)]
@@ -68,7 +68,7 @@ namespace DalroTo
     public class CBookmarkClass : _CBookmark, CBookmark
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809344)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809345)]
         public virtual extern void InsertCSBookmarks([In, Optional] bool FromCodeWindow);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809346)]
