@@ -1,6 +1,6 @@
 // Stand-in for the 2K5 edition's outlining COM component (AxCsOutliningNet2K5.COutliningClass), which can't be had;
 // ComStandIns (stubs/ole32) creates it for `New COutlining()` in 022's outlining commands. It hands each call on to
-// CodeSMART 10's outlining stand-in (COutlining.cs): regions from the selection, definitions collapsed by the IDE.
+// CodeSMART 10's outlining stand-in (COutlining.cs): regions from the selection, zones, definitions collapsed by the IDE.
 using System.Runtime.InteropServices;
 using AxCsOutliningNet2K5;
 using EnvDTE;
