@@ -1,9 +1,9 @@
 // The host's part for an edition's add-in, as Visual Studio would play it, on the stand-in IDE:
-//   RunAddin <ProgId> <folder or file> [<Command>[@<line>] ...] [type=<keys>]
+//   RunAddin <ProgId> <folder or file> [<Command>[@<line>[-<line>]] ...] [type=<keys>]
 // makes the IDE over the folder or file, sets the add-in's AppPath as the installer would, creates the Connect class
 // by its ProgId, calls OnConnection (ext_cm_Startup) and OnStartupComplete, then Exec for each command named (with
-// the caret at the line given), types the keys given through the keyboard hook, prints what changed, and calls
-// OnBeginShutdown and OnDisconnection.
+// the caret at the line given, or those lines selected), types the keys given through the keyboard hook, prints what
+// changed (the collapsed outlining sections too), and calls OnBeginShutdown and OnDisconnection.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -25,7 +25,7 @@ static class Program
     {
         if (args.Length < 2 || !SettingsBranch.ContainsKey(args[0]))
         {
-            Console.Error.WriteLine("RunAddin <ProgId> <folder or file> [<Command>[@<line>] ...] [type=<keys>]; ProgIds: " + string.Join(", ", SettingsBranch.Keys));
+            Console.Error.WriteLine("RunAddin <ProgId> <folder or file> [<Command>[@<line>[-<line>]] ...] [type=<keys>]; ProgIds: " + string.Join(", ", SettingsBranch.Keys));
             return 2;
         }
         string progId = args[0];
@@ -58,16 +58,24 @@ static class Program
                 continue;
             }
             string[] parts = arg.Split('@');
-            if (parts.Length > 1)
-                ide.MoveTo(int.Parse(parts[1]), 1);
+            string[] lines = parts.Length > 1 ? parts[1].Split('-') : new string[0];
+            if (lines.Length == 1)
+                ide.MoveTo(int.Parse(lines[0]), 1);
+            else if (lines.Length > 1)
+            {
+                ide.Select(int.Parse(lines[0]), 1, int.Parse(lines[1]), 1);
+                ((EnvDTE.TextSelection)ide.Dte.ActiveDocument.Selection).EndOfLine(true);
+            }
             object input = null, output = null;
             bool handled = false;
-            string windowsBefore = Windows(ide);
+            string windowsBefore = Windows(ide), collapsedBefore = Collapsed(ide);
             Console.WriteLine("== " + progId + "." + parts[0]);
             AnsweringWindows(() => target.Exec(progId + "." + parts[0], EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, ref input, ref output, ref handled));
             if (ide.ActiveText != textBefore)
                 Console.WriteLine("Document:" + Environment.NewLine + ide.ActiveText);
             textBefore = ide.ActiveText;
+            if (Collapsed(ide) != collapsedBefore)
+                Console.WriteLine("Collapsed:" + Collapsed(ide));
             string windowsAfter = Windows(ide);
             if (windowsAfter != windowsBefore)
                 Console.WriteLine("Windows:" + Environment.NewLine + windowsAfter);
@@ -102,6 +110,12 @@ static class Program
         timer.Start();
         action();
         timer.Dispose();
+    }
+
+    // The active document's collapsed outlining sections, each on its own line.
+    static string Collapsed(StandInIde ide)
+    {
+        return ide.ActiveText == null ? "" : string.Concat(ide.CollapsedText.Select(c => Environment.NewLine + "    [" + c + "]"));
     }
 
     // Each window's caption and what it shows: a tool window's control's text and its lists' rows.
