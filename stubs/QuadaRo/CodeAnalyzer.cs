@@ -1,6 +1,7 @@
 // Stand-in for the code analyzer results COM component (QuadaRo.CCodeAnalyzerClass), which can't be had;
 // ComStandIns (stubs/ole32) creates it for `new CCodeAnalyzer()`. Its tool window "Code Analyzer Problems" holds a
-// list with one row for each problem the add-in reports (category, kind, name, file, line, information); a new
+// list with one row for each problem the add-in reports (category, kind, name, file, line, information), whose right
+// click asks for the result pane's menu (MenuPopupAsked); a new
 // operation empties it, Clear empties it and the markers, BrowseInCode asks the add-in to go to the selected (else
 // the first) row, and the marker engines it is handed mark the rows of a document by category. It has no options
 // dialog (GetOption answers as its OK would, keeping the saved options) and the grid's own commands (grouping,
@@ -47,6 +48,12 @@ namespace QuadaRoStandIn
             object control = null;
             window = ((EnvDTE80.Windows2)dte.Windows).CreateToolWindow2(AddInObject, typeof(ResultsGrid).Assembly.Location, typeof(ResultsGrid).FullName, "Code Analyzer Problems", "{2175283A-1FEA-4039-AD33-97424E3E5F06}", ref control);
             grid = ((ResultsGrid)control).Grid;
+            // A right click asks for the result pane's menu, whose commands then reach the add-in.
+            grid.MouseUp += (sender, e) =>
+            {
+                if (e.Button == MouseButtons.Right)
+                    MenuPopupAsked?.Invoke(e.X, e.Y, !window.IsFloating, false, grid.Items.Count, grid.SelectedItems.Count > 0, true, "");
+            };
         }
 
         public void ResetHighlightSettings(ref bool bMarkersDeadCode, ref bool bMarkersCodeComplexity, ref bool bMarkersCodeOptimization, ref bool bMarkersCodingStandards, ref bool bMarkersPotentialProblems)
