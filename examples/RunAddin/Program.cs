@@ -8,6 +8,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Text.RegularExpressions;
 using Microsoft.Win32;
 using VisualStudioStandIn;
 
@@ -46,6 +47,10 @@ static class Program
         AnsweringWindows(() => extensibility.OnStartupComplete(ref custom));
         Console.WriteLine("Command bars: " + string.Join(", ", ide.CommandBarNames.Distinct()));
         Console.WriteLine("Commands: " + string.Join(", ", ide.CommandNames));
+        // A form's designer file given: the form opens in its designer, as a double click on the form opens it after the start.
+        if (Regex.IsMatch(args[1], @"\.Designer\.(vb|cs)$", RegexOptions.IgnoreCase))
+            ide.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner);
+        string designBefore = PrintDesignerIfChanged(ide, "");
 
         foreach (string arg in args.Skip(2))
         {
@@ -68,6 +73,7 @@ static class Program
             if (ide.ActiveText != textBefore)
                 Console.WriteLine("Document:" + Environment.NewLine + ide.ActiveText);
             textBefore = ide.ActiveText;
+            designBefore = PrintDesignerIfChanged(ide, designBefore);
             string windowsAfter = Windows(ide);
             if (windowsAfter != windowsBefore)
                 Console.WriteLine("Windows:" + Environment.NewLine + windowsAfter);
@@ -75,9 +81,13 @@ static class Program
         }
         if (ide.ActiveText != textBefore)
             Console.WriteLine("Document:" + Environment.NewLine + ide.ActiveText);
+        PrintDesignerIfChanged(ide, designBefore);
 
         AnsweringWindows(() => extensibility.OnBeginShutdown(ref custom));
         AnsweringWindows(() => extensibility.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, ref custom));
+        // The designers' surfaces go as the IDE closes them: Mono's graphics library is gone when their finalizers run.
+        foreach (var host in ide.Dte.Windows.Cast<EnvDTE.Window>().Select(w => w.Object).OfType<System.ComponentModel.Design.IDesignerHost>())
+            (host.GetService(typeof(System.ComponentModel.Design.DesignSurface)) as IDisposable)?.Dispose();
         return 0;
     }
 
@@ -102,6 +112,18 @@ static class Program
         timer.Start();
         action();
         timer.Dispose();
+    }
+
+    // The components of the active document's designer (name, type, text, tab index, parent), printed when they changed.
+    static string PrintDesignerIfChanged(StandInIde ide, string before)
+    {
+        var host = ide.Dte.ActiveDocument?.ActiveWindow.Object as System.ComponentModel.Design.IDesignerHost;
+        string design = host == null ? "" : string.Concat(host.Container.Components.Cast<System.ComponentModel.IComponent>().Select(c =>
+            Environment.NewLine + "    " + c.Site.Name + " " + c.GetType().FullName + (c is System.Windows.Forms.Control control
+                ? " \"" + control.Text + "\" tab " + control.TabIndex + (control.Parent?.Site != null ? " in " + control.Parent.Site.Name : "") : "")));
+        if (design != before)
+            Console.WriteLine("Designer:" + design);
+        return design;
     }
 
     // Each window's caption and what it shows: a tool window's control's text and its lists' rows.

@@ -412,13 +412,20 @@ namespace VisualStudioStandIn
             Events.WindowEvents.RaiseWindowActivated(window, lost);
         }
 
-        /// <summary>Opens a document's form designer: a window whose Object is the IDesignerHost of a design surface.</summary>
+        /// <summary>Opens a document's form designer: a window whose Object is the IDesignerHost of a design surface loaded from
+        /// the form's designer file (FormDesignerLoader), with the designer's name service.</summary>
         internal Window OpenDesigner(Document document)
         {
             if (document.DesignerWindow == null)
             {
                 if (document.DesignerHost == null)
-                    document.DesignerHost = new System.ComponentModel.Design.DesignSurface(typeof(System.Windows.Forms.Form)).GetService(typeof(System.ComponentModel.Design.IDesignerHost));
+                {
+                    var surface = new System.ComponentModel.Design.DesignSurface();
+                    surface.BeginLoad(new FormDesignerLoader(document));
+                    var host = (IDesignerHost)surface.GetService(typeof(IDesignerHost));
+                    ((IServiceContainer)host.GetService(typeof(IServiceContainer))).AddService(typeof(INameCreationService), new NameCreationService(host.Container));
+                    document.DesignerHost = host;
+                }
                 document.DesignerWindow = new Window(this, document, document.DesignerHost, document.Name + " [Design]") { ObjectKind = EnvDTE.Constants.vsViewKindDesigner };
                 windows.Add(document.DesignerWindow);
                 Events.WindowEvents.RaiseWindowCreated(document.DesignerWindow);
