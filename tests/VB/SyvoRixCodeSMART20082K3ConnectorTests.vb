@@ -182,21 +182,23 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
 
     <Fact>
     Public Sub TabOrderDesignerSetsTheOrderChosenInItsList()
-        Start("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
-        Dim oHost = CType(m_oIde.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object, ComponentModel.Design.IDesignerHost)
-        oHost.RootComponent.Site.Name = "Form1"
-        Dim txtX = CType(oHost.CreateComponent(GetType(TextBox), "txtName"), TextBox)
-        Dim btnX = CType(oHost.CreateComponent(GetType(Button), "btnOK"), Button)
-        CType(oHost.RootComponent, Form).Controls.AddRange({txtX, btnX})
+        Dim oHost = StartOnForm()
+        Dim grpX = CType(oHost.Container.Components("grpName"), GroupBox)
+        Dim btnX = CType(oHost.Container.Components("btnOK"), Button)
 
+        Dim aListed As String() = Nothing
         Exec("TabOrderDesigner",
             Sub(f)
-                CType(f.Controls.Find("lstOrder", True)(0), ListBox).SelectedIndex = 1
+                Dim lstOrder = CType(f.Controls.Find("lstOrder", True)(0), ListBox)
+                aListed = lstOrder.Items.Cast(Of Object)().Select(Function(i) i.ToString()).ToArray()
+                lstOrder.SelectedIndex = 1
                 CType(f.Controls.Find("btnUp", True)(0), Button).PerformClick()
                 CType(f.Controls.Find("btnApply", True)(0), Button).PerformClick()
             End Sub)
 
-        Assert.Equal({1, 0}, {txtX.TabIndex, btnX.TabIndex})
+        ' The form's controls as its designer file makes them, by tab index; btnOK moved up before txtName.
+        Assert.Equal({"txtName (N/A)", "btnOK (OK)", "grpName (Customer)"}, aListed)
+        Assert.Equal({0, 2}, {btnX.TabIndex, grpX.TabIndex})
         ' The design surface goes now: its finalizer fails under Mono.
         CType(oHost.GetService(GetType(ComponentModel.Design.DesignSurface)), ComponentModel.Design.DesignSurface).Dispose()
     End Sub
