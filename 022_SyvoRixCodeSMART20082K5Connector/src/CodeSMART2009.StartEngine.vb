@@ -5,7 +5,7 @@ Partial Public Class Connect
 
     ''' <summary>
     ''' The Visual Studio start of the engine, which OnConnection calls and StopEngine undoes: the settings
-    ''' objects, the application path, the databases, the IDE helpers, the tool windows, the command bars, the
+    ''' objects, the application path, the databases, the IDE helpers, the code engine, the tool windows, the command bars, the
     ''' keyboard hook and the solution, window, debugger and command events.
     ''' </summary>
     Partial Private Class CCsAddin
@@ -43,8 +43,11 @@ Partial Public Class Connect
                 m_oWindowEvents = New PelvoRio.CWindowHandler()
                 m_oWindowEvents.Init(g_dteMain)
 
+                g_oCodeEngine = New CyvaTor.CCodeEngine()
+                g_oCodeEngine.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, Nothing)
+
                 g_oCodeManagers = New CodeManagers()
-                g_oXmlCommentsInserter = New SyvoRix.CodeSMART2008_2K5.XmlComments.XmlCommentsInserter(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oCodeEngine, False)
+                g_oXmlCommentsInserter = New SyvoRix.CodeSMART2008_2K5.XmlComments.XmlCommentsInserter(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_WindowHandler, False)
                 g_oAutoText = New Various.SubsystemAutoText.AutoText(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace, g_oCodeEngine, g_oTextDocumentAssist, g_oCodeWindowHook)
                 g_oTextSuggest = New Various.SubsystemTextSuggest.TextSuggest()
                 g_oAutoBrackets = New Various.SubsystemAutoText.AutoBrackets(g_dteMain, g_oAppSettings_HKCU)

@@ -3,7 +3,7 @@ Imports SyvoRix.CodeSMART10.Utility
 
 ''' <summary>
 ''' The Visual Studio start of the engine, which OnConnection calls and StopEngine undoes: the settings
-''' objects, the application path, the databases, the IDE helpers, the auto save, backup and offline update timers, the tool windows, the command bars, the
+''' objects, the application path, the databases, the IDE helpers, the code engine, the auto save, backup and offline update timers, the tool windows, the command bars, the
 ''' keyboard hook and the solution, window, debugger and command events.
 ''' </summary>
 Partial Friend Class CsAddin
@@ -37,8 +37,11 @@ Partial Friend Class CsAddin
             m_oWindowEvents = New EvveTia.CWindowHandlerClass()
             m_oWindowEvents.Init(g_dteMain)
 
+            g_oCodeEngine = New DraraRen.CCodeEngine()
+            g_oCodeEngine.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, Nothing)
+
             g_oCodeManagers = New CodeManagers()
-            g_oXmlCommentsInserter = New XmlComments.XmlCommentsInserter(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oCodeEngine, False)
+            g_oXmlCommentsInserter = New XmlComments.XmlCommentsInserter(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_WindowHandler, False)
             g_oAutoText = New Various.SubsystemAutoText.AutoText(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace, g_oCodeEngine)
             g_oAutoBrackets = New Various.SubsystemAutoText.AutoBrackets(g_dteMain, g_oAppSettings_HKCU)
             g_oAutoSave = New AxCsTinyToolsNet10.CAutoSave()
