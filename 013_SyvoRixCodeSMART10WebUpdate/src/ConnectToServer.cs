@@ -90,6 +90,7 @@ namespace SyvoRix.CodeSMART10.WebUpdate
                                           UpdateInformation.Append(returnString);
                                     }
                               } while (count > 0);
+                              httpWRes.Close();
                         }
                         catch (WebException wex)
                         {

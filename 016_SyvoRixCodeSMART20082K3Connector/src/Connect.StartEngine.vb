@@ -67,6 +67,13 @@ Partial Public Class Connect
 
                 m_evtSol = g_dteMain.Events.SolutionEvents
 
+                ' The update check of the start (tmrSplash_Elapsed): once, a few seconds after the start, on this thread (the
+                ' IDE's), where its windows show as the Check Now button's do.
+                Dim oUIThread As New System.Windows.Forms.Control()
+                oUIThread.CreateControl()
+                tmrSplash = New System.Timers.Timer(3000) With {.AutoReset = False, .SynchronizingObject = oUIThread}
+                tmrSplash.Start()
+
                 m_IdeStatusBar.SetText("SyvoRix CodeSMART 2009 for VS.NET was successfully loaded.")
 
             Catch oExc As Exception

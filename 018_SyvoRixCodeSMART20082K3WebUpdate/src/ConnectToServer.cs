@@ -109,6 +109,7 @@ namespace SyvoRix.CodeSMART2008_2K3.WebUpdate
 							sb.Append(strTemp);
 						}
 					} while( count > 0 );   // any more data to read? 
+					response.Close();
 				}
 				catch(WebException ex)
 				{

@@ -86,6 +86,7 @@ namespace SyvoRix.CodeSMART2008_2K5.WebUpdate
 						if (count != 0)
 							sb.Append(Encoding.ASCII.GetString(RecData, 0, count));
 					} while (count > 0);
+					response.Close();
 				}
 				catch (WebException ex)
 				{

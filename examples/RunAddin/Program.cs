@@ -44,6 +44,13 @@ static class Program
         string textBefore = ide.ActiveText;
         AnsweringWindows(() => extensibility.OnConnection(ide.Dte, Extensibility.ext_ConnectMode.ext_cm_Startup, addin, ref custom));
         AnsweringWindows(() => extensibility.OnStartupComplete(ref custom));
+        // What the start leaves for a moment later (the update check, a few seconds after it) has its turn before the
+        // commands: the host runs its messages for five seconds.
+        AnsweringWindows(() =>
+        {
+            for (DateTime until = DateTime.Now.AddSeconds(5); DateTime.Now < until; System.Threading.Thread.Sleep(50))
+                System.Windows.Forms.Application.DoEvents();
+        });
         Console.WriteLine("Command bars: " + string.Join(", ", ide.CommandBarNames.Distinct()));
         Console.WriteLine("Commands: " + string.Join(", ", ide.CommandNames));
 

@@ -31,6 +31,10 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 10\Settings")
             oKey.SetValue("AppPath", Path.GetDirectoryName(GetType(Connect).Assembly.Location))
         End Using
+        ' The automatic update check is off (the Web Update pane's setting): the start asks no server.
+        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 10\WebUpdate")
+            oKey.SetValue("Enable", 0)
+        End Using
         Dim sFolder As String = IdeFolder(sFileName, sText)
         m_oIde = StandInIde.Open(Path.Combine(sFolder, sFileName))
         m_oConnect = New Connect()

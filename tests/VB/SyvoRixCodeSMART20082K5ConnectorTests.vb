@@ -32,6 +32,10 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\Settings")
             oKey.SetValue("AppPath", Path.GetDirectoryName(GetType(Connect).Assembly.Location))
         End Using
+        ' The automatic update check is off (the Web Update pane's setting): the start asks no server.
+        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\WebUpdate")
+            oKey.SetValue("Enable", 0)
+        End Using
         m_oIde = StandInIde.Open(Path.Combine(IdeFolder(sFileName, sText), sFileName))
         m_oConnect = New Connect()
         Dim oAddIn As EnvDTE.AddIn = m_oIde.AddAddIn("AxtCs2008_2K5.Connect", m_oConnect)
