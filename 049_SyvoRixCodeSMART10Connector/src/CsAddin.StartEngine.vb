@@ -41,6 +41,7 @@ Partial Friend Class CsAddin
             g_oXmlCommentsInserter = New XmlComments.XmlCommentsInserter(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oCodeEngine, False)
             g_oAutoText = New Various.SubsystemAutoText.AutoText(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace, g_oCodeEngine)
             g_oAutoBrackets = New Various.SubsystemAutoText.AutoBrackets(g_dteMain, g_oAppSettings_HKCU)
+            g_oAutoBrackets.LoadOptions()
             g_oAutoSave = New AxCsTinyToolsNet10.CAutoSave()
             g_oAutoBackup = New AxCsTinyToolsNet10.CAutoBackup()
             g_oOfflineUpdate = New AxCsTinyToolsNet10.COfflineUpdate()

@@ -1,9 +1,9 @@
 // The host's part for an edition's add-in, as Visual Studio would play it, on the stand-in IDE:
-//   RunAddin <ProgId> <folder or file> [<Command>[@<line>] ...] [type=<keys>]
+//   RunAddin <ProgId> <folder or file> [<Command>[@<line>] ...] [type[@<line>]=<keys>]
 // makes the IDE over the folder or file, sets the add-in's AppPath as the installer would, creates the Connect class
 // by its ProgId, calls OnConnection (ext_cm_Startup) and OnStartupComplete, then Exec for each command named (with
-// the caret at the line given), types the keys given through the keyboard hook, prints what changed, and calls
-// OnBeginShutdown and OnDisconnection.
+// the caret at the line given), types the keys given through the keyboard hook (at the line given; \n is Enter, \t Tab,
+// \T Shift+Tab), prints what changed, and calls OnBeginShutdown and OnDisconnection.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -25,7 +25,7 @@ static class Program
     {
         if (args.Length < 2 || !SettingsBranch.ContainsKey(args[0]))
         {
-            Console.Error.WriteLine("RunAddin <ProgId> <folder or file> [<Command>[@<line>] ...] [type=<keys>]; ProgIds: " + string.Join(", ", SettingsBranch.Keys));
+            Console.Error.WriteLine("RunAddin <ProgId> <folder or file> [<Command>[@<line>] ...] [type[@<line>]=<keys>]; ProgIds: " + string.Join(", ", SettingsBranch.Keys));
             return 2;
         }
         string progId = args[0];
@@ -49,12 +49,15 @@ static class Program
 
         foreach (string arg in args.Skip(2))
         {
-            if (arg.StartsWith("type="))
+            if (arg.StartsWith("type=") || arg.StartsWith("type@"))
             {
                 // The code window is activated, as a click into it does: a keyboard hook follows the window activated.
                 ide.Dte.MainWindow.Activate();
                 ide.Dte.ActiveDocument.Activate();
-                AnsweringWindows(() => DraraRenStandIn.CKeyboardEvents.Type(arg.Substring(5).Replace("\\n", "\n"), ide.Type));
+                int equals = arg.IndexOf('=');
+                if (equals > 5)
+                    ide.MoveTo(int.Parse(arg.Substring(5, equals - 5)), 1);
+                AnsweringWindows(() => DraraRenStandIn.CKeyboardEvents.Type(arg.Substring(equals + 1).Replace("\\n", "\n").Replace("\\t", "\t").Replace("\\T", DraraRenStandIn.CKeyboardEvents.ShiftTab.ToString()), ide.Type));
                 continue;
             }
             string[] parts = arg.Split('@');

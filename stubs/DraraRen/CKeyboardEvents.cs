@@ -25,14 +25,17 @@ namespace DraraRenStandIn
                 hooks.Add(new WeakReference(this));
         }
 
-        /// <summary>Raises the key events of each character of the text on the live hooks ("\n" is Enter), the
-        /// editor taking the character (typeIntoEditor) between the key's down and up, as it does in the IDE, unless a
-        /// hook consumed the key (set its code to 0).</summary>
+        /// <summary>Shift+Tab, which has no character: the editor takes nothing for it.</summary>
+        public const char ShiftTab = '\u21E4';
+
+        /// <summary>Raises the key events of each character of the text on the live hooks ("\n" is Enter, ShiftTab
+        /// Shift+Tab), the editor taking the character (typeIntoEditor) between the key's down and up, as it does in the
+        /// IDE, unless a hook consumed the key (set its code to 0).</summary>
         public static void Type(string text, Action<string> typeIntoEditor)
         {
             foreach (char c in text)
             {
-                short shift = (short)(char.IsUpper(c) || ")!@#$%^&*(_+{}|:\"<>?~".IndexOf(c) >= 0 ? 1 : 0);
+                short shift = (short)(char.IsUpper(c) || ")!@#$%^&*(_+{}|:\"<>?~".IndexOf(c) >= 0 || c == ShiftTab ? 1 : 0);
                 short key = KeyCode(c);
                 List<CKeyboardEvents> live;
                 lock (hooks)
@@ -44,7 +47,7 @@ namespace DraraRenStandIn
                     hook.KeyDownEx?.Invoke(ref k, ref s);
                     consumed |= k == 0;
                 }
-                if (!consumed)
+                if (!consumed && c != ShiftTab)
                     typeIntoEditor(c.ToString());
                 foreach (var hook in live)
                 {
@@ -66,7 +69,7 @@ namespace DraraRenStandIn
                 case '\n': return 13;
                 case ' ': return 32;
                 case '\b': return 8;
-                case '\t': return 9;
+                case '\t': case ShiftTab: return 9;
                 case ';': case ':': return 0xBA;
                 case '=': case '+': return 0xBB;
                 case ',': case '<': return 0xBC;

@@ -640,7 +640,7 @@ Namespace KeyboardHook
 
 #Region "EVENT HANDLERS"
 
-        Private Sub m_oCmdSpy_AfterExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object)
+        Private Sub m_oCmdSpy_AfterExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object) Handles m_oCmdSpy.AfterExecute
             ' The setting is read again when the Options dialog closes, so a change applies
             ' without reloading.
             If Guid = "{5EFC7975-14BC-11CF-9B2B-00AA00573819}" AndAlso ID = 264 Then
@@ -675,7 +675,7 @@ Namespace KeyboardHook
             End If
         End Sub
 
-        Private Sub m_oWindowEvents_WindowActivated(ByVal GotFocus As EnvDTE.Window, ByVal LostFocus As EnvDTE.Window)
+        Private Sub m_oWindowEvents_WindowActivated(ByVal GotFocus As EnvDTE.Window, ByVal LostFocus As EnvDTE.Window) Handles m_oWindowEvents.WindowActivated
 
             ' The document is reset first, so a window with no text document leaves it Nothing and
             ' OnKeyDown then does nothing.
@@ -741,7 +741,7 @@ Namespace KeyboardHook
 
         End Sub
 
-        Private Sub m_oWindowEvents_WindowClosing(ByVal Window As EnvDTE.Window)
+        Private Sub m_oWindowEvents_WindowClosing(ByVal Window As EnvDTE.Window) Handles m_oWindowEvents.WindowClosing
             ' Key-down processing stays off until another window is activated.
             m_tdActiveTextDocument = Nothing
         End Sub

@@ -1,0 +1,26 @@
+// Stand-in for CodeSMART 10's AutoText manager COM component (WelmeVia.CAutoTextManagerClass, declared in 056), which
+// can't be had; ComStandIns (stubs/ole32) creates it for 046's AutoText (ParseUDParameters, ShowManager). It hands on
+// to the 2K5 edition's stand-in (CAutoTextManager2K5.cs): Show opens the AutoText manager window over the personal
+// database that Init gives, ParseUDParameters hands the entry's text back.
+using System.Runtime.InteropServices;
+using WelmeVia;
+
+namespace TextSuggest2K5StandIn
+{
+    [Guid("7E5C50C2-BE3C-4D74-B424-3A3AD8F74D77"), ClassInterface(ClassInterfaceType.None)]
+    public sealed class CAutoTextManager10 : _CAutoTextManager
+    {
+        private readonly CAutoTextManager2K5 manager = new CAutoTextManager2K5();
+
+        public void Init(ref EnvDTE80.DTE2 DTEObject, ref EnvDTE.AddIn AddInObject, ref DraraRen.CAppSettings AppSettingsObject_HKCU, ref DraraRen.CAppSettings AppSettingsObject_HKLM, ref DAO.Database oPersonalDb, ref DAO.Database oTeamDb, ref DAO.Workspace csWorkspace)
+        {
+            EnvDTE.DTE dte = DTEObject as EnvDTE.DTE;
+            CyvaTor.CAppSettings none = null;
+            manager.Init(ref dte, ref AddInObject, ref none, ref none, ref oPersonalDb, ref oTeamDb, ref csWorkspace);
+        }
+
+        public void Show(ref string SeekWord, ref string NewText, ref string Language) => manager.Show();
+
+        public string ParseUDParameters(ref int MacroID, ref string sText) => manager.ParseUDParameters(ref MacroID, ref sText);
+    }
+}
