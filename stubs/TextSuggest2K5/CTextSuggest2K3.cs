@@ -2,7 +2,8 @@
 // in 090), which can't be had; ComStandIns (stubs/ole32) creates it for 090's SubsystemTextSuggest, which 016's
 // keyboard hook hands each key typed in a code document. A key that ends an AutoText alias (ProcessKey given the
 // alias and its body) shows the body in the 2K5 edition's AutoText tip window (CAutoText.cs), unless the HKCU
-// setting TextSuggest\EnableTextSuggestList is 0; any other key, Hide and Shutdown take the tip away. ShowManager
+// setting TextSuggest\EnableTextSuggestList is 0; any other key, Hide and Shutdown take the tip away. No suggestion
+// list is made (Visible is False), so the hook expands the alias itself on its keys. ShowManager
 // shows the SmartComplete manager window (ManagerWindows.cs), whose OK saves that setting.
 using System;
 using System.Runtime.InteropServices;
@@ -44,7 +45,9 @@ namespace TextSuggest2K5StandIn
                 tip.HideTipWindow();
         }
 
-        public bool Visible => tip.Visible;
+        // Visible tells whether the suggestion list, which takes the keys (016's hook then hands them here), is up: none
+        // is made here; the AutoText tip takes no keys.
+        public bool Visible => false;
 
         public void Hide() => tip.HideTipWindow();
 

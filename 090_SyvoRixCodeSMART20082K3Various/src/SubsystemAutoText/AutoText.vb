@@ -50,11 +50,12 @@ Namespace SubsystemAutoText
 
 		Private Declare Function VkKeyScan Lib "user32" Alias _
 		 "VkKeyScanA" (ByVal AChar As Byte) As Short
+		' Mono can't hand over Nothing for a ByVal String of a Declare; as LPStr it goes as a null pointer.
 		Private Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" ( _
 		ByVal hWnd1 As Integer, _
 		ByVal hWnd2 As Integer, _
 		ByVal lpsz1 As String, _
-		ByVal lpsz2 As String) As Integer
+		<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpsz2 As String) As Integer
 		Private Declare Function IsWindowVisible Lib "user32" Alias "IsWindowVisible" _
 		(ByVal hwnd As Integer) As Integer
 		Private Declare Sub ODS Lib "kernel32" Alias "OutputDebugStringA" _
