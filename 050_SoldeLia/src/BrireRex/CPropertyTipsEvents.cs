@@ -14,9 +14,10 @@ namespace BrireRex
 
     /// <summary>
     /// The managed events of the source interface __CPropertyTips; the runtime hands each
-    /// subscription to __CPropertyTips_EventProvider.
+    /// subscription to __CPropertyTips_EventProvider. Mono has no event providers: it calls the
+    /// component's own implementation of this interface, found by the Guid.
     /// </summary>
-    [ComEventInterface(typeof(__CPropertyTips), typeof(__CPropertyTips_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [ComEventInterface(typeof(__CPropertyTips), typeof(__CPropertyTips_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("5C0E8F6B-3A7D-4E21-9B84-D2F61A07C3E5")]
     public interface __CPropertyTips_Event
     {
         event __CPropertyTips_OnTimerEventHandler OnTimer;

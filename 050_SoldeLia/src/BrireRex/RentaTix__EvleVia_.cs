@@ -263,9 +263,9 @@ namespace BrireRex
         /// </summary>
         [DispId(1610809345)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void Init([In(), Out(), MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject, 
-                        [In(), Out(), MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE VBEObject, 
-                        [In(), Out()] ref int hMainWnd);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject, 
+                        [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE VBEObject, 
+                        ref int hMainWnd);
         
         [DispId(1610809346)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
@@ -281,13 +281,13 @@ namespace BrireRex
         /// </summary>
         [DispId(1610809348)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void AddItem([In(), Out(), MarshalAs(UnmanagedType.BStr)] ref string String1, 
-                        [In(), Out(), Optional(), MarshalAs(UnmanagedType.BStr)] ref string String2);
+        void AddItem([MarshalAs(UnmanagedType.BStr)] ref string String1, 
+                        [Optional(), MarshalAs(UnmanagedType.BStr)] ref string String2);
         
         [DispId(1610809349)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void ShowTipWindow([In(), Out()] ref int X, 
-                        [In(), Out()] ref int Y);
+        void ShowTipWindow(ref int X, 
+                        ref int Y);
         
         [DispId(1610809350)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
@@ -303,7 +303,7 @@ namespace BrireRex
         
         [DispId(1610809353)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void SetTimerInterval([In(), Out()] ref int iInterval);
+        void SetTimerInterval(ref int iInterval);
     }
     
     /// <summary>
@@ -328,9 +328,9 @@ namespace BrireRex
         
         [DispId(1610809345)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void Init([In(), Out(), MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject, 
-                        [In(), Out(), MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE VBEObject, 
-                        [In(), Out()] ref int hMainWnd);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject, 
+                        [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE VBEObject, 
+                        ref int hMainWnd);
         
         [DispId(1610809346)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
@@ -342,13 +342,13 @@ namespace BrireRex
         
         [DispId(1610809348)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void AddItem([In(), Out(), MarshalAs(UnmanagedType.BStr)] ref string String1, 
-                        [In(), Out(), Optional(), MarshalAs(UnmanagedType.BStr)] ref string String2);
+        public virtual extern void AddItem([MarshalAs(UnmanagedType.BStr)] ref string String1, 
+                        [Optional(), MarshalAs(UnmanagedType.BStr)] ref string String2);
         
         [DispId(1610809349)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void ShowTipWindow([In(), Out()] ref int X, 
-                        [In(), Out()] ref int Y);
+        public virtual extern void ShowTipWindow(ref int X, 
+                        ref int Y);
         
         [DispId(1610809350)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
@@ -364,7 +364,7 @@ namespace BrireRex
         
         [DispId(1610809353)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void SetTimerInterval([In(), Out()] ref int iInterval);
+        public virtual extern void SetTimerInterval(ref int iInterval);
     }
 }
 
