@@ -4,9 +4,10 @@
 // database's table CodeLibrary (ItemID, ParentID, Name, Code; made empty on the first use; a row without code is a
 // folder, ParentID 0 is the top). Its commands: InsertInCode puts the selected item's code at the caret of the
 // active document, CopyToClipboard copies it, Refresh reads the table again, InsertIterativeCode asks the add-in
-// (InsertIterativeCodeAsked) to insert the selected item, keyed by its ItemID, as iterative code; the others (new
-// folder or item, rename, delete, split style) need the component's own dialogs and are not handled. The tree asks
-// for no popup menu.
+// (InsertIterativeCodeAsked) to insert the selected item, keyed by its ItemID, as iterative code. NewFolder and NewItem
+// ask in a plain window for the name (and the item's code) and add the row under the selected folder (the selected
+// item's folder; the top when none is selected), Rename asks for the selected node's new name, Delete removes it with
+// all that it holds; the tree is read again after each. Split style is not handled. The tree asks for no popup menu.
 using System;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
@@ -94,8 +95,97 @@ namespace CodeLibraryStandIn
                 case "CodeLibrary_Refresh":
                     Load();
                     return true;
+                case "CodeLibrary_NewFolder":
+                case "CodeLibrary_NewItem":
+                    string newCode = CommandName.EndsWith("Folder") ? null : "";
+                    string newName = pane == null ? null : Ask(newCode == null ? "New Folder" : "New Item", "", ref newCode);
+                    if (newName != null)
+                    {
+                        TreeNode folder = node != null && code != null ? node.Parent : node;
+                        int id = 1;
+                        DAO.Recordset rs = database.OpenRecordset(Table, DAO.RecordsetTypeEnum.dbOpenTable);
+                        for (; !rs.EOF; rs.MoveNext())
+                            id = Math.Max(id, Convert.ToInt32(rs.Fields["ItemID"].Value) + 1);
+                        rs.AddNew();
+                        rs.Fields["ItemID"].Value = id;
+                        rs.Fields["ParentID"].Value = folder == null ? 0 : Convert.ToInt32(folder.Name);
+                        rs.Fields["Name"].Value = newName;
+                        if (newCode != null)
+                            rs.Fields["Code"].Value = newCode;
+                        rs.Update();
+                        rs.Close();
+                        Load();
+                        pane.Tree.SelectedNode = pane.Tree.Nodes.Find(id.ToString(), true)[0];
+                    }
+                    return true;
+                case "CodeLibrary_Rename":
+                    string noCode = null;
+                    newName = node == null ? null : Ask("Rename", node.Text, ref noCode);
+                    if (newName != null)
+                    {
+                        DAO.Recordset rs = Row(node.Name);
+                        rs.Edit();
+                        rs.Fields["Name"].Value = newName;
+                        rs.Update();
+                        rs.Close();
+                        Load();
+                    }
+                    return true;
+                case "CodeLibrary_Delete":
+                    if (node != null)
+                    {
+                        Delete(node);
+                        Load();
+                    }
+                    return true;
                 default:
                     return false;
+            }
+        }
+
+        /// <summary>The table open at the row whose ItemID is given.</summary>
+        private DAO.Recordset Row(string id)
+        {
+            DAO.Recordset rs = database.OpenRecordset(Table, DAO.RecordsetTypeEnum.dbOpenTable);
+            while (!rs.EOF && Convert.ToString(rs.Fields["ItemID"].Value) != id)
+                rs.MoveNext();
+            return rs;
+        }
+
+        private void Delete(TreeNode node)
+        {
+            foreach (TreeNode child in node.Nodes)
+                Delete(child);
+            DAO.Recordset rs = Row(node.Name);
+            if (!rs.EOF)
+                rs.Delete();
+            rs.Close();
+        }
+
+        /// <summary>
+        /// A plain window asking for a name and, unless code is null, the code; the name, or null when it is cancelled or
+        /// left empty.
+        /// </summary>
+        private static string Ask(string title, string name, ref string code)
+        {
+            using (var form = new Form { Text = title, Width = 420, Height = code == null ? 120 : 320 })
+            {
+                var txtName = new TextBox { Name = "txtName", Text = name, Dock = DockStyle.Top };
+                var txtCode = new TextBox { Name = "txtCode", Text = code, Multiline = true, AcceptsReturn = true, AcceptsTab = true, ScrollBars = ScrollBars.Both, Dock = DockStyle.Fill };
+                var btnOK = new Button { Name = "btnOK", Text = "OK", DialogResult = DialogResult.OK };
+                var btnCancel = new Button { Name = "btnCancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Left = btnOK.Width + 8 };
+                var buttons = new Panel { Dock = DockStyle.Bottom, Height = btnOK.Height + 8 };
+                buttons.Controls.AddRange(new Control[] { btnOK, btnCancel });
+                if (code != null)
+                    form.Controls.Add(txtCode);
+                form.Controls.AddRange(new Control[] { txtName, buttons });
+                form.AcceptButton = btnOK;
+                form.CancelButton = btnCancel;
+                if (form.ShowDialog() != DialogResult.OK || txtName.Text.Trim().Length == 0)
+                    return null;
+                if (code != null)
+                    code = txtCode.Text;
+                return txtName.Text.Trim();
             }
         }
 

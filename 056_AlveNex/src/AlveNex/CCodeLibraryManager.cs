@@ -28,7 +28,7 @@ namespace AlveNex
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030006)]
         void InsertInCode([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Text);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
-        bool HandleCommand([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CommandName);
+        bool HandleCommand([MarshalAs(UnmanagedType.BStr)] ref string CommandName);
     }
 
     /// <summary>
@@ -58,7 +58,7 @@ namespace AlveNex
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030006)]
         public virtual extern void InsertInCode([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Text);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
-        public virtual extern bool HandleCommand([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CommandName);
+        public virtual extern bool HandleCommand([MarshalAs(UnmanagedType.BStr)] ref string CommandName);
         [method: MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern event __CCodeLibraryManager_InsertIterativeCodeAskedEventHandler InsertIterativeCodeAsked;
         [method: MethodImpl(MethodImplOptions.InternalCall)]

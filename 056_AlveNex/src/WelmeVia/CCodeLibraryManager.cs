@@ -13,7 +13,7 @@ namespace WelmeVia
     public interface _CCodeLibraryManager
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
         void Create();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
@@ -28,7 +28,7 @@ namespace WelmeVia
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030006)]
         void InsertInCode([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Text);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
-        bool HandleCommand([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CommandName);
+        bool HandleCommand([MarshalAs(UnmanagedType.BStr)] ref string CommandName);
     }
 
     /// <summary>
@@ -43,7 +43,7 @@ namespace WelmeVia
     public class CCodeLibraryManagerClass : _CCodeLibraryManager, CCodeLibraryManager, __CCodeLibraryManager_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
         public virtual extern void Create();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
@@ -58,7 +58,7 @@ namespace WelmeVia
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030006)]
         public virtual extern void InsertInCode([In, Out, MarshalAs(UnmanagedType.BStr)] ref string Name, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Text);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
-        public virtual extern bool HandleCommand([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CommandName);
+        public virtual extern bool HandleCommand([MarshalAs(UnmanagedType.BStr)] ref string CommandName);
         [method: MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern event __CCodeLibraryManager_InsertIterativeCodeAskedEventHandler InsertIterativeCodeAsked;
         [method: MethodImpl(MethodImplOptions.InternalCall)]
@@ -87,7 +87,7 @@ namespace WelmeVia
     /// The managed events of __CCodeLibraryManager; the runtime hands each subscription to
     /// __CCodeLibraryManager_EventProvider.
     /// </summary>
-    [ComEventInterface(typeof(__CCodeLibraryManager), typeof(__CCodeLibraryManager_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [ComEventInterface(typeof(__CCodeLibraryManager), typeof(__CCodeLibraryManager_EventProvider)), TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("9FEDED08-AF61-4DDD-8CEB-2C8C5775BF5B")]
     public interface __CCodeLibraryManager_Event
     {
         event __CCodeLibraryManager_InsertIterativeCodeAskedEventHandler InsertIterativeCodeAsked;
