@@ -4,10 +4,11 @@
 // database's table CodeLibrary (ItemID, ParentID, Name, Code; made empty on the first use; a row without code is a
 // folder, ParentID 0 is the top). Its commands: InsertInCode puts the selected item's code at the caret of the
 // active document, CopyToClipboard copies it, Refresh reads the table again, InsertIterativeCode asks the add-in
-// (InsertIterativeCodeAsked) to insert the selected item, keyed by its ItemID, as iterative code. NewFolder and NewItem
-// ask in a plain window for the name (and the item's code) and add the row under the selected folder (the selected
-// item's folder; the top when none is selected), Rename asks for the selected node's new name, Delete removes it with
-// all that it holds; the tree is read again after each. Split style is not handled. The tree asks for no popup menu.
+// (InsertIterativeCodeAsked) to insert the selected item, keyed by its ItemID, as iterative code. NewFolder and
+// NewItem ask in a plain window for the name (first offered: "New Folder", "New Item") and the item's code, and add
+// the row under the selected folder (the selected item's folder; the top when none is selected); Rename asks for the
+// selected node's new name, Delete removes it with all that it holds; the tree is read again after each. Split style
+// is not handled. The tree asks for no popup menu.
 using System;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
@@ -98,7 +99,8 @@ namespace CodeLibraryStandIn
                 case "CodeLibrary_NewFolder":
                 case "CodeLibrary_NewItem":
                     string newCode = CommandName.EndsWith("Folder") ? null : "";
-                    string newName = pane == null ? null : Ask(newCode == null ? "New Folder" : "New Item", "", ref newCode);
+                    string title = newCode == null ? "New Folder" : "New Item";
+                    string newName = pane == null ? null : Ask(title, title, ref newCode);
                     if (newName != null)
                     {
                         TreeNode folder = node != null && code != null ? node.Parent : node;

@@ -11,9 +11,12 @@ Partial Public Class SyvoRixCodeSMART20082K5ConnectorTests
                End Sub
     End Function
 
+    ''' <summary>The Code Library Explorer's tree, no node selected (the tests of the class share the library).</summary>
     Private Function LibraryTree() As TreeView
         Exec("CodeLibraryManager")
-        Return CType(m_oIde.ToolWindowsMade.Last().Form.Controls.Find("tvwLibrary", True)(0), TreeView)
+        Dim tvwLibrary = CType(m_oIde.ToolWindowsMade.Last().Form.Controls.Find("tvwLibrary", True)(0), TreeView)
+        tvwLibrary.SelectedNode = Nothing
+        Return tvwLibrary
     End Function
 
     ' The Code Library Explorer's New Folder, New Item and Insert In Code
