@@ -4,7 +4,7 @@
 // changed, the language and file type of a document, the add-in's folders (MyCsDocsFolder in the user's documents,
 // AppDataFolder in the user's application data, each with the trailing backslash its callers join file names to);
 // errors are reported on the error output and in Errors.log in MyCsDocsFolder (and in a message box unless asked
-// not to); the unregistered version's warning is a message box. It has no help system. The members that no job calls throw NotImplementedException.
+// not to); the unregistered version's warning is a message box. Its help viewer (htmlhelp, CHtmlHelp.cs) names the topic asked. The members that no job calls throw NotImplementedException.
 using System;
 using System.Linq;
 using System.Windows.Forms;
@@ -34,6 +34,8 @@ namespace DraraRenStandIn
             Tuple.Create(CEFP_MaxDepth.depthClasses, vsCMElement.vsCMElementClass),
             Tuple.Create(CEFP_MaxDepth.depthNamespaces, vsCMElement.vsCMElementNamespace),
         };
+
+        private readonly CHtmlHelp help = new CHtmlHelp();
 
         public void InitHtmlHelp()
         {
@@ -155,7 +157,7 @@ namespace DraraRenStandIn
             get { return System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Folder) + "\\"; }
         }
 
-        DraraRen.CHtmlHelp DraraRen._CSuppGlobal.htmlhelp { get { throw new NotImplementedException(); } }
+        DraraRen.CHtmlHelp DraraRen._CSuppGlobal.htmlhelp { get { return help; } }
         AxVisualLogger.VisualLogger DraraRen._CSuppGlobal.VLogger { get { throw new NotImplementedException(); } }
         int DraraRen._CSuppGlobal.hMainWnd { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }
         string DraraRen._CSuppGlobal.FileVersion { get { throw new NotImplementedException(); } set { throw new NotImplementedException(); } }

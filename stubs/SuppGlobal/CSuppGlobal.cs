@@ -4,7 +4,7 @@
 // user's CodeSMART application data folder), ProcessError (writes the error to Errors.log in the documents folder and
 // shows it in a message box unless bNoMsgBox is set), ShowWarning (the evaluation version's warning in a message box), and the code element at or first below a point and whether a document
 // may be changed, handed on to the 2K5 support library's stand-in (the help viewer isn't rebuilt: InitHtmlHelp has nothing
-// to prepare). The rest of the COM interface throws NotImplementedException: a class can't implement an interface in
+// to prepare, and htmlhelp, CHtmlHelp.cs, names the topic asked). The rest of the COM interface throws NotImplementedException: a class can't implement an interface in
 // part.
 using System;
 using System.IO;
@@ -95,7 +95,7 @@ namespace SuppGlobalStandIn
         void _CSuppGlobal.set_VSVersion(ref string p0) => throw new NotImplementedException();
         string _CSuppGlobal.get_VSEdition() => throw new NotImplementedException();
         void _CSuppGlobal.set_VSEdition(ref string p0) => throw new NotImplementedException();
-        CHtmlHelp _CSuppGlobal.htmlhelp => throw new NotImplementedException();
+        SolvaRen.CHtmlHelp _CSuppGlobal.htmlhelp { get; } = new CHtmlHelp();
         AxVisualLogger.VisualLogger _CSuppGlobal.VLogger => throw new NotImplementedException();
         string _CSuppGlobal.STANDARD_SCC_MESSAGE => throw new NotImplementedException();
     }

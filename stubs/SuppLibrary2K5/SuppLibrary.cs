@@ -10,7 +10,8 @@
 // add-in's documents and application data folders (for the Options dialog, 057). A
 // project-wide run leaves out the items that could not be had (which other ones its settings leave out is not
 // known here). The help
-// viewer isn't rebuilt: InitHtmlHelp has nothing to prepare. The other members throw NotImplementedException.
+// viewer isn't rebuilt: InitHtmlHelp has nothing to prepare, and htmlhelp (CHtmlHelp.cs) names the topic asked. The
+// other members throw NotImplementedException.
 using System;
 using System.Linq;
 using System.Runtime.InteropServices;
@@ -156,7 +157,7 @@ namespace SuppLibrary2K5StandIn
         /// <summary>The add-in's folders (with the trailing separator that callers join names to), as VS 2003's.</summary>
         public string AppDataFolder => System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "CodeSMART") + System.IO.Path.DirectorySeparatorChar;
         public string MyCsDocsFolder => System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "CodeSMART") + System.IO.Path.DirectorySeparatorChar;
-        public CHtmlHelp htmlhelp => throw new NotImplementedException();
+        public CyvaTor.CHtmlHelp htmlhelp { get; } = new CHtmlHelp();
         public AxVisualLogger.VisualLogger VLogger => throw new NotImplementedException();
         public string STANDARD_SCC_MESSAGE => throw new NotImplementedException();
     }
