@@ -415,9 +415,7 @@ Namespace AppCommandbars
 					StdNoDocActiveMessage(True)
 					Exit Sub
 				End If
-				' This is the only wizard that needs a Visual Basic document rather than C#.
-				' Copying a C# guard into it would block it in the documents it targets.
-				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
+				If IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltCSharp) = False Then
 					StdNoDocActiveMessage(True)
 					Exit Sub
 				End If

@@ -143,7 +143,7 @@ Namespace AppCommandbars
                 If [add] Then
                     If Not Globals.Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) Then Exit Sub
                     If Not GlobalTypes.g_WindowHandler.ActiveEditorWindowType = _
-                    ActiveEditorWindowTypeEnum.wtNone Then
+                    ActiveEditorWindowTypeEnum.wtTextDocument Then
                         Globals.Utils.StdNoDocActiveMessage(False)
                         Exit Sub
                     End If
