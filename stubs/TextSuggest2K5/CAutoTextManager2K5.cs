@@ -21,6 +21,9 @@ namespace TextSuggest2K5StandIn
 
         public void Show() => ManagerWindows.ShowAutoTextManager(database);
 
+        /// <summary>CodeSMART 10's Show: at the entry seekWord, or with newText as a new entry's text in the language named.</summary>
+        internal void Show(string seekWord, string newText, string language) => ManagerWindows.ShowAutoTextManager(database, seekWord, newText, language);
+
         public string ParseUDParameters(ref int MacroID, ref string sText) => sText;
     }
 }

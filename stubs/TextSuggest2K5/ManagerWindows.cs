@@ -2,7 +2,7 @@
 // (CAutoTextManager2K5.cs, CAutoTextManager2K3.cs, CTextSuggest2K5.cs, CTextSuggest2K3.cs), since those components
 // can't be had. The AutoText manager lists the personal database's AutoText entries (table MacroDefs: MacroID, LangID,
 // Alias, Code, Enabled); Add saves the fields as a new entry, Save writes them to the selected one, Delete removes
-// it. The SmartComplete manager turns the SmartComplete list (HKCU TextSuggest\EnableTextSuggestList) on or off on OK.
+// it. CodeSMART 10's manager (CAutoTextManager10.cs) opens it at an alias, or with a new entry's text and language. The SmartComplete manager turns the SmartComplete list (HKCU TextSuggest\EnableTextSuggestList) on or off on OK.
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
@@ -13,10 +13,25 @@ namespace TextSuggest2K5StandIn
     {
         private const string Table = "MacroDefs";
 
-        internal static void ShowAutoTextManager(DAO.Database database)
+        /// <summary>
+        /// Shows the AutoText manager modal, at the entry whose alias is seek where one is given, else with the fields
+        /// holding newText in the language named (CodeSMART 10's new entry from the selection).
+        /// </summary>
+        internal static void ShowAutoTextManager(DAO.Database database, string seek = "", string newText = "", string language = "")
         {
             using (var form = new AutoTextManagerForm(database))
+            {
+                if (form.cboLanguage.Items.Contains(language))
+                    form.cboLanguage.SelectedItem = language;
+                form.txtCode.Text = newText;
+                foreach (ListViewItem item in form.lvwItems.Items)
+                    if (seek.Length > 0 && string.Equals(item.Text, seek, StringComparison.OrdinalIgnoreCase))
+                    {
+                        item.Selected = true;
+                        break;
+                    }
                 form.ShowDialog();
+            }
         }
 
         /// <summary>Shows the SmartComplete manager modal; True when its OK changed the enable setting.</summary>
@@ -40,11 +55,11 @@ namespace TextSuggest2K5StandIn
         private sealed class AutoTextManagerForm : Form
         {
             private readonly DAO.Database database;
-            private readonly ListView lvwItems = new ListView { Name = "lvwItems", View = View.Details, FullRowSelect = true, MultiSelect = false, HideSelection = false, Left = 10, Top = 10, Width = 200, Height = 300 };
-            private readonly ComboBox cboLanguage = new ComboBox { Name = "cboLanguage", DropDownStyle = ComboBoxStyle.DropDownList, Left = 220, Top = 10, Width = 200 };
+            internal readonly ListView lvwItems = new ListView { Name = "lvwItems", View = View.Details, FullRowSelect = true, MultiSelect = false, HideSelection = false, Left = 10, Top = 10, Width = 200, Height = 300 };
+            internal readonly ComboBox cboLanguage = new ComboBox { Name = "cboLanguage", DropDownStyle = ComboBoxStyle.DropDownList, Left = 220, Top = 10, Width = 200 };
             private readonly TextBox txtAlias = new TextBox { Name = "txtAlias", Left = 220, Top = 40, Width = 200 };
             private readonly CheckBox chkEnabled = new CheckBox { Name = "chkEnabled", Text = "Enabled", Checked = true, Left = 430, Top = 40 };
-            private readonly TextBox txtCode = new TextBox { Name = "txtCode", Multiline = true, AcceptsReturn = true, AcceptsTab = true, Left = 220, Top = 70, Width = 300, Height = 200 };
+            internal readonly TextBox txtCode = new TextBox { Name = "txtCode", Multiline = true, AcceptsReturn = true, AcceptsTab = true, Left = 220, Top = 70, Width = 300, Height = 200 };
             private readonly Dictionary<int, string> languages = new Dictionary<int, string>();
 
             internal AutoTextManagerForm(DAO.Database database)

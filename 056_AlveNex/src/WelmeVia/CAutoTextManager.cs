@@ -14,12 +14,12 @@ namespace WelmeVia
     public interface _CAutoTextManager
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
-        void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
-        void Show([In, Out, MarshalAs(UnmanagedType.BStr)] ref string SeekWord, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string NewText, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Language);
+        void Show([MarshalAs(UnmanagedType.BStr)] ref string SeekWord, [MarshalAs(UnmanagedType.BStr)] ref string NewText, [MarshalAs(UnmanagedType.BStr)] ref string Language);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        string ParseUDParameters([In, Out] ref int MacroID, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText);
+        string ParseUDParameters(ref int MacroID, [MarshalAs(UnmanagedType.BStr)] ref string sText);
     }
 
     /// <summary>
@@ -34,11 +34,11 @@ namespace WelmeVia
     public class CAutoTextManagerClass : _CAutoTextManager, CAutoTextManager
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030000)]
-        public virtual extern void Init([In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [In, Out, MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oPersonalDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database oTeamDb, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace csWorkspace);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030001)]
-        public virtual extern void Show([In, Out, MarshalAs(UnmanagedType.BStr)] ref string SeekWord, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string NewText, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string Language);
+        public virtual extern void Show([MarshalAs(UnmanagedType.BStr)] ref string SeekWord, [MarshalAs(UnmanagedType.BStr)] ref string NewText, [MarshalAs(UnmanagedType.BStr)] ref string Language);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030002)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string ParseUDParameters([In, Out] ref int MacroID, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string sText);
+        public virtual extern string ParseUDParameters(ref int MacroID, [MarshalAs(UnmanagedType.BStr)] ref string sText);
     }
 }
