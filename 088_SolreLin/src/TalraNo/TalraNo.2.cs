@@ -87,7 +87,7 @@ namespace TalraNo
 		/// </summary>
 		[DispId(1610809344)]
 		[MethodImpl(MethodImplOptions.InternalCall)]
-		public virtual extern void Init([In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [In][Out][MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [In][Out][MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [In][Out][MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [In][Out][MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [In][Out][MarshalAs(UnmanagedType.Interface)] ref DAO.Database TeamDB, [In][Out][MarshalAs(UnmanagedType.Interface)] ref DAO.Database PersonalDB, [In][Out] ref bool EmptyGrid);
+		public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref EnvDTE80.DTE2 DTEObject, [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.AddIn AddInObject, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKCU, [MarshalAs(UnmanagedType.Interface)] ref DraraRen.CAppSettings AppSettingsObject_HKLM, [MarshalAs(UnmanagedType.Interface)] ref DAO.Workspace WorkspaceObject, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database TeamDB, [MarshalAs(UnmanagedType.Interface)] ref DAO.Database PersonalDB, [In][Out] ref bool EmptyGrid);
 
 		[DispId(1610809345)]
 		[MethodImpl(MethodImplOptions.InternalCall)]

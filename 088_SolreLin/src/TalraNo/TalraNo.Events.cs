@@ -13,10 +13,11 @@ namespace TalraNo
 
     /// <summary>
     /// The managed events of the source interface __CXmlAnalyzer; the runtime hands each subscription
-    /// to __CXmlAnalyzer_EventProvider.
+    /// to __CXmlAnalyzer_EventProvider. Mono subscribes through the component's own implementation of
+    /// this interface, found by the Guid.
     /// </summary>
     [ComEventInterface(typeof(__CXmlAnalyzer), typeof(__CXmlAnalyzer_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("3B8E6C52-0D7F-4A19-9E64-C5A21F7D8B30")]
     public interface __CXmlAnalyzer_Event
     {
         event __CXmlAnalyzer_FindMenuPopupAskedEventHandler FindMenuPopupAsked;
