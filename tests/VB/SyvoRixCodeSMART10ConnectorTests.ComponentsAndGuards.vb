@@ -2,7 +2,8 @@ Imports Xunit
 
 ''' <summary>
 ''' 049's commands that create the XML comment templates manager, the AutoText manager and the code commenting analyzer,
-''' the C# event definition and its language guard, and AutoText from the selection, behind the evaluation check.
+''' the C# event definition and its language guard, and AutoText from the selection, behind the evaluation check; Online
+''' Documentation, which runs before it.
 ''' </summary>
 Partial Public Class SyvoRixCodeSMART10ConnectorTests
 
@@ -99,6 +100,16 @@ Partial Public Class SyvoRixCodeSMART10ConnectorTests
             End Sub)
 
         Assert.Contains("        public event EventHandler <System.EventArgs> Shipped", m_oIde.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub OnlineDocumentationNamesTheTopicAskedOfTheHelpViewer()
+        Start("Sample.vb", S_VB)
+        Dim bHandled As Boolean
+
+        Dim aShown = Shown(Sub() m_oConnect.Exec(S_PROGID & "OnlineDocumentation", EnvDTE.vsCommandExecOption.vsCommandExecOptionDoDefault, Nothing, Nothing, bHandled))
+
+        Assert.Equal({"CodeSMART Online Documentation: The help viewer isn't installed here. Topic asked: htm/IntroWhatIs.htm"}, aShown)
     End Sub
 
 End Class
