@@ -415,16 +415,37 @@ namespace VisualStudioStandIn
                     case Vb.OptionStatementSyntax o: return o.ToString();
                     case Cs.ConversionOperatorDeclarationSyntax c: return c.Type.ToString();
                 }
+                if (BaseName != null)
+                    return SimpleName(BaseName);
                 SyntaxToken name = NameToken;
                 return name.ValueText;
             }
         }
 
-        /// <summary>The name with those of the namespaces and types that hold it.</summary>
+        // A type's name without the namespaces and types before it (System.Object: Object).
+        private static string SimpleName(string name)
+        {
+            int depth = 0, last = -1;
+            for (int i = 0; i < name.Length; i++)
+            {
+                if (name[i] == '<' || name[i] == '(')
+                    depth++;
+                else if (name[i] == '>' || name[i] == ')')
+                    depth--;
+                else if (name[i] == '.' && depth == 0)
+                    last = i;
+            }
+            return name.Substring(last + 1);
+        }
+
+        /// <summary>The name with those of the namespaces and types that hold it (a base named in a declaration: as
+        /// written there).</summary>
         public string FullName
         {
             get
             {
+                if (BaseName != null)
+                    return BaseName;
                 CodeElement parent = Parent as CodeElement;
                 return parent != null && Kind != vsCMElement.vsCMElementParameter && Kind != vsCMElement.vsCMElementAttribute ? parent.FullName + "." + Name : Name;
             }
@@ -584,6 +605,8 @@ namespace VisualStudioStandIn
                     case Vb.EnumMemberDeclarationSyntax _: return new CodeTypeRef(this, ((CodeElement)Parent).Name);
                     case Vb.FieldDeclarationSyntax _: return new CodeTypeRef(this, AsClause(((Vb.VariableDeclaratorSyntax)node.Parent).AsClause, "Object"));
                     case Vb.AccessorStatementSyntax _: return ((CodeElement)Parent).Type;
+                    // A VB Sub New returns nothing, as a Sub: Visual Studio gives it a Void type.
+                    case Vb.SubNewStatementSyntax _: return new CodeTypeRef(this, "Void");
                 }
                 var asClause = declaration.GetType().GetProperty("AsClause");
                 if (asClause == null)
@@ -617,6 +640,37 @@ namespace VisualStudioStandIn
         public string DefaultValue
         {
             get { return InitExpression; }
+        }
+
+        /// <summary>An import statement's alias: A of Imports A = B or using A = B; else empty.</summary>
+        public string Alias
+        {
+            get
+            {
+                switch (node)
+                {
+                    case Cs.UsingDirectiveSyntax u: return u.Alias?.Name.Identifier.ValueText ?? "";
+                    case Vb.ImportsStatementSyntax i: return (i.ImportsClauses.FirstOrDefault() as Vb.SimpleImportsClauseSyntax)?.Alias?.Identifier.ValueText ?? "";
+                }
+                throw new NotImplementedException(Interfaces(Kind)[0].Name + ".get_Alias");
+            }
+        }
+
+        /// <summary>An import statement's namespace (or type): B of Imports A = B or using A = B;, System of using
+        /// System; (a VB XML namespace import: as written).</summary>
+        public object Namespace
+        {
+            get
+            {
+                switch (node)
+                {
+                    case Cs.UsingDirectiveSyntax u: return u.Name.ToString();
+                    case Vb.ImportsStatementSyntax i:
+                        Vb.ImportsClauseSyntax clause = i.ImportsClauses.FirstOrDefault();
+                        return clause is Vb.SimpleImportsClauseSyntax simple ? simple.Name.ToString() : clause?.ToString() ?? "";
+                }
+                throw new NotImplementedException(Interfaces(Kind)[0].Name + ".get_Namespace");
+            }
         }
 
         /// <summary>An attribute's arguments as written.</summary>
@@ -675,13 +729,18 @@ namespace VisualStudioStandIn
 
         private IEnumerable<string> BaseNames(bool inherited)
         {
+            // A type outside the file (a base named in a declaration): its declaration isn't read.
+            if (BaseName != null)
+                return Enumerable.Empty<string>();
             switch (node)
             {
                 case Cs.TypeDeclarationSyntax t:
                     var names = t.BaseList?.Types.Select(b => b.Type.ToString()).ToList() ?? new List<string>();
-                    // C# lists a class's base class first; an interface's bases are all interfaces.
+                    // C# lists a class's base class first; an interface's bases are all interfaces. A class that names
+                    // no base class derives from System.Object, which Visual Studio's C# code model gives as its base.
+                    bool baseClass = names.Count > 0 && !IsInterfaceName(names[0]);
                     if (node is Cs.ClassDeclarationSyntax)
-                        return inherited ? names.Take(names.Count > 0 && !IsInterfaceName(names[0]) ? 1 : 0) : names.Skip(names.Count > 0 && !IsInterfaceName(names[0]) ? 1 : 0);
+                        return inherited ? (baseClass ? names.Take(1) : new[] { "System.Object" }) : names.Skip(baseClass ? 1 : 0);
                     return inherited == node is Cs.InterfaceDeclarationSyntax ? names : Enumerable.Empty<string>();
                 case Vb.TypeBlockSyntax b:
                     return inherited ? b.Inherits.SelectMany(i => i.Types).Select(x => x.ToString()) : b.Implements.SelectMany(i => i.Types).Select(x => x.ToString());
@@ -904,7 +963,8 @@ namespace VisualStudioStandIn
             {
                 case vsCMPart.vsCMPartName: return Point(NameToken.SpanStart);
                 case vsCMPart.vsCMPartBody: return Point(Body()?[0] ?? throw new System.Runtime.InteropServices.COMException());
-                case vsCMPart.vsCMPartNavigate: return Point(Body() != null ? Navigate() : NameToken.SpanStart);
+                // Where Class View goes: into a block's body, but to a C# type's name (its header, before the brace).
+                case vsCMPart.vsCMPartNavigate: return Point(Body() != null && !(node is Cs.BaseTypeDeclarationSyntax) ? Navigate() : NameToken.SpanStart);
                 case vsCMPart.vsCMPartWhole: case vsCMPart.vsCMPartHeader: return Point(AttributesEnd);
             }
             return Point(node is Vb.ModifiedIdentifierSyntax || node is Cs.VariableDeclaratorSyntax ? Declaration.SpanStart : node.SpanStart);

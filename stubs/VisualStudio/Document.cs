@@ -26,7 +26,7 @@ namespace VisualStudioStandIn
                 Ide.RaiseLineChanged(this, first, last);
             };
             Saved = true;
-            Window = new Window(ide, this, null, Name);
+            Window = new Window(ide, this, null, Name) { ObjectKind = EnvDTE.Constants.vsViewKindCode };
             Window.Object = new TextWindow(Window).Proxy;
         }
 

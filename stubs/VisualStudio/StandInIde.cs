@@ -10,6 +10,9 @@ using System.ComponentModel.Design.Serialization;
 using System.IO;
 using System.Linq;
 using EnvDTE;
+using Microsoft.CodeAnalysis;
+using Cs = Microsoft.CodeAnalysis.CSharp.Syntax;
+using Vb = Microsoft.CodeAnalysis.VisualBasic.Syntax;
 
 namespace VisualStudioStandIn
 {
@@ -159,7 +162,8 @@ namespace VisualStudioStandIn
         /// <summary>The button image that a command bar control's CopyFace put on the clipboard.</summary>
         internal object CopiedFace { get; set; }
 
-        /// <summary>The names of the IDE's own commands that were executed (the stand-in runs only Edit.CommentSelection).</summary>
+        /// <summary>The names of the IDE's own commands that were executed (the stand-in runs Edit.CommentSelection,
+        /// Edit.UncommentSelection and Edit.CollapseToDefinitions).</summary>
         public List<string> ExecutedCommands { get; } = new List<string>();
 
         /// <summary>A Tools/Options page, as get_Properties reads it; its values can be set here.</summary>
@@ -281,7 +285,8 @@ namespace VisualStudioStandIn
             return optionsPages[category + "\\" + page];
         }
 
-        /// <summary>Runs an add-in's command by its full name; the IDE's own commands are only recorded.</summary>
+        /// <summary>Runs an add-in's command by its full name; the IDE's own commands are recorded, and of them
+        /// Edit.CommentSelection, Edit.UncommentSelection and Edit.CollapseToDefinitions run.</summary>
         public void ExecuteCommand(string commandName, string commandArgs)
         {
             Command command = Commands.List.FirstOrDefault(c => string.Equals(c.Name, commandName, StringComparison.OrdinalIgnoreCase));
@@ -295,30 +300,112 @@ namespace VisualStudioStandIn
                 ExecutedCommands.Add(commandName);
                 if (string.Equals(commandName, "Edit.CommentSelection", StringComparison.OrdinalIgnoreCase))
                     CommentSelection();
+                else if (string.Equals(commandName, "Edit.UncommentSelection", StringComparison.OrdinalIgnoreCase))
+                    UncommentSelection();
+                else if (string.Equals(commandName, "Edit.CollapseToDefinitions", StringComparison.OrdinalIgnoreCase))
+                    CollapseToDefinitions();
             }
             Events.CommandEvents.RaiseAfterExecute("{5EFC7975-14BC-11CF-9B2B-00AA00573819}", 0, commandArgs);
+        }
+
+        // The active document's line comment: ' in VB, // in C#; null for other text.
+        private string LineComment
+        {
+            get { return activeDocument?.Language == "Basic" ? "'" : activeDocument?.Language == "CSharp" ? "//" : null; }
+        }
+
+        // The lines that the selection covers (a selection that ends at a line's start leaves that line out), or the
+        // caret's line where nothing is selected: the first and the count.
+        private Tuple<int, int> SelectedLines()
+        {
+            TextBuffer buffer = activeDocument.TextDocument.Buffer;
+            TextSelection selection = activeDocument.Selection;
+            int bottom = selection.BottomLine;
+            if (!selection.IsEmpty && selection.BottomPoint.Index == buffer.LineStart(bottom))
+                bottom--;
+            return Tuple.Create(selection.TopLine, Math.Max(1, bottom - selection.TopLine + 1));
         }
 
         /// <summary>Edit.CommentSelection: the language's line comment before each non-blank line of the selection (the
         /// caret's line where nothing is selected), at the lines' least indentation.</summary>
         private void CommentSelection()
         {
-            string token = activeDocument?.Language == "Basic" ? "'" : activeDocument?.Language == "CSharp" ? "//" : null;
+            string token = LineComment;
             if (token == null)
                 return;
             TextBuffer buffer = activeDocument.TextDocument.Buffer;
-            TextSelection selection = activeDocument.Selection;
-            int bottom = selection.BottomLine;
-            if (!selection.IsEmpty && selection.BottomPoint.Index == buffer.LineStart(bottom))
-                bottom--;
-            var lines = Enumerable.Range(selection.TopLine, Math.Max(1, bottom - selection.TopLine + 1))
-                .Select(line => buffer.Get(buffer.LineStart(line), buffer.LineEnd(line))).ToList();
+            Tuple<int, int> range = SelectedLines();
+            int top = range.Item1;
+            var lines = Enumerable.Range(top, range.Item2).Select(line => buffer.Get(buffer.LineStart(line), buffer.LineEnd(line))).ToList();
             var indents = lines.Where(text => text.Trim().Length > 0).Select(text => text.Length - text.TrimStart().Length).ToList();
             if (indents.Count == 0)
                 return;
             for (int i = 0; i < lines.Count; i++)
                 if (lines[i].Trim().Length > 0)
-                    buffer.Replace(buffer.LineStart(selection.TopLine + i) + indents.Min(), buffer.LineStart(selection.TopLine + i) + indents.Min(), token);
+                    buffer.Replace(buffer.LineStart(top + i) + indents.Min(), buffer.LineStart(top + i) + indents.Min(), token);
+        }
+
+        /// <summary>Edit.UncommentSelection, the reverse of Edit.CommentSelection: one leading line comment of the
+        /// language (after the line's indentation) taken off each line of the selection, or of the caret's line; the
+        /// other lines stay as they are.</summary>
+        private void UncommentSelection()
+        {
+            string token = LineComment;
+            if (token == null)
+                return;
+            TextBuffer buffer = activeDocument.TextDocument.Buffer;
+            Tuple<int, int> range = SelectedLines();
+            for (int line = range.Item1; line < range.Item1 + range.Item2; line++)
+            {
+                string text = buffer.Get(buffer.LineStart(line), buffer.LineEnd(line));
+                int indent = text.Length - text.TrimStart().Length;
+                if (string.CompareOrdinal(text, indent, token, 0, token.Length) == 0)
+                    buffer.Replace(buffer.LineStart(line) + indent, buffer.LineStart(line) + indent + token.Length, "");
+            }
+        }
+
+        /// <summary>Edit.CollapseToDefinitions: the body of each member that has one (a method, constructor, operator,
+        /// property or event with accessors, of every type of the document) folded as an outlining section, from the
+        /// end of its declaration's line to its end (the closing brace, or End Sub ...), as the document keeps the
+        /// sections of EditPoint.OutlineSection. Types stay open; a member on one line has nothing to fold.</summary>
+        private void CollapseToDefinitions()
+        {
+            CodeModel model = activeDocument?.CodeModel;
+            if (model == null)
+                return;
+            TextDocument document = activeDocument.TextDocument;
+            TextBuffer buffer = document.Buffer;
+            foreach (SyntaxNode member in model.Root.DescendantNodes())
+            {
+                SyntaxNode header;
+                switch (member)
+                {
+                    case Cs.BaseMethodDeclarationSyntax method when method.Body != null:
+                        header = method.Body;
+                        break;
+                    case Cs.BasePropertyDeclarationSyntax property when property.AccessorList != null:
+                        header = property.AccessorList;
+                        break;
+                    case Vb.MethodBlockBaseSyntax method when !(method is Vb.AccessorBlockSyntax):
+                        header = method.BlockStatement;
+                        break;
+                    case Vb.PropertyBlockSyntax property:
+                        header = property.PropertyStatement;
+                        break;
+                    case Vb.EventBlockSyntax @event:
+                        header = @event.EventStatement;
+                        break;
+                    default:
+                        continue;
+                }
+                // A C# member's declaration ends before its body's brace: the fold starts at the end of the line of the
+                // declaration's last token; a VB one's at the end of its declaration statement's line.
+                int declarationEnd = model.IsBasic ? header.Span.End : header.GetFirstToken().GetPreviousToken().Span.End;
+                int start = buffer.LineEnd(buffer.LineOf(declarationEnd)), end = member.Span.End;
+                if (start >= end || document.Collapsed.Any(c => c.Item1.Index == start && c.Item2.Index == end))
+                    continue;
+                document.Collapsed.Add(Tuple.Create(new EditPoint(document, start), new EditPoint(document, end)));
+            }
         }
 
         public Document OpenFile(string viewKind, string fileName)

@@ -50,6 +50,8 @@ namespace VisualStudioStandIn
         /// <summary>A tool window's control, or a designer window's IDesignerHost.</summary>
         public object Object { get; internal set; }
 
+        /// <summary>The kind of the window's Object, as every window has one: a document's code window is the code
+        /// editor's (vsViewKindCode), its designer the designer's, a tool window the Guid it was made with.</summary>
         public string ObjectKind { get; internal set; }
 
         public string Caption
