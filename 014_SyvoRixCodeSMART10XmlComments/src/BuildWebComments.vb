@@ -208,14 +208,10 @@ Public Class BuildWebComments
             m_sInitialPath = slnpath
             SaveTextBox.Text = m_sInitialPath
         Else
-            ' The solution file name is removed to get its folder. TrimEnd strips characters from
-            ' the name's character set, and stops at the last "\" because a file name never
-            ' contains one. For example, "C:\Src\App\App.sln" becomes "C:\Src\App\". This also
-            ' changes the process's current directory.
-            slnpathsz = slntmp.FullName
-            Dim splist() As String = slnpathsz.Split("\".ToCharArray)
-            Dim spfinal As String = splist(splist.Length - 1)
-            System.IO.Directory.SetCurrentDirectory(slnpathsz.TrimEnd(spfinal.ToCharArray))
+            ' The solution's folder is the directory of its file: "C:\Src\App\App.sln" gives
+            ' "C:\Src\App". This also changes the process's current directory.
+            slnpathsz = System.IO.Path.GetDirectoryName(slntmp.FullName)
+            System.IO.Directory.SetCurrentDirectory(slnpathsz)
             SaveTextBox.Text = System.IO.Directory.GetCurrentDirectory()
         End If
         For Each prj In m_dteMain.Solution.Projects

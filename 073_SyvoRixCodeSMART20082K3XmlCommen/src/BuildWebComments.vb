@@ -203,7 +203,6 @@ Public Class BuildWebComments
         ' default directory to open
         Dim sRelToPath As String = ""
         Dim sFullName As String
-        Dim fname As String
 
 
         Try
@@ -217,16 +216,13 @@ Public Class BuildWebComments
         End Try
 
         ' A path remembered from the last run wins. Otherwise the box starts on the solution's
-        ' folder, which also becomes the process's current directory.
+        ' folder (the directory of its file, e.g. "C:\Src\App" for "C:\Src\App\App.sln"), which
+        ' also becomes the process's current directory.
         If sRelToPath.Length > 0 Then
             m_sInitialPath = sRelToPath
             Me.SaveTextBox.Text = m_sInitialPath
         Else
-            sFullName = oSlx.FullName
-            Dim stk0() As String = sFullName.Split(CChar("\"))
-
-            fname = stk0(stk0.Length - 1)
-            sFullName = sFullName.TrimEnd(fname.ToCharArray())
+            sFullName = System.IO.Path.GetDirectoryName(oSlx.FullName)
             System.IO.Directory.SetCurrentDirectory(sFullName)
 
             Me.SaveTextBox.Text = System.IO.Directory.GetCurrentDirectory()

@@ -238,8 +238,6 @@ Public Class BuildWebComments
         Dim solXmain As Solution = Nothing
         Dim sInitValue As String = ""
         Dim sSolutionName As String
-        Dim iSolName As String
-        Dim sArr() As String
         Dim exc As System.Exception
 
         Try
@@ -254,12 +252,8 @@ Public Class BuildWebComments
             m_sInitialPath = sInitValue
             SaveTextBox.Text = m_sInitialPath
         Else
-            sSolutionName = solXmain.FullName
-            ' The last piece after splitting on "\" is the solution file name, e.g. "App.sln" for
-            ' "C:\Src\App.sln".
-            sArr = sSolutionName.Split("\".ToCharArray)
-            iSolName = sArr(sArr.Length - 1)
-            sSolutionName = sSolutionName.TrimEnd(iSolName.ToCharArray)
+            ' The solution's folder is the directory of its file, e.g. "C:\Src" for "C:\Src\App.sln".
+            sSolutionName = Path.GetDirectoryName(solXmain.FullName)
             ' Setting and reading back the current directory puts the solution folder into the
             ' text box as a full path.
             Directory.SetCurrentDirectory(sSolutionName)
