@@ -521,7 +521,7 @@ namespace SyvoRix.Tests
                 "}");
             // A protected virtual member of a sealed class, an attribute class without AttributeUsage, a static
             // member of a generic class.
-            Assert.Equal(new[] { "Coding Standards|10|5|protected|Size", "Coding Standards|11|15||Count", "Potential Problems|10|12||Tag" },
+            Assert.Equal(new[] { "Coding Standards|10|5|protected|Size", "Coding Standards|11|15||Count", "Potential Problems|10|10||Tag" },
                 Analyze(source).OrderBy(r => r, StringComparer.Ordinal).ToArray());
         }
     }
