@@ -203,6 +203,7 @@ Public Class BuildWebComments
         ' default directory to open
         Dim sRelToPath As String = ""
         Dim sFullName As String
+        Dim fname As String
 
 
         Try

@@ -238,6 +238,8 @@ Public Class BuildWebComments
         Dim solXmain As Solution = Nothing
         Dim sInitValue As String = ""
         Dim sSolutionName As String
+        Dim iSolName As String
+        Dim sArr() As String
         Dim exc As System.Exception
 
         Try
