@@ -20,8 +20,25 @@ for dll in tests/CSharp/bin/Debug/SyvoRix.Tests.dll tests/VB/bin/Debug/SyvoRix.V
   # Mono finds the COM stand-ins' libole32.so (stubs/ole32) beside the tests. No test AppDomain: Mono's
   # unload of one can hang for good when it aborts the timer thread mid-sort (seen in CI). No parallel test
   # collections: Mono's WinForms hangs when two tests drive windows at once.
-  env -u XDG_CONFIG_HOME -u XDG_DATA_HOME HOME="$PWD/out/home" MONO_REGISTRY_PATH="$PWD/out/registry" \
-  LD_LIBRARY_PATH="$PWD/$(dirname "$dll")" timeout 1200 xvfb-run -a mono "$console" "$dll" -noshadow -appdomains denied -parallel none -xml "$xml" || status=1
+  # The runner's own exit code is kept: xvfb-run's teardown can end it with 1 of its own (under set -e, when its
+  # X server or xauth fails at the end), which says nothing of the tests.
+  rc="out/$(basename "$dll" .dll).rc"
+  for try in 1 2; do
+    rm -f "$rc"
+    env -u XDG_CONFIG_HOME -u XDG_DATA_HOME HOME="$PWD/out/home" MONO_REGISTRY_PATH="$PWD/out/registry" \
+    LD_LIBRARY_PATH="$PWD/$(dirname "$dll")" timeout 1200 xvfb-run -a bash -c '"$@"; echo $? > "'"$rc"'"' runner \
+      mono "$console" "$dll" -noshadow -appdomains denied -parallel none -xml "$xml"
+    code=$(cat "$rc" 2>/dev/null || echo "none")
+    # Mono 6.8 itself can die of a signal mid-run (a SIGSEGV in its reflection invoke, seen about once in ten
+    # runs): that run has no results, and the assembly is run once more from a clean home.
+    if [ "$try" = 1 ] && [ ! -f "$xml" ] && [ "$code" != "none" ] && [ "$code" -gt 128 ]; then
+      echo "$dll: the Mono runtime died of signal $((code - 128)) before the results; running it once more"
+      rm -rf out/home out/registry && mkdir -p out/home out/registry
+      continue
+    fi
+    break
+  done
+  [ "$code" = 0 ] || { echo "$dll: the test runner exited with $code"; status=1; }
   if [ -f "$xml" ]; then
     read -r t f e s < <(python3 - "$xml" <<'PY'
 import sys, xml.etree.ElementTree as ET
