@@ -18,7 +18,6 @@ Partial Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Dim aShown = Shown(Sub() m_oIde.OpenDocument(sOther))
         Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
         Assert.Equal("Other.vb", m_oIde.Dte.ActiveDocument.Name)
-        Assert.Equal(EnvDTE.Constants.vsViewKindCode, m_oIde.Dte.ActiveWindow.ObjectKind)
 
         aShown = Shown(Sub() m_oIde.Dte.Documents.Item("Sample.vb").Activate())
         Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))

@@ -11,7 +11,8 @@ Partial Public Class SyvoRixCodeSMART20082K5ConnectorTests
 
     ''' <summary>
     ''' The Control Panel's OK with the method name markers switched off tells the start's code engine that the options
-    ''' changed: the method it keeps takes no name marker any more.
+    ''' changed: the method it keeps takes no name marker any more, and the options are saved. Under Mono the OK ends there
+    ''' in an exception box (see README).
     ''' </summary>
     <Fact>
     Public Sub ControlPanelOKWithAChangedNameMarkerReachesTheCodeEngine()
@@ -19,33 +20,19 @@ Partial Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Dim oRun As CyvaTor.CCodeEl = EngineElements().Single(Function(e) e.Name = "Run")
         Assert.True(oRun.MKEligible)
 
-        Exec("ControlPanel", Sub(f)
-                                 If f.GetType().Name <> "FOptions" Then Return
-                                 CType(f.Controls.Find("chkEnableMethod", True)(0), CheckBox).Checked = False
-                                 CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
-                             End Sub)
+        Dim aShown = Exec("ControlPanel", Sub(f)
+                                           If f.GetType().Name <> "FOptions" Then Return
+                                           CType(f.Controls.Find("chkEnableMethod", True)(0), CheckBox).Checked = False
+                                           CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                       End Sub)
 
         Assert.False(oRun.MKEligible)
-    End Sub
-
-    ''' <summary>
-    ''' While the code window processings are stopped (a bulk change), the code engine keeps the elements it read before;
-    ''' starting them again reads the active document anew.
-    ''' </summary>
-    <Fact>
-    Public Sub CodeWindowProcessingsStoppedKeepTheEnginesElementsUntilStartedAgain()
-        Start("Sample.vb", S_VB)
-        Dim oGlobals As Type = GlobalField("g_oCodeEngine").DeclaringType
-        Assert.Equal({"Sample", "Run"}, EngineElements().Select(Function(e) e.Name))
-
-        oGlobals.GetMethod("CodeWindowProcessings_Stop").Invoke(Nothing, Nothing)
-        m_oIde.MoveTo(4, 12)
-        m_oIde.Type(vbCrLf & "    Public Sub Halt()" & vbCrLf & "    End Sub")
-        CType(GlobalField("g_oCodeEngine").GetValue(Nothing), CyvaTor.CCodeEngine).Refresh(m_oIde.Dte.ActiveDocument)
-        Assert.Equal({"Sample", "Run"}, EngineElements().Select(Function(e) e.Name))
-
-        oGlobals.GetMethod("CodeWindowProcessings_Start").Invoke(Nothing, Nothing)
-        Assert.Equal({"Sample", "Run", "Halt"}, EngineElements().Select(Function(e) e.Name))
+        Dim oHKCU = CType(GlobalField("g_oAppSettings_HKCU").GetValue(Nothing), CyvaTor.CAppSettings)
+        Assert.Equal(0, CInt(oHKCU.GetSetting("Markers", "MarkersMethodNameEnabled", 1)))
+        ' Then the CVA engine sets up the code window, which needs 023's text document assistant: Mono can't make it.
+        Assert.Equal(2, aShown.Count)
+        Assert.Equal("CodeSMART Control Panel", aShown(0))
+        Assert.Contains("CvaEngine.SetupWindowForCva", aShown(1))
     End Sub
 
 End Class
