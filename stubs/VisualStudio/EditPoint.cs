@@ -11,6 +11,9 @@ namespace VisualStudioStandIn
         private readonly TextDocument document;
         internal int Index;
 
+        /// <summary>A point of the selection (the caret, the anchor): an insertion where it stands leaves it after the text.</summary>
+        internal bool MovesPastInsertion;
+
         internal EditPoint(TextDocument document, int index, Type type = null)
             : base(type ?? typeof(EnvDTE.EditPoint), typeof(EnvDTE.EditPoint), typeof(EnvDTE80.EditPoint2), typeof(VirtualPoint))
         {

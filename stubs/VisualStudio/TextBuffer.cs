@@ -105,7 +105,8 @@ namespace VisualStudioStandIn
             points.Add(new WeakReference<EditPoint>(point));
         }
 
-        /// <summary>Replaces the text between two indexes; the points after it move with the text.</summary>
+        /// <summary>Replaces the text between two indexes; the points after it move with the text, and so do the selection's
+        /// points where text is inserted at them, as Visual Studio's caret does.</summary>
         public void Replace(int start, int end, string text)
         {
             if (start > end)
@@ -123,7 +124,7 @@ namespace VisualStudioStandIn
                 EditPoint point;
                 if (!reference.TryGetTarget(out point))
                     return true;
-                if (point.Index >= end && point.Index > start)
+                if (point.Index >= end && (point.Index > start || point.MovesPastInsertion))
                     point.Index += delta;
                 else if (point.Index > start)
                     point.Index = start;

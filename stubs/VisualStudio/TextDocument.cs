@@ -98,6 +98,7 @@ namespace VisualStudioStandIn
             this.document = document;
             anchor = new EditPoint(document, 0, typeof(VirtualPoint));
             active = new EditPoint(document, 0, typeof(VirtualPoint));
+            anchor.MovesPastInsertion = active.MovesPastInsertion = true;
         }
 
         private TextBuffer Buffer
