@@ -1,12 +1,14 @@
 // Stand-in for Visual Studio's commands (EnvDTE.Commands, Command), its add-ins (EnvDTE.AddIn, AddIns) and its
 // command bars (Microsoft.VisualStudio.CommandBars: CommandBars, CommandBar, CommandBarControls,
 // CommandBarButton, CommandBarPopup). What an add-in makes is kept and can be listed; executing an add-in's command
-// asks the add-in's IDTCommandTarget (QueryStatus, then Exec), as Visual Studio does.
+// asks the add-in's IDTCommandTarget (QueryStatus, then Exec), as Visual Studio does. The IDE's own commands that
+// the stand-in runs carry Visual Studio's Guid and ID (the SDK's VSConstants); others, a command set of the stand-in's.
 using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
 using EnvDTE;
+using Microsoft.VisualStudio;
 using Microsoft.VisualStudio.CommandBars;
 
 namespace VisualStudioStandIn
@@ -93,7 +95,7 @@ namespace VisualStudioStandIn
     {
         private readonly StandInIde ide;
 
-        internal Command(StandInIde ide, AddIn addIn, string name, string buttonText, string tooltip, object bitmap, int id)
+        internal Command(StandInIde ide, AddIn addIn, string name, string buttonText, string tooltip, object bitmap, int id, string guid = null)
             : base(typeof(EnvDTE.Command), typeof(EnvDTE.Command))
         {
             this.ide = ide;
@@ -102,7 +104,7 @@ namespace VisualStudioStandIn
             ButtonText = buttonText;
             Tooltip = tooltip;
             Bitmap = bitmap;
-            Guid = addIn?.Guid ?? "{5EFC7975-14BC-11CF-9B2B-00AA00573819}";
+            Guid = addIn?.Guid ?? guid;
             ID = id;
         }
 
@@ -210,11 +212,48 @@ namespace VisualStudioStandIn
             return command ?? throw new ArgumentException("The command is not found: " + index);
         }
 
-        /// <summary>The IDE's own command of that name, with an ID of its own in the IDE's command set.</summary>
+        /// <summary>The IDE's own commands by name, with their command set and ID in Visual Studio.</summary>
+        private static readonly Dictionary<string, Tuple<System.Guid, int>> IdeCommandIds = new Dictionary<string, Tuple<System.Guid, int>>(StringComparer.OrdinalIgnoreCase)
+        {
+            { "File.CloseSolution", Std97(VSConstants.VSStd97CmdID.CloseSolution) },
+            { "Edit.SelectAll", Std97(VSConstants.VSStd97CmdID.SelectAll) },
+            { "View.PropertiesWindow", Std97(VSConstants.VSStd97CmdID.PropertiesWindow) },
+            { "Tools.Options", Std97(VSConstants.VSStd97CmdID.ToolsOptions) },
+            { "Debug.Start", Std97(VSConstants.VSStd97CmdID.Start) },
+            { "Build.BuildSolution", Std97(VSConstants.VSStd97CmdID.BuildSln) },
+            { "Build.RebuildSolution", Std97(VSConstants.VSStd97CmdID.RebuildSln) },
+            { "ClassViewContextMenus.ClassViewProject.Build", Std97(VSConstants.VSStd97CmdID.BuildCtx) },
+            { "Project.ReloadProject", Std97(VSConstants.VSStd97CmdID.ReloadProject) },
+            { "Project.UnloadProject", Std97(VSConstants.VSStd97CmdID.UnloadProject) },
+            { "Edit.CommentSelection", Std2K(VSConstants.VSStd2KCmdID.COMMENT_BLOCK) },
+            { "Edit.UncommentSelection", Std2K(VSConstants.VSStd2KCmdID.UNCOMMENT_BLOCK) },
+            { "Edit.FormatDocument", Std2K(VSConstants.VSStd2KCmdID.FORMATDOCUMENT) },
+            { "Edit.ToggleAllOutlining", Std2K(VSConstants.VSStd2KCmdID.OUTLN_TOGGLE_ALL) },
+            { "Edit.StopOutlining", Std2K(VSConstants.VSStd2KCmdID.OUTLN_STOP_HIDING_ALL) },
+            { "Edit.CollapseToDefinitions", Std2K(VSConstants.VSStd2KCmdID.OUTLN_COLLAPSE_TO_DEF) },
+        };
+
+        /// <summary>The command set of the IDE's commands that the stand-in doesn't know by their Visual Studio ID.</summary>
+        private const string StandInCommandSet = "{7D0F3B52-9C1A-4E6B-8A27-5F4C2D81E930}";
+
+        private static Tuple<System.Guid, int> Std97(VSConstants.VSStd97CmdID id)
+        {
+            return Tuple.Create(VSConstants.GUID_VSStandardCommandSet97, (int)id);
+        }
+
+        private static Tuple<System.Guid, int> Std2K(VSConstants.VSStd2KCmdID id)
+        {
+            return Tuple.Create(VSConstants.VSStd2K, (int)id);
+        }
+
+        /// <summary>The IDE's own command of that name: with its Guid and ID in Visual Studio where the stand-in knows
+        /// them, else with an ID of its own in the stand-in's command set.</summary>
         internal Command IdeCommand(string name)
         {
             if (!ideCommands.TryGetValue(name, out Command command))
-                ideCommands[name] = command = new Command(ide, null, name, name, "", null, ideCommands.Count + 1);
+                ideCommands[name] = command = IdeCommandIds.TryGetValue(name, out Tuple<System.Guid, int> id)
+                    ? new Command(ide, null, name, name, "", null, id.Item2, id.Item1.ToString("B").ToUpperInvariant())
+                    : new Command(ide, null, name, name, "", null, ideCommands.Count + 1, StandInCommandSet);
             return command;
         }
 

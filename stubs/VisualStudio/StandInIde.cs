@@ -269,6 +269,11 @@ namespace VisualStudioStandIn
 
         public UndoContext UndoContext { get; }
 
+        public SourceControl SourceControl
+        {
+            get { return new SourceControl(this); }
+        }
+
         /// <summary>The active document's project, else the first one, as Solution Explorer would select it.</summary>
         public object ActiveSolutionProjects
         {
@@ -672,6 +677,29 @@ namespace VisualStudioStandIn
                 text.Key.TextDocument.Buffer.Replace(0, text.Key.TextDocument.Buffer.Text.Length, text.Value);
             IsAborted = true;
             texts = null;
+        }
+    }
+
+    /// <summary>
+    /// Stand-in for EnvDTE.SourceControl: the stand-in IDE has no source control provider, so no item is under it.
+    /// </summary>
+    public sealed class SourceControl : ComObject
+    {
+        private readonly StandInIde ide;
+
+        internal SourceControl(StandInIde ide) : base(typeof(EnvDTE.SourceControl), typeof(EnvDTE.SourceControl))
+        {
+            this.ide = ide;
+        }
+
+        public object DTE
+        {
+            get { return ide.Proxy; }
+        }
+
+        public bool IsItemUnderSCC(string itemName)
+        {
+            return false;
         }
     }
 }
