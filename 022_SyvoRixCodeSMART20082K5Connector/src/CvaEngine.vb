@@ -781,7 +781,7 @@ Friend Class CvaEngine
         End Try
     End Sub
 
-    Private Sub m_oCodeEngine_DocumentRefreshed(ByVal oDocument As EnvDTE.Document)
+    Private Sub m_oCodeEngine_DocumentRefreshed(ByVal oDocument As EnvDTE.Document) Handles m_oCodeEngine.DocumentRefreshed
         Try
             Dim theWindow As EnvDTE.Window = Nothing
 
@@ -800,7 +800,7 @@ Friend Class CvaEngine
     ''' Restarting the timer on every event collapses a burst of additions into one refresh: five
     ''' additions 100 ms apart give one refresh 250 ms after the last.
     ''' </summary>
-    Private Sub m_oCodeEngine_ElementAdded(ByVal Element As EnvDTE.CodeElement)
+    Private Sub m_oCodeEngine_ElementAdded(ByVal Element As EnvDTE.CodeElement) Handles m_oCodeEngine.ElementAdded
         'seemed to be required for post VB6 to work
         m_tmrCodeEngineElementAdded.Stop()
         m_tmrCodeEngineElementAdded.Start()
@@ -821,7 +821,7 @@ Friend Class CvaEngine
         bExecuting_m_oCodeEngine_ElementAdded_Timed = False
     End Sub
 
-    Private Sub m_oCodeEngine_ElementChanged(ByVal Element As EnvDTE.CodeElement, ByVal Change As EnvDTE80.vsCMChangeKind)
+    Private Sub m_oCodeEngine_ElementChanged(ByVal Element As EnvDTE.CodeElement, ByVal Change As EnvDTE80.vsCMChangeKind) Handles m_oCodeEngine.ElementChanged
         Try
             Dim sLang As String = ""
             Try
@@ -840,7 +840,7 @@ Friend Class CvaEngine
         End Try
     End Sub
 
-    Private Sub m_oCodeEngine_ElementRemoved(ByVal Parent As Object, ByVal Element As EnvDTE.CodeElement)
+    Private Sub m_oCodeEngine_ElementRemoved(ByVal Parent As Object, ByVal Element As EnvDTE.CodeElement) Handles m_oCodeEngine.ElementRemoved
         'seemed to be required for post VB6 to work
         m_tmrCodeEngineElementRemoved.Stop()
         m_tmrCodeEngineElementRemoved.Start()

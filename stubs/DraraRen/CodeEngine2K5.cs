@@ -3,8 +3,9 @@
 // It keeps the code elements of each document it is asked for (namespaces, types and their members, read from the IDE's
 // code model) until Refresh reads them again or Clear/ClearAll drop them; while Suspended it reads none. Which elements
 // take the code visual aids (HKCU CVA\Enabled) and the name markers (Markers\Enabled and the method, type and namespace
-// switches) is read at Init and again at OptionsChanged. Members that no job calls throw NotImplementedException; it
-// raises no events (no caller handles them).
+// switches) is read at Init and again at OptionsChanged. A refresh of a document whose elements were kept raises
+// ElementAdded and ElementRemoved for the elements (by full name) that came and went, then DocumentRefreshed; 022's
+// CvaEngine handles them. Members that no job calls throw NotImplementedException.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -22,10 +23,10 @@ namespace DraraRenStandIn
         private Func<string, string, bool> setting;
         private bool cva, markMethods, markTypes, markNamespaces;
 
-        public event __CCodeEngine_ElementAddedEventHandler ElementAdded { add { } remove { } }
+        public event __CCodeEngine_ElementAddedEventHandler ElementAdded;
         public event __CCodeEngine_ElementChangedEventHandler ElementChanged { add { } remove { } }
-        public event __CCodeEngine_ElementRemovedEventHandler ElementRemoved { add { } remove { } }
-        public event __CCodeEngine_DocumentRefreshedEventHandler DocumentRefreshed { add { } remove { } }
+        public event __CCodeEngine_ElementRemovedEventHandler ElementRemoved;
+        public event __CCodeEngine_DocumentRefreshedEventHandler DocumentRefreshed;
 
         public void Init(DTE oDTE, AddIn oAddin, CyvaTor.CAppSettings oAppHKCU, CyvaTor.CAppSettings oAppHKLM, object oData)
         {
@@ -60,8 +61,17 @@ namespace DraraRenStandIn
         {
             if (Suspended || oDocument == null)
                 return;
+            kept.TryGetValue(oDocument.FullName, out CCodeEls2K5 before);
             kept.Remove(oDocument.FullName);
-            Read(oDocument);
+            CCodeEls2K5 after = Read(oDocument);
+            if (before != null)
+            {
+                foreach (CCodeEl2K5 el in after.List.Where(e => !before.List.Any(b => b.Key == e.Key)))
+                    ElementAdded?.Invoke(el.Element);
+                foreach (CCodeEl2K5 el in before.List.Where(b => !after.List.Any(e => e.Key == b.Key)))
+                    ElementRemoved?.Invoke(before.List.FirstOrDefault(p => p.Key == el.ParentKey)?.Element, el.Element);
+            }
+            DocumentRefreshed?.Invoke(oDocument);
         }
 
         public CCodeEls GetCodeElementCollection(Document docX, ref string Language)
