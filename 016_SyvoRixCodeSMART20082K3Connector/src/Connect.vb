@@ -70,6 +70,8 @@ ProgId("AxtCs2008_2K3.Connect")> Public Class Connect
 
         ' Our complex cleanup chain, performed when the add-in is unloaded
         Public Sub StopEngine()
+            tmrSplash = Nothing
+
             ' Every step of the cleanup chain has its own Try, so one failing component does not
             ' stop the rest from being shut down.
             Try

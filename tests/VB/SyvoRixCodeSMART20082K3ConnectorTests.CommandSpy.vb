@@ -16,6 +16,9 @@ Partial Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\Settings")
             oKey.SetValue("AppPath", Path.GetDirectoryName(GetType(Connect).Assembly.Location))
         End Using
+        Using oKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SyvoRix\CodeSMART 2009 for VS.NET\WebUpdate")
+            oKey.SetValue("Enable", 0)
+        End Using
         m_oIde = StandInIde.Open(Path.Combine(IdeFolder("Shop.sln", "Project(""{F184B08F-C81C-45F6-A57F-5ABD9991F28F}"") = ""Shop"", ""Shop\Shop.vbproj"", ""{1}""" & vbCrLf,
                                                         "Shop/Shop.vbproj", "<Project Sdk=""Microsoft.NET.Sdk"" />", "Shop/Order.vb", S_VB), "Shop.sln"))
         m_oConnect = New Connect()
