@@ -265,7 +265,7 @@ namespace BrireRex
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         void Init([MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject, 
                         [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE VBEObject, 
-                        ref int hMainWnd);
+                        [In(), Out()] ref int hMainWnd);
         
         [DispId(1610809346)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
@@ -286,8 +286,8 @@ namespace BrireRex
         
         [DispId(1610809349)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void ShowTipWindow(ref int X, 
-                        ref int Y);
+        void ShowTipWindow([In(), Out()] ref int X, 
+                        [In(), Out()] ref int Y);
         
         [DispId(1610809350)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
@@ -303,7 +303,7 @@ namespace BrireRex
         
         [DispId(1610809353)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void SetTimerInterval(ref int iInterval);
+        void SetTimerInterval([In(), Out()] ref int iInterval);
     }
     
     /// <summary>
@@ -330,7 +330,7 @@ namespace BrireRex
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ref SolvaRen.CAppSettings AppSettingsObject, 
                         [MarshalAs(UnmanagedType.Interface)] ref EnvDTE.DTE VBEObject, 
-                        ref int hMainWnd);
+                        [In(), Out()] ref int hMainWnd);
         
         [DispId(1610809346)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
@@ -347,8 +347,8 @@ namespace BrireRex
         
         [DispId(1610809349)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void ShowTipWindow(ref int X, 
-                        ref int Y);
+        public virtual extern void ShowTipWindow([In(), Out()] ref int X, 
+                        [In(), Out()] ref int Y);
         
         [DispId(1610809350)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
@@ -364,7 +364,7 @@ namespace BrireRex
         
         [DispId(1610809353)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void SetTimerInterval(ref int iInterval);
+        public virtual extern void SetTimerInterval([In(), Out()] ref int iInterval);
     }
 }
 
