@@ -401,8 +401,9 @@ namespace CyvaTor
     {
     }
 
+    // Mono has no event providers: it calls the component's own implementation of this interface, found by the Guid.
     [ComEventInterface(typeof(__CCodeEngine), typeof(__CCodeEngine_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("43DC4E70-8090-4CB2-B022-844062BE8558")]
     public interface __CCodeEngine_Event
     {
         event __CCodeEngine_ElementAddedEventHandler ElementAdded;
