@@ -3,21 +3,22 @@
 // listing the problems that ProblemFound reports (ResultsPane); GetOption is a plain options window (OptionsWindow)
 // that saves the scope and the rules switched on to the settings section that the analyzer reads. Browse in code
 // (the command or a double click on a row) asks the add-in, through BrowseInCodeAsked, to show the row's control;
-// a right click asks for the pane's menu through MenuPopupAsked. Grouping, fields, printing and files are the
-// component's grid features, which throw NotImplementedException here.
+// a right click asks for the pane's menu through MenuPopupAsked, with the hit column's tag. The grid's own commands
+// (sorting, fields, grouping, files, printing) are the shared ResultGrid's (stubs/ResultPane).
 using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using EvriVel;
+using ResultPaneStandIn;
 
 namespace DesignerAnalyzerStandIn
 {
     [Guid("5D38EBD9-F11F-4B72-9CDA-6DBDBAED903E"), ClassInterface(ClassInterfaceType.None)]
     public sealed class CDesignerAnalyzer : _CDesignerAnalyzer, __CDesignerAnalyzer_Event
     {
-        private const short BrowseInCode = 1, NewSearch = 3, Clear = 5, Sort = 12, Hide = 13;
+        private const short BrowseInCode = 1, NewSearch = 3, Clear = 5, Hide = 13;
 
         private EnvDTE80.DTE2 dte;
         private Func<string, string, object, object> getSetting;
@@ -52,7 +53,7 @@ namespace DesignerAnalyzerStandIn
             pane.Rows.MouseUp += (sender, e) =>
             {
                 if (e.Button == MouseButtons.Right)
-                    MenuPopupAsked?.Invoke(e.X, e.Y, !window.IsFloating, false, pane.Rows.Items.Count, pane.Rows.SelectedItems.Count > 0, true, "");
+                    MenuPopupAsked?.Invoke(e.X, e.Y, !window.IsFloating, pane.Grid.GroupByBoxVisible, pane.Rows.Items.Count, pane.Rows.SelectedItems.Count > 0, true, pane.Grid.HitInfo(e.Location));
             };
         }
 
@@ -86,15 +87,13 @@ namespace DesignerAnalyzerStandIn
                 case Clear:
                     pane.Rows.Items.Clear();
                     break;
-                case Sort:
-                    pane.Rows.Sorting = pane.Rows.Sorting == SortOrder.Ascending ? SortOrder.Descending : SortOrder.Ascending;
-                    pane.Rows.Sort();
-                    break;
                 case Hide:
                     window.Visible = false;
                     break;
                 default:
-                    throw new NotImplementedException("ExecuteCommand " + CommandID);
+                    if (!pane.Grid.Execute(CommandID))
+                        throw new NotImplementedException("ExecuteCommand " + CommandID);
+                    break;
             }
         }
 
@@ -109,6 +108,7 @@ namespace DesignerAnalyzerStandIn
 
         public void FinishOperation(short CommandID)
         {
+            pane.Grid.Arrange();
             window.Visible = true;
         }
 
@@ -163,12 +163,14 @@ namespace DesignerAnalyzerStandIn
     public sealed class ResultsPane : UserControl
     {
         public readonly ListView Rows = new ListView { Name = "lvwResults", View = View.Details, FullRowSelect = true, MultiSelect = false, Dock = DockStyle.Fill };
+        public readonly ResultGrid Grid;
 
         public ResultsPane()
         {
             foreach (string column in new[] { "Project", "Item", "Path", "Category", "Problem", "Severity", "Control" })
                 Rows.Columns.Add(column, 100);
             Controls.Add(Rows);
+            Grid = new ResultGrid(Rows, "Designer Analyzer Results");
         }
     }
 

@@ -5,8 +5,8 @@
 // runs the search (Search.cs); SearchUnattended finds the selection, else the word at the caret, in the active
 // document or the entire solution. The matches are listed in the pane, marked in the open documents through the
 // pane's marker engine, and OperationCompleted is raised. The commands of the result pane's menu (ExecuteCommand)
-// browse to a match (raising SelectInCode), search anew, refresh, clear, group the rows by a column, hide the pane
-// and open all the files found; the grid's layout files, printing, field chooser and sorting do nothing here.
+// browse to a match (raising SelectInCode), search anew, refresh, clear, hide the pane and open all the files found;
+// the grid's own commands (sorting, fields, grouping, files, printing) are the shared ResultGrid's (stubs/ResultPane).
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -22,7 +22,7 @@ namespace ExtFindStandIn
     [Guid("0ACFB87E-67F6-40CA-B736-EEBCE7B07B67"), ClassInterface(ClassInterfaceType.None)]
     public sealed class CExtFind : _CExtFind, __CExtFind_Event
     {
-        private const int BrowseInCode = 1, NewSearch = 3, Refresh = 4, Clear = 5, GroupBy = 11, Hide = 13, OpenAll = 14, GroupByThisField = 100, RemoveGroup = 200;
+        private const int BrowseInCode = 1, NewSearch = 3, Refresh = 4, Clear = 5, Hide = 13, OpenAll = 14;
         private static readonly string[] WindowGuids = { "{951EF9ED-6AE7-4be4-9DD9-977452BA7A97}", "{B83811BD-7CCC-41ec-AD46-23FD73739E2B}" };
 
         private EnvDTE80.DTE2 dte;
@@ -165,9 +165,6 @@ namespace ExtFindStandIn
                     ClearPaneMarkers(results);
                     results.Clear();
                     break;
-                case GroupBy:
-                    results.GroupBy(results.GroupedColumn >= 0 ? -1 : 0);
-                    break;
                 case Hide:
                     windows[pane - 1].Visible = false;
                     break;
@@ -176,10 +173,7 @@ namespace ExtFindStandIn
                         dte.ItemOperations.OpenFile(file, Constants.vsViewKindTextView);
                     break;
                 default:
-                    if (CommandID >= GroupByThisField && CommandID < RemoveGroup)
-                        results.GroupBy(CommandID - GroupByThisField);
-                    else if (CommandID >= RemoveGroup)
-                        results.GroupBy(-1);
+                    results.Grid.Execute(CommandID);
                     break;
             }
         }
@@ -198,14 +192,20 @@ namespace ExtFindStandIn
             SelectInCode?.Invoke(ref line);
         }
 
-        internal void PopupAsked(short pane, ListViewHitTestInfo hit)
+        /// <summary>The matches loaded from a file replace the pane's, as a search's do; they are no search to refresh.</summary>
+        internal void Loaded(short pane, List<Match> matches)
+        {
+            ResultPane results = panes[pane - 1];
+            ClearPaneMarkers(results);
+            results.Show(null, matches, "Loaded from a file: " + matches.Count + " row(s).");
+            MarkOpenDocuments(results);
+        }
+
+        internal void PopupAsked(short pane, ListViewHitTestInfo hit, string info)
         {
             ResultPane results = panes[pane - 1];
             jgexHitTestConstants hitTest = hit.Item != null ? jgexHitTestConstants.jgexHTCell : jgexHitTestConstants.jgexHTBackGround;
-            int column = hit.Item != null && hit.SubItem != null ? hit.Item.SubItems.IndexOf(hit.SubItem) : -1;
-            // C and the column offers grouping by it, R and the column ungrouping.
-            string info = column < 0 ? "" : (column == results.GroupedColumn ? "R" : "C") + column;
-            bool docked = true, groupByBoxVisible = results.GroupedColumn >= 0, isRowSelected = results.IsRowSelected, canRefresh = results.LastSearch != null;
+            bool docked = true, groupByBoxVisible = results.Grid.GroupByBoxVisible, isRowSelected = results.IsRowSelected, canRefresh = results.LastSearch != null;
             int rowCount = results.Matches.Count;
             FindMenuPopupAsked?.Invoke(ref hitTest, ref pane, ref docked, ref groupByBoxVisible, ref rowCount, ref isRowSelected, ref canRefresh, ref info);
         }

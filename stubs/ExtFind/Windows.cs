@@ -1,10 +1,12 @@
 // Part of the extended find and replace stand-in (see CExtFind.cs): a result pane (the control that each of the
 // two tool windows hosts: a summary line over a list of the matches, one row a match) and the find and replace
-// window, plain Windows Forms in place of the component's grid and dialog.
+// window, plain Windows Forms in place of the component's grid and dialog; the grid's own commands are the shared
+// ResultGrid's (stubs/ResultPane), whose loaded rows become the pane's matches.
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
+using ResultPaneStandIn;
 
 namespace ExtFindStandIn
 {
@@ -19,7 +21,7 @@ namespace ExtFindStandIn
         internal short Number;
         internal Search LastSearch;
         internal List<Match> Matches = new List<Match>();
-        internal int GroupedColumn = -1;
+        internal readonly ResultGrid Grid;
 
         public ResultPane()
         {
@@ -27,12 +29,21 @@ namespace ExtFindStandIn
                 list.Columns.Add(column, column == "Text" ? 300 : 80);
             Controls.Add(list);
             Controls.Add(summary);
+            Grid = new ResultGrid(list, "Find & Replace");
+            Grid.RowOf = cells => new Match { File = cells[0], Line = Cell(cells, 1), Column = Math.Max(1, Cell(cells, 2)), Text = cells.ElementAtOrDefault(3) ?? "" };
+            Grid.Loaded += () => Owner?.Loaded(Number, list.Items.Cast<ListViewItem>().Select(i => (Match)i.Tag).ToList());
             list.DoubleClick += (s, e) => Owner?.Browse(Number);
             list.MouseUp += (s, e) =>
             {
                 if (e.Button == MouseButtons.Right)
-                    Owner?.PopupAsked(Number, list.HitTest(e.Location));
+                    Owner?.PopupAsked(Number, list.HitTest(e.Location), Grid.HitInfo(e.Location));
             };
+        }
+
+        private static int Cell(string[] cells, int index)
+        {
+            int.TryParse(cells.ElementAtOrDefault(index), out int number);
+            return number;
         }
 
         /// <summary>The match of the selected row, else the first.</summary>
@@ -61,30 +72,13 @@ namespace ExtFindStandIn
             Fill();
         }
 
-        /// <summary>Groups the rows by the column's values; -1 ungroups them.</summary>
-        internal void GroupBy(int column)
-        {
-            GroupedColumn = column;
-            Fill();
-        }
-
         private void Fill()
         {
             list.BeginUpdate();
             list.Items.Clear();
-            list.Groups.Clear();
-            foreach (Match match in Matches)
-            {
-                var item = new ListViewItem(new[] { match.File, match.Line.ToString(), match.Column.ToString(), match.Text }) { Tag = match };
-                if (GroupedColumn >= 0)
-                {
-                    string key = item.SubItems[GroupedColumn].Text;
-                    item.Group = list.Groups[key] ?? list.Groups.Add(key, key);
-                }
-                list.Items.Add(item);
-            }
-            list.ShowGroups = GroupedColumn >= 0;
+            list.Items.AddRange(Matches.Select(m => new ListViewItem(new[] { m.File, m.Line.ToString(), m.Column.ToString(), m.Text }) { Tag = m }).ToArray());
             list.EndUpdate();
+            Grid.Arrange();
         }
     }
 

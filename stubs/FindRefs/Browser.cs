@@ -4,8 +4,8 @@
 // the browser's result pane: a tool window that hosts a ResultPane (a summary line over a list, one row a place
 // found). The rows are marked in the open documents through the marker engine handed to Init. The commands of the
 // result pane's menu (ExecuteCommand) browse to a row (selecting it in the code and raising SelectInCode), search
-// anew, refresh, clear, group the rows by a column and hide the pane; the grid's layout files, printing, field
-// chooser and sorting do nothing here. CodeSMART 2008's browsers for VS 2005 (BrisaRa.CBrowserClass and
+// anew, refresh, clear and hide the pane; the grid's own commands (sorting, fields, grouping, files, printing) are
+// the shared ResultGrid's (stubs/ResultPane), whose loaded rows become the browser's rows. CodeSMART 2008's browsers for VS 2005 (BrisaRa.CBrowserClass and
 // ObvaVo.CBrowserClass, Browsers2K5.cs) are these two with that edition's Init and events.
 using System;
 using System.Collections.Generic;
@@ -14,6 +14,7 @@ using System.Linq;
 using System.Windows.Forms;
 using EnvDTE;
 using GridEX20;
+using ResultPaneStandIn;
 using SyvoRix.CodeSMART10.MarkerServer;
 
 namespace FindRefsStandIn
@@ -28,7 +29,7 @@ namespace FindRefsStandIn
 
     public abstract class Browser
     {
-        private const int BrowseInCode = 1, NewSearch = 3, Refresh = 4, Clear = 5, GroupBy = 11, Hide = 13, GroupByThisField = 100, RemoveGroup = 200;
+        private const int BrowseInCode = 1, NewSearch = 3, Refresh = 4, Clear = 5, Hide = 13;
 
         protected EnvDTE80.DTE2 dte;
         private Window window;
@@ -66,7 +67,15 @@ namespace FindRefsStandIn
             window = ((EnvDTE80.Windows2)dte.Windows).CreateToolWindow2(AddInObject, typeof(ResultPane).Assembly.Location, typeof(ResultPane).FullName, Caption, WindowGuid, ref control);
             pane = (ResultPane)control;
             pane.Owner = this;
-            pane.SetColumns(Columns);
+            pane.SetColumns(Columns, Caption);
+            pane.Grid.RowOf = cells => new Row { File = cells[0], Line = Number(cells, 1), Column = Math.Max(1, Number(cells, 2)), Cells = cells };
+            pane.Grid.Loaded += () => Show(pane.Items.Select(i => (Row)i.Tag).ToList(), "Loaded from a file.", "loaded");
+        }
+
+        private static int Number(string[] cells, int index)
+        {
+            int.TryParse(cells.ElementAtOrDefault(index), out int number);
+            return number;
         }
 
         /// <summary>Lists the rows in the pane, titled by what was searched, shows it and marks the rows in the open documents.</summary>
@@ -117,17 +126,11 @@ namespace FindRefsStandIn
                     ClearPaneMarkers();
                     pane.Show(new List<Row>(), "");
                     break;
-                case GroupBy:
-                    pane.GroupBy(pane.GroupedColumn >= 0 ? -1 : 0);
-                    break;
                 case Hide:
                     window.Visible = false;
                     break;
                 default:
-                    if (CommandID >= GroupByThisField && CommandID < RemoveGroup)
-                        pane.GroupBy(CommandID - GroupByThisField);
-                    else if (CommandID >= RemoveGroup)
-                        pane.GroupBy(-1);
+                    pane.Grid.Execute(CommandID);
                     break;
             }
         }
@@ -145,13 +148,10 @@ namespace FindRefsStandIn
             RaiseSelectInCode(row.Line);
         }
 
-        internal void PopupAsked(ListViewHitTestInfo hit)
+        internal void PopupAsked(ListViewHitTestInfo hit, string info)
         {
             jgexHitTestConstants hitTest = hit.Item != null ? jgexHitTestConstants.jgexHTCell : jgexHitTestConstants.jgexHTBackGround;
-            int column = hit.Item != null && hit.SubItem != null ? hit.Item.SubItems.IndexOf(hit.SubItem) : -1;
-            // C and the column offers grouping by it, R and the column ungrouping.
-            string info = column < 0 ? "" : (column == pane.GroupedColumn ? "R" : "C") + column;
-            RaisePopupAsked(hitTest, pane.GroupedColumn >= 0, pane.Rows.Count, pane.IsRowSelected, CanRefresh, info);
+            RaisePopupAsked(hitTest, pane.Grid.GroupByBoxVisible, pane.Rows.Count, pane.IsRowSelected, CanRefresh, info);
         }
 
         public void ResetHighlightSettings(ref bool bMarkers)
@@ -289,7 +289,7 @@ namespace FindRefsStandIn
 
         internal Browser Owner;
         internal List<Row> Rows = new List<Row>();
-        internal int GroupedColumn = -1;
+        internal ResultGrid Grid;
 
         public ResultPane()
         {
@@ -299,14 +299,20 @@ namespace FindRefsStandIn
             list.MouseUp += (s, e) =>
             {
                 if (e.Button == MouseButtons.Right)
-                    Owner?.PopupAsked(list.HitTest(e.Location));
+                    Owner?.PopupAsked(list.HitTest(e.Location), Grid.HitInfo(e.Location));
             };
         }
 
-        internal void SetColumns(string[] columns)
+        internal void SetColumns(string[] columns, string title)
         {
             foreach (string column in columns)
                 list.Columns.Add(column, column == "Text" ? 300 : 80);
+            Grid = new ResultGrid(list, title);
+        }
+
+        internal IEnumerable<ListViewItem> Items
+        {
+            get { return list.Items.Cast<ListViewItem>(); }
         }
 
         /// <summary>The row selected, else the first.</summary>
@@ -327,30 +333,13 @@ namespace FindRefsStandIn
             Fill();
         }
 
-        /// <summary>Groups the rows by the column's values; -1 ungroups them.</summary>
-        internal void GroupBy(int column)
-        {
-            GroupedColumn = column;
-            Fill();
-        }
-
         private void Fill()
         {
             list.BeginUpdate();
             list.Items.Clear();
-            list.Groups.Clear();
-            foreach (Row row in Rows)
-            {
-                var item = new ListViewItem(row.Cells) { Tag = row };
-                if (GroupedColumn >= 0)
-                {
-                    string key = item.SubItems[GroupedColumn].Text;
-                    item.Group = list.Groups[key] ?? list.Groups.Add(key, key);
-                }
-                list.Items.Add(item);
-            }
-            list.ShowGroups = GroupedColumn >= 0;
+            list.Items.AddRange(Rows.Select(r => new ListViewItem(r.Cells) { Tag = r }).ToArray());
             list.EndUpdate();
+            Grid.Arrange();
         }
     }
 }

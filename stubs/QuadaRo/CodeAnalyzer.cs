@@ -1,11 +1,11 @@
 // Stand-in for the code analyzer results COM component (QuadaRo.CCodeAnalyzerClass), which can't be had;
 // ComStandIns (stubs/ole32) creates it for `new CCodeAnalyzer()`. Its tool window "Code Analyzer Problems" holds a
 // list with one row for each problem the add-in reports (category, kind, name, file, line, information), whose right
-// click asks for the result pane's menu (MenuPopupAsked); a new
+// click asks for the result pane's menu (MenuPopupAsked, with the hit column's tag); a new
 // operation empties it, Clear empties it and the markers, BrowseInCode asks the add-in to go to the selected (else
 // the first) row, and the marker engines it is handed mark the rows of a document by category. It has no options
-// dialog (GetOption answers as its OK would, keeping the saved options) and the grid's own commands (grouping,
-// sorting, printing, layout files) do nothing.
+// dialog (GetOption answers as its OK would, keeping the saved options); the grid's own commands (sorting, fields,
+// grouping, files, printing) are the shared ResultGrid's (stubs/ResultPane), a loaded row finding its file by name.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -13,6 +13,7 @@ using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using EnvDTE;
 using QuadaRo;
+using ResultPaneStandIn;
 using Engine = SyvoRix.CodeSMART10.MarkerServer.Engine;
 
 namespace QuadaRoStandIn
@@ -33,6 +34,7 @@ namespace QuadaRoStandIn
         private EnvDTE80.DTE2 dte;
         private Window window;
         private ListView grid;
+        private ResultGrid results;
         private Engine[] markers;
         private bool[] highlight = { true, true, true, true, true, true };
 
@@ -48,12 +50,27 @@ namespace QuadaRoStandIn
             object control = null;
             window = ((EnvDTE80.Windows2)dte.Windows).CreateToolWindow2(AddInObject, typeof(ResultsGrid).Assembly.Location, typeof(ResultsGrid).FullName, "Code Analyzer Problems", "{2175283A-1FEA-4039-AD33-97424E3E5F06}", ref control);
             grid = ((ResultsGrid)control).Grid;
+            results = ((ResultsGrid)control).Results;
+            results.RowOf = LoadedRow;
             // A right click asks for the result pane's menu, whose commands then reach the add-in.
             grid.MouseUp += (sender, e) =>
             {
                 if (e.Button == MouseButtons.Right)
-                    MenuPopupAsked?.Invoke(e.X, e.Y, !window.IsFloating, false, grid.Items.Count, grid.SelectedItems.Count > 0, true, "");
+                    MenuPopupAsked?.Invoke(e.X, e.Y, !window.IsFloating, results.GroupByBoxVisible, grid.Items.Count, grid.SelectedItems.Count > 0, true, results.HitInfo(e.Location));
             };
+        }
+
+        /// <summary>The row of a problem loaded from a file: its category, line and the solution's file of its name.</summary>
+        private Row LoadedRow(string[] cells)
+        {
+            var row = new Row { Category = Math.Max(0, Array.IndexOf(Categories, cells[0])), File = "" };
+            int.TryParse(cells.ElementAtOrDefault(4), out row.Line);
+            row.Col = row.EndCol = 1;
+            row.EndLine = row.Line;
+            row.Item = cells.Length > 3 ? dte.Solution.FindProjectItem(cells[3]) : null;
+            if (row.Item != null)
+                row.File = row.Item.get_FileNames(1);
+            return row;
         }
 
         public void ResetHighlightSettings(ref bool bMarkersDeadCode, ref bool bMarkersCodeComplexity, ref bool bMarkersCodeOptimization, ref bool bMarkersCodingStandards, ref bool bMarkersPotentialProblems)
@@ -138,6 +155,9 @@ namespace QuadaRoStandIn
                 case Hide:
                     window.Visible = false;
                     break;
+                default:
+                    results.Execute(CommandID);
+                    break;
             }
         }
 
@@ -162,6 +182,7 @@ namespace QuadaRoStandIn
 
         public void FinishOperation(short CommandID)
         {
+            results.Arrange();
             window.Visible = true;
         }
 
@@ -176,12 +197,14 @@ namespace QuadaRoStandIn
     public sealed class ResultsGrid : UserControl
     {
         public readonly ListView Grid = new ListView { Dock = DockStyle.Fill, View = View.Details, FullRowSelect = true };
+        public readonly ResultGrid Results;
 
         public ResultsGrid()
         {
             foreach (string column in new[] { "Category", "Kind", "Name", "File", "Line", "Information" })
                 Grid.Columns.Add(column);
             Controls.Add(Grid);
+            Results = new ResultGrid(Grid, "Code Analyzer Problems");
         }
     }
 }

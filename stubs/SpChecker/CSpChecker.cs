@@ -3,7 +3,9 @@
 // and string literals against words.txt, beside this assembly (one word a line, any case), keeps the words it
 // doesn't know as its results, marks them through the marker engine it is handed, and raises SelectInCode for
 // the result that BrowseInCode asks for. Its tool window ("Spelling Checker Results", made by Init) lists the
-// results of the last check, shown by it (lvwResults: word, line); the grid's own commands (grouping, sorting, printing, layout files) do nothing.
+// results of the last check, shown by it (lvwResults: word, line), whose right click asks for the result pane's menu
+// (SpellMenuPopupAsked, with the hit column's tag); the grid's own commands (sorting, fields, grouping, files,
+// printing) are the shared ResultGrid's (stubs/ResultPane), whose loaded rows are the active document's results.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -13,13 +15,14 @@ using System.Windows.Forms;
 using EnvDTE;
 using SyvoRix.CodeSMART10.MarkerServer;
 using ZenteNia;
+using ResultPaneStandIn;
 
 namespace SpCheckerStandIn
 {
     [Guid("D7ADC623-918A-4509-BCA3-B46B89F7596C"), ClassInterface(ClassInterfaceType.None)]
     public sealed class CSpChecker : _CSpChecker, __CSpChecker_Event
     {
-        private const int BrowseInCode = 0x1, NewSearch = 0x2, Refresh = 0x3, Clear = 0x4;
+        private const int BrowseInCode = 0x1, NewSearch = 0x2, Refresh = 0x3, Clear = 0x4, Hide = 0xC;
 
         private sealed class Misspelling
         {
@@ -34,6 +37,7 @@ namespace SpCheckerStandIn
         private bool highlight = true;
         private Window window;
         private ListView list;
+        private ResultGrid grid;
         private readonly List<Misspelling> results = new List<Misspelling>();
 
         public event __CSpChecker_SpellMenuPopupAskedEventHandler SpellMenuPopupAsked;
@@ -49,6 +53,42 @@ namespace SpCheckerStandIn
             window = ((EnvDTE80.Windows2)oDTE.Windows).CreateToolWindow2(oAddIn, typeof(SpellingPane).Assembly.Location, typeof(SpellingPane).FullName,
                 "Spelling Checker Results", "{" + typeof(SpellingPane).GUID + "}", ref control);
             list = ((SpellingPane)control).Results;
+            grid = ((SpellingPane)control).Grid;
+            grid.RowOf = LoadedResult;
+            grid.Loaded += () =>
+            {
+                ClearAll();
+                results.AddRange(list.Items.Cast<ListViewItem>().Select(i => (Misspelling)i.Tag).Where(r => r.Document != null));
+                MarkAllInActiveTextDocument();
+            };
+            list.MouseUp += (sender, e) =>
+            {
+                if (e.Button != MouseButtons.Right)
+                    return;
+                GridEX20.jgexHitTestConstants hitTest = list.HitTest(e.Location).Item != null ? GridEX20.jgexHitTestConstants.jgexHTCell : GridEX20.jgexHitTestConstants.jgexHTBackGround;
+                bool docked = true, groupByBoxVisible = grid.GroupByBoxVisible, isRowSelected = list.SelectedItems.Count > 0, canRefresh = true;
+                int rowCount = list.Items.Count;
+                string info = grid.HitInfo(e.Location);
+                SpellMenuPopupAsked?.Invoke(ref hitTest, ref docked, ref groupByBoxVisible, ref rowCount, ref isRowSelected, ref canRefresh, ref info);
+            };
+        }
+
+        /// <summary>A result loaded from a file (word, line): the word at that line of the active document.</summary>
+        private Misspelling LoadedResult(string[] cells)
+        {
+            var result = new Misspelling { Document = ActiveTextDocument(), Word = cells[0], Column = 1 };
+            int.TryParse(cells.ElementAtOrDefault(1), out result.Line);
+            if (result.Document != null && result.Line >= 1 && result.Line <= result.Document.EndPoint.Line)
+                result.Column = Math.Max(1, result.Document.StartPoint.CreateEditPoint().GetLines(result.Line, result.Line + 1).IndexOf(result.Word) + 1);
+            return result;
+        }
+
+        /// <summary>Clears the results and their markers.</summary>
+        private void ClearAll()
+        {
+            foreach (TextDocument document in results.Select(r => r.Document).Distinct().ToList())
+                markerServer.ClearMarkers(document);
+            results.Clear();
         }
 
         public void ExecuteCommand(ref int CommandID)
@@ -65,10 +105,15 @@ namespace SpCheckerStandIn
                         SelectInCode(results[0].Line);
                     break;
                 case Clear:
-                    foreach (TextDocument document in results.Select(r => r.Document).Distinct().ToList())
-                        markerServer.ClearMarkers(document);
-                    results.Clear();
+                    ClearAll();
                     list.Items.Clear();
+                    break;
+                case Hide:
+                    window.Visible = false;
+                    break;
+                default:
+                    // The component's numbers are one below the other result panes' up to Hide (12).
+                    grid.Execute(CommandID < ResultGrid.GroupByThisField ? CommandID + 1 : CommandID);
                     break;
             }
         }
@@ -91,7 +136,8 @@ namespace SpCheckerStandIn
                         results.Add(new Misspelling { Document = document, Line = line + 1, Column = word.Key + 1, Word = word.Value });
                 }
             }
-            list.Items.AddRange(results.Select(r => new ListViewItem(new[] { r.Word, r.Line.ToString() })).ToArray());
+            list.Items.AddRange(results.Select(r => new ListViewItem(new[] { r.Word, r.Line.ToString() }) { Tag = r }).ToArray());
+            grid.Arrange();
             window.Visible = true;
         }
 
@@ -191,12 +237,14 @@ namespace SpCheckerStandIn
     public class SpellingPane : UserControl
     {
         public readonly ListView Results = new ListView { Name = "lvwResults", Dock = DockStyle.Fill, View = View.Details };
+        public readonly ResultGrid Grid;
 
         public SpellingPane()
         {
             Results.Columns.Add("Word");
             Results.Columns.Add("Line");
             Controls.Add(Results);
+            Grid = new ResultGrid(Results, "Spelling Checker Results");
         }
     }
 }
