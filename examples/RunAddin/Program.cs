@@ -1,9 +1,10 @@
 // The host's part for an edition's add-in, as Visual Studio would play it, on the stand-in IDE:
-//   RunAddin <ProgId> <folder or file> [<Command>[@<line>[-<line>]] ...] [type[@<line>]=<keys>]
+//   RunAddin <ProgId> <folder or file> [<Command>[@<line>[-<line>]] ...] [type[@<line>]=<keys>] [menu=<pane>[@<column>]]
 // makes the IDE over the folder or file, sets the add-in's AppPath as the installer would, creates the Connect class
 // by its ProgId, calls OnConnection (ext_cm_Startup) and OnStartupComplete, then Exec for each command named (with
 // the caret at the line given, or those lines selected), types the keys given through the keyboard hook (at the line
-// given; \n is Enter, \t Tab, \T Shift+Tab), prints what changed (the collapsed outlining sections too), and calls
+// given; \n is Enter, \t Tab, \T Shift+Tab), right-clicks a result pane (the tool window whose caption starts so) on
+// its first row in the column given, as the user opens the pane's menu before its commands, prints what changed (the collapsed outlining sections too), and calls
 // OnBeginShutdown and OnDisconnection.
 using System;
 using System.Collections.Generic;
@@ -73,6 +74,11 @@ static class Program
                 AnsweringWindows(() => DraraRenStandIn.CKeyboardEvents.Type(arg.Substring(equals + 1).Replace("\\n", "\n").Replace("\\t", "\t").Replace("\\T", DraraRenStandIn.CKeyboardEvents.ShiftTab.ToString()), ide.Type));
                 continue;
             }
+            if (arg.StartsWith("menu="))
+            {
+                RightClick(ide, arg.Substring(5).Split('@'));
+                continue;
+            }
             string[] parts = arg.Split('@');
             string[] lines = parts.Length > 1 ? parts[1].Split('-') : new string[0];
             if (lines.Length == 1)
@@ -133,6 +139,23 @@ static class Program
         timer.Dispose();
     }
 
+    // A right click on the pane's list, on its first row (else its top) in the column given (else the first); prints the
+    // commands shown enabled on the menu that it asked for.
+    static void RightClick(StandInIde ide, string[] pane)
+    {
+        var list = Descendants(ide.ToolWindowsMade.LastOrDefault(w => w.Caption.StartsWith(pane[0]))?.Object as System.Windows.Forms.Control).OfType<System.Windows.Forms.ListView>().FirstOrDefault();
+        Console.WriteLine("== menu of " + pane[0] + (list == null ? ": there is no such pane." : ""));
+        if (list == null)
+            return;
+        int x = list.Columns.Cast<System.Windows.Forms.ColumnHeader>().Take(pane.Length > 1 ? int.Parse(pane[1]) : 0).Sum(c => c.Width) + 2;
+        int y = list.Items.Count > 0 ? list.Items[0].Bounds.Y + 2 : 2;
+        var bars = ide.CommandBarNames.Distinct().Select(n => ide.CommandBars.Item(n)).ToDictionary(b => b, b => b.PopupsShown);
+        AnsweringWindows(() => typeof(System.Windows.Forms.Control).GetMethod("OnMouseUp", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+            .Invoke(list, new object[] { new System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Right, 1, x, y, 0) }));
+        foreach (var bar in bars.Keys.Where(b => b.PopupsShown > bars[b]))
+            Console.WriteLine("Menu: " + string.Join(", ", ide.Controls(bar.Name).Where(c => c.Visible && c.Enabled).Select(c => c.Caption.Replace("&", ""))));
+    }
+
     // The active document's collapsed outlining sections, each on its own line.
     static string Collapsed(StandInIde ide)
     {
@@ -174,6 +197,8 @@ static class Program
 
     static IEnumerable<System.Windows.Forms.Control> Descendants(System.Windows.Forms.Control control)
     {
+        if (control == null)
+            return Enumerable.Empty<System.Windows.Forms.Control>();
         return new[] { control }.Concat(control.Controls.Cast<System.Windows.Forms.Control>().SelectMany(Descendants));
     }
 }
