@@ -229,6 +229,8 @@ namespace SyvoRix.CodeSMART2008_2K5.XmlAnalyzer
             try
             {
                 m_oXMLAnalyzerCOM = new BribeZo.CXmlAnalyzerClass();
+                m_oXMLAnalyzerCOM.FindMenuPopupAsked += oXMLAnalyzerCOM_FindMenuPopupAsked;
+                m_oXMLAnalyzerCOM.SelectInCode += m_oXMLAnalyzerCOM_SelectInCode;
                 // Init has to run before WindowObject so that the window exists to be returned.
                 // EmptyGrid is passed through to Init.
                 m_oXMLAnalyzerCOM.Init(ref m_dteMain, ref m_addinMain, ref m_oAppSettings_HKCU, ref m_oAppSettings_HKLM, ref m_oWorkspace, ref m_oTeamDb, ref m_oPersDb, ref EmptyGrid);

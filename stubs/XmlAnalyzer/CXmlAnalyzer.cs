@@ -1,7 +1,8 @@
 // Stand-in for the XML analyzer COM component of CodeSMART 2008 for VS 2005/2008 (BribeZo.CXmlAnalyzerClass, the
 // "Code Commenting Analyzer"), which can't be had; ComStandIns (stubs/ole32) creates it for `new CXmlAnalyzerClass()`.
 // Init makes its result pane, a tool window; Find analyses the active document as XML and lists each element (line,
-// column, path, attributes), or the line and message where the text stops being well-formed. ExecuteCommand browses
+// column, path, attributes), or the line and message where the text stops being well-formed. A right click on the
+// pane asks for its menu (FindMenuPopupAsked, with the hit column's tag). ExecuteCommand browses
 // to the selected row (raising SelectInCode), refreshes, clears and hides; grouping, sorting, fields, printing and
 // layout files are the component's grid features, which throw NotImplementedException here.
 using System;
@@ -16,7 +17,7 @@ using BribeZo;
 namespace XmlAnalyzerStandIn
 {
     [Guid("D8A1F769-DD5F-405E-9274-DFA654AD4F46"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CXmlAnalyzer : _CXmlAnalyzer
+    public sealed class CXmlAnalyzer : _CXmlAnalyzer, __CXmlAnalyzer_Event
     {
         private const int BrowseInCode = 1, Refresh = 4, Clear = 5, Hide = 13;
 
@@ -25,6 +26,7 @@ namespace XmlAnalyzerStandIn
         private ResultsPane pane;
 
         public event __CXmlAnalyzer_SelectInCodeEventHandler SelectInCode;
+        public event __CXmlAnalyzer_FindMenuPopupAskedEventHandler FindMenuPopupAsked;
 
         public void Init(ref EnvDTE.DTE DTEObject, ref EnvDTE.AddIn AddInObject, ref CyvaTor.CAppSettings AppSettingsObject_HKCU, ref CyvaTor.CAppSettings AppSettingsObject_HKLM, ref DAO.Workspace WorkspaceObject, ref DAO.Database TeamDB, ref DAO.Database PersonalDB, ref bool EmptyGrid)
         {
@@ -34,6 +36,18 @@ namespace XmlAnalyzerStandIn
                 "Code Commenting Analyzer - by CodeSMART", "{" + typeof(ResultsPane).GUID.ToString().ToUpper() + "}", ref control);
             pane = (ResultsPane)control;
             pane.Rows.DoubleClick += (sender, e) => { int command = BrowseInCode; ExecuteCommand(ref command); };
+            // A right click asks for the result pane's menu; C and the column under it offer grouping by that column.
+            pane.Rows.MouseUp += (sender, e) =>
+            {
+                if (e.Button != MouseButtons.Right)
+                    return;
+                ListViewHitTestInfo hit = pane.Rows.HitTest(e.Location);
+                var hitTest = hit.Item != null ? GridEX20.jgexHitTestConstants.jgexHTCell : GridEX20.jgexHitTestConstants.jgexHTBackGround;
+                bool docked = !window.IsFloating, groupByBoxVisible = false, isRowSelected = pane.Rows.SelectedItems.Count > 0, canRefresh = true;
+                int rowCount = pane.Rows.Items.Count;
+                string info = hit.SubItem != null ? "C" + hit.Item.SubItems.IndexOf(hit.SubItem) : "";
+                FindMenuPopupAsked?.Invoke(ref hitTest, ref docked, ref groupByBoxVisible, ref rowCount, ref isRowSelected, ref canRefresh, ref info);
+            };
         }
 
         public void Shutdown()

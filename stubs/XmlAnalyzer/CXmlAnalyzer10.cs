@@ -12,14 +12,15 @@ namespace XmlAnalyzerStandIn
     {
         private readonly CXmlAnalyzer analyzer = new CXmlAnalyzer();
 
-        // Raised by the component's grid for its popup menu, which the stand-in's pane doesn't have.
-        public event __CXmlAnalyzer_FindMenuPopupAskedEventHandler FindMenuPopupAsked { add { } remove { } }
+        public event __CXmlAnalyzer_FindMenuPopupAskedEventHandler FindMenuPopupAsked;
 
         public event __CXmlAnalyzer_SelectInCodeEventHandler SelectInCode;
 
         public CXmlAnalyzer10()
         {
             analyzer.SelectInCode += line => SelectInCode?.Invoke(line);
+            analyzer.FindMenuPopupAsked += (ref GridEX20.jgexHitTestConstants hitTest, ref bool docked, ref bool groupByBoxVisible, ref int rowCount, ref bool isRowSelected, ref bool canRefresh, ref string info) =>
+                FindMenuPopupAsked?.Invoke(ref hitTest, ref docked, ref groupByBoxVisible, ref rowCount, ref isRowSelected, ref canRefresh, ref info);
         }
 
         public void Init(ref EnvDTE80.DTE2 DTEObject, ref EnvDTE.AddIn AddInObject, ref DraraRen.CAppSettings AppSettingsObject_HKCU, ref DraraRen.CAppSettings AppSettingsObject_HKLM, ref DAO.Workspace WorkspaceObject, ref DAO.Database TeamDB, ref DAO.Database PersonalDB, ref bool EmptyGrid)

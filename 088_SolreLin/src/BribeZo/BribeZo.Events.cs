@@ -62,10 +62,11 @@ namespace BribeZo
 
     /// <summary>
     /// The managed events of the source interface __CXmlAnalyzer; the runtime hands each subscription
-    /// to __CXmlAnalyzer_EventProvider.
+    /// to __CXmlAnalyzer_EventProvider. Mono subscribes through the component's own implementation of
+    /// this interface, found by the Guid.
     /// </summary>
     [ComEventInterface(typeof(__CXmlAnalyzer), typeof(__CXmlAnalyzer_EventProvider))]
-    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false)]
+    [TypeLibType(TypeLibTypeFlags.FHidden), ComVisible(false), Guid("5C0A9E47-2B13-4F6D-8E21-A7D4C3B9F086")]
     public interface __CXmlAnalyzer_Event
     {
         event __CXmlAnalyzer_FindMenuPopupAskedEventHandler FindMenuPopupAsked;
