@@ -514,6 +514,7 @@ Public Class BuildWebComments
         System.IO.Directory.SetCurrentDirectory(m_sPath)
 
         Dim oStdOut As System.IO.TextWriter = Console.Out
+        Try
 
         sName = m_dteMain.Solution.Properties.Item("Name").Value
         sPath = m_sPath
@@ -579,6 +580,10 @@ Public Class BuildWebComments
         ' Quoting keeps a path with spaces as one command argument.
         m_dteMain.ExecuteCommand("View.WebBrowser", sError)
 
+        Finally
+            ' The generation writes each page through Console; the host's writer is put back.
+            Console.SetOut(oStdOut)
+        End Try
     End Sub
     Private Sub GenerateProjectWebPage(ByVal pPath As String, ByVal ProjectName As String, ByVal proj As EnvDTE.Project)
         Dim fs As System.IO.FileStream

@@ -491,6 +491,7 @@ Public Class BuildWebComments
         System.IO.Directory.SetCurrentDirectory(m_sPath)
 
         Dim pages_tw As System.IO.TextWriter = Console.Out
+        Try
         sName = CStr(m_dteMain.Solution.Properties.Item("Name").Value)
         sHtmlFilePath = m_sPath & "\Solution_" & sName & ".HTM"
 
@@ -570,6 +571,10 @@ Public Class BuildWebComments
 
         ' The path is quoted because it may contain spaces.
         m_dteMain.ExecuteCommand("View.URL", scommand)
+        Finally
+            ' The generation writes each page through Console; the host's writer is put back.
+            Console.SetOut(pages_tw)
+        End Try
     End Sub
 
     Private Sub GenerateProjectWebPage(ByVal pPath As String, ByVal ProjectName As String, ByVal proj As EnvDTE.Project)

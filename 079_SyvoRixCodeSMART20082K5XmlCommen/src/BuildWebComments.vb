@@ -606,6 +606,7 @@ Public Class BuildWebComments
         Directory.SetCurrentDirectory(m_sPath)
 
         SWout = System.Console.Out
+        Try
 
         sName = m_dteMain.Solution.Properties.Item("Name").Value
 
@@ -693,6 +694,10 @@ Public Class BuildWebComments
         'Open the browser
         m_dteMain.ExecuteCommand("View.WebBrowser", sCmd)
 
+        Finally
+            ' The generation writes each page through Console; the host's writer is put back.
+            Console.SetOut(SWout)
+        End Try
     End Sub
 
     Private Sub GenerateProjectWebPage(ByVal pPath As String, ByVal ProjectName As String, ByVal proj As Project)

@@ -1,5 +1,6 @@
 // Stand-in for Visual Studio's solution model (EnvDTE.Solution, Projects, Project, ProjectItems, ProjectItem,
-// Properties) over the files of a folder, a solution file, a project file or one source file on disk.
+// Properties) over the files of a folder, a solution file, a project file or one source file on disk. A folder without a
+// solution file gets one named after it inside it; its loose files, a project of their language, named the same way.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -32,11 +33,18 @@ namespace VisualStudioStandIn
                 }
                 else
                 {
+                    // As Visual Studio names a new solution (and a project of loose files) after its folder.
+                    string name = Path.Combine(path, Path.GetFileName(path.TrimEnd(Path.DirectorySeparatorChar)));
+                    FullName = name + ".sln";
                     string[] projects = Directory.GetFiles(path, "*.csproj").Concat(Directory.GetFiles(path, "*.vbproj")).ToArray();
                     foreach (string project in projects)
                         List.Add(new Project(ide, this, project, null));
                     if (projects.Length == 0)
-                        List.Add(new Project(ide, this, path, SourceFiles(path)));
+                    {
+                        List<string> files = SourceFiles(path).ToList();
+                        bool basic = files.Count(f => f.EndsWith(".vb", StringComparison.OrdinalIgnoreCase)) * 2 > files.Count;
+                        List.Add(new Project(ide, this, name + (basic ? ".vbproj" : ".csproj"), files));
+                    }
                 }
             }
             else if (extension == ".sln")
@@ -79,7 +87,7 @@ namespace VisualStudioStandIn
             get { return FullName; }
         }
 
-        /// <summary>The solution's Name: its file's name without the extension (the folder's name for a folder).</summary>
+        /// <summary>The solution's Name: its file's name without the extension.</summary>
         public Properties Properties
         {
             get { return new Properties(ide, this, new Dictionary<string, object> { { "Name", Path.GetFileNameWithoutExtension(FullName.TrimEnd(Path.DirectorySeparatorChar)) } }); }

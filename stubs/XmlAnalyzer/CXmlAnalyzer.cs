@@ -1,7 +1,8 @@
 // Stand-in for the XML analyzer COM component of CodeSMART 2008 for VS 2005/2008 (BribeZo.CXmlAnalyzerClass, the
 // "Code Commenting Analyzer"), which can't be had; ComStandIns (stubs/ole32) creates it for `new CXmlAnalyzerClass()`.
-// Init makes its result pane, a tool window; Find analyses the active document as XML and lists each element (line,
-// column, path, attributes), or the line and message where the text stops being well-formed. A right click on the
+// Init makes its result pane, a tool window; Find analyses the active document as XML (a VB or C# document: each of its
+// XML comment blocks) and lists each element (line, column, path, attributes), or the line and message where the text
+// stops being well-formed. A right click on the
 // pane asks for its menu (FindMenuPopupAsked, with the hit column's tag). ExecuteCommand browses
 // to the selected row (raising SelectInCode), refreshes, clears and hides; grouping, sorting, fields, printing and
 // layout files are the component's grid features, which throw NotImplementedException here.
@@ -9,6 +10,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Text;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using System.Xml;
@@ -96,7 +98,9 @@ namespace XmlAnalyzerStandIn
 
         /// <summary>
         /// Lists the active document's elements; a text that isn't well-formed XML ends the list with a row
-        /// holding the line, column and message of the error.
+        /// holding the line, column and message of the error. A VB or C# document's XML comment blocks (its runs of
+        /// ''' or /// lines) are read each on its own, the markers blanked, so the rows keep the document's lines and
+        /// columns and a malformed block gives its error row while the others are still listed.
         /// </summary>
         public void Find()
         {
@@ -105,10 +109,35 @@ namespace XmlAnalyzerStandIn
                 return;
             var document = (EnvDTE.TextDocument)dte.ActiveDocument.Object("TextDocument");
             string text = document.StartPoint.CreateEditPoint().GetText(document.EndPoint);
+            string extension = Path.GetExtension(dte.ActiveDocument.FullName).ToLowerInvariant();
+            string marker = extension == ".vb" ? "'''" : extension == ".cs" ? "///" : null;
+            if (marker == null)
+                List(text, ConformanceLevel.Document);
+            else
+            {
+                string[] lines = text.Split('\n');
+                for (int i = 0; i < lines.Length; i++)
+                {
+                    if (!lines[i].TrimStart().StartsWith(marker))
+                        continue;
+                    var block = new StringBuilder(new string('\n', i));
+                    for (; i < lines.Length && lines[i].TrimStart().StartsWith(marker); i++)
+                    {
+                        int at = lines[i].IndexOf(marker) + marker.Length;
+                        block.Append(' ', at).Append(lines[i].Substring(at).TrimEnd('\r')).Append('\n');
+                    }
+                    List(block.ToString(), ConformanceLevel.Fragment);
+                }
+            }
+            window.Visible = true;
+        }
+
+        private void List(string text, ConformanceLevel conformance)
+        {
             var path = new Stack<string>();
             try
             {
-                using (var reader = XmlReader.Create(new StringReader(text), new XmlReaderSettings { DtdProcessing = DtdProcessing.Ignore }))
+                using (var reader = XmlReader.Create(new StringReader(text), new XmlReaderSettings { DtdProcessing = DtdProcessing.Ignore, ConformanceLevel = conformance }))
                 {
                     var info = (IXmlLineInfo)reader;
                     while (reader.Read())
@@ -134,7 +163,6 @@ namespace XmlAnalyzerStandIn
             {
                 Add(ex.LineNumber, ex.LinePosition, "(error)", ex.Message);
             }
-            window.Visible = true;
         }
 
         private void Add(int line, int column, string element, string detail)

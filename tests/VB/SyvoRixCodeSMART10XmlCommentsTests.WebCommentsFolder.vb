@@ -43,10 +43,9 @@ Partial Public Class SyvoRixCodeSMART10XmlCommentsTests
         Dim oCommands As New XMLCommentsCommands
         oCommands.Init(oIde.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing)
 
-        ' The report's writers take the console over and close it; the runner writes on.
-        Dim oConsole As TextWriter = Console.Out
+        ' The report's pages are written through the console, whose own writer is put back: it still writes.
         oCommands.CreateWebComments()
-        Console.SetOut(oConsole)
+        Console.Out.Flush()
 
         Assert.Empty(aMessages)
         Assert.Equal(sSolution, sShownFolder)

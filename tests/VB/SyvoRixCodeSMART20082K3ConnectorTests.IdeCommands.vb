@@ -94,13 +94,12 @@ Partial Public Class SyvoRixCodeSMART20082K3ConnectorTests
             Start("Order.vb", S_VB_ORDER)
             Dim sFolder As String = Path.GetDirectoryName(m_oIde.Dte.Solution.FullName)
 
-            ' The report's writers take the console over and close it; the runner writes on.
-            Dim oConsole As TextWriter = Console.Out
+            ' The report's pages are written through the console, whose own writer is put back: it still writes.
             Dim aShown = Exec("BuildCommentWebPages",
                               Sub(f)
                                   If f.Name = "BuildWebComments" Then CType(f.Controls.Find("btnOK", True).Single(), Button).PerformClick()
                               End Sub)
-            Console.SetOut(oConsole)
+            Console.Out.Flush()
 
             Assert.Equal({"Build Comment Web Pages - by CodeSMART"}, aShown)
             Dim asPages = Directory.GetFiles(Path.Combine(sFolder, "Order"), "*.HTM").Select(Function(f) File.ReadAllText(f)).ToList()

@@ -372,10 +372,9 @@ Public Class SyvoRixCodeSMART20082K3XmlCommentsTests
         oSettings.Values("XML Comments\LastOutputPath") = sReport
         Dim aMessages As List(Of String) = WhenShown("BuildWebComments", Sub(f) CType(f.Controls.Find("btnOK", True).Single(), Button).PerformClick())
 
-        ' The report's writers take the console over and close it; the runner writes on.
-        Dim oConsole As TextWriter = Console.Out
+        ' The report's pages are written through the console, whose own writer is put back: it still writes.
         NewCommands(oIde, oSettings).CreateWebComments()
-        Console.SetOut(oConsole)
+        Console.Out.Flush()
 
         Assert.Empty(aMessages)
         Assert.Contains("<A HREF=""Shop/Shop.HTM"" TARGET=""_top"">Shop</A>", File.ReadAllText(Path.Combine(sReport, "Solution_Shop.HTM")))

@@ -165,10 +165,9 @@ Public Class SyvoRixCodeSMART20082K5XmlCommentsTests
         Dim oCommands As New XMLCommentsCommands
         oCommands.Init(oIde.Dte, Nothing, oSettings, New Settings, NewDbServer(), Nothing)
 
-        ' The report's writers may take the console over and close it; the runner writes on.
-        Dim oConsole As TextWriter = Console.Out
+        ' The report's pages are written through the console, whose own writer is put back: it still writes.
         oCommands.CreateWebComments()
-        Console.SetOut(oConsole)
+        Console.Out.Flush()
 
         Assert.Empty(aMessages)
         Dim sName As String = Path.GetFileName(sSolution)
