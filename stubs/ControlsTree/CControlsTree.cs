@@ -1,9 +1,11 @@
 // Stand-in for the controls tree COM component (GalvaVan.CControlsTreeClass) that the Designer Explorer drives,
 // which can't be had; ComStandIns (stubs/ole32) creates it for `New CControlsTreeClass`. Its tool window (made through
 // the IDE's CreateToolWindow2) holds a tree: AddComponent adds a node under its parent's key (at the top when that
-// key has no node yet), Clear empties it, SelectInTree selects a node by key. The window's own commands and its
-// state (expanded nodes kept over a refresh) are not here: HandleCommand handles none, SaveState and RestoreState
-// keep nothing.
+// key has no node yet), Clear empties it, SelectInTree selects a node by key. HandleCommand asks for the Designer
+// Explorer's commands (DesignerExplorer_*) by raising ExecuteCommandAsked with the command's number (the editions'
+// ECommandID) and the selected node's key. The window's state (expanded nodes kept over a refresh) is not here:
+// SaveState and RestoreState keep nothing.
+using System.Collections.Generic;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using GalvaVan;
@@ -58,9 +60,21 @@ namespace ControlsTreeStandIn
             tree?.Nodes.Clear();
         }
 
+        // The Designer Explorer's command names and the numbers that the editions' ExecuteCommandAsked handlers take.
+        private static readonly Dictionary<string, short> Commands = new Dictionary<string, short>
+        {
+            { "DesignerExplorer_GoToControl", 1 }, { "DesignerExplorer_ShowProperties", 2 }, { "DesignerExplorer_ChangeNameAndText", 3 },
+            { "DesignerExplorer_Refresh", 4 }, { "DesignerExplorer_BringToFront", 5 }, { "DesignerExplorer_SendToBack", 6 },
+            { "DesignerExplorer_Delete", 7 },
+        };
+
         public bool HandleCommand(ref string CommandName)
         {
-            return false;
+            if (!Commands.TryGetValue(CommandName, out short id))
+                return false;
+            string key = tree?.SelectedNode?.Name ?? "";
+            ExecuteCommandAsked?.Invoke(ref id, ref key);
+            return true;
         }
 
         public void ExecuteCommand(ref short CommandID)

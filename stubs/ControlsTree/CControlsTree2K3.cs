@@ -1,16 +1,22 @@
 // Stand-in for the Designer Explorer's tree of the VS 2003 edition (AxCsControlsTreeNet2K3.CControlsTreeClass,
 // declared in 090), which can't be had; ComStandIns (stubs/ole32) creates it for `New CControlsTreeClass`. It hands
-// its calls on to CodeSMART 10's stand-in (CControlsTree.cs), which has none of the tree's own commands (so the 2K3
-// declaration declares no ExecuteCommandAsked event).
+// its calls on to CodeSMART 10's stand-in (CControlsTree.cs) and raises that one's ExecuteCommandAsked as its own.
 using System.Runtime.InteropServices;
 using AxCsControlsTreeNet2K3;
 
 namespace ControlsTreeStandIn
 {
     [Guid("E07B5D39-8A14-4F2C-B6D3-9C1A2F7E4085"), ClassInterface(ClassInterfaceType.None)]
-    public sealed class CControlsTree2K3 : _CControlsTree
+    public sealed class CControlsTree2K3 : _CControlsTree, __CControlsTree_Event
     {
         private readonly CControlsTree tree = new CControlsTree();
+
+        public event __CControlsTree_ExecuteCommandAskedEventHandler ExecuteCommandAsked;
+
+        public CControlsTree2K3()
+        {
+            tree.ExecuteCommandAsked += (ref short CommandID, ref string ExtraArgs) => ExecuteCommandAsked?.Invoke(ref CommandID, ref ExtraArgs);
+        }
 
         public EnvDTE.ProjectItem ProjectItem
         {

@@ -1,7 +1,7 @@
 // Stand-in for Visual Studio's form designer loader: it loads a form's design from the code that its designer file's
 // InitializeComponent holds (C# or VB, read with Roslyn): the root component, of the class's base type and named after
 // the class, the components that InitializeComponent creates (Me.x = New T() / this.x = new T()), named after their
-// fields, the properties it sets to plain values (literals, New Point(...), New Size(...)) and the parent each control
+// fields (a control's own Name too), the properties it sets to plain values (literals, New Point(...), New Size(...)) and the parent each control
 // is added to (Controls.Add / Controls.AddRange). Other statements are left out.
 using System;
 using System.Collections.Generic;
@@ -60,7 +60,10 @@ namespace VisualStudioStandIn
                     : ((Vb.ClassBlockSyntax)n).Inherits.SelectMany(i => i.Types.Select(t => t.ToString())))
                 .Select(Resolve).FirstOrDefault(t => t != null && typeof(IComponent).IsAssignableFrom(t)) ?? typeof(System.Windows.Forms.Form);
             if (host.CreateComponent(rootType, className) is System.Windows.Forms.Control root)
+            {
                 root.Text = "";
+                root.Name = className;
+            }
 
             foreach (SyntaxNode statement in method?.DescendantNodes().Where(n => n is Cs.ExpressionStatementSyntax
                 || n is Vb.AssignmentStatementSyntax || n is Vb.ExpressionStatementSyntax || n is Vb.CallStatementSyntax) ?? Enumerable.Empty<SyntaxNode>())
@@ -123,9 +126,13 @@ namespace VisualStudioStandIn
             if (target.Length == 1 && type != null && typeof(IComponent).IsAssignableFrom(type))
             {
                 // Mono's designer gives a control its name as its text, as Visual Studio's does to one dropped from the
-                // toolbox only: a loaded control has the text that its code sets.
+                // toolbox only: a loaded control has the text that its code sets. Its own Name is its site's (Mono's
+                // Control.Name doesn't fall back to the site's, as the framework's does).
                 if (host.CreateComponent(type, target[0]) is System.Windows.Forms.Control control)
+                {
                     control.Text = "";
+                    control.Name = target[0];
+                }
                 return;
             }
             if (target.Length > 2)

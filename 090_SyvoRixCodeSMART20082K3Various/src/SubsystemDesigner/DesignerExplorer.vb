@@ -917,7 +917,7 @@ Public Class DesignerExplorer
 #End Region
 
 #Region "Button Handlers Methods"
-    Private Sub m_oDesignerExplorerCOM_ExecuteCommandAsked(ByRef CommandID As Short, ByRef ExtraArgs As String)
+    Private Sub m_oDesignerExplorerCOM_ExecuteCommandAsked(ByRef CommandID As Short, ByRef ExtraArgs As String) Handles m_oDesignerExplorerCOM.ExecuteCommandAsked
         ExecuteCommand(CommandID, ExtraArgs)
     End Sub
 
