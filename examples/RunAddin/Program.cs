@@ -1,10 +1,10 @@
 // The host's part for an edition's add-in, as Visual Studio would play it, on the stand-in IDE:
-//   RunAddin <ProgId> <folder or file> [<Command>[@<line>[-<line>]] ...] [type[@<line>]=<keys>]
+//   RunAddin <ProgId> <folder or file> [<Command>[@<line>[-<line>]] ...] [type[@<line>]=<keys>] [select=<component>]
 // makes the IDE over the folder or file, sets the add-in's AppPath as the installer would, creates the Connect class
 // by its ProgId, calls OnConnection (ext_cm_Startup) and OnStartupComplete, then Exec for each command named (with
 // the caret at the line given, or those lines selected), types the keys given through the keyboard hook (at the line
-// given; \n is Enter, \t Tab, \T Shift+Tab), prints what changed (the collapsed outlining sections too), and calls
-// OnBeginShutdown and OnDisconnection.
+// given; \n is Enter, \t Tab, \T Shift+Tab), selects a component's node in the Designer Explorer, prints what changed
+// (the collapsed outlining sections too), and calls OnBeginShutdown and OnDisconnection.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -73,6 +73,14 @@ static class Program
                 AnsweringWindows(() => DraraRenStandIn.CKeyboardEvents.Type(arg.Substring(equals + 1).Replace("\\n", "\n").Replace("\\t", "\t").Replace("\\T", DraraRenStandIn.CKeyboardEvents.ShiftTab.ToString()), ide.Type));
                 continue;
             }
+            if (arg.StartsWith("select="))
+            {
+                // A click on the component's node in the Designer Explorer's tree, which its commands act on.
+                foreach (var tree in ide.Dte.Windows.Cast<EnvDTE.Window>().Where(w => w.Caption == "Designer Explorer")
+                    .SelectMany(w => Descendants((System.Windows.Forms.Control)w.Object)).OfType<System.Windows.Forms.TreeView>())
+                    tree.SelectedNode = tree.Nodes.Find(arg.Substring(7), true).FirstOrDefault();
+                continue;
+            }
             string[] parts = arg.Split('@');
             string[] lines = parts.Length > 1 ? parts[1].Split('-') : new string[0];
             if (lines.Length == 1)
@@ -139,13 +147,15 @@ static class Program
         return ide.ActiveText == null ? "" : string.Concat(ide.CollapsedText.Select(c => Environment.NewLine + "    [" + c + "]"));
     }
 
-    // The components of the active document's designer (name, type, text, tab index, parent), printed when they changed.
+    // The components of the active document's designer (name, type, text, tab index, parent, the one selected), printed
+    // when they changed.
     static string PrintDesignerIfChanged(StandInIde ide, string before)
     {
         var host = ide.Dte.ActiveDocument?.ActiveWindow.Object as System.ComponentModel.Design.IDesignerHost;
         string design = host == null ? "" : string.Concat(host.Container.Components.Cast<System.ComponentModel.IComponent>().Select(c =>
             Environment.NewLine + "    " + c.Site.Name + " " + c.GetType().FullName + (c is System.Windows.Forms.Control control
-                ? " \"" + control.Text + "\" tab " + control.TabIndex + (control.Parent?.Site != null ? " in " + control.Parent.Site.Name : "") : "")));
+                ? " \"" + control.Text + "\" tab " + control.TabIndex + (control.Parent?.Site != null ? " in " + control.Parent.Site.Name : "") : "")
+            + (c == (host.GetService(typeof(System.ComponentModel.Design.ISelectionService)) as System.ComponentModel.Design.ISelectionService)?.PrimarySelection ? " (selected)" : "")));
         if (design != before)
             Console.WriteLine("Designer:" + design);
         return design;
