@@ -1,0 +1,29 @@
+Imports System.ComponentModel
+Imports System.ComponentModel.Design
+Imports System.IO
+Imports Xunit
+
+Partial Public Class SyvoRixCodeSMART10ConnectorTests
+
+    ''' <summary>The form of S_FORM_DESIGNER_CS with a label "Name" and a button "OK", opened in its designer.</summary>
+    Private Function StartOnOrderForm() As IDesignerHost
+        Start("OrderForm.cs", "using System.Windows.Forms;" & vbCrLf & "namespace Shop" & vbCrLf & "{" & vbCrLf & "    public partial class OrderForm : Form" & vbCrLf & "    {" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf)
+        File.WriteAllText(Path.ChangeExtension(m_oIde.Dte.ActiveDocument.FullName, ".Designer.cs"),
+                          S_FORM_DESIGNER_CS.Replace("System.Windows.Forms.TextBox", "System.Windows.Forms.Label").Replace("textBox1", "Label1").Replace("Text = ""button1""", "Text = ""OK""").Replace("Label1.TabIndex = 0;", "Label1.Text = ""Name"";"))
+        Return CType(m_oIde.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object, IDesignerHost)
+    End Function
+
+    ''' <summary>The bulk renamer (behind the evaluation check) on a form loaded from its designer file: the label and the
+    ''' button are named after their texts with their types' prefixes (the dialog's Rename).</summary>
+    <Fact>
+    Public Sub BulkControlsRenamerNamesTheControlsAfterTheirTextsWithTheirPrefixes()
+        Dim oHost = StartOnOrderForm()
+
+        Dim aShown = Run("oCbrDesignerTools", "BulkControlsRenamer", Sub(f) CType(f.Controls.Find("btnRename", True)(0), Button).PerformClick())
+
+        Assert.True(aShown.Count = 1 AndAlso aShown(0).StartsWith("Bulk"), String.Join(vbLf, aShown))
+        Assert.Equal({"OrderForm", "btnOK", "lblName"}, oHost.Container.Components.Cast(Of IComponent)().Select(Function(c) c.Site.Name).ToArray())
+        CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
+    End Sub
+
+End Class
