@@ -397,7 +397,7 @@ Public Class SyvoRixCodeSMART10VariousTests
         oRenamer.RenameControls()
 
         ' Two words at most, in title case, spaces and commas as underscores; a name taken gets a number.
-        Assert.Equal({"Save_As", "First_Name", "First_Name1", "TextBox1"}, aControls.Select(Function(c) c.Site.Name).ToArray())
+        Assert.Equal({"btnSave_As", "lblFirst_Name", "lblFirst_Name1", "TextBox1"}, aControls.Select(Function(c) c.Site.Name).ToArray())
     End Sub
 
     ''' <summary>
@@ -515,7 +515,7 @@ Public Class SyvoRixCodeSMART10VariousTests
                                         Click(f, "btnOK")
                                     End Sub)
         oSpy.HandleSelectedControl(True)
-        Assert.Equal("SaveThe", btnX.Site.Name)
+        Assert.Equal("btnSaveThe", btnX.Site.Name)
         Assert.Equal("&Save the file", btnX.Text)
 
         ' A name that another control has is refused (with a message, closed here): the dialog stays until cancelled.
@@ -531,7 +531,7 @@ Public Class SyvoRixCodeSMART10VariousTests
                                     End Sub)
         oSpy.HandleSelectedControl(True)
         Assert.True(bStayed)
-        Assert.Equal("SaveThe", btnX.Site.Name)
+        Assert.Equal("btnSaveThe", btnX.Site.Name)
         oSpy.Shutdown()
     End Sub
 
