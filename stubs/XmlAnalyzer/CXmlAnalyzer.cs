@@ -4,8 +4,8 @@
 // XML comment blocks) and lists each element (line, column, path, attributes), or the line and message where the text
 // stops being well-formed. A right click on the
 // pane asks for its menu (FindMenuPopupAsked, with the hit column's tag). ExecuteCommand browses
-// to the selected row (raising SelectInCode), refreshes, clears and hides; grouping, sorting, fields, printing and
-// layout files are the component's grid features, which throw NotImplementedException here.
+// to the selected row (raising SelectInCode), refreshes, clears and hides; the grid's own commands (sorting, fields,
+// grouping, files, printing) are the shared ResultGrid's (stubs/ResultPane).
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -45,9 +45,9 @@ namespace XmlAnalyzerStandIn
                     return;
                 ListViewHitTestInfo hit = pane.Rows.HitTest(e.Location);
                 var hitTest = hit.Item != null ? GridEX20.jgexHitTestConstants.jgexHTCell : GridEX20.jgexHitTestConstants.jgexHTBackGround;
-                bool docked = !window.IsFloating, groupByBoxVisible = false, isRowSelected = pane.Rows.SelectedItems.Count > 0, canRefresh = true;
+                bool docked = !window.IsFloating, groupByBoxVisible = pane.Results.GroupByBoxVisible, isRowSelected = pane.Rows.SelectedItems.Count > 0, canRefresh = true;
                 int rowCount = pane.Rows.Items.Count;
-                string info = hit.SubItem != null ? "C" + hit.Item.SubItems.IndexOf(hit.SubItem) : "";
+                string info = pane.Results.HitInfo(e.Location);
                 FindMenuPopupAsked?.Invoke(ref hitTest, ref docked, ref groupByBoxVisible, ref rowCount, ref isRowSelected, ref canRefresh, ref info);
             };
         }
@@ -82,7 +82,8 @@ namespace XmlAnalyzerStandIn
                     window.Visible = false;
                     break;
                 default:
-                    throw new NotImplementedException("ExecuteCommand " + CommandID);
+                    pane.Results.Execute(CommandID);
+                    break;
             }
         }
 
@@ -129,6 +130,7 @@ namespace XmlAnalyzerStandIn
                     List(block.ToString(), ConformanceLevel.Fragment);
                 }
             }
+            pane.Results.Arrange();
             window.Visible = true;
         }
 
@@ -178,12 +180,14 @@ namespace XmlAnalyzerStandIn
     public sealed class ResultsPane : UserControl
     {
         public readonly ListView Rows = new ListView { Name = "lvwResults", View = View.Details, FullRowSelect = true, MultiSelect = false, Dock = DockStyle.Fill };
+        public readonly ResultPaneStandIn.ResultGrid Results;
 
         public ResultsPane()
         {
             foreach (string column in new[] { "Line", "Column", "Element", "Attributes" })
                 Rows.Columns.Add(column, 100);
             Controls.Add(Rows);
+            Results = new ResultPaneStandIn.ResultGrid(Rows, "Code Commenting Analyzer");
         }
     }
 }
