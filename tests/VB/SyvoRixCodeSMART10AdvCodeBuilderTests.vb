@@ -164,7 +164,7 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
         Assert.Empty(aMessages)
         Assert.Contains("    public class Order : ICloneable" & vbLf, sText)
-        Assert.Contains("        public override bool Equals(object obj)" & vbLf, sText)
+        Assert.Contains("        public override bool Equals(object oObj)" & vbLf, sText)
         Assert.Contains("                if (!this.number.Equals(other.number)) return false;" & vbLf, sText)
         Assert.Contains("        public static bool operator == (Order obj1, Order obj2)" & vbLf, sText)
         Assert.Contains("            return number.GetHashCode();" & vbLf, sText)
@@ -318,10 +318,10 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Assert.Empty(aMessages)
         Assert.Equal({"Equals(System.Object)", "Finalize()", "GetHashCode()", "ToString()"}, aListed)
         Assert.Contains("        public override System.String ToString()" & vbLf & "        {" & vbLf &
-                        "            System.String Value;" & vbLf & vbLf &
+                        "            System.String sValue;" & vbLf & vbLf &
                         "            //TODO: Add your implementation before or after the following base method call" & vbLf &
-                        "            Value = base.ToString();" & vbLf & vbLf &
-                        "            return Value;" & vbLf & "        }" & vbLf, sText)
+                        "            sValue = base.ToString();" & vbLf & vbLf &
+                        "            return sValue;" & vbLf & "        }" & vbLf, sText)
         Assert.DoesNotContain("GetHashCode", sText)
     End Sub
 
@@ -342,8 +342,8 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Assert.Empty(aMessages)
         Assert.Equal("OrderCollection", sCollectionName)
         Assert.Contains("        public class OrderCollection : System.Collections.CollectionBase" & vbLf, sText)
-        Assert.Contains("            public Order this[int Index]" & vbLf, sText)
-        Assert.Contains("                    return ((Order) List[Index]);" & vbLf, sText)
+        Assert.Contains("            public Order this[int iIndex]" & vbLf, sText)
+        Assert.Contains("                    return ((Order) List[iIndex]);" & vbLf, sText)
     End Sub
 
     <Fact>
@@ -375,9 +375,9 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Assert.Equal({"True number"}, aRefused)
         ' The message box that refused "number".
         Assert.Single(aMessages)
-        Assert.Contains("            public OrderException (string message, int codeint) : this(message)" & vbLf & "            {" & vbLf &
-                        "                m_code  = codeint;" & vbLf, sText)
-        Assert.Contains("                m_code = (int) info.GetValue(""code"", typeof(int));" & vbLf, sText)
+        Assert.Contains("            public OrderException (string message, int iCode) : this(message)" & vbLf & "            {" & vbLf &
+                        "                m_iCode = iCode;" & vbLf, sText)
+        Assert.Contains("                m_iCode = (int) info.GetValue(""code"", typeof(int));" & vbLf, sText)
     End Sub
 
     <Fact>
@@ -442,7 +442,7 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Assert.Empty(aMessages)
         ' Deep cloning (the default) serializes the object, so the class gets the attribute it needs.
         Assert.Matches("^Namespace Shop\n    <Serializable\(\)>( _)?\n    Public Class Order\nImplements System.ICloneable\n", sText)
-        Assert.Contains("        Public Overloads Overrides Function Equals (ByVal obj as Object) as Boolean" & vbLf, sText)
+        Assert.Contains("        Public Overloads Overrides Function Equals (ByVal oObj as Object) as Boolean" & vbLf, sText)
         Assert.Contains("                If Not (Me.number.Equals(Other.number)) Then Return False" & vbLf, sText)
         Assert.Contains("        Public Function Clone() as Object Implements ICloneable.Clone" & vbLf, sText)
         Assert.Contains("            Serializer.Serialize(Buffer, Me)" & vbLf, sText)
