@@ -485,11 +485,12 @@ namespace VisualStudioStandIn
             return document;
         }
 
-        internal void Activate(Document document)
+        /// <summary>Makes the document active, with the given window of it (its designer) or else its code window.</summary>
+        internal void Activate(Document document, Window window = null)
         {
             Open(document, false);
             activeDocument = document;
-            ActivateWindow(document.Window);
+            ActivateWindow(window ?? document.Window);
         }
 
         internal void ActivateWindow(Window window)

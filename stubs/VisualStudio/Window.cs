@@ -136,7 +136,7 @@ namespace VisualStudioStandIn
         public void Activate()
         {
             if (Document != null)
-                Document.Activate();
+                ide.Activate(Document, this);
             else
                 ide.ActivateWindow(this);
         }
