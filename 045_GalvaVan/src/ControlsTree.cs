@@ -47,7 +47,7 @@ namespace GalvaVan
         void Clear();
 
         [DispId(0x60030007)]
-        bool HandleCommand([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CommandName);
+        bool HandleCommand([MarshalAs(UnmanagedType.BStr)] ref string CommandName);
 
         [DispId(0x60030008)]
         void ExecuteCommand([In, Out] ref short CommandID);
@@ -110,7 +110,7 @@ namespace GalvaVan
         public virtual extern void Clear();
 
         [DispId(0x60030007), MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern bool HandleCommand([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CommandName);
+        public virtual extern bool HandleCommand([MarshalAs(UnmanagedType.BStr)] ref string CommandName);
 
         [DispId(0x60030008), MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void ExecuteCommand([In, Out] ref short CommandID);

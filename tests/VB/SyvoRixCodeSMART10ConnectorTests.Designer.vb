@@ -26,4 +26,21 @@ Partial Public Class SyvoRixCodeSMART10ConnectorTests
         CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
     End Sub
 
+    ''' <summary>Go To Component of the Designer Explorer (behind the evaluation check, the explorer's HandleCommand that
+    ''' the command bar calls), on the node the user selected in its tree: the designer selects that control.</summary>
+    <Fact>
+    Public Sub DesignerExplorersGoToComponentSelectsTheTreesSelectedControl()
+        Dim oHost = StartOnOrderForm()
+        Dim oExplorer = CType(GlobalField("g_oDesignerExplorer").GetValue(Nothing), SyvoRix.CodeSMART10.Various.SubsystemDesigner.DesignerExplorer)
+        oExplorer.ShowWindow()
+        Dim oTree = CType(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption = "Designer Explorer").Form.Controls(0), TreeView)
+        oTree.SelectedNode = oTree.Nodes.Find("Label1", True).Single()
+
+        Dim aShown = Shown(Sub() Assert.True(oExplorer.HandleCommand("DesignerExplorer_GoToControl")))
+
+        Assert.Empty(aShown)
+        Assert.Same(oHost.Container.Components("Label1"), CType(oHost.GetService(GetType(ISelectionService)), ISelectionService).PrimarySelection)
+        CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
+    End Sub
+
 End Class
