@@ -8,7 +8,7 @@ namespace GalvaVan
     // (046) name and no file declares, written as the interop declares a component of this kind,
     // with the members the callers use. The source interfaces carry the IIDs the providers look up;
     // the IID of _CControlsTree and the CLSID are not known from any file and are this part's own.
-    // Init's and AddComponent's refs carry no [In, Out]: a ref is in and out anyway, and Mono hands nothing in
+    // Init's, AddComponent's and HandleCommand's refs carry no [In, Out]: a ref is in and out anyway, and Mono hands nothing in
     // through a ref marked [Out].
 
     /// <summary>

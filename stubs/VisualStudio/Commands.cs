@@ -217,6 +217,7 @@ namespace VisualStudioStandIn
         {
             { "File.CloseSolution", Std97(VSConstants.VSStd97CmdID.CloseSolution) },
             { "Edit.SelectAll", Std97(VSConstants.VSStd97CmdID.SelectAll) },
+            { "Edit.Delete", Std97(VSConstants.VSStd97CmdID.Delete) },
             { "View.PropertiesWindow", Std97(VSConstants.VSStd97CmdID.PropertiesWindow) },
             { "Tools.Options", Std97(VSConstants.VSStd97CmdID.ToolsOptions) },
             { "Debug.Start", Std97(VSConstants.VSStd97CmdID.Start) },
@@ -290,9 +291,14 @@ namespace VisualStudioStandIn
             id = command?.ID ?? 0;
         }
 
+        /// <summary>An add-in's command by its Guid and ID; the IDE's own command of that Guid and ID runs as ExecuteCommand runs it.</summary>
         public void Raise(string guid, int id, ref object customIn, ref object customOut)
         {
-            ide.Execute(Item(guid, id), customIn);
+            string ideName = System.Guid.TryParse(guid, out System.Guid set) ? IdeCommandIds.FirstOrDefault(c => c.Value.Item1 == set && c.Value.Item2 == id).Key : null;
+            if (ideName != null)
+                ide.ExecuteCommand(ideName, customIn as string);
+            else
+                ide.Execute(Item(guid, id), customIn);
         }
 
         /// <summary>A popup or menu bar in the parent bar (a popup control there), else a new toolbar or menu.</summary>

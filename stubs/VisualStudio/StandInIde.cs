@@ -291,7 +291,7 @@ namespace VisualStudioStandIn
         }
 
         /// <summary>Runs an add-in's command by its full name; the IDE's own commands are recorded, and of them
-        /// Edit.CommentSelection, Edit.UncommentSelection and Edit.CollapseToDefinitions run.</summary>
+        /// Edit.CommentSelection, Edit.UncommentSelection, Edit.CollapseToDefinitions and Edit.Delete (on a form designer) run.</summary>
         public void ExecuteCommand(string commandName, string commandArgs)
         {
             Command command = Commands.List.FirstOrDefault(c => string.Equals(c.Name, commandName, StringComparison.OrdinalIgnoreCase));
@@ -310,8 +310,19 @@ namespace VisualStudioStandIn
                     UncommentSelection();
                 else if (string.Equals(commandName, "Edit.CollapseToDefinitions", StringComparison.OrdinalIgnoreCase))
                     CollapseToDefinitions();
+                else if (string.Equals(commandName, "Edit.Delete", StringComparison.OrdinalIgnoreCase) && activeWindow.Object is IDesignerHost host)
+                    DeleteSelectedComponents(host);
             }
             Events.CommandEvents.RaiseAfterExecute(ideCommand.Guid, ideCommand.ID, commandArgs);
+        }
+
+        /// <summary>Edit.Delete on a form designer: the components selected in it are destroyed by its designer host; the form
+        /// itself stays, as Visual Studio's designer keeps it.</summary>
+        private static void DeleteSelectedComponents(IDesignerHost host)
+        {
+            var selection = (ISelectionService)host.GetService(typeof(ISelectionService));
+            foreach (IComponent component in selection.GetSelectedComponents().OfType<IComponent>().Where(c => c != host.RootComponent).ToList())
+                host.DestroyComponent(component);
         }
 
         // The active document's line comment: ' in VB, // in C#; null for other text.

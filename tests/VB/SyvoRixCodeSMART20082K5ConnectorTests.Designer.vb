@@ -1,3 +1,4 @@
+Imports System.ComponentModel
 Imports System.ComponentModel.Design
 Imports System.IO
 Imports Xunit
@@ -36,6 +37,24 @@ Partial Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Dim oLabel = CType(oHost.Container.Components("Label1"), Control)
         Assert.Same(oLabel, CType(oHost.GetService(GetType(ISelectionService)), ISelectionService).PrimarySelection)
         Assert.Equal(1, oLabel.Parent.Controls.GetChildIndex(oLabel))
+        CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
+    End Sub
+
+    ''' <summary>Delete of the Designer Explorer, on the node the user selected in its tree, answered Yes: the designer
+    ''' destroys that control (Visual Studio's own Delete on the control selected in the designer).</summary>
+    <Fact>
+    Public Sub DesignerExplorersDeleteRemovesTheTreesSelectedControl()
+        Start("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        File.WriteAllText(Path.ChangeExtension(m_oIde.Dte.ActiveDocument.FullName, ".Designer.vb"), S_FORM1_DESIGNER)
+        Dim oHost = CType(m_oIde.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object, IDesignerHost)
+        Exec("DesignerExplorer")
+        Dim oTree = CType(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption = "Designer Explorer").Form.Controls(0), TreeView)
+        oTree.SelectedNode = oTree.Nodes.Find("Label1", True).Single()
+
+        Dim aShown = Exec("DesignerExplorer_Delete", Sub(f) f.DialogResult = DialogResult.Yes)
+
+        Assert.Equal({"CodeSMART: Do you want to delete 'Label1'?"}, aShown)
+        Assert.Equal({"Form1", "btnOk"}, oHost.Container.Components.Cast(Of IComponent)().Select(Function(c) c.Site.Name).ToArray())
         CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
     End Sub
 
