@@ -35,7 +35,9 @@ static class Program
         }
         string progId = args[0];
         ComStandIns.ComStandIns.Register();
-        var ide = StandInIde.Open(args[1]);
+        // A form's designer file given: the IDE opens over its folder (the form's project), as the user opens the form's project.
+        bool design = Regex.IsMatch(args[1], @"\.Designer\.(vb|cs)$", RegexOptions.IgnoreCase);
+        var ide = StandInIde.Open(design ? Path.GetDirectoryName(Path.GetFullPath(args[1])) : args[1]);
         StandInIde.Running = ide;
         string addinFolder = Path.GetDirectoryName(typeof(Program).Assembly.Location);
         using (var key = Registry.CurrentUser.CreateSubKey(SettingsBranch[progId] + @"\Settings"))
@@ -58,9 +60,13 @@ static class Program
         });
         Console.WriteLine("Command bars: " + string.Join(", ", ide.CommandBarNames.Distinct()));
         Console.WriteLine("Commands: " + string.Join(", ", ide.CommandNames));
-        // A form's designer file given: the form opens in its designer, as a double click on the form opens it after the start.
-        if (Regex.IsMatch(args[1], @"\.Designer\.(vb|cs)$", RegexOptions.IgnoreCase))
-            ide.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner);
+        // The form (the designer file's form file, where there is one) opens in its designer, as a double click on the form
+        // opens it after the start.
+        if (design)
+        {
+            string form = Regex.Replace(args[1], @"\.Designer(?=\.(vb|cs)$)", "", RegexOptions.IgnoreCase);
+            ide.OpenDocument(File.Exists(form) ? form : args[1]).ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner);
+        }
         string designBefore = PrintDesignerIfChanged(ide, "");
 
         foreach (string arg in args.Skip(2))
