@@ -43,4 +43,38 @@ Partial Public Class SyvoRixCodeSMART10ConnectorTests
         CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
     End Sub
 
+    ''' <summary>Change Name and Text of the Designer Explorer (behind the evaluation check) with a name that is no
+    ''' identifier: the name is refused, the dialog stays until cancelled, and the designer keeps every component.</summary>
+    <Fact>
+    Public Sub DesignerExplorersChangeNameAndTextRefusesABadNameAndKeepsTheComponents()
+        Dim oHost = StartOnOrderForm()
+        Dim oExplorer = CType(GlobalField("g_oDesignerExplorer").GetValue(Nothing), SyvoRix.CodeSMART10.Various.SubsystemDesigner.DesignerExplorer)
+        oExplorer.ShowWindow()
+        Dim oTree = CType(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption = "Designer Explorer").Form.Controls(0), TreeView)
+        oTree.SelectedNode = oTree.Nodes.Find("Label1", True).Single()
+
+        ' The dialog's OK shows the refusal over the dialog, which a timer of its own answers.
+        Dim sRefused As String = Nothing
+        Dim aShown = Shown(Sub() Assert.True(oExplorer.HandleCommand("DesignerExplorer_ChangeNameAndText")),
+                           Sub(f)
+                               Dim oBox As New Timer With {.Interval = 50}
+                               AddHandler oBox.Tick, Sub()
+                                                         Dim oMessage = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(m) m.Modal AndAlso m.Visible AndAlso m IsNot f)
+                                                         If oMessage Is Nothing Then Return
+                                                         sRefused = CStr(oMessage.GetType().GetField("msgbox_text", F_PRIVATE).GetValue(oMessage))
+                                                         oMessage.Close()
+                                                     End Sub
+                               oBox.Start()
+                               f.Controls.Find("txtName", True)(0).Text = "1 bad name"
+                               CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                               oBox.Dispose()
+                           End Sub)
+
+        Assert.Equal({"Selected Control: Label1"}, aShown)
+        Assert.Equal("Invalid control name '1 bad name'.", sRefused)
+        Assert.Equal({"OrderForm", "button1", "Label1"}, oHost.Container.Components.Cast(Of IComponent)().Select(Function(c) c.Site.Name).ToArray())
+        Assert.Equal("Name", CType(oHost.Container.Components("Label1"), Control).Text)
+        CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
+    End Sub
+
 End Class
