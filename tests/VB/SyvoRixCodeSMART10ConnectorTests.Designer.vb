@@ -77,4 +77,26 @@ Partial Public Class SyvoRixCodeSMART10ConnectorTests
         CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
     End Sub
 
+    ''' <summary>The designer analyzer (behind the evaluation check, the click that the command bar calls; its options
+    ''' dialog's OK) on the form of a project, opened in its designer: a finding names the control it is about.</summary>
+    <Fact>
+    Public Sub DesignerAnalyzerFindingNamesItsControl()
+        Start("App.csproj", "<Project><ItemGroup><Compile Include=""OrderForm.cs""><SubType>Form</SubType></Compile><Compile Include=""OrderForm.Designer.cs"" /></ItemGroup></Project>")
+        Dim sFolder = Path.GetDirectoryName(m_oIde.Dte.Solution.Projects.Item(1).FullName)
+        File.WriteAllText(Path.Combine(sFolder, "OrderForm.cs"), "using System.Windows.Forms;" & vbCrLf & "namespace Shop" & vbCrLf & "{" & vbCrLf & "    public partial class OrderForm : Form" & vbCrLf & "    {" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf)
+        File.WriteAllText(Path.Combine(sFolder, "OrderForm.Designer.cs"), S_FORM_DESIGNER_CS.Replace("Text = ""button1""", "Text = ""Save"""))
+        Dim oHost = CType(m_oIde.OpenDocument(Path.Combine(sFolder, "OrderForm.cs")).ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object, IDesignerHost)
+        Dim oAddin As Object = GetType(SyvoRix.CodeSMART10.Connector.Connect).GetField("_csAddin", F_PRIVATE).GetValue(m_oConnect)
+        Dim oSystem As Object = oAddin.GetType().GetField("m_oMainCommandbar", F_PRIVATE).GetValue(oAddin)
+
+        Dim aShown = Shown(Sub() oSystem.GetType().GetMethod("DesignerAnalyzer_Click", F_PRIVATE).Invoke(oSystem, Nothing), Sub(f) f.AcceptButton.PerformClick())
+
+        Assert.True(aShown.Count = 1 AndAlso aShown(0) = "Designer Analyzer Options", String.Join(vbLf, aShown))
+        Dim oWindow = m_oIde.ToolWindowsMade.Single(Function(w) w.Caption.StartsWith("Designer Analyzer"))
+        Dim oList = CType(CType(oWindow.Object, Control).Controls.Find("lvwResults", True).Single(), ListView)
+        Dim aRows = oList.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text))).ToArray()
+        Assert.True(aRows.Any(Function(r) r.Contains("The control <button1> doesn't appear to have a hotkey")), String.Join(vbLf, aRows))
+        CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
+    End Sub
+
 End Class
