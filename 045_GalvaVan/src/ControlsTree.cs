@@ -8,7 +8,7 @@ namespace GalvaVan
     // (046) name and no file declares, written as the interop declares a component of this kind,
     // with the members the callers use. The source interfaces carry the IIDs the providers look up;
     // the IID of _CControlsTree and the CLSID are not known from any file and are this part's own.
-    // Init's and AddComponent's refs carry no [In, Out]: a ref is in and out anyway, and Mono hands nothing in
+    // Init's, AddComponent's and HandleCommand's refs carry no [In, Out]: a ref is in and out anyway, and Mono hands nothing in
     // through a ref marked [Out].
 
     /// <summary>
@@ -47,7 +47,7 @@ namespace GalvaVan
         void Clear();
 
         [DispId(0x60030007)]
-        bool HandleCommand([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CommandName);
+        bool HandleCommand([MarshalAs(UnmanagedType.BStr)] ref string CommandName);
 
         [DispId(0x60030008)]
         void ExecuteCommand([In, Out] ref short CommandID);
@@ -110,7 +110,7 @@ namespace GalvaVan
         public virtual extern void Clear();
 
         [DispId(0x60030007), MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern bool HandleCommand([In, Out, MarshalAs(UnmanagedType.BStr)] ref string CommandName);
+        public virtual extern bool HandleCommand([MarshalAs(UnmanagedType.BStr)] ref string CommandName);
 
         [DispId(0x60030008), MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void ExecuteCommand([In, Out] ref short CommandID);
