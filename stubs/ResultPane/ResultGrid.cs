@@ -1,7 +1,7 @@
 // The grid of the product's result panes (each result component's grid), which can't be had: one implementation that
 // the result pane stand-ins share (QuadaRo, DesignerAnalyzer, XmlAnalyzer, FindRefs, ExtFind, SpChecker). A pane hands
-// it its list, whose columns it works on, and hands it the grid's own commands of the result pane's menu (Execute, in the numbers
-// of the components' ECommands): Sort By sorts the rows by a column the user picks (the same column again for the
+// it its list, whose columns it works on, and hands it the grid's own commands of the result pane's menu (Execute, in
+// the numbers of the components' ECommands): Sort By sorts the rows by a column the user picks (the same column again for the
 // other order); Show Fields shows the columns the user ticks and hides the others; Group By groups the rows by the
 // first column (again to ungroup); Group By This Field groups them by the column of the menu's tag (HitInfo: C and the
 // column, R and the grouped column to ungroup); Group By Box shows or hides a line over the list naming the grouping

@@ -1,8 +1,8 @@
 // Stand-in for Visual Studio's form designer loader: it loads a form's design from the code that its designer file's
 // InitializeComponent holds (C# or VB, read with Roslyn): the root component, of the class's base type and named after
 // the class, the components that InitializeComponent creates (Me.x = New T() / this.x = new T()), named after their
-// fields (a control's own Name too), the properties it sets to plain values (literals, New Point(...), New Size(...)) and the parent each control
-// is added to (Controls.Add / Controls.AddRange). Other statements are left out.
+// fields (a control's own Name too), the properties it sets to plain values (literals, New Point(...), New Size(...))
+// and the parent each control is added to (Controls.Add / Controls.AddRange). Other statements are left out.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
