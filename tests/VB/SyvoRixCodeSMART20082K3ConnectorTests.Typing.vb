@@ -14,15 +14,17 @@ Partial Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Return Shown(Sub() DraraRenStandIn.CKeyboardEvents.Type(sKeys, AddressOf m_oIde.Type))
     End Function
 
-    ' A period is one of the keys that expand an alias (the AutoText options' keys), after the alias's tip is shown.
+    ' While the alias's tip is up, the hook hands the keys to the text suggest component, whose tip expands the alias on a
+    ' period (as on Tab, Space or Enter) and hides.
     <Fact>
-    Public Sub TypingAnAutoTextAliasAndAPeriodInsertsItsText()
+    Public Sub TypingAnAutoTextAliasAndAPeriodInsertsItsTextAndHidesTheTip()
         Start("Sample.vb", S_VB)
 
         Dim aShown = TypeAt(4, 1, "        msg.")
 
         Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
         Assert.Equal(S_VB.Replace("    End Sub", "        MsgBox("""")    End Sub"), m_oIde.ActiveText)
+        Assert.False(Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Name = "AutoTextTip" AndAlso f.Visible))
     End Sub
 
     <Fact>
