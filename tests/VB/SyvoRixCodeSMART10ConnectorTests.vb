@@ -37,6 +37,11 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         End Using
         Dim sFolder As String = IdeFolder(sFileName, sText)
         m_oIde = StandInIde.Open(Path.Combine(sFolder, sFileName))
+        StartAddIn()
+    End Sub
+
+    ''' <summary>The IDE loading the add-in: OnConnection at startup and OnStartupComplete.</summary>
+    Private Sub StartAddIn()
         m_oConnect = New Connect()
         Dim oAddIn As EnvDTE.AddIn = m_oIde.AddAddIn("AxtCS10.Connect", m_oConnect)
         Dim aCustom As Array = New Object() {}
@@ -128,6 +133,19 @@ Public Class SyvoRixCodeSMART10ConnectorTests
 
         Assert.Equal("CodeSMART successfully unloaded.", m_oIde.Dte.StatusBar.Text)
         Assert.Null(GlobalField("g_oToolWindows").GetValue(Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub ASecondStartInTheSameIdeKeepsOneCodeSMARTMenu()
+        Start("Sample.vb", S_VB)
+        Dim oMenuBar = CType(m_oIde.Dte.CommandBars, Microsoft.VisualStudio.CommandBars.CommandBars).ActiveMenuBar
+        Dim Menu = Function() CType(oMenuBar.Controls.Cast(Of Microsoft.VisualStudio.CommandBars.CommandBarControl)().Single(Function(c) c.Caption = "&CodeSMART"), Microsoft.VisualStudio.CommandBars.CommandBarPopup)
+        Dim iEntries = Menu().CommandBar.Controls.Count
+        Shutdown()
+
+        StartAddIn()
+
+        Assert.Equal(iEntries, Menu().CommandBar.Controls.Count)
     End Sub
 
     ''' <summary>The rows of a result pane (a tool window whose caption starts so): file name, then the other columns.</summary>

@@ -265,9 +265,9 @@ Namespace AppCommandbars
                     For Each _cbr In cbrMainMenu.Controls
                         If _cbr.Caption.ToLower.Equals("vs10x") Then
                             coll.Add(_cbr)
-                        ElseIf _cbr.Caption.Equals("CodeSMART") Then
-                            ' Keeps the first control captioned exactly "CodeSMART", so a rerun
-                            ' reuses the existing popup instead of adding a second one.
+                        ElseIf _cbr.Caption.Equals("&CodeSMART") Then
+                            ' Keeps the first control captioned exactly "&CodeSMART" (the caption given
+                            ' below), so a rerun reuses the existing popup instead of adding a second one.
                             If cbpMainMenu Is Nothing Then
                                 cbpMainMenu = CType(_cbr, CommandBarPopup)
                             End If
