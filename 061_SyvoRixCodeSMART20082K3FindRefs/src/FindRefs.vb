@@ -503,8 +503,8 @@ Public Class CrossReferences
 
 	Private Sub oXRefCOM_FindMenuPopupAsked(ByRef iHitTest As GridEX20.jgexHitTestConstants, ByRef Docked As Boolean, ByRef GroupByBoxVisible As Boolean, ByRef RowCount As Integer, ByRef IsRowSelected As Boolean, ByRef CanRefresh As Boolean, ByRef HitExtraInfo As String) Handles m_oXRefCOM.FindMenuPopupAsked
 		Try
-			' Uses the cross-references key, so the shared popup shows this pane's buttons.
-			ResultPanes.SetNewButtonsVisibility(Me.m_dteMain, Me.m_addinMain, S_XREF_REG_KEY)
+			' Uses the name that the Connect's result pane commands route, so the shared popup shows this pane's buttons.
+			ResultPanes.SetNewButtonsVisibility(Me.m_dteMain, Me.m_addinMain, "FindReferences")
 			ResultPanes.ShowPopup(m_dteMain, m_addinMain, CInt(iHitTest), Docked, GroupByBoxVisible, RowCount, IsRowSelected, CanRefresh, HitExtraInfo)
 		Catch ShowEx As Exception
 			Utils.ExceptionMessage("Exception while opening the 'Result Pane' popup menu.", ShowEx)

@@ -61,6 +61,27 @@ Partial Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Assert.Equal(6, CType(m_oIde.Dte.ActiveDocument.Selection, EnvDTE.TextSelection).ActivePoint.Line)
     End Sub
 
+    ''' <summary>The find references pane's menu (the pane right-clicked), then Browse In Code to its selected row.</summary>
+    <Fact>
+    Public Sub TheFindReferencesPaneMenuBrowsesToTheSelectedRow()
+        Start("Order.vb", "Public Class Order" & vbCrLf &
+                          "    Public Total As Decimal" & vbCrLf &
+                          "    Public Function Sum() As Decimal" & vbCrLf &
+                          "        Return Total" & vbCrLf &
+                          "    End Function" & vbCrLf &
+                          "End Class" & vbCrLf)
+        m_oIde.MoveTo(4, 17)
+        Exec("FindReferences")
+        Dim oGrid = CType(CType(m_oIde.ToolWindowsMade.Last(Function(w) w.Caption.StartsWith("Find References")).Object, Control).Controls.Find("lvwResults", True).Single(), ListView)
+        Assert.Equal({"2", "4"}, oGrid.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(1).Text).ToArray())
+
+        oGrid.Items(0).Selected = True
+        oGrid.GetType().GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oGrid, {New MouseEventArgs(MouseButtons.Right, 1, 2, 2, 0)})
+        Exec("ResultPane_BrowseInCode")
+
+        Assert.Equal(2, CType(m_oIde.Dte.ActiveDocument.Selection, EnvDTE.TextSelection).ActivePoint.Line)
+    End Sub
+
     ''' <summary>The box of a file dialog in which the user types the file's name: the combo box one can type in that holds it.</summary>
     Private Shared Function FileNameBox(ByVal oControl As Control) As ComboBox
         Dim oBox = TryCast(oControl, ComboBox)
