@@ -4,8 +4,9 @@
 // code model) until Refresh reads them again or Clear/ClearAll drop them; while Suspended it reads none. Which elements
 // take the code visual aids (HKCU CVA\Enabled) and the name markers (Markers\Enabled and the method, type and namespace
 // switches) is read at Init and again at OptionsChanged. A refresh of a document whose elements were kept raises
-// ElementAdded and ElementRemoved for the elements (by full name) that came and went, then DocumentRefreshed; 022's
-// CvaEngine handles them. Members that no job calls throw NotImplementedException.
+// ElementAdded and ElementRemoved for the elements (by full name) that came and went, ElementChanged for those whose own
+// text (less their members') changed, then DocumentRefreshed; 022's CvaEngine handles them. Members that no job calls
+// throw NotImplementedException.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -24,7 +25,7 @@ namespace DraraRenStandIn
         private bool cva, markMethods, markTypes, markNamespaces;
 
         public event __CCodeEngine_ElementAddedEventHandler ElementAdded;
-        public event __CCodeEngine_ElementChangedEventHandler ElementChanged { add { } remove { } }
+        public event __CCodeEngine_ElementChangedEventHandler ElementChanged;
         public event __CCodeEngine_ElementRemovedEventHandler ElementRemoved;
         public event __CCodeEngine_DocumentRefreshedEventHandler DocumentRefreshed;
 
@@ -70,6 +71,8 @@ namespace DraraRenStandIn
                     ElementAdded?.Invoke(el.Element);
                 foreach (CCodeEl2K5 el in before.List.Where(b => !after.List.Any(e => e.Key == b.Key)))
                     ElementRemoved?.Invoke(before.List.FirstOrDefault(p => p.Key == el.ParentKey)?.Element, el.Element);
+                foreach (CCodeEl2K5 el in after.List.Where(e => before.List.Any(b => b.Key == e.Key && OwnText(before, b) != OwnText(after, e))))
+                    ElementChanged?.Invoke(el.Element, EnvDTE80.vsCMChangeKind.vsCMChangeKindUnknown);
             }
             DocumentRefreshed?.Invoke(oDocument);
         }
@@ -118,7 +121,8 @@ namespace DraraRenStandIn
                     PointEnd = element.EndPoint.CreateEditPoint(),
                     MKName = element.Name,
                     MKNamePoint = element.GetStartPoint(vsCMPart.vsCMPartName).CreateEditPoint(),
-                    CVAEolText = element.Name
+                    CVAEolText = element.Name,
+                    Text = element.StartPoint.CreateEditPoint().GetText(element.EndPoint)
                 };
                 el.CVAPointStart = el.PointStart;
                 Apply(el);
@@ -127,6 +131,9 @@ namespace DraraRenStandIn
                     Add(els, kind == vsCMElement.vsCMElementNamespace ? ((CodeNamespace)element).Members : ((CodeType)element).Members, el.Key);
             }
         }
+
+        // The element's text less its members' texts.
+        private static string OwnText(CCodeEls2K5 els, CCodeEl2K5 el) => els.List.Where(c => c.ParentKey == el.Key).Aggregate(el.Text, (text, c) => text.Replace(c.Text, ""));
 
         // The options' part: blocks take the visual aids, and names the markers of their kind where that kind is on.
         private void Apply(CCodeEl2K5 el)
@@ -163,6 +170,7 @@ namespace DraraRenStandIn
     [ClassInterface(ClassInterfaceType.None)]
     public sealed class CCodeEl2K5 : CCodeEl
     {
+        internal string Text;
         public short HistImage { get; set; }
         public vsCMAccess HistAccess { get; set; }
         public string HistUniqueSgn { get; set; }
