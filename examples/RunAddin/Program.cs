@@ -1,13 +1,13 @@
 // The host's part for an edition's add-in, as Visual Studio would play it, on the stand-in IDE:
 //   RunAddin <ProgId> <folder or file> [<Command>[@<line>[-<line>]] ...] [type[@<line>]=<keys>] [select=<component>]
-//            [menu=<pane>[@<column>]]
+//            [menu=<pane>[@<column>]] [restart]
 // makes the IDE over the folder or file, sets the add-in's AppPath as the installer would, creates the Connect class
 // by its ProgId, calls OnConnection (ext_cm_Startup) and OnStartupComplete, then Exec for each command named (with
 // the caret at the line given, or those lines selected), types the keys given through the keyboard hook (at the line
 // given; \n is Enter, \t Tab, \T Shift+Tab), selects a component's node in the Designer Explorer, right-clicks a
 // result pane (the tool window whose caption starts so) on its first row in the column given, as the user opens the
-// pane's menu before its commands, prints what changed (the collapsed outlining sections too), and calls
-// OnBeginShutdown and OnDisconnection.
+// pane's menu before its commands, unloads the add-in and loads it again (restart), prints what changed (the collapsed
+// outlining sections too), and calls OnBeginShutdown and OnDisconnection.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -60,6 +60,7 @@ static class Program
         });
         Console.WriteLine("Command bars: " + string.Join(", ", ide.CommandBarNames.Distinct()));
         Console.WriteLine("Commands: " + string.Join(", ", ide.CommandNames));
+        Console.WriteLine("MenuBar controls: " + string.Join(", ", ide.Controls("MenuBar").Select(c => c.Caption)));
         // The form (the designer file's form file, where there is one) opens in its designer, as a double click on the form
         // opens it after the start.
         if (design)
@@ -85,6 +86,20 @@ static class Program
             if (arg.StartsWith("menu="))
             {
                 RightClick(ide, arg.Substring(5).Split('@'));
+                continue;
+            }
+            if (arg == "restart")
+            {
+                // The add-in unloaded and loaded again in the same IDE, as the user does in the Add-in Manager.
+                AnsweringWindows(() => extensibility.OnBeginShutdown(ref custom));
+                AnsweringWindows(() => extensibility.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_UserClosed, ref custom));
+                connect = Microsoft.VisualBasic.Interaction.CreateObject(progId);
+                addin = ide.AddAddIn(progId, connect);
+                extensibility = (Extensibility.IDTExtensibility2)connect;
+                target = (EnvDTE.IDTCommandTarget)connect;
+                AnsweringWindows(() => extensibility.OnConnection(ide.Dte, Extensibility.ext_ConnectMode.ext_cm_Startup, addin, ref custom));
+                AnsweringWindows(() => extensibility.OnStartupComplete(ref custom));
+                Console.WriteLine("MenuBar controls: " + string.Join(", ", ide.Controls("MenuBar").Select(c => c.Caption)));
                 continue;
             }
             if (arg.StartsWith("select="))
