@@ -1,8 +1,9 @@
 // Stand-in for Visual Studio's form designer loader: it loads a form's design from the code that its designer file's
 // InitializeComponent holds (C# or VB, read with Roslyn): the root component, of the class's base type and named after
 // the class, the components that InitializeComponent creates (Me.x = New T() / this.x = new T()), named after their
-// fields (a control's own Name too), the properties it sets to plain values (literals, New Point(...), New Size(...))
-// and the parent each control is added to (Controls.Add / Controls.AddRange). Other statements are left out.
+// fields (a control's own Name too, which follows the component's renames), the properties it sets to plain values
+// (literals, New Point(...), New Size(...)) and the parent each control is added to (Controls.Add / Controls.AddRange).
+// Other statements are left out.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -37,6 +38,12 @@ namespace VisualStudioStandIn
         public override void BeginLoad(IDesignerLoaderHost host)
         {
             this.host = host;
+            // Mono's Control.Name doesn't follow its site's name, as the framework's does: a rename sets it.
+            ((IComponentChangeService)host.GetService(typeof(IComponentChangeService))).ComponentRename += (sender, e) =>
+            {
+                if (e.Component is System.Windows.Forms.Control renamed)
+                    renamed.Name = e.NewName;
+            };
             bool basic = document.Language == "Basic";
             string file = document.FullName;
             // The other part of the form: its designer file beside it, or the form's file beside the designer file.

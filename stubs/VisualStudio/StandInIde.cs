@@ -80,12 +80,12 @@ namespace VisualStudioStandIn
 
         /// <summary>Makes a designer window over a designer host (a System.ComponentModel.Design.DesignSurface's), which
         /// is the window's Object, as a form designer's is; the host gets the designer's name service if it has none.
-        /// With a file, the window is that file's document's designer view.</summary>
+        /// With a file, the window is that file's document's designer view, and the name service knows its language.</summary>
         public EnvDTE.Window OpenDesigner(IDesignerHost designerHost, string caption, string file = null)
         {
             var services = (IServiceContainer)designerHost.GetService(typeof(IServiceContainer));
             if (designerHost.GetService(typeof(INameCreationService)) == null)
-                services.AddService(typeof(INameCreationService), new NameCreationService(designerHost.Container));
+                services.AddService(typeof(INameCreationService), new NameCreationService(designerHost.Container, file == null ? null : DocumentOf(file).Language));
             var window = new Window(this, file == null ? null : DocumentOf(file), null, caption) { Object = designerHost, ObjectKind = EnvDTE.Constants.vsViewKindDesigner };
             windows.Add(window);
             return (EnvDTE.Window)window.Proxy;
@@ -528,7 +528,7 @@ namespace VisualStudioStandIn
                     var surface = new System.ComponentModel.Design.DesignSurface();
                     surface.BeginLoad(new FormDesignerLoader(document));
                     var host = (IDesignerHost)surface.GetService(typeof(IDesignerHost));
-                    ((IServiceContainer)host.GetService(typeof(IServiceContainer))).AddService(typeof(INameCreationService), new NameCreationService(host.Container));
+                    ((IServiceContainer)host.GetService(typeof(IServiceContainer))).AddService(typeof(INameCreationService), new NameCreationService(host.Container, document.Language));
                     document.DesignerHost = host;
                 }
                 document.DesignerWindow = new Window(this, document, document.DesignerHost, document.Name + " [Design]") { ObjectKind = EnvDTE.Constants.vsViewKindDesigner };
@@ -603,21 +603,26 @@ namespace VisualStudioStandIn
     }
 
     /// <summary>
-    /// The designer's name service: a name is valid when it is an identifier that no other component of the designer
-    /// has; a new one is the type's name followed by the first free number.
+    /// The designer's name service: a name is valid when it is an identifier, not a keyword of the form's language
+    /// ("Basic" or "CSharp"; none known without a file), that no other component of the designer has; a new one is the
+    /// type's name followed by the first free number.
     /// </summary>
     internal sealed class NameCreationService : INameCreationService
     {
         private readonly IContainer container;
+        private readonly string language;
 
-        internal NameCreationService(IContainer container)
+        internal NameCreationService(IContainer container, string language)
         {
             this.container = container;
+            this.language = language;
         }
 
         public bool IsValidName(string name)
         {
             return !string.IsNullOrEmpty(name) && (char.IsLetter(name[0]) || name[0] == '_') && name.All(c => char.IsLetterOrDigit(c) || c == '_')
+                && !(language == "CSharp" && Microsoft.CodeAnalysis.CSharp.SyntaxFacts.IsReservedKeyword(Microsoft.CodeAnalysis.CSharp.SyntaxFacts.GetKeywordKind(name)))
+                && !(language == "Basic" && Microsoft.CodeAnalysis.VisualBasic.SyntaxFacts.IsReservedKeyword(Microsoft.CodeAnalysis.VisualBasic.SyntaxFacts.GetKeywordKind(name)))
                 && container.Components[name] == null;
         }
 
