@@ -11,7 +11,7 @@ Namespace Global.SyvoRix.CodeSMART2008_2K5.SpChecker
         Private m_oSpChecker As SyvoRix.CodeSMART10.SpChecker.SpellingChecker
 
         Public Sub New(ByVal DteObject As EnvDTE.DTE, ByVal AddinObject As EnvDTE.AddIn, ByVal AppSettingsObject_HKCU As CyvaTor.CAppSettings, ByVal AppSettingsObject_HKLM As CyvaTor.CAppSettings, ByVal WorkspaceObject As DAO.Workspace, ByVal TextDocumentAssistObject As SyvoRix.CodeSMART2008_2K5.CvaServer.TextDocumentAssist)
-            m_oSpChecker = New SyvoRix.CodeSMART10.SpChecker.SpellingChecker(CType(DteObject, EnvDTE80.DTE2), AddinObject, _
+            m_oSpChecker = New SpellingChecker10(DteObject, AddinObject, _
                 New SupportSettings(AppSettingsObject_HKCU), New SupportSettings(AppSettingsObject_HKLM), WorkspaceObject)
             AddHandler m_oSpChecker.SelectInCode, Sub(Line As Integer) RaiseEvent SelectInCode(Line)
         End Sub
@@ -35,6 +35,8 @@ Namespace Global.SyvoRix.CodeSMART2008_2K5.SpChecker
         ''' True for the spelling and result pane commands, which are then run; False passes the command on.
         ''' </summary>
         Public Function HandleCommand(ByVal CmdName As String) As Boolean
+            ' Group By This Field reads the column that this edition's menu kept.
+            SyvoRix.CodeSMART10.Globals.ResultPanes.GroupByFieldTag = SyvoRix.CodeSMART2008_2K5.Globals.ResultPanes.GroupByFieldTag
             Return m_oSpChecker.HandleCommand(CmdName)
         End Function
 
@@ -81,6 +83,32 @@ Namespace Global.SyvoRix.CodeSMART2008_2K5.SpChecker
         Public Sub Shutdown()
             m_oSpChecker.Shutdown()
         End Sub
+
+        ''' <summary>
+        ''' CodeSMART 10's checker, whose component's menu is this edition's result pane menu (as the 2K5 XmlAnalyzer's):
+        ''' it names the spelling pane as the one that the ResultPane_* commands reach.
+        ''' </summary>
+        Private NotInheritable Class SpellingChecker10
+            Inherits SyvoRix.CodeSMART10.SpChecker.SpellingChecker
+
+            Private ReadOnly m_dteMain As EnvDTE.DTE
+            Private ReadOnly m_addinMain As EnvDTE.AddIn
+
+            Public Sub New(ByVal DteObject As EnvDTE.DTE, ByVal AddinObject As EnvDTE.AddIn, ByVal AppSettingsObject_HKCU As DraraRen.CAppSettings, ByVal AppSettingsObject_HKLM As DraraRen.CAppSettings, ByVal WorkspaceObject As DAO.Workspace)
+                MyBase.New(CType(DteObject, EnvDTE80.DTE2), AddinObject, AppSettingsObject_HKCU, AppSettingsObject_HKLM, WorkspaceObject)
+                m_dteMain = DteObject
+                m_addinMain = AddinObject
+            End Sub
+
+            Protected Overrides Sub oSpCheckerCOM_SpellMenuPopupAsked(ByRef iHitTest As GridEX20.jgexHitTestConstants, ByRef Docked As Boolean, ByRef GroupByBoxVisible As Boolean, ByRef RowCount As Integer, ByRef IsRowSelected As Boolean, ByRef CanRefresh As Boolean, ByRef HitExtraInfo As String)
+                Try
+                    SyvoRix.CodeSMART2008_2K5.Globals.ResultPanes.SetNewButtonsVisibility(m_dteMain, m_addinMain, "SpellingChecker")
+                    SyvoRix.CodeSMART2008_2K5.Globals.ResultPanes.ShowPopup(m_dteMain, m_addinMain, iHitTest, Docked, GroupByBoxVisible, RowCount, IsRowSelected, CanRefresh, HitExtraInfo)
+                Catch ex As Exception
+                    Globals.Utils.ExceptionMessage("Exception while opening the 'Result Pane' popup menu.", ex)
+                End Try
+            End Sub
+        End Class
 
         ''' <summary>
         ''' A CyvaTor settings store seen as the DraraRen one: every member goes to the store itself, LastApiError

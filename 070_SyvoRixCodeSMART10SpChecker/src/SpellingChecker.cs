@@ -458,7 +458,7 @@ namespace SyvoRix.CodeSMART10.SpChecker
         /// Exceptions are caught and reported so that a failing popup never propagates back into
         /// the checking component.
         /// </summary>
-        private void oSpCheckerCOM_SpellMenuPopupAsked(ref GridEX20.jgexHitTestConstants iHitTest, ref bool Docked, ref bool GroupByBoxVisible, ref int RowCount, ref bool IsRowSelected, ref bool CanRefresh, ref string HitExtraInfo)
+        protected virtual void oSpCheckerCOM_SpellMenuPopupAsked(ref GridEX20.jgexHitTestConstants iHitTest, ref bool Docked, ref bool GroupByBoxVisible, ref int RowCount, ref bool IsRowSelected, ref bool CanRefresh, ref string HitExtraInfo)
         {
             try
             {

@@ -87,7 +87,7 @@ namespace SpCheckerStandIn
         private void ClearAll()
         {
             foreach (TextDocument document in results.Select(r => r.Document).Distinct().ToList())
-                markerServer.ClearMarkers(document);
+                Marking(() => markerServer.ClearMarkers(document));
             results.Clear();
         }
 
@@ -208,8 +208,24 @@ namespace SpCheckerStandIn
             if (!highlight)
                 return;
             string path = tdX.Parent.FullName;
+            TextDocument document = tdX;
             foreach (Misspelling result in results.Where(r => r.Document.Parent.FullName == path))
-                markerServer.Mark(tdX, result.Line, result.Column, result.Line, result.Column + result.Word.Length);
+                Marking(() => markerServer.Mark(document, result.Line, result.Column, result.Line, result.Column + result.Word.Length));
+        }
+
+        /// <summary>
+        /// A marker engine's call. The engine draws in Visual Studio's WPF editor: under Mono, which has no WPF
+        /// (PresentationFramework), it fails, and the document stays unmarked.
+        /// </summary>
+        private static void Marking(Action call)
+        {
+            try
+            {
+                call();
+            }
+            catch (FileNotFoundException)
+            {
+            }
         }
 
         public void Show()

@@ -194,6 +194,40 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Assert.Equal({"frist:3"}, oList.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & ":" & i.SubItems(1).Text).ToArray())
     End Sub
 
+    ''' <summary>
+    ''' A right click on the spelling pane asks for this edition's result pane menu, whose commands then reach that pane:
+    ''' Group By This Field groups its rows by the column clicked, Clear Results empties them and not the rows of the pane
+    ''' right-clicked before (the Code Commenting Analyzer's).
+    ''' </summary>
+    <Fact>
+    Public Sub SpellingPaneMenuCommandsReachItsRowsNotThePaneClickedBefore()
+        Start("Order.cs", "namespace Shop" & vbCrLf &
+                          "{" & vbCrLf &
+                          "    /// <summary>Ships <b>it</summary>" & vbCrLf &
+                          "    public class Order" & vbCrLf &
+                          "    {" & vbCrLf &
+                          "        // Sets the frist value" & vbCrLf &
+                          "        public void Ship() { }" & vbCrLf &
+                          "    }" & vbCrLf &
+                          "}" & vbCrLf)
+        Dim Rows = Function(sCaption As String) CType(CType(m_oIde.ToolWindowsMade.Last(Function(w) w.Caption.StartsWith(sCaption)).Object, Control).Controls.Find("lvwResults", True).Single(), ListView)
+        Dim RightClick = Sub(oList As ListView, oCell As Drawing.Rectangle) oList.GetType().GetMethod("OnMouseUp", F_PRIVATE).Invoke(oList, {New MouseEventArgs(MouseButtons.Right, 1, oCell.X + 2, oCell.Y + 2, 0)})
+        Exec("CodeCommentingAnalyzer")
+        Dim oComments = Rows("Code Commenting Analyzer")
+        RightClick(oComments, oComments.Items(0).Bounds)
+        Exec("SpellingChecker")
+        Dim oSpelling = Rows("Spelling Checker Results")
+        Assert.Equal({"summary:3", "Ships:3", "b:3", "summary:3", "frist:6"}, oSpelling.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & ":" & i.SubItems(1).Text).ToArray())
+        RightClick(oSpelling, oSpelling.Items(0).SubItems(1).Bounds)
+
+        Exec("ResultPane_GroupByField")
+        Assert.Equal({"3", "6"}, oSpelling.Groups.Cast(Of ListViewGroup)().Select(Function(g) g.Header).ToArray())
+        Exec("ResultPane_Clear")
+
+        Assert.Equal(0, oSpelling.Items.Count)
+        Assert.Equal(3, oComments.Items.Count)
+    End Sub
+
     ' CbrCommentingTools
     <Fact>
     Public Sub CommentBlockCommentsTheSelectionThroughTheEditor()
