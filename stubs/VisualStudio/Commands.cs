@@ -297,8 +297,11 @@ namespace VisualStudioStandIn
             string ideName = System.Guid.TryParse(guid, out System.Guid set) ? IdeCommandIds.FirstOrDefault(c => c.Value.Item1 == set && c.Value.Item2 == id).Key : null;
             if (ideName != null)
                 ide.ExecuteCommand(ideName, customIn as string);
-            else
+            else if (List.Any(c => c.Guid == guid && c.ID == id))
                 ide.Execute(Item(guid, id), customIn);
+            else if (!ide.Events.CommandEvents.RaiseBeforeExecute(guid, id, customIn))
+                // Another command of the IDE's (a language service's, say), which the stand-in doesn't do: only its events.
+                ide.Events.CommandEvents.RaiseAfterExecute(guid, id, customIn);
         }
 
         /// <summary>A popup or menu bar in the parent bar (a popup control there), else a new toolbar or menu.</summary>

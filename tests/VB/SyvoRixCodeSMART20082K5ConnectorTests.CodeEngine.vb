@@ -35,4 +35,25 @@ Partial Public Class SyvoRixCodeSMART20082K5ConnectorTests
         Assert.Contains("CvaEngine.SetupWindowForCva", aShown(1))
     End Sub
 
+    ''' <summary>
+    ''' After a command of the IDE's C# group the start's code engine reads the document again: a method whose body changed
+    ''' is an element changed, on which (in VB) the CVA engine makes its name marker engines anew.
+    ''' </summary>
+    <Fact>
+    Public Sub AnElementChangedAtTheEnginesRefreshRemakesTheNameMarkers()
+        Start("Sample.vb", S_VB)
+        EngineElements()
+        Dim oCva As Object = GlobalField("g_oCvaEngine").GetValue(Nothing)
+        Dim oMarkers = oCva.GetType().GetField("_oMarkerServerEngineMethods", F_PRIVATE)
+        Dim oBefore As Object = oMarkers.GetValue(oCva)
+        m_oIde.MoveTo(3, 29)
+        m_oIde.Type(" + 1")
+
+        Dim aShown = Shown(Sub() m_oIde.Dte.Commands.Raise("{5D7E7F65-A63F-46EE-84F1-990B2CAB23F9}", 12288, Nothing, Nothing))
+
+        Assert.True(aShown.Count = 0, String.Join(vbLf, aShown))
+        Assert.NotNull(oMarkers.GetValue(oCva))
+        Assert.NotSame(oBefore, oMarkers.GetValue(oCva))
+    End Sub
+
 End Class
