@@ -126,14 +126,17 @@ static class Program
 
         AnsweringWindows(() => extensibility.OnBeginShutdown(ref custom));
         AnsweringWindows(() => extensibility.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, ref custom));
-        // The designers' surfaces go as the IDE closes them: Mono's graphics library is gone when their finalizers run.
-        foreach (var host in ide.Dte.Windows.Cast<EnvDTE.Window>().Select(w => w.Object).OfType<System.ComponentModel.Design.IDesignerHost>())
-            (host.GetService(typeof(System.ComponentModel.Design.DesignSurface)) as IDisposable)?.Dispose();
+        // The IDE quits, disposing its designers and windows, and the windows answered go (closed, not disposed): Mono's
+        // graphics library is gone when their finalizers run.
+        ide.Quit();
+        answered.ForEach(f => f.Dispose());
         return 0;
     }
 
     // Runs the action as a user at the IDE would meet it: each modal window that it shows (a dialog, a message box)
     // is printed with its texts and answered by its OK button (its AcceptButton) with what it holds, else closed.
+    static readonly List<System.Windows.Forms.Form> answered = new List<System.Windows.Forms.Form>();
+
     static void AnsweringWindows(Action action)
     {
         var timer = new System.Windows.Forms.Timer { Interval = 50 };
@@ -142,6 +145,7 @@ static class Program
             var form = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().FirstOrDefault(f => f.Modal && f.Visible);
             if (form == null)
                 return;
+            answered.Add(form);
             // Mono's message box draws its text itself, from a field of its form.
             var message = form.GetType().GetField("msgbox_text", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
             Console.WriteLine("Dialog: " + form.Text + (message != null ? ": " + message.GetValue(form) : "") + string.Concat(Descendants(form).Where(c => c is System.Windows.Forms.Label || c is System.Windows.Forms.TextBoxBase).Select(c => Environment.NewLine + "    " + c.Text)));

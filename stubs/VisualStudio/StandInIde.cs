@@ -21,6 +21,7 @@ namespace VisualStudioStandIn
         private readonly List<Window> windows = new List<Window>();
         private readonly Dictionary<string, Document> otherDocuments = new Dictionary<string, Document>();
         private readonly Dictionary<string, Properties> optionsPages = new Dictionary<string, Properties>();
+        private readonly List<DesignSurface> designs = new List<DesignSurface>();
         private Document activeDocument;
         private Window activeWindow;
 
@@ -435,9 +436,15 @@ namespace VisualStudioStandIn
             return Documents.List.Any(d => d.FullName == Path.GetFullPath(fileName));
         }
 
+        /// <summary>Raises the shutdown, then lets go on this thread of what the IDE holds: the forms' designs (their windows
+        /// open or closed) and its windows' forms with the forms they own, which Mono's finalizers would lay out after
+        /// its graphics library is gone.</summary>
         public void Quit()
         {
             Events.DTEEvents.RaiseOnBeginShutdown();
+            designs.ForEach(d => d.Dispose());
+            designs.Clear();
+            windows.ForEach(w => w.DisposeForms());
         }
 
         // The work behind the objects.
@@ -525,7 +532,8 @@ namespace VisualStudioStandIn
             {
                 if (document.DesignerHost == null)
                 {
-                    var surface = new System.ComponentModel.Design.DesignSurface();
+                    var surface = new DesignSurface();
+                    designs.Add(surface);
                     surface.BeginLoad(new FormDesignerLoader(document));
                     var host = (IDesignerHost)surface.GetService(typeof(IDesignerHost));
                     ((IServiceContainer)host.GetService(typeof(IServiceContainer))).AddService(typeof(INameCreationService), new NameCreationService(host.Container));

@@ -98,6 +98,20 @@ namespace VisualStudioStandIn
         }
         private Form mainForm;
 
+        /// <summary>Disposes the window's form (a tool window's, the main window's) and the forms that it owns.</summary>
+        internal void DisposeForms()
+        {
+            foreach (Form form in new[] { Form, mainForm }.Where(f => f != null))
+                Dispose(form);
+        }
+
+        private static void Dispose(Form form)
+        {
+            foreach (Form owned in form.OwnedForms)
+                Dispose(owned);
+            form.Dispose();
+        }
+
         public int Left { get { return Form?.Left ?? 0; } set { if (Form != null) Form.Left = value; } }
 
         public int Top { get { return Form?.Top ?? 0; } set { if (Form != null) Form.Top = value; } }

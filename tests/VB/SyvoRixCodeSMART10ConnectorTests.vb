@@ -18,6 +18,7 @@ Public Class SyvoRixCodeSMART10ConnectorTests
 
     Private m_oIde As StandInIde
     Private m_oConnect As Connect
+    Private ReadOnly m_aAnswered As New List(Of Form)
 
     ''' <summary>The add-in's globals (module GlobalTypes), as the test reads them.</summary>
     Private Shared Function GlobalField(ByVal sName As String) As Reflection.FieldInfo
@@ -55,8 +56,11 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         m_oConnect = Nothing
     End Sub
 
+    ''' <summary>Shuts the add-in down, and disposes the windows answered (closed, not disposed): a finalizer of one that
+    ''' owns a message box would lay it out at exit, after Mono's graphics library is gone.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         Shutdown()
+        m_aAnswered.ForEach(Sub(o) o.Dispose())
     End Sub
 
     ''' <summary>
@@ -71,6 +75,7 @@ Public Class SyvoRixCodeSMART10ConnectorTests
                                     If oForm Is Nothing Then Return
                                     Dim oText = oForm.GetType().GetField("msgbox_text", F_PRIVATE)
                                     aShown.Add(oForm.Text & If(oText Is Nothing, "", ": " & CStr(oText.GetValue(oForm))))
+                                    m_aAnswered.Add(oForm)
                                     If Answer IsNot Nothing Then Answer(oForm)
                                     If oForm.Visible Then oForm.Close()
                                 End Sub
