@@ -15,6 +15,7 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
 
     Private m_oIde As StandInIde
     Private m_oConnect As Connect
+    Private Shared ReadOnly s_aAnswered As New List(Of Form)
 
     ''' <summary>The add-in's globals (module GlobalTypes).</summary>
     Private Shared Function GlobalField(ByVal sName As String) As Reflection.FieldInfo
@@ -58,6 +59,7 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
                                     If oForm Is Nothing Then Return
                                     Dim oText = oForm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                                     aShown.Add(oForm.Text & If(oText Is Nothing, "", ": " & CStr(oText.GetValue(oForm))))
+                                    s_aAnswered.Add(oForm)
                                     If Answer IsNot Nothing Then Answer(oForm)
                                     If oForm.Visible Then oForm.Close()
                                 End Sub
@@ -89,8 +91,12 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
         m_oConnect = Nothing
     End Sub
 
+    ''' <summary>Shuts the add-in down, and disposes the windows answered (closed, not disposed): a finalizer of one that
+    ''' owns a message box would lay it out at exit, after Mono's graphics library is gone.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         Shown(AddressOf Shutdown)
+        s_aAnswered.ForEach(Sub(o) o.Dispose())
+        s_aAnswered.Clear()
     End Sub
 
     Private Const S_VB As String = "Public Class Sample" & vbCrLf & _
