@@ -23,12 +23,22 @@ for dll in tests/CSharp/bin/Debug/SyvoRix.Tests.dll tests/VB/bin/Debug/SyvoRix.V
   # The runner's own exit code is kept: xvfb-run's teardown can end it with 1 of its own (under set -e, when its
   # X server or xauth fails at the end), which says nothing of the tests.
   rc="out/$(basename "$dll" .dll).rc"
+  log="out/$(basename "$dll" .dll).log"
   for try in 1 2; do
     rm -f "$rc"
     env -u XDG_CONFIG_HOME -u XDG_DATA_HOME HOME="$PWD/out/home" MONO_REGISTRY_PATH="$PWD/out/registry" \
-    LD_LIBRARY_PATH="$PWD/$(dirname "$dll")" timeout 1200 xvfb-run -a bash -c '"$@"; echo $? > "'"$rc"'"' runner \
+    LD_LIBRARY_PATH="$PWD/$(dirname "$dll")" timeout 1200 xvfb-run -a bash -c '"$@" 2>&1 | tee "'"$log"'"; echo ${PIPESTATUS[0]} > "'"$rc"'"' runner \
       mono "$console" "$dll" -noshadow -appdomains denied -parallel none -xml "$xml"
     code=$(cat "$rc" 2>/dev/null || echo "none")
+    # At the runner's exit Mono 6.8 aborts its timer thread; caught in the middle of sorting its timers, the abort comes
+    # out as an InvalidOperationException of that thread and the runner exits with 1, after it wrote all its results
+    # (seen about once in five runs). That is the runtime's, not a test's: the results stand. Any other error there counts.
+    after="$(sed -n '/=== TEST EXECUTION SUMMARY ===/,$p' "$log" 2>/dev/null)"
+    if [ "$code" = 1 ] && [ -f "$xml" ] && grep -q 'Timer+Scheduler.RunSchedulerLoop' <<<"$after" \
+      && ! grep -q 'FATAL' <<<"$after" && [ "$(grep -c 'Exception:' <<<"$after")" = 1 ]; then
+      echo "$dll: Mono's timer thread died at the runner's exit, after the results (see build.sh); the results stand"
+      code=0
+    fi
     # Mono 6.8 itself can die of a signal mid-run (a SIGSEGV in its reflection invoke, seen about once in ten
     # runs): that run has no results, and the assembly is run once more from a clean home.
     if [ "$try" = 1 ] && [ ! -f "$xml" ] && [ "$code" != "none" ] && [ "$code" -gt 128 ]; then
