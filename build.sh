@@ -32,7 +32,7 @@ for dll in tests/CSharp/bin/Debug/SyvoRix.Tests.dll tests/VB/bin/Debug/SyvoRix.V
     code=$(cat "$rc" 2>/dev/null || echo "none")
     # At the runner's exit Mono 6.8 aborts its timer thread; caught in the middle of sorting its timers, the abort comes
     # out as an InvalidOperationException of that thread and the runner exits with 1, after it wrote all its results
-    # (seen about once in five runs). That is the runtime's, not a test's: the results stand. Any other error there counts.
+    # (seen once in the runs here). That is the runtime's, not a test's: the results stand. Any other error there counts.
     after="$(sed -n '/=== TEST EXECUTION SUMMARY ===/,$p' "$log" 2>/dev/null)"
     if [ "$code" = 1 ] && [ -f "$xml" ] && grep -q 'Timer+Scheduler.RunSchedulerLoop' <<<"$after" \
       && ! grep -q 'FATAL' <<<"$after" && [ "$(grep -c 'Exception:' <<<"$after")" = 1 ]; then
