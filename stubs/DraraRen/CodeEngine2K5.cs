@@ -4,9 +4,9 @@
 // code model) until Refresh reads them again or Clear/ClearAll drop them; while Suspended it reads none. Which elements
 // take the code visual aids (HKCU CVA\Enabled) and the name markers (Markers\Enabled and the method, type and namespace
 // switches) is read at Init and again at OptionsChanged. A refresh of a document whose elements were kept raises
-// ElementAdded and ElementRemoved for the elements (by full name) that came and went, ElementChanged for those whose own
-// text (less their members') changed, then DocumentRefreshed; 022's CvaEngine handles them. Members that no job calls
-// throw NotImplementedException.
+// ElementAdded and ElementRemoved for the elements (by full name) that came and went, ElementChanged for those whose
+// own text (less their members') changed, then DocumentRefreshed; 022's CvaEngine handles them. Members that no job
+// calls throw NotImplementedException.
 using System;
 using System.Collections;
 using System.Collections.Generic;

@@ -38,8 +38,8 @@ namespace XmlAnalyzerStandIn
                 "Code Commenting Analyzer - by CodeSMART", "{" + typeof(ResultsPane).GUID.ToString().ToUpper() + "}", ref control);
             pane = (ResultsPane)control;
             pane.Rows.DoubleClick += (sender, e) => { int command = BrowseInCode; ExecuteCommand(ref command); };
-            // A right click asks for the result pane's menu with the hit column's tag: C and the column offer grouping by it, R and
-            // the grouped column ungrouping.
+            // A right click asks for the result pane's menu with the hit column's tag: C and the column offer grouping
+            // by it, R and the grouped column ungrouping.
             pane.Rows.MouseUp += (sender, e) =>
             {
                 if (e.Button != MouseButtons.Right)

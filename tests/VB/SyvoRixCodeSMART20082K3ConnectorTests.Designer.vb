@@ -53,30 +53,10 @@ Partial Public Class SyvoRixCodeSMART20082K3ConnectorTests
         CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
     End Sub
 
-    ''' <summary>The designer analyzer (its options dialog's OK) on the form of a project, opened in its designer: a finding
-    ''' names the control it is about.</summary>
+    ''' <summary>The designer analyzer (its options dialog's OK) on the form of a project, opened in its designer, after
+    ''' Change Name and Text renamed a control of the form: a finding names that control by its new name.</summary>
     <Fact>
-    Public Sub DesignerAnalyzerFindingNamesItsControl()
-        Start("App.vbproj", "<Project><ItemGroup><Compile Include=""Form1.vb""><SubType>Form</SubType></Compile><Compile Include=""Form1.Designer.vb"" /></ItemGroup></Project>")
-        Dim sFolder = Path.GetDirectoryName(m_oIde.Dte.Solution.Projects.Item(1).FullName)
-        File.WriteAllText(Path.Combine(sFolder, "Form1.vb"), "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
-        File.WriteAllText(Path.Combine(sFolder, "Form1.Designer.vb"), S_FORM_DESIGNER)
-        Dim oHost = CType(m_oIde.OpenDocument(Path.Combine(sFolder, "Form1.vb")).ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner).Object, IDesignerHost)
-
-        Dim aShown = Exec("DesignerAnalyzer", Sub(f) f.AcceptButton.PerformClick())
-
-        Assert.True(aShown.Count = 1 AndAlso aShown(0) = "Designer Analyzer Options", String.Join(vbLf, aShown))
-        Dim oWindow = m_oIde.ToolWindowsMade.Single(Function(w) w.Caption.StartsWith("Designer Analyzer"))
-        Dim oList = CType(CType(oWindow.Object, Control).Controls.Find("lvwResults", True).Single(), ListView)
-        Dim aRows = oList.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text))).ToArray()
-        Assert.True(aRows.Any(Function(r) r.Contains("The control <btnOK> doesn't appear to have a hotkey")), String.Join(vbLf, aRows))
-        CType(oHost.GetService(GetType(DesignSurface)), DesignSurface).Dispose()
-    End Sub
-
-    ''' <summary>The designer analyzer after Change Name and Text renamed a control of the form: a finding names the
-    ''' control by its new name.</summary>
-    <Fact>
-    Public Sub DesignerAnalyzerFindingNamesARenamedControlByItsNewName()
+    Public Sub DesignerAnalyzerFindingNamesItsControlByItsNewNameAfterARename()
         Start("App.vbproj", "<Project><ItemGroup><Compile Include=""Form1.vb""><SubType>Form</SubType></Compile><Compile Include=""Form1.Designer.vb"" /></ItemGroup></Project>")
         Dim sFolder = Path.GetDirectoryName(m_oIde.Dte.Solution.Projects.Item(1).FullName)
         File.WriteAllText(Path.Combine(sFolder, "Form1.vb"), "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
