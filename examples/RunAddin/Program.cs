@@ -35,8 +35,7 @@ static class Program
         }
         string progId = args[0];
         ComStandIns.ComStandIns.Register();
-        // A form's designer file given: the IDE opens over its folder (the form's project), as the user opens the
-        // form's project.
+        // A form's designer file given: the IDE opens over its folder (the form's project), as the user opens the form's project.
         bool design = Regex.IsMatch(args[1], @"\.Designer\.(vb|cs)$", RegexOptions.IgnoreCase);
         var ide = StandInIde.Open(design ? Path.GetDirectoryName(Path.GetFullPath(args[1])) : args[1]);
         StandInIde.Running = ide;
@@ -62,8 +61,8 @@ static class Program
         Console.WriteLine("Command bars: " + string.Join(", ", ide.CommandBarNames.Distinct()));
         Console.WriteLine("Commands: " + string.Join(", ", ide.CommandNames));
         Console.WriteLine("MenuBar controls: " + string.Join(", ", ide.Controls("MenuBar").Select(c => c.Caption)));
-        // The form (the designer file's form file, where there is one) opens in its designer, as a double click on the
-        // form opens it after the start.
+        // The form (the designer file's form file, where there is one) opens in its designer, as a double click on the form
+        // opens it after the start.
         if (design)
         {
             string form = Regex.Replace(args[1], @"\.Designer(?=\.(vb|cs)$)", "", RegexOptions.IgnoreCase);
@@ -142,8 +141,8 @@ static class Program
 
         AnsweringWindows(() => extensibility.OnBeginShutdown(ref custom));
         AnsweringWindows(() => extensibility.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, ref custom));
-        // The IDE quits, disposing its designers and windows, and the windows answered go (closed, not disposed):
-        // Mono's graphics library is gone when their finalizers run.
+        // The IDE quits, disposing its designers and windows, and the windows answered go (closed, not disposed): Mono's
+        // graphics library is gone when their finalizers run.
         ide.Quit();
         answered.ForEach(f => f.Dispose());
         return 0;
@@ -176,8 +175,8 @@ static class Program
         timer.Dispose();
     }
 
-    // A right click on the pane's list, on its first row (else its top) in the column given (else the first); prints
-    // the commands shown enabled on the menu that it asked for.
+    // A right click on the pane's list, on its first row (else its top) in the column given (else the first); prints the
+    // commands shown enabled on the menu that it asked for.
     static void RightClick(StandInIde ide, string[] pane)
     {
         var list = Descendants(ide.ToolWindowsMade.LastOrDefault(w => w.Caption.StartsWith(pane[0]))?.Object as System.Windows.Forms.Control).OfType<System.Windows.Forms.ListView>().FirstOrDefault();

@@ -1,13 +1,13 @@
 // The grid of the product's result panes (each result component's grid), which can't be had: one implementation that
 // the result pane stand-ins share (QuadaRo, DesignerAnalyzer, XmlAnalyzer, FindRefs, ExtFind, SpChecker). A pane hands
 // it its list, whose columns it works on, and hands it the grid's own commands of the result pane's menu (Execute, in
-// the numbers of the components' ECommands): Sort By sorts the rows by a column the user picks (the same column again
-// for the other order); Show Fields shows the columns the user ticks and hides the others; Group By groups the rows by
-// the first column (again to ungroup); Group By This Field groups them by the column of the menu's tag (HitInfo: C and
-// the column, R and the grouped column to ungroup); Group By Box shows or hides a line over the list naming the
-// grouping (GroupByBoxVisible); Save File writes the rows (a header of the column names, then one tab-separated line a
-// row) to a file the user picks, and Load File reads such a file back into the list; Print prints the shown columns of
-// the rows through a PrintDocument (a print dialog where a printer is installed, else a print preview).
+// the numbers of the components' ECommands): Sort By sorts the rows by a column the user picks (the same column again for the
+// other order); Show Fields shows the columns the user ticks and hides the others; Group By groups the rows by the
+// first column (again to ungroup); Group By This Field groups them by the column of the menu's tag (HitInfo: C and the
+// column, R and the grouped column to ungroup); Group By Box shows or hides a line over the list naming the grouping
+// (GroupByBoxVisible); Save File writes the rows (a header of the column names, then one tab-separated line a row) to
+// a file the user picks, and Load File reads such a file back into the list; Print prints the shown columns of the
+// rows through a PrintDocument (a print dialog where a printer is installed, else a print preview).
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -31,8 +31,7 @@ namespace ResultPaneStandIn
         private int sortColumn = -1;
         private bool descending;
 
-        /// <summary>The pane's own row (the item's Tag) for the cells of a row loaded from a file; none if not
-        /// set.</summary>
+        /// <summary>The pane's own row (the item's Tag) for the cells of a row loaded from a file; none if not set.</summary>
         public Func<string[], object> RowOf;
 
         /// <summary>Raised once Load File has put the rows of a file into the list.</summary>
@@ -40,8 +39,7 @@ namespace ResultPaneStandIn
 
         public int GroupedColumn { get; private set; } = -1;
 
-        /// <summary>The grid of the list, which its pane holds; the group by box goes over the list once it is asked
-        /// for.</summary>
+        /// <summary>The grid of the list, which its pane holds; the group by box goes over the list once it is asked for.</summary>
         public ResultGrid(ListView list, string title)
         {
             this.list = list;
@@ -53,8 +51,7 @@ namespace ResultPaneStandIn
             get { return boxShown; }
         }
 
-        /// <summary>The menu's tag for the column at the point: C and the column, R and the grouped column; none
-        /// outside the columns.</summary>
+        /// <summary>The menu's tag for the column at the point: C and the column, R and the grouped column; none outside the columns.</summary>
         public string HitInfo(Point location)
         {
             int left = 0;
@@ -119,8 +116,7 @@ namespace ResultPaneStandIn
             Arrange();
         }
 
-        /// <summary>Puts the list's rows in the order and groups asked for; a pane calls it when it has filled the list
-        /// anew.</summary>
+        /// <summary>Puts the list's rows in the order and groups asked for; a pane calls it when it has filled the list anew.</summary>
         public void Arrange()
         {
             list.BeginUpdate();
@@ -242,8 +238,7 @@ namespace ResultPaneStandIn
             }
         }
 
-        /// <summary>Draws the title, the shown columns' names and the rows from the one given that fit on the page;
-        /// gives the next row.</summary>
+        /// <summary>Draws the title, the shown columns' names and the rows from the one given that fit on the page; gives the next row.</summary>
         private int PrintPage(PrintPageEventArgs e, Font font, int next)
         {
             List<ColumnHeader> columns = list.Columns.Cast<ColumnHeader>().Where(c => c.Width > 0).OrderBy(c => c.DisplayIndex).ToList();
@@ -289,8 +284,7 @@ namespace ResultPaneStandIn
             return column < item.SubItems.Count ? item.SubItems[column].Text : "";
         }
 
-        /// <summary>The order of two rows by a column's cells: by number where both are numbers, else by
-        /// text.</summary>
+        /// <summary>The order of two rows by a column's cells: by number where both are numbers, else by text.</summary>
         private sealed class CellOrder : IComparer<ListViewItem>
         {
             private readonly int column;
@@ -308,8 +302,7 @@ namespace ResultPaneStandIn
         }
     }
 
-    /// <summary>The window in which the user picks the fields (the list's columns): a list of them, OK and
-    /// Cancel.</summary>
+    /// <summary>The window in which the user picks the fields (the list's columns): a list of them, OK and Cancel.</summary>
     internal sealed class FieldsWindow : Form
     {
         public FieldsWindow(string text, ListBox fields)
