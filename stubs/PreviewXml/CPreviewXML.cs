@@ -1,9 +1,10 @@
 // Stand-in for the product's XML comments preview COM component (AxCsPreviewXmlNet10.CPreviewXMLClass), which can't
 // be had; ComStandIns (stubs/ole32) creates it for `new CPreviewXML()`. Its tool window (made through the IDE's
-// CreateToolWindow2) shows the XML documentation comment nearest above the caret in the active document ("///" in
-// C#, "'''" in VB) as plain text: the summary, a line "name: text" for each parameter and "Returns: text". A comment
-// that isn't well-formed XML shows a line that says so. Show makes the window visible and fills it; Update and the
-// code window's key and mouse messages fill it again; Clear empties it; Shutdown closes it.
+// CreateToolWindow2) shows the XML documentation comment ("///" in C#, "'''" in VB) of the active document that holds
+// the caret, all its lines (those below the caret too), or else the one nearest above the caret, as plain text: the
+// summary, a line "name: text" for each parameter and "Returns: text". A comment that isn't well-formed XML shows a
+// line that says so. Show makes the window visible and fills it; Update and the code window's key and mouse messages
+// fill it again; Clear empties it; Shutdown closes it.
 using System;
 using System.Linq;
 using System.Runtime.InteropServices;
@@ -76,7 +77,8 @@ namespace PreviewXmlStandIn
             pane = null;
         }
 
-        // The lines of the comment block nearest above the caret (the caret's line included), without their prefix.
+        // The lines of the comment block that holds the caret (its lines below the caret too), else of the block nearest
+        // above the caret, without their prefix.
         private string CommentAtCaret()
         {
             EnvDTE.Document document = dte.ActiveDocument;
@@ -85,9 +87,13 @@ namespace PreviewXmlStandIn
             var text = (EnvDTE.TextDocument)document.Object("TextDocument");
             string prefix = document.Language == "Basic" ? "'''" : "///";
             string[] lines = text.StartPoint.CreateEditPoint().GetText(text.EndPoint).Replace("\r\n", "\n").Split('\n');
-            int end = text.Selection.ActivePoint.Line - 1;
+            int caret = text.Selection.ActivePoint.Line - 1;
+            int end = caret;
             while (end >= 0 && !lines[end].TrimStart().StartsWith(prefix))
                 end--;
+            if (end == caret)
+                while (end + 1 < lines.Length && lines[end + 1].TrimStart().StartsWith(prefix))
+                    end++;
             int start = end;
             while (start > 0 && lines[start - 1].TrimStart().StartsWith(prefix))
                 start--;

@@ -31,4 +31,21 @@ Partial Public Class SyvoRixCodeSMART20082K3ConnectorTests
         Assert.Equal(0, oList.Items.Count)
     End Sub
 
+    ''' <summary>
+    ''' Insert XML Comment on a C# method with two parameters leaves the caret inside the comment that it wrote, in
+    ''' its summary; with the summary typed there, XML Preview shows the whole comment: the summary and both parameters.
+    ''' </summary>
+    <Fact>
+    Public Sub XmlPreviewAfterInsertXmlCommentShowsTheSummaryAndBothParameters()
+        Start("Calc.cs", "class Calc" & vbCrLf & "{" & vbCrLf & "    int Add(int a, int b) { return a + b; }" & vbCrLf & "}" & vbCrLf)
+        m_oIde.MoveTo(3, 1)
+        Exec("InsertXMLComment")
+        m_oIde.Type("Adds them.")
+
+        Exec("XMLPreview")
+
+        Dim oPane = CType(m_oIde.ToolWindowsMade.Single(Function(w) w.Caption = "XML Comments Preview").Object, Control)
+        Assert.Equal("Adds them." & vbCrLf & "a: " & vbCrLf & "b: " & vbCrLf & "Returns: ", oPane.Controls("txtPreview").Text)
+    End Sub
+
 End Class
