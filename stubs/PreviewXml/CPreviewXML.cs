@@ -77,8 +77,8 @@ namespace PreviewXmlStandIn
             pane = null;
         }
 
-        // The lines of the comment block that holds the caret (its lines below the caret too), else of the block nearest
-        // above the caret, without their prefix.
+        // The lines of the comment block that holds the caret (its lines below the caret too), else of the block
+        // nearest above the caret, without their prefix.
         private string CommentAtCaret()
         {
             EnvDTE.Document document = dte.ActiveDocument;
