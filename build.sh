@@ -35,7 +35,8 @@ for dll in tests/CSharp/bin/Debug/SyvoRix.Tests.dll tests/VB/bin/Debug/SyvoRix.V
     # (seen once in the runs here). That is the runtime's, not a test's: the results stand. Any other error there counts.
     after="$(sed -n '/=== TEST EXECUTION SUMMARY ===/,$p' "$log" 2>/dev/null)"
     if [ "$code" = 1 ] && [ -f "$xml" ] && grep -q 'Timer+Scheduler.RunSchedulerLoop' <<<"$after" \
-      && ! grep -q 'FATAL' <<<"$after" && [ "$(grep -c 'Exception:' <<<"$after")" = 1 ]; then
+      && ! grep -q 'FATAL' <<<"$after" && [ "$(grep -c 'Exception:' <<<"$after")" = 1 ] \
+      && grep -q '^System\.InvalidOperationException: ' <<<"$after"; then
       echo "$dll: Mono's timer thread died at the runner's exit, after the results (see build.sh); the results stand"
       code=0
     fi
@@ -49,15 +50,17 @@ for dll in tests/CSharp/bin/Debug/SyvoRix.Tests.dll tests/VB/bin/Debug/SyvoRix.V
     break
   done
   [ "$code" = 0 ] || { echo "$dll: the test runner exited with $code"; status=1; }
-  if [ -f "$xml" ]; then
-    read -r t f e s < <(python3 - "$xml" <<'PY'
+  # A result file cut short or without the counts fails the run; nothing of it is counted.
+  if [ -f "$xml" ] && counts="$(python3 - "$xml" <<'PY'
 import sys, xml.etree.ElementTree as ET
 a = ET.parse(sys.argv[1]).getroot().find("assembly")
 print(a.get("total"), a.get("failed"), a.get("errors"), a.get("skipped"))
 PY
-)
+)" && [[ "$counts" =~ ^[0-9]+( [0-9]+){3}$ ]]; then
+    read -r t f e s <<<"$counts"
     passed=$((passed + t - f - s)); failed=$((failed + f + e))
   else
+    [ -f "$xml" ] && echo "$dll: its result file can't be read"
     status=1
   fi
 done
