@@ -122,11 +122,16 @@ namespace VisualStudioStandIn
             get { return activeDocument.TextDocument.Collapsed.Select(c => activeDocument.TextDocument.Buffer.Get(c.Item1.Index, c.Item2.Index)); }
         }
 
-        /// <summary>Makes an add-in known to the IDE; its commands run through the connect object's IDTCommandTarget.</summary>
+        /// <summary>Makes an add-in known to the IDE, one a ProgID as Visual Studio keeps it (a later load takes the
+        /// one listed, with the new connect object); its commands, those made at an earlier load too, run through the
+        /// connect object's IDTCommandTarget.</summary>
         public EnvDTE.AddIn AddAddIn(string progId, object connect)
         {
-            var addIn = new AddIn(this, progId, connect);
-            AddIns.List.Add(addIn);
+            AddIn addIn = AddIns.List.FirstOrDefault(a => a.ProgID == progId);
+            if (addIn == null)
+                AddIns.List.Add(addIn = new AddIn(this, progId, connect));
+            addIn.Object = connect;
+            addIn.Connected = true;
             return (EnvDTE.AddIn)addIn.Proxy;
         }
 

@@ -141,7 +141,7 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     End Sub
 
     <Fact>
-    Public Sub ASecondStartInTheSameIdeKeepsOneCodeSMARTMenu()
+    Public Sub ASecondStartInTheSameIdeKeepsOneCodeSMARTMenuWhoseControlsReachTheNewConnect()
         Start("Sample.vb", S_VB)
         Dim oMenuBar = CType(m_oIde.Dte.CommandBars, Microsoft.VisualStudio.CommandBars.CommandBars).ActiveMenuBar
         Dim Menu = Function() CType(oMenuBar.Controls.Cast(Of Microsoft.VisualStudio.CommandBars.CommandBarControl)().Single(Function(c) c.Caption = "&CodeSMART"), Microsoft.VisualStudio.CommandBars.CommandBarPopup)
@@ -151,6 +151,9 @@ Public Class SyvoRixCodeSMART10ConnectorTests
         StartAddIn()
 
         Assert.Equal(iEntries, Menu().CommandBar.Controls.Count)
+        ' A click on the CodeMAP entry runs its command through the evaluation check of the Connect loaded now.
+        Dim aShown = Shown(Sub() Menu().CommandBar.Controls("&CodeMAP").Execute())
+        Assert.Equal({"CodeSMART: This feature is not available in the unregistered version."}, aShown)
     End Sub
 
     ''' <summary>The rows of a result pane (a tool window whose caption starts so): file name, then the other columns.</summary>
