@@ -711,11 +711,11 @@ Partial Friend Class FCustomFormatter
     Private Function GetDataTypeForComment() As String
         Dim t As Integer
         GetDataTypeForComment = ""
-        GetDataTypeForComment = GetDataTypeForComment & "Data types this class formats:" & Environment.NewLine
+        GetDataTypeForComment = GetDataTypeForComment & "Data types this class formats:" & vbCrLf
         For t = 0 To lstTypes.Items.Count - 1
             GetDataTypeForComment = GetDataTypeForComment & _
                 "    TODO: Detail how this class formats the '" & CStr(lstTypes.Items.Item(t)).Trim & _
-                "' data type here" & Environment.NewLine
+                "' data type here" & vbCrLf
         Next
     End Function
 
