@@ -739,10 +739,10 @@ Friend Class FCustomFormatter
         Dim i As Integer
         Dim sTypes As String = ""
 
-        sTypes &= "Data types this class formats:" & Environment.NewLine
+        sTypes &= "Data types this class formats:" & vbCrLf
 
         For i = 0 To Me.lstTypes.Items.Count - 1
-            sTypes &= "    TODO: Detail how this class formats the '" & CType(Me.lstTypes.Items(i), String).Trim & "' data type here" & Environment.NewLine
+            sTypes &= "    TODO: Detail how this class formats the '" & CType(Me.lstTypes.Items(i), String).Trim & "' data type here" & vbCrLf
         Next
 
         Return sTypes
