@@ -794,12 +794,12 @@ Partial Friend Class FCustomFormatter
         Dim i As Integer
         Dim sTemp As String = ""
 
-        sTemp = sTemp & "Data types this class formats:" & Environment.NewLine
+        sTemp = sTemp & "Data types this class formats:" & vbCrLf
 
         For i = 0 To lstTypes.Items.Count - 1
             sTemp = sTemp & "    TODO: Detail how this class formats the '" & _
                             CStr(lstTypes.Items(i)).Trim & "' data type here" & _
-                            Environment.NewLine
+                            vbCrLf
         Next
 
         Return sTemp

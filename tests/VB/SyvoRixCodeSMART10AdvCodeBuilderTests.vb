@@ -277,6 +277,7 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Assert.Contains("            public string Format(string formatString, object arg, IFormatProvider formatProvider)" & vbLf, sText)
         Assert.Contains("                if (arg.GetType() == typeof(decimal)) " & vbLf, sText)
         Assert.DoesNotContain("typeof(bool)", sText)
+        Assert.Contains("        ///         TODO: Detail how this class formats the 'decimal' data type here" & vbLf & "        /// </remarks>" & vbLf, sText)
     End Sub
 
     <Fact>
