@@ -347,8 +347,8 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
                      asLines.SkipWhile(Function(l) l <> "Public Class ShopFormatter").Take(2))
         Assert.Contains("If (arg.GetType() is GetType(Integer)) Then", asLines)
         Assert.Equal({"End Function", "End Class", "End Class"}, asLines.Skip(asLines.Length - 3))
-        Assert.StartsWith("'''", sText.Split({vbCrLf, vbLf}, StringSplitOptions.None).Select(Function(l) l.Trim()) _
-            .Single(Function(l) l.Contains("TODO: Detail how this class formats the 'Integer' data type here")))
+        Assert.Contains("'''         TODO: Detail how this class formats the 'Integer' data type here", _
+                        sText.Split({vbCrLf, vbLf}, StringSplitOptions.None).Select(Function(l) l.Trim()))
     End Sub
 
     <Fact>
