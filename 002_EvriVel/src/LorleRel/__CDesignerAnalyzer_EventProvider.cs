@@ -70,7 +70,7 @@ namespace LorleRel
             {
                 // Count is read before removal, so count <= 1 below means the last helper has just
                 // gone.
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 int index = 0;
                 if (0 < count)
                 {
@@ -138,7 +138,7 @@ namespace LorleRel
             {
                 // Same search as remove_BrowseInCodeDiffSize, matching on the BrowseInCodeAsked
                 // field only.
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 int index = 0;
                 if (0 < count)
                 {
@@ -200,7 +200,7 @@ namespace LorleRel
             {
                 // Same search as remove_BrowseInCodeDiffSize, matching on the OperationAsked field
                 // only.
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 int index = 0;
                 if (0 < count)
                 {
@@ -262,7 +262,7 @@ namespace LorleRel
             {
                 // Same search as remove_BrowseInCodeDiffSize, matching on the MenuPopupAsked field
                 // only.
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 int index = 0;
                 if (0 < count)
                 {
