@@ -46,7 +46,14 @@ namespace ZenteNia
     #region destructor
     ~__CSpChecker_EventProvider()
     {
-      Cleanup();
+      try
+      {
+        Cleanup();
+      }
+      catch (System.Exception)
+      {
+        // The finalizer thread has no caller to report to.
+      }
     }
 
     /// <summary>
