@@ -67,13 +67,25 @@ namespace ZenteNia
           for (lIdx = 0; lIdx < lCount; lIdx++)
           {
             lEventSinkHelper = (__DocSpChecker_SinkHelper)m_aEventSinkHelpers[lIdx];
-            m_ConnectionPoint.Unadvise(lEventSinkHelper.m_dwCookie);
+            try
+            {
+              m_ConnectionPoint.Unadvise(lEventSinkHelper.m_dwCookie);
+            }
+            catch (System.Exception)
+            {
+            }
           }
 
           m_aEventSinkHelpers = null;
         }
 
-        Marshal.ReleaseComObject(m_ConnectionPoint);
+        try
+        {
+          Marshal.ReleaseComObject(m_ConnectionPoint);
+        }
+        catch (System.Exception)
+        {
+        }
         m_ConnectionPoint = null;
       }
     }
