@@ -46,7 +46,7 @@ namespace DraraRen
     /// The class CSplashClass.
     /// </summary>
     [ComImport()]
-    [Guid("520FC0C8-8566-4B98-B4B6-3077FDFABAE0")]
+    [Guid("23BA9EE6-4513-40AF-8048-760C5F5532ED")]
     [CoClass(typeof(CSplashClass))]
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     public interface _CSplash : CSplash
