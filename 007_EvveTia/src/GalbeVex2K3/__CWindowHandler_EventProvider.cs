@@ -77,7 +77,7 @@ namespace GalbeVex2K3 {
         public void remove_WindowMoved(__CWindowHandler_WindowMovedEventHandler handler) {
             System.Threading.Monitor.Enter(this);
             try {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 // count is read before RemoveAt, and the loop breaks right after removing, so the
                 // shifted indexes are never visited. Only the first sink whose delegate equals the
                 // handler is removed. A handler added twice has two sinks and needs two removals.
@@ -127,7 +127,7 @@ namespace GalbeVex2K3 {
         public void remove_WindowCreated(__CWindowHandler_WindowCreatedEventHandler handler) {
             System.Threading.Monitor.Enter(this);
             try {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 for (int index = 0; (index < count); index = (index + 1)) {
                     __CWindowHandler_SinkHelper helper = ((__CWindowHandler_SinkHelper)(this.m_aEventSinkHelpers[index]));
                     if ((null != helper.m_WindowCreatedDelegate)) {
@@ -170,7 +170,7 @@ namespace GalbeVex2K3 {
         public void remove_WindowClosing(__CWindowHandler_WindowClosingEventHandler handler) {
             System.Threading.Monitor.Enter(this);
             try {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 for (int index = 0; (index < count); index = (index + 1)) {
                     __CWindowHandler_SinkHelper helper = ((__CWindowHandler_SinkHelper)(this.m_aEventSinkHelpers[index]));
                     if ((null != helper.m_WindowClosingDelegate)) {
@@ -213,7 +213,7 @@ namespace GalbeVex2K3 {
         public void remove_WindowActivated(__CWindowHandler_WindowActivatedEventHandler handler) {
             System.Threading.Monitor.Enter(this);
             try {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 for (int index = 0; (index < count); index = (index + 1)) {
                     __CWindowHandler_SinkHelper helper = ((__CWindowHandler_SinkHelper)(this.m_aEventSinkHelpers[index]));
                     if ((null != helper.m_WindowActivatedDelegate)) {
