@@ -215,9 +215,22 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                 EnvDTE.CodeElement ceX = DataUtils.GetRefreshData_Member();
                 InitStatusBar(1, "Processing " + ceX.Name + "...");
                 Utils.Language = ceX.Language;
-                // Passes no TypeInfo, unlike AnalyzeMethod, and never calls SetGrammarFile, so the
-                // method engine runs against whatever type context and grammar are already set.
-                this.ProcessFunction(ceX, null);
+                // Like AnalyzeMethod, selects the grammar for this element's language and builds
+                // the owning type's context before the method engine runs.
+                if (Utils.Language == utils.VB_LANGUAGE_GUID || Utils.Language == utils.CS_LANGUAGE_GUID)
+                {
+                    Grammar.SetGrammarFile(Utils.Language);
+                }
+                TypeInfo tiX = null;
+                EnvDTE.CodeFunction cFunction = ceX as EnvDTE.CodeFunction;
+                if (cFunction != null)
+                {
+                    EnvDTE.CodeProperty cProperty = cFunction.Parent as EnvDTE.CodeProperty;
+                    EnvDTE.CodeElement parentElement = (cProperty != null) ? (EnvDTE.CodeElement)cProperty.Parent : (EnvDTE.CodeElement)cFunction.Parent;
+                    tiX = new TypeInfo(parentElement);
+                    tiX.Initialize();
+                }
+                this.ProcessFunction(ceX, tiX);
                 ShutdownStatusBar();
             }
 
