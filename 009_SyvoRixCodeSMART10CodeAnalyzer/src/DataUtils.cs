@@ -30,9 +30,14 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 			switch (Options.Scope)
 			{
 			case OperationScope.scopeMethod:
-				// GetCurrentMethod returns null when the caret is not inside a function, and the
-				// next line then throws.
+				// GetCurrentMethod returns null when the caret is not inside a function, and then
+				// there is nothing to refresh.
 				CodeElement ce = GetCurrentMethod();
+				if (ce == null)
+				{
+					ClearRefreshData();
+					break;
+				}
 				LastMemberName = ce.Name;
 				LastMemberPath = GetMemberPath(ce);
 				LastProjectItemName = ce.ProjectItem.Name;
@@ -254,10 +259,10 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 			string slMemberPath = ceX.FullName;
 			string slProjectName = ceX.ProjectItem.ContainingProject.Name;
 
-			// Strips the project name plus two separator characters from the front of the full
+			// Strips the project name plus one separator character from the front of the full
 			// name, then cuts the tail at the last dot.
-			slMemberPath = slMemberPath.Substring(slProjectName.Length + 2);
-			slMemberPath = slMemberPath.Substring(0, slMemberPath.LastIndexOf(".") - 1);
+			slMemberPath = slMemberPath.Substring(slProjectName.Length + 1);
+			slMemberPath = slMemberPath.Substring(0, slMemberPath.LastIndexOf("."));
 			return slMemberPath;
 		}
 		static private Project GetProjectByName(string SearchedProjectName)
