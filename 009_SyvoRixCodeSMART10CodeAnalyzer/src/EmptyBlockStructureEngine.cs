@@ -118,6 +118,9 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
             List<int> whileDeclarations = Grammar.FindAll("SelectStatement");
             foreach (int whileindex in whileDeclarations)
             {
+                CaseEmptyList.Clear();
+                CaseElseNode = 0;
+                CaseEmpty = false;
                 for (int iStatement = 2; iStatement <= Grammar.GetNumChildren(whileindex) - 1; iStatement++)
                 {
                     int Statement = Grammar.GetChild(whileindex, iStatement);
@@ -137,18 +140,18 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     else
                         break;
                 }
-            }
 
-            // State is shared over all Select statements, so empty cases are reported only when
-            // some Case Else has a body.
-            if (CaseElseNode != 0 && !CaseEmpty)
-            {
-                foreach (int i in CaseEmptyList)  
-                    AddProblem(ceX, i, "case");
+                // State is kept per Select statement, so empty cases are reported only when
+                // this Select has a Case Else with a body.
+                if (CaseElseNode != 0 && !CaseEmpty)
+                {
+                    foreach (int i in CaseEmptyList)  
+                        AddProblem(ceX, i, "case");
+                }
+                // Uses non-short-circuit "&"; the result is the same as "&&" for these bools.
+                if (Options.CodeComplexity.EmptyStructureBlocksReportDefaultCase && CaseElseNode != 0 & CaseEmpty)
+                    AddProblem(ceX, CaseElseNode, "case else");
             }
-            // Uses non-short-circuit "&"; the result is the same as "&&" for these bools.
-            if (Options.CodeComplexity.EmptyStructureBlocksReportDefaultCase && CaseElseNode != 0 & CaseEmpty)
-                AddProblem(ceX, CaseElseNode, "case else");
         }
 
         private void CheckEmptyBlockIf_VB(EnvDTE.CodeElement ceX)
@@ -233,36 +236,48 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
             // Only sections with exactly a label and one statement are checked; a body that is
             // just "break;" counts as empty.
             List<int> switchDeclarations = Grammar.FindAll("switch_section");
-            foreach (int iswitch in switchDeclarations)
+            List<int> switchParents = new List<int>();
+            foreach (int isection in switchDeclarations)
             {
-                if (Grammar.GetNumChildren(iswitch) == 2)
+                if (!switchParents.Contains(Grammar.GetParent(isection)))
+                    switchParents.Add(Grammar.GetParent(isection));
+            }
+            foreach (int iparent in switchParents)
+            {
+                CaseEmptyList.Clear();
+                CaseElseNode = 0;
+                CaseEmpty = false;
+                foreach (int iswitch in switchDeclarations)
                 {
-                    int labelNode = Grammar.GetChild(iswitch);
-                    int blockNode = Grammar.GetChild(iswitch, 2);
-                    // The default label is recognised by exact text "default:"; any spacing before
-                    // the colon is missed.
-                    if (Grammar.GetValue(labelNode).Equals("default:"))
+                    if (Grammar.GetParent(iswitch) == iparent && Grammar.GetNumChildren(iswitch) == 2)
                     {
-                        CaseElseNode = iswitch;
-                        if (blockNode == 0)
-                            CaseEmpty = true;
+                        int labelNode = Grammar.GetChild(iswitch);
+                        int blockNode = Grammar.GetChild(iswitch, 2);
+                        // The default label is recognised by exact text "default:"; any spacing before
+                        // the colon is missed.
+                        if (Grammar.GetValue(labelNode).Equals("default:"))
+                        {
+                            CaseElseNode = iswitch;
+                            if (blockNode == 0)
+                                CaseEmpty = true;
+                            else
+                                CaseEmpty = Grammar.GetValue(blockNode).Equals("break;");
+                        }
                         else
-                            CaseEmpty = Grammar.GetValue(blockNode).Equals("break;");
-                    }
-                    else
-                    {
-                        if (Grammar.GetValue(blockNode).Equals("break;"))
-                            CaseEmptyList.Add(iswitch);
+                        {
+                            if (Grammar.GetValue(blockNode).Equals("break;"))
+                                CaseEmptyList.Add(iswitch);
+                        }
                     }
                 }
+                if (CaseElseNode != 0 && !CaseEmpty)
+                {
+                    foreach (int i in CaseEmptyList)
+                        AddProblem(ceX, i, "case");
+                }
+                if (Options.CodeComplexity.EmptyStructureBlocksReportDefaultCase && CaseElseNode != 0 & CaseEmpty)
+                    AddProblem(ceX, CaseElseNode, "default");
             }
-            if (CaseElseNode != 0 && !CaseEmpty)
-            {
-                foreach (int i in CaseEmptyList)
-                    AddProblem(ceX, i, "case");
-            }
-            if (Options.CodeComplexity.EmptyStructureBlocksReportDefaultCase && CaseElseNode != 0 & CaseEmpty)
-                AddProblem(ceX, CaseElseNode, "default");
         }
 
         private void CheckEmptyBlocks_CSharp(EnvDTE.CodeElement ceX)
