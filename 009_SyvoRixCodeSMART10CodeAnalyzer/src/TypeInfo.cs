@@ -314,17 +314,16 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                                 }
                                 continue;
                             }
-                            // GetHashCode is only looked for once Equals has already been found; a
-                            // GetHashCode override that comes before Equals in the member order is
-                            // not recorded.
+                            // GetHashCode is looked for independently of Equals, so the member
+                            // order does not matter.
                             if (!m_overridesEquals)
                             {
-                                if (cf2.Name.Equals("Equals") && cf2.IsOverloaded && (cf2.OverrideKind == vsCMOverrideKind.vsCMOverrideKindOverride) && (cf2.Parameters.Count == 1) && (cf2.Type.AsFullName == typeof(bool).FullName))
+                                if (cf2.Name.Equals("Equals") && (cf2.OverrideKind == vsCMOverrideKind.vsCMOverrideKindOverride) && (cf2.Parameters.Count == 1) && (cf2.Type.AsFullName == typeof(bool).FullName))
                                 {
                                     m_overridesEquals = true;
                                 }
                             }
-                            else if (!m_overridesGetHashCode && cf2.Name.Equals("GetHashCode") && (cf2.OverrideKind == vsCMOverrideKind.vsCMOverrideKindOverride) && (cf2.Type.AsFullName == typeof(int).FullName))
+                            if (!m_overridesGetHashCode && cf2.Name.Equals("GetHashCode") && (cf2.OverrideKind == vsCMOverrideKind.vsCMOverrideKindOverride) && (cf2.Type.AsFullName == typeof(int).FullName))
                             {
                                 m_overridesGetHashCode = true;
                             }
