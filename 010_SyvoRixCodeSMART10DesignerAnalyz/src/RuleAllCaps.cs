@@ -37,8 +37,9 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer {
 
 		public long EstimateProgressTotalRequirement()
 		{
-			// Reads Controls.Count without the null check that Process makes, so it throws if
+			// Reads Controls.Count with the same null check that Process makes, so it returns 0 if
 			// Controls is null.
+			if (m_designerWrapper.Controls == null) return 0;
 			return m_designerWrapper.Controls.Count;
 		}//EstimateProgressTotalRequirement
 
@@ -73,7 +74,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer {
 						control_string.Length > 0
 					&&	!IsException(control_string)
 					&&	AcceptableString(control_string)
-					&&	(control_string.Equals(control.Text))
+					&&	(control.Text.Equals(control.Text.ToUpper()))
 				)	 
 				{
 					string text = "The <" + control.ComponentName + "> control has the caption property value in upper case";
