@@ -71,7 +71,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer {
 
 		public long EstimateProgressTotalRequirement()
 		{
-			return m_designerWrapper.Controls.Count;
+			return m_designerWrapper.Controls == null ? 0 : m_designerWrapper.Controls.Count;
 		}//EstimateProgressTotalRequirement
 
 		public int Process()
@@ -161,12 +161,12 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer {
 					{
 						
 						Color color_value = (Color)prop.GetValue(comp, null);						
-						// This looks up the colour's name, where TestDesigner looks up the
-						// property name, in the Property column.
-						string strFinderX = "Property = '" + color_value.Name + "'";
+						// This looks up the property name in the Property column, as
+						// TestDesigner does.
+						string strFinderX = "Property = '" + prop.Name + "'";
 						recExceptions.FindFirst(strFinderX);
 						
-						// A colour listed in NonSysExceptions skips every later check for this
+						// A property listed in NonSysExceptions skips every later check for this
 						// property, including the per-type ForeColor and BackColor checks.
 						if (recExceptions.NoMatch)
 						{
@@ -432,7 +432,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer {
 
 					string finderStr = "Property = '" + prop.Name +"'";
 
-					// Searches by property name, where TestControl searches by colour name.
+					// Searches by property name, as TestControl does.
 					_recE1.FindFirst(finderStr);
 
 					if (_recE1.NoMatch)
