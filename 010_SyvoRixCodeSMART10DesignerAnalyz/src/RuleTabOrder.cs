@@ -45,7 +45,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
 
             // Arrays are sized for every control and shrunk after PopulateArrays to the number of
             // usable entries.
-            int controlCount = m_designerWrapper.Controls.Count;
+            int controlCount = m_designerWrapper.Controls == null ? 0 : m_designerWrapper.Controls.Count;
             m_aAutoOrder = new TabOrderElement[controlCount];
             m_aException = new TabOrderElement[controlCount];
             m_aExistingOrder = new TabOrderElement[controlCount];
@@ -158,7 +158,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                     m_aAutoOrder[i].Cost = CalculateCost(c, m_aAutoOrder[i].Left, m_aAutoOrder[i].Top);
             }
 
-            // Sorting by cost gives the expected tab order: top to bottom, then left to right.
+            // Sorting by row Top, then by Left, gives the expected tab order: top to bottom, then left to right.
             SortElements(true);
             if (!PerfectMatch())
             {
@@ -192,7 +192,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                 numElements = m_aAutoOrder.Length;
                 long[] costArray = new long[numElements];
                 for (int i = 0; i < numElements; i++)
-                    costArray[i] = (long)m_aAutoOrder[i].Cost;
+                    costArray[i] = ((long)m_aAutoOrder[i].Top << 32) + m_aAutoOrder[i].Left;
 
                 Array.Sort(costArray, m_aAutoOrder);
             }
@@ -232,8 +232,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
         }
 
         /// <summary>
-        /// Example: top 12, left 30 gives (12 - 12/6) * 16 + 30 = 190. The weight on Top is large
-        /// enough that Left only breaks ties within a row.
+        /// Example: top 12, left 30 gives (12 - 12/6) * 16 + 30 = 190.
         /// </summary>
         private float CalculateCost(System.ComponentModel.IComponent component, int left, int top)
         {
