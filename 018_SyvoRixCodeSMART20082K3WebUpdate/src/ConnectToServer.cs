@@ -57,7 +57,7 @@ namespace SyvoRix.CodeSMART2008_2K3.WebUpdate
 				{
 					string	px = Options.Address + ":" + Options.Port;
 					WebProxy myProxy = new WebProxy( px );							
-					Uri newUri = new Uri( px );
+					Uri newUri = myProxy.Address;
 							
 					if (Options.AuthenticationReq)
 						myProxy.Credentials = new NetworkCredential(Options.UserName, Options.Password);
@@ -87,9 +87,9 @@ namespace SyvoRix.CodeSMART2008_2K3.WebUpdate
 			{
 				try
 				{
-					HttpWebResponse response = (HttpWebResponse) request.GetResponse();
-						
-					Stream RecStream = response.GetResponseStream();
+					using (HttpWebResponse response = (HttpWebResponse) request.GetResponse())
+					using (Stream RecStream = response.GetResponseStream())
+					{
 
 					int	count	=	0;
 					string strTemp = null;
@@ -109,7 +109,7 @@ namespace SyvoRix.CodeSMART2008_2K3.WebUpdate
 							sb.Append(strTemp);
 						}
 					} while( count > 0 );   // any more data to read? 
-					response.Close();
+					}
 				}
 				catch(WebException ex)
 				{
