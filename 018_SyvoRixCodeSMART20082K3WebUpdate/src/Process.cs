@@ -70,7 +70,7 @@ namespace SyvoRix.CodeSMART2008_2K3.WebUpdate
 		//		2 - yes, new product available
 		private int TestForUpdate()
 		{
-			if (string.Compare(ThisProductLatestVer.Trim(), LocalMinorVersion.Trim()) > 0)
+			if (CompareVersions(ThisProductLatestVer.Trim(), LocalMinorVersion.Trim()) > 0)
 				return 1;
 			else
 			{
@@ -79,6 +79,18 @@ namespace SyvoRix.CodeSMART2008_2K3.WebUpdate
 			}
 
 			return 0;
+		}
+
+		private static int CompareVersions(string a, string b)
+		{
+			try
+			{
+				return new System.Version(a).CompareTo(new System.Version(b));
+			}
+			catch (System.Exception)
+			{
+				return string.Compare(a, b);
+			}
 		}
 
 		public void Analyze()
