@@ -279,8 +279,8 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
         {
             string cPath = ceX.FullName;
             string s = ceX.ProjectItem.ContainingProject.Name;
-            cPath = cPath.Substring(s.Length + 2);
-            cPath = cPath.Substring(0, cPath.LastIndexOf(".") - 1);
+            cPath = cPath.Substring(s.Length + 1);
+            cPath = cPath.Substring(0, cPath.LastIndexOf("."));
             return cPath;   // User.WinFrm.fMain
         }
               
