@@ -152,8 +152,8 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 		{
 			List<int>
 				listCases = new List<int>();
-				// iDefault and the case list span every Select in the method. With several
-				// Selects, a Case Else in one can flag empty Case clauses in another.
+				// iDefault and the case list are reset for each Select in the method, so each
+				// Select is judged only by its own Case Else.
 				int iDefault = 0;
 				bool bIsEmptyDefault = false;
 
@@ -161,6 +161,9 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 
 				foreach (int iIdx in Grammar.FindAll("SelectStatement"))
 				{
+					listCases.Clear();
+					iDefault = 0;
+					bIsEmptyDefault = false;
 					// Children from 2 up to the second-to-last are the Case and Case Else clauses.
 					// The first clause and the last node are skipped, and the loop stops at the
 					// first node that is neither.
@@ -186,21 +189,21 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 							break;
 						}
 					}
-				}
-				// Empty cases are reported only when a non-empty Case Else exists, because without
-				// one an empty case may be there on purpose.
-				if (iDefault != 0 && !bIsEmptyDefault)
-				{
-					foreach (int iIdx in listCases)
+					// Empty cases are reported only when a non-empty Case Else exists, because without
+					// one an empty case may be there on purpose.
+					if (iDefault != 0 && !bIsEmptyDefault)
 					{
-						AddProblem(ceX, iIdx, "case");
+						foreach (int iCase in listCases)
+						{
+							AddProblem(ceX, iCase, "case");
+						}
 					}
-				}
-				if (Options.CodeComplexity.EmptyStructureBlocksReportDefaultCase && iDefault != 0)
-				{
-					if (bIsEmptyDefault)
+					if (Options.CodeComplexity.EmptyStructureBlocksReportDefaultCase && iDefault != 0)
 					{
-						AddProblem(ceX, iDefault, "case else");
+						if (bIsEmptyDefault)
+						{
+							AddProblem(ceX, iDefault, "case else");
+						}
 					}
 				}
 		}
