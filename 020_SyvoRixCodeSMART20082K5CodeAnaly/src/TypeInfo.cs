@@ -300,7 +300,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                 {
                   // Equals must be an override with one parameter returning bool; GetHashCode must
                   // be an override returning int. Once found, later checks are skipped.
-                  if ( cf2.Name.Equals( "Equals" ) && cf2.IsOverloaded && cf2.OverrideKind == vsCMOverrideKind.vsCMOverrideKindOverride && cf2.Parameters.Count == 1 && cf2.Type.AsFullName == typeof( System.Boolean ).FullName )
+                  if ( cf2.Name.Equals( "Equals" ) && cf2.OverrideKind == vsCMOverrideKind.vsCMOverrideKindOverride && cf2.Parameters.Count == 1 && cf2.Type.AsFullName == typeof( System.Boolean ).FullName )
                     m_overridesEquals = true;
                 }
                 if ( !m_overridesGetHashCode )
@@ -333,6 +333,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                 miX = new MemberInfo( ceType, ceX );
                 CodeEnum cEnum = (CodeEnum)ceX;
                 bool isPrivate = cEnum.Access == vsCMAccess.vsCMAccessPrivate;
+                miX.IsPrivate = isPrivate;
                 m_members.Add( miX );
                 // enum members...
                 foreach ( CodeElement ceEnumX in cEnum.Members )
