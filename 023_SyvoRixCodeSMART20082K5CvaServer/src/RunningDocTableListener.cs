@@ -127,6 +127,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CvaServer
             {
                 object objectForIUnknown = Marshal.GetObjectForIUnknown(docData);
                 IVsTextLines vsTextLines = objectForIUnknown as IVsTextLines;
+                Marshal.Release(docData);
             }
             // The hierarchy can be null for documents that belong to no project, so it is checked
             // before use.
