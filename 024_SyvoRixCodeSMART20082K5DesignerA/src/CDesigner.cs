@@ -299,6 +299,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
 						LoadAnalysisTeamOptions();
 						// Refresh reuses the NewSearch prepare and finish commands. The pane is
 						// treated the same as for a fresh search.
+						m_bOperationStopped = false;
 						m_analyzerCOM.PrepareOperation( Convert.ToInt16( ECommands.NewSearch ) );
 						Refresh();
 						m_analyzerCOM.FinishOperation( Convert.ToInt16( ECommands.NewSearch ) );
