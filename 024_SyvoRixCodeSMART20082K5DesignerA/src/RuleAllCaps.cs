@@ -69,12 +69,12 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
 			foreach(ControlWrapperRules control in m_designerWrapper.Controls.FindAll(IsControlAndHasTextProperty))
 			{
 					
-				// The uppercased text has its ampersands removed, but the comparison below uses
-				// the raw Text, which keeps its ampersand. With "&SAVE", "SAVE" is compared
-				// against "&SAVE", so the texts never match and nothing is reported.
+				// The uppercased text has its ampersands removed, and the comparison below removes
+				// them from the raw Text too. With "&SAVE", "SAVE" is compared
+				// against "SAVE", so the texts match and the caption is reported.
 				sTmp = Globals.ClearAmp(control.Text.ToUpper());
 				//if the text is all upper case
-				if (sTmp.Length > 0 && !IsException(sTmp) && AcceptableString(sTmp) && sTmp.Equals(control.Text))
+				if (sTmp.Length > 0 && !IsException(sTmp) && AcceptableString(sTmp) && sTmp.Equals(Globals.ClearAmp(control.Text)))
 				{
 					IssueEventArgs issue = new IssueEventArgs(m_designerWrapper.ProjectName, m_designerWrapper.ProjectItemName, m_designerWrapper.ProjectItemPath , "The <" +  control.ComponentName + "> control has the caption property value in upper case" , S_CATEGORY, ESeverity.Moderate, control.ComponentName);
 					OnIssue(issue);					
