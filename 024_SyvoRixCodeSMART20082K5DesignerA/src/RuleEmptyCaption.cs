@@ -101,12 +101,12 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
                     DAO.RecordsetTypeEnum.dbOpenDynaset);
 
                 Type controlType = control.Component.GetType();
-                string sOrigFullName = controlType.Name;
+                string sOrigFullName = controlType.FullName;
                 // Look for exceptions in the Empty captions 
                 string sFind = "FullName = '" + EscapeQuotes(sOrigFullName) + "' and AssemblyFullName = '" +
                                EscapeQuotes(controlType.Assembly.ToString()) + "'";
                 
-                // A control type is excluded when both its short type name and its assembly
+                // A control type is excluded when both its full type name and its assembly
                 // identity match a row for the current Visual Studio version.
                 recordSet.FindFirst(sFind);
                 //
