@@ -89,7 +89,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
                     //
                     // Only warn when the label has a next control in the tab order
                     //
-                    System.Windows.Forms.Control next = cr.GetNextControl(cr, true);
+                    System.Windows.Forms.Control next = cr.Parent != null ? cr.Parent.GetNextControl(cr, true) : null;
                     if (next != null)
                     {
                         IssueEventArgs args = new IssueEventArgs(m_designerWrapper.ProjectName,
