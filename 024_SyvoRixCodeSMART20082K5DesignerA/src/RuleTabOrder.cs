@@ -176,9 +176,8 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer  {
         // the earliest entry.
         ControlToControl sFoundCtl = lstCtl.Find(new Predicate<ControlToControl>(FindFromString));
         if (sFoundCtl.Name2 != sNextControl) {
-          // Uses lstCtl[i] by position, which relies on the list order built above, not on the
-          // pair just found.
-          sControl = lstCtl[i].Name2;
+          // Uses the partner of the pair just found.
+          sControl = sFoundCtl.Name2;
           int j;
           for (j = 0; j < i; j++) {
             sNextControl = m_aAutoOrder[j].Name;
