@@ -103,6 +103,7 @@ namespace SyvoRix.CodeSMART2008_2K5.WebUpdate
 			}
 			catch(Exception)
 			{
+				return;
 				
 			}
 			bool bContinue = NeedNewUpdate();
