@@ -207,14 +207,13 @@ namespace SyvoRix.VS10X.Common
         }
 
         /// <summary>
-        /// Unlike the other members, this getter dereferences ServiceProvider without a null check
-        /// and does not catch exceptions.
+        /// Unlike the other members, this getter does not catch exceptions.
         /// </summary>
         public IWpfTextView ActiveTextView
         {
             get
             {
-                var textManager = ServiceProvider.GetService(typeof(VsTextManagerClass)) as IVsTextManager;
+                var textManager = ServiceProvider != null ? ServiceProvider.GetService(typeof(VsTextManagerClass)) as IVsTextManager : null;
                 if (textManager == null)
                 {
                     Xout.LogInf("Could not get VsTextManager");
