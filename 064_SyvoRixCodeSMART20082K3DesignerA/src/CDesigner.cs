@@ -356,6 +356,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
         }
         private void PerformAnalysis(bool isRefresh)
         {
+            bool bOptionsLoaded = false;
             try
             {
                 if (!isRefresh)
@@ -365,6 +366,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
                     if (GetOption())
                     {
                         LoadAnalysisTeamOptions();
+                        bOptionsLoaded = true;
                         m_analyzerCOM.PrepareOperation(Convert.ToInt16(ECommands.NewSearch));
                         Analyze();
                         m_analyzerCOM.FinishOperation(Convert.ToInt16(ECommands.NewSearch));
@@ -376,6 +378,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
                     if (Utils.CanRefresh)
                     {
                         LoadAnalysisTeamOptions();
+                        bOptionsLoaded = true;
                         m_analyzerCOM.PrepareOperation(Convert.ToInt16(ECommands.NewSearch));
                         Refresh();
                         m_analyzerCOM.FinishOperation(Convert.ToInt16(ECommands.NewSearch));
@@ -388,9 +391,19 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
             }
             finally
             {
-                // Runs even when the analysis threw, was cancelled, or the options dialog was not
-                // validated, so the team options table is always brought up to date.
-                SaveAnalysisTeamOptions();
+                // Runs even when the analysis threw or was cancelled, so the team options table is
+                // brought up to date whenever the options were loaded.
+                if (bOptionsLoaded)
+                {
+                    try
+                    {
+                        SaveAnalysisTeamOptions();
+                    }
+                    catch (Exception eXc)
+                    {
+                        SyvoRix.CodeSMART2008_2K3.Globals.Utils.ExceptionMessage("Exception while saving the analysis options.", eXc);
+                    }
+                }
                 Globals.DteMain.StatusBar.Text = "Ready";
             }
         }
