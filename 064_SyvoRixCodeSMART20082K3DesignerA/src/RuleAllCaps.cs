@@ -67,17 +67,17 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
 				// All three conditions must hold: a control, a Text property and a mnemonic.
 				if (this.IsControlAndHasTextProperty(wrapperRules))
 				{
-					// Ampersands are cleared from the upper-cased text. The raw Text is used
-					// unchanged in the comparison below.
+					// Ampersands are cleared from the upper-cased text. Text is compared below
+					// with its ampersands cleared as well.
 					cad = Globals.ClearAmp(wrapperRules.Text.ToUpper());
 			
 					// The letter test drops captions like "123" or "...", which equal their own
 					// upper case. The last test reports the caption only when the processed form
-					// equals Text exactly.
+					// equals Text without ampersands.
 					if (cad.Length > 0 && 
 						!this.IsException(cad) && 
 						AcceptableString(cad) && 
-						cad.Equals(wrapperRules.Text))
+						cad.Equals(Globals.ClearAmp(wrapperRules.Text)))
 					{
 						IssueEventArgs myArgs = new IssueEventArgs(	m_designerWrapper.ProjectName, 
 																	m_designerWrapper.ProjectItemName,
