@@ -96,7 +96,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
 				//can we compare apples with apples here...
 				if ( s.ToLower().Equals("system.windows.forms.label"))
 				{
-					Control ctl = c.GetNextControl ( c, true );
+					Control ctl = c.Parent != null ? c.Parent.GetNextControl ( c, true ) : null;
 					if ( ctl != null)
 					{
 						IssueEventArgs issueAtLabel = new IssueEventArgs ( 
