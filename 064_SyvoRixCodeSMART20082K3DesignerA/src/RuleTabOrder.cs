@@ -177,7 +177,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
 
 				if ( oControl.Name2 != sControlChild )
 				{
-					sControlParent = ( ( ControlToControl ) arrControlList[i1] ).Name2;
+					sControlParent = oControl.Name2;
 
 					int lastIndex = 0;
 					for ( lastIndex = 0; lastIndex < i1; ++lastIndex )
