@@ -44,6 +44,8 @@ namespace CyreDex
         {
             lock (this)
             {
+                if (m_aEventSinkHelpers == null)
+                    return;
                 int count = m_aEventSinkHelpers.Count;
                 int index = 0;
                 if (0 < count)
@@ -94,6 +96,8 @@ namespace CyreDex
         {
             lock (this)
             {
+                if (m_aEventSinkHelpers == null)
+                    return;
                 int count = m_aEventSinkHelpers.Count;
                 int index = 0;
                 if (0 < count)
