@@ -122,7 +122,7 @@ namespace RalbeVel
 			{
 				// The count is read before any removal. The loop breaks right after RemoveAt, so
 				// the count never has to track the shrinking list.
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -177,7 +177,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -221,7 +221,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -265,7 +265,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -309,7 +309,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -353,7 +353,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -397,7 +397,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -441,7 +441,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -485,7 +485,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -529,7 +529,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -573,7 +573,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -617,7 +617,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -661,7 +661,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -705,7 +705,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -749,7 +749,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -793,7 +793,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
@@ -837,7 +837,7 @@ namespace RalbeVel
 		{
 			lock(this)
 			{
-				int helperCount = m_aEventSinkHelpers.Count;
+				int helperCount = m_aEventSinkHelpers != null ? m_aEventSinkHelpers.Count : 0;
 				for (int helperIndex = 0; helperIndex < helperCount; ++ helperIndex)
 				{						
 					__DocSolExplorer_SinkHelper tmpSinkHelper = (__DocSolExplorer_SinkHelper)m_aEventSinkHelpers[helperIndex];					
