@@ -83,7 +83,7 @@ namespace RalbeVel
 				// The count is read before anything is removed. It is used only until the first
 				// match, and the loop exits right after RemoveAt, so the shifted indices are never
 				// read.
-				int count = m_aEventSinkHelpers.Count;
+				int count = (null == m_aEventSinkHelpers) ? 0 : m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					__CSolutionExplorer_SinkHelper tmpSinkHelper = (__CSolutionExplorer_SinkHelper) m_aEventSinkHelpers[i];
@@ -153,7 +153,7 @@ namespace RalbeVel
 			System.Threading.Monitor.Enter(this);
 			try
 			{
-				int count = m_aEventSinkHelpers.Count;
+				int count = (null == m_aEventSinkHelpers) ? 0 : m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					__CSolutionExplorer_SinkHelper tmpSinkHelper = (__CSolutionExplorer_SinkHelper) m_aEventSinkHelpers[i];
@@ -206,7 +206,7 @@ namespace RalbeVel
 			System.Threading.Monitor.Enter(this);
 			try
 			{
-				int count = m_aEventSinkHelpers.Count;
+				int count = (null == m_aEventSinkHelpers) ? 0 : m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					__CSolutionExplorer_SinkHelper tmpSinkHelper = (__CSolutionExplorer_SinkHelper) m_aEventSinkHelpers[i];
@@ -259,7 +259,7 @@ namespace RalbeVel
 			System.Threading.Monitor.Enter(this);
 			try
 			{
-				int count = m_aEventSinkHelpers.Count;
+				int count = (null == m_aEventSinkHelpers) ? 0 : m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					__CSolutionExplorer_SinkHelper tmpSinkHelper = (__CSolutionExplorer_SinkHelper) m_aEventSinkHelpers[i];
@@ -312,7 +312,7 @@ namespace RalbeVel
 			System.Threading.Monitor.Enter(this);
 			try
 			{
-				int count = m_aEventSinkHelpers.Count;
+				int count = (null == m_aEventSinkHelpers) ? 0 : m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					__CSolutionExplorer_SinkHelper tmpSinkHelper = (__CSolutionExplorer_SinkHelper) m_aEventSinkHelpers[i];
@@ -365,7 +365,7 @@ namespace RalbeVel
 			System.Threading.Monitor.Enter(this);
 			try
 			{
-				int count = m_aEventSinkHelpers.Count;
+				int count = (null == m_aEventSinkHelpers) ? 0 : m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					__CSolutionExplorer_SinkHelper tmpSinkHelper = (__CSolutionExplorer_SinkHelper) m_aEventSinkHelpers[i];
@@ -418,7 +418,7 @@ namespace RalbeVel
 			System.Threading.Monitor.Enter(this);
 			try
 			{
-				int count = m_aEventSinkHelpers.Count;
+				int count = (null == m_aEventSinkHelpers) ? 0 : m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					__CSolutionExplorer_SinkHelper tmpSinkHelper = (__CSolutionExplorer_SinkHelper) m_aEventSinkHelpers[i];
@@ -471,7 +471,7 @@ namespace RalbeVel
 			System.Threading.Monitor.Enter(this);
 			try
 			{
-				int count = m_aEventSinkHelpers.Count;
+				int count = (null == m_aEventSinkHelpers) ? 0 : m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					__CSolutionExplorer_SinkHelper tmpSinkHelper = (__CSolutionExplorer_SinkHelper) m_aEventSinkHelpers[i];
@@ -524,7 +524,7 @@ namespace RalbeVel
 			System.Threading.Monitor.Enter(this);
 			try
 			{
-				int count = m_aEventSinkHelpers.Count;
+				int count = (null == m_aEventSinkHelpers) ? 0 : m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					__CSolutionExplorer_SinkHelper tmpSinkHelper = (__CSolutionExplorer_SinkHelper) m_aEventSinkHelpers[i];
@@ -577,7 +577,7 @@ namespace RalbeVel
 			System.Threading.Monitor.Enter(this);
 			try
 			{
-				int count = m_aEventSinkHelpers.Count;
+				int count = (null == m_aEventSinkHelpers) ? 0 : m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					__CSolutionExplorer_SinkHelper tmpSinkHelper = (__CSolutionExplorer_SinkHelper) m_aEventSinkHelpers[i];
@@ -630,7 +630,7 @@ namespace RalbeVel
 			System.Threading.Monitor.Enter(this);
 			try
 			{
-				int count = m_aEventSinkHelpers.Count;
+				int count = (null == m_aEventSinkHelpers) ? 0 : m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					__CSolutionExplorer_SinkHelper tmpSinkHelper = (__CSolutionExplorer_SinkHelper) m_aEventSinkHelpers[i];
@@ -683,7 +683,7 @@ namespace RalbeVel
 			System.Threading.Monitor.Enter(this);
 			try
 			{
-				int count = m_aEventSinkHelpers.Count;
+				int count = (null == m_aEventSinkHelpers) ? 0 : m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					__CSolutionExplorer_SinkHelper tmpSinkHelper = (__CSolutionExplorer_SinkHelper) m_aEventSinkHelpers[i];
