@@ -126,7 +126,8 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 				// When there is no active document, or its project can't be read, the first
 				// selected project in Solution Explorer is used instead.
 				object[] prjs = (object[])Utils.DteMain.ActiveSolutionProjects;
-				prjX = ((EnvDTE.Project)prjs.GetValue(0));
+				if( prjs.Length > 0 )
+					prjX = ((EnvDTE.Project)prjs.GetValue(0));
 			}
 
 			InitStatusBar( EstimateProject(prjX), "Estimating..." );
