@@ -459,8 +459,9 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     m_analyzerCOM.FinishOperation(System.Convert.ToInt16(ECommands.NewSearch));
                 }
             }
-            catch
+            catch (Exception ex)
             {
+                SyvoRix.CodeSMART2008_2K3.Globals.Utils.ExceptionMessage("Exception while performing the code analysis.", ex);
             }
             finally
             {
