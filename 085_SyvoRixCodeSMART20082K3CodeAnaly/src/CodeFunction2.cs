@@ -35,7 +35,15 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 			{
 				// Failure to read the text is swallowed; an empty text gives None.
 				EditPoint epoint = m_codeFunction.StartPoint.CreateEditPoint();
-				strText = epoint.GetText(m_codeFunction.GetStartPoint(vsCMPart.vsCMPartBody));
+				try
+				{
+					strText = epoint.GetText(m_codeFunction.GetStartPoint(vsCMPart.vsCMPartBody));
+				}
+				catch
+				{
+					// Members without a body (abstract or interface) are read up to their end.
+					strText = epoint.GetText(m_codeFunction.EndPoint);
+				}
 			}
 			catch
 			{
@@ -49,17 +57,17 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 					ovkind = ovkind | vsCMOverrideKind.vsCMOverrideKindOverride;
 				}
 
-				if (strText.IndexOf("MustInherit ") > 0)
+				if (strText.IndexOf("MustOverride ") > 0)
 				{
 					ovkind = ovkind | vsCMOverrideKind.vsCMOverrideKindAbstract;
 				}
 
-				if (strText.IndexOf("Overridable ") > 0)
+				if (strText.Replace("NotOverridable ", string.Empty).IndexOf("Overridable ") > 0)
 				{
 					ovkind = ovkind | vsCMOverrideKind.vsCMOverrideKindVirtual;
 				}
 
-				if (strText.IndexOf("NotInheritable ") > 0)
+				if (strText.IndexOf("NotOverridable ") > 0)
 				{
 					ovkind = ovkind | vsCMOverrideKind.vsCMOverrideKindSealed;
 				}
