@@ -39,7 +39,15 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 				//VB
 				if (Utils.Language == "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}")
 				{
-					strText = epoint.GetText(m_codeProperty.GetStartPoint(vsCMPart.vsCMPartBody));
+					try
+					{
+						strText = epoint.GetText(m_codeProperty.GetStartPoint(vsCMPart.vsCMPartBody));
+					}
+					catch
+					{
+						// A MustOverride property has no body, so it is read up to its end.
+						strText = epoint.GetText(m_codeProperty.EndPoint);
+					}
 				}
 					//CSharp
 				else if (Utils.Language == "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}")
@@ -62,7 +70,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 					ovkind = ovkind | vsCMOverrideKind.vsCMOverrideKindOverride;
 				}
 
-				if (strText.IndexOf("MustInherit ") > 0)
+				if (strText.IndexOf("MustOverride ") > 0)
 				{
 					ovkind = ovkind | vsCMOverrideKind.vsCMOverrideKindAbstract;
 				}
