@@ -26,9 +26,14 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
             switch (Options.Scope)
             {
                 case OperationScope.scopeMethod:
-                    // GetCurrentMethod returns null when the caret is not in a function, and the
-                    // next line then throws.
+                    // GetCurrentMethod returns null when the caret is not in a function, and then
+                    // there is nothing to refresh.
                     CodeElement oCX = GetCurrentMethod();
+                    if (oCX == null)
+                    {
+                        ClearRefreshData();
+                        break;
+                    }
                     LastMemberName = oCX.Name;
                     LastMemberPath = GetMemberPath(oCX);
                     LastProjectItemName = oCX.ProjectItem.Name;
@@ -269,7 +274,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 
         /// <summary>
         /// Strips the project name plus two separator chars from the front, then the last dotted
-        /// part and the char before its dot.
+        /// part and its dot.
         /// </summary>
         private static string GetMemberPath(CodeElement ceX)
         {
@@ -278,7 +283,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
             //we must remove [SolutionName - ProjectName.FileName.]
             sResult = sResult.Substring(sS.Length + 2);
             // Throws if no dot remains after the first cut.
-            sResult = sResult.Substring(0, sResult.LastIndexOf(".") - 1);
+            sResult = sResult.Substring(0, sResult.LastIndexOf("."));
             return sResult;
         }
 
@@ -398,6 +403,10 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
         public static CodeElement GetRefreshData_Member()
         {
             ProjectItem oPIX = GetRefreshData_ProjectItem();
+            if (oPIX == null)
+            {
+                return null;
+            }
             return GetMemberByNameAndPath(oPIX, LastMemberName, LastMemberPath);
         }
 
