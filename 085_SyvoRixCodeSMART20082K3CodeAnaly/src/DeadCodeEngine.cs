@@ -362,6 +362,8 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                      }
                   }
                }
+
+               if (usage.IsUsed) continue;
             }
 
             if (typeinfo != null)
