@@ -126,17 +126,17 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
       /// <summary>
       /// A Case without body is reported only when a Case Else with a body is present; without one,
       /// an empty Case still keeps its value out of the default path. nCaseElse and bCaseElseBad
-      /// hold only the last Select found, yet still gate the Case problems of every Select.
+      /// are kept per Select and gate only the Case problems of that Select.
       /// </summary>
       private void CheckEmptyCase_VB(CodeElement ceX)
       {
-         Int32Collection colCaseBad = new Int32Collection();
-         int nCaseElse     = 0;
-         bool bCaseElseBad = false;
-
          //Faz a procura
          foreach (int nIndex in Grammar.FindAll("SelectStatement"))
          {
+            Int32Collection colCaseBad = new Int32Collection();
+            int nCaseElse     = 0;
+            bool bCaseElseBad = false;
+
             // Children from 2 up to the next-to-last are checked, skipping the Select header and
             // the End Select. Any other node type ends the scan.
             for (int i = 2; i <= Grammar.GetNumChildren(nIndex) - 1; i++)
@@ -161,24 +161,24 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                   break;
                }
             }
-         }
 
-         //Finaliza
-         if (nCaseElse != 0 && !bCaseElseBad)
-         {
-            foreach (int nIndex in colCaseBad)
+            //Finaliza
+            if (nCaseElse != 0 && !bCaseElseBad)
             {
-               this.AddProblem(ceX, nIndex, "case");
-            }
-         }
-
-         if (Options.CodeComplexity.EmptyStructureBlocksReportDefaultCase)
-         {
-            if (nCaseElse != 0)
-            {
-               if (bCaseElseBad)
+               foreach (int nCase in colCaseBad)
                {
-                  this.AddProblem(ceX, nCaseElse, "case else");
+                  this.AddProblem(ceX, nCase, "case");
+               }
+            }
+
+            if (Options.CodeComplexity.EmptyStructureBlocksReportDefaultCase)
+            {
+               if (nCaseElse != 0)
+               {
+                  if (bCaseElseBad)
+                  {
+                     this.AddProblem(ceX, nCaseElse, "case else");
+                  }
                }
             }
          }
