@@ -345,15 +345,10 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                                 m_deserializationConstructor = cf.Function;
                             }
 
-                            // The else-if means GetHashCode is only looked for once Equals has
-                            // been found, so if GetHashCode comes first in the source it is
-                            // missed.
-                            if (!m_overridesEquals)
+                            // Equals and GetHashCode are each matched by name, so their order in
+                            // the source does not matter.
+                            if (!m_overridesEquals && cf.Name.Equals("Equals"))
                             {
-                                if (!cf.Name.Equals("Equals")) continue;
-                                // IsOverloaded is required as well, so an Equals override with no
-                                // other overload is not counted.
-                                if (!cf.IsOverloaded) continue;
                                 if (cf.OverrideKind != vsCMOverrideKind.vsCMOverrideKindOverride) continue;
                                 if (cf.Parameters.Count != 1) continue;
                                 if (cf.Type.AsFullName != typeof(bool).FullName) continue;
