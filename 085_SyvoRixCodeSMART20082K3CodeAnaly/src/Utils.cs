@@ -225,7 +225,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer {
                         edpt.LineUp(1);
                         string sLine0 = edpt.GetLines(edpt.Line, edpt.Line + 1);
                         int iNameIndex = sLine0.IndexOf(ceX.Name);
-                        edpt.MoveToLineAndOffset(edpt.Line, iNameIndex);
+                        edpt.MoveToLineAndOffset(edpt.Line, iNameIndex + 1);
                     }
                 }
                 catch
