@@ -74,7 +74,7 @@ namespace LorleRel
             {
                 // Count is read before any removal, so count <= 1 below means the list is now
                 // empty.
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 int index = 0;
                 if (0 < count)
                 {
@@ -146,7 +146,7 @@ namespace LorleRel
             {
                 // Same search as remove_ClearAll, matching on the ExpandAll field only; count is
                 // taken before removal.
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 int index = 0;
                 if (0 < count)
                 {
@@ -208,7 +208,7 @@ namespace LorleRel
             {
                 // Same search as remove_ClearAll; the first equal CollapseAll handler is
                 // unadvised, and the state resets when it was the last helper.
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 int index = 0;
                 if (0 < count)
                 {
@@ -269,7 +269,7 @@ namespace LorleRel
             try
             {
                 // Same search as remove_ClearAll, matching on the Refresh field only.
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 int index = 0;
                 if (0 < count)
                 {
@@ -330,7 +330,7 @@ namespace LorleRel
             try
             {
                 // Same search as remove_ClearAll, matching on the NewFindDA field only.
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 int index = 0;
                 if (0 < count)
                 {
@@ -392,7 +392,7 @@ namespace LorleRel
             try
             {
                 // Same search as remove_ClearAll, matching on the FindSelectInCode field only.
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 int index = 0;
                 if (0 < count)
                 {
@@ -454,7 +454,7 @@ namespace LorleRel
             try
             {
                 // Same search as remove_ClearAll, matching on the FindMenuPopupAsked field only.
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 int index = 0;
                 if (0 < count)
                 {
