@@ -95,7 +95,7 @@ namespace GarveRix {
             lock ( this ) {
                // Count is read before RemoveAt. The loop breaks right after removing, so the
                // shifted indices are never visited.
-               int cEventSinkHelpers = this.m_aEventSinkHelpers.Count;
+               int cEventSinkHelpers = ( this.m_aEventSinkHelpers == null ) ? 0 : this.m_aEventSinkHelpers.Count;
                for ( int i = 0; i < cEventSinkHelpers; i ++ ) {
                   __CRevStr_SinkHelper aSh = ( __CRevStr_SinkHelper ) this.m_aEventSinkHelpers [ i ];
                   // Equals compares the delegate's target and method, so a handler must be removed
@@ -202,7 +202,7 @@ namespace GarveRix {
          }
          public void remove_FindMenuPopupAsked ( __CCommentsChecker_FindMenuPopupAskedEventHandler Delegate ) {
             lock ( this ) {
-               int cEventSinkHelpers = this.m_aEventSinkHelpers.Count;
+               int cEventSinkHelpers = ( this.m_aEventSinkHelpers == null ) ? 0 : this.m_aEventSinkHelpers.Count;
                for ( int i = 0; i < cEventSinkHelpers; i ++ ) {
                   __CCommentsChecker_SinkHelper aSh = ( __CCommentsChecker_SinkHelper ) this.m_aEventSinkHelpers [ i ];
                   if ( aSh.m_FindMenuPopupAskedDelegate != null &&
@@ -299,7 +299,7 @@ namespace GarveRix {
          }
          public void remove_FindMenuPopupAsked ( __CBrowser_FindMenuPopupAskedEventHandler Delegate ) {
             lock ( this ) {
-               int cEventSinkHelpers = this.m_aEventSinkHelpers.Count;
+               int cEventSinkHelpers = ( this.m_aEventSinkHelpers == null ) ? 0 : this.m_aEventSinkHelpers.Count;
                for ( int i = 0; i < cEventSinkHelpers; i ++ ) {
                   __CBrowser_SinkHelper aSh = ( __CBrowser_SinkHelper ) this.m_aEventSinkHelpers [ i ];
                   if ( aSh.m_FindMenuPopupAskedDelegate != null &&
@@ -475,7 +475,7 @@ namespace GarveRix {
             lock ( this ) {
                // The count covers helpers for every event type, not just this one. The fields are
                // cleared only when this removal empties the whole list.
-               int cEventSinkHelpers = this.m_aEventSinkHelpers.Count;
+               int cEventSinkHelpers = ( this.m_aEventSinkHelpers == null ) ? 0 : this.m_aEventSinkHelpers.Count;
                for ( int i = 0; i < cEventSinkHelpers; i ++ ) {
                   __DocCrossRefs_SinkHelper aSh = ( __DocCrossRefs_SinkHelper ) this.m_aEventSinkHelpers [ i ];
                   // The match is checked only against this event's field, so a helper registered
@@ -510,7 +510,7 @@ namespace GarveRix {
          }
          public void remove_ClearAll ( __DocCrossRefs_ClearAllEventHandler Delegate ) {
             lock ( this ) {
-               int cEventSinkHelpers = this.m_aEventSinkHelpers.Count;
+               int cEventSinkHelpers = ( this.m_aEventSinkHelpers == null ) ? 0 : this.m_aEventSinkHelpers.Count;
                for ( int i = 0; i < cEventSinkHelpers; i ++ ) {
                   __DocCrossRefs_SinkHelper aSh = ( __DocCrossRefs_SinkHelper ) this.m_aEventSinkHelpers [ i ];
                   if ( aSh.m_ClearAllDelegate != null &&
@@ -543,7 +543,7 @@ namespace GarveRix {
          }
          public void remove_ExpandAll ( __DocCrossRefs_ExpandAllEventHandler Delegate ) {
             lock ( this ) {
-               int cEventSinkHelpers = this.m_aEventSinkHelpers.Count;
+               int cEventSinkHelpers = ( this.m_aEventSinkHelpers == null ) ? 0 : this.m_aEventSinkHelpers.Count;
                for ( int i = 0; i < cEventSinkHelpers; i ++ ) {
                   __DocCrossRefs_SinkHelper aSh = ( __DocCrossRefs_SinkHelper ) this.m_aEventSinkHelpers [ i ];
                   if ( aSh.m_ExpandAllDelegate != null &&
@@ -574,7 +574,7 @@ namespace GarveRix {
          }
          public void remove_CollapseAll ( __DocCrossRefs_CollapseAllEventHandler Delegate ) {
             lock ( this ) {
-               int cEventSinkHelpers = this.m_aEventSinkHelpers.Count;
+               int cEventSinkHelpers = ( this.m_aEventSinkHelpers == null ) ? 0 : this.m_aEventSinkHelpers.Count;
                for ( int i = 0; i < cEventSinkHelpers; i ++ ) {
                   __DocCrossRefs_SinkHelper aSh = ( __DocCrossRefs_SinkHelper ) this.m_aEventSinkHelpers [ i ];
                   if ( aSh.m_CollapseAllDelegate != null &&
@@ -605,7 +605,7 @@ namespace GarveRix {
          }
          public void remove_Refresh ( __DocCrossRefs_RefreshEventHandler Delegate ) {
             lock ( this ) {
-               int cEventSinkHelpers = this.m_aEventSinkHelpers.Count;
+               int cEventSinkHelpers = ( this.m_aEventSinkHelpers == null ) ? 0 : this.m_aEventSinkHelpers.Count;
                for ( int i = 0; i < cEventSinkHelpers; i ++ ) {
                   __DocCrossRefs_SinkHelper aSh = ( __DocCrossRefs_SinkHelper ) this.m_aEventSinkHelpers [ i ];
                   if ( aSh.m_RefreshDelegate != null &&
@@ -636,7 +636,7 @@ namespace GarveRix {
          }
          public void remove_NewFind ( __DocCrossRefs_NewFindEventHandler Delegate ) {
             lock ( this ) {
-               int cEventSinkHelpers = this.m_aEventSinkHelpers.Count;
+               int cEventSinkHelpers = ( this.m_aEventSinkHelpers == null ) ? 0 : this.m_aEventSinkHelpers.Count;
                for ( int i = 0; i < cEventSinkHelpers; i ++ ) {
                   __DocCrossRefs_SinkHelper aSh = ( __DocCrossRefs_SinkHelper ) this.m_aEventSinkHelpers [ i ];
                   if ( aSh.m_NewFindDelegate != null &&
@@ -667,7 +667,7 @@ namespace GarveRix {
          }
          public void remove_FindSelectInCode ( __DocCrossRefs_FindSelectInCodeEventHandler Delegate ) {
             lock ( this ) {
-               int cEventSinkHelpers = this.m_aEventSinkHelpers.Count;
+               int cEventSinkHelpers = ( this.m_aEventSinkHelpers == null ) ? 0 : this.m_aEventSinkHelpers.Count;
                for ( int i = 0; i < cEventSinkHelpers; i ++ ) {
                   __DocCrossRefs_SinkHelper aSh = ( __DocCrossRefs_SinkHelper ) this.m_aEventSinkHelpers [ i ];
                   if ( aSh.m_FindSelectInCodeDelegate != null &&
@@ -698,7 +698,7 @@ namespace GarveRix {
          }
          public void remove_FindNewAsked ( __DocCrossRefs_FindNewAskedEventHandler Delegate ) {
             lock ( this ) {
-               int cEventSinkHelpers = this.m_aEventSinkHelpers.Count;
+               int cEventSinkHelpers = ( this.m_aEventSinkHelpers == null ) ? 0 : this.m_aEventSinkHelpers.Count;
                for ( int i = 0; i < cEventSinkHelpers; i ++ ) {
                   __DocCrossRefs_SinkHelper aSh = ( __DocCrossRefs_SinkHelper ) this.m_aEventSinkHelpers [ i ];
                   if ( aSh.m_FindNewAskedDelegate != null &&
@@ -729,7 +729,7 @@ namespace GarveRix {
          }
          public void remove_FindMenuPopupAsked ( __DocCrossRefs_FindMenuPopupAskedEventHandler Delegate ) {
             lock ( this ) {
-               int cEventSinkHelpers = this.m_aEventSinkHelpers.Count;
+               int cEventSinkHelpers = ( this.m_aEventSinkHelpers == null ) ? 0 : this.m_aEventSinkHelpers.Count;
                for ( int i = 0; i < cEventSinkHelpers; i ++ ) {
                   __DocCrossRefs_SinkHelper aSh = ( __DocCrossRefs_SinkHelper ) this.m_aEventSinkHelpers [ i ];
                   if ( aSh.m_FindMenuPopupAskedDelegate != null &&
