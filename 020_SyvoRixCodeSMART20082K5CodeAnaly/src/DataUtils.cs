@@ -30,7 +30,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 
         /// <summary>
         /// Records what the current scope points at. Class scope and unknown scopes leave the saved
-        /// values unchanged. The method-scope branch throws when the caret is not inside a
+        /// values unchanged. The method-scope branch clears them when the caret is not inside a
         /// function, because GetCurrentMethod then returns null.
         /// </summary>
         static public void SaveRefreshData()
@@ -41,6 +41,11 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
             {
                 case OperationScope.scopeMethod:
                     CodeElement cel = GetCurrentMethod();
+                    if (cel == null)
+                    {
+                        ClearRefreshData();
+                        break;
+                    }
                     LastMemberName = cel.Name;
                     LastMemberPath = GetMemberPath(cel);
                     LastProjectItemName = cel.ProjectItem.Name;
@@ -386,12 +391,13 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
         }
 
         /// <summary>
-        /// Each step depends on the one before it. A missing project or file is passed on, so
-        /// whether this returns null or throws depends on which lookup fails.
+        /// Each step depends on the one before it. A missing project, file or member gives null.
         /// </summary>
         static public CodeElement GetRefreshData_Member()
         {
             ProjectItem pi = GetRefreshData_ProjectItem();
+            if (pi == null)
+                return null;
             return GetMemberByNameAndPath (pi, LastMemberName, LastMemberPath);
         }
     }
