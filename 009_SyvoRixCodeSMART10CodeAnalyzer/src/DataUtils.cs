@@ -366,7 +366,8 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 		/// </summary>
 		static public CodeElement GetRefreshData_Member()
 		{
-			return GetMemberByNameAndPath(GetRefreshData_ProjectItem(), LastMemberName, LastMemberPath);
+			ProjectItem pi = GetRefreshData_ProjectItem();
+			return pi == null ? null : GetMemberByNameAndPath(pi, LastMemberName, LastMemberPath);
 		}
 	}
 }
