@@ -273,15 +273,15 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
         }
 
         /// <summary>
-        /// Strips the project name plus two separator chars from the front, then the last dotted
-        /// part and its dot.
+        /// Strips the project name and its dot from the front, then the last dotted part and its
+        /// dot.
         /// </summary>
         private static string GetMemberPath(CodeElement ceX)
         {
             string sResult = ceX.FullName;
             string sS = ceX.ProjectItem.ContainingProject.Name;
             //we must remove [SolutionName - ProjectName.FileName.]
-            sResult = sResult.Substring(sS.Length + 2);
+            sResult = sResult.Substring(sS.Length + 1);
             // Throws if no dot remains after the first cut.
             sResult = sResult.Substring(0, sResult.LastIndexOf("."));
             return sResult;
