@@ -240,59 +240,72 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
       /// </summary>
       private void CheckEmptyCase_CSharp(CodeElement ceX)
       {
-         Int32Collection colCaseBad = new Int32Collection();
-         int nDefault = 0;
-         bool bDefaultBad = false;
-
-         //Faz a procura
+         // The sections of one switch share a parent, and each switch is judged by its own default.
+         Int32Collection colSwitches = new Int32Collection();
          foreach (int nIndex in Grammar.FindAll("switch_section"))
          {
-            // Only sections made of exactly one label group and one body are checked; anything
-            // else is never reported.
-            if (Grammar.GetNumChildren(nIndex) == 2)
+            if (!colSwitches.Contains(Grammar.GetParent(nIndex)))
             {
-               int nParamCases = Grammar.GetChild(nIndex);
-               int nParamBody = Grammar.GetChild(nIndex, 2);
-               // Labels and body are compared as exact text, so "default :" with a space does not
-               // match.
-               if (Grammar.GetValue(nParamCases).Equals("default:"))
-               {
-                  nDefault = nIndex;
-                  if (nParamBody == 0)
-                  {
-                     bDefaultBad = true;
-                  }
-                  else
-                  {
-                     //Se não for vazio do corpo, verifica se o corpo é só o break
-                     bDefaultBad = Grammar.GetValue(nParamBody).Equals("break;");
-                  }
-               }
-               else if (Grammar.GetValue(nParamBody).Equals("break;"))
-               {
-                  colCaseBad.Add(nIndex);
-               }
-            }
-
-
-         }
-
-         //Finaliza
-         if (nDefault != 0 && !bDefaultBad)
-         {
-            foreach (int nIndex in colCaseBad)
-            {
-               this.AddProblem(ceX, nIndex, "case");
+               colSwitches.Add(Grammar.GetParent(nIndex));
             }
          }
 
-         if (Options.CodeComplexity.EmptyStructureBlocksReportDefaultCase)
+         foreach (int nSwitch in colSwitches)
          {
-            if (nDefault != 0)
+            Int32Collection colCaseBad = new Int32Collection();
+            int nDefault = 0;
+            bool bDefaultBad = false;
+
+            //Faz a procura
+            foreach (int nIndex in Grammar.FindAll("switch_section"))
             {
-               if (bDefaultBad)
+               // Only sections made of exactly one label group and one body are checked; anything
+               // else is never reported.
+               if (Grammar.GetParent(nIndex) == nSwitch && Grammar.GetNumChildren(nIndex) == 2)
                {
-                  this.AddProblem(ceX, nDefault, "default");
+                  int nParamCases = Grammar.GetChild(nIndex);
+                  int nParamBody = Grammar.GetChild(nIndex, 2);
+                  // Labels and body are compared as exact text, so "default :" with a space does not
+                  // match.
+                  if (Grammar.GetValue(nParamCases).Equals("default:"))
+                  {
+                     nDefault = nIndex;
+                     if (nParamBody == 0)
+                     {
+                        bDefaultBad = true;
+                     }
+                     else
+                     {
+                        //Se não for vazio do corpo, verifica se o corpo é só o break
+                        bDefaultBad = Grammar.GetValue(nParamBody).Equals("break;");
+                     }
+                  }
+                  else if (Grammar.GetValue(nParamBody).Equals("break;"))
+                  {
+                     colCaseBad.Add(nIndex);
+                  }
+               }
+
+
+            }
+
+            //Finaliza
+            if (nDefault != 0 && !bDefaultBad)
+            {
+               foreach (int nIndex in colCaseBad)
+               {
+                  this.AddProblem(ceX, nIndex, "case");
+               }
+            }
+
+            if (Options.CodeComplexity.EmptyStructureBlocksReportDefaultCase)
+            {
+               if (nDefault != 0)
+               {
+                  if (bDefaultBad)
+                  {
+                     this.AddProblem(ceX, nDefault, "default");
+                  }
                }
             }
          }
