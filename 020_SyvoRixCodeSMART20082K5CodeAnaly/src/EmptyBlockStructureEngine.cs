@@ -305,55 +305,72 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 		private void CheckEmptyCase_CSharp(CodeElement ceX)
 		{
 			List<int>
-				listCases = new List<int>();
+				listCases = new List<int>(),
+				listSwitches = new List<int>();
 				int iDefault = 0;
 				bool bIsEmptyDefault = false;
 				int child1, child2;
 
+				// The sections of one switch share a parent, and each switch is judged by its own
+				// default.
 				foreach (int iIdx in Grammar.FindAll("switch_section"))
 				{
-					// Only sections with exactly two children, a label and a single statement, are
-					// looked at. A section whose only statement is "break;" counts as empty.
-					if (Grammar.GetNumChildren(iIdx) == 2)
+					if (!listSwitches.Contains(Grammar.GetParent(iIdx)))
 					{
-						child1 = Grammar.GetChild(iIdx);
-						child2 = Grammar.GetChild(iIdx, 2);
-						if (Grammar.GetValue(child1).Equals("default:"))
-						{
-							iDefault = iIdx;
-							// A missing second child (index 0) means the default section has no
-							// statement.
-							if (child2 == 0)
-							{
-								bIsEmptyDefault = true;
-							}
-							else
-							{
-								bIsEmptyDefault = Grammar.GetValue(child2).Equals("break;");
-							}
-						}
-						else
-						{
-							if (Grammar.GetValue(child2).Equals("break;"))
-							{
-								listCases.Add(iIdx);
-							}
-						}
+						listSwitches.Add(Grammar.GetParent(iIdx));
 					}
 				}
 
-				if (iDefault != 0 && !bIsEmptyDefault)
+				foreach (int iSwitch in listSwitches)
 				{
-					foreach (int iIdx in listCases)
+					listCases.Clear();
+					iDefault = 0;
+					bIsEmptyDefault = false;
+					foreach (int iIdx in Grammar.FindAll("switch_section"))
 					{
-						AddProblem(ceX, iIdx, "case");
+						// Only sections with exactly two children, a label and a single statement, are
+						// looked at. A section whose only statement is "break;" counts as empty.
+						if (Grammar.GetParent(iIdx) == iSwitch && Grammar.GetNumChildren(iIdx) == 2)
+						{
+							child1 = Grammar.GetChild(iIdx);
+							child2 = Grammar.GetChild(iIdx, 2);
+							if (Grammar.GetValue(child1).Equals("default:"))
+							{
+								iDefault = iIdx;
+								// A missing second child (index 0) means the default section has no
+								// statement.
+								if (child2 == 0)
+								{
+									bIsEmptyDefault = true;
+								}
+								else
+								{
+									bIsEmptyDefault = Grammar.GetValue(child2).Equals("break;");
+								}
+							}
+							else
+							{
+								if (Grammar.GetValue(child2).Equals("break;"))
+								{
+									listCases.Add(iIdx);
+								}
+							}
+						}
 					}
-				}
-				if (Options.CodeComplexity.EmptyStructureBlocksReportDefaultCase && iDefault != 0)
-				{
-					if (bIsEmptyDefault)
+
+					if (iDefault != 0 && !bIsEmptyDefault)
 					{
-						AddProblem(ceX, iDefault, "default");
+						foreach (int iIdx in listCases)
+						{
+							AddProblem(ceX, iIdx, "case");
+						}
+					}
+					if (Options.CodeComplexity.EmptyStructureBlocksReportDefaultCase && iDefault != 0)
+					{
+						if (bIsEmptyDefault)
+						{
+							AddProblem(ceX, iDefault, "default");
+						}
 					}
 				}
 		}
