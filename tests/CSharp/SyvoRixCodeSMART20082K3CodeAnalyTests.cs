@@ -118,6 +118,55 @@ namespace SyvoRix.Tests
         }
 
         [Fact]
+        public void EmptyCasesAreWeighedByTheirOwnSelectsCaseElse()
+        {
+            // Two Selects in one method: the empty Case beside a Case Else with a body is listed, the empty Case of
+            // the Select without Case Else is not.
+            string vb = string.Join("\r\n",
+                "Public Class Dial",
+                "    Public Function Turn(ByVal a As Integer, ByVal b As Integer) As Integer",
+                "        Select Case a",
+                "            Case 1",
+                "            Case Else",
+                "                Return 1",
+                "        End Select",
+                "        Select Case b",
+                "            Case 1",
+                "            Case 2",
+                "                Return 2",
+                "        End Select",
+                "        Return 0",
+                "    End Function",
+                "End Class");
+            Assert.Equal(new[] { "Code Complexity|1|4|case" }, Analyze(null, ("Dial.vb", vb)).Where(r => r.StartsWith("Code Complexity|1|")).Select(r => string.Join("|", r.Split('|').Take(4))).ToArray());
+
+            // The same with two switches.
+            string cs = string.Join("\r\n",
+                "class Dial",
+                "{",
+                "    public int Turn(int a, int b)",
+                "    {",
+                "        switch (a)",
+                "        {",
+                "            case 1:",
+                "                break;",
+                "            default:",
+                "                return 1;",
+                "        }",
+                "        switch (b)",
+                "        {",
+                "            case 1:",
+                "                break;",
+                "            case 2:",
+                "                return 2;",
+                "        }",
+                "        return 0;",
+                "    }",
+                "}");
+            Assert.Equal(new[] { "Code Complexity|1|7|case" }, Analyze(null, ("Dial.cs", cs)).Where(r => r.StartsWith("Code Complexity|1|")).Select(r => string.Join("|", r.Split('|').Take(4))).ToArray());
+        }
+
+        [Fact]
         public void ResultsPaneBrowsesToAFindingRefreshesClearsAndHides()
         {
             string source = string.Join("\r\n",
