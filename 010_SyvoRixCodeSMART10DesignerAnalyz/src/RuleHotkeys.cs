@@ -120,7 +120,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
 				if (objcontrol.GetType().FullName.ToLower().Equals("system.windows.forms.label"))
 				{
 					// PROD-4508
-					if (objcontrol.GetNextControl(objcontrol, true) != null)
+					if (objcontrol.Parent != null && objcontrol.Parent.GetNextControl(objcontrol, true) != null)
 					{
 						//PROD-4492
 						IssueEventArgs args = new IssueEventArgs(m_designerWrapper.ProjectName, m_designerWrapper.ProjectItemName, m_designerWrapper.ProjectItemPath, "The control <" + objcontrol.Name + "> doesn't appear to have a hotkey - make sure this is not a mistake", S_CATEGORY, ESeverity.Moderate, objcontrol.Name);
