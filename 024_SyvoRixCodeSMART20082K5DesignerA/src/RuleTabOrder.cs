@@ -199,8 +199,8 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer  {
           m_aAutoOrder[i].Cost = CalculateCost(wrapControl, m_aAutoOrder[i].Left, m_aAutoOrder[i].Top);
         }
       }                      //close of for ii loop
-      // Sorting by cost gives the expected order, so the array index becomes the expected tab
-      // index.
+      // Sorting by row Top, then by Left, gives the expected order, so the array index becomes the
+      // expected tab index.
       SortElements(true);      //sort the elements after calculating the costs
       if (!PerfectMatch()) {
         IssueEventArgs issToLog = new IssueEventArgs(m_designerWrapper.ProjectName,
@@ -233,9 +233,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer  {
         int iNumEl = m_aAutoOrder.Length;
         long[] iCosts = new long[iNumEl];
         for (int i = 0; i < iNumEl; i++) {
-          // Cost is truncated to long before sorting, so costs that differ only in the fraction
-          // may keep their previous relative order or not.
-          iCosts[i] = (long)m_aAutoOrder[i].Cost;
+          iCosts[i] = ((long)m_aAutoOrder[i].Top << 32) + m_aAutoOrder[i].Left;
         }
         System.Array.Sort(iCosts, m_aAutoOrder);
       }
@@ -275,9 +273,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer  {
     }
 
     /// <summary>
-    /// Weights the row far above the column: top 12, left 30 gives (12 - 2) * 16 + 30 = 190, while
-    /// top 6, left 200 gives 80 + 200 = 280... so horizontal distance can still outweigh small
-    /// vertical gaps.
+    /// Example: top 12, left 30 gives (12 - 2) * 16 + 30 = 190.
     /// </summary>
     private float CalculateCost(System.ComponentModel.IComponent component, int left, int top) {
       // Calculates cost
