@@ -219,7 +219,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
 				}
 			}
 
-			//Sort by cost and setup tabindexes
+			//Sort by row Top, then by Left, and setup tabindexes
 			SortElements(true);
 
 			//If no perfect match report the error
@@ -268,9 +268,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
 
 				for (var i = 0; i < iSize; i++)
 				{
-					// The cast to long drops the fractional part of the cost, so costs that differ
-					// by less than 1 sort as ties.
-					temp[i] = (long) m_aAutoOrder[i].Cost;
+					temp[i] = ( ( long ) m_aAutoOrder[i].Top << 32 ) + m_aAutoOrder[i].Left;
 				}
 
 				Array.Sort(temp, m_aAutoOrder);
