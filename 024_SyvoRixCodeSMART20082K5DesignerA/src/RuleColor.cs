@@ -146,8 +146,8 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
 						// value of this property
 						Color value = (Color)controlProperty.GetValue(component, null);       
 
-						// if there is the value in exceptions table, that is true 
-						string sFindExp = "Property = '" + EscapeSql(value.Name) + "'";
+						// if there is the property in exceptions table, that is true 
+						string sFindExp = "Property = '" + EscapeSql(controlProperty.Name) + "'";
 						recExceptions.FindFirst(sFindExp);
 
 						// if there is NOT the value in exceptions table, that is true 
