@@ -140,9 +140,9 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
                             // Color.Empty is treated as "not set" and is never reported.
                             if (color != Color.Empty)
                             {
-                                // The control lookup filters NonSysExceptions by the colour name.
-                                // The designer lookup filters the same table by the property name.
-                                string filter = "Property = '" + SqlQuote(color.Name) + "'";
+                                // The control lookup filters NonSysExceptions by the property
+                                // name, as the designer lookup does.
+                                string filter = "Property = '" + SqlQuote(prop.Name) + "'";
                                 dbRecordset.FindFirst(filter);
                                 if (dbRecordset.NoMatch)
                                 {
