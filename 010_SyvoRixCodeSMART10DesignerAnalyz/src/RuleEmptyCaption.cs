@@ -125,7 +125,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                 Type type = control.Component.GetType();
                 // Quotes are doubled so type and assembly names containing an apostrophe do not
                 // break the criteria string.
-                string sqlExFindKey = "FullName = '" + EscapeSql(type.Name) + "' and AssemblyFullName = '" + EscapeSql(type.Assembly.ToString()) + "'";
+                string sqlExFindKey = "FullName = '" + EscapeSql(type.FullName) + "' and AssemblyFullName = '" + EscapeSql(type.Assembly.ToString()) + "'";
                 //PROD-3408: simplified
                 rsResultset.FindFirst(sqlExFindKey);
                 // A matching row excludes the control type regardless of its other properties.
