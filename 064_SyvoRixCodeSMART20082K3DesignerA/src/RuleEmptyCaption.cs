@@ -107,9 +107,9 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
 				CodeContainer = SyvoRix.CodeSMART2008_2K3.Globals.DAOWrapper.OpenRecordset(Globals.dbTeam, vSVersionSql,  DAO.RecordsetTypeEnum.dbOpenDynaset);
 
 				System.Type t = control.Component.GetType();
-				// The lookup matches the short type name against FullName and the assembly display
+				// The lookup matches the full type name against FullName and the assembly display
 				// name against AssemblyFullName.
-				string strFindFirst = "FullName = '" + EscapeSql(t.Name) + "' and AssemblyFullName = '" + EscapeSql(t.Assembly.ToString()) + "'";
+				string strFindFirst = "FullName = '" + EscapeSql(t.FullName) + "' and AssemblyFullName = '" + EscapeSql(t.Assembly.ToString()) + "'";
 				CodeContainer.FindFirst(strFindFirst);
 
 				// has codesmart does not include a definition for this control 
