@@ -314,6 +314,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                     if (Utils.CanRefresh)
                     {
                         LoadAnalysisTeamOptions();
+                        m_bOperationStopped = false;
                         m_analyzerCOM.PrepareOperation((short)ECommands.NewSearch);
                         Refresh();
                         m_analyzerCOM.FinishOperation((short)ECommands.NewSearch);
