@@ -379,6 +379,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
                     {
                         LoadAnalysisTeamOptions();
                         bOptionsLoaded = true;
+                        m_bOperationStopped = false;
                         m_analyzerCOM.PrepareOperation(Convert.ToInt16(ECommands.NewSearch));
                         Refresh();
                         m_analyzerCOM.FinishOperation(Convert.ToInt16(ECommands.NewSearch));
