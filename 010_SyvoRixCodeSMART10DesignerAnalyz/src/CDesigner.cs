@@ -294,6 +294,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
 
         private void PerformAnalysis(bool isRefresh)
         {
+            bool bOptionsLoaded = false;
             try
             {
                 if (!isRefresh)
@@ -303,6 +304,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                     if (GetOption())
                     {
                         LoadAnalysisTeamOptions();
+                        bOptionsLoaded = true;
                         // Refresh also prepares the pane with NewSearch, so the old rows are
                         // handled the same way as for a new analysis.
                         m_analyzerCOM.PrepareOperation((short)ECommands.NewSearch);
@@ -314,6 +316,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
                     if (Utils.CanRefresh)
                     {
                         LoadAnalysisTeamOptions();
+                        bOptionsLoaded = true;
                         m_bOperationStopped = false;
                         m_analyzerCOM.PrepareOperation((short)ECommands.NewSearch);
                         Refresh();
@@ -326,9 +329,10 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
             }
             finally
             {
-                // Options are written back even when the analysis failed or was skipped. The
-                // status text is reset to "Ready" in every case.
-                SaveAnalysisTeamOptions();
+                // Options are written back when they were loaded, even when the analysis failed.
+                // The status text is reset to "Ready" in every case.
+                if (bOptionsLoaded)
+                    SaveAnalysisTeamOptions();
 
                 //Restore message in the footer of the main window
                 Globals.DteMain.StatusBar.Text = "Ready";
