@@ -280,6 +280,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
 
 		private void PerformAnalysis( bool isRefresh )
 		{
+			bool bOptionsLoaded = false;
 			try
 			{
 				if ( !isRefresh )
@@ -287,6 +288,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
 					if ( GetOption() )
 					{
 						LoadAnalysisTeamOptions();
+						bOptionsLoaded = true;
 						m_analyzerCOM.PrepareOperation( Convert.ToInt16( ECommands.NewSearch ) );
 						Analyze();
 						m_analyzerCOM.FinishOperation( Convert.ToInt16( ECommands.NewSearch ) );
@@ -297,6 +299,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
 					if ( Utils.CanRefresh )
 					{
 						LoadAnalysisTeamOptions();
+						bOptionsLoaded = true;
 						// Refresh reuses the NewSearch prepare and finish commands. The pane is
 						// treated the same as for a fresh search.
 						m_bOperationStopped = false;
@@ -312,10 +315,9 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
 			}
 			finally
 			{
-				// This runs in finally, so team options are written back even when the options
-				// dialog was cancelled, the analysis failed, or the user stopped it. The status
-				// bar is also reset here.
-				SaveAnalysisTeamOptions();
+				// This runs in finally, so team options that were loaded are written back even
+				// when the analysis failed or the user stopped it. The status bar is also reset here.
+				if ( bOptionsLoaded ) SaveAnalysisTeamOptions();
 				Globals.DteMain.StatusBar.Text = "Ready";
 			}
 		}
