@@ -194,6 +194,14 @@ namespace SyvoRix.Tests
         }
 
         [Fact]
+        public void AllCapsRuleReportsAnUpperCaseCaptionWithAHotkey()
+        {
+            Rules("AnalyzeAllCaps");
+            Add<Button>("btnExit", "E&XIT", 10, 10, 75, 23);
+            Assert.Equal(new[] { "The <btnExit> control has the caption property value in upper case [btnExit]" }, Analyze());
+        }
+
+        [Fact]
         public void FormRulesCheckCaptionStartPositionMinimumSizeAndDefaultButtons()
         {
             Rules("AnalyzeFormCaption", "AnalyzeDCExistence", "AnalyzeStartUpPosition", "AnalyzeSizeableFormsMinSize");

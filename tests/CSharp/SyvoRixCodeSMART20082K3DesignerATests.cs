@@ -228,6 +228,14 @@ namespace SyvoRix.Tests
             Assert.True(designer.HandleCommand("ResultPane_Refresh"));
             Assert.Empty(Shown());
         }
+
+        [Fact]
+        public void AllCapsRuleReportsAnUpperCaseCaptionWithAHotkey()
+        {
+            Rules("AnalyzeAllCaps");
+            Add<Button>("btnExit", "E&XIT", 10, 10);
+            Assert.Equal(new[] { "The <btnExit> control has the caption property value in upper case [btnExit]" }, Analyze());
+        }
         [Fact]
         public void FormRulesCheckCaptionStartPositionMinimumSizeAndDefaultButtons()
         {

@@ -189,6 +189,14 @@ namespace SyvoRix.Tests
         }
 
         [Fact]
+        public void AllCapsRuleReportsAnUpperCaseCaptionWithAHotkey()
+        {
+            Rules("AnalyzeAllCaps");
+            Add<Button>("btnExit", "E&XIT", 10, 10);
+            Assert.Equal(new[] { "The <btnExit> control has the caption property value in upper case [btnExit]" }, Analyze());
+        }
+
+        [Fact]
         public void StandardPropertiesFolderIsSavedAndReadBackUnderItsNewName()
         {
             TeamRow("CtlFolders", ("Name", "Buttons"), ("Kind", 1));
