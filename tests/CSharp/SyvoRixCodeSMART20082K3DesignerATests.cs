@@ -274,6 +274,15 @@ namespace SyvoRix.Tests
         }
 
         [Fact]
+        public void HotkeysRuleReportsALabelWithoutAHotkeyBeforeAnotherControl()
+        {
+            Rules("AnalyzeHotkeys");
+            Add<Label>("lblName", "Name:", 10, 10).TabIndex = 0;
+            Add<TextBox>("txtName", "", 90, 10).TabIndex = 1;
+            Assert.Equal(new[] { "The control <lblName> doesn't appear to have a hotkey - make sure this is not a mistake [lblName]" }, Analyze());
+        }
+
+        [Fact]
         public void TabOrderRuleFollowsTheRowsTopToBottomAndLeftToRight()
         {
             Rules("AnalyzeTabOrder");
