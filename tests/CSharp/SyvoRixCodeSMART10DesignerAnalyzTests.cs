@@ -267,6 +267,16 @@ namespace SyvoRix.Tests
         }
 
         [Fact]
+        public void TabOrderRuleTakesAWideRowWholeBeforeTheNextRow()
+        {
+            Rules("AnalyzeTabOrder");
+            Add<TextBox>("txtName", "", 10, 10, 100, 20).TabIndex = 0;
+            Add<TextBox>("txtCity", "", 500, 10, 100, 20).TabIndex = 1;
+            Add<TextBox>("txtNotes", "", 10, 40, 100, 20).TabIndex = 2;
+            Assert.Empty(Analyze());
+        }
+
+        [Fact]
         public void ColorAndFontRulesCheckAgainstSystemColorsTheTeamsExceptionsAndTheTeamsFont()
         {
             Rules("AnalyzeNonSystemColor", "AnalyzeBackColor", "AnalyzeFont");

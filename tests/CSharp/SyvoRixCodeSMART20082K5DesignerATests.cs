@@ -323,6 +323,22 @@ namespace SyvoRix.Tests
         }
 
         [Fact]
+        public void TabOrderRuleTakesEachRowWholeBeforeTheNextRow()
+        {
+            Rules("AnalyzeTabOrder");
+            Add<TextBox>("txtName", "", 10, 10).TabIndex = 0;
+            TextBox city = Add<TextBox>("txtCity", "", 500, 10);
+            TextBox notes = Add<TextBox>("txtNotes", "", 10, 40);
+            city.TabIndex = 1;
+            notes.TabIndex = 2;
+            Assert.Empty(Analyze());
+            // The second row's right control sits a little lower than its left one.
+            city.Location = new System.Drawing.Point(10, 60);
+            notes.Location = new System.Drawing.Point(120, 62);
+            Assert.Empty(Analyze());
+        }
+
+        [Fact]
         public void ControlColorAndFontRulesCheckAgainstSystemColorsTheTeamsExceptionsAndTheTeamsFont()
         {
             Rules("AnalyzeNonSystemColor", "AnalyzeBackColor", "AnalyzeFont");
