@@ -89,10 +89,10 @@ namespace SyvoRix.Tests
 
         /// <summary>
         /// Runs the add-in's command on the file (the form unless another is given) as the active document; the
-        /// options window that the component opens is confirmed, with the scope chosen where one is given. Gives the
-        /// rows of the results pane: the problem and the control of each.
+        /// options window that the component opens is confirmed (or cancelled), with the scope chosen where one is given.
+        /// Gives the rows of the results pane: the problem and the control of each.
         /// </summary>
-        private string[] Analyze(string file = null, string scope = null)
+        private string[] Analyze(string file = null, string scope = null, bool confirm = true)
         {
             ide.OpenDocument(file ?? form);
             var timer = new Timer { Interval = 50 };
@@ -104,7 +104,7 @@ namespace SyvoRix.Tests
                 timer.Stop();
                 if (scope != null)
                     ((ComboBox)options.Controls.Find("cmbScope", true)[0]).SelectedItem = scope;
-                ((Button)options.Controls.Find("btnOK", true)[0]).PerformClick();
+                ((Button)options.Controls.Find(confirm ? "btnOK" : "btnCancel", true)[0]).PerformClick();
             };
             timer.Start();
             Assert.True(designer.HandleCommand("DesignerAnalyzer"));
@@ -153,6 +153,16 @@ namespace SyvoRix.Tests
             Add<Button>("btnSave", "SAVE", 10, 10, 75, 23);
             Assert.Empty(Analyze(Path.Combine(Path.GetDirectoryName(form), "Order.cs")));
             Assert.Equal("Ready", ide.Dte.StatusBar.Text);
+        }
+
+        [Fact]
+        public void CancelledOptionsLeaveTheTeamsOptionsAsTheyAre()
+        {
+            TeamRow("AnalysisOptions", ("OperationID", 2), ("OptionID", "_OKCaption"), ("OptionValue", "Fine"));
+            Analyze(confirm: false);
+            DAO.Recordset rs = team.OpenRecordset("SELECT OptionValue FROM AnalysisOptions WHERE OptionID = '_OKCaption'", DAO.RecordsetTypeEnum.dbOpenSnapshot);
+            Assert.Equal("Fine", rs.Fields["OptionValue"].Value);
+            rs.Close();
         }
 
         [Fact]

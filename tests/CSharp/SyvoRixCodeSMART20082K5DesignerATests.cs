@@ -189,6 +189,16 @@ namespace SyvoRix.Tests
         }
 
         [Fact]
+        public void CancelledOptionsLeaveTheTeamsOptionsAsTheyAre()
+        {
+            TeamRow("AnalysisOptions", ("OperationID", 2), ("OptionID", "_OKCaption"), ("OptionValue", "Fine"));
+            Analyze(confirm: false);
+            DAO.Recordset rs = team.OpenRecordset("SELECT OptionValue FROM AnalysisOptions WHERE OptionID = '_OKCaption'", DAO.RecordsetTypeEnum.dbOpenSnapshot);
+            Assert.Equal("Fine", rs.Fields["OptionValue"].Value);
+            rs.Close();
+        }
+
+        [Fact]
         public void AllCapsRuleReportsAnUpperCaseCaptionWithAHotkey()
         {
             Rules("AnalyzeAllCaps");
