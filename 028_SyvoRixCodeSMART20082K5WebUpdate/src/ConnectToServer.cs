@@ -53,7 +53,7 @@ namespace SyvoRix.CodeSMART2008_2K5.WebUpdate
 				{
 					string px = Options.Address + ":" + Options.Port;
 					WebProxy myProxy = new WebProxy(px);
-					Uri newUri = new Uri(px);
+					Uri newUri = myProxy.Address;
 
 					if (Options.AuthenticationReq)
 						myProxy.Credentials = new NetworkCredential(Options.UserName, Options.Password);
@@ -77,8 +77,9 @@ namespace SyvoRix.CodeSMART2008_2K5.WebUpdate
 			{
 				try
 				{
-					HttpWebResponse response = (HttpWebResponse)request.GetResponse();
-					Stream RecStream = response.GetResponseStream();
+					using (HttpWebResponse response = (HttpWebResponse)request.GetResponse())
+					using (Stream RecStream = response.GetResponseStream())
+					{
 					int count = 0;
 					do
 					{
@@ -86,7 +87,7 @@ namespace SyvoRix.CodeSMART2008_2K5.WebUpdate
 						if (count != 0)
 							sb.Append(Encoding.ASCII.GetString(RecData, 0, count));
 					} while (count > 0);
-					response.Close();
+					}
 				}
 				catch (WebException ex)
 				{
