@@ -77,8 +77,9 @@ namespace SyvoRix.CodeSMART10.WebUpdate
                   if (bSucceeded)
                         try
                         {
-                              HttpWebResponse httpWRes = (HttpWebResponse) httpWReq.GetResponse();
-                              System.IO.Stream resStream = httpWRes.GetResponseStream();
+                              using (HttpWebResponse httpWRes = (HttpWebResponse) httpWReq.GetResponse())
+                              using (System.IO.Stream resStream = httpWRes.GetResponseStream())
+                              {
                               int count = 0;
 
                               do
@@ -90,7 +91,7 @@ namespace SyvoRix.CodeSMART10.WebUpdate
                                           UpdateInformation.Append(returnString);
                                     }
                               } while (count > 0);
-                              httpWRes.Close();
+                              }
                         }
                         catch (WebException wex)
                         {
