@@ -74,9 +74,9 @@ namespace SyvoRix.CodeSMART2008_2K5.WebUpdate
 
 		private int TestForUpdate()
 		{
-			// Versions are compared as strings, not numbers. A minor update takes precedence over
-			// a successor product.
-			bool bUpdateAvailable = (string.Compare(ThisProductLatestVer.Trim(), LocalMinorVersion.Trim()) > 0);
+			// Versions are compared by number ("6.10" after "6.9"). A minor update takes precedence
+			// over a successor product.
+			bool bUpdateAvailable = (CompareVersions(ThisProductLatestVer.Trim(), LocalMinorVersion.Trim()) > 0);
 			if(bUpdateAvailable)// update status.
 			{
 				return 1;
@@ -88,6 +88,18 @@ namespace SyvoRix.CodeSMART2008_2K5.WebUpdate
 				return 2;
 
 			return 0;
+		}
+
+		private static int CompareVersions(string a, string b)
+		{
+			try
+			{
+				return new Version(a).CompareTo(new Version(b));
+			}
+			catch (Exception)
+			{
+				return string.Compare(a, b);
+			}
 		}
 
 
