@@ -64,13 +64,25 @@ namespace SyvoRix.CodeSMART10.WebUpdate
             
             private int TestForUpdate()
             {
-                  if (string.Compare(ThisProductLatestVer.Trim(), LocalMinorVersion.Trim()) > 0)
+                  if (CompareVersions(ThisProductLatestVer.Trim(), LocalMinorVersion.Trim()) > 0)
                         return 1;
 
                   if (NewProductName != "<None>")
                         return 2;
 
                   return 0;
+            }
+
+            private static int CompareVersions(string a, string b)
+            {
+                  try
+                  {
+                        return new Version(a).CompareTo(new Version(b));
+                  }
+                  catch (Exception)
+                  {
+                        return string.Compare(a, b);
+                  }
             }
 
             public void Analyze()
