@@ -71,6 +71,37 @@ namespace SyvoRix.Tests
         }
 
         /// <summary>
+        /// The proxy's address given as an IP address alone, without "http://": the check goes through it all the same.
+        /// </summary>
+        [Fact]
+        public void AProxyAddressWithoutSchemeIsReached()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(folder);
+            string notice = "Version=10.1|Date=2026-01-01|WhatsNew=|Trial=|NewProduct=<None>|NewWhatsNew=|NewTrial=";
+            File.WriteAllText(Path.Combine(folder, "CS12.upd"), notice);
+            try
+            {
+                using (var server = new WebUpdateServer.UpdateServer(folder))
+                {
+                    var hkcu = new Settings();
+                    hkcu.Values["VS2013\\Proxy\\ConfigurationType"] = 0;
+                    hkcu.Values["VS2013\\Proxy\\Address"] = "127.0.0.1";
+                    hkcu.Values["VS2013\\Proxy\\Port"] = server.Port.ToString();
+
+                    var connection = new ConnectToServer(null, null, hkcu, new Settings());
+                    Assert.True(connection.GetInformation());
+                    Assert.Equal(notice, connection.GetUpdateInformation);
+                    connection.Shutdown();
+                }
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+        }
+
+        /// <summary>
         /// Checks in a row in one session, as Check Now clicked again and again: each gets the notice (a host takes only
         /// two connections at a time, so each check gives its own back).
         /// </summary>
