@@ -53,5 +53,29 @@ namespace SyvoRix.Tests
                 Directory.Delete(folder, true);
             }
         }
+
+        /// <summary>
+        /// Builds are numbers: 6.10 is newer than the installed 6.3 (the default), though it sorts lower as text.
+        /// </summary>
+        [Fact]
+        public void ABuildOfTwoDigitsIsNewerThanABuildOfOne()
+        {
+            ComStandIns.ComStandIns.Register();
+            string folder = IdeFiles.Folder(("Code.cs", "class C { }"));
+            try
+            {
+                var ide = StandInIde.Open(Path.Combine(folder, "Code.cs"));
+                new ConnectToServer((EnvDTE.DTE)ide.Dte, null, null, null);
+
+                string shown = null;
+                ModalWindows.Answering(() => new Process("Version=6.10|Date=2026-01-01|WhatsNew=|Trial=|NewProduct=<None>|NewWhatsNew=|NewTrial=").Analyze(),
+                    form => shown = form.Controls.OfType<Label>().First(c => !(c is LinkLabel)).Text);
+                Assert.Equal("A new release of CodeSMART is available: build 10 (you have build 3).", shown);
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+        }
     }
 }
