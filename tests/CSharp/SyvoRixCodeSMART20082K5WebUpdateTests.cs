@@ -92,6 +92,14 @@ namespace SyvoRix.Tests
         }
 
         [Fact]
+        public void TheDailyCheckTakesAFixPackOfTwoDigitsAsNewer()
+        {
+            List<string> shown = Check("Version=6.10|Date=12/01/2026|WhatsNew=|Trial=|NewProduct=<None>|NewWhatsNew=|NewTrial=", false);
+
+            Assert.Equal(new[] { "A new release of CodeSMART is available: build 10 (you have build 3)." }, shown);
+        }
+
+        [Fact]
         public void CheckNowSaysTheLatestVersionIsInstalled()
         {
             List<string> shown = Check("Version=6.3|Date=12/06/2006|WhatsNew=|Trial=|NewProduct=<None>|NewWhatsNew=|NewTrial=", true);
