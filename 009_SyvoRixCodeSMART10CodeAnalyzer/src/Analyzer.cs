@@ -125,9 +125,13 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     prjX = Utils.DteMain.ActiveDocument.ProjectItem.ContainingProject;
                 }
                 catch {}
-                // Throws if nothing is selected in Solution Explorer, because index 0 is read
-                // without a length check.
-                if (prjX == null) prjX = (EnvDTE.Project)((object[])Utils.DteMain.ActiveSolutionProjects)[0];
+                // With nothing selected in Solution Explorer there is no project, and nothing is
+                // analyzed.
+                if (prjX == null)
+                {
+                    object[] prjs = (object[])Utils.DteMain.ActiveSolutionProjects;
+                    if (prjs.Length > 0) prjX = (EnvDTE.Project)prjs[0];
+                }
                 InitStatusBar(EstimateProject(prjX), "Estimating...");
                 ProcessProject(prjX);
                 this.ShutdownStatusBar();
