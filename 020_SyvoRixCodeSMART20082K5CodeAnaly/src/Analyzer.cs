@@ -111,11 +111,12 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
             }
             catch { }
             // With no active document, or one outside any project, the first selected project in
-            // Solution Explorer is used; an empty selection makes GetValue(0) throw.
+            // Solution Explorer is used; with an empty selection nothing is analyzed.
             if (prjX == null)
             {
                 object[] obj = (object[])Utils.DteMain.ActiveSolutionProjects;
-                prjX = (Project)obj.GetValue(0);
+                if (obj.Length > 0)
+                    prjX = (Project)obj.GetValue(0);
             }
             InitStatusBar(EstimateProject(prjX), "Estimating...");
             ProcessProject(prjX);
