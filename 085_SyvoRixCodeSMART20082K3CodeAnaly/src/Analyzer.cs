@@ -215,8 +215,19 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 			EnvDTE.CodeElement ceX = DataUtils.GetRefreshData_Member();
 			InitStatusBar( 1, "Processing " + ceX.Name + "..." );
 			Utils.Language = ceX.Language;
-			// It is passed with no TypeInfo, so the method runs without a containing type context.
-			ProcessFunction( ceX, null );
+			// As in AnalyzeMethod, the grammar of the element's language and the declaring type's
+			// members are set up before the method is processed.
+			if( Utils.Language == EnvDTE.CodeModelLanguageConstants.vsCMLanguageVB || Utils.Language == EnvDTE.CodeModelLanguageConstants.vsCMLanguageCSharp )
+				Grammar.SetGrammarFile(Utils.Language);
+			TypeInfo ti = null;
+			EnvDTE.CodeFunction cf = ceX as EnvDTE.CodeFunction;
+			if( cf != null )
+			{
+				EnvDTE.CodeProperty cp = cf.Parent as EnvDTE.CodeProperty;
+				ti = new TypeInfo( (EnvDTE.CodeElement) (cp != null ? cp.Parent : cf.Parent) );
+				ti.Initialize();
+			}
+			ProcessFunction( ceX, ti );
 			ShutdownStatusBar();
 		}
 
