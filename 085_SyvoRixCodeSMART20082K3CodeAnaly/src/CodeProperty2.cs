@@ -75,12 +75,12 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 					ovkind = ovkind | vsCMOverrideKind.vsCMOverrideKindAbstract;
 				}
 
-				if (strText.IndexOf("Overridable ") > 0)
+				if (strText.Replace("NotOverridable ", string.Empty).IndexOf("Overridable ") > 0)
 				{
 					ovkind = ovkind | vsCMOverrideKind.vsCMOverrideKindVirtual;
 				}
 
-				if (strText.IndexOf("NotInheritable ") > 0)
+				if (strText.IndexOf("NotOverridable ") > 0)
 				{
 					ovkind = ovkind | vsCMOverrideKind.vsCMOverrideKindSealed;
 				}
