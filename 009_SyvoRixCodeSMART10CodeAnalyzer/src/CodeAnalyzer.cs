@@ -449,7 +449,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 
             AnalyzerWrapper piWrapper = new AnalyzerWrapper();
 
-            // Any exception during parsing is swallowed. The finally block still unhooks the
+            // Any exception during parsing is shown. The finally block still unhooks the
             // handler, shuts the wrapper down, clears the per-run naming lists and resets the
             // status bar.
             try
@@ -482,9 +482,9 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     m_analyzerCOM.FinishOperation(Convert.ToInt16(ECommands.NewSearch));
                 }
             }
-            catch
+            catch (Exception ex)
             {
-                //ignore
+                Globals.Utils.ExceptionMessage("Exception while performing the code analysis.", ex);
             }
             finally
             {
