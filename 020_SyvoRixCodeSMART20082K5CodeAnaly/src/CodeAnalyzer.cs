@@ -429,7 +429,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
             m_grammar.Init();
 
             AnalyzerWrapper parser = new AnalyzerWrapper();
-            // Errors from parsing are swallowed. The finally block still detaches the handler,
+            // Errors from parsing are shown. The finally block still detaches the handler,
             // shuts the parser down, clears the per-run naming lists and resets the status bar, so
             // a failed run leaves no handler attached for the next run.
             try
@@ -458,8 +458,9 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                     m_analyzerCOM.FinishOperation(Convert.ToInt16(ECommands.NewSearch));
                 }
             }
-            catch
+            catch (Exception ex)
             {
+                SyvoRix.CodeSMART2008_2K5.Globals.Utils.ExceptionMessage("Exception while performing the code analysis.", ex);
             }
             finally
             {
