@@ -295,6 +295,9 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
                     }
                 }
 
+                if (use.IsUsed)
+                    continue;
+
                 if (typeinfo == null)
                     continue;
 
