@@ -347,6 +347,11 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 					}
 				}
 
+				if (usage.IsUsed)
+				{
+					continue;
+				}
+
 				if (typeinfo != null)
 				{
 					foreach (MemberInfo memberinfo in listPrivateMembers)
