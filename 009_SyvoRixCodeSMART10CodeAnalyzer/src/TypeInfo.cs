@@ -352,6 +352,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 
                             CodeEnum cen = (CodeEnum) ce;
                             bool isEnumPrivate = (cen.Access == vsCMAccess.vsCMAccessPrivate);
+                            member.IsPrivate = isEnumPrivate;
                             m_members.Add(member);
                             // Enum values are added as separate members that take on the privacy
                             // of their enum, so unused values can be reported one by one.
