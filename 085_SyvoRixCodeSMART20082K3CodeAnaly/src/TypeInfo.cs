@@ -394,6 +394,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                             // declare none.
                             CodeEnum ce = (CodeEnum)ceX;
                             bool isPrivate = (ce.Access == vsCMAccess.vsCMAccessPrivate);
+                            miX.IsPrivate = isPrivate;
                             m_members.Add(miX);
 
                             // Enum Items
