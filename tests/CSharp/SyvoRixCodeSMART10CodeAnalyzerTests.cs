@@ -573,5 +573,34 @@ namespace SyvoRix.Tests
             Assert.Equal(new[] { "Coding Standards|10|5|protected|Size", "Coding Standards|11|15||Count", "Potential Problems|10|10||Tag" },
                 Analyze(source).OrderBy(r => r, StringComparer.Ordinal).ToArray());
         }
+
+        [Fact]
+        public void EqualsOverriddenWithoutGetHashCodeIsListedWhicheverComesFirst()
+        {
+            string source = string.Join("\r\n",
+                "namespace Kit",
+                "{",
+                "    public class Money",
+                "    {",
+                "        public override bool Equals(object other)",
+                "        {",
+                "            return other is Money;",
+                "        }",
+                "    }",
+                "    public class Point",
+                "    {",
+                "        public override int GetHashCode()",
+                "        {",
+                "            return 1;",
+                "        }",
+                "        public override bool Equals(object other)",
+                "        {",
+                "            return other is Point;",
+                "        }",
+                "    }",
+                "}");
+            // Money overrides Equals alone; Point overrides both, GetHashCode first.
+            Assert.Equal(new[] { "Potential Problems|7|3|Equals|Money" }, Analyze(source).Where(r => r.StartsWith("Potential Problems|")).ToArray());
+        }
     }
 }
