@@ -222,5 +222,36 @@ namespace SyvoRix.Tests
             analyzer.Shutdown();
             Assert.False(analyzer.IsCreated());
         }
+
+        [Fact]
+        public void EqualsOverriddenWithoutGetHashCodeIsListed()
+        {
+            string source = string.Join("\r\n",
+                "namespace Kit",
+                "{",
+                "    public class Money",
+                "    {",
+                "        public override bool Equals(object other)",
+                "        {",
+                "            return other is Money;",
+                "        }",
+                "    }",
+                "    public class Point",
+                "    {",
+                "        public override int GetHashCode()",
+                "        {",
+                "            return 1;",
+                "        }",
+                "        public override bool Equals(object other)",
+                "        {",
+                "            return other is Point;",
+                "        }",
+                "    }",
+                "}");
+            Open(("Kit.cs", source));
+            Assert.True(analyzer.HandleCommand("CodeAnalyzer"));
+            // Money overrides Equals alone; Point overrides both.
+            Assert.Equal(new[] { "Potential Problems|7|3|Equals|Money" }, Rows().Where(r => r.StartsWith("Potential Problems|")).ToArray());
+        }
     }
 }
