@@ -299,5 +299,34 @@ namespace SyvoRix.Tests
             Assert.Equal(new[] { "Potential Problems|11|4|Left|Left", "Potential Problems|11|5|Replace|Replace", "Potential Problems|5|6|vb|", "Speed Optimization|1|5|Replace|Replace" },
                 Analyze(null, ("Label.vb", source)).Select(r => r.StartsWith("Potential Problems|5|") ? r.Substring(0, r.LastIndexOf('|') + 1) : r).OrderBy(r => r, System.StringComparer.Ordinal).ToArray());
         }
+
+        [Fact]
+        public void EqualsOverriddenWithoutGetHashCodeIsListedWhicheverComesFirst()
+        {
+            string source = string.Join("\r\n",
+                "namespace Kit",
+                "{",
+                "    public class Money",
+                "    {",
+                "        public override bool Equals(object other)",
+                "        {",
+                "            return other is Money;",
+                "        }",
+                "    }",
+                "    public class Point",
+                "    {",
+                "        public override int GetHashCode()",
+                "        {",
+                "            return 1;",
+                "        }",
+                "        public override bool Equals(object other)",
+                "        {",
+                "            return other is Point;",
+                "        }",
+                "    }",
+                "}");
+            // Money overrides Equals alone; Point overrides both, GetHashCode first.
+            Assert.Equal(new[] { "Potential Problems|7|3|Equals|Money" }, Analyze(null, ("Kit.cs", source)).Where(r => r.StartsWith("Potential Problems|")).ToArray());
+        }
     }
 }
