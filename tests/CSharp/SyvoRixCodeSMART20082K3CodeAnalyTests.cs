@@ -328,5 +328,27 @@ namespace SyvoRix.Tests
             // Money overrides Equals alone; Point overrides both, GetHashCode first.
             Assert.Equal(new[] { "Potential Problems|7|3|Equals|Money" }, Analyze(null, ("Kit.cs", source)).Where(r => r.StartsWith("Potential Problems|")).ToArray());
         }
+
+        [Fact]
+        public void AbstractMethodsAreNotListedAsHavingNoFunctionality()
+        {
+            string source = string.Join("\r\n",
+                "public abstract class Meter",
+                "{",
+                "    public abstract void Read();",
+                "    public void Reset()",
+                "    {",
+                "    }",
+                "}");
+            // Read has no body to do anything in; only the empty Reset is listed.
+            Assert.Equal(new[] { "Code Complexity|0|4||Reset" }, Analyze(null, ("Meter.cs", source)).Where(r => r.StartsWith("Code Complexity|")).ToArray());
+            source = string.Join("\r\n",
+                "Public MustInherit Class Meter",
+                "    Public MustOverride Sub Read()",
+                "    Public Sub Reset()",
+                "    End Sub",
+                "End Class");
+            Assert.Equal(new[] { "Code Complexity|0|3||Reset" }, Analyze(null, ("Meter.vb", source)).Where(r => r.StartsWith("Code Complexity|")).ToArray());
+        }
     }
 }
