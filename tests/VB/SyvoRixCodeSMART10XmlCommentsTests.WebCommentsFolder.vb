@@ -5,9 +5,9 @@ Imports StandInIde = VisualStudioStandIn.StandInIde
 Imports Xunit
 
 ''' <summary>
-''' Build Web Comment Pages for a user with no saved output folder (issue 29): the dialog starts on the solution's
+''' Build Web Comment Pages for a user with no saved output folder: the dialog starts on the solution's
 ''' folder, the directory of its .sln file, and the pages are written there; a constructor (a Sub New, whose type
-''' Visual Studio gives as Void, issue 27) has its page.
+''' Visual Studio gives as Void) has its page.
 ''' </summary>
 Partial Public Class SyvoRixCodeSMART10XmlCommentsTests
 

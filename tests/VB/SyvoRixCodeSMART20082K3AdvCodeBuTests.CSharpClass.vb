@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' The VS 2003 edition's builders on a C# class that names no base (issue 27): Visual Studio's C# code model gives
+''' The VS 2003 edition's builders on a C# class that names no base: Visual Studio's C# code model gives
 ''' System.Object as its first base, which the builders read to write the base list.
 ''' </summary>
 Partial Public Class SyvoRixCodeSMART20082K3AdvCodeBuTests

@@ -2,9 +2,9 @@ Imports System.IO
 Imports Xunit
 
 ''' <summary>
-''' The VS 2003 edition's jobs that reach the stand-in IDE's own behaviour (issue 27): activating code windows after
+''' The VS 2003 edition's jobs that reach the stand-in IDE's own behaviour: activating code windows after
 ''' the start, the IDE's Edit.UncommentSelection and Edit.CollapseToDefinitions, and Build Web Comment Pages on a VB
-''' class with a constructor for a user with no saved output folder (issue 29).
+''' class with a constructor for a user with no saved output folder.
 ''' </summary>
 Partial Public Class SyvoRixCodeSMART20082K3ConnectorTests
 

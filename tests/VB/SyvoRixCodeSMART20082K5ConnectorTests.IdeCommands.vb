@@ -2,9 +2,9 @@ Imports System.IO
 Imports Xunit
 
 ''' <summary>
-''' The VS 2005/2008 edition's jobs that reach the stand-in IDE's own behaviour (issue 27): the IDE's
+''' The VS 2005/2008 edition's jobs that reach the stand-in IDE's own behaviour: the IDE's
 ''' Edit.UncommentSelection, the import statements' Alias and Namespace that the code analyzer reads, and Build Web
-''' Comment Pages on a VB class with a constructor for a user with no saved output folder (issue 29).
+''' Comment Pages on a VB class with a constructor for a user with no saved output folder.
 ''' </summary>
 Partial Public Class SyvoRixCodeSMART20082K5ConnectorTests
 
