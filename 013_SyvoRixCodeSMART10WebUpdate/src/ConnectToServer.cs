@@ -48,7 +48,6 @@ namespace SyvoRix.CodeSMART10.WebUpdate
                               string proxyString = Options.Address + ":" + Options.Port;
 
                               var proxyObject = new WebProxy(proxyString);
-                              var uriObj = proxyObject.Address;
 
                               if (Options.AuthenticationReq)
                                     proxyObject.Credentials = new NetworkCredential(Options.UserName, Options.Password);

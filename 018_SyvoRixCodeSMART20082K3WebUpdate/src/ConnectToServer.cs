@@ -57,7 +57,6 @@ namespace SyvoRix.CodeSMART2008_2K3.WebUpdate
 				{
 					string	px = Options.Address + ":" + Options.Port;
 					WebProxy myProxy = new WebProxy( px );							
-					Uri newUri = myProxy.Address;
 							
 					if (Options.AuthenticationReq)
 						myProxy.Credentials = new NetworkCredential(Options.UserName, Options.Password);

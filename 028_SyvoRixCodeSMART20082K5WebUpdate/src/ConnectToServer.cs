@@ -53,7 +53,6 @@ namespace SyvoRix.CodeSMART2008_2K5.WebUpdate
 				{
 					string px = Options.Address + ":" + Options.Port;
 					WebProxy myProxy = new WebProxy(px);
-					Uri newUri = myProxy.Address;
 
 					if (Options.AuthenticationReq)
 						myProxy.Credentials = new NetworkCredential(Options.UserName, Options.Password);
