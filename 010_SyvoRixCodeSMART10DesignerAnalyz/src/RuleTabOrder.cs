@@ -199,7 +199,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
         }
 
         /// <summary>
-        /// True only when every control's TabIndex equals its position in the cost order; TabIndex
+        /// True only when every control's TabIndex equals its position in the sorted order; TabIndex
         /// values must therefore run 0, 1, 2... with no gaps.
         /// </summary>
         private bool PerfectMatch()

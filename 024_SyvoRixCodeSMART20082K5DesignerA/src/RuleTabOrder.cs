@@ -213,7 +213,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer  {
     }
 
     /// <summary>
-    /// Sorts m_aAutoOrder in place with Array.Sort keyed on a parallel array of tops or costs.
+    /// Sorts m_aAutoOrder in place with Array.Sort keyed on a parallel array of tops, or of tops then lefts.
     /// </summary>
     private void SortElements(bool byCost) {
       //this code is different for sorting array by cost or top since
@@ -240,7 +240,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer  {
     }
 
     /// <summary>
-    /// True only if every control's TabIndex equals its position in the cost-sorted order; any gap
+    /// True only if every control's TabIndex equals its position in the sorted order; any gap
     /// or offset in TabIndex values fails the match.
     /// </summary>
     private bool PerfectMatch() {

@@ -243,7 +243,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
 
 		#endregion
 
-		//Universal Quicksort interface. Sorts Cost or Top
+		//Universal Quicksort interface. Sorts by Top then Left, or by Top
 		private void SortElements(bool byCost)
 		{
 			int iSize;
@@ -262,7 +262,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
 			}
 			else
 			{
-				//Sort by Cost
+				//Sort by Top, then Left
 				iSize = m_aAutoOrder.Length;
 				long[] temp = new long[( uint ) iSize];
 
