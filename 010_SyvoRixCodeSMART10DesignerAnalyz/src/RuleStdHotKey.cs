@@ -55,8 +55,8 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer
             int ampPosCancel = m_sCancel.IndexOf("&");
             int ampPosApply = m_sApply.IndexOf("&");
             int ampPosHelp = m_sHelp.IndexOf("&");
-            // Only controls with a Text property and a mnemonic are checked, so a button whose
-            // caption has no hotkey at all is never examined here.
+            // Only controls with a Text property that take a mnemonic (a UseMnemonic property) are
+            // checked; a button whose caption has no hotkey is examined too.
             foreach (ControlWrapperRules control in m_designerWrapper.Controls.FindAll(IsControlHasTextPropertyAndHasMnemonic))
             {
                 if (control.GetIsButton)
