@@ -64,6 +64,12 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 				}
 				if (prj == null)
 				{
+					// With no project selected there is nothing to refresh.
+					if (((object[])DteMain.ActiveSolutionProjects).Length == 0)
+					{
+						ClearRefreshData();
+						break;
+					}
 					prj = (Project)((object[])DteMain.ActiveSolutionProjects).GetValue(0);
 				}
 				LastMemberName = "";

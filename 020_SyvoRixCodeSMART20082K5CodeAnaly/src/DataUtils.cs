@@ -75,6 +75,12 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                     if (prj == null)
                     {
                         object[] prjs = (object[])DteMain.ActiveSolutionProjects;
+                        // With no project selected there is nothing to refresh.
+                        if (prjs.Length == 0)
+                        {
+                            ClearRefreshData();
+                            break;
+                        }
                         prj = (Project)prjs.GetValue(0);
                     }
 

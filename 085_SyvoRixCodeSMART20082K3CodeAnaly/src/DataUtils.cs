@@ -63,7 +63,12 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
                     {
                         //oProjectItem is null when there is a document opened outside solution we are asked to inspect  
                         System.Array aoProyects = (System.Array)DteMain.ActiveSolutionProjects;
-                        // Throws if no project is selected.
+                        // With no project selected there is nothing to refresh.
+                        if (aoProyects.Length == 0)
+                        {
+                            ClearRefreshData();
+                            break;
+                        }
                         oPX = (Project)aoProyects.GetValue(0);
                     }
                     LastMemberName = "";
