@@ -301,6 +301,8 @@ Partial Friend Class TypeMemberOverride
                                         ' count".
                                         If arrNames(c).StartsWith("ref ") Then
                                             rs &= "ref " & arrInits(c) & ", "
+                                        ElseIf arrNames(c).StartsWith("out ") Then
+                                            rs &= "out " & arrInits(c) & ", "
                                         Else
                                             rs &= arrInits(c) & ", "
                                         End If
