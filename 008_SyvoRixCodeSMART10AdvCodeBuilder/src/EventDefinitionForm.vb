@@ -197,7 +197,7 @@ Friend Class EventDefinitionForm
         Try
 
             ' One undo context groups the insertion and the formatting, so a single undo removes
-            ' the whole block. Finally closes the context even when an error is swallowed.
+            ' the whole block. Finally closes the context even when an error occurs.
             m_dteMain.UndoContext.Open("Implement C# event definition code for: " & txtEventName.Text)
 
             ' The code is inserted at the end point of the type's body.
@@ -233,8 +233,9 @@ Friend Class EventDefinitionForm
             ' generated code.
             sel.ActivePoint.TryToShow(vsPaneShowHow.vsPaneShowCentered)
 
-        Catch
-            'Let the debugging perspective deal with edge code errors
+        Catch ex As Exception
+            'Signal the error condition
+            Utils.ExceptionMessage("Exception while inserting the generated code.", ex)
 
         Finally
 
@@ -703,6 +704,7 @@ Friend Class EventDefinitionForm
             If Me.oTmrDelayedHint Is Nothing Then
                 Me.oTmrDelayedHint = New System.Timers.Timer
                 Me.oTmrDelayedHint.Interval = 500
+                Me.oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop followed by Start resets the countdown, so it does not run on from an earlier
             ' move.
@@ -877,10 +879,9 @@ Friend Class EventDefinitionForm
                     sCode = sCode & narrData(1).Trim & " " & sArgName & ", "
                 Next
 
-                ' Length - 3 covers the one character skipped at the start plus the ", " left
-                ' after the last parameter. This branch needs at least one field, so the loop
-                ' above always leaves that ", " behind.
-                sCode = sCode.Substring(1, sCode.Length - 3)
+                ' Length - 2 drops the ", " left after the last parameter. This branch needs at
+                ' least one field, so the loop above always leaves that ", " behind.
+                sCode = sCode.Substring(0, sCode.Length - 2)
                 sCode = sCode & ")" & Environment.NewLine & "{" & Environment.NewLine
 
                 'Constructor body
