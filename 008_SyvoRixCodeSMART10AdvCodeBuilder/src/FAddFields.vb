@@ -93,6 +93,7 @@ Friend Class FAddFields : Inherits System.Windows.Forms.Form
         Catch
             txtName.Text = ""
         End Try
+        m_sName = txtName.Text
         Try
             ' A Nothing sType throws here and is swallowed, so the language default stays
             ' selected; a type not in the list gives IndexOf -1, which clears the selection.
@@ -130,6 +131,7 @@ Friend Class FAddFields : Inherits System.Windows.Forms.Form
                 "You must use a different name.", MsgBoxStyle.Exclamation)
             txtName.SelectAll()
             txtName.Focus()
+            bOK = False
             Exit Sub
         Else
             Me.Close()
