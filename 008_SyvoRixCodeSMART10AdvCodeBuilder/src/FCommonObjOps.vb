@@ -291,7 +291,7 @@ Friend Class FCommonObjOps
             ' side. For example, field m_name and other variable other give "if
             ' (!object.Equals(this.m_name, other.m_name)) return false;".
             Return ("// Test {FieldName}" & vbNewLine & _
-						"if ({FieldName}.GetType().IsValueType)" & vbNewLine & _
+						"if (((object) this.{FieldName}) != null && this.{FieldName}.GetType().IsValueType)" & vbNewLine & _
 						"{" & vbNewLine & _
 						"if (!this.{FieldName}.Equals({OtherObject}.{FieldName})) return false;" & vbNewLine & _
 						"}" & vbNewLine & _
@@ -695,7 +695,7 @@ Friend Class FCommonObjOps
             ' This is the VB form of the per-field test: value-type fields use their own Equals,
             ' and other fields use Object.Equals.
             Return ("' Test {FieldName}" & vbNewLine & _
-						"If {FieldName}.GetType().IsValueType Then" & vbNewLine & _
+						"If Not (CObj(Me.{FieldName}) Is Nothing) AndAlso Me.{FieldName}.GetType().IsValueType Then" & vbNewLine & _
 						"If Not (Me.{FieldName}.Equals({OtherObject}.{FieldName})) Then Return False" & vbNewLine & _
 						"Else" & vbNewLine & _
 						"If Not (Object.Equals(Me.{FieldName}, {OtherObject}.{FieldName})) Then Return False" & vbNewLine & _
@@ -1040,7 +1040,7 @@ Friend Class FCommonObjOps
 						 rdbValueType.Checked, _
 						 rdbRefType.Checked, _
 						 (ckbBaseFirst.Enabled And ckbBaseFirst.Checked), _
-						 ckbOverloadOps.Checked, _
+						 (ckbOverrideEquals.Checked And ckbOverloadOps.Checked), _
 						 ckbOverrideEquals.Checked, _
 						 ckbClone.Checked, _
 						 rdbShallow.Checked, _
@@ -1057,7 +1057,7 @@ Friend Class FCommonObjOps
 						 rdbValueType.Checked, _
 						 rdbRefType.Checked, _
 						 (ckbBaseFirst.Enabled And ckbBaseFirst.Checked), _
-						 ckbOverloadOps.Checked, _
+						 (ckbOverrideEquals.Checked And ckbOverloadOps.Checked), _
 						 ckbOverrideEquals.Checked, _
 						 ckbClone.Checked, _
 						 rdbShallow.Checked, _
@@ -1191,7 +1191,7 @@ Friend Class FCommonObjOps
     Private Sub ckbClone_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ckbClone.CheckedChanged
         Me.rdbShallow.Enabled = Me.ckbClone.Checked
         Me.rdbDeep.Enabled = Me.ckbClone.Checked
-        Me.chkAddDeep.Enabled = Me.rdbDeep.Enabled
+        Me.chkAddDeep.Enabled = (Me.rdbDeep.Enabled And Me.rdbDeep.Checked)
         Me.UpdateInsert()
     End Sub
 
@@ -1455,6 +1455,7 @@ Friend Class FCommonObjOps
                 If (Me.oTmrDelayedHint Is Nothing) Then
                     Me.oTmrDelayedHint = New System.Timers.Timer
                     Me.oTmrDelayedHint.Interval = 500
+                    Me.oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 ' Stop followed by Start restarts the countdown, so only the hint under the mouse
                 ' when movement pauses is shown.
