@@ -204,8 +204,9 @@ Partial Friend Class FCustomAttribute
                     .MoveToLineAndOffset(iLine, 1&, False)
                     .ActivePoint.TryToShow(EnvDTE.vsPaneShowHow.vsPaneShowCentered)
                 End With
-            Catch
-                'Never mind if formatting fails, just continue.
+            Catch ex As Exception
+                'Report the failure; the undo context is still closed below.
+                ExceptionMessage("Exception while inserting the generated code.", ex)
             Finally
                 Call m_dteMain.UndoContext.Close()
             End Try
@@ -697,6 +698,7 @@ Partial Friend Class FCustomAttribute
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
+                    oTmrDelayedHint.SynchronizingObject = Me
                     ' The timer waits 500 ms. Stop followed by Start restarts that countdown, so
                     ' the hint changes half a second after the last change of hovered control.
                     oTmrDelayedHint.Interval = 500
