@@ -245,14 +245,14 @@ Partial Friend Class FCustomFormatter
                     ' Otherwise slots are skipped or read beyond what GetFromRegistry filled.
                     For i = 1 To 10
                         ' An empty slot is either unused or was blanked by Remove.
-                        If oUserTypes.Item(i).Length > 0 Then
+                        If oUserTypes.Item(i).Length > 0 AndAlso Not m_oFormCollection.Contains(oUserTypes.Item(i)) Then
                             lstAvailableTypes.Items.Add(oUserTypes.Item(i))
                             tmpElement = New ElemType
                             tmpElement.Name = oUserTypes.Item(i)
                             tmpElement.CanDelete = True
                             ' ElemTypeCollection.Add throws ArgumentException on a key already
                             ' present. A stored user type spelled exactly like a built-in name in
-                            ' this list therefore raises here.
+                            ' this list is therefore skipped above.
                             m_oFormCollection.Add(oUserTypes.Item(i), tmpElement)
                         End If
                     Next
@@ -376,7 +376,7 @@ Partial Friend Class FCustomFormatter
                     Dim i As Integer
                     oUserTypes.GetFromRegistry()
                     For i = 1 To 10
-                        If oUserTypes.Item(i).Length > 0 Then
+                        If oUserTypes.Item(i).Length > 0 AndAlso Not m_oFormCollection.Contains(oUserTypes.Item(i)) Then
                             lstAvailableTypes.Items.Add(oUserTypes.Item(i))
                             tmpElement = New ElemType
                             tmpElement.Name = oUserTypes.Item(i)
@@ -435,7 +435,7 @@ Partial Friend Class FCustomFormatter
 
             Try
                 ' The whole insertion is one undo step. Finally closes the context even if a step
-                ' throws, and the empty Catch means such a throw shows no message.
+                ' throws, and the Catch reports such a throw in a message.
                 m_dteMain.UndoContext.Open("Insert custom formatter class: " & txtClassName.Text, False)
                 'Now insert the code.
                 'First position the text cursor at the end of the active class or namespace.
@@ -487,7 +487,8 @@ Partial Friend Class FCustomFormatter
                 Dim oTxtSel As TextSelection = m_TextDoc.Selection
                 oTxtSel.MoveToLineAndOffset(lLineInsert, 1, False)
                 oTxtSel.ActivePoint.TryToShow()
-            Catch
+            Catch ex As Exception
+                ExceptionMessage("Exception while inserting the custom formatter class.", ex)
             Finally
                 m_dteMain.UndoContext.Close()
             End Try
@@ -529,6 +530,8 @@ Partial Friend Class FCustomFormatter
         ' Insert needs a non-blank class name and at least one type to format.
         cmdInsert.Enabled = (txtClassName.Text.Trim.Length > 0) And _
                             (lstTypes.Items.Count > 0)
+        btnAdd.Enabled = (txtClassName.Text.Trim.Length > 0) And _
+                         (lstAvailableTypes.Items.Count > 0)
 
     End Sub
 
@@ -1084,6 +1087,7 @@ Partial Friend Class FCustomFormatter
                 If Me.oTmrDelayedHint Is Nothing Then
                     Me.oTmrDelayedHint = New Timers.Timer
                     Me.oTmrDelayedHint.Interval = 500
+                    Me.oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 Me.oTmrDelayedHint.Stop()
                 Me.oTmrDelayedHint.Start()
@@ -1440,6 +1444,8 @@ Partial Friend Class FCustomFormatter
                     Exit For
                 End If
             Next
+
+            If index = 0 Then Exit Sub
 
             ' The last slot has nothing after it to shift, so it is just blanked.
             If index = m_iMaxUserTypes Then
