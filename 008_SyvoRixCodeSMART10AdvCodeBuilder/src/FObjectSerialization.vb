@@ -108,7 +108,7 @@ Partial Friend Class FObjectSerialization
             End With
          ElseIf TypeOf cdElement Is CodeProperty Then
             With DirectCast(cdElement, CodeProperty)
-               m_ReturnType.Add(.Name, .Type.AsString)
+               m_ReturnType(.Name) = .Type.AsString
 
                Dim bOK As Boolean = True
 
@@ -175,7 +175,7 @@ Partial Friend Class FObjectSerialization
 
          Try
             ' Groups the attribute, Implements line, interface and body edits into one undo step.
-            ' Finally always closes the group. An exception is swallowed by the empty Catch, and
+            ' Finally always closes the group. An exception is reported to the user, and
             ' edits made before it stay inside this undo unit.
             m_dteMain.UndoContext.Open("Implement object serialization/deserialization for: " & m_CodeType.Name, False)
 
@@ -216,9 +216,11 @@ Partial Friend Class FObjectSerialization
                   '  Get the first editpoint in the first line of the type
                   '  and add the Implements line.
                   ' --------------------------------------
-                  insertionEP = VBGetFirstBodyLine(m_CodeType)
-                  insertionEP.StartOfLine()
-                  insertionEP.Insert("Implements System.Runtime.Serialization.ISerializable" & System.Environment.NewLine)
+                  If ckbSerialization.Checked AndAlso TypeHasInterface(m_CodeType, "ISerializable", True, True) = False Then
+                     insertionEP = VBGetFirstBodyLine(m_CodeType)
+                     insertionEP.StartOfLine()
+                     insertionEP.Insert("Implements System.Runtime.Serialization.ISerializable" & System.Environment.NewLine)
+                  End If
 
                   ' -----------------------------------
                   '  Insert the code in the class/struct.
@@ -242,7 +244,8 @@ Partial Friend Class FObjectSerialization
             Dim selStart As TextSelection = m_TextDoc.Selection
             selStart.MoveToLineAndOffset(iEndOfInsertionLineNo, 1, False)
             selStart.ActivePoint.TryToShow(vsPaneShowHow.vsPaneShowCentered)
-         Catch
+         Catch ex As Exception
+            ExceptionMessage("Exception while inserting the generated code.", ex)
          Finally
             m_dteMain.UndoContext.Close()
          End Try
@@ -265,6 +268,17 @@ Partial Friend Class FObjectSerialization
 
    Private Sub cklbFields_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cklbFields.SelectedValueChanged
       UpdateInsert()
+   End Sub
+
+   Private Sub cklbFields_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs) Handles cklbFields.ItemCheck
+      ' ItemCheck fires before the state changes, so the new value of this item is used.
+      Dim bChecked As Boolean = (e.NewValue = CheckState.Checked)
+      For i As Integer = 0 To Me.cklbFields.Items.Count - 1
+         If i <> e.Index AndAlso Me.cklbFields.GetItemCheckState(i) = CheckState.Checked Then
+            bChecked = True
+         End If
+      Next
+      cmdInsert.Enabled = ((ckbSerialization.Checked Or ckbDeserialization.Checked) And bChecked)
    End Sub
 
    Private Function AtLeastOneChecked() As Boolean
@@ -737,7 +751,7 @@ Partial Friend Class FObjectSerialization
             mm_CodeType.AddAttribute("Serializable", "")
          End If
 
-         If TypeHasInterface(mm_CodeType, "ISerializable", True, True) = False Then
+         If m_SerOk AndAlso TypeHasInterface(mm_CodeType, "ISerializable", True, True) = False Then
             AddInterfaceCS(mm_CodeType, "System.Runtime.Serialization.ISerializable", True, True)
          End If
 
