@@ -129,14 +129,30 @@ Friend Module Globals_Local
         Dim sReturn As String = ""
         Try
             sReturn = cvX.Prototype(EnvDTE.vsCMPrototype.vsCMPrototypeType).ToString.Trim
-            ' Only the first space-separated token of the type prototype is kept. An empty
-            ' prototype throws at (0) and yields "".
-            sReturn = sReturn.Split(New String() {" "}, StringSplitOptions.RemoveEmptyEntries)(0)
+            ' Only the first space-separated token of the type prototype is kept, extended over
+            ' further tokens while its brackets are still open. An empty prototype throws at (0)
+            ' and yields "".
+            Dim sParts() As String = sReturn.Split(New String() {" "}, StringSplitOptions.RemoveEmptyEntries)
+            sReturn = sParts(0)
+            Dim iPart As Integer = 1
+            Do While iPart < sParts.Length AndAlso BracketDepth(sReturn) > 0
+                sReturn = sReturn & " " & sParts(iPart)
+                iPart += 1
+            Loop
             sReturn = sReturn.Trim
         Catch ex As Exception
             sReturn = ""
         End Try
         Return sReturn
+    End Function
+
+    Private Function BracketDepth(ByVal s As String) As Integer
+        Dim iDepth As Integer = 0
+        For Each c As Char In s
+            If c = "("c OrElse c = "<"c OrElse c = "["c Then iDepth += 1
+            If c = ")"c OrElse c = ">"c OrElse c = "]"c Then iDepth -= 1
+        Next
+        Return iDepth
     End Function
 
     '----------------------------------------------------------------------------
