@@ -181,6 +181,7 @@ Partial Friend Class ImplementInterface
                         MsgBox("This language is not supported.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "CodeSMART")
                 End Select
             Catch oEx As Exception
+                Globals.Utils.ExceptionMessage("Exception while implementing interface.", oEx)
             Finally
                 'close the undo context
                 m_dteMain.UndoContext.Close()
@@ -689,7 +690,7 @@ Partial Friend Class ImplementInterface
                 pointEndMethodOrPropertyCall.Insert(sNewCode)
 
             ElseIf bFirstCall Then
-                MsgBox("'" & sInterfaceName.Substring(0, sInterfaceName.Length - 1) & "' interface already implemented, cannot implement twice.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "CodeSMART")
+                MsgBox("'" & tpX.Name & "' interface already implemented, cannot implement twice.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "CodeSMART")
                 bAlreadyImplemented = True
             End If
 
@@ -840,7 +841,7 @@ Partial Friend Class ImplementInterface
                 cmmFake = clsX.Members
 
             ElseIf bFirstCall Then
-                MsgBox("'" & sInterfaceName.Substring(0, sInterfaceName.Length - 1) & "' interface already implemented, cannot implement twice.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "CodeSMART")
+                MsgBox("'" & tpX.Name & "' interface already implemented, cannot implement twice.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "CodeSMART")
                 bAlreadyImplemented = True
             End If
 
@@ -1156,6 +1157,7 @@ Partial Friend Class ImplementInterface
                     "retValue = " & sRtnTypeValue & vbCrLf & vbCrLf & _
                     "Return retValue" & vbCrLf
             Else
+                If sReturnType.Length > 0 Then sRtnTypeName = sReturnType
                 sReturnDeclaration = _
                     sRtnTypeName & " retValue;" & vbCrLf & vbCrLf & _
                     sToDoComment & vbCrLf & _
@@ -1318,6 +1320,7 @@ Partial Friend Class ImplementInterface
                     oTmrDelayedHint = New System.Timers.Timer
                     ' Delay time, in milliseconds
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 ' Stopping and then starting restarts the 500 ms count.
                 oTmrDelayedHint.Stop()
@@ -1404,7 +1407,7 @@ Partial Friend Class ImplementInterface
         End Sub
 
         Public Overrides Function ToString() As String
-            If bShowNsp Then
+            If bShowNsp AndAlso sFullName.Length > sName.Length Then
                 ' This cuts ".Name" off FullName to leave the namespace. Example:
                 ' "System.IDisposable" (18) minus "IDisposable" (11) minus the dot gives 6
                 ' characters, "System", so the text shown is "IDisposable (System)".
@@ -1451,7 +1454,7 @@ Partial Friend Class ImplementInterface
             End If
 
             Dim sInterfaceNameWithoutUnderscore As String = ""
-            sInterfaceNameWithoutUnderscore = sInterfaceName.Substring(0, sInterfaceName.Length - 1)
+            sInterfaceNameWithoutUnderscore = miX.DeclaringType.Name
 
             strMTparamVDfxN = GetParameters(miX.GetParameters())
 
@@ -1519,9 +1522,9 @@ Partial Friend Class ImplementInterface
             End If
 
             Dim sInterfaceNameWithoutUnderscore As String = ""
-            sInterfaceNameWithoutUnderscore = sInterfaceName.Substring(0, sInterfaceName.Length - 1)
+            sInterfaceNameWithoutUnderscore = piX.DeclaringType.Name
 
-            strPTreturnVDfxN = GetTypeDescription(piX.PropertyType)
+            strPTreturnVDfxN = GetTypeDescription(piX.PropertyType, True)
 
             If piX.CanRead Then
                 If Not (piX.GetGetMethod(True) Is Nothing) Then
@@ -1730,7 +1733,7 @@ Partial Friend Class ImplementInterface
             retvar &= GetTypeDescription(ty)    'All the Rest is array, of with or without, and ptr
 
             If (ParamInfo.IsOptional) Then
-                If ty Is GetType(String) Then
+                If ty Is GetType(String) AndAlso Not (ParamInfo.DefaultValue Is Nothing) Then
                     ' String defaults are written quoted.
                     retvar &= " = """ & ParamInfo.DefaultValue.ToString & """"
                 Else
@@ -1852,7 +1855,7 @@ Partial Friend Class ImplementInterface
 
             strMTparamVDfxN = GetParameters(miX.GetParameters())
 
-            strBuf = GetDefaultReturnSequence(miX.ReturnType, "//" & MakeToDoComment(miX.Name, sInterfaceName), False)
+            strBuf = GetDefaultReturnSequence(miX.ReturnType, "//" & MakeToDoComment(miX.Name, sInterfaceName), False, strMTreturnVDfxN)
             strMTtailVDfxN = _
                 vbCrLf & _
                 "{" & vbCrLf & _
@@ -1938,6 +1941,7 @@ Partial Friend Class ImplementInterface
 
             Try
                 mtAccessor = piX.GetGetMethod()
+                If mtAccessor Is Nothing Then mtAccessor = piX.GetSetMethod()
             Catch
                 Try
                     mtAccessor = piX.GetSetMethod()
@@ -2064,7 +2068,11 @@ Partial Friend Class ImplementInterface
             Dim ty As System.Type = ParamInfo.ParameterType
 
             If ty.IsByRef Then
-                retvar &= "out "
+                If ParamInfo.IsOut Then
+                    retvar &= "out "
+                Else
+                    retvar &= "ref "
+                End If
             End If
 
             retvar &= GetTypeDescription(ty) & " " & ParamInfo.Name   'All the Rest is array, of with or without, and ptr
