@@ -96,7 +96,7 @@ Partial Friend Class StronglyTypedCollection
             If ssobjSelProjCol.Length > 0 Then
                 prjProject = ssobjSelProjCol.GetValue(0)
             Else
-                prjProject = m_dteMain.Solution.Projects.Item(0)
+                prjProject = m_dteMain.Solution.Projects.Item(1)
             End If
         Catch exc As Exception
             prjProject = Nothing
@@ -2410,6 +2410,7 @@ Partial Friend Class StronglyTypedCollection
         If Me.oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New Timers.Timer
             oTmrDelayedHint.Interval = 500.0
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
         ' Stop and Start together restart the full 500 ms wait for the newest hint.
         oTmrDelayedHint.Stop() ' Reset
