@@ -366,6 +366,7 @@ Partial Friend Class TypeMemberOverride
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
+                    oTmrDelayedHint.SynchronizingObject = Me
                     oTmrDelayedHint.Interval = 500
                 End If
                 oTmrDelayedHint.Stop()
