@@ -821,9 +821,11 @@ Partial Friend Class TypeMemberOverride
 
                 If cX IsNot Nothing Then
                     Try
-                        ' Only instance members that are Public, Protected or Protected Friend
-                        ' qualify; Friend, Private and all Shared members do not.
+                        ' Only overridable instance members that are Public, Protected or Protected
+                        ' Friend qualify; Friend, Private, non-virtual and all Shared members do not.
                         If cX.IsShared = False AndAlso _
+                           (cX.OverrideKind And (vsCMOverrideKind.vsCMOverrideKindAbstract Or vsCMOverrideKind.vsCMOverrideKindVirtual Or vsCMOverrideKind.vsCMOverrideKindOverride)) <> 0 AndAlso _
+                           (cX.OverrideKind And vsCMOverrideKind.vsCMOverrideKindSealed) = 0 AndAlso _
                            (cX.Access = vsCMAccess.vsCMAccessPublic Or _
                            cX.Access = vsCMAccess.vsCMAccessProtected Or _
                            cX.Access = vsCMAccess.vsCMAccessProjectOrProtected) Then
@@ -891,9 +893,9 @@ Partial Friend Class TypeMemberOverride
                 End If
 
                 ' sA is the member's prototype including its type. A same-named base member whose
-                ' prototype differs, or cannot be read as a CodeFunction and so compares as an
-                ' empty string, makes the member overloaded. A method also meets itself in colM,
-                ' but its own prototype matches sA.
+                ' prototype differs, or cannot be read and so compares as an
+                ' empty string, makes the member overloaded. A method or property also meets
+                ' itself in colM, but its own prototype matches sA.
                 sA = cX.Prototype(vsCMPrototype.vsCMPrototypeType)
 
                 'get the base members
@@ -912,8 +914,19 @@ Partial Friend Class TypeMemberOverride
 
                 For Each cevB In colM
                     If ceX.Name = cevB.Name Then
+                        Dim cfB As CodeFunction = Nothing
                         Try
-                            sB = DirectCast(cevB, CodeFunction).Prototype(vsCMPrototype.vsCMPrototypeType)
+                            If cevB.Kind = vsCMElement.vsCMElementProperty Then
+                                Try
+                                    cfB = DirectCast(cevB, CodeProperty).Getter
+                                Catch
+                                    'do nothing on purpose
+                                End Try
+                                If cfB Is Nothing Then cfB = DirectCast(cevB, CodeProperty).Setter
+                            Else
+                                cfB = DirectCast(cevB, CodeFunction)
+                            End If
+                            sB = cfB.Prototype(vsCMPrototype.vsCMPrototypeType)
                         Catch
                             sB = ""
                         End Try

@@ -555,6 +555,9 @@ namespace VisualStudioStandIn
         {
             get
             {
+                // An accessor is overridden with its property, as Visual Studio answers.
+                if (node is Cs.AccessorDeclarationSyntax || node is Vb.AccessorBlockSyntax)
+                    return ((CodeElement)Parent).OverrideKind;
                 var kind = EnvDTE80.vsCMOverrideKind.vsCMOverrideKindNone;
                 if (Has("abstract") || Has("MustOverride")) kind |= EnvDTE80.vsCMOverrideKind.vsCMOverrideKindAbstract;
                 if (Has("virtual") || Has("Overridable")) kind |= EnvDTE80.vsCMOverrideKind.vsCMOverrideKindVirtual;
