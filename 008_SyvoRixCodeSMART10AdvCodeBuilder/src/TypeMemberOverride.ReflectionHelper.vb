@@ -154,8 +154,8 @@ Partial Friend Class TypeMemberOverride
                     ' Checks run in order, and the first that holds picks the letter.
                     If .IsClass Then : Return "a"
                     ElseIf .IsInterface Then : Return "b"
-                    ElseIf .IsValueType Then : Return "c"
                     ElseIf .IsEnum Then : Return "d"
+                    ElseIf .IsValueType Then : Return "c"
                     Else
                         Return "k"
                     End If
@@ -646,7 +646,7 @@ Partial Friend Class TypeMemberOverride
                     sType = TypeName(oPR.ParameterType.FullName)
 
                     If LangType = ELanguageType.eltVBasic Then
-                        If oPR.IsOut Then
+                        If oPR.IsOut AndAlso Not sType.EndsWith("&") Then
                             sResults = sResults & "ByRef "
                         End If
 
@@ -667,7 +667,8 @@ Partial Friend Class TypeMemberOverride
 
                     Else
                         If oPR.IsOut Then
-                            sResults = sResults & "ref "
+                            sResults = sResults & "out "
+                            sType = sType.Replace("&", "")
 
                         ElseIf (sType.IndexOf("&") > 0) Then
                             sResults = sResults & "ref "
