@@ -491,7 +491,7 @@ Partial Class TypeMemberOverride
 		If m_bOK Then
 			Try
 				' The undo context makes the whole insertion one undo step. Finally closes it
-				' even when the insert fails, and the empty Catch drops the error.
+				' even when the insert fails, and the Catch shows the error to the user.
 				m_dteMain.UndoContext.Open("Implement member override for: " & m_CodeType.Name, False)
 
 				Dim sCode As String = ""
@@ -517,7 +517,8 @@ Partial Class TypeMemberOverride
 				tc.MoveToLineAndOffset(nLine, 1, False)
 				tc.ActivePoint.TryToShow(EnvDTE.vsPaneShowHow.vsPaneShowCentered, System.Reflection.Missing.Value)
 
-			Catch
+			Catch ex As Exception
+				Globals.Utils.ExceptionMessage("Exception while inserting the member override code", ex)
 			Finally
 				m_dteMain.UndoContext.Close()
 
