@@ -148,11 +148,11 @@ Private Shared Function GetParamsString_Simple(mmX As MemberInfo,
             sTmp &= pmThis.Name & ", "
         Else
             If pmThis.IsOut Then
-                sTmp &= "ref "
+                sTmp &= "out "
             Else
                 ' Reflection marks by-reference types with a trailing ampersand, for example
                 ' "System.Int32&", so any "&" after the first character means by-reference.
-                bTmp = TypeName(pmThis.ParameterType.FullName) _
+                bTmp = TypeName(pmThis.ParameterType.ToString()) _
                     .IndexOf("&") > 0
 
                 If bTmp Then
