@@ -255,7 +255,7 @@ Public Class BuildWebComments
         Dim ProjItem As MyProject
 
         If prjX Is Nothing Then Exit Sub
-        If prjX.Kind.Equals("{7D353B21-6E36-11D2-B35A-0000F81F0C06}") Then
+        If prjX.Kind.Equals(EnvDTE80.ProjectKinds.vsProjectKindSolutionFolder, StringComparison.OrdinalIgnoreCase) Then
             'This is a solution folder, go down the hierarchy tree to its contained subprojects
             LoadFormHelper_AddProjectToList(prjX.ProjectItems)
         Else
@@ -444,8 +444,9 @@ Public Class BuildWebComments
     End Sub
     Private Sub ExtractImageFromResourceNEW(ByVal bmp As Bitmap, ByVal cPath As String, ByVal name As String)
         If Not System.IO.File.Exists(cPath & "\" & name) Then
-            Dim img As Image = Image.FromHbitmap(bmp.GetHbitmap)
-            img.Save(cPath & "\" & name)
+            Using img As Image = New Bitmap(bmp)
+                img.Save(cPath & "\" & name)
+            End Using
         End If
     End Sub
     Private Sub ExtractFileFromResourceNEW(ByVal sRes As String, ByVal cPath As String, ByVal name As String)
@@ -524,6 +525,7 @@ Public Class BuildWebComments
 
         fs = New System.IO.FileStream(sFile, IO.FileMode.Create)
         strm = New System.IO.StreamWriter(fs)
+        Try
 
         'redirect Console to the stream
         Console.SetOut(strm)
@@ -574,7 +576,10 @@ Public Class BuildWebComments
 
         strm.Write(TAGTABLE)
         strm.Write(TAGBODY)
-        strm.Close()
+        strm.Write(TAGHTML)
+        Finally
+            strm.Close()
+        End Try
 
         sError = Chr(34) & sFile & Chr(34)
         ' Quoting keeps a path with spaces as one command argument.
@@ -597,6 +602,7 @@ Public Class BuildWebComments
         fs = New System.IO.FileStream(ProjectName & ".HTM", IO.FileMode.Create)
 
         strm = New System.IO.StreamWriter(fs)
+        Try
         Console.SetOut(strm)
         strm.Write(HTMLHEADER, ProjectName, "../")
         strm.Write(TAGHEAD)
@@ -611,7 +617,9 @@ Public Class BuildWebComments
 
         Console.SetOut(strm)
         strm.Write(TAGHTML)
-        strm.Close()
+        Finally
+            strm.Close()
+        End Try
         ' This is relative to pPath, so it lands on the parent of the output folder. Later
         ' projects use absolute paths, so they are not affected.
         System.IO.Directory.SetCurrentDirectory("..\..\")
@@ -625,6 +633,7 @@ Public Class BuildWebComments
 
         strm = New System.IO.StreamWriter(fs)
         Console.SetOut(strm)
+        Try
         strm.Write(HTMLHEADER, ProjectName, "../")
         strm.Write(SCRIPTSTRING, "../")
         strm.Write(TAGHEAD)
@@ -664,7 +673,9 @@ Public Class BuildWebComments
         strm.Write(TAGBODY)
         strm.Write(TAGHTML)
 
-        strm.Close()
+        Finally
+            strm.Close()
+        End Try
 
     End Sub
     ''' <summary>
@@ -873,6 +884,7 @@ Public Class BuildWebComments
 
         fs = New System.IO.FileStream(sFrameName, IO.FileMode.Create)
         strm = New System.IO.StreamWriter(fs)
+        Try
         Console.SetOut(strm)
         strm.Write(HTMLHEADER, celttype.Name, "../")
         strm.Write(TAGHEAD)
@@ -985,7 +997,9 @@ Public Class BuildWebComments
         strm.Write(TAGBODY)
         strm.Write(TAGHTML)
 
-        strm.Close()
+        Finally
+            strm.Close()
+        End Try
 
     End Sub
     ''' <summary>
@@ -1000,6 +1014,7 @@ Public Class BuildWebComments
 
         fs = New System.IO.FileStream(fname, IO.FileMode.Create)
         strm = New System.IO.StreamWriter(fs)
+        Try
         Dim f As EnvDTE.CodeFunction = celX
         ' The heading becomes ProjectName.Parent.Function, e.g. "App.Form1.Run".
         Dim elX As EnvDTE.CodeElement = f.Parent                  'Get current element containing function, to retrieve its name
@@ -1114,7 +1129,9 @@ Public Class BuildWebComments
         strm.Write(TAGBODY)
         strm.Write(TAGHTML)
 
-        strm.Close()
+        Finally
+            strm.Close()
+        End Try
 
     End Sub
     ''' <summary>
@@ -1128,6 +1145,7 @@ Public Class BuildWebComments
 
         fs = New System.IO.FileStream(fname, IO.FileMode.Create)
         strm = New System.IO.StreamWriter(fs)
+        Try
         Dim propX As EnvDTE.CodeProperty = celX
         Select Case propX.Access
             Case EnvDTE.vsCMAccess.vsCMAccessPublic
@@ -1247,7 +1265,9 @@ Public Class BuildWebComments
         strm.Write(TAGBODY)
         strm.Write(TAGHTML)
 
-        strm.Close()
+        Finally
+            strm.Close()
+        End Try
 
     End Sub
     ''' <summary>
@@ -1260,6 +1280,7 @@ Public Class BuildWebComments
 
         fs = New System.IO.FileStream(fname, IO.FileMode.Create)
         strm = New System.IO.StreamWriter(fs)
+        Try
         Dim varX As EnvDTE.CodeVariable = celX
         Select Case varX.Access
             Case EnvDTE.vsCMAccess.vsCMAccessPublic
@@ -1323,7 +1344,9 @@ Public Class BuildWebComments
         strm.Write(TAGBODY)
 
         strm.Write(TAGHTML)
-        strm.Close()
+        Finally
+            strm.Close()
+        End Try
     End Sub
     ''' <summary>
     ''' Writes the solution page head and banner. The "" prefix is used because the stylesheet is in
@@ -1335,7 +1358,6 @@ Public Class BuildWebComments
         sName = "Code Comment Web Report"
         stw.Write(HTMLHEADER, slnName, "")
         stw.Write(TAGHEAD)
-        stw.Write(TAGHTML)
         stw.Write("<BODY>")
         stw.Write(BANNER, DARK_BKGRD, sName)
     End Sub
@@ -1585,7 +1607,7 @@ Public Class BuildWebComments
             For iPart = 0 To Parts.Length - 1
                 sTmp = Parts(iPart).Trim
                 If sTmp.Length > 0 Then
-                    XMLOutput.Returns &= sTmp & IIf(XMLOutput.Returns.Length > 0, "<br>" & ControlChars.CrLf, "")
+                    XMLOutput.Returns &= IIf(XMLOutput.Returns.Length > 0, "<br>" & ControlChars.CrLf, "") & sTmp
                 End If
             Next
             XMLOutput.Returns = XMLOutput.Returns.Trim
@@ -1711,6 +1733,7 @@ Public Class BuildWebComments
         sDelayedHint = sHint
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
+            oTmrDelayedHint.SynchronizingObject = Me
             ' The hint appears 500 ms after the last change of pending hint.
             oTmrDelayedHint.Interval = 500
         End If
