@@ -214,7 +214,7 @@ Partial Public Class XmlCommentsInserter
                     ' a function, insert a template at this location
                     '----------------------------------------------------------------
                     iSearchPos = iLine + 1
-                    sSearchLine = sLine
+                    sSearchLine = epX.GetLines(iLine, iLine + 1)
 
                     ' Every branch on a non-empty line exits, so the loop only moves past blank
                     ' lines.
@@ -279,7 +279,7 @@ Partial Public Class XmlCommentsInserter
                                 ' Set up the C# XMLComment template here
                                 '-------------------------------------------
                                 sIndent = ""
-                                iColPos = sSearchLine.IndexOf(S_XMLCommentStart)
+                                iColPos = sSearchLine.IndexOf(S_XMLCommentStart.Substring(0, 2))
                                 If iColPos > 0 Then
                                     sIndent = sSearchLine.Substring(0, iColPos)
                                 End If
