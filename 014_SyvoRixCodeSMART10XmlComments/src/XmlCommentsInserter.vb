@@ -500,6 +500,8 @@ Partial Public Class XmlCommentsInserter
 		Dim epSY As EnvDTE.EditPoint = Nothing
 		Dim epEY As EnvDTE.EditPoint = Nothing
 		Dim cgX As New DraraRen.CSuppGlobal
+		Dim undoY As DraraRen.CUndoContextClass = Nothing
+		Dim bUndoOpen As Boolean = False
 
 		' Since this routine is centralized, validate non-blank XMLBody
 		'--------------------------------------------------------------
@@ -573,9 +575,10 @@ Partial Public Class XmlCommentsInserter
 
 			' The inserts and SmartFormat run inside one undo context, so a single Undo removes
 			' the whole comment. The caret is moved only after the context closes.
-			Dim undoY As New DraraRen.CUndoContextClass
+			undoY = New DraraRen.CUndoContextClass
 			undoY.Init(m_dteMain)
 			undoY.OpenContext("Insert XML comment", True)
+			bUndoOpen = True
 
 			' Need to make sure epX is still an EditPoint var upon entry
 			'-----------------------------------------------------------
@@ -609,6 +612,7 @@ Partial Public Class XmlCommentsInserter
 			epY.SmartFormat(epTemp)
 
 			undoY.CloseContext()
+			bUndoOpen = False
 
 			If Not epSY Is Nothing Then
 				' Need to select the selection if present
@@ -621,6 +625,12 @@ Partial Public Class XmlCommentsInserter
 				End If
 			End If
 		Catch
+			If bUndoOpen Then
+				Try
+					undoY.CloseContext()
+				Catch
+				End Try
+			End If
 		End Try
 
 	End Sub
