@@ -347,7 +347,7 @@ Partial Public Class XmlCommentsInserter
                 ' a function, insert a template at this location
                 '----------------------------------------------------------------
                 iSearchPos = iLine + 1
-                sSearchLine = sLine
+                sSearchLine = epX.GetLines(iLine, iLine + 1)
 
                 ' Every branch taken on a non-empty line exits, so the loop only moves past blank
                 ' lines.
@@ -409,7 +409,7 @@ Partial Public Class XmlCommentsInserter
                             ' Set up the vb.net XMLComment template here
                             '-------------------------------------------
                             sIndent = ""
-                            iColPos = sSearchLine.IndexOf(S_XMLCommentStart)
+                            iColPos = sSearchLine.IndexOf(S_XMLCommentStart.Substring(0, 2))
                             If iColPos > 0 Then
                                 sIndent = sSearchLine.Substring(0, iColPos)
                             End If
@@ -767,7 +767,7 @@ Partial Public Class XmlCommentsInserter
 
             ' if no tag string, exit
             '----------------------
-            If iFirstOpenBrace < iFirstCloseBrace Then
+            If iFirstOpenBrace > 0 And iFirstOpenBrace < iFirstCloseBrace Then
 
                 sXMLText = Mid(XMLText, iFirstOpenBrace + 1, iFirstCloseBrace - iFirstOpenBrace)
 
@@ -1041,7 +1041,6 @@ Partial Public Class XmlCommentsInserter
                     If "</" & sStartTag = sEndTag Then
                         AEndTags(i).Passed = True
                         TagHasCloseTag = True
-                        TagHasCloseTag = False
                         Exit For
                     End If
                 End If
