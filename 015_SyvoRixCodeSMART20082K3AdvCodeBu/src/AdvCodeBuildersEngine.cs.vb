@@ -177,6 +177,7 @@ Public Class AdvCodeBuildersEngine
                 ' Unlike the other wizards, this one is shown with ShowDialog and is given no
                 ' document language, so what it writes is decided inside the dialog.
                 objFCollection.ShowDialog()
+                objFCollection.Dispose()
             End If
 
             objFCollection = Nothing
