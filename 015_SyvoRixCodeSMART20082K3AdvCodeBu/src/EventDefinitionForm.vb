@@ -155,6 +155,7 @@ Friend Class EventDefinitionForm
                 .ActivePoint.TryToShow()
             End With
         Catch exc As Exception
+            ExceptionMessage("Exception while inserting the generated code.", exc)
         Finally
             If m_dteMain.UndoContext.IsOpen Then
                 m_dteMain.UndoContext.Close()
@@ -730,6 +731,7 @@ Friend Class EventDefinitionForm
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
