@@ -144,13 +144,13 @@ Friend Class FAddFields
 
         Catch
         End Try
-        bOK = True
         If IsDuplicate() Then
             MsgBox(("The current class already contains a definition for """ & txtName.Text.Trim() & """." & _
                     Environment.NewLine() & "You must use a different name."), MsgBoxStyle.Exclamation)
             txtName.SelectAll()
             txtName.Focus()
         Else
+            bOK = True
             Me.Close()
         End If
     End Sub
