@@ -486,7 +486,7 @@ Friend Class FCommonObjOps
     Private Sub ckbClone_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ckbClone.CheckedChanged
         rdbShallow.Enabled = ckbClone.Checked
         rdbDeep.Enabled = ckbClone.Checked
-        chkAddDeep.Enabled = rdbDeep.Enabled
+        chkAddDeep.Enabled = rdbDeep.Enabled And rdbDeep.Checked
         UpdateInsert()
     End Sub
 
@@ -918,6 +918,7 @@ Friend Class FCommonObjOps
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop followed by Start resets the countdown, so only the last requested hint appears
             ' once the pointer rests.
