@@ -148,6 +148,10 @@ Partial Friend Class FCustomAttribute
 
         'Insert the new code
 
+        ' The insertion and formatting become one undo step; the Finally block closes the
+        ' context even when insertion throws.
+        m_dteMain.UndoContext.Open("Insert custom attribute class: " & Me.txtClassName.Text, False)
+
         Try
             ' Insertion point: end of the enclosing type's body, else end of the namespace, else
             ' the start of the caret's line.
@@ -164,10 +168,6 @@ Partial Friend Class FCustomAttribute
             ' the new block afterwards.
             iLine = edtStart.Line
             edtEP = edtStart.CreateEditPoint
-
-            ' The insertion and formatting become one undo step; the Finally block closes the
-            ' context even when insertion throws.
-            m_dteMain.UndoContext.Open("Insert custom attribute class: " & Me.txtClassName.Text, False)
 
             Select Case m_eLanguageType
 
@@ -193,7 +193,7 @@ Partial Friend Class FCustomAttribute
             txsSel.MoveToLineAndOffset(iLine, 1, False)
             txsSel.ActivePoint.TryToShow()
         Catch exc As Exception
-            'do nothing
+            ExceptionMessage("Exception while inserting the custom attribute class.", exc)
         Finally
             m_dteMain.UndoContext.Close()
         End Try
@@ -832,6 +832,7 @@ Partial Friend Class FCustomAttribute
 
         If Me.oTmrDelayedHint Is Nothing Then
             Me.oTmrDelayedHint = New System.Timers.Timer
+            Me.oTmrDelayedHint.SynchronizingObject = Me
             Me.oTmrDelayedHint.Interval = 500
         End If
 
