@@ -67,7 +67,7 @@ Friend Class FCustomException
             sClassName = ClassName
             sInherits = InheritsFrom
             bHasConstantMessage = HasConstantMessage
-            sConstantMessage = ConstantMessage
+            sConstantMessage = ConstantMessage.Replace("""", """""")
             bHasAdditionalFields = HasAdditionalFields
             lstAdditionalFields = AdditionalFields
             ' Needs m_oNS to have been created by Init. GenerateCode releases it after generating,
@@ -546,7 +546,7 @@ Friend Class FCustomException
             sClassName = ssClassName
             sInherits = InheritsFrom
             bHasConstantMessage = HasConstantMessage
-            sConstantMessage = ConstantMessage
+            sConstantMessage = ConstantMessage.Replace("\", "\\").Replace("""", "\""")
             bHasAdditionalFields = HasAdditionalFields
             lstAdditionalFields = AdditionalFields
             sCSIndent = CSIndent
@@ -1160,7 +1160,7 @@ Friend Class FCustomException
         ' built after this without a new Init would fail on m_oNS.
         m_oNS = Nothing
         ' The insertion and formatting become one undo step. The Finally block closes the context
-        ' even when insertion throws, and any exception is swallowed so the dialog ends quietly.
+        ' even when insertion throws, and any exception is reported to the user.
         m_dteMain.UndoContext.Open("Insert custom exception class: " & txtClassName.Text, False)
         Try
             Dim objEditPoint As EnvDTE.EditPoint
@@ -1210,7 +1210,7 @@ Friend Class FCustomException
             ts.ActivePoint.TryToShow()
 
         Catch e As Exception
-
+            Utils.ExceptionMessage("Exception while inserting the custom exception class.", e)
         Finally
             If m_dteMain.UndoContext.IsOpen Then
                 m_dteMain.UndoContext.Close()
@@ -1570,11 +1570,11 @@ Friend Class FCustomException
 
     ''' <summary>
     ''' Returns only the field names, for the XML comment, or Nothing when the list is empty. It
-    ''' reads the list whether or not chkFields is checked.
+    ''' reads the list only when chkFields is checked.
     ''' </summary>
     Private Function GetAdditionalFieldsForComment() As String()
         Dim sReturn As String() = Nothing
-        If lstFields.Items.Count > 0 Then
+        If chkFields.Checked AndAlso lstFields.Items.Count > 0 Then
             ReDim sReturn(lstFields.Items.Count - 1)
             Dim aux(1) As String
 
@@ -1925,6 +1925,7 @@ Friend Class FCustomException
             oTmrDelayedHint = New Timers.Timer
             ' The hint appears 500 ms after the pointer settles on a new control.
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         ' Stop followed by Start restarts the countdown. While the mouse keeps crossing controls,
