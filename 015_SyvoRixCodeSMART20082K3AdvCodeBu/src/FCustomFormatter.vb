@@ -390,7 +390,7 @@ Partial Friend Class FCustomFormatter
 
         Try
             ' The whole insertion becomes one undo step. Finally always closes the context.
-            ' The empty Catch means a failed insertion shows no message.
+            ' A failed insertion is reported to the user by the Catch.
             m_dteMain.UndoContext.Open("Insert custom formatter class: " & txtClassName.Text, False)
 
             Dim ep As EditPoint
@@ -439,6 +439,7 @@ Partial Friend Class FCustomFormatter
             oSel.MoveToLineAndOffset(iTargetLine, 1, False)
             oSel.ActivePoint.TryToShow(vsPaneShowHow.vsPaneShowCentered, System.Reflection.Missing.Value)
         Catch ex As Exception
+            ExceptionMessage("Exception while inserting the generated code.", ex)
         Finally
             m_dteMain.UndoContext.Close()
         End Try
@@ -820,10 +821,11 @@ Partial Friend Class FCustomFormatter
                     elem = m_oFormCollection.Item(s)
 
                     ' Built-in types have CanDelete False and are never removed, even after
-                    ' the user confirms. Deleted only records the removal; the collection
-                    ' entry stays.
+                    ' the user confirms. Deleted records the removal, and the collection
+                    ' entry is dropped so the same name can be added again.
                     If elem.CanDelete Then
                         elem.Deleted = True
+                        m_oFormCollection.Remove(s)
                         lstAvailableTypes.Items.RemoveAt(lstAvailableTypes.SelectedIndex)
 
                         ' Keeps the registry list in step with the on-screen removal.
@@ -989,6 +991,7 @@ Partial Friend Class FCustomFormatter
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
         ' Stop then Start restarts the 500 ms countdown, so the hint appears only after the
         ' pointer has rested on one control for that long.
@@ -1310,6 +1313,7 @@ Partial Friend Class FCustomFormatter
                     Exit For
                 End If
             Next
+            If iIndex = 0 Then Exit Sub
             If iIndex = m_iMaxUserTypes Then
                 m_aUserTypes(iIndex) = ""
             Else
