@@ -259,7 +259,7 @@ Friend Class FObjectSerialization
                         chkGenerateComments.Checked)
 
                 ' With no language no edit point is created. The format step then raises, the
-                ' exception is swallowed by the Catch below, and Finally still closes the undo
+                ' exception is reported by the Catch below, and Finally still closes the undo
                 ' block.
                 Case Globals.ELanguageType.eltOther
 
@@ -296,9 +296,11 @@ Friend Class FObjectSerialization
                     oEndPoint = m_CodeType.GetStartPoint(vsCMPart.vsCMPartBody).CreateEditPoint
                     oEndPoint.StartOfLine()
                     ' This line is added before the end point is read below, so iEndLine already
-                    ' counts it. It is added for every Visual Basic run, whatever the field or
-                    ' method choices.
-                    oEndPoint.Insert("Implements System.Runtime.Serialization.ISerializable" & System.Environment.NewLine)
+                    ' counts it. It is added only when GetObjectData is generated and the type does
+                    ' not already implement the interface.
+                    If ckbSerialization.Checked AndAlso Globals_Local.TypeHasInterface(m_CodeType, "ISerializable", True, True) = False Then
+                        oEndPoint.Insert("Implements System.Runtime.Serialization.ISerializable" & System.Environment.NewLine)
+                    End If
 
                     '
                     'Locate the end point of the class
@@ -341,6 +343,7 @@ Friend Class FObjectSerialization
             oSelection.ActivePoint.TryToShow()
 
         Catch ex As Exception
+            Globals.Utils.ExceptionMessage("Exception while generating the object serialization code.", ex)
         Finally
             'Close UNDO block
             m_dteMain.UndoContext.Close()
@@ -380,6 +383,17 @@ Friend Class FObjectSerialization
         '
         'Update INSERT enabled state
         UpdateInsert()
+
+    End Sub
+
+    '@DotNetRole: EventHandler
+    Private Sub cklbFields_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs) Handles cklbFields.ItemCheck
+
+        '
+        'Update INSERT enabled state once the new check state has been applied
+        If Me.IsHandleCreated Then
+            Me.BeginInvoke(New System.Windows.Forms.MethodInvoker(AddressOf UpdateInsert))
+        End If
 
     End Sub
 
@@ -1164,7 +1178,7 @@ Friend Class FObjectSerialization
                     '
                     'Body
                     sContent = sContent & _
-                        sFieldName & " = (" & sReturnType & ") info.GetValue(""" & sFieldName & """, " & sFieldName & ".GetType());" & _
+                        sFieldName & " = (" & sReturnType & ") info.GetValue(""" & sFieldName & """, typeof(" & sReturnType & "));" & _
                         System.Environment.NewLine
                 Next
 
