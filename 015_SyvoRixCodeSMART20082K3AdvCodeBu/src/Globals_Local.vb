@@ -423,7 +423,7 @@ Friend Module Globals_Local
                     'the new interface...
                     'Note that the parameter CheckIfTypeIsClass has to be true in order
                     'for this to run...
-                    If cElements.Count > 0 Then
+                    If Not (cElements Is Nothing) AndAlso cElements.Count > 0 Then
                         eFirstBase.Insert(", " & sInterface & " ")
                     Else
                         ' A base list already exists when the colon was seen on an earlier
@@ -441,7 +441,7 @@ Friend Module Globals_Local
                             Dim sZBase As String
                             sZBase = ctypeX.Bases.Item(1).Name
 
-                            If sZBase.ToLower.Equals("object") = True Then
+                            If sZBase.ToLower.Equals("object") = True OrElse (ctypeX.Kind = vsCMElement.vsCMElementStruct AndAlso sZBase.ToLower.Equals("valuetype") = True) Then
                                 eFirstBase.Insert(" : " & sInterface & " ")
                             Else
                                 eFirstBase.Insert(", " & sInterface & " ")
