@@ -99,7 +99,7 @@ Friend Class ObjConstrDestr
     ' EnvDTE.CodeClass.
     Select Case CodeType.Kind
       Case EnvDTE.vsCMElement.vsCMElementEnum, EnvDTE.vsCMElement.vsCMElementModule, _
-           EnvDTE.vsCMElement.vsCMElementStruct
+           EnvDTE.vsCMElement.vsCMElementStruct, EnvDTE.vsCMElement.vsCMElementInterface
         MsgBox("Cannot insert the requested code here. Not a valid insertion location.", _
                MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "CodeSMART")
         Return False
@@ -200,7 +200,7 @@ Friend Class ObjConstrDestr
               ckbDispose.Checked AndAlso _
               Not TypeHasInterface(m_CodeType, "IDisposable", True, False) Then
             ' The C# "public void Dispose()" stub needs IDisposable in the base list. The cast
-            ' assumes a class, which is why Init rejects enums, modules and structs.
+            ' assumes a class, which is why Init rejects enums, modules, structs and interfaces.
             AddInterfaceCS(CType(m_CodeType, EnvDTE.CodeClass), "IDisposable")
           End If
 
@@ -248,7 +248,7 @@ Friend Class ObjConstrDestr
       tsSelection.ActivePoint.TryToShow(EnvDTE.vsPaneShowHow.vsPaneShowCentered)
 
     Catch ex As Exception
-
+      Utils.ExceptionMessage("Exception while inserting the generated code.", ex)
     Finally
       m_dteMain.UndoContext.Close()
     End Try
@@ -515,6 +515,7 @@ Friend Class ObjConstrDestr
       If oTmrDelayedHint Is Nothing Then
         oTmrDelayedHint = New System.Timers.Timer
         oTmrDelayedHint.Interval = 500 'Miliseconds
+        oTmrDelayedHint.SynchronizingObject = Me
       End If
       ' Stop followed by Start restarts the 500 ms countdown, so only the hint under the pointer
       ' when it comes to rest is shown.
