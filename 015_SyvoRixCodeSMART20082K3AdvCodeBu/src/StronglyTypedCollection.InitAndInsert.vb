@@ -50,7 +50,7 @@ Partial Friend Class StronglyTypedCollection
 			If itemsCurrent.Length > 0 Then
 				projCurrent = itemsCurrent.GetValue(0)
 			Else
-				projCurrent = m_DteMain.Solution.Projects.Item(0)
+				projCurrent = m_DteMain.Solution.Projects.Item(1)
 			End If
 		Catch ex As Exception
 			projCurrent = Nothing
