@@ -485,6 +485,7 @@ Partial Friend Class StronglyTypedCollection
 
                 Me.oTmrDelayedHint = New System.Timers.Timer
                 Me.oTmrDelayedHint.Interval = 500
+                Me.oTmrDelayedHint.SynchronizingObject = Me
 
             End If
 
