@@ -27,7 +27,7 @@ Partial Friend Class StronglyTypedCollection
                 sCode = sCode & _
                     "Public Sub New(" & sCollectionVariable & " As " & m_CollectionName & ")" & Environment.NewLine & _
                     "    MyBase.New()" & Environment.NewLine & _
-                    "    Me." & sBase & " = CType(" & sCollectionVariable & ", System.Collections.IDictionaryEnumerator)" & Environment.NewLine & _
+                    "    Me." & sBase & " = CType(" & sCollectionVariable & ", System.Collections.IDictionary).GetEnumerator" & Environment.NewLine & _
                     "End Sub" & Environment.NewLine
             End If
 
