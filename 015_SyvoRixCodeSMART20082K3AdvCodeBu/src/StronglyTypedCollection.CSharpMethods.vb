@@ -517,8 +517,8 @@ Partial Friend Class StronglyTypedCollection
                                                            "before retrieving the specified collection item.")
                     End If
 
-                    ' Must be the bare key name, not a declaration. It is used both in the
-                    ' signature and as the index expression in the stub's return statement.
+                    ' Must be the bare key name, not a declaration. It is wrapped by
+                    ' NewParameter in the signature.
                     sParams = GetStdParamName("Key", "System.Object")
                     sParams2 = GetStdParamName("CurrentValue", "System.Object")
 
@@ -533,7 +533,7 @@ Partial Friend Class StronglyTypedCollection
                             "{" & System.Environment.NewLine & _
                             "    " & "// TODO : You can add code here to impose restrictions on the type of objects." & System.Environment.NewLine & _
                             "    " & "// that are accepted into the collection or perform other validations." & System.Environment.NewLine & _
-                            "    " & "return Dictionary[" & sParams & "];" & System.Environment.NewLine & _
+                            "    " & "return " & sParams2 & ";" & System.Environment.NewLine & _
                             "}" & System.Environment.NewLine & System.Environment.NewLine
 
                 End If
@@ -714,7 +714,7 @@ Partial Friend Class StronglyTypedCollection
                                             "(" & NewParameter(sParam, m_CollectionName) & _
                                             ") : base()" & System.Environment.NewLine & _
                                 "{" & System.Environment.NewLine & _
-                                "    this." & sBase & " = (System.Collections.IDictionaryEnumerator) " & sParam & ";" & System.Environment.NewLine & _
+                                "    this." & sBase & " = ((System.Collections.IDictionary) " & sParam & ").GetEnumerator();" & System.Environment.NewLine & _
                                 "}" & System.Environment.NewLine
 
             End If
