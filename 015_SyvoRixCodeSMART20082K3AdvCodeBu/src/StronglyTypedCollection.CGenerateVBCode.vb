@@ -205,11 +205,13 @@ Partial Friend Class StronglyTypedCollection
                                             Environment.NewLine
             End If
 
-            Dim strOverload As String
+            Dim strOverload, strCopySource As String
             strOverload = ""
+            strCopySource = m_ListName
             If m_bCollectionBased Then
                 strOverload = "Public"
             Else
+                strCopySource = m_ListName & ".Values"
                 ' Overloads marks the keyed CopyTo as adding a signature alongside a same-named
                 ' base member rather than hiding it. The list-based form is emitted with plain
                 ' Public.
@@ -225,7 +227,7 @@ Partial Friend Class StronglyTypedCollection
             paramName1 = GetStdParamName("Array", m_BaseName)
             paramName2 = GetStdParamName("Index", "System.Int32")
             strCopyTo = strCopyTo & strOverload & " Sub CopyTo(ByVal " & paramName1 & "() As " & m_BaseName & ", " & paramName2 & " As Integer)" & Environment.NewLine & _
-                                    "    " & m_ListName & ".CopyTo(" & paramName1 & ", " & paramName2 & ")" & Environment.NewLine & _
+                                    "    " & strCopySource & ".CopyTo(" & paramName1 & ", " & paramName2 & ")" & Environment.NewLine & _
                                     "End Sub" & Environment.NewLine & _
                                     Environment.NewLine
 
@@ -416,7 +418,7 @@ Partial Friend Class StronglyTypedCollection
                     strOnGet = strOnGet & "Protected Overrides Function OnGet(ByVal " & paramName1 & " As Object, " & paramNameCurrent & " As Object) As Object" & Environment.NewLine & _
                                         "    ' TODO : You can add code here to impose restrictions on the type of objects." & Environment.NewLine & _
                                         "    ' that are accepted into the collection or perform other validations." & Environment.NewLine & _
-                                        "    Return Dictionary(" & paramName1 & ")" & Environment.NewLine & _
+                                        "    Return " & paramNameCurrent & Environment.NewLine & _
                                         "End Function" & Environment.NewLine & _
                                         Environment.NewLine
 
