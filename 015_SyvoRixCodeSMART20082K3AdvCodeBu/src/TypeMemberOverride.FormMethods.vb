@@ -72,9 +72,9 @@ Partial Friend Class TypeMemberOverride
 
         With chkEncloseTheInsertedTextInARegion
             If m_eLanguageType = ELanguageType.eltCSharp Then
-                .Text = "&Enclose generated code between #Region / #End Region"
-            Else
                 .Text = "&Enclose generated code between #region / #endregion"
+            Else
+                .Text = "&Enclose generated code between #Region / #End Region"
             End If
         End With
 
@@ -146,10 +146,10 @@ Partial Friend Class TypeMemberOverride
             oTxtSel.ActivePoint.TryToShow()
 
         Catch ex As Exception
-            '--- Do nothing.
+            ExceptionMessage("Exception while inserting the generated code.", ex)
         Finally
             ' Closing in Finally ends the undo step even when insertion or formatting throws;
-            ' the empty Catch means such a failure shows no message.
+            ' the Catch reports such a failure in a message.
             m_dteMain.UndoContext.Close()
         End Try
 
@@ -1091,6 +1091,7 @@ Partial Friend Class TypeMemberOverride
                 ' Assigning the WithEvents field hooks oTmrDelayedHint_Elapsed automatically.
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop then Start resets the countdown, so the label changes only 500 ms after the
             ' last change of hint.
