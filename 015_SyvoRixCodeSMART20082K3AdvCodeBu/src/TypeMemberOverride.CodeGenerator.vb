@@ -450,8 +450,8 @@ Partial Friend Class TypeMemberOverride
             End Try
 
             For Each ref In prj.References
-                oAsm1 = Assembly.LoadFrom(ref.Path)
                 Try
+                    oAsm1 = Assembly.LoadFrom(ref.Path)
                     t = oAsm1.GetType(ceX.FullName)
                 Catch
                     t = Nothing
