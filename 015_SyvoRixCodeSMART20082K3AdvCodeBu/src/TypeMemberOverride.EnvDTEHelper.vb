@@ -479,7 +479,18 @@ Partial Friend Class TypeMemberOverride
                                 ' When the cast or the prototype call throws, sProto2 becomes
                                 ' empty and so differs from sProto. A same-named member of that
                                 ' kind is therefore reported as an overload.
-                                sProto2 = DirectCast(elMember, CodeFunction).get_Prototype(vsCMPrototype.vsCMPrototypeUniqueSignature)
+                                If elMember.Kind = vsCMElement.vsCMElementProperty Then
+                                    Dim cpB As CodeProperty = DirectCast(elMember, CodeProperty)
+                                    Dim cfB As CodeFunction = Nothing
+                                    Try
+                                        cfB = cpB.Getter
+                                    Catch exG As Exception
+                                    End Try
+                                    If cfB Is Nothing Then cfB = cpB.Setter
+                                    sProto2 = cfB.get_Prototype(vsCMPrototype.vsCMPrototypeUniqueSignature)
+                                Else
+                                    sProto2 = DirectCast(elMember, CodeFunction).get_Prototype(vsCMPrototype.vsCMPrototypeUniqueSignature)
+                                End If
                             Catch ex As Exception
                                 sProto2 = ""
                             End Try
