@@ -217,10 +217,12 @@ Partial Friend Class TypeMemberOverride
                                     Else
                                         ' arr2 is read at the same index as sArray1, so both
                                         ' lists must hold one entry per parameter in the same
-                                        ' order. Only a leading "ref " is carried into the C#
-                                        ' call.
+                                        ' order. Only a leading "ref " or "out " is carried into
+                                        ' the C# call.
                                         If arr2(ii).StartsWith("ref ") Then
                                             sVBDef = sVBDef + "ref " + sArray1(ii) + ", "
+                                        ElseIf arr2(ii).StartsWith("out ") Then
+                                            sVBDef = sVBDef + "out " + sArray1(ii) + ", "
                                         Else
                                             sVBDef = sVBDef + sArray1(ii) + ", "
                                         End If
@@ -413,12 +415,12 @@ Partial Friend Class TypeMemberOverride
 
 
                         Try
-                            ' GetMethod(String) finds only public methods and throws
+                            ' GetMethod finds public and non-public methods here and throws
                             ' AmbiguousMatchException when several share the name, as
                             ' overloaded indexers do. The Catch treats that as not found. The
                             ' getter decides when it is found; the setter is used only when no
-                            ' public getter is.
-                            m1 = piX.DeclaringType.GetMethod("get_" + piX.Name)
+                            ' getter is.
+                            m1 = piX.DeclaringType.GetMethod("get_" + piX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
                             m1 = Nothing
 
@@ -431,7 +433,7 @@ Partial Friend Class TypeMemberOverride
 
 
                         Try
-                            m2 = piX.DeclaringType.GetMethod("set_" + piX.Name)
+                            m2 = piX.DeclaringType.GetMethod("set_" + piX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
                             m2 = Nothing
                         End Try
