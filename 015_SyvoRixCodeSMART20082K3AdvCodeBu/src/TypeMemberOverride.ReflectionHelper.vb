@@ -92,17 +92,17 @@ Partial Friend Class TypeMemberOverride
                                     If po.CanRead And po.CanWrite Then
 
                                         ' used for read write properties
-                                        sFBody = sXMLCom & sAcc & sMod & "Property " & sName & "() As " & sRetType & Environment.NewLine & "Get" & Environment.NewLine & sBody & Environment.NewLine & "End Get" & Environment.NewLine & "Set (Value As " & sRetType & ")" & Environment.NewLine & Environment.NewLine & "End Set" & Environment.NewLine & "End Property"
+                                        sFBody = sXMLCom & sAcc & sMod & "Property " & sName & "(" & sParams & ") As " & sRetType & Environment.NewLine & "Get" & Environment.NewLine & sBody & Environment.NewLine & "End Get" & Environment.NewLine & "Set (Value As " & sRetType & ")" & Environment.NewLine & Environment.NewLine & "End Set" & Environment.NewLine & "End Property"
 
                                     ElseIf po.CanRead Then
 
                                         ' used for read only properties
-                                        sFBody = sXMLCom & sAcc & sMod & "ReadOnly Property " & sName & "() As " & sRetType & Environment.NewLine & "Get" & Environment.NewLine & sBody & Environment.NewLine & "End Get" & Environment.NewLine & "End Property"
+                                        sFBody = sXMLCom & sAcc & sMod & "ReadOnly Property " & sName & "(" & sParams & ") As " & sRetType & Environment.NewLine & "Get" & Environment.NewLine & sBody & Environment.NewLine & "End Get" & Environment.NewLine & "End Property"
 
                                     ElseIf po.CanWrite Then
 
                                         ' used for write only properties
-                                        sFBody = sXMLCom & sAcc & sMod & "WriteOnly Property " & sName & "() As " & sRetType & Environment.NewLine & "Set (Value As " & sRetType & ")" & Environment.NewLine & Environment.NewLine & "End Set" & Environment.NewLine & "End Property"
+                                        sFBody = sXMLCom & sAcc & sMod & "WriteOnly Property " & sName & "(" & sParams & ") As " & sRetType & Environment.NewLine & "Set (Value As " & sRetType & ")" & Environment.NewLine & Environment.NewLine & "End Set" & Environment.NewLine & "End Property"
 
                                     End If
 
@@ -484,8 +484,8 @@ Partial Friend Class TypeMemberOverride
 
             ''' <summary>
             ''' Builds a comma-separated parameter list without parentheses. It returns "" when the
-            ''' member is neither a method nor an event, when lookup fails, or when there are no
-            ''' parameters.
+            ''' member is neither a method, an event nor a property, when lookup fails, or when
+            ''' there are no parameters.
             ''' </summary>
             Private Shared Function GetParamsString(ByVal mmX As MemberInfo, ByVal LangType As ELanguageType) As String
 
@@ -513,6 +513,10 @@ Partial Friend Class TypeMemberOverride
                             ' the list comes out empty.
                             mo = [me].DeclaringType.GetMethod("add_" + [me].Name)
 
+                        Case MemberTypes.Property
+
+                            moParamArray = CType(mmX, PropertyInfo).GetIndexParameters()
+
                     End Select
 
                 Catch
@@ -525,6 +529,10 @@ Partial Friend Class TypeMemberOverride
                     ' get the params
                     moParamArray = mo.GetParameters()
 
+                End If
+
+                If Not moParamArray Is Nothing Then
+
                     ' make sure params were found
                     If moParamArray.GetLength(0) Then
 
@@ -535,7 +543,7 @@ Partial Friend Class TypeMemberOverride
                             ' vb.net
                             If LangType = ELanguageType.eltVBasic Then
 
-                                If moParam.IsOut Then
+                                If moParam.IsOut And Not sPT.EndsWith("&") Then
                                     sParams &= "ByRef "
                                 End If
 
@@ -569,7 +577,8 @@ Partial Friend Class TypeMemberOverride
                                 ' is an output param
                                 If moParam.IsOut Then
 
-                                    sParams &= "ref "
+                                    sParams &= "out "
+                                    sPT = sPT.Replace("&", "")
 
                                     ' mark Ref
                                 ElseIf sPT.IndexOf("&") > 0 Then
