@@ -126,10 +126,10 @@ Partial Friend Class TypeMemberOverride
                             If LangType = ELanguageType.eltVBasic Then
                                 result &= pi.Name & ", "
                             Else
-                                ' Out parameters are written with "ref" as well, not "out".
+                                ' Out parameters are written with "out"; other by-reference parameters with "ref".
                                 If pi.IsOut Then
-                                    result &= "ref "
-                                ElseIf TypeName(pi.ParameterType.FullName).IndexOf("&") > 0 Then
+                                    result &= "out "
+                                ElseIf pi.ParameterType.IsByRef Then
                                     result &= "ref "
                                 End If
 
@@ -254,7 +254,7 @@ Partial Friend Class TypeMemberOverride
                         ' A lookup that throws, for example on overloaded accessor names, leaves
                         ' the accessor as Nothing, so it does not qualify.
                         Try
-                            miGet = tType.GetMethod("get_" & mmX.Name)
+                            miGet = tType.GetMethod("get_" & mmX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
                         End Try
                         ' A property is kept when either its getter or its setter is accessible;
@@ -264,7 +264,7 @@ Partial Friend Class TypeMemberOverride
                         End If
 
                         Try
-                            miSet = tType.GetMethod("set_" & mmX.Name)
+                            miSet = tType.GetMethod("set_" & mmX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
                         End Try
                         If Not (miSet Is Nothing) AndAlso (miSet.IsPublic Or miSet.IsFamily Or miSet.IsFamilyOrAssembly) Then
@@ -275,7 +275,7 @@ Partial Friend Class TypeMemberOverride
 
                     Case MemberTypes.Event
                         Try
-                            miAdd = tType.GetMethod("add_" & mmX.Name)
+                            miAdd = tType.GetMethod("add_" & mmX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
                         End Try
                         If Not (miAdd Is Nothing) AndAlso (miAdd.IsPublic Or miAdd.IsFamily Or miAdd.IsFamilyOrAssembly) Then
@@ -283,7 +283,7 @@ Partial Friend Class TypeMemberOverride
                         End If
 
                         Try
-                            miRemove = tType.GetMethod("remove_" & mmX.Name)
+                            miRemove = tType.GetMethod("remove_" & mmX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
                         End Try
                         If Not (miRemove Is Nothing) AndAlso (miRemove.IsPublic Or miRemove.IsFamily Or miRemove.IsFamilyOrAssembly) Then
