@@ -249,13 +249,14 @@ Namespace AppCommandbars
             Const TIME_THRESHOLD As Integer = 5
 
             Dim oTabOrder As Various.SubsystemDesigner.TabOrder
+            Dim bTriggersStopped As Boolean
 
             'problem with this procedure: if an undetected dialog box appears
             'the user is forced to dismiss the dialog box to call this procedure
             'again.  Similar to a modal window, only different.  So, now used picklock
             'addition: 4/28/2002
+            If m_bTabOrderDesignerIsActive Then Exit Sub
             Try
-                If m_bTabOrderDesignerIsActive Then Exit Sub
                 m_bTabOrderDesignerIsActive = True
 
                 ' The count is raised before the project and designer checks, so calls that end at
@@ -281,19 +282,16 @@ Namespace AppCommandbars
 
                 ' The explorer's event triggers are switched off while the tab-order tool works on
                 ' the active designer. They are switched back on, followed by a tree refresh, once
-                ' the tool has shut down.
+                ' the tool has finished, whether or not it succeeded.
                 If Not (g_oDesignerExplorer Is Nothing) Then _
                     g_oDesignerExplorer.StopEventTriggers = True
+                bTriggersStopped = True
                 oTabOrder = New Various.SubsystemDesigner.TabOrder( _
                                 g_dteMain, g_oAppSettings_HKCU, g_WindowHandler.ActiveWindow, _
                                 m_nTabOrderFullStopCount)
                 oTabOrder.SetTabOrder()
                 oTabOrder.ShutDown()
                 oTabOrder = Nothing
-                If Not (g_oDesignerExplorer Is Nothing) Then
-                    g_oDesignerExplorer.StopEventTriggers = False
-                    g_oDesignerExplorer.RefreshTree("")
-                End If
 
             Catch oAxEx As SyvoRixException
                 ' SyvoRixException passes to the caller unchanged. Any other exception is shown
@@ -307,6 +305,10 @@ Namespace AppCommandbars
             Finally
 
                 m_bTabOrderDesignerIsActive = False
+                If bTriggersStopped AndAlso Not (g_oDesignerExplorer Is Nothing) Then
+                    g_oDesignerExplorer.StopEventTriggers = False
+                    g_oDesignerExplorer.RefreshTree("")
+                End If
             End Try
 
         End Sub
@@ -382,8 +384,8 @@ Namespace AppCommandbars
             'the user is forced to dismiss the dialog box to call this procedure
             'again.  Similar to a modal window, only different.  So, now used picklock
             'addition: 4/28/2002
+            If m_bChangeNTIsActive Then Exit Sub
             Try
-                If m_bChangeNTIsActive Then Exit Sub
                 m_bChangeNTIsActive = True
 
                 If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
@@ -398,9 +400,12 @@ Namespace AppCommandbars
                 ' explorer tree is refreshed for each applied control during this call. Once the
                 ' handler is removed, the spy no longer raises into this class.
                 AddHandler oControlSpy.ApplyChanges, AddressOf OnApplyChanges
-                oControlSpy.HandleSelectedControl(True)
-                RemoveHandler oControlSpy.ApplyChanges, AddressOf OnApplyChanges
-                oControlSpy.Shutdown()
+                Try
+                    oControlSpy.HandleSelectedControl(True)
+                Finally
+                    RemoveHandler oControlSpy.ApplyChanges, AddressOf OnApplyChanges
+                    oControlSpy.Shutdown()
+                End Try
                 oControlSpy = Nothing
 
             Catch oAxEx As SyvoRixException
@@ -469,13 +474,14 @@ Namespace AppCommandbars
             Const TIME_THRESHOLD As Integer = 5
 
             Dim oHotKey As Various.SubsystemDesigner.HotKey
+            Dim bTriggersStopped As Boolean
 
             'problem with this procedure: if an undetected dialog box appears
             'the user is forced to dismiss the dialog box to call this procedure
             'again.  Similar to a modal window, only different.  So, now used picklock
             'addition: 4/28/2002
+            If m_bHotKeyDesignerIsActive Then Exit Sub
             Try
-                If m_bHotKeyDesignerIsActive Then Exit Sub
                 m_bHotKeyDesignerIsActive = True
 
                 m_nHotKeyCallCount = m_nHotKeyCallCount + 1
@@ -497,9 +503,10 @@ Namespace AppCommandbars
 
                 ' The explorer's event triggers are switched off while the hotkey tool works on
                 ' the active designer. They are switched back on, followed by a tree refresh, once
-                ' the tool has shut down.
+                ' the tool has finished, whether or not it succeeded.
                 If Not (g_oDesignerExplorer Is Nothing) Then _
                     g_oDesignerExplorer.StopEventTriggers = True
+                bTriggersStopped = True
 
                 oHotKey = New Various.SubsystemDesigner.HotKey( _
                                     g_dteMain, g_oAppSettings_HKCU, _
@@ -510,11 +517,6 @@ Namespace AppCommandbars
                 oHotKey.ShutDown()
                 oHotKey = Nothing
 
-                If Not (g_oDesignerExplorer Is Nothing) Then
-                    g_oDesignerExplorer.StopEventTriggers = False
-                    g_oDesignerExplorer.RefreshTree("")
-                End If
-
             Catch oAxEx As SyvoRixException
                 Throw
             Catch oEx As Exception
@@ -524,6 +526,10 @@ Namespace AppCommandbars
             Finally
 
                 m_bHotKeyDesignerIsActive = False
+                If bTriggersStopped AndAlso Not (g_oDesignerExplorer Is Nothing) Then
+                    g_oDesignerExplorer.StopEventTriggers = False
+                    g_oDesignerExplorer.RefreshTree("")
+                End If
             End Try
 
         End Sub
@@ -656,9 +662,9 @@ Namespace AppCommandbars
 
             Dim oCustomCode As ErrorHandling.ErrorHandling
 
+            If m_bInsertIterativeCodeIsActive Then Exit Sub
             Try
 
-                If m_bInsertIterativeCodeIsActive Then Exit Sub
                 m_bInsertIterativeCodeIsActive = True
 
                 ' Both commands need an open project and a supported project in the solution, and
@@ -668,7 +674,7 @@ Namespace AppCommandbars
 
                 ' Timers are stopped before the code is edited. Finally calls
                 ' Timers_StartIfNecessary with the same three arguments on every exit, including
-                ' the early exits above.
+                ' the project checks above.
                 Timers_FullStop(False, True, False)
                 oCustomCode = New ErrorHandling.ErrorHandling(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_WindowHandler)
                 oCustomCode.InsertCustomCode("")
@@ -697,9 +703,9 @@ Namespace AppCommandbars
 
             Dim oCustomCode As ErrorHandling.ErrorHandling
 
+            If m_bRemoveIterativeCodeIsActive Then Exit Sub
             Try
 
-                If m_bRemoveIterativeCodeIsActive Then Exit Sub
                 m_bRemoveIterativeCodeIsActive = True
 
                 If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
@@ -707,7 +713,7 @@ Namespace AppCommandbars
 
                 ' Timers are stopped before the code is edited. Finally calls
                 ' Timers_StartIfNecessary with the same three arguments on every exit, including
-                ' the early exits above.
+                ' the project checks above.
                 Timers_FullStop(False, True, False)
                 oCustomCode = New ErrorHandling.ErrorHandling(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_WindowHandler)
                 oCustomCode.RemoveCustomCode()
