@@ -149,7 +149,7 @@ Namespace AppCommandbars
                     Next
 
                     Try
-                        If vsActiveWindow.Type = EnvDTE.vsWindowType.vsWindowTypeDocument Then
+                        If Not bActiveWindowCheck AndAlso vsActiveWindow.Type = EnvDTE.vsWindowType.vsWindowTypeDocument Then
                             sType = TypeName(vsActiveWindow.Object)
                             If sType.Equals("TextWindow") Then
                                 vsActiveWindow.Close(EnvDTE.vsSaveChanges.vsSaveChangesPrompt)
@@ -312,7 +312,7 @@ Namespace AppCommandbars
                     Next
 
                     Try
-                        If vsActiveWindow.Type = EnvDTE.vsWindowType.vsWindowTypeDocument Then
+                        If Not bActiveWindowCheck AndAlso vsActiveWindow.Type = EnvDTE.vsWindowType.vsWindowTypeDocument Then
                             sType = TypeName(vsActiveWindow.Object)
                             If (InStr(sType, "Designer", CompareMethod.Binary) > 0) OrElse _
                                 (InStr(sType, "HTMLWindow", CompareMethod.Binary) > 0) OrElse _
