@@ -207,8 +207,11 @@ Friend Class CbrCommentingTools
                 ' The argument selects the kind of comment. The other commands in this class pass
                 ' 2 for member headers and 3, 4 and 5 for the added, modified and removed embrace
                 ' comments.
-                Call oComments.InsertComment(0)     'see: "prjCommentsNet.h" for more info
-                Call oComments.Shutdown()
+                Try
+                    Call oComments.InsertComment(0)     'see: "prjCommentsNet.h" for more info
+                Finally
+                    Call oComments.Shutdown()
+                End Try
                 oComments = Nothing
 
             Catch ex As Exception
@@ -263,6 +266,7 @@ Friend Class CbrCommentingTools
 
                 oCommentsManager = New AxCsCommentsNet2K3.CCommentsClass()
                 oCommentsManager.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
+                Try
 
                 sName = ""
 
@@ -313,7 +317,9 @@ Friend Class CbrCommentingTools
 
                 End If
 
-                Call oCommentsManager.Shutdown()
+                Finally
+                    Call oCommentsManager.Shutdown()
+                End Try
                 oCommentsManager = Nothing
 
             Catch ex As Exception
@@ -363,8 +369,11 @@ Friend Class CbrCommentingTools
 
                 oComments = New AxCsCommentsNet2K3.CCommentsClass()
                 oComments.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
-                Call oComments.InsertComment(2)     'see: "prjCommentsNet.h" for more info
-                Call oComments.Shutdown()
+                Try
+                    Call oComments.InsertComment(2)     'see: "prjCommentsNet.h" for more info
+                Finally
+                    Call oComments.Shutdown()
+                End Try
                 oComments = Nothing
 
             Catch ex As Exception
@@ -415,8 +424,11 @@ Friend Class CbrCommentingTools
 
                 oComments = New AxCsCommentsNet2K3.CCommentsClass()
                 oComments.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
-                Call oComments.InsertComment(3)     'see: "prjCommentsNet.h" for more info
-                Call oComments.Shutdown()
+                Try
+                    Call oComments.InsertComment(3)     'see: "prjCommentsNet.h" for more info
+                Finally
+                    Call oComments.Shutdown()
+                End Try
                 oComments = Nothing
 
             Catch ex As Exception
@@ -467,8 +479,11 @@ Friend Class CbrCommentingTools
 
                 oComments = New AxCsCommentsNet2K3.CCommentsClass()
                 oComments.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
-                Call oComments.InsertComment(4)     'see: "prjCommentsNet.h" for more info
-                Call oComments.Shutdown()
+                Try
+                    Call oComments.InsertComment(4)     'see: "prjCommentsNet.h" for more info
+                Finally
+                    Call oComments.Shutdown()
+                End Try
                 oComments = Nothing
 
             Catch ex As Exception
@@ -519,8 +534,11 @@ Friend Class CbrCommentingTools
 
                 oComments = New AxCsCommentsNet2K3.CCommentsClass()
                 oComments.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
-                Call oComments.InsertComment(5)     'see: "prjCommentsNet.h" for more info
-                Call oComments.Shutdown()
+                Try
+                    Call oComments.InsertComment(5)     'see: "prjCommentsNet.h" for more info
+                Finally
+                    Call oComments.Shutdown()
+                End Try
                 oComments = Nothing
 
             Catch ex As Exception
@@ -571,8 +589,11 @@ Friend Class CbrCommentingTools
 
                 oComments = New AxCsCommentsNet2K3.CCommentsClass()
                 oComments.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
-                Call oComments.InsertEmbraceCustomComment()
-                Call oComments.Shutdown()
+                Try
+                    Call oComments.InsertEmbraceCustomComment()
+                Finally
+                    Call oComments.Shutdown()
+                End Try
                 oComments = Nothing
 
             Catch ex As Exception
@@ -624,8 +645,11 @@ Friend Class CbrCommentingTools
 
                 oComments = New AxCsCommentsNet2K3.CCommentsClass()
                 oComments.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
-                Call oComments.InsertRightComment()
-                Call oComments.Shutdown()
+                Try
+                    Call oComments.InsertRightComment()
+                Finally
+                    Call oComments.Shutdown()
+                End Try
                 oComments = Nothing 'just to make sure to call the call the object destructor and really release it
 
             Catch ex As Exception
