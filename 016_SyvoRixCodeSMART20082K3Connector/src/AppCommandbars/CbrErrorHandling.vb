@@ -306,11 +306,13 @@ Friend Class CbrErrorHandling
 			oCEH.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer.gDbCode, g_oDbServer.gDbTeam)
 
 			'Insert the Line Numbers
-			oCEH.InsertLNUnattended(0)
-
-			'Deallocate the Error Handling Network Component and 
-			'run the shut-down feature since this is not a remote component. 
-			oCEH.Shutdown()
+			Try
+				oCEH.InsertLNUnattended(0)
+			Finally
+				'Deallocate the Error Handling Network Component and 
+				'run the shut-down feature since this is not a remote component. 
+				oCEH.Shutdown()
+			End Try
 			oCEH = Nothing
 
 		Catch oEx As SyvoRixException
@@ -414,13 +416,14 @@ Friend Class CbrErrorHandling
         Catch
         End Try
 
+        ';2/20/05;Integration Attempt;If currently processing the insert template form then exit immediately
+        If m_bInProcessTC1 Then Exit Sub
+
         Try
 
-            ';2/20/05;Integration Attempt;If currently processing the insert template form then exit immediately
-            If m_bInProcessTC1 Then Exit Sub
             ' The flag is set before DoEvents because DoEvents can dispatch another click to this
             ' handler while this one is still running, and that nested call must meet the check
-            ' above. An Exit Sub inside the Try still runs the Finally.
+            ' above. The check sits before the Try, so its Exit Sub does not run the Finally.
             m_bInProcessTC1 = True
 
             'Allow the UI to refresh
@@ -468,10 +471,10 @@ Friend Class CbrErrorHandling
         Catch
         End Try
 
-        Try
+        ';2/20/05;Integration Attempt;If currently processing the insert template form then exit immediately
+        If m_bInProcessTC3 Then Exit Sub
 
-            ';2/20/05;Integration Attempt;If currently processing the insert template form then exit immediately
-            If m_bInProcessTC3 Then Exit Sub
+        Try
             ' The same guard as the specific enclose-selection handler, but with its own flag. The
             ' templates manager and that command therefore do not block each other.
             m_bInProcessTC3 = True
@@ -512,9 +515,9 @@ Friend Class CbrErrorHandling
 		Catch
 		End Try
 
-		Try
+		If m_bInInsertBulk Then Exit Sub
 
-			If m_bInInsertBulk Then Exit Sub
+		Try
 			' The flag is raised before the open-project check. An early Exit Sub inside the Try
 			' still runs the Finally, which clears the flag and calls Timers_StartIfNecessary even
 			' though Timers_FullStop never ran.
