@@ -225,12 +225,12 @@ Friend Class CbrExtendedFind
         Catch
         End Try
 
+        If m_FindLocallyIP Then Exit Sub
         Try
             ' A flag marks a Find Locally run in progress, so a repeated command arriving while
             ' one is still running returns without doing any work. The Finally block clears the
             ' flag on every exit, including the early exit when no project is open and any
             ' exception, so a later command is never blocked.
-            If m_FindLocallyIP Then Exit Sub
             m_FindLocallyIP = True
 
             ' Nothing is searched when no project is open. The command ends quietly and the flag
@@ -259,10 +259,10 @@ Friend Class CbrExtendedFind
         Catch
         End Try
 
+        If m_FindReplaceIP Then Return
         Try
             ' The same in-progress guard as in PerformFindLocally, here for the Find and Replace
             ' dialog. The flag is cleared in Finally on every path out of this block.
-            If m_FindReplaceIP Then Return
             m_FindReplaceIP = True
 
             If Not Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
