@@ -111,14 +111,15 @@ _1a:
                     End If
 
                     For Each prjX In g_dteMain.Solution.Projects
+                        Dim LanguageP As String = ""
                         Try
-                            ' If a project's CodeModel fails, LanguageF keeps the value from the
-                            ' previous project.
-                            LanguageF = prjX.CodeModel.Language.ToLower
+                            ' If a project's CodeModel fails, LanguageP is left empty for that
+                            ' project.
+                            LanguageP = prjX.CodeModel.Language.ToLower
                         Catch ex As Exception
 
                         End Try
-                        If LanguageF.ToLower.Equals(LanguageF) Then
+                        If LanguageF.ToLower.Equals(LanguageP) Then
 
                         End If
                     Next
