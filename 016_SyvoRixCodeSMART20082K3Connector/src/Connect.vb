@@ -238,14 +238,18 @@ ProgId("AxtCs2008_2K3.Connect")> Public Class Connect
             ' the two older connector prefixes are removed.
             Dim Cmd As EnvDTE.Command
             Dim oCmdEnum As Collections.IEnumerator
+            Dim oStale As New Collections.ArrayList
 
             oCmdEnum = g_dteMain.Commands.GetEnumerator()
             While oCmdEnum.MoveNext()
                 Cmd = oCmdEnum.Current
                 If (Cmd.Name.StartsWith("AxtCsG2Connector.Connect.") = True) Or (Cmd.Name.StartsWith("AxtCsConnector.Connect.") = True) Then
-                    Cmd.Delete()
+                    oStale.Add(Cmd)
                 End If
             End While
+            For Each Cmd In oStale
+                Cmd.Delete()
+            Next
             ' The enumerator is disposed only if it supports IDisposable. The COM enumerator may
             ' not.
             If TypeOf oCmdEnum Is IDisposable Then
@@ -1240,6 +1244,7 @@ ProgId("AxtCs2008_2K3.Connect")> Public Class Connect
                 Catch oExc As Exception
                     Utils.ExceptionMessage("Exception while shutting down the Code Analyzer.", oExc)
                 End Try
+                g_oCodeAnalyzer = Nothing
             End If
 
             If Not (g_oDesignerAnalyzer Is Nothing) Then
@@ -1248,6 +1253,7 @@ ProgId("AxtCs2008_2K3.Connect")> Public Class Connect
                 Catch oExc As Exception
                     Utils.ExceptionMessage("Exception while shutting down the Designer Analyzer.", oExc)
                 End Try
+                g_oDesignerAnalyzer = Nothing
             End If
             If Not (g_oPreviewXML Is Nothing) Then
                 Try
