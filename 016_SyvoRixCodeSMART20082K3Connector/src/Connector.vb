@@ -10,10 +10,11 @@ Friend Class CodeManagers
             ' And evaluates both sides, so InitCodeAutomation is called even when the library
             ' already exists.
             If g_oCA.InitCodeAutomation() And g_oCodeLibrary Is Nothing Then 'This needs to be running first.
-                ' Construction errors are swallowed, which can leave g_oCodeLibrary Nothing.
+                ' Construction errors are reported, and can leave g_oCodeLibrary Nothing.
                 g_oCodeLibrary = New Various.CodeLibrary(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace)
             End If
-        Catch
+        Catch ex As Exception
+            Utils.ExceptionMessage("Exception while creating the 'Code Library' objects.", ex)
         End Try
     End Sub
 
@@ -30,12 +31,12 @@ Friend Class CodeManagers
             InsureCodeLibraryCreated()
 
             'Creates the Window object it it hasn't already been EXAMINED!
-            If g_oCodeLibrary.WindowCreated = False Then
+            If Not g_oCodeLibrary Is Nothing AndAlso g_oCodeLibrary.WindowCreated = False Then
                 g_oCodeLibrary.CreateWindow()
             End If
 
             'Shows the window				
-            g_oCodeLibrary.ShowWindow()
+            If Not g_oCodeLibrary Is Nothing Then g_oCodeLibrary.ShowWindow()
         End If
 
         If Not StatusBar Is Nothing Then
@@ -50,7 +51,7 @@ Friend Class CodeManagers
             InsureCodeLibraryCreated()
 
             'Insert in code area(Probably a modal Down by Snippet from the Code Lib Explorer form call...)
-            g_oCodeLibrary.InsertInCode(Name, sText)
+            If Not g_oCodeLibrary Is Nothing Then g_oCodeLibrary.InsertInCode(Name, sText)
         End If
     End Sub
 
@@ -68,6 +69,7 @@ Friend Class CodeManagers
             oAutoTextManager.Show()
             oAutoTextManager = Nothing
         End If
+        StatusBar.SetText("Ready")
         StatusBar = Nothing
     End Sub
 
