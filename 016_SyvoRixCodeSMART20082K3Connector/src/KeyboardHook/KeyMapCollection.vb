@@ -304,7 +304,7 @@ AddIt:
             Try
                 m_bActiveKBIsEnglishUS = False
                 GetKeyboardLayoutName(sKBLayoutName)
-                If StrComp(Trim(sKBLayoutName), S_ENGLISH_US_KB_LAYOUT_NAME) = 0 Then
+                If StrComp(Trim(Split(sKBLayoutName, vbNullChar)(0)), S_ENGLISH_US_KB_LAYOUT_NAME) = 0 Then
                     m_bActiveKBIsEnglishUS = True
                 End If
             Catch
