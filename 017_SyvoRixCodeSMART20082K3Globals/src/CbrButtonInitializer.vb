@@ -60,14 +60,16 @@ Public Class CbrButtonInitializer
         ''' </summary>
         Public Sub Enqueue(ByVal o_Cbb As CommandBarButton, ByVal ImageIndex As EResImage)
             Dim oAllImagesCBBQueue As Queue
-            If TableToProcess.ContainsKey(ImageIndex) Then
-                oAllImagesCBBQueue = CType(TableToProcess(ImageIndex), Queue)
-                oAllImagesCBBQueue.Enqueue(o_Cbb)
-            Else
-                oAllImagesCBBQueue = New Queue
-                oAllImagesCBBQueue.Enqueue(o_Cbb)
-                TableToProcess.Add(ImageIndex, oAllImagesCBBQueue)
-            End If
+            SyncLock TableToProcess
+                If TableToProcess.ContainsKey(ImageIndex) Then
+                    oAllImagesCBBQueue = CType(TableToProcess(ImageIndex), Queue)
+                    oAllImagesCBBQueue.Enqueue(o_Cbb)
+                Else
+                    oAllImagesCBBQueue = New Queue
+                    oAllImagesCBBQueue.Enqueue(o_Cbb)
+                    TableToProcess.Add(ImageIndex, oAllImagesCBBQueue)
+                End If
+            End SyncLock
         End Sub
 
         Private Shared Sub TimerCheckLockDelegate(ByVal state As Object)
@@ -86,6 +88,7 @@ Public Class CbrButtonInitializer
                     ' the clipboard too.
                     oAS.SaveSetting("Settings", "CL", iSessionID)
                     If CInt(oAS.GetSetting("Settings", "CL", 0)) = iSessionID Then
+                        m_oTimerCounter = 0
                         MainProcessing()
                         ' The lock is released only after every queued button has been processed,
                         ' because clipboard copy and paste must not overlap between instances.
@@ -107,6 +110,7 @@ Public Class CbrButtonInitializer
                     ' After 60 ticks without a "Yes" (60 × 500 ms, about 30 s), the owner is
                     ' treated as dead and the lock is cleared. The next tick can then claim it.
                     If m_oTimerCounter >= 60 Then
+                        m_oTimerCounter = 0
                         oAS.SaveSetting("Settings", "CL", 0)
                     End If
                     m_Sbr.SetText("Clipboard locked, CodeSMART will have to re-try setting the commandbar button images...")
@@ -121,6 +125,9 @@ Public Class CbrButtonInitializer
             ' The timer must be assigned before the direct call below, because the callback calls
             ' Change on it at once. The first attempt runs on the caller's thread, and later
             ' retries run on timer threads.
+            If m_oTimerCheckLock IsNot Nothing Then
+                m_oTimerCheckLock.Dispose()
+            End If
             m_oTimerCheckLock = New System.Threading.Timer(oWaitCallBack, Nothing, 50000, 50000)
             TimerCheckLockDelegate(Nothing)
         End Sub
@@ -199,10 +206,16 @@ Public Class CbrButtonInitializer
             ' resource image can be copied with CopyFace.
             CreateFakeToolbar(m_dteMain, m_addInMain)
 
-            For Each thisKey As Object In CType(TableToProcess.Keys, IEnumerable)
+            Dim oTableSnapshot As Hashtable
+            SyncLock TableToProcess
+                oTableSnapshot = CType(TableToProcess.Clone(), Hashtable)
+                TableToProcess.Clear()
+            End SyncLock
+
+            For Each thisKey As Object In CType(oTableSnapshot.Keys, IEnumerable)
 
                 Dim ImageIndex As EResImage = CType(thisKey, EResImage)
-                Dim qKeyResults As Queue = CType(TableToProcess(thisKey), Queue)
+                Dim qKeyResults As Queue = CType(oTableSnapshot(thisKey), Queue)
 
                 'Copy The Face of an ExtWizNewCmd.TMP### Command
                 Dim oCmd As Command = AddTemporaryCommand(ImageIndex)
@@ -252,7 +265,7 @@ Public Class CbrButtonInitializer
             ' enqueued after this need another Process call.
             m_oTimerCheckLock.Dispose()
             m_oTimerCheckLock = Nothing
-            TableToProcess.Clear()
+            oTableSnapshot.Clear()
             DestroyFakeToolbar()
         End Sub
 
@@ -279,7 +292,10 @@ Public Class CbrButtonInitializer
                 If Not (cmdX Is Nothing) Then
                     ' A leftover command with the same name is deleted first, so that
                     ' AddNamedCommand does not fail on a duplicate.
-                    cmdX.Delete()
+                    Try
+                        cmdX.Delete()
+                    Catch
+                    End Try
                     cmdX = Nothing
                 End If
 
