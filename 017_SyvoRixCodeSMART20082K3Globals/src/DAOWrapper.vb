@@ -24,7 +24,7 @@ Public Class DAOWrapper
   End Sub
   Public Shared Sub CreateField(ByVal tableX As DAO.TableDef, ByVal Name As String, ByVal DataType As DataTypeEnum, ByVal Size As Integer, ByVal Attributes As Integer, ByVal Required As Boolean, ByVal DefaultValue As String, ByVal ValidationRule As String, ByVal ValidationText As String)
     Dim fldX As DAO.Field
-    Dim OrdinalPosition As Short
+    Dim OrdinalPosition As Short = CShort(tableX.Fields.Count)
 
     fldX = tableX.CreateField(Name, DataType, Size)
     With fldX

@@ -79,6 +79,7 @@ namespace DAO
     [ComVisible(true), Guid("5b7a0c2e-3f0d-4d8e-9a51-6a2f3c1d0e06")]
     public interface Fields
     {
+        int Count { get; }
         Field this[object Item] { get; }
         void Append(object Object);
     }

@@ -388,6 +388,8 @@ namespace DAO
 
         internal FieldsImpl(TableDefImpl table) { m_table = table; }
 
+        public int Count { get { return Items.Count; } }
+
         public Field this[object Item]
         {
             get
