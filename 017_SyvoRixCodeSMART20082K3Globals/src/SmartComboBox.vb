@@ -64,7 +64,7 @@ Public Class SmartComboBox
             End If
             Me.m_sKeyName = KeyName
 
-            If Me.m_iMaxCount <= 0 Then
+            If MaxCount <= 0 Then
                 Throw New SmartComboBox.SmartComboBoxException(Me.S_ERR_InvalidMaxCount)
             End If
             Me.m_iMaxCount = MaxCount
@@ -180,6 +180,9 @@ Public Class SmartComboBox
                 ' The entry is removed and then appended, so the latest use always sits at the
                 ' end of the list.
                 .Items.Add(sValue)
+                Do While .Items.Count > Me.m_iMaxCount
+                    .Items.RemoveAt(0)
+                Loop
             End If
             ' Puts the added entry back as the box text after the list has changed.
             .Text = sValue
