@@ -121,7 +121,7 @@ Public Class Utils
         oIE = oE.InnerException
         If Not oIE Is Nothing Then
             sDetail = Environment.NewLine + "INNER EXCEPTION: <" + oIE.GetType().ToString + ">, " + oIE.Message
-            sDetail += GetInnerExceptionMessage(oIE.InnerException)
+            sDetail += GetInnerExceptionMessage(oIE)
             Return sDetail
         End If
         Return ""
@@ -218,7 +218,7 @@ Public Class Utils
         On Error GoTo 0
         ' Only a space followed by underscore counts as continuation; "x_" at the end of a
         ' line does not.
-        Do While Right(sLine, 2).Equals(" _")
+        Do While Right(sLine, 2).Equals(" _") And epX.Line < epX.Parent.EndPoint.Line
             epX.LineDown()
             sLine = epX.GetText(epX.LineLength)
         Loop
@@ -1059,6 +1059,7 @@ Public Class Utils
 
             Catch ee2 As Exception
                 Call ExceptionMessage("There was an error creating the '" & sMdbPath & "' database.", ee2)
+                Exit Function
 
             End Try
             CreateDatabaseFromDtd = True
