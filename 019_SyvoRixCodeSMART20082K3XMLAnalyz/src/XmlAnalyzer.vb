@@ -151,8 +151,8 @@ Public Class XmlAnalyzer
 		Globals.CbrButtonInitializer.CommandbarFaceCopierEngine_Process()
 
 		Try
-			' The object is assigned before Init runs. If Init throws, it is kept, and IsCreated
-			' then reports True.
+			' The object is assigned before Init runs. If Init throws, the reference is cleared
+			' again, and IsCreated then reports False.
 			m_oXMLAnalyzerCOM = New SolreLin.CXMLAnalyzer
 			m_oXMLAnalyzerCOM.Init(m_dteMain _
 						, m_addinMain _
@@ -178,6 +178,7 @@ Public Class XmlAnalyzer
 				End Try
 			End If
 		Catch ex As Exception
+			m_oXMLAnalyzerCOM = Nothing
 			Globals.Utils.ExceptionMessage("Exception while creating the 'Code Commenting Analyzer' objects.", ex)
 		End Try
 	End Sub
