@@ -114,7 +114,7 @@ Friend Class CbrCloseWindows
             ' there is no active document, oFirstWindow is Nothing and the access throws into the
             ' empty handler.
             Try
-                If (oFirstWindow.Type = vsWindowType.vsWindowTypeDocument) Then
+                If (Not bStoppingCode AndAlso oFirstWindow.Type = vsWindowType.vsWindowTypeDocument) Then
                     sTextBeforeProjectNode = TypeName(oFirstWindow.Object)
                     If (sTextBeforeProjectNode.Equals("TextWindow")) Then
                         Try
@@ -254,7 +254,7 @@ Friend Class CbrCloseWindows
                 ' The active window is closed last, and only if it is itself a designer-type
                 ' window. A Nothing oFirstWindow throws into the empty handler.
                 Try
-                    If oFirstWindow.Type = vsWindowType.vsWindowTypeDocument Then
+                    If (Not bStoppingCode) AndAlso oFirstWindow.Type = vsWindowType.vsWindowTypeDocument Then
                         sTextBeforeProjectNode = TypeName(oFirstWindow.Object)
                         If (InStr(sTextBeforeProjectNode, "Designer") > 0 OrElse _
                             InStr(sTextBeforeProjectNode, "HTMLWindow") > 0 OrElse _
