@@ -126,6 +126,7 @@ Namespace AppCommandbars
         Private Sub CustomCodeInsert()
             Dim oErrHandler As CodeSMART2008_2K5.ErrorHandling.ErrorHandling
 
+            If m_InsertCC_InProcess = True Then Exit Sub
             Try
                 '--- Check if this procedure is IN process.
                 If m_InsertCC_InProcess = True Then
@@ -201,6 +202,7 @@ Namespace AppCommandbars
         Private Sub CustomCodeRemove()
             Dim oErrHandler As CodeSMART2008_2K5.ErrorHandling.ErrorHandling
 
+            If m_RemoveCC_InProcess = True Then Exit Sub
             Try
                 '--- Check if this procedure is IN process.
                 If m_RemoveCC_InProcess = True Then
