@@ -272,6 +272,8 @@ Namespace AppCommandbars
                 '--- Put some extended information in front of the exception itself.
                 Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrDesignerTools.TabOrderDesigner", ex)
+                '--- Re-enable triggering of enter/exit events.
+                If Not (g_oDesignerExplorer Is Nothing) Then g_oDesignerExplorer.StopEventTriggers = False
             Finally
                 m_TabOrderDesigner_InProcess = False
             End Try
@@ -522,6 +524,8 @@ Namespace AppCommandbars
                 '--- Put some extended information in front of the exception itself.
                 Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
                                        "SyvoRix.CodeSMART2008_2K5.Connector.AppCommandbars.CbrDesignerTools.HotKeyDesigner", ex)
+                '--- Re-enable triggering of enter/exit events.
+                If Not (g_oDesignerExplorer Is Nothing) Then g_oDesignerExplorer.StopEventTriggers = False
 
             Finally
                 m_HotKeyDesigner_InProcess = False
