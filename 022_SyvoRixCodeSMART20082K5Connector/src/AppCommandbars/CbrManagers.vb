@@ -82,8 +82,8 @@ Namespace AppCommandbars
         Dim mbIsInCodeLib As Boolean
 
         Private Sub TextSuggest()
+            If mbIsInTextSuggest Then Exit Sub
             Try
-                If mbIsInTextSuggest Then Exit Sub
                 mbIsInTextSuggest = True
                 g_oCodeManagers.ShowTextSuggestManager()
             Catch exAll As SyvoRixException
@@ -100,8 +100,8 @@ Namespace AppCommandbars
         End Sub
 
         Private Sub AutoText()
+            If mbIsInAutoText Then Exit Sub
             Try
-                If mbIsInAutoText Then Exit Sub
                 mbIsInAutoText = True
                 g_oCodeManagers.ShowAutotextManager()
                 ' Items load only after ShowAutotextManager returns. If the show throws, nothing
@@ -117,8 +117,8 @@ Namespace AppCommandbars
         End Sub
 
         Private Sub CodeLibraryManager()
+            If mbIsInCodeLib Then Exit Sub
             Try
-                If mbIsInCodeLib Then Exit Sub
                 mbIsInCodeLib = True
                 g_oCodeManagers.ShowCodeLibraryManager()
             Catch exAll As SyvoRixException
