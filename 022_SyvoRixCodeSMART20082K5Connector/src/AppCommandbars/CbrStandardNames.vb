@@ -66,10 +66,10 @@ Friend Class CbrStandardNames
 
         Dim Manager As StandardsManager
 
-        Try
+        ' Re-entry guard: a call made while a previous call is still running returns at once.
+        If m_bExecuting_Cbr_StandardsManager Then Exit Sub
 
-            ' Re-entry guard: a call made while a previous call is still running returns at once.
-            If m_bExecuting_Cbr_StandardsManager Then Exit Sub
+        Try
 
             m_bExecuting_Cbr_StandardsManager = True
 
