@@ -225,7 +225,7 @@ Namespace AppCommandbars
                 sFilePath = sFilePath & sFileMask
                 Try
                     ' File.Create replaces an existing file of that name with an empty one.
-                    System.IO.File.Create(sFilePath)
+                    System.IO.File.Create(sFilePath).Close()
                 Catch ex As Exception
                 End Try
             Finally
