@@ -95,13 +95,13 @@ Friend Class CToolWindowsManagement
         End Sub
         Public Function StateChanged(ByVal wndTool As EnvDTE.Window) As Boolean
             If wndTool Is Nothing Then Exit Function
-            If wndTool.Visible = Visible Then Exit Function
-            If wndTool.IsFloating = Floating Then Exit Function
-            If wndTool.Linkable = Linkable Then Exit Function
-            If wndTool.AutoHides = AutoHides Then Exit Function
-            If wndTool.Width = Width Then Exit Function
-            If wndTool.Height = Height Then Exit Function
-            Return True
+            If wndTool.Visible <> Visible Then Return True
+            If wndTool.IsFloating <> Floating Then Return True
+            If wndTool.Linkable <> Linkable Then Return True
+            If wndTool.AutoHides <> AutoHides Then Return True
+            If wndTool.Width <> Width Then Return True
+            If wndTool.Height <> Height Then Return True
+            Return False
         End Function
         ''' <summary>
         ''' A window at 0 x 0 is resized to 650 x 240. Auto-hide is switched off around the resize
