@@ -35,8 +35,8 @@ Friend Class CodeFlow
 
     '- Private methods
     Private Sub InsureCreated()
-        ' Static keeps this flag per instance across calls. It is set even when creation
-        ' throws, so creation is attempted at most once. After Shutdown, ShowWindow and Parse
+        ' Static keeps this flag per instance across calls. It is set only when creation
+        ' succeeds, so a failed creation is attempted again. After Shutdown, ShowWindow and Parse
         ' do nothing because m_oCodeFlowCOM stays Nothing.
         Static created As Boolean = False
 
@@ -59,11 +59,12 @@ Friend Class CodeFlow
                 End Try
             End If
 
+            created = True
         Catch ex As Exception
+            m_wndCodeFlow = Nothing
+            m_oCodeFlowCOM = Nothing
             Globals.Utils.ExceptionMessage("Exception while creating the 'Code Flow' objects.", ex)
         End Try
-
-        created = True
     End Sub
 
     '- Public methods
