@@ -17,12 +17,13 @@ Friend Class CodeManagers
     Sub InsureCodeLibraryCreated()
         Try
             ' And evaluates both operands, so InitCodeAutomation runs on every call even when
-            ' the library already exists. Any exception is swallowed, leaving g_oCodeLibrary
-            ' as it was.
+            ' the library already exists. Any exception is passed on to the caller, leaving
+            ' g_oCodeLibrary as it was.
             If GlobalTypes.g_oCA.InitCodeAutomation(False) And g_oCodeLibrary Is Nothing Then
                 GlobalTypes.g_oCodeLibrary = New Various.CodeLibrary(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace)
             End If
         Catch
+            Throw
         End Try
     End Sub
 
@@ -96,6 +97,7 @@ Friend Class CodeManagers
 
         End If
 
+        oEnvStatusBar.SetText("Ready")
         oEnvStatusBar = Nothing
     End Sub
 
