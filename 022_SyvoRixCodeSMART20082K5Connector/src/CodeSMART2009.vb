@@ -197,8 +197,8 @@ Public Sub OnConnection(ByVal application As Object, ByVal connectMode As Extens
                     End If
                 End If
 
-                ' The key is only released by reference here; no value is read from it after
-                ' this point.
+                ' The key is closed here; no value is read from it after this point.
+                If oRegistryKey IsNot Nothing Then oRegistryKey.Close()
                 oRegistryKey = Nothing
 
                 '
@@ -610,7 +610,7 @@ Partial Private Class CCsAddin
     '
     Private WithEvents m_oWindowEvents As PelvoRio.CWindowHandler
 
-    Private Declare Auto Function PathIsNetworkPath Lib "shlwapi" Alias "PathIsNetworkPathA" (ByRef pszPath As String) As Integer
+    Private Declare Ansi Function PathIsNetworkPath Lib "shlwapi" Alias "PathIsNetworkPathA" (ByVal pszPath As String) As Integer
 
     ''' <summary>
     ''' This is the reduced start used for build and embedding runs. The order is fixed. The
