@@ -349,6 +349,20 @@ Friend Class CvaEngine
     ''' </summary>
     Public Sub StopEngine()
 
+        Try
+            If Not (m_tmrCodeEngineElementAdded Is Nothing) Then m_tmrCodeEngineElementAdded.Stop() : m_tmrCodeEngineElementAdded.Dispose()
+        Catch
+        Finally
+            m_tmrCodeEngineElementAdded = Nothing
+        End Try
+
+        Try
+            If Not (m_tmrCodeEngineElementRemoved Is Nothing) Then m_tmrCodeEngineElementRemoved.Stop() : m_tmrCodeEngineElementRemoved.Dispose()
+        Catch
+        Finally
+            m_tmrCodeEngineElementRemoved = Nothing
+        End Try
+
         If _bCvaEnabled Then CvaReleaseAll()
         Try
             m_oCodeEngine = Nothing
