@@ -250,6 +250,7 @@ Friend Class KeyMapCollection
                 End If
             Next
             If Not blDifferent Then Exit Sub
+            If m_KeyCollection.ContainsKey(MakeKey(KeyCode, Shift)) Then Exit Sub
 
             ' The found instance is changed and added under the new key. Its old key still refers
             ' to the same object, which now carries the new code and shift.
@@ -274,7 +275,7 @@ Friend Class KeyMapCollection
         Try
             m_bActiveKBIsEnglishUS = False
             Call GetKeyboardLayoutName(sKLID)
-            If Trim(sKLID) = S_ENGLISH_US_KB_LAYOUT_NAME Then
+            If Trim(sKLID.Split(Chr(0))(0)) = S_ENGLISH_US_KB_LAYOUT_NAME Then
                 m_bActiveKBIsEnglishUS = True
             End If
         Catch
