@@ -89,6 +89,7 @@ Namespace KeyboardHook
             m_oWindowEvents.Shutdown()
             m_oSF = Nothing
             m_oCmdSpy = Nothing
+            m_oAutoText = Nothing
 
             If Not m_oKeyMapCollection Is Nothing Then
                 m_oKeyMapCollection.ShutDown()
@@ -125,6 +126,8 @@ Namespace KeyboardHook
             Dim siNewtonAscii As Short
             Dim siNewtonShift As Short
             m_bEscPressed = False
+
+            If GlobalTypes.g_oAutoText Is Nothing Then Return
 
             ' Key 27 keeps the highlights and sets m_bEscPressed, which stops OnKeyUp from showing
             ' the tip window.
@@ -237,7 +240,7 @@ Namespace KeyboardHook
 
                 SignalEditToCodeExplorer(AsciiCode)
 
-                If m_sLang.Trim.Length > 0 AndAlso siNewtonAscii = 57 OrElse siNewtonAscii = 219 OrElse siNewtonAscii = 222 Then
+                If m_sLang.Trim.Length > 0 AndAlso (siNewtonAscii = 57 OrElse siNewtonAscii = 219 OrElse siNewtonAscii = 222) Then
                     ' Only shift value 1 gives True; 0 and every other value give False.
                     Dim bIsShift As Boolean = IIf(siNewtonShift = 0, False, IIf(siNewtonShift = 1, True, False))
 
@@ -334,7 +337,7 @@ Namespace KeyboardHook
             m_sAutoTextAlias = ""
             m_sAutoTextBody = ""
 
-            If Not GlobalTypes.g_oAutoText.Enabled Then
+            If GlobalTypes.g_oAutoText Is Nothing OrElse Not GlobalTypes.g_oAutoText.Enabled Then
                 Exit Sub
             ElseIf Not m_bLangIsOK Then
                 Exit Sub
@@ -559,7 +562,7 @@ Namespace KeyboardHook
             If Not docX Is Nothing Then
                 bCanEdit = Not docX.ReadOnly
                 If Not bCanEdit Then
-                    bCanEdit = g_dteMain.SourceControl.IsItemUnderSCC(docX.ProjectItem.FileNames(1)) = True
+                    bCanEdit = g_dteMain.SourceControl.IsItemUnderSCC(docX.FullName) = True
                     If Not bCanEdit Then
                         bCanEdit = m_bCanEditReadOnlyFiles
                     End If
