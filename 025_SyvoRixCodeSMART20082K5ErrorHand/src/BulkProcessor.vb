@@ -323,7 +323,7 @@ Public Class BulkProcessor
         Dim epX As EditPoint
         Dim oTCHandler As TryCatchHandler
         Dim oSupport As CSuppGlobal
-        Dim oUndoContext As CUndoContext
+        Dim oUndoContext As CUndoContext = Nothing
         Dim ceV As Array
         Dim prjX As Project
         Dim tdX As TextDocument = Nothing
@@ -616,10 +616,10 @@ Public Class BulkProcessor
                                 Catch
                                 End Try
                             End If
-                            ' For scope 6, prjX is not replaced. It is only cleared, so
-                            ' nothing runs, when neither it nor its parent resolves to a
-                            ' SolutionFolder.
-                            If oProjSol Is Nothing Then prjX = Nothing
+                            ' For scope 6, prjX is replaced by the solution folder. It is
+                            ' cleared, so nothing runs, when neither it nor its parent
+                            ' resolves to a SolutionFolder.
+                            If oProjSol Is Nothing Then prjX = Nothing Else prjX = oProjSol.Parent
                         End If
                         '
                     Catch
@@ -656,6 +656,7 @@ Public Class BulkProcessor
                         Call Insert_InProject(prjX, oTCHandler)
 
                         oUndoContext.CloseContext()
+                        oUndoContext = Nothing
                         m_oStatus.Clear()
 
                         m_owPane.AddTitle("Done", False)
@@ -690,6 +691,11 @@ Public Class BulkProcessor
 
             ' These objects live only for one run. Clearing them here means a later call must
             ' go through InsertInScope or RemoveFromScope again.
+            If Not oUndoContext Is Nothing Then
+                oUndoContext.CloseContext()
+                oUndoContext = Nothing
+            End If
+
             m_oParamParser = Nothing
             m_OpenDocs = Nothing
             m_oPI = Nothing
@@ -1029,7 +1035,7 @@ Public Class BulkProcessor
                                 End If
                                 ' The same solution-folder check as in InsertInScope. Only a
                                 ' failed check clears prjX.
-                                If oProjSol Is Nothing Then prjX = Nothing
+                                If oProjSol Is Nothing Then prjX = Nothing Else prjX = oProjSol.Parent
                             End If
 
 
@@ -1279,6 +1285,7 @@ Public Class BulkProcessor
 
                 If Not SyvoRix.CodeSMART2008_2K5.Utility.IdeSupport.InsureDocumentIsModifiable(m_DteMain, tdX.Parent) Then
                     MsgBox(Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, "CodeSMART")
+                    If WasItClosed Then oWin.Close(vsSaveChanges.vsSaveChangesNo)
                     Exit Sub
                 End If
 
@@ -2118,6 +2125,7 @@ Public Class BulkProcessor
 
                 If Not SyvoRix.CodeSMART2008_2K5.Utility.IdeSupport.InsureDocumentIsModifiable(m_DteMain, tdX.Parent) Then
                     MsgBox(Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, "CodeSMART")
+                    If WasItClosed Then oWin.Close(vsSaveChanges.vsSaveChangesNo)
                     Exit Sub
                 End If
 
