@@ -127,6 +127,7 @@ Public Partial Class CbrButtonInitializer
           ' before the lock is forced free. The next check can then claim it.
           If iNotActive >= 60 Then    '30 seconds blocked (60*500ms check time)
             oAS.SaveSetting("Settings", "CL", 0)
+            iNotActive = 0
           End If
           m_Sbr.SetText("Clipboard locked, CodeSMART will have to re-try setting the commandbar button images...")
           m_oTimerCheckLock.Change(500, 500)
@@ -852,7 +853,7 @@ Public Partial Class CbrButtonInitializer
   Private Shared Sub DestroyFakeToolbar()
     Try
       If oFakeToolbar IsNot Nothing Then
-        For iCtr As Int32 = 1 To oFakeToolbar.Controls.Count
+        For iCtr As Int32 = oFakeToolbar.Controls.Count To 1 Step -1
           oFakeToolbar.Controls.Item(iCtr).Delete(System.Type.Missing)
         Next
         oFakeToolbar.Delete()
