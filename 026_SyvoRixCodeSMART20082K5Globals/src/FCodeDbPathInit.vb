@@ -356,8 +356,10 @@ Partial Public Class FCodeDbPathInit
     End Sub
 
     Private Sub FCodeDbPathInit_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Closing the window runs the same logic as OK for whichever option is checked, so the
-        ' saved path and offline flag follow the selected option however the dialog is dismissed.
-        cmdOK_Click(Nothing, Nothing)
+        ' Closing the window runs the same logic as OK only when the offline option is checked,
+        ' since browsing or creating must not start again once the dialog is dismissed.
+        If rdbOffline.Checked Then
+            cmdOK_Click(Nothing, Nothing)
+        End If
     End Sub
 End Class
