@@ -118,6 +118,7 @@ Public Class FColors
         m_oFormRestore = New FormRestore(m_oAppSettings_HKCU, m_dteMain)
         AutoScaleMode = Windows.Forms.AutoScaleMode.None
         m_oFormRestore.GetPosition(Me)
+        MyBase.OnLoad(e)
     End Sub
 
     '+++ Save this Form’s position before closing
