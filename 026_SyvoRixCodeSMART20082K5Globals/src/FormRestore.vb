@@ -367,10 +367,10 @@ Public Class FormRestore
 
             ' set the position rectangle & window state
             rect.Location = FormObject.Location
-            ' For a maximized or minimized form these are the current bounds, not the restore
-            ' bounds. They are stored as they are and checked against the screen on the next
-            ' restore.
+            ' For a maximized or minimized form the restore bounds are stored instead of the
+            ' current bounds. They are checked against the screen on the next restore.
             rect.Size = FormObject.Size
+            If FormObject.WindowState <> FormWindowState.Normal Then rect = FormObject.RestoreBounds
             wState = FormObject.WindowState
 
             ' save our setting to the registry
