@@ -30,7 +30,7 @@ Public Class Timing
     Public Sub SetOff()
         ' Ignored when not running.
         If _bRunning Then
-            _iEllapsed += TickCount - _iStart
+            _iEllapsed += CInt((CLng(TickCount) - _iStart + &H100000000L) Mod &H100000000L)
             _iStart = 0
             _bRunning = False
         End If
