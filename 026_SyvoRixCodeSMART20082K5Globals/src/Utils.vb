@@ -972,6 +972,7 @@ Public Class Utils
       End Try
     Catch ex As Exception
       ExceptionMessage("There was an error creating the '" & sString & "' database.", ex)
+      Return bDONE
     End Try
     bDONE = True
 
