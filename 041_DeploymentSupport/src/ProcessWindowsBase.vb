@@ -73,11 +73,15 @@ Public MustInherit Class ProcessWindowsBase
         Try
             sSubKeyNames = rKey.GetSubKeyNames()
         Catch
+            If rKey IsNot Nothing Then rKey.Close()
             Return False
 
         End Try
 
-        If sSubKeyNames.Length = 0 Then Return False
+        If sSubKeyNames.Length = 0 Then
+            rKey.Close()
+            Return False
+        End If
 
         Dim iLen As Integer = -1
         For i As Integer = sSubKeyNames.GetLowerBound(0) To sSubKeyNames.GetUpperBound(0)
@@ -92,6 +96,7 @@ Public MustInherit Class ProcessWindowsBase
                 Catch
                     ' Do Nothing
                 End Try
+                If rSubKey IsNot Nothing Then rSubKey.Close()
 
                 If sPath.Length > 0 Then
                     ' ProfileImagePath may hold variables such as %SystemDrive%. They are
@@ -123,6 +128,7 @@ Public MustInherit Class ProcessWindowsBase
             End If
         Next
 
+        rKey.Close()
         Return True
     End Function
 
@@ -255,7 +261,12 @@ Public MustInherit Class ProcessWindowsBase
         Dim sStartupFolder As String = GetStartupFolderFromProfile(ProfilePath)
 
         If System.IO.File.Exists(sStartupFolder & "\Finalize_CodeSMART_Install_DO_NOT_DELETE.BAT") Then
-            System.IO.File.Delete(sStartupFolder & "\Finalize_CodeSMART_Install_DO_NOT_DELETE.BAT")
+            Try
+                System.IO.File.Delete(sStartupFolder & "\Finalize_CodeSMART_Install_DO_NOT_DELETE.BAT")
+
+            Catch
+                ' Do nothing...
+            End Try
             Return ' ********** EXIT *********
         End If
 
@@ -356,14 +367,14 @@ Public MustInherit Class ProcessWindowsBase
             End If
         End If
 
-        ' Self-deletion keeps the uninstall steps from repeating at later logons.
-        stream.WriteLine("@del """ & sStartupFolder & "\Finalize_CodeSMART_Uninstall_DO_NOT_DELETE.BAT""")
         stream.WriteLine("@echo.")
         stream.WriteLine("@echo * Finished. Thank you again.")
         stream.WriteLine("@echo.")
         stream.WriteLine("@echo Press any key to close this window...")
         stream.WriteLine("@echo off")
         stream.WriteLine("@pause")
+        ' Self-deletion keeps the uninstall steps from repeating at later logons.
+        stream.WriteLine("@del """ & sStartupFolder & "\Finalize_CodeSMART_Uninstall_DO_NOT_DELETE.BAT""")
 
         stream.Flush()
         stream.Close()
