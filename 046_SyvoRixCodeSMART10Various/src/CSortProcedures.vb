@@ -728,7 +728,7 @@ Private Class CSortSettings
         Dim n As Integer
 
         If LNG = __VB Then
-            n = VB_NoOfTYPES
+            n = MAX_NofTYPES
             sC = S_VB_SORTER_REGKEY
         Else
             n = MAX_NofTYPES
@@ -1460,7 +1460,6 @@ Private Function IsLineInsideDirective(ByVal Line As Integer, _
         With oStDirective
             If .StartLine < Line And Line < .EndLine Then
                 IsLineInsideDirective = True
-                IsLineInsideDirective = False
                 Exit For
             End If
         End With
