@@ -108,6 +108,7 @@ Public Class CodeLibrary
       If WindowCreated = False Then
          Me.CreateWindow()
       End If
+      If m_oCodeLibCOM Is Nothing Then Return False
 
       Return m_oCodeLibCOM.HandleCommand(CommandName)
    End Function
@@ -149,6 +150,7 @@ Public Class CodeLibrary
             End If
 
          Catch ex As Exception
+            m_oCodeLibCOM = Nothing
             ExceptionMessage("Exception while creating the " & _
                              "'Code Library Explorer' objects.", _
                              ex)
