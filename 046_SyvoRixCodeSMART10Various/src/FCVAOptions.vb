@@ -141,6 +141,11 @@ Public Class FCVAOptions
     ''' </summary>
     Private Sub FCVAOptions_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         m_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "LastTab", TabControl1.SelectedIndex)
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
         m_oFormRestore.SavePosition(Me)
         m_oFormRestore = Nothing
     End Sub
@@ -283,6 +288,7 @@ Public Class FCVAOptions
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 oTmrDelayedHint.Stop()
                 oTmrDelayedHint.Start()
