@@ -53,6 +53,9 @@ Public Class NewControlSpy
 	End Sub
 #Region " Shutdown "
 	Public Sub Shutdown()
+		If Not m_frmX Is Nothing Then
+			m_frmX.Dispose()
+		End If
 		m_frmX = Nothing
 	End Sub
 #End Region
