@@ -275,7 +275,7 @@ Friend Class NewControlSpyForm
       ' Ready to show the dialog
       Me.ShowDialog()
       ' Return the new name
-      If btnApply.Enabled Then HandleSelectedControl = txtName.Text
+      If Not StrComp(m_sPrevName, CStr(m_oDesignerHelper.PropertyValue(m_Control, "Name"))) = 0 Then HandleSelectedControl = CStr(m_oDesignerHelper.PropertyValue(m_Control, "Name"))
     Catch ex As Exception
       Utils.ExceptionMessage("Exception while handling the selected control.", ex)
     End Try
@@ -712,8 +712,7 @@ Friend Class NewControlSpyForm
     If NewName.Trim.Length = 0 Then Return PrevName
     sNewName = GetNameFromText_ApplyNameSettings(NewName)
     GetNameFromText = PrevName
-    If m_bUseStandards Then
-      If Not m_bStdNotSupportedInThisDesigner Then
+      If m_bUseStandards AndAlso Not m_bStdNotSupportedInThisDesigner Then
         Try
           sNewName = m_oNameBuilder.GetStdControlName(sNewName, TypeDescriptor.GetClassName(m_Control), m_FileType).Trim
         Catch ex As Exception
@@ -739,7 +738,6 @@ Friend Class NewControlSpyForm
       Else
         GetNameFromText = PrevName
       End If
-    End If
   End Function
 
   ''' <summary>
@@ -925,6 +923,7 @@ Friend Class NewControlSpyForm
         End If
       End If
     Next
+    If sName.Length <= 1 Then Return sText
     sCurrChar = Mid(sName, sName.Length, 1)
     If sCurrChar.Equals(sCurrChar.ToUpper) Then
       If sName.Length <= 1 Then
@@ -1482,6 +1481,8 @@ Friend Class NewControlSpyForm
           oTmrDelayedHint = New System.Timers.Timer
           ' Set the interval to 500 milliseconds.
           oTmrDelayedHint.Interval = 500.0#
+          ' Raise Elapsed on the form's UI thread.
+          oTmrDelayedHint.SynchronizingObject = Me
         End If
         ' Stop the timer if it is armed.
         oTmrDelayedHint.Stop()
