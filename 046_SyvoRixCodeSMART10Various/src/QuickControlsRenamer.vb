@@ -1194,6 +1194,7 @@ Public Class QuickControlsRenamer
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
 
                 oTmrDelayedHint.Stop()
