@@ -63,7 +63,7 @@ Public Class ShowCoordinatesForm
             chkEnableCoord.Checked = CBool(.GetSetting("Designer Tools\Helpers", "EnableCoordinates", 1))
         End With
 
-        ' This blocks until OK hides the form or the dialog is closed. Escape, Cancel and the
+        ' This blocks until the dialog is closed. Escape, Cancel and the
         ' close box all leave m_OK False.
         Me.ShowDialog()
 
@@ -91,7 +91,7 @@ Public Class ShowCoordinatesForm
         e As EventArgs) Handles cmdOK.Click
 
         m_OK = True
-        Hide()
+        Close()
 
     End Sub
 
@@ -312,6 +312,7 @@ Public Class ShowCoordinatesForm
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
 
                 ' Stop before Start so the 500 ms wait restarts from the latest hint change rather
