@@ -485,7 +485,7 @@ Partial Public Class AutoText
 
         ' LineCharOffset is 1-based, so index LineCharOffset - 1 is the character to the right of
         ' the caret. Expansion is refused when the caret sits in the middle of a word.
-        If epX.LineCharOffset < sLine.Length Then
+        If epX.LineCharOffset <= sLine.Length Then
             ' check if char at point is not whitespace, punct
             Dim cX As Char = sLine.Substring(epX.LineCharOffset - 1, 1)(0)
             If Not (Char.IsWhiteSpace(cX) Or Char.IsPunctuation(cX)) Then
@@ -799,9 +799,9 @@ Partial Public Class AutoText
                     InComment = IsInBlockComment(docX, iLine, iOffset, "/*", "*/")
                 End If
             Case "xml", "html", "asp", "xaml"
-                ' For markup, a "-->" later on the line counts as an inline comment end, and an
-                ' open "<!--" is found by the block scan.
-                If sLine.StartsWith("<!--") OrElse IsInInlineComment(sLine, "-->") Then
+                ' For markup, a "<!--" before the caret on the line counts as an inline comment,
+                ' and an open "<!--" is found by the block scan.
+                If sLine.StartsWith("<!--") OrElse IsInInlineComment(sLine, "<!--") Then
                     InComment = True
                 Else
                     InComment = IsInBlockComment(docX, iLine, iOffset, "<!--", "-->")
@@ -959,10 +959,7 @@ Partial Public Class AutoText
 
         For Each item As LangItem In m_items.Values
             If item.Extensions.Contains(sExt) Then
-                If sExt = item.Aliases(m_sLastWord.ToLower).ToString Then
-                    Return True
-                End If
-                Exit For
+                Return True
             End If
         Next
 
@@ -1261,7 +1258,7 @@ Partial Public Class AutoText
         Dim iL As Integer
 
         With rs
-            .MoveFirst()
+            If Not (.BOF And .EOF) Then .MoveFirst()
             Do While Not .EOF
                 ' Only enabled definitions with non-empty code are loaded.
                 If CType(rs.Fields("Enabled").Value, Boolean) AndAlso _
