@@ -100,6 +100,12 @@ Public Class DesignerExplorer
         ' the tree directly.
         m_tmrRefresh = New System.Timers.Timer(TMR_INTERVAL)
 
+        ' Elapsed is raised on the thread that owns this hidden control, so each refresh runs on
+        ' the UI thread.
+        Dim ctlSync As New Control()
+        Dim hSync As IntPtr = ctlSync.Handle
+        m_tmrRefresh.SynchronizingObject = ctlSync
+
         m_ComponentItems = New List(Of AComponent)
         m_SortedComponentItems = New List(Of AComponent)
 
@@ -187,6 +193,7 @@ Public Class DesignerExplorer
         End If
 
         Call InsureCreated()
+        If m_oDesignerExplorerCOM Is Nothing Then Return (False)
         Return (m_oDesignerExplorerCOM.HandleCommand(CommandName))
     End Function
 
@@ -219,6 +226,9 @@ Public Class DesignerExplorer
         ' The timer is stopped so no Elapsed event can start a refresh after shutdown.
         If m_tmrRefresh Is Nothing = False Then
             m_tmrRefresh.Stop()
+            If m_tmrRefresh.SynchronizingObject Is Nothing = False Then
+                DirectCast(m_tmrRefresh.SynchronizingObject, Control).Dispose()
+            End If
             m_tmrRefresh = Nothing
         End If
 
@@ -1326,6 +1336,10 @@ Public Class DesignerExplorer
             If bSavedState Then m_oDesignerExplorerCOM.RestoreState()
             m_bCanRefresh = True
         End Try
+
+        If bSavedState AndAlso String.IsNullOrEmpty(SelComponentKey) = False Then
+            Call SelectComponent_InTree(SelComponentKey)
+        End If
     End Sub
 
     Private Sub RebuildTree()
@@ -2138,9 +2152,10 @@ Public Class DesignerExplorer
             End If
             'Tag to new.
             m_oNewComponent = Nothing
-            m_bInTransaction = False
         Catch ex As Exception
-
+            Globals.Utils.ExceptionMessage("Exception while handling the new component.", ex)
+        Finally
+            m_bInTransaction = False
         End Try
     End Sub
 
