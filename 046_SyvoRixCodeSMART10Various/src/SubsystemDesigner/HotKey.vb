@@ -149,6 +149,8 @@ Public Class HotKey
                         Exit Sub
                     Else
                         MsgBox(S_NO_CONTROLS, MsgBoxStyle.Exclamation, "CodeSMART")
+                        m_DesX = Nothing
+                        Exit Sub
                     End If
                 End If
             Catch
