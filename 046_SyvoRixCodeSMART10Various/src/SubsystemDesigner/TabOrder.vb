@@ -84,10 +84,10 @@ Public Class TabOrder
         If Not oTabOrder Is Nothing Then
             oTabOrder.Shutdown()
             oTabOrder = Nothing
-            ' m_DesX is cleared only when a designer was created, so SetTabOrder can run again
-            ' afterwards.
-            m_DesX = Nothing
         End If
+        ' m_DesX is always cleared, so SetTabOrder can run again
+        ' afterwards.
+        m_DesX = Nothing
 
     End Sub
     '----------------------------------------
@@ -215,9 +215,7 @@ Public Class TabOrder
             ' FinishedAdding must come after every item, because HasNoControls is read right after
             ' it.
             oTabOrder.FinishedAdding()
-            If oTabOrder.HasNoControls Then
-                m_bHasNoControls = True
-            End If
+            m_bHasNoControls = oTabOrder.HasNoControls
 
     End Sub
     '-------------------------------------
@@ -259,7 +257,7 @@ Public Class TabOrder
         ' Both values are written through property descriptors, the same path the property grid
         ' uses, not through the control directly.
         System.ComponentModel.TypeDescriptor.GetProperties(oControl).Item("TabIndex").SetValue(oControl, Index)
-        System.ComponentModel.TypeDescriptor.GetProperties(oControl).Item("TabStop").SetValue(oControl, TabStop)
+        If Not System.ComponentModel.TypeDescriptor.GetProperties(oControl).Item("TabStop") Is Nothing Then System.ComponentModel.TypeDescriptor.GetProperties(oControl).Item("TabStop").SetValue(oControl, TabStop)
 
     End Sub
     '---------------------------------------------
