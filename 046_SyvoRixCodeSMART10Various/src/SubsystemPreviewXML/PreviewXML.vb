@@ -166,10 +166,10 @@ Public Class PreviewXML
 
   Private Sub InsureCreated()
     ' A Static local in an instance method keeps one flag per instance, so only the first call
-    ' tries to create the objects. The flag is set even if creation threw, so later calls never
-    ' retry.
+    ' tries to create the objects. The flag is set even if creation threw, so later calls retry
+    ' only when no preview object exists, as after Shutdown.
     Static bInsuring As Boolean
-    If bInsuring = False Then
+    If bInsuring = False OrElse m_PreviewXMLCOM Is Nothing Then
       Try
         m_PreviewXMLCOM = New AxCsPreviewXmlNet10.CPreviewXML
         m_PreviewXMLCOM.Init( dteMain,  _
