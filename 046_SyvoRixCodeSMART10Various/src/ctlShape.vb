@@ -31,7 +31,8 @@ Partial Public Class ctlShape
 	'---------------------------------------------------------------------------------------
 	Private Sub ctlShape_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
 
-		' Resizing a UserControl does not raise Paint by default, so the border is redrawn here.
+		' Resizing a UserControl does not raise Paint by default, so the control is invalidated and the border redrawn here.
+		Me.Invalidate()
 		DrawBounds()
 
 	End Sub
@@ -58,6 +59,9 @@ Partial Public Class ctlShape
 		[oR] = New Drawing.Rectangle(0, 0, m_iLastWidth + 1, m_iLastHeight + 1)
 
 		oG.DrawRectangle(oP, [oR])
+
+		oP.Dispose()
+		oG.Dispose()
 
 	End Sub
 
