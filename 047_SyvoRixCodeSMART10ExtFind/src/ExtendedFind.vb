@@ -152,6 +152,7 @@ Public Class ExtendedFind
             ' Failures are only logged. Callers test m_oExtFindCOM for Nothing rather than relying
             ' on an exception.
             Utils.ExceptionMessage("Exception while creating the 'Extended Find and Replace' objects.", E)
+            m_oExtFindCOM = Nothing
         End Try
     End Sub
 
@@ -441,7 +442,7 @@ Public Class ExtendedFind
                 ' is parsed as the field number, so "C3" sends 103 and "R2" sends 202. A
                 ' non-numeric remainder makes CInt throw.
                 iVal = iVal + CInt(sGroupByFieldTag.Substring(1))
-                m_oExtFindCOM.ExecuteCommand(iVal, 1)
+                m_oExtFindCOM.ExecuteCommand(iVal, iPaneID)
 
             Case "ResultPane_Hide"
                 m_oExtFindCOM.ExecuteCommand(EExtFindCommands.Hide, iPaneID)

@@ -146,10 +146,10 @@ Public Class SyvoRixCodeSMART10ExtFindTests
 
         ' The tag of the field clicked: C and its number groups by it, any other letter ungroups.
         SyvoRix.CodeSMART10.Globals.ResultPanes.GroupByFieldTag = "c0"
-        Assert.True(m_oExtFind.HandleCommand("ResultPane_GroupByField", 2))
+        Assert.True(m_oExtFind.HandleCommand("ResultPane_GroupByField", 1))
         Assert.Equal(2, oList.Groups.Count)
         SyvoRix.CodeSMART10.Globals.ResultPanes.GroupByFieldTag = "R0"
-        m_oExtFind.HandleCommand("ResultPane_GroupByField", 2)
+        m_oExtFind.HandleCommand("ResultPane_GroupByField", 1)
         Assert.Empty(oList.Groups)
 
         Assert.True(m_oExtFind.HandleCommand("ResultPane_Clear", 1))
