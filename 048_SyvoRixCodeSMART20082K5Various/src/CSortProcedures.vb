@@ -1050,6 +1050,7 @@ Public Class CSortProcedures
               If SF Is Nothing Then
                 Try
                   SF = prjCurr.ParentProjectItem.ContainingProject.Object
+                  If SF IsNot Nothing Then prjCurr = prjCurr.ParentProjectItem.ContainingProject
                 Catch
                 End Try
               End If
@@ -1675,10 +1676,10 @@ Public Class CSortProcedures
               End If
             Catch
             End Try
-            epNew.LineDown()
             If epNew.Line = iEndLine Then
               Exit While '//===>
             End If
+            epNew.LineDown()
           End While
 
         End If
@@ -2839,6 +2840,7 @@ Public Class CSortProcedures
     '// to point to the beginning of the instruction
     '// as above
     Do
+      If epX.Line = 1 Then Exit Sub
       ' The point then moves up over the lines directly above that end in " _" and stops on the
       ' topmost of them. If there are none, it ends where the first loop left it.
       epX.LineUp()
