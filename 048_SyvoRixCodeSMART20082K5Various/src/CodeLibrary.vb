@@ -134,6 +134,9 @@ Public Class CodeLibrary
 			If Me.WindowCreated = False Then
 				CreateWindow()
 			End If
+			If IsNothing(m_oCodeLibCOM) = True Then
+				Return False
+			End If
 			Return m_oCodeLibCOM.HandleCommand(CommandName)
 		End If
 
@@ -248,6 +251,7 @@ Public Class CodeLibrary
 				End Try
 			End If
 		Catch exTbw As Exception
+			m_oCodeLibCOM = Nothing
 			Utils.ExceptionMessage("Exception while creating the 'Code Library Explorer' objects.", exTbw)
 		End Try
 
