@@ -144,6 +144,11 @@ Public Class FCVAOptions
         m_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "LastTab", TabControl1.SelectedIndex)
         m_oFormRestore.SavePosition(Me)
         m_oFormRestore = Nothing
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
     Private Sub chkEOL_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkEOL.Enter
@@ -272,6 +277,7 @@ Public Class FCVAOptions
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
+                oTmrDelayedHint.SynchronizingObject = Me
                 oTmrDelayedHint.Interval = 500
             End If
             oTmrDelayedHint.Stop()
