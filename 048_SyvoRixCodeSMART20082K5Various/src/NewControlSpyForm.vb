@@ -241,7 +241,7 @@ Friend Class NewControlSpyForm
             Me.ShowDialog()
 
             ' so the result is both about name and text
-            If Me.btnApply.Enabled Then sChangedName = txtName.Text
+            If Me.btnApply.Enabled AndAlso Me.DialogResult = System.Windows.Forms.DialogResult.OK Then sChangedName = txtName.Text
 
         Catch ex As System.Exception
             Utils.ExceptionMessage("Exception while handling the selected control.", ex)
@@ -1340,6 +1340,7 @@ Friend Class NewControlSpyForm
             If oTmrDelayedHint Is Nothing Then
                 Me.oTmrDelayedHint = New System.Timers.Timer()
                 Me.oTmrDelayedHint.Interval = 500
+                Me.oTmrDelayedHint.SynchronizingObject = Me
             End If
             Me.oTmrDelayedHint.Stop()
             Me.oTmrDelayedHint.Start()
