@@ -903,6 +903,8 @@ Public Class QuickControlsRenamer
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
+                'Raise Elapsed on the dialog's UI thread.
+                oTmrDelayedHint.SynchronizingObject = Me
                 'Delay for 0.5 secs.
                 oTmrDelayedHint.Interval = 500
             End If
