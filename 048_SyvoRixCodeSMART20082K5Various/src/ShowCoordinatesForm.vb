@@ -295,6 +295,7 @@ Public Class ShowCoordinatesForm
                 ' Nothing in OnClosing unwires it.
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop followed by Start restarts the full 500 ms delay each time the pointer reaches
             ' a new control. The hint therefore appears only once the pointer rests.
