@@ -475,7 +475,7 @@ Partial Public Class AutoText
 		
 		' The cursor must sit at the line end or before whitespace or punctuation. If it is in the
 		' middle of a word, nothing is expanded.
-		If (epActivePoint.LineCharOffset < sLine.Length) Then
+		If (epActivePoint.LineCharOffset <= sLine.Length) Then
 			'so in case the cursor is before some random char or between 2 random chars we stop here
 			chCharAtCursor = sLine.Substring(epActivePoint.LineCharOffset - 1, 1).Chars(0)
 			If Not (Char.IsWhiteSpace(chCharAtCursor) Or Char.IsPunctuation(chCharAtCursor)) Then
@@ -844,7 +844,7 @@ Partial Public Class AutoText
 					InComment = (IsInBlockComment(docX, iLine, iOffset, "/*", "*/"))
 				End If
 			Case "xml", "html", "asp", "xaml"
-				If sCrrLine.StartsWith("<!--") OrElse IsInInlineComment(sCrrLine, "-->") Then
+				If sCrrLine.StartsWith("<!--") OrElse IsInInlineComment(sCrrLine, "<!--") Then
 					InComment = True
 				Else
 					InComment = (IsInBlockComment(docX, iLine, iOffset, "<!--", "-->"))
@@ -1024,7 +1024,7 @@ Partial Public Class AutoText
 		
 		For Each oLangItem As LangItem In m_items.Values
 			If oLangItem.Extensions.Contains(sType) Then
-				If sType = oLangItem.Aliases(m_sLastWord.ToLower).ToString Then Return True
+				Return True
 			End If
 		Next
 		
