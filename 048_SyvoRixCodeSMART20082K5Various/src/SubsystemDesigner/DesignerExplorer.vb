@@ -77,6 +77,7 @@ Public Class DesignerExplorer
   Private m_oNewComponent As System.ComponentModel.IComponent
 
   Private WithEvents m_tmrRefresh As System.Timers.Timer
+  Private m_ctlRefreshSync As System.Windows.Forms.Control
   Private Const TMR_INTERVAL As Double = 100
 
   Private Const NONVISUAL As String = "Nonvisual Items"
@@ -350,6 +351,7 @@ Public Class DesignerExplorer
     InitOptions()
 
     m_tmrRefresh = New System.Timers.Timer(TMR_INTERVAL)
+    m_tmrRefresh.SynchronizingObject = CreateRefreshSync()
 
     m_ComponentItems = New List(Of AComponent)
     m_SortedComponentItems = New List(Of AComponent)
@@ -411,6 +413,7 @@ Public Class DesignerExplorer
     ' the tool window.
     If Not CommandName.StartsWith(S_REG_KEY & "_") Then Return False
     InsureCreated()
+    If m_oDesignerExplorerCOM Is Nothing Then Return False
     Return m_oDesignerExplorerCOM.HandleCommand(CommandName)
   End Function
 
@@ -434,6 +437,11 @@ Public Class DesignerExplorer
     If Not (m_tmrRefresh Is Nothing) Then
       m_tmrRefresh.Stop()
       m_tmrRefresh = Nothing
+    End If
+
+    If Not (m_ctlRefreshSync Is Nothing) Then
+      m_ctlRefreshSync.Dispose()
+      m_ctlRefreshSync = Nothing
     End If
 
     m_wndDesignerExplorer = Nothing
@@ -1091,6 +1099,16 @@ Public Class DesignerExplorer
     m_tmrRefresh.Start()
   End Sub
 
+  ''' <summary>
+  ''' A hidden window created on the constructing thread, so the timer raises Elapsed on that thread.
+  ''' </summary>
+  Private Function CreateRefreshSync() As System.Windows.Forms.Control
+    m_ctlRefreshSync = New System.Windows.Forms.Control
+    m_ctlRefreshSync.Visible = False
+    Dim hWnd As IntPtr = m_ctlRefreshSync.Handle
+    Return m_ctlRefreshSync
+  End Function
+
 #End Region
 
 #Region "RefreshTree"
@@ -1139,6 +1157,7 @@ Public Class DesignerExplorer
     Finally
       If HasSavedState Then
         m_oDesignerExplorerCOM.RestoreState()
+        If Not String.IsNullOrEmpty(SelComponentKey) Then SelectComponent_InTree(SelComponentKey)
       End If
       m_bCanRefresh = True
 
@@ -1518,7 +1537,7 @@ Public Class DesignerExplorer
         .CanSortByLocationAndByTabOrder = False
       ElseIf compType.IsSubclassOf(GetType(System.Windows.Forms.ToolStripItem)) Then
         .CanSortByLocationAndByTabOrder = False
-      ElseIf compType.IsSubclassOf(GetType(System.ComponentModel.IContainer)) Then
+      ElseIf GetType(System.ComponentModel.IContainer).IsAssignableFrom(compType) Then
         .CanSortByLocationAndByTabOrder = True
       ElseIf compType.IsSubclassOf(GetType(System.Windows.Forms.ScrollableControl)) Then
         .CanSortByLocationAndByTabOrder = Not (compType.FullName = GetType(System.Windows.Forms.ToolStrip).FullName)
@@ -1699,8 +1718,8 @@ Public Class DesignerExplorer
     Try
       ' A Nothing member or value throws here and is caught, so the change is treated as new.
       If (e.Member.Name.ToLower.Equals(m_PropName.ToLower)) And _
-        (e.NewValue.ToString.ToLower.Equals(m_NewValue.ToLower)) And _
-        (e.OldValue.ToString.ToLower.Equals(m_OldValue.ToLower)) Then
+        (e.NewValue.ToString.Equals(m_NewValue)) And _
+        (e.OldValue.ToString.Equals(m_OldValue)) Then
         SamePropertyChange = True
       End If
 
@@ -1738,8 +1757,8 @@ Public Class DesignerExplorer
 
     If m_bTransactionInProgress Then Exit Sub
 
-    ' Designers can raise the same change more than once. Identical repeats, compared
-    ' case-insensitively on member, new value and old value, are ignored.
+    ' Designers can raise the same change more than once. Identical repeats, compared on
+    ' member (ignoring case), new value and old value, are ignored.
     If SamePropertyChangedEventTriggeredAgain(e) Then
       Exit Sub
     End If
@@ -1887,6 +1906,8 @@ Public Class DesignerExplorer
       m_bInTransaction = False
 
     Catch ex As Exception
+    Finally
+      m_bInTransaction = False
     End Try
   End Sub
 
