@@ -51,8 +51,8 @@ Public Class HotKey
         If Me.oHotKey Is Nothing = False Then
             Me.oHotKey.Shutdown()
             Me.oHotKey = Nothing
-            Me.m_DesX = Nothing
         End If
+        Me.m_DesX = Nothing
     End Sub
 
     ''' <summary>
