@@ -73,7 +73,10 @@ Public Class TabOrder
                         MsgBox(S_NO_CONTROLS, MsgBoxStyle.Exclamation, "CodeSMART")
                     End If
                 End If
-            Catch
+            Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, "CodeSMART")
+                m_DesX = Nothing
+                Exit Sub
             End Try
             If m_DesX Is Nothing Then
                 MsgBox("A designer window must be active when using this tool.", MsgBoxStyle.Information, "CodeSMART")
@@ -307,7 +310,10 @@ Public Class TabOrder
                 ' The values are set through property descriptors rather than on the control
                 ' directly, so the designer sees them as property changes.
                 System.ComponentModel.TypeDescriptor.GetProperties(asst).Item("TabIndex").SetValue(asst, Index)
-                System.ComponentModel.TypeDescriptor.GetProperties(asst).Item("TabStop").SetValue(asst, TabStop)
+                Dim pdTabStop As PropertyDescriptor = System.ComponentModel.TypeDescriptor.GetProperties(asst).Item("TabStop")
+                If Not pdTabStop Is Nothing Then
+                    pdTabStop.SetValue(asst, TabStop)
+                End If
             End If
         End If
     End Sub
