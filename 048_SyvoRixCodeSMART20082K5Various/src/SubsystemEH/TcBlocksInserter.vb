@@ -82,6 +82,7 @@ Public Class TcBlocksInserter
         oEnvSB = New CyvaTor.CEnvStatusBarClass
         oEnvSB.Init(dteMain, oDTESupport.MemberCount(SupportCode.eScopeX.SXComponent, dteMain))
         dteMain.UndoContext.Open("Insert try..catch blocks in entire document", False)
+        Try
         ' Only namespaces, classes and modules at the top level are walked. Other top-level
         ' elements are ignored.
         For Each ceX In dteMain.ActiveDocument.ProjectItem.FileCodeModel.CodeElements
@@ -93,9 +94,11 @@ Public Class TcBlocksInserter
             End Select
         Next
 
+        Finally
         dteMain.UndoContext.Close()
         oEnvSB.Clear()
         oEnvSB = Nothing
+        End Try
     End Sub
 
     Private Sub InsertInNamespace(ByVal ceNsp As EnvDTE.CodeNamespace)
@@ -205,6 +208,7 @@ Public Class TcBlocksInserter
                                 .LineUp()
                                 i = i + 1
                             Loop
+                            .Indent(, 1)
                         End If
 
                         InsertLineAndIndent(epX, "Try", iIndentLevel + 1, bIndent)
@@ -214,11 +218,13 @@ Public Class TcBlocksInserter
                     Dim bIndent As Boolean
                     bIndent = oAppSettings_HKCU.GetSetting("Settings\AutoText\CSharp", "TryCatchIndent", 1)
 
+                    Dim iLines As Integer = tpEnd.Line - tpStart.Line
+                    epX = tdText.CreateEditPoint(tpStart)
                     With epX
                         InsertLineAndIndent(epX, "try", iIndentLevel, bIndent)
                         InsertLineAndIndent(epX, "{", iIndentLevel, bIndent)
 
-                        Do While i <= tpEnd.Line - tpStart.Line - 1
+                        Do While i <= iLines
                             .Indent(, 1)
                             .LineDown()
                             i = i + 1
