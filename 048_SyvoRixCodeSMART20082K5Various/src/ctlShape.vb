@@ -47,6 +47,9 @@ Public Class ctlShape
 
 		g.DrawRectangle(p, aRect)
 
+		p.Dispose()
+		g.Dispose()
+
 	End Sub
 
 #End Region
