@@ -85,9 +85,10 @@ Namespace AppCommandbars
 
         Private Sub CustomCodeInsert()
 
+            ' A repeat invocation while the inserter is still running returns at once.
+            If m_blnInsertBusy Then Exit Sub
+
             Try
-                ' A repeat invocation while the inserter is still running returns at once.
-                If m_blnInsertBusy Then Exit Sub
                 m_blnInsertBusy = True
 
                 ' Test project state.
@@ -127,9 +128,10 @@ Namespace AppCommandbars
 
         Private Sub CustomCodeRemove()
 
+            ' A repeat invocation while the remover is still running returns at once.
+            If m_blnRemoveBusy Then Exit Sub
+
             Try
-                ' A repeat invocation while the remover is still running returns at once.
-                If m_blnRemoveBusy Then Exit Sub
                 m_blnRemoveBusy = True
 
                 ' Test project state.
