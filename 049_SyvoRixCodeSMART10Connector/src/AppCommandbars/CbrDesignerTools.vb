@@ -202,7 +202,9 @@ Namespace AppCommandbars
                 End If
 
             Catch SyvoRixEx As SyvoRix.CodeSMART10.Utility.SyvoRixException : Throw
-            Catch Ex As Exception : AxGl.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrDesignerTools.TabOrderDesigner", Ex)
+            Catch Ex As Exception
+                If Not g_oDesignerExplorer Is Nothing Then g_oDesignerExplorer.StopEventTriggers = False
+                AxGl.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrDesignerTools.TabOrderDesigner", Ex)
             Finally
                 m_blnGridBusy = False
             End Try
@@ -335,7 +337,9 @@ Namespace AppCommandbars
                 End If
 
             Catch SyvoRixEx As SyvoRix.CodeSMART10.Utility.SyvoRixException : Throw
-            Catch Ex As Exception : AxGl.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrDesignerTools.HotKeyDesigner", Ex)
+            Catch Ex As Exception
+                If Not g_oDesignerExplorer Is Nothing Then g_oDesignerExplorer.StopEventTriggers = False
+                AxGl.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrDesignerTools.HotKeyDesigner", Ex)
             Finally
                 m_blnHotKeyBusy = False
             End Try
