@@ -126,15 +126,15 @@ Namespace AppCommandbars
       ' dialog is being opened and shown.
       Static b_isActive As Boolean
 
+      '********** Exclusive dialog box handling. **********
+
+      If b_isActive Then
+        Exit Sub
+      Else
+        b_isActive = True
+      End If
+
       Try
-
-        '********** Exclusive dialog box handling. **********
-
-        If b_isActive Then
-          Exit Sub
-        Else
-          b_isActive = True
-        End If
 
         '********** Object instanciation and initialization. **********
 
