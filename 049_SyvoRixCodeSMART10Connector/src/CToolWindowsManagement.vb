@@ -11,6 +11,7 @@ Friend Class CToolWindowsManagement
 
   Private m_CanSaveToolwindowStates As Boolean = True
   Private m_CanCheckToolwindowStates As Boolean = True
+  Private m_bToolwindowStatesSaved As Boolean = False
 
   ''' <summary>
   ''' Snapshot of one tool window's layout. Fields left unread keep their defaults (False and 0),
@@ -284,6 +285,7 @@ Friend Class CToolWindowsManagement
     If m_bCanProcessToolwindows = False Then
       Exit Sub
     End If
+    m_bToolwindowStatesSaved = True
 
     If Not (g_oCodeFlow Is Nothing) Then
       m_wdCodeFlow.SaveState(g_oCodeFlow.Window)
@@ -481,7 +483,9 @@ Friend Class CToolWindowsManagement
 
   Private Sub m_oDebuggerEvents_OnEnterDesignMode(ByVal Reason As EnvDTE.dbgEventReason) Handles m_oDebuggerEvents.OnEnterDesignMode
     ' Puts back the layout saved at debug start and re-arms both flags for the next session.
-    RestoreState()
+    If m_bToolwindowStatesSaved Then
+      RestoreState()
+    End If
     m_CanSaveToolwindowStates = True
     m_CanCheckToolwindowStates = True
   End Sub
