@@ -10,12 +10,13 @@ Class CodeManagers
     Public Sub InsureCodeLibraryCreated()
         Try
             ' And does not short-circuit, so InitCodeAutomation runs even when the library already
-            ' exists. A failing constructor is swallowed and leaves g_oCodeLibrary as Nothing.
+            ' exists. An exception from a failing constructor is passed on to the caller.
             If g_oCA.InitCodeAutomation() And g_oCodeLibrary Is Nothing Then
                 g_oCodeLibrary = New CodeSMART10.Various.CodeLibrary(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace)
             End If
 
         Catch
+            Throw
         End Try
     End Sub
 
