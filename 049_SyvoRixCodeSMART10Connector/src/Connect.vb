@@ -119,6 +119,7 @@ Public Class Connect
                             oRegKey.SetValue("FirstVSRunMsgBox", 1)
                         End If
                     End If
+                    If oRegKey IsNot Nothing Then oRegKey.Close()
                     oRegKey = Nothing
                     _addinWasNotLoaded = True
                     Exit Sub
@@ -240,12 +241,12 @@ Public Class Connect
     End Sub
     Public Sub OnDisconnection(ByVal RemoveMode As Extensibility.ext_DisconnectMode, ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnDisconnection
         Try
-            If _addinWasNotLoaded Then Exit Sub
-
             If RemoveMode = Extensibility.ext_DisconnectMode.ext_dm_UISetupComplete Then
-                _csAddin.StopEngine_UISetup()
+                If _csAddin IsNot Nothing Then _csAddin.StopEngine_UISetup()
                 Exit Sub
             End If
+
+            If _addinWasNotLoaded Then Exit Sub
 
             ' Covers a disconnect where OnBeginShutdown was never called or threw part-way, so
             ' window states are still saved before the engine stops.
