@@ -450,7 +450,7 @@ Partial Friend Class CsAddin
         Try
 
             g_oWorkspace = my_dbengine.CreateWorkspace("CodeSMART" & _
-                            Format$(Today(), "hhmmsssss").Trim() _
+                            Format$(Now(), "hhmmsssss").Trim() _
                                 , "Admin", "", _
                                     Missing.Value)
 
