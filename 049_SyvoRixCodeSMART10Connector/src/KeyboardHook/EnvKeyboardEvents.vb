@@ -80,6 +80,7 @@ Namespace KeyboardHook
 
             m_oSF = Nothing
             m_oCmdSpy = Nothing
+            m_oAutoText = Nothing
 
             If Not m_oKeyMapCollection Is Nothing Then
                 m_oKeyMapCollection.ShutDown()
@@ -595,7 +596,7 @@ Namespace KeyboardHook
 
                     ' FileNames is 1-based. A read-only file under source control is always
                     ' treated as editable.
-                    If GlobalTypes.g_dteMain.SourceControl.IsItemUnderSCC(docX.ProjectItem.FileNames(1)) Then
+                    If Not docX.ProjectItem Is Nothing AndAlso GlobalTypes.g_dteMain.SourceControl.IsItemUnderSCC(docX.ProjectItem.FileNames(1)) Then
                         bD = True
                     Else
                         ' Any other read-only file is editable only if the IDE setting allows
