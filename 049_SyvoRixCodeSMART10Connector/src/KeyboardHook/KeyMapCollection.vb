@@ -227,7 +227,7 @@ Friend Class KeyMapCollection
 				_KD.KeyCode = KeyCode
 				_KD.Shift = Shift
 				_KD.Key = MakeKey(KeyCode, Shift)
-				m_KeyCollection.Add(_KD.Key, _KD)
+				m_KeyCollection.Item(_KD.Key) = _KD
 			End If
 		Catch
 		End Try
@@ -247,7 +247,7 @@ Friend Class KeyMapCollection
 			' The flag is reset first, so a failing call leaves it False.
 			m_bActiveKBIsEnglishUS = False
 			Call GetKeyboardLayoutName(kbn)
-			If Trim(kbn) = S_ENGLISH_US_KB_LAYOUT_NAME Then
+			If Trim(kbn).TrimEnd(Chr(0)) = S_ENGLISH_US_KB_LAYOUT_NAME Then
 				m_bActiveKBIsEnglishUS = True
 			End If
 		Catch
