@@ -21,6 +21,9 @@ Namespace KeyboardHook
       If Not oKeyboardEvents Is Nothing Then
         oKeyboardEvents = Nothing
       End If
+      If Not g_oEnvKeyboardEvents Is Nothing Then
+        g_oEnvKeyboardEvents.Shutdown()
+      End If
 
       ' The receiver is created before the hook, because the handlers call it as soon as keys
       ' arrive.
