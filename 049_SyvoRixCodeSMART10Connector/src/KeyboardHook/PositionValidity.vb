@@ -27,6 +27,7 @@ Friend Class PositionValidity
 		If (iIdx = 0) Then Return False
 
 		sLn = ep.GetLines(ep.Line, ep.Line + 1)
+		If (iIdx > Len(sLn)) Then iIdx = Len(sLn)
 		sLn = sLn.Substring(0, iIdx).ToLower()
 
 		' The leading space in " as " keeps words that end in "as" from matching.
@@ -158,6 +159,7 @@ Friend Class PositionValidity
 		If (iIdx = 0) Then Return False
 
 		sLn = ep.GetLines(ep.Line, ep.Line + 1)
+		If (iIdx > Len(sLn)) Then Return False
 		' Tests the character just left of the caret.
 		Return (Char.IsLetter(sLn, iIdx - 1)) Or _
 			   (Char.IsNumber(sLn, iIdx - 1)) Or _
