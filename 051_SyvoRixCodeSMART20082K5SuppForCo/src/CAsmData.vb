@@ -21,27 +21,44 @@ Public Class CAsmData
 
     Public Function GetAssemblyName(ByVal sAssemblyFile As String) As String Implements _CAsmData.GetAssemblyName
 
-        Dim objAsm As Assembly
-        Dim myTypes() As Type
+        Dim objDomain As AppDomain = Nothing
 
         ' Any failure, including an assembly with no types, returns an empty string. A type
         ' outside any namespace returns Nothing instead.
         Try
-            objAsm = Assembly.LoadFrom(sAssemblyFile)
+            objDomain = AppDomain.CreateDomain("CAsmData", Nothing, New AppDomainSetup With {.ApplicationBase = IO.Path.GetDirectoryName(GetType(CAsmData).Assembly.Location)})
+            objDomain.SetData("AssemblyFile", sAssemblyFile)
+            objDomain.DoCallBack(AddressOf ReadAssemblyName)
 
-            'Retrieve the list of types defined in this assembly.
-            myTypes = objAsm.GetTypes
-
-            'get rootnamespace
-            Return myTypes(0).Namespace
+            Return DirectCast(objDomain.GetData("AssemblyName"), String)
 
         Catch ex As Exception
 
             Return ""
 
+        Finally
+
+            If objDomain IsNot Nothing Then AppDomain.Unload(objDomain)
+
         End Try
 
     End Function
+
+    Private Shared Sub ReadAssemblyName()
+
+        Dim objAsm As Assembly
+        Dim myTypes() As Type
+        Dim objDomain As AppDomain = AppDomain.CurrentDomain
+
+        objAsm = Assembly.LoadFrom(DirectCast(objDomain.GetData("AssemblyFile"), String))
+
+        'Retrieve the list of types defined in this assembly.
+        myTypes = objAsm.GetTypes
+
+        'get rootnamespace
+        objDomain.SetData("AssemblyName", myTypes(0).Namespace)
+
+    End Sub
 
     Public Function GetTypeFullName(ByVal prjX As Project, ByVal sType As String) As String Implements _CAsmData.GetTypeFullName
 
