@@ -93,10 +93,11 @@ Public Class ExtendedFind
 
         'CREATE EXTFIND
         Try
-            ' The object is assigned before Init runs. If Init throws, m_oExtFindCOM stays
-            ' set, IsCreated returns True, and later calls do not retry creation.
-            m_oExtFindCOM = New RenviMex.CExtFind
-            m_oExtFindCOM.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oWorkspace, EmptyGrid)
+            ' The object is assigned only after Init succeeds. If Init throws, m_oExtFindCOM
+            ' stays Nothing, IsCreated returns False, and later calls retry creation.
+            Dim oExtFind As New RenviMex.CExtFind
+            oExtFind.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oWorkspace, EmptyGrid)
+            m_oExtFindCOM = oExtFind
 
             'WORK OUR WINDOWS
             m_wndFind1 = Me.m_oExtFindCOM.WindowObject(1)
@@ -292,7 +293,7 @@ Public Class ExtendedFind
                 eCommand += CInt(Temp.Substring(1))
                 ' The computed code is not an EExtFindCommands member, so it is passed to
                 ' ExecuteCommand as a raw Integer.
-                m_oExtFindCOM.ExecuteCommand(eCommand, 1)
+                m_oExtFindCOM.ExecuteCommand(eCommand, iPaneID)
             Case Control.ResultPane_Hide.ToString()
                 m_oExtFindCOM.ExecuteCommand(CInt(EExtFindCommands.Hide), iPaneID)
             Case Control.ResultPane_LoadFile.ToString()
