@@ -69,6 +69,7 @@ Public Class BookmarksBrowser
                 End Try
             End If
         Catch ex As Exception
+            m_oBmkCOM = Nothing
             Utils.ExceptionMessage("Exception while creating the 'Find Bookmarks' objects.", ex)
         End Try
     End Sub
