@@ -139,10 +139,11 @@ Public Class CrossReferences
         CreateCommandbars()
 
         Try
-            ' If the constructor succeeds but Init throws, m_oXRefCOM stays assigned, so IsCreated
-            ' returns True and later calls do not retry creation.
-            m_oXRefCOM = New PelveRix.CBrowser
-            Call m_oXRefCOM.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oWorkspace, EmptyGrid, markerServer)
+            ' m_oXRefCOM is assigned only after Init succeeds, so if Init throws IsCreated stays
+            ' False and later calls retry creation.
+            Dim oBrowser As PelveRix.CBrowser = New PelveRix.CBrowser
+            Call oBrowser.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oWorkspace, EmptyGrid, markerServer)
+            m_oXRefCOM = oBrowser
 
             m_wndXRef = m_oXRefCOM.WindowObject()
             If Not (m_wndXRef Is Nothing) Then
