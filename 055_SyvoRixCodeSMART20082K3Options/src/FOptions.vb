@@ -119,6 +119,14 @@ Friend Class FOptions
 
     End Sub
 
+    Private Function MatchesSearch(ByVal sText As String, ByVal sSearch As String) As Boolean
+        Try
+            Return sText.ToLower Like "*" & sSearch.ToLower & "*"
+        Catch
+            Return sText.ToLower.Contains(sSearch.ToLower)
+        End Try
+    End Function
+
     #End Region
 
     #Region "Events"
@@ -255,6 +263,13 @@ Friend Class FOptions
         Catch ex As Exception
             Call Utils.ExceptionMessage("Exception while saving the settings.", ex)
         End Try
+    End Sub
+
+    Private Sub FOptions_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If Not (oFont_Normal Is Nothing) Then oFont_Normal.Dispose()
+        If Not (oFont_Bold Is Nothing) Then oFont_Bold.Dispose()
+        oFont_Normal = Nothing
+        oFont_Bold = Nothing
     End Sub
 
     ''' <summary>
@@ -556,7 +571,7 @@ Friend Class FOptions
                         ' Like treats ?, #, * and [ ] in the typed text as patterns, so "a#"
                         ' matches "a1". The text is wrapped in * to match anywhere, and both sides
                         ' are lowered, so the match ignores case.
-                        If oLoopNodeC.Text.ToLower Like "*" & sSearchString.ToLower & "*" Then
+                        If MatchesSearch(oLoopNodeC.Text, sSearchString) Then
                             oNewNodeParentC = oLoopNodeC.Clone
                             tvwSearch.Nodes.Add(oNewNodeParentC)
                         Else
@@ -568,7 +583,7 @@ Friend Class FOptions
                                 oNewNodeParentC.Text = oLoopNodeC.Text
                                 oNewNodeParentC.Tag = oLoopNodeC.Tag
                                 For Each oLoopNodeD In oLoopNodeC.Nodes
-                                    If oLoopNodeD.Text.ToLower Like "*" & sSearchString.ToLower & "*" Then
+                                    If MatchesSearch(oLoopNodeD.Text, sSearchString) Then
                                         ' Contains makes the parent get added on its first
                                         ' matching child only. Later matches just append children.
                                         If tvwSearch.Nodes.Contains(oNewNodeParentC) Then
@@ -612,6 +627,7 @@ Friend Class FOptions
                         ' With no match no pane is shown and Label1 is blanked.
                         pnlControls.Visible = False
                         Me.Label1.Text = ""
+                        m_sLastNodeTag = ""
                     End If
 
                     ' While filtering, the search tree replaces the selector in the same place.
@@ -725,8 +741,9 @@ Friend Class FOptions
     End Sub
 
     ''' <summary>
-    ''' Rerunning the filter on every activation restores the right tree and pane labels. The
-    ''' handler ignores its arguments, so Nothing is passed.
+    ''' Rerunning the filter when no filter text is set, or the search tree selection while
+    ''' filtering, restores the right tree and pane labels. The handler ignores its arguments, so
+    ''' Nothing is passed.
     ''' </summary>
     Protected Overrides Sub OnActivated(ByVal e As System.EventArgs)
         Try
@@ -735,7 +752,11 @@ Friend Class FOptions
         End Try
 
         ' This makes the description field show the actually selected items potential description.
-        txtSearch_TextChanged(Nothing, Nothing)
+        If Trim(txtSearch.Text).Length > 0 Then
+            If Not tvwSearch.SelectedNode Is Nothing Then tvwSearch_AfterSelect(Nothing, Nothing)
+        Else
+            txtSearch_TextChanged(Nothing, Nothing)
+        End If
     End Sub
 
     Private Sub ctlOptionsSelector1_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles ctlOptionsSelector1.Enter
@@ -837,6 +858,7 @@ Friend Class FOptions
             Else
                 Me.oTmrDelayedHint = New Timers.Timer
                 Me.oTmrDelayedHint.Interval = 500
+                Me.oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             Me.oTmrDelayedHint.Stop()
