@@ -129,6 +129,7 @@ Friend Class ctlPane_About_LD
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
+                oTmrDelayedHint.SynchronizingObject = Me
                 oTmrDelayedHint.Interval = 500
             End If
             oTmrDelayedHint.Stop()
@@ -138,8 +139,8 @@ Friend Class ctlPane_About_LD
     End Sub
 
     ''' <summary>
-    ''' System.Timers.Timer raises Elapsed on a thread-pool thread when no SynchronizingObject is
-    ''' set. Stopping here makes each hint fire once.
+    ''' The pane is the timer's SynchronizingObject, so Elapsed runs on the UI thread. Stopping here
+    ''' makes each hint fire once.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next
