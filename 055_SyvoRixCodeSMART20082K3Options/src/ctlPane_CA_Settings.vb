@@ -46,6 +46,7 @@ Partial Friend Class ctlPane_CA_Settings
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
