@@ -31,12 +31,14 @@ Friend Class ctlPane_CVA_Features
         ' checked, and SaveOptions writes only 1 or 0.
         chkHighlight.Checked = CInt(g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "Highlight", 1)) <> 0
         chkShowBar.Checked = CInt(g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "ShowBar", 1)) <> 0
+        txtRight.Text = CStr(g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "RightIndicatorColumn", 80))
 
     End Sub
 
     Public Sub SaveOptions()
         g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "Highlight", IIf(chkHighlight.Checked, 1, 0))
         g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "ShowBar", IIf(chkShowBar.Checked, 1, 0))
+        g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "RightIndicatorColumn", txtRight.Text)
 
     End Sub
 
