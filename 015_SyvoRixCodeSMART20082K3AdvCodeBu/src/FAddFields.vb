@@ -106,6 +106,7 @@ Friend Class FAddFields
         Catch
             txtName.Text = ""
         End Try
+        m_sName = txtName.Text
 
         Try
             ' An empty type keeps the language default. A type not in the list gives IndexOf -1,
