@@ -84,6 +84,7 @@ Friend Class FAddFields
             txtName.Text = ""
 
         End Try
+        m_sName = txtName.Text
 
         Try
             ' If sType is Nothing, the exception is caught and the language default stays
@@ -124,6 +125,7 @@ Friend Class FAddFields
             MsgBox("The current class already contains a definition for """ & txtName.Text.Trim & """." & Environment.NewLine & "You must use a different name.", MsgBoxStyle.Exclamation)
             txtName.SelectAll()
             txtName.Focus()
+            bOK = False
         Else
 
             Me.Close()
