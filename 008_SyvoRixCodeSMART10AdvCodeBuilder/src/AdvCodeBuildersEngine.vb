@@ -113,6 +113,7 @@ Public Class AdvCodeBuildersEngine
 				' Unlike the other builders, this one shows the dialog modally itself instead of
 				' calling GenerateCode with a language.
 				form.ShowDialog()
+				form.Dispose()
 			End If
 
 			form = Nothing
