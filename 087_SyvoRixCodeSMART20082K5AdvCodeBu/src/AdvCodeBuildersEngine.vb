@@ -95,6 +95,7 @@ Public Class AdvCodeBuildersEngine
 				' This dialog is shown modally instead of calling GenerateCode, and no
 				' language type is passed to it.
 				oDlg.ShowDialog()
+				oDlg.Dispose()
 			End If
 			oDlg = Nothing
 			oNameBuilder = Nothing
