@@ -310,7 +310,7 @@ Friend Class FCommonObjOps
                                          ckbOverrideEquals.Checked, _
                                          rdbValueType.Checked, rdbRefType.Checked, _
                                          ckbBaseFirst.Enabled And ckbBaseFirst.Checked, _
-                                         ckbOverloadOps.Checked, _
+                                         ckbOverrideEquals.Checked And ckbOverloadOps.Checked, _
                                          ckbOverrideEquals.Checked, _
                                          ckbClone.Checked, _
                                          rdbShallow.Checked, rdbDeep.Checked, _
@@ -327,7 +327,7 @@ Friend Class FCommonObjOps
                                          ckbOverrideEquals.Checked, _
                                          rdbValueType.Checked, rdbRefType.Checked, _
                                          ckbBaseFirst.Enabled And ckbBaseFirst.Checked, _
-                                         ckbOverloadOps.Checked, _
+                                         ckbOverrideEquals.Checked And ckbOverloadOps.Checked, _
                                          ckbOverrideEquals.Checked, _
                                          ckbClone.Checked, _
                                          rdbShallow.Checked, rdbDeep.Checked, _
@@ -1197,7 +1197,7 @@ Friend Class FCommonObjOps
 
             ' Generic code to be generated:
             '// Test {FieldName}
-            'if ({FieldName}.GetType().IsValueType)
+            'if (((object) {FieldName}) != null && {FieldName}.GetType().IsValueType)
             '{
             'if (!this.{FieldName}.Equals({OtherObject}.{FieldName})) return false;
             '}
@@ -1210,7 +1210,7 @@ Friend Class FCommonObjOps
 
             sRetVal = _
             "// Test {FieldName}" & Environment.NewLine & _
-            "if ({FieldName}.GetType().IsValueType)" & Environment.NewLine & _
+            "if (((object) {FieldName}) != null && {FieldName}.GetType().IsValueType)" & Environment.NewLine & _
             "{" & Environment.NewLine & _
             "if (!this.{FieldName}.Equals({OtherObject}.{FieldName})) return false;" & Environment.NewLine & _
             "}" & Environment.NewLine & _
@@ -1695,7 +1695,7 @@ Friend Class FCommonObjOps
 
             ' Generic code to be generated:
             ' ' Test {FieldName}
-            ' If {FieldName}.GetType().IsValueType Then
+            ' If Not (CObj({FieldName}) Is Nothing) AndAlso {FieldName}.GetType().IsValueType Then
             ' If Not (Me.{FieldName}.Equals({OtherObject}.{FieldName})) Then Return False
             ' Else
             ' If Not (Object.Equals(Me.{FieldName}, {OtherObject}.{FieldName})) Then Return False
@@ -1705,7 +1705,7 @@ Friend Class FCommonObjOps
 
             sRetVal = _
             "' Test {FieldName}" & Environment.NewLine & _
-            "If {FieldName}.GetType().IsValueType Then" & Environment.NewLine & _
+            "If Not (CObj({FieldName}) Is Nothing) AndAlso {FieldName}.GetType().IsValueType Then" & Environment.NewLine & _
             "If Not (Me.{FieldName}.Equals({OtherObject}.{FieldName})) Then Return False" & Environment.NewLine & _
             "Else" & Environment.NewLine & _
             "If Not (Object.Equals(Me.{FieldName}, {OtherObject}.{FieldName})) Then Return False" & Environment.NewLine & _
