@@ -349,7 +349,7 @@ Friend Class FCommonObjOps
                                                                     ckbOverrideEquals.Checked, _
                                                                     rdbValueType.Checked, rdbRefType.Checked, _
                                                                     (ckbBaseFirst.Enabled And ckbBaseFirst.Checked), _
-                                                                    ckbOverloadOps.Checked, ckbOverrideEquals.Checked, _
+                                                                    (ckbOverrideEquals.Checked And ckbOverloadOps.Checked), ckbOverrideEquals.Checked, _
                                                                     ckbClone.Checked, _
                                                                     rdbShallow.Checked, rdbDeep.Checked, _
                                                                     chkAddDeep.Checked)
@@ -366,7 +366,7 @@ Friend Class FCommonObjOps
                                                                     ckbOverrideEquals.Checked, _
                                                                     rdbValueType.Checked, rdbRefType.Checked, _
                                                                     (ckbBaseFirst.Enabled And ckbBaseFirst.Checked), _
-                                                                    ckbOverloadOps.Checked, ckbOverrideEquals.Checked, _
+                                                                    (ckbOverrideEquals.Checked And ckbOverloadOps.Checked), ckbOverrideEquals.Checked, _
                                                                     ckbClone.Checked, _
                                                                     rdbShallow.Checked, rdbDeep.Checked, _
                                                                     chkAddDeep.Checked, _
@@ -578,7 +578,7 @@ Friend Class FCommonObjOps
         ' Enable the command button
         rdbShallow.Enabled = ckbClone.Checked
         rdbDeep.Enabled = ckbClone.Checked
-        chkAddDeep.Enabled = rdbDeep.Enabled
+        chkAddDeep.Enabled = (rdbDeep.Enabled And rdbDeep.Checked)
         UpdateInsert()
 
     End Sub
@@ -1216,7 +1216,7 @@ Friend Class FCommonObjOps
                                                 ByVal sVarOtherStrong As String) As String
 
             Dim sCurrentCodeSnippet As String = "// Test {FieldName}" & vbNewLine & _
-                                                "if ({FieldName}.GetType().IsValueType)" & vbNewLine & _
+                                                "if (((object) {FieldName}) != null && {FieldName}.GetType().IsValueType)" & vbNewLine & _
                                                 "{" & vbNewLine & _
                                                 "if (!this.{FieldName}.Equals({OtherObject}.{FieldName})) return false;" & vbNewLine & _
                                                 "}" & vbNewLine & _
@@ -1643,7 +1643,7 @@ Friend Class FCommonObjOps
             ' For a field named "count" the value branch reads "If Not
             ' (Me.count.Equals(stronglytypedToCompareWith.count)) Then Return False".
             Dim sCurrentCodeSnippet As String = "' Test {FieldName}" & vbNewLine & _
-                                                "If {FieldName}.GetType().IsValueType Then" & vbNewLine & _
+                                                "If Not (CObj({FieldName}) Is Nothing) AndAlso {FieldName}.GetType().IsValueType Then" & vbNewLine & _
                                                 "If Not (Me.{FieldName}.Equals({OtherObject}.{FieldName})) Then Return False" & vbNewLine & _
                                                 "Else" & vbNewLine & _
                                                 "If Not (Object.Equals(Me.{FieldName}, {OtherObject}.{FieldName})) Then Return False" & vbNewLine & _
