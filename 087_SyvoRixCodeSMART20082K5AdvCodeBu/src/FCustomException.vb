@@ -301,7 +301,7 @@ Partial Friend Class FCustomException
             Dim oTS As EnvDTE.TextSelection
 
             ' Insertion and formatting form one undo step named after the class. The Finally
-            ' closes it even when an edit call throws; such errors are caught here and not
+            ' closes it even when an edit call throws; such errors are caught here and
             ' reported.
             m_dteMain.UndoContext.Open("Insert custom exception class: " & txtClassName.Text, False)
 
@@ -365,6 +365,7 @@ Partial Friend Class FCustomException
                 oTS.ActivePoint.TryToShow(EnvDTE.vsPaneShowHow.vsPaneShowCentered)
 
             Catch ex As Exception
+                Utils.ExceptionMessage("Exception while inserting the custom exception class.", ex)
             Finally
                 ' Close only while the context is still open.
                 If m_dteMain.UndoContext.IsOpen Then
@@ -709,7 +710,7 @@ Partial Friend Class FCustomException
         ' trimmed names in list order.
         Dim aFields() As String = Nothing
 
-        If lstFields.Items.Count > 0 Then
+        If chkFields.Checked AndAlso lstFields.Items.Count > 0 Then
             ReDim aFields(lstFields.Items.Count - 1)
             Dim aData(1) As String
             Dim iPos As Integer
@@ -1001,7 +1002,7 @@ Partial Friend Class FCustomException
             sClassName = ClassName
             sInherits = InheritsFrom
             bHasConstantMessage = HasConstantMessage
-            sConstantMessage = ConstantMessage
+            sConstantMessage = ConstantMessage.Replace("""", """""")
             bHasAdditionalFields = HasAdditionalFields
             lstAdditionalFields = AdditionalFields
 
@@ -1616,7 +1617,7 @@ Partial Friend Class FCustomException
             sClassName = ssClassName
             sInherits = InheritsFrom
             bHasConstantMessage = HasConstantMessage
-            sConstantMessage = ConstantMessage
+            sConstantMessage = ConstantMessage.Replace("\", "\\").Replace("""", "\""")
             bHasAdditionalFields = HasAdditionalFields
             lstAdditionalFields = AdditionalFields
             sCSIndent = CSIndent
