@@ -905,11 +905,11 @@ Partial Friend Class FCustomFormatter
                     tmpElement = New ElemType
                     tmpElement = m_oFormCollection.Item(sTemp)
                     ' Built-in types have CanDelete False, so a confirmed delete does nothing for
-                    ' them. For a user type, the ElemType stays in m_oFormCollection with Deleted
-                    ' set. A new type with the same name is then rejected by Add for the rest of
-                    ' this dialog.
+                    ' them. For a user type, Deleted is set and the ElemType leaves
+                    ' m_oFormCollection, so a new type with the same name can be added again.
                     If tmpElement.CanDelete Then
                         tmpElement.Deleted = True
+                        m_oFormCollection.Remove(sTemp)
                         lstAvailableTypes.Items.RemoveAt(lstAvailableTypes.SelectedIndex)
                         oUserTypes.Remove(sTemp)
                     End If
