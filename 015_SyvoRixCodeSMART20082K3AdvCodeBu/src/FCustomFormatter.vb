@@ -236,7 +236,7 @@ Partial Friend Class FCustomFormatter
                     oUserTypes.GetFromRegistry()
                     For i = 1 To 10
                         ' Empty slots are free and are skipped.
-                        If oUserTypes.Item(i).Length > 0 Then
+                        If oUserTypes.Item(i).Length > 0 AndAlso Not m_oFormCollection.Contains(oUserTypes.Item(i)) Then
                             lstAvailableTypes.Items.Add(oUserTypes.Item(i))
                             Elem = New ElemType
                             Elem.Name = oUserTypes.Item(i)
@@ -347,7 +347,7 @@ Partial Friend Class FCustomFormatter
 
                     oUserTypes.GetFromRegistry()
                     For i = 1 To 10
-                        If oUserTypes.Item(i).Length > 0 Then
+                        If oUserTypes.Item(i).Length > 0 AndAlso Not m_oFormCollection.Contains(oUserTypes.Item(i)) Then
                             lstAvailableTypes.Items.Add(oUserTypes.Item(i))
                             Elem = New ElemType
                             Elem.Name = oUserTypes.Item(i)
@@ -478,6 +478,7 @@ Partial Friend Class FCustomFormatter
         ' Insert requires a non-blank class name and at least one type to format. The btnAdd
         ' and btnRemove handlers recompute the same rule.
         cmdInsert.Enabled = (txtClassName.Text.Trim.Length > 0) And (lstTypes.Items.Count > 0)
+        btnAdd.Enabled = (txtClassName.Text.Trim.Length > 0) And (lstAvailableTypes.Items.Count > 0)
     End Sub
 
     Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
