@@ -219,7 +219,7 @@ Friend Class FCustomFormatter
                     ' Slots 1 to 10 match the capacity passed to CUserTypes in Init. Empty slots
                     ' are skipped, so only stored names appear.
                     For iIndex As Integer = 1 To 10
-                        If oUserTypes.Item(iIndex).Length > 0 Then
+                        If oUserTypes.Item(iIndex).Length > 0 AndAlso Not Me.m_oFormCollection.Contains(oUserTypes.Item(iIndex)) Then
                             Me.lstAvailableTypes.Items.Add(oUserTypes.Item(iIndex))
                             Dim oElemType As New ElemType
                             oElemType.Name = oUserTypes.Item(iIndex)
@@ -314,7 +314,7 @@ Friend Class FCustomFormatter
                     'add user types
                     oUserTypes.GetFromRegistry()
                     For iIndex As Integer = 1 To 10
-                        If oUserTypes.Item(iIndex).Length > 0 Then
+                        If oUserTypes.Item(iIndex).Length > 0 AndAlso Not Me.m_oFormCollection.Contains(oUserTypes.Item(iIndex)) Then
                             Me.lstAvailableTypes.Items.Add(oUserTypes.Item(iIndex))
                             Dim oElemType As New ElemType
                             oElemType.Name = oUserTypes.Item(iIndex)
@@ -371,7 +371,7 @@ Friend Class FCustomFormatter
         'do insertion
         Try
             ' All edits between Open and the Close in Finally form one undo step named after the
-            ' class. Any failure during insertion is swallowed, and the context is still closed.
+            ' class. Any failure during insertion is reported, and the context is still closed.
             m_dteMain.UndoContext.Open("Insert custom formatter class: " & Me.txtClassName.Text, False)
 
             Dim epEditPtNew As EditPoint
@@ -421,7 +421,8 @@ Friend Class FCustomFormatter
             tsTextSel.MoveToLineAndOffset(iOriginalLine, 1, False)
             tsTextSel.ActivePoint.TryToShow(vsPaneShowHow.vsPaneShowCentered)
 
-        Catch
+        Catch ex As Exception
+            ExceptionMessage("Exception while inserting the custom formatter class.", ex)
         Finally
             m_dteMain.UndoContext.Close()
         End Try
@@ -460,6 +461,7 @@ Friend Class FCustomFormatter
     Private Sub txtClassName_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtClassName.TextChanged
         ' Insert needs a non-blank name and at least one type to format.
         Me.cmdInsert.Enabled = ((Me.txtClassName.Text.Trim.Length > 0) And (Me.lstTypes.Items.Count > 0))
+        Me.btnAdd.Enabled = ((Me.txtClassName.Text.Trim.Length > 0) And (Me.lstAvailableTypes.Items.Count > 0))
     End Sub
 #End Region
 
@@ -881,6 +883,7 @@ Friend Class FCustomFormatter
                     ' changes.
                     If oElemType.CanDelete = True Then
                         oElemType.Deleted = True
+                        m_oFormCollection.Remove(sSelectedType)
 
                         'update formatting list
                         Me.lstAvailableTypes.Items.RemoveAt(Me.lstAvailableTypes.SelectedIndex)
@@ -1453,6 +1456,7 @@ Friend Class FCustomFormatter
                     Exit For
                 End If
             Next
+            If iPos = 0 Then Exit Sub
 
             'delete 
             If iPos = m_iMaxUserTypes Then
