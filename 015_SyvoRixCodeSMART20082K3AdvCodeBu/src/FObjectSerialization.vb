@@ -1082,7 +1082,7 @@ Friend Class FObjectSerialization
 
             '
             'Same as above, but here we test for the inclusion of the "ISerializable" interface
-            If Globals_Local.TypeHasInterface(mm_CodeType, "ISerializable", True, True) = False Then
+            If m_SerOk AndAlso Globals_Local.TypeHasInterface(mm_CodeType, "ISerializable", True, True) = False Then
                 'The interface is coded with the fullname because otherwise we're going to have
                 'IntelliSense showing an infinite list of options for the interface.
                 'This is a bug in IntelliSense that cannot be avoided for C# code.
