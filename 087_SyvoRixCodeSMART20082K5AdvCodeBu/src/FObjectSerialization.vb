@@ -196,7 +196,7 @@ Friend Class FObjectSerialization
             End If
 
             'Ensures the ISerializable interface has been implemented in the type.
-            If TypeHasInterface(mm_CodeType, "ISerializable", True, True) = False Then
+            If m_SerOk AndAlso TypeHasInterface(mm_CodeType, "ISerializable", True, True) = False Then
                 AddInterfaceCS(mm_CodeType, "System.Runtime.Serialization.ISerializable", True, True)
             End If
 
@@ -466,12 +466,14 @@ Friend Class FObjectSerialization
 
                     ' VB requires Implements statements ahead of the type's other members, so
                     ' the line goes at the position VBGetFirstBodyLine returns.
-                    epStart = VBGetFirstBodyLine(m_CodeType)
+                    If ckbSerialization.Checked AndAlso TypeHasInterface(m_CodeType, "ISerializable", True, True) = False Then
+                        epStart = VBGetFirstBodyLine(m_CodeType)
 
-                    'Have found the insertion point. Will write before it.
-                    epStart.StartOfLine()
-                    epStart.Insert("Implements System.Runtime.Serialization.ISerializable" & _
-                                   Environment.NewLine)
+                        'Have found the insertion point. Will write before it.
+                        epStart.StartOfLine()
+                        epStart.Insert("Implements System.Runtime.Serialization.ISerializable" & _
+                                       Environment.NewLine)
+                    End If
 
                     'Just search again for the End Class statement because when we 
                     'add the fields, the EndPoint of the class changed.
@@ -499,7 +501,8 @@ Friend Class FObjectSerialization
             tsSel.MoveToLineAndOffset(iLine, 1)
             tsSel.ActivePoint.TryToShow()
 
-        Catch
+        Catch ex As Exception
+            Globals.Utils.ExceptionMessage("Exception while inserting the generated code.", ex)
         Finally
             m_dteMain.UndoContext.Close()
         End Try
@@ -527,6 +530,17 @@ Friend Class FObjectSerialization
 
     Private Sub cklbFields_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cklbFields.SelectedValueChanged
         UpdateInsert()
+    End Sub
+
+    Private Sub cklbFields_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs) Handles cklbFields.ItemCheck
+        ' ItemCheck fires before the state changes, so the new value of this item is used.
+        Dim bChecked As Boolean = (e.NewValue = CheckState.Checked)
+        For i As Integer = 0 To Me.cklbFields.Items.Count - 1
+            If i <> e.Index AndAlso Me.cklbFields.GetItemCheckState(i) = CheckState.Checked Then
+                bChecked = True
+            End If
+        Next
+        cmdInsert.Enabled = ((ckbSerialization.Checked Or ckbDeserialization.Checked) And bChecked)
     End Sub
 
     ''' <summary>
