@@ -288,7 +288,7 @@ Friend Class ObjConstrDestr
         'Check for valid insertion point
         If Globals_Local.CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, oMember, ocs, True, True, False) = False Then Exit Function
         Select Case oMember.Kind
-            Case vsCMElement.vsCMElementEnum, vsCMElement.vsCMElementModule, vsCMElement.vsCMElementStruct
+            Case vsCMElement.vsCMElementEnum, vsCMElement.vsCMElementModule, vsCMElement.vsCMElementStruct, vsCMElement.vsCMElementInterface
                 MsgBox("Cannot insert the requested code here. Not a valid insertion location.", MsgBoxStyle.Exclamation, "CodeSMART")
                 Return False
         End Select
@@ -409,7 +409,7 @@ Friend Class ObjConstrDestr
                     ep.Insert(sCode)
 
                 ' For C++ nothing is inserted and ep1 stays Nothing, so the formatting step throws
-                ' and the Catch ends the method. The undo context is still closed.
+                ' and the Catch reports it and ends the method. The undo context is still closed.
                 Case ELanguageType.eltOther
 
             End Select
@@ -424,9 +424,10 @@ Friend Class ObjConstrDestr
             xx.MoveToLineAndOffset(iLine, 1, False)
             xx.ActivePoint.TryToShow(vsPaneShowHow.vsPaneShowCentered)
 
-        Catch
+        Catch ex As Exception
 
             'Do not throw exceptions to Visual Studio
+            Utils.ExceptionMessage("Exception while inserting the generated code.", ex)
             Exit Sub
 
         Finally
