@@ -1708,6 +1708,7 @@ Friend Class ImplementInterface
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         ' Stopping and then starting resets the full delay for the new hint.
