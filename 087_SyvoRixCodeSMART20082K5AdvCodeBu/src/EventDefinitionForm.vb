@@ -687,6 +687,7 @@ Friend Class EventDefinitionForm
         If (oTmrDelayedHint Is Nothing) Then
             oTmrDelayedHint = New Timers.Timer()
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         ' Stop followed by Start restarts the full interval, so fast movement across controls
