@@ -926,6 +926,7 @@ Friend Class FCommonObjOps
                 If Me.oTmrDelayedHint Is Nothing Then
                     Me.oTmrDelayedHint = New System.Timers.Timer
                     Me.oTmrDelayedHint.Interval = 500
+                    Me.oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 ' Stop followed by Start restarts the full 500 ms instead of continuing the
                 ' running interval.
