@@ -1019,6 +1019,7 @@ FormatErrorHandler:
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             ' Stop then Start resets the full 500 ms countdown.
