@@ -924,6 +924,7 @@ Partial Friend Class FCustomException
                 ' The hint appears 500 ms after the last change. Stop then Start restarts that
                 ' countdown for each new hint.
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
