@@ -816,6 +816,7 @@ Friend Class FObjectSerialization
             If Me.oTmrDelayedHint Is Nothing Then
                 Me.oTmrDelayedHint = New System.Timers.Timer
                 Me.oTmrDelayedHint.Interval = 500
+                Me.oTmrDelayedHint.SynchronizingObject = Me
             End If
             Me.oTmrDelayedHint.Stop()
             Me.oTmrDelayedHint.Start()
