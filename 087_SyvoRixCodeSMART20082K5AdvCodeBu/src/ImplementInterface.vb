@@ -1265,6 +1265,7 @@ Partial Friend Class ImplementInterface
             oTmrDelayedHint = New System.Timers.Timer()
             ' The hint appears 500 ms after the last request.
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         ' Stop then Start restarts the countdown, so moving quickly across controls shows only the
