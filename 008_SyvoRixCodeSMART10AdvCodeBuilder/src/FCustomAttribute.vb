@@ -164,6 +164,9 @@ Partial Friend Class FCustomAttribute
                     sCode = ""
             End Select
 
+            ' One undo context wraps the insert and the formatting, so a single Undo removes
+            ' both. The Finally below always closes it.
+            Call m_dteMain.UndoContext.Open("Insert custom attribute class: " & txtClassName.Text, False)
             Try
                 ' Insertion point precedence: the end of the enclosing type's body, then the end
                 ' of the enclosing namespace, then the start of the caret line.
@@ -179,9 +182,6 @@ Partial Friend Class FCustomAttribute
                 iLine = epD.Line
                 epPaste = epD.CreateEditPoint
 
-                ' One undo context wraps the insert and the formatting, so a single Undo removes
-                ' both. The Finally below always closes it.
-                Call m_dteMain.UndoContext.Open("Insert custom attribute class: " & txtClassName.Text, False)
                 Select Case m_eLanguageType
                     Case ELanguageType.eltCSharp
                         epPaste.StartOfLine()
