@@ -192,6 +192,9 @@ Friend Class FCustomAttribute
                 cLinesOfCode = ""
         End Select
 
+        ' Groups the insert and the reformat into one undo step named after the class.
+        m_dteMain.UndoContext.Open("Insert custom attribute class: " & txtClassName.Text, False)
+
         Try
 
             ' Priority: end of the enclosing type's body, then end of the namespace, then the
@@ -209,9 +212,6 @@ Friend Class FCustomAttribute
             ' Captured before inserting, because the insertion moves text below this point.
             lLine = oEdPEnd.Line
             oEdPStart = oEdPEnd.CreateEditPoint
-
-            ' Groups the insert and the reformat into one undo step named after the class.
-            m_dteMain.UndoContext.Open("Insert custom attribute class: " & txtClassName.Text, False)
 
             ' Both languages insert at the start of the target line. oEdPStart is left at the end
             ' of the inserted text.
@@ -240,10 +240,11 @@ Friend Class FCustomAttribute
             otsActual.MoveToLineAndOffset(lLine, 1, False)
             otsActual.ActivePoint.TryToShow(vsPaneShowHow.vsPaneShowCentered)
 
-        Catch
+        Catch ex As Exception
+            ExceptionMessage("Exception while inserting the custom attribute class.", ex)
         Finally
             ' In Finally, so the undo context is closed even when insertion throws. Any such
-            ' exception is swallowed by the empty Catch.
+            ' exception is reported by the Catch.
             m_dteMain.UndoContext.Close()
         End Try
 
