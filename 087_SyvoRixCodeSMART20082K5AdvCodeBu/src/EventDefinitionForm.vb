@@ -146,8 +146,8 @@ Friend Class EventDefinitionForm
         sEventCode = cgcsEventDef.GetCode(chkEncloseTheInsertedTextInARegion.Checked, _
                                           chkGenerateComments.Checked)
 
-        ' The whole insertion forms a single undo step. Any failure is dropped without a
-        ' message, but Finally still closes the undo context, so it is never left open.
+        ' The whole insertion forms a single undo step. Any failure is reported, and
+        ' Finally still closes the undo context, so it is never left open.
         Try
             m_dteMain.UndoContext.Open("Implement C# event definition code for: " & txtEventName.Text, False)
             ' The code is inserted at the end of the class body, just before the closing
@@ -172,7 +172,8 @@ Friend Class EventDefinitionForm
                 .ActivePoint.TryToShow(vsPaneShowHow.vsPaneShowCentered)
             End With
 
-        Catch
+        Catch ex As Exception
+            Globals.Utils.ExceptionMessage("Exception while inserting the generated code.", ex)
         Finally
             If m_dteMain.UndoContext.IsOpen Then
                 m_dteMain.UndoContext.Close()
@@ -875,11 +876,10 @@ Friend Class EventDefinitionForm
                     sEventArgsDeclaration += sSearchString(1).Trim & " " & sVarName & ", "
 
                 Next
-                ' Drops the first character and the trailing ", " left after the last
-                ' parameter. This line is reached only when there is at least one field, so
-                ' that trailing separator is always present. For example, "...(int Countint, "
-                ' becomes "...(int Countint".
-                sEventArgsDeclaration = sEventArgsDeclaration.Substring(1, sEventArgsDeclaration.Length - 3)
+                ' Drops the trailing ", " left after the last parameter. This line is reached
+                ' only when there is at least one field, so that trailing separator is always
+                ' present. For example, "...(int Countint, " becomes "...(int Countint".
+                sEventArgsDeclaration = sEventArgsDeclaration.Substring(0, sEventArgsDeclaration.Length - 2)
                 sEventArgsDeclaration += ")" & Environment.NewLine & "{" & Environment.NewLine
 
                 ' Initialize fields with constructor parameters.
