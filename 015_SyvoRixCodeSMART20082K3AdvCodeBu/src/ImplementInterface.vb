@@ -47,7 +47,7 @@ Friend Class ImplementInterface
             bShowNsp = ShowNsp
         End Sub
         Public Overrides Function ToString() As String
-            If bShowNsp Then
+            If bShowNsp AndAlso sFullName.Length > sName.Length Then
                 ' Shows "Name (Namespace)" by removing the name and the dot before it from the
                 ' full name. For example, "System.IDisposable" (18 chars) minus "IDisposable" (11)
                 ' minus 1 gives "System". The combo box is sorted on this text, so the order
@@ -93,7 +93,7 @@ Friend Class ImplementInterface
                 sTypeName = miX.Name
             End If
             Dim sInterface_noUnderscore As String = ""
-            sInterface_noUnderscore = sInterfaceName.Substring(0, sInterfaceName.Length - 1)
+            sInterface_noUnderscore = miX.DeclaringType.Name
 
             sInherits = GetParameters(miX.GetParameters(), 0, False)
             sReturn = vbCrLf & GetDefaultReturnSequence(miX.ReturnType, "'" & MakeToDoComment(miX.Name, sInterface_noUnderscore), True, sVBType) & vbCrLf
@@ -140,10 +140,8 @@ Friend Class ImplementInterface
                 index = indexInfo.Length
             End If
             Dim sInterface_noUnderscore As String = ""
-            ' Same rule as in GetMethodBody: the last character of the prefix is dropped, so
-            ' "IList_" becomes "IList".
-            sInterface_noUnderscore = sInterfaceName.Substring(0, sInterfaceName.Length - 1)
-            sTypeName = GetTypeDescription(piX.PropertyType, False)
+            sInterface_noUnderscore = piX.DeclaringType.Name
+            sTypeName = GetTypeDescription(piX.PropertyType, True)
 
             sGetBody = ""
             If piX.CanRead Then
@@ -325,7 +323,7 @@ Friend Class ImplementInterface
             sVBDecl = sVBDecl & GetTypeDescription(tyParam, False)
 
             If ParamInfo.IsOptional Then
-                If tyParam Is GetType(String) Then
+                If tyParam Is GetType(String) AndAlso Not (ParamInfo.DefaultValue Is Nothing) Then
                     ' String defaults are written in quotes, so an optional "abc" becomes = "abc".
                     sVBDecl = sVBDecl & " = " & Chr(34) & ParamInfo.DefaultValue.ToString & Chr(34)
                 Else
@@ -448,7 +446,7 @@ Friend Class ImplementInterface
 
             sReturnType = GetTypeDescription(miX.ReturnType, True)
             sParameters = GetParameters(miX.GetParameters())
-            sCode = vbCr & vbLf & "{" & vbCr & vbLf & GetDefaultReturnSequence(miX.ReturnType, "//" & MakeToDoComment(miX.Name, sInterfaceName), False, "") & vbCr & vbLf & "}"
+            sCode = vbCr & vbLf & "{" & vbCr & vbLf & GetDefaultReturnSequence(miX.ReturnType, "//" & MakeToDoComment(miX.Name, sInterfaceName), False, sReturnType) & vbCr & vbLf & "}"
             retVal.Signature = miX.Name & "(" & sParameters & ")"
             ' No interface qualifier is added, so C# stubs are implicit public implementations.
             ' Interface methods come out with "public " from GetMethodBody_Modifiers.
@@ -515,6 +513,7 @@ Friend Class ImplementInterface
             ' GetMethodBody_Modifiers returns "" and the declaration starts with the type.
             Try
                 getInfo = piX.GetGetMethod()
+                If getInfo Is Nothing Then getInfo = piX.GetSetMethod()
             Catch ex As Exception
                 Try
                     getInfo = piX.GetSetMethod()
@@ -619,9 +618,8 @@ Friend Class ImplementInterface
 
             tyParam = ParamInfo.ParameterType
 
-            ' Reflection reports both ref and out parameters as by-reference, and both are written
-            ' as out here.
-            If tyParam.IsByRef Then sDecl = sDecl & "out "
+            ' Reflection reports both ref and out parameters as by-reference; IsOut tells them apart.
+            If tyParam.IsByRef Then sDecl = sDecl & IIf(ParamInfo.IsOut, "out ", "ref ")
             sDecl = sDecl & GetTypeDescription(tyParam, False) & " " & ParamInfo.Name
 
             Return sDecl
@@ -837,6 +835,7 @@ Friend Class ImplementInterface
                     MsgBox("This language is not supported.", MsgBoxStyle.Exclamation, "CodeSMART")
             End Select
         Catch ex As Exception
+            Utils.ExceptionMessage("Exception while implementing interface.", ex)
         Finally
             m_dteMain.UndoContext.Close()
         End Try
@@ -1168,8 +1167,7 @@ Friend Class ImplementInterface
             ' interface already present is skipped silently, but its own base interfaces are still
             ' visited.
             If bFirstCall Then
-                ' The message removes the trailing separator, e.g. "IList_" is shown as 'IList'.
-                MsgBox("'" & sInterfaceName.Substring(0, sInterfaceName.Length - 1) & "' interface already implemented, cannot implement twice.", MsgBoxStyle.Exclamation, "CodeSMART")
+                MsgBox("'" & tpX.Name & "' interface already implemented, cannot implement twice.", MsgBoxStyle.Exclamation, "CodeSMART")
                 bAbort = True
             End If
         End If
@@ -1287,7 +1285,7 @@ Friend Class ImplementInterface
             cms1 = clsX.Members
         Else
             If bFirstCall Then
-                MsgBox("'" & sInterfaceName.Substring(0, sInterfaceName.Length - 1) & "' interface already implemented, cannot implement twice.", MsgBoxStyle.Exclamation, "CodeSMART")
+                MsgBox("'" & tpX.Name & "' interface already implemented, cannot implement twice.", MsgBoxStyle.Exclamation, "CodeSMART")
                 bAbort = True
             End If
         End If
@@ -1534,6 +1532,7 @@ Friend Class ImplementInterface
                   "' " & S_PLEASE_REPLACE_THIS_CODE & vbCr & vbLf & "retValue = " & sDefaultValue & vbCr & vbLf & vbCr & vbLf & _
                   "Return retValue" & vbCr & vbLf
             Else
+                If sReturnType.Length > 0 Then sTypeCast = sReturnType
                 retVal = sTypeCast & " retValue;" & vbCr & vbLf & vbCr & vbLf & sToDoComment & vbCr & vbLf & _
                   "// " & S_PLEASE_REPLACE_THIS_CODE & vbCr & vbLf & "retValue = " & sDefaultValue & ";" & vbCr & vbLf & vbCr & vbLf & _
                   "return retValue;" & vbCr & vbLf
