@@ -146,9 +146,7 @@ Partial Friend Class ImplementInterface
 
             ' Defaults to True when the setting is absent.
             bAddSuffix = CBool(m_oAppSettings_HKCU.GetSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", True))
-            ' Member name prefix with a trailing separator, e.g. "IDisposable_". The builders cut
-            ' the last character to get the bare interface name back, so the value is expected to
-            ' end with it.
+            ' Member name prefix with a trailing separator, e.g. "IDisposable_", or "".
             sInterfaceName = IIf(bAddSuffix, m_Type.Name + "_", "")
 
             Select Case m_eLanguageType
@@ -169,7 +167,8 @@ Partial Friend Class ImplementInterface
                 Case Else
                     MsgBox("This language is not supported.", MsgBoxStyle.Exclamation, "CodeSMART")
             End Select
-        Catch
+        Catch ex As Exception
+            CodeSMART2008_2K5.Globals.Utils.ExceptionMessage("Exception while implementing interface.", ex)
         Finally
             m_dteMain.UndoContext.Close()
         End Try
@@ -666,9 +665,7 @@ Partial Friend Class ImplementInterface
 
         Else
             If bFirstCall Then
-                ' The trailing separator is cut off for the message, e.g. "IDisposable_" shows as
-                ' 'IDisposable'.
-                MsgBox("'" & sInterfaceName.Substring(0, sInterfaceName.Length - 1) & "' interface already implemented, cannot implement twice.", MsgBoxStyle.Exclamation, "CodeSMART")
+                MsgBox("'" & tpX.Name & "' interface already implemented, cannot implement twice.", MsgBoxStyle.Exclamation, "CodeSMART")
                 bError = True
             End If
         End If
@@ -803,7 +800,7 @@ Partial Friend Class ImplementInterface
 
         Else
             If bFirstCall Then
-                MsgBox("'" & sInterfaceName.Substring(0, sInterfaceName.Length - 1) & "' interface already implemented, cannot implement twice.", MsgBoxStyle.Exclamation, "CodeSMART")
+                MsgBox("'" & tpX.Name & "' interface already implemented, cannot implement twice.", MsgBoxStyle.Exclamation, "CodeSMART")
                 bError = True
             End If
         End If
@@ -1086,6 +1083,7 @@ Partial Friend Class ImplementInterface
                     "retValue = " & sContent & vbCrLf & vbCrLf & _
                     "Return retValue" & vbCrLf
             Else
+                If sReturnType.Length > 0 Then sType = sReturnType
                 GetDefaultReturnSequence = sType & " retValue;" & vbCrLf & vbCrLf & _
                     sToDoComment & vbCrLf & _
                     "// " & S_PLEASE_REPLACE_THIS_CODE & vbCrLf & _
@@ -1378,7 +1376,7 @@ Partial Friend Class ImplementInterface
 
             Dim sInterfaceNameHow As String = ""
 
-            sInterfaceNameHow = sInterfaceName.Substring(0, sInterfaceName.Length - 1)
+            sInterfaceNameHow = miX.DeclaringType.Name
 
             sParams = GetParameters(miX.GetParameters)
             ' sReturn is passed as the retValue type so the local matches the signature text.
@@ -1435,9 +1433,9 @@ Partial Friend Class ImplementInterface
 
             Dim sInterfaceNameHow As String = ""
 
-            sInterfaceNameHow = sInterfaceName.Substring(0, sInterfaceName.Length - 1)
+            sInterfaceNameHow = piX.DeclaringType.Name
 
-            sType = GetTypeDescription(piX.PropertyType)
+            sType = GetTypeDescription(piX.PropertyType, True)
 
             If piX.CanRead Then
                 mi = piX.GetGetMethod(True)
@@ -1626,7 +1624,7 @@ Partial Friend Class ImplementInterface
             If (ParamInfo.IsOptional) Then
                 ' A string default is quoted. Missing, which stands for no given default, becomes
                 ' Nothing.
-                If (t Is GetType(String)) Then
+                If (t Is GetType(String)) AndAlso Not ParamInfo.DefaultValue Is Nothing Then
                     s = s & " = " & Chr(34) & ParamInfo.DefaultValue.ToString & Chr(34)
                 ElseIf Not ParamInfo.DefaultValue Is Nothing Then
                     Dim str As String = ""
@@ -1757,7 +1755,7 @@ Partial Friend Class ImplementInterface
             ' For a void method this gives "void", e.g. "public void Dispose()".
             sReturn = GetTypeDescription(miX.ReturnType, True)
             sParams = GetParameters(miX.GetParameters)
-            sBody = vbCrLf & "{" & vbCrLf & GetDefaultReturnSequence(miX.ReturnType, "//" & MakeToDoComment(miX.Name, sInterfaceName), False) & vbCrLf & "}"
+            sBody = vbCrLf & "{" & vbCrLf & GetDefaultReturnSequence(miX.ReturnType, "//" & MakeToDoComment(miX.Name, sInterfaceName), False, sReturn) & vbCrLf & "}"
 
             md.Signature = miX.Name & "(" & sParams & ")"
             md.FullBody = GetMethodBody_Modifiers(miX) & sReturn & " " & miX.Name & "(" & sParams & ")" & sBody & vbCrLf
@@ -1830,6 +1828,7 @@ Partial Friend Class ImplementInterface
                 ' GetMethodBody_Modifiers returns an empty string and the declaration has no
                 ' modifier.
                 mi = piX.GetGetMethod()
+                If mi Is Nothing Then mi = piX.GetSetMethod()
             Catch
                 Try
                     mi = piX.GetSetMethod()
@@ -1934,8 +1933,8 @@ Partial Friend Class ImplementInterface
             Dim s As String = ""
             Dim t As Type = ParamInfo.ParameterType
 
-            ' A by-reference parameter is written with "out ".
-            If t.IsByRef Then s = s & "out "
+            ' A by-reference parameter is written with "out " or "ref ", as IsOut tells.
+            If t.IsByRef Then s = s & IIf(ParamInfo.IsOut, "out ", "ref ")
 
             s = s & GetTypeDescription(t) & " " & ParamInfo.Name
 
