@@ -62,7 +62,7 @@ Partial Friend Class ImplementInterface
 
         'Override ToString(), so that only the name string is displayed in the combo box.
         Public Overrides Function ToString() As String
-            If bShowNsp Then
+            If bShowNsp AndAlso sFullName.Length > sName.Length Then
                 ' The namespace is the full name with ".Name" cut off, e.g.
                 ' "System.Collections.IEnumerable" shows as "IEnumerable (System.Collections)".
                 Return sName & " (" & sFullName.Substring(0, sFullName.Length - sName.Length - 1) & ")"
