@@ -64,7 +64,7 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
     End Function
 
     ''' <summary>The builders as the connector makes them, with the code databases made from their templates.</summary>
-    Private Shared Function NewEngine(ByVal oIde As StandInIde) As AdvCodeBuildersEngine
+    Private Shared Function NewEngine(ByVal oIde As StandInIde, Optional ByVal oUserSettings As Settings = Nothing) As AdvCodeBuildersEngine
         Dim sTemplates As String = Path.GetDirectoryName(GetType(Utils).Assembly.Location)
         Dim sDatabases As String = Path.Combine(Path.GetTempPath(), "cs10acbdb_" & Guid.NewGuid().ToString("N"))
         Utils.CreateDatabaseFromDtd(False, sTemplates, sDatabases)
@@ -74,7 +74,7 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         oDbServer.gDbCode = oWorkspace.OpenDatabase(Path.Combine(sDatabases, "Personal.mdb"))
         oDbServer.gDbTeam = oWorkspace.OpenDatabase(Path.Combine(sDatabases, "Team.mdb"))
         Dim oEngine As New AdvCodeBuildersEngine
-        oEngine.Init(oIde.Dte, Nothing, New Settings, New Settings, oDbServer, oWorkspace, Nothing, 0)
+        oEngine.Init(oIde.Dte, Nothing, If(oUserSettings, New Settings), New Settings, oDbServer, oWorkspace, Nothing, 0)
         Return oEngine
     End Function
 
@@ -278,6 +278,25 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Assert.Contains("                if (arg.GetType() == typeof(decimal)) " & vbLf, sText)
         Assert.DoesNotContain("typeof(bool)", sText)
         Assert.Contains("        ///         TODO: Detail how this class formats the 'decimal' data type here" & vbLf & "        /// </remarks>" & vbLf, sText)
+    End Sub
+
+    <Fact>
+    Public Sub CustomFormatterListsOnceAUserTypeStoredUnderABuiltInName()
+        ' "int", added as a user type in a Visual Basic document, is one of C#'s own types.
+        Dim oSettings As New Settings
+        oSettings.Values("AdvancedCodeBuilders\CustomFormatter\UserTypes\UserType1") = "int"
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        Dim aListed As New List(Of String)
+        Dim aMessages As List(Of String) = WhenShown("FCustomFormatter",
+            Sub(f)
+                aListed.AddRange(Control(Of ListBox)(f, "lstAvailableTypes").Items.Cast(Of String)().Where(Function(s) s = "int"))
+                Control(Of Button)(f, "cmdCancel").PerformClick()
+            End Sub)
+
+        NewEngine(oIde, oSettings).InsertCustomFormatterClass()
+
+        Assert.Empty(aMessages)
+        Assert.Equal({"int"}, aListed)
     End Sub
 
     <Fact>
