@@ -319,6 +319,26 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
     End Sub
 
     <Fact>
+    Public Sub ImplementInterfaceWithoutTheInterfaceNamePrefixWritesTheMembers()
+        Dim oSettings As New Settings
+        oSettings.Values("CodeBuilders\ImplementInterface\PrependInterfaceName") = False
+        Dim oIde As StandInIde = OpenIde(".vb", S_VB_CLASS, 4, 1)
+        Dim aMessages As List(Of String) = WhenShown("ImplementInterface",
+            Sub(f)
+                Dim cmbInterfaces As ComboBox = Control(Of ComboBox)(f, "cmbInterfaces")
+                cmbInterfaces.SelectedIndex = cmbInterfaces.FindStringExact("IComparable (System)")
+                Control(Of Button)(f, "cmdOK").PerformClick()
+            End Sub)
+
+        NewEngine(oIde, oSettings).ImplementInterface()
+
+        Dim sText As String = oIde.ActiveText.Replace(vbCr, "")
+        Assert.Empty(aMessages)
+        Assert.Contains("Public Function CompareTo(ByVal obj As Object) As Integer _" & vbLf &
+                        "        Implements System.IComparable.CompareTo" & vbLf, sText)
+    End Sub
+
+    <Fact>
     Public Sub MemberOverrideWritesTheOverrideOfTheBaseMemberChosen()
         Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
         Dim aListed As New List(Of String)
