@@ -1052,7 +1052,7 @@ Partial Friend Class StronglyTypedCollection
             sSParameterName = GetStdParamName("Array", m_BaseName)
             sSParameterName2 = GetStdParamName("Index", "System.Int32")
             sSMethodCopyTo &= sReturnAccessMod & " Sub CopyTo(ByVal " & sSParameterName & "() As " & m_BaseName & ", " & sSParameterName2 & " As Integer)" & Environment.NewLine & _
-                        "    " & m_ListName & ".CopyTo(" & sSParameterName & ", " & sSParameterName2 & ")" & Environment.NewLine & _
+                        "    " & m_ListName & IIf(m_bCollectionBased, "", ".Values").ToString() & ".CopyTo(" & sSParameterName & ", " & sSParameterName2 & ")" & Environment.NewLine & _
                         "End Sub" & Environment.NewLine & _
                         Environment.NewLine
 
@@ -1230,7 +1230,7 @@ Partial Friend Class StronglyTypedCollection
                     sOnGet &= "Protected Overrides Function OnGet(ByVal " & sSParamIdxKey & " As Object, " & sSParamOldNew & " As Object) As Object" & Environment.NewLine & _
                                    "    ' TODO : You can add code here to impose restrictions on the type of objects." & Environment.NewLine & _
                                    "    ' that are accepted into the collection or perform other validations." & Environment.NewLine & _
-                                   "    Return Dictionary(" & sSParamIdxKey & ")" & Environment.NewLine & _
+                                   "    Return " & sSParamOldNew & Environment.NewLine & _
                                    "End Function" & Environment.NewLine & _
                                    Environment.NewLine
                 End If
@@ -1882,7 +1882,7 @@ Partial Friend Class StronglyTypedCollection
             ' base method rather than a replacement.
             sSMethodCopyTo &= "public void CopyTo(" & NewParameter(sSParameterName1, m_BaseName & "[]") & ", " & NewParameter(sSParameterName2, "int") & ")" & Environment.NewLine & _
                         "{" & Environment.NewLine & _
-                        "    " & m_ListName & ".CopyTo(" & sSParameterName1 & ", " & sSParameterName2 & ");" & Environment.NewLine & _
+                        "    " & m_ListName & IIf(m_bCollectionBased, "", ".Values").ToString() & ".CopyTo(" & sSParameterName1 & ", " & sSParameterName2 & ");" & Environment.NewLine & _
                         "}" & Environment.NewLine & _
                         Environment.NewLine
 
@@ -2060,7 +2060,7 @@ Partial Friend Class StronglyTypedCollection
                                    "{" & Environment.NewLine & _
                                    "    // TODO : You can add code here to impose restrictions on the type of objects." & Environment.NewLine & _
                                    "    // that are accepted into the collection or perform other validations." & Environment.NewLine & _
-                                   "    return Dictionary[" & sSParamIdxKey & "];" & Environment.NewLine & _
+                                   "    return " & sSParamOldNew & ";" & Environment.NewLine & _
                                    "}" & Environment.NewLine & _
                                    Environment.NewLine
                 End If
