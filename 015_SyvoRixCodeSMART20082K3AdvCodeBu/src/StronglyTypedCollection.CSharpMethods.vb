@@ -178,7 +178,7 @@ Partial Friend Class StronglyTypedCollection
                                     NewParameter(sParams2, "int") & _
                                     ")" & System.Environment.NewLine & _
                        "{" & System.Environment.NewLine & _
-                       "    " & m_ListName & ".CopyTo(" & sParams & _
+                       "    " & m_ListName & IIf(m_bCollectionBased, "", ".Values").ToString() & ".CopyTo(" & sParams & _
                                     ", " & _
                                     sParams2 & ");" & System.Environment.NewLine & _
                        "}" & System.Environment.NewLine & System.Environment.NewLine
