@@ -231,7 +231,7 @@ Partial Friend Class StronglyTypedCollection
             parameterName = "destArray"
             value1Name = "index"
             copyToText += spacer + " Sub CopyTo(ByVal " + parameterName + "() As " + m_BaseName + ", " + value1Name + " As Integer)" + Environment.NewLine + _
-                            "    " + m_ListName + ".CopyTo(" + parameterName + ", " + value1Name + ")" + Environment.NewLine + _
+                            "    " + m_ListName + IIf(m_bCollectionBased, "", ".Values").ToString() + ".CopyTo(" + parameterName + ", " + value1Name + ")" + Environment.NewLine + _
                             "End Sub" + Environment.NewLine + Environment.NewLine
 
             ' IndexOf and Insert are meaningful only with positions, so they are produced only
@@ -405,7 +405,7 @@ Partial Friend Class StronglyTypedCollection
                         onGet += "Protected Overrides Function OnGet(ByVal " + parameterName + " As Object, " + currentValueName + " As Object) As Object" + Environment.NewLine + _
                                         "    ' TODO : You can add code here to impose restrictions on the type of objects." + Environment.NewLine + _
                                         "    ' that are accepted into the collection or perform other validations." + Environment.NewLine + _
-                                        "    Return Dictionary(" + parameterName + ")" + Environment.NewLine + _
+                                        "    Return " + currentValueName + Environment.NewLine + _
                                         "End Function" + Environment.NewLine + Environment.NewLine
                     End If
                 End If
