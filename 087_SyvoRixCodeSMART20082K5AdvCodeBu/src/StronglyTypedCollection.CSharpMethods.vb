@@ -96,10 +96,10 @@ Partial Friend Class StronglyTypedCollection
             m_Param1 = "destArray"
             m_Param2 = "index"
             ' CopyTo is emitted in both forms. The destination is typed as an m_BaseName array and
-            ' is passed straight through to the list's CopyTo.
+            ' is passed straight through to the list's CopyTo, or to the dictionary's Values.
             CsCopyTo &= "public void CopyTo(" & NewParameter(m_Param1, m_BaseName & "[]") & ", " & NewParameter(m_Param2, "int") & ")" & Environment.NewLine & _
             "{" & Environment.NewLine & _
-            "    " & m_ListName & ".CopyTo(" & m_Param1 & ", " & m_Param2 & ");" & Environment.NewLine & _
+            "    " & m_ListName & IIf(m_bCollectionBased, "", ".Values").ToString() & ".CopyTo(" & m_Param1 & ", " & m_Param2 & ");" & Environment.NewLine & _
             "}" & Environment.NewLine & Environment.NewLine
 
             '*********************************************************************
@@ -332,7 +332,7 @@ Partial Friend Class StronglyTypedCollection
                     "{" & Environment.NewLine & _
                     "    // TODO : You can add code here to impose restrictions on the type of objects." & Environment.NewLine & _
                     "    // that are accepted into the collection or perform other validations." & Environment.NewLine & _
-                    "    return Dictionary[" & m_Param1 & "];" & Environment.NewLine & _
+                    "    return " & m_Param2 & ";" & Environment.NewLine & _
                     "}" & Environment.NewLine & Environment.NewLine
                 End If
 
