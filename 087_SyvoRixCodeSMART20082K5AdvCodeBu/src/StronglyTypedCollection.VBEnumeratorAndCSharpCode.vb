@@ -29,7 +29,7 @@ Partial Friend Class StronglyTypedCollection
             Else
                 sOut &= "Public Sub New(" & sVar & " As " & m_CollectionName & ")" & Environment.NewLine
                 sOut &= "    MyBase.New()" & Environment.NewLine
-                sOut &= "    Me." & sBase & " = CType(" & sVar & ", System.Collections.IDictionaryEnumerator)" & Environment.NewLine
+                sOut &= "    Me." & sBase & " = CType(" & sVar & ", System.Collections.IDictionary).GetEnumerator" & Environment.NewLine
                 sOut &= "End Sub" & Environment.NewLine
             End If
 
