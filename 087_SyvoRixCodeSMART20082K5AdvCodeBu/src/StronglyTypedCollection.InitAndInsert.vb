@@ -72,7 +72,7 @@ Partial Friend Class StronglyTypedCollection
 				If activeSolutionProjects.Length > 0 Then
 					objProject = DirectCast(activeSolutionProjects.GetValue(0), EnvDTE.Project)
 				Else
-					objProject = m_DteMain.Solution.Projects.Item(0)
+					objProject = m_DteMain.Solution.Projects.Item(1)
 				End If
 			Catch
 				objProject = Nothing
