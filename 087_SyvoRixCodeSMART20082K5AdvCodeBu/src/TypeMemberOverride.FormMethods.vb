@@ -139,8 +139,8 @@ Partial Friend Class TypeMemberOverride
 
         Try
 
-            ' The whole insertion forms one undo step. Errors inside are swallowed by the
-            ' empty Catch, and the Finally always closes the context.
+            ' The whole insertion forms one undo step. Errors inside are shown by the
+            ' Catch, and the Finally always closes the context.
             m_dteMain.UndoContext.Open("Implement member override for: " & m_CodeType.Name, False)
 
             sCode = ""
@@ -174,8 +174,8 @@ Partial Friend Class TypeMemberOverride
             oDoc.MoveToLineAndOffset(iLine, 1)
             oDoc.ActivePoint.TryToShow(vsPaneShowHow.vsPaneShowCentered)
 
-        Catch
-
+        Catch ex As Exception
+            Utils.ExceptionMessage("Exception while inserting the member override code", ex)
         Finally
             m_dteMain.UndoContext.Close()
 
@@ -700,6 +700,7 @@ Partial Friend Class TypeMemberOverride
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             oTmrDelayedHint.Stop()
