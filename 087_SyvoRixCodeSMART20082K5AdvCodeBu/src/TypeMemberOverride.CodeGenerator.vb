@@ -460,11 +460,9 @@ Partial Friend Class TypeMemberOverride
                 Return tpReturn
             End Try
 
-            ' LoadFrom is outside the Try, so a reference that cannot be loaded ends the search
-            ' with an exception.
             For Each ref In p.References
-                assMine = Assembly.LoadFrom(ref.Path)
                 Try
+                    assMine = Assembly.LoadFrom(ref.Path)
                     tpFound = assMine.GetType(ceX.FullName)
                 Catch
                     tpFound = Nothing
