@@ -406,8 +406,8 @@ Partial Friend Class TypeMemberOverride
                 If Not cfF Is Nothing Then
                     ' Get access & check if is overridable! (not shared!)
                     Try
-                        ' If function is not shared and its access modifiers are "Public" or "Protected" or "Protected Friend".
-                        If (cfF.IsShared = False) AndAlso ((cfF.Access = vsCMAccess.vsCMAccessPublic) Or (cfF.Access = vsCMAccess.vsCMAccessProtected) Or (cfF.Access = vsCMAccess.vsCMAccessProjectOrProtected)) Then
+                        ' If function is overridable, not shared and its access modifiers are "Public" or "Protected" or "Protected Friend".
+                        If cfF.CanOverride AndAlso (cfF.IsShared = False) AndAlso ((cfF.Access = vsCMAccess.vsCMAccessPublic) Or (cfF.Access = vsCMAccess.vsCMAccessProtected) Or (cfF.Access = vsCMAccess.vsCMAccessProjectOrProtected)) Then
                             bRes = True
                         End If
                     Catch ex As Exception

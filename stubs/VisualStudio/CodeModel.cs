@@ -551,6 +551,11 @@ namespace VisualStudioStandIn
             get { return Has("abstract") || Has("MustOverride") || (Parent as CodeElement)?.Kind == vsCMElement.vsCMElementInterface; }
         }
 
+        public bool CanOverride
+        {
+            get { return node is Cs.AccessorDeclarationSyntax || node is Vb.AccessorBlockSyntax ? ((CodeElement)Parent).CanOverride : (Has("abstract") || Has("MustOverride") || Has("virtual") || Has("Overridable") || Has("override") || Has("Overrides")) && !Has("sealed") && !Has("NotOverridable") || (Parent as CodeElement)?.Kind == vsCMElement.vsCMElementInterface; }
+        }
+
         public EnvDTE80.vsCMOverrideKind OverrideKind
         {
             get
