@@ -279,9 +279,9 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 				End Select
 				If Not cfX Is Nothing Then
 					Try
-						' Overridable here means non-shared and Public, Protected or Protected
-						' Friend; any exception leaves the result False.
-						If Not cfX.IsShared AndAlso (cfX.Access = vsCMAccess.vsCMAccessPublic Or _
+						' Overridable here means overridable, non-shared and Public, Protected or
+						' Protected Friend; any exception leaves the result False.
+						If cfX.CanOverride AndAlso Not cfX.IsShared AndAlso (cfX.Access = vsCMAccess.vsCMAccessPublic Or _
 						cfX.Access = vsCMAccess.vsCMAccessProtected Or cfX.Access = vsCMAccess.vsCMAccessProjectOrProtected) Then
 							bReturn = True
 						End If
@@ -344,9 +344,20 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 					' a same-named member with a different signature makes this True.
 					If ceX.Name = ceOther.Name Then
 						Try
-							' A same-named member that is not a function fails the cast, gets an
+							' A property is read through its getter or setter, as cfX is. Any other
+							' same-named member that is not a function fails the cast, gets an
 							' empty signature and so counts as different.
-							sSig2 = CType(ceOther, CodeFunction).Prototype(EnvDTE.vsCMPrototype.vsCMPrototypeUniqueSignature)
+							If ceOther.Kind = vsCMElement.vsCMElementProperty Then
+								Dim cfOther As CodeFunction = Nothing
+								Try
+									cfOther = CType(ceOther, CodeProperty).Getter
+								Catch
+								End Try
+								If cfOther Is Nothing Then cfOther = CType(ceOther, CodeProperty).Setter
+								sSig2 = cfOther.Prototype(EnvDTE.vsCMPrototype.vsCMPrototypeUniqueSignature)
+							Else
+								sSig2 = CType(ceOther, CodeFunction).Prototype(EnvDTE.vsCMPrototype.vsCMPrototypeUniqueSignature)
+							End If
 						Catch
 							sSig2 = ""
 						End Try
