@@ -433,9 +433,9 @@ Partial Friend Class TypeMemberOverride
                 If oParams.GetLength(0) = 0 Then Return ""
 
                 For Each oParm In oParams
-                    sParamType = TypeName(oParm.ParameterType.FullName)
+                    sParamType = TypeName(oParm.ParameterType.ToString())
                     If LangType = ELanguageType.eltVBasic Then
-                        If oParm.IsOut Then
+                        If oParm.IsOut AndAlso Not sParamType.EndsWith("&") Then
                             sParams &= "ByRef "
                         End If
                         If sParamType.EndsWith("[]") Then
@@ -452,7 +452,8 @@ Partial Friend Class TypeMemberOverride
                         sParams &= ", "
                     Else
                         If oParm.IsOut Then
-                            sParams &= "ref "
+                            sParams &= "out "
+                            sParamType = sParamType.Replace("&", "")
                         ElseIf sParamType.IndexOf("&") > 0 Then
                             sParams &= "ref "
                             ' For C#, a by-reference type becomes a ref prefix with the "&"
