@@ -195,8 +195,8 @@ Partial Friend Class TypeMemberOverride
                                 '   Watch for out and ref parameters 
                                 '------------------------------
                                 If prmX.IsOut Then
-                                    sTemp &= "ref "
-                                ElseIf TypeName(prmX.ParameterType.FullName).IndexOf("&") > 0 Then
+                                    sTemp &= "out "
+                                ElseIf prmX.ParameterType.IsByRef Then
                                     sTemp &= "ref "
                                 End If
                                 sTemp &= prmX.Name & ", "
@@ -359,7 +359,7 @@ Partial Friend Class TypeMemberOverride
                         '   We do not want to try to implement private properties here
                         '------------------------------
                         Try
-                            miGet = tThis.GetMethod("get_" & mmX.Name)
+                            miGet = tThis.GetMethod("get_" & mmX.Name, System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.NonPublic)
                         Catch
                         End Try
 
@@ -374,7 +374,7 @@ Partial Friend Class TypeMemberOverride
                         End If
 
                         Try
-                            miSet = tThis.GetMethod("set_" & mmX.Name)
+                            miSet = tThis.GetMethod("set_" & mmX.Name, System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.NonPublic)
                         Catch
                         End Try
 
@@ -400,7 +400,7 @@ Partial Friend Class TypeMemberOverride
                         '   Need to wrap these in a try catch as the methods do not exist for MS Interfaces!
                         '------------------------------
                         Try
-                            miAdd = tThis.GetMethod("add_" & mmX.Name)
+                            miAdd = tThis.GetMethod("add_" & mmX.Name, System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.NonPublic)
 
                         Catch
                         End Try
@@ -415,7 +415,7 @@ Partial Friend Class TypeMemberOverride
                         End If
 
                         Try
-                            miRemove = tThis.GetMethod("remove_" & mmX.Name)
+                            miRemove = tThis.GetMethod("remove_" & mmX.Name, System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.NonPublic)
                         Catch
                         End Try
                         If Not miRemove Is Nothing Then
