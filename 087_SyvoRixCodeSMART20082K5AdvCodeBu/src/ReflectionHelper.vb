@@ -51,12 +51,11 @@ Partial Class TypeMemberOverride
 
                         Dim oM As MethodInfo = Nothing
                         Dim om_set As MethodInfo = Nothing
-                        ' GetMethod by name searches public methods only and throws
-                        ' AmbiguousMatchException when several methods share the name. In
-                        ' either case, a non-public or ambiguous accessor leaves oM as
-                        ' Nothing.
+                        ' GetMethod finds public and non-public methods here and throws
+                        ' AmbiguousMatchException when several methods share the name; an
+                        ' ambiguous accessor leaves oM as Nothing.
                         Try
-                            oM = pM.DeclaringType.GetMethod("get_" & pM.Name)
+                            oM = pM.DeclaringType.GetMethod("get_" & pM.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
                             'Nothing
                         End Try
@@ -68,7 +67,7 @@ Partial Class TypeMemberOverride
                         End If
 
                         Try
-                            om_set = pM.DeclaringType.GetMethod("set_" & pM.Name)
+                            om_set = pM.DeclaringType.GetMethod("set_" & pM.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
                             'Nothing
                         End Try
