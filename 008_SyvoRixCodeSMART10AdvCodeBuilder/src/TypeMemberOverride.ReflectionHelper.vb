@@ -643,7 +643,7 @@ Partial Friend Class TypeMemberOverride
                 If (oParams.GetLength(0) = 0) Then Return ""
 
                 For Each oPR As Reflection.ParameterInfo In oParams
-                    sType = TypeName(oPR.ParameterType.FullName)
+                    sType = TypeName(oPR.ParameterType.ToString())
 
                     If LangType = ELanguageType.eltVBasic Then
                         If oPR.IsOut AndAlso Not sType.EndsWith("&") Then
