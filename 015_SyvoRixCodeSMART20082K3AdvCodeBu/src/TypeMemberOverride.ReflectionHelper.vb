@@ -538,7 +538,7 @@ Partial Friend Class TypeMemberOverride
 
                         For Each moParam In moParamArray
 
-                            sPT = TypeName(moParam.ParameterType.FullName)
+                            sPT = TypeName(moParam.ParameterType.ToString())
 
                             ' vb.net
                             If LangType = ELanguageType.eltVBasic Then
