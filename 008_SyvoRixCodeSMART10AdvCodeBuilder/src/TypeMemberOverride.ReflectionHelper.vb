@@ -294,7 +294,7 @@ Partial Friend Class TypeMemberOverride
                                 sCode = _
                                          sXmlComment & _
                                          sAccess & sModifier & _
-                                         "Property " & sName & "() As " & sReturnType & System.Environment.NewLine & _
+                                         "Property " & sName & "(" & sParams & ") As " & sReturnType & System.Environment.NewLine & _
                                          "Get" & System.Environment.NewLine & _
                                          sBody & System.Environment.NewLine & _
                                          "End Get" & System.Environment.NewLine & _
@@ -307,7 +307,7 @@ Partial Friend Class TypeMemberOverride
                                 sCode = _
                                          sXmlComment & _
                                          sAccess & sModifier & _
-                                         "ReadOnly Property " & sName & "() As " & sReturnType & System.Environment.NewLine & _
+                                         "ReadOnly Property " & sName & "(" & sParams & ") As " & sReturnType & System.Environment.NewLine & _
                                          "Get" & System.Environment.NewLine & _
                                          sBody & System.Environment.NewLine & _
                                          "End Get" & System.Environment.NewLine & _
@@ -318,7 +318,7 @@ Partial Friend Class TypeMemberOverride
                                 sCode = _
                                          sXmlComment & _
                                          sAccess & sModifier & _
-                                         "WriteOnly Property " & sName & "() As " & sReturnType & System.Environment.NewLine & _
+                                         "WriteOnly Property " & sName & "(" & sParams & ") As " & sReturnType & System.Environment.NewLine & _
                                          "Set (Value As " & sReturnType & ")" & System.Environment.NewLine & System.Environment.NewLine & _
                                          "End Set" & System.Environment.NewLine & _
                                          "End Property"
@@ -635,11 +635,11 @@ Partial Friend Class TypeMemberOverride
                 Catch
                 End Try
 
-                ' Properties and unresolved events produce an empty list.
-                If oMX Is Nothing Then Return ""
+                ' Unresolved events produce an empty list; a property gives its index parameters.
+                If oMX Is Nothing AndAlso mmX.MemberType <> MemberTypes.Property Then Return ""
 
                 Dim oParams As ParameterInfo()
-                oParams = oMX.GetParameters()
+                If oMX Is Nothing Then oParams = CType(mmX, PropertyInfo).GetIndexParameters() Else oParams = oMX.GetParameters()
                 If (oParams.GetLength(0) = 0) Then Return ""
 
                 For Each oPR As Reflection.ParameterInfo In oParams
