@@ -71,13 +71,12 @@ Partial Friend Class TypeMemberOverride
                             Dim oProperty As PropertyInfo = DirectCast(mmI, PropertyInfo)
                             If oProperty.CanRead And oProperty.CanWrite Then
                                 ' Only the getter receives the generated body; the setter is left
-                                ' empty between two line breaks. VB properties always get "()"
-                                ' because GetParamsString never returns index parameters.
+                                ' empty between two line breaks.
                                 strBodyDef = _
                                     strXMLComments & _
                                     strAccess & _
                                     strModifier & _
-                                    "Property " & strName & "() As " & strReturnType & Environment.NewLine & _
+                                    "Property " & strName & "(" & strParams & ") As " & strReturnType & Environment.NewLine & _
                                     "Get" & Environment.NewLine & _
                                     strBody & Environment.NewLine & _
                                     "End Get" & Environment.NewLine & _
@@ -89,7 +88,7 @@ Partial Friend Class TypeMemberOverride
                                     strXMLComments & _
                                     strAccess & _
                                     strModifier & _
-                                    "ReadOnly Property " & strName & "() As " & strReturnType & Environment.NewLine & _
+                                    "ReadOnly Property " & strName & "(" & strParams & ") As " & strReturnType & Environment.NewLine & _
                                     "Get" & Environment.NewLine & _
                                     strBody & Environment.NewLine & _
                                     "End Get" & Environment.NewLine & _
@@ -99,7 +98,7 @@ Partial Friend Class TypeMemberOverride
                                     strXMLComments & _
                                     strAccess & _
                                     strModifier & _
-                                    "WriteOnly Property " & strName & "() As " & strReturnType & Environment.NewLine & _
+                                    "WriteOnly Property " & strName & "(" & strParams & ") As " & strReturnType & Environment.NewLine & _
                                     "Set (Value As " & strReturnType & ")" & Environment.NewLine & Environment.NewLine & _
                                     "End Set" & Environment.NewLine & _
                                     "End Property"
@@ -414,8 +413,7 @@ Partial Friend Class TypeMemberOverride
                             Dim oEventInfo As EventInfo = DirectCast(mmX, EventInfo)
                             ' An event's parameter list comes from its public add accessor, so an
                             ' event stub gets the single delegate parameter that accessor takes.
-                            ' Properties fall to Case Else, so their index parameters are never
-                            ' emitted.
+                            ' A property gives its index parameters.
                             oMethodInfo = oEventInfo.DeclaringType.GetMethod("add_" & oEventInfo.Name)
                         Case Else
                     End Select
@@ -424,9 +422,9 @@ Partial Friend Class TypeMemberOverride
 
                 End Try
 
-                If oMethodInfo Is Nothing Then Return ""
+                If oMethodInfo Is Nothing AndAlso mmX.MemberType <> MemberTypes.Property Then Return ""
 
-                oParams = oMethodInfo.GetParameters()
+                If oMethodInfo Is Nothing Then oParams = DirectCast(mmX, PropertyInfo).GetIndexParameters() Else oParams = oMethodInfo.GetParameters()
 
                 ' A method with no parameters yields the empty string, which GetFullBody wraps as
                 ' "()".
