@@ -598,8 +598,7 @@ Partial Friend Class TypeMemberOverride
                 tpY = tpX
 
                 ' The letters act as sort prefixes: classes, then interfaces, then value
-                ' types, then the rest. The checks run in this order, and an enum is also a
-                ' value type, so it gets "c".
+                ' types, then the rest. An enum is also a value type, so it is checked first.
                 If tpY.IsClass Then
                     Return "a"
                 End If
@@ -609,12 +608,12 @@ Partial Friend Class TypeMemberOverride
                     Return "b"
                 End If
 
-                If tpY.IsValueType Then
-                    Return "c"
-                End If
-
                 If tpY.IsEnum Then
                     Return "d"
+                End If
+
+                If tpY.IsValueType Then
+                    Return "c"
                 End If
 
                 Return "k"
