@@ -240,10 +240,10 @@ Partial Class TypeMemberOverride
                     Return "a"
                 ElseIf tpT.IsInterface = True Then
                     Return "b"
-                ElseIf tpT.IsValueType = True Then
-                    Return "c"
                 ElseIf tpT.IsEnum = True Then
                     Return "d"
+                ElseIf tpT.IsValueType = True Then
+                    Return "c"
                 Else
                     Return "k"
                 End If
