@@ -366,6 +366,31 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
     End Sub
 
     <Fact>
+    Public Sub MemberOverrideOffersOnlyTheOverridableMembersOfABaseInTheSource()
+        Dim oIde As StandInIde = OpenIde(".cs", "namespace Shop" & vbCrLf & "{" & vbCrLf &
+            "    public class Shape" & vbCrLf & "    {" & vbCrLf &
+            "        public void Draw() { }" & vbCrLf &
+            "        public virtual void Move() { }" & vbCrLf & "    }" & vbCrLf &
+            "    public class Circle : Shape" & vbCrLf & "    {" & vbCrLf & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, 10, 1)
+        Dim aListed As New List(Of String)
+        Dim aMessages As List(Of String) = WhenShown("TypeMemberOverride",
+            Sub(f)
+                ' A method that isn't virtual can't be overridden, so only Move is offered.
+                For Each oItem As ListViewItem In Control(Of ListView)(f, "lst").Items
+                    aListed.Add(oItem.Text)
+                    oItem.Checked = True
+                Next
+                Control(Of Button)(f, "btnInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementMemberOverride()
+
+        Assert.Empty(aMessages)
+        Assert.Equal({"Move()"}, aListed)
+        Assert.DoesNotContain("override void Draw", oIde.ActiveText)
+    End Sub
+
+    <Fact>
     Public Sub StronglyTypedCollectionOfTheClassIsWrittenWithItsIndexer()
         Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
         Dim sCollectionName As String = Nothing
