@@ -140,6 +140,26 @@ Public Class SyvoRixCodeSMART20082K3AdvCodeBuTests
     End Sub
 
     <Fact>
+    Public Sub StronglyTypedCollectionOverADictionaryGetsCopiesAndEnumeratesItsValues()
+        Dim sText As String = RunBuilder("Customer.cs", S_CS_SOURCE, "StronglyTypedCollection", _
+            Sub(frm)
+                Find(Of TextBox)(frm, "txtBaseName").Text = "Order"
+                Find(Of ComboBox)(frm, "cmbBaseClass").SelectedIndex = 1
+                Find(Of CheckBox)(frm, "chkImplementValidations").Checked = True
+                Find(Of CheckBox)(frm, "chkOnGet").Checked = True
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.InsertCollectionClass())
+        ' OnGet hands back the value that the dictionary read (reading it again would call OnGet again), CopyTo
+        ' copies the values (not the key/value entries) and the enumerator takes the dictionary's enumerator.
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Contains("return oCurrentValue;", asLines)
+        Assert.Contains("Dictionary.Values.CopyTo(Array, iIndex);", asLines)
+        Assert.Contains("this.BaseEnumerator = ((System.Collections.IDictionary) Mappings).GetEnumerator();", asLines)
+    End Sub
+
+    <Fact>
     Public Sub MemberOverrideWritesTheChosenOverride()
         Dim asShown As New List(Of String)
         Dim sText As String = RunBuilder("Shop.vb", S_VB_SOURCE, "TypeMemberOverride", _
