@@ -660,15 +660,19 @@ Partial Private Class CCsAddin
         On Error Resume Next
         '
         Dim iComnd As Command, oEnum As System.Collections.IEnumerator = g_dteMain.Commands.GetEnumerator
+        Dim oStale As New System.Collections.ArrayList
         '
         While oEnum.MoveNext
             iComnd = CType(oEnum.Current, EnvDTE.Command)
             '
             If iComnd.Name.StartsWith("AxtCsG2Connector.Connect.") Then
-                iComnd.Delete()
+                oStale.Add(iComnd)
             End If
             '
         End While
+        For Each iComnd In oStale
+            iComnd.Delete()
+        Next
         '
         If TypeOf oEnum Is IDisposable Then CType(oEnum, IDisposable).Dispose()
         '
