@@ -135,9 +135,9 @@ Friend Class CodeFlow
     End Property
 
     Private Sub InsureCreated()
-        ' A Static local in an instance method is per instance. It is set even after a failed
-        ' creation, so each instance tries once, and ShowWindow after Shutdown does not
-        ' recreate.
+        ' A Static local in an instance method is per instance. It is set only after a
+        ' successful creation, so a failed creation is tried again, and ShowWindow after
+        ' Shutdown does not recreate.
         Static bHasRun As Boolean = False
 
         If bHasRun Then Exit Sub
@@ -158,10 +158,12 @@ Friend Class CodeFlow
                 End Try
             End If
             oTabImages = Nothing
+            bHasRun = True
         Catch e As Exception
+            m_wndCodeFlow = Nothing
+            m_oCodeFlowCOM = Nothing
             Utils.ExceptionMessage("Exception while creating the 'Code Flow' objects.", e)
         End Try
-        bHasRun = True
     End Sub
 
     Public Sub ShowWindow()
