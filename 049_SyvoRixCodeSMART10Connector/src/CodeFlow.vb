@@ -50,14 +50,15 @@ Class CodeFlow
                         SyvoRix.CodeSMART10.Globals.Utils.ExceptionMessage("Exception while setting the 'Code Flow' tab image.", oEx)
                     End Try
                 End If
+                ' This is set only when creation succeeded, so a failed creation is attempted
+                ' again. After Shutdown, m_oCodeFlowCOM stays Nothing, and ShowWindow and Parse
+                ' do nothing.
+                s_bInitialized = True
             Catch Ex As Exception
+                m_wndCodeFlow = Nothing
+                m_oCodeFlowCOM = Nothing
                 SyvoRix.CodeSMART10.Globals.Utils.ExceptionMessage("Exception while creating the 'Code Flow' objects.", Ex)
             End Try
-
-            ' This is set even when creation failed, so creation is attempted once per instance.
-            ' After a failure or Shutdown, m_oCodeFlowCOM stays Nothing, and ShowWindow and Parse
-            ' do nothing.
-            s_bInitialized = True
         End If
     End Sub
 
