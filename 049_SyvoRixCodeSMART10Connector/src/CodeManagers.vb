@@ -75,5 +75,6 @@ Class CodeManagers
             g_oAutoText = New CodeSMART10.Various.SubsystemAutoText.AutoText(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace, g_oCodeEngine)
         End If
 
+        oStatusBar.SetText("Ready")
     End Sub
 End Class
