@@ -145,6 +145,7 @@ Friend Class CToolWindowsManagement
     Private WithEvents m_oDebuggerEvents As EnvDTE.DebuggerEvents
     Private m_CanSaveToolwindowStates As Boolean = True
     Private m_CanCheckToolwindowStates As Boolean = True
+    Private m_bToolwindowStatesSaved As Boolean = False
     Private m_wdCodeExplorer As ToolWindow
     Private m_wdFind1 As ToolWindow
     Private m_wdFind2 As ToolWindow
@@ -214,6 +215,7 @@ Friend Class CToolWindowsManagement
     Public Sub SaveState()
         'On Error Resume Next
         If Not m_bCanProcessToolwindows Then Exit Sub
+        m_bToolwindowStatesSaved = True
         If Not g_oSolExp Is Nothing Then m_wdCodeExplorer.SaveState(g_oSolExp.Window)
         If Not g_oCodeFlow Is Nothing Then m_wdCodeFlow.SaveState(g_oCodeFlow.Window)
         m_wdXMLAnalyzer.SaveState(g_oXMLAnalyzer.Window)
@@ -357,7 +359,7 @@ Friend Class CToolWindowsManagement
     ''' Leaving debugging restores the saved layout and re-arms both flags.
     ''' </summary>
     Private Sub m_oDebuggerEvents_OnEnterDesignMode(ByVal Reason As EnvDTE.dbgEventReason) Handles m_oDebuggerEvents.OnEnterDesignMode
-        RestoreState()
+        If m_bToolwindowStatesSaved Then RestoreState()
         m_CanSaveToolwindowStates = True
         m_CanCheckToolwindowStates = True
     End Sub
