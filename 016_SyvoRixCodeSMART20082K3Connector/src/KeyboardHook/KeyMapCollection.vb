@@ -272,6 +272,7 @@ AddIt:
                 If Not bAddit Then
                     Exit Sub 'No need to add the entry, or fiddle with what is already there.
                 End If
+                If m_KeyCollection.ContainsKey(MakeKey(KeyCode, Shift)) Then Exit Sub
                 'When we get here we have a current KeyData object that has the same sChar as iAscii, but not
                 'the same key.  This didn't initially seem to be a problem with additional mapped characters
                 'like '{', '}' ,':' and '|', but now it seems correcting the KeyData entry in such cases results
@@ -288,8 +289,7 @@ AddIt:
                 iDe.Shift = Shift
                 iDe.Key = MakeKey(KeyCode, Shift)
                 ' The same KeyData object stays under its old key too, so both keys resolve to it
-                ' with the new codes. If the new key already exists, Add throws after the fields
-                ' have changed.
+                ' with the new codes.
                 m_KeyCollection.Add(iDe.Key, iDe)
             Catch
             End Try
