@@ -954,7 +954,7 @@ ProgId("AxtCs2008_2K3.Connect")> Public Class Connect
                 Else
                     g_oDBEngine = New DAO.DBEngine
                     Try
-                        g_oWorkspace = g_oDBEngine.CreateWorkspace("CodeSMART" & Format(Today, "hhmmsssss").Trim, "Admin", "")
+                        g_oWorkspace = g_oDBEngine.CreateWorkspace("CodeSMART" & Format(Now, "hhmmsssss").Trim, "Admin", "")
                     Catch oExc As Exception
                         Utils.ExceptionMessage("Exception while creating workspace.", oExc)
                         bFailed = True
