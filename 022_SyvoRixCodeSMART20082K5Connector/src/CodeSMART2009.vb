@@ -1675,7 +1675,7 @@ Partial Private Class CCsAddin
         Dim bError As Boolean = False
 
         Try
-            g_oWorkspace = my_dbengine.CreateWorkspace("CodeSMART" & Format(Today, "hhmmsssss").Trim, "Admin", "")
+            g_oWorkspace = my_dbengine.CreateWorkspace("CodeSMART" & Format(Now, "hhmmsssss").Trim, "Admin", "")
         Catch iEx As Exception
             bError = True
         End Try
