@@ -27,6 +27,7 @@ Class PositionValidity
         End If
 
         sX = epX.GetLines(epX.Line, epX.Line + 1)
+        If lColX > Len(sX) Then lColX = Len(sX)
         ' Tests the lowercased text before the caret. "    Dim " with the caret after the space
         ' matches, and " as " needs a space before it.
         sX = sX.Substring(0, lColX).ToLower()
@@ -193,6 +194,7 @@ Class PositionValidity
         End If
 
         sX = epX.GetLines(epX.Line, epX.Line + 1)
+        If lColX > Len(sX) Then Return False
 
         ' lColX - 1 is the 0-based index of the character just before the caret. Letters, digits
         ' and underscore count as part of a word.
