@@ -58,6 +58,7 @@ Namespace KeyboardHook
             If oKeyboardEvents IsNot Nothing Then
                 oKeyboardEvents = Nothing
             End If
+            If g_oEnvKeyoardEvents IsNot Nothing Then g_oEnvKeyoardEvents.Shutdown()
             oKeyboardEvents = New CKeyboardEvents()
             g_oEnvKeyoardEvents = New EnvKeyboardEvents(oCmdSpy)
         End Sub
