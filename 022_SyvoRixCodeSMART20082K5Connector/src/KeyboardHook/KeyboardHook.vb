@@ -13,6 +13,7 @@ Module KeyboardHook
     Public g_oEnvKeyboardEvents As EnvKeyboardEvents
     Public Sub InstallKeyboardHook()
         If oKeyboardEvents IsNot Nothing Then oKeyboardEvents = Nothing
+        If g_oEnvKeyboardEvents IsNot Nothing Then g_oEnvKeyboardEvents.Shutdown()
         ' The receiver is created before the event source, so the first event has a target.
         g_oEnvKeyboardEvents = New EnvKeyboardEvents
         oKeyboardEvents = New CyvaTor.CKeyboardEventsClass
