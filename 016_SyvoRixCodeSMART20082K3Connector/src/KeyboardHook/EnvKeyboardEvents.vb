@@ -895,7 +895,7 @@ Friend Class EnvKeyboardEvents
         ' A read-only file stays editable when it is under source control, or when in-memory
         ' editing of uncontrolled files is allowed.
         If Not bIsSavableDoc Then
-            If g_dteMain.SourceControl.IsItemUnderSCC(docX.ProjectItem.FileNames(1)) Then
+            If Not docX.ProjectItem Is Nothing AndAlso g_dteMain.SourceControl.IsItemUnderSCC(docX.ProjectItem.FileNames(1)) Then
                 bIsSavableDoc = True
             Else
                 bIsSavableDoc = m_bCanEditReadOnlyFiles
