@@ -233,10 +233,7 @@ Namespace KeyboardHook
 
                                                     ElseIf print_repsB <> -1 AndAlso print_repsA <> -1 Then
 
-                                                        ' AndAlso binds tighter than OrElse here, so 219 and
-                                                        ' 222 take this path even when m_sLang is empty.
-                                                        ' Only 57 also needs a language.
-                                                        If m_sLang.Trim.Length > 0 AndAlso print_repsB = 57 OrElse (print_repsB = 219 OrElse print_repsB = 222) Then
+                                                        If m_sLang.Trim.Length > 0 AndAlso (print_repsB = 57 OrElse print_repsB = 219 OrElse print_repsB = 222) Then
                                                             'CASE KEY IS '('  OR  '['  OR '"'
                                                             Dim IsLeftBracket As Boolean = CBool(IIf(print_repsA = 0, False, IIf(print_repsA = 1, True, False)))
                                                             GlobalTypes.g_oAutoBrackets.HandleBracket(m_tdActiveTextDocument, m_sLang, print_repsB, IsLeftBracket)
