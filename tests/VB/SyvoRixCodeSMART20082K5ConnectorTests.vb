@@ -125,6 +125,21 @@ Public Class SyvoRixCodeSMART20082K5ConnectorTests
     End Sub
 
     <Fact>
+    Public Sub StartupKeepsATeamDatabaseFolderOnANetworkShare()
+        Const S_KEY As String = "HKEY_CURRENT_USER\Software\SyvoRix\CodeSMART 2009 for VS.NET\Databases"
+        Microsoft.Win32.Registry.SetValue(S_KEY, "TeamDbPath", "\\server\share\")
+        Microsoft.Win32.Registry.SetValue(S_KEY, "TeamDbPathAlreadyVerified", "")
+        Try
+            Start("Sample.vb", S_VB)
+
+            Assert.Equal("\\server\share\", Microsoft.Win32.Registry.GetValue(S_KEY, "TeamDbPath", ""))
+            Assert.Equal("Done", Microsoft.Win32.Registry.GetValue(S_KEY, "TeamDbPathAlreadyVerified", ""))
+        Finally
+            Microsoft.Win32.Registry.SetValue(S_KEY, "TeamDbPath", "")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AGatedCommandThroughExecShowsTheEvaluationWarningAndLeavesTheDocument()
         Start("Sample.vb", S_VB)
 
