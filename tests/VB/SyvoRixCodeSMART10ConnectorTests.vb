@@ -141,6 +141,20 @@ Public Class SyvoRixCodeSMART10ConnectorTests
     End Sub
 
     <Fact>
+    Public Sub TheUISetupPassReleasesItsSettingsWhenItCompletes()
+        Start("Sample.vb", S_VB)
+        Shutdown()
+        m_oConnect = New Connect()
+        Dim aCustom As Array = New Object() {}
+
+        m_oConnect.OnConnection(m_oIde.Dte, Extensibility.ext_ConnectMode.ext_cm_UISetup, m_oIde.AddAddIn("AxtCS10.Connect", m_oConnect), aCustom)
+        m_oConnect.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_UISetupComplete, aCustom)
+        m_oConnect = Nothing
+
+        Assert.Null(GlobalField("g_oAppSettings_HKCU").GetValue(Nothing))
+    End Sub
+
+    <Fact>
     Public Sub ASecondStartInTheSameIdeKeepsOneCodeSMARTMenuWhoseControlsReachTheNewConnect()
         Start("Sample.vb", S_VB)
         Dim oMenuBar = CType(m_oIde.Dte.CommandBars, Microsoft.VisualStudio.CommandBars.CommandBars).ActiveMenuBar
