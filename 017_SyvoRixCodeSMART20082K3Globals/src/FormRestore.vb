@@ -232,8 +232,8 @@ Public Sub GetPosition(FormObject As System.Windows.Forms.Form)
 End Sub
 
 ''' <summary>
-''' Stores Location and Size as they are in the current window state, except that a minimized form
-''' stores its normal-state bounds.
+''' Stores Location and Size as they are in the current window state, except that a minimized or
+''' maximized form stores its normal-state bounds.
 ''' The state itself is stored as its integer value.
 ''' </summary>
 Public Sub SavePosition(FormObject As System.Windows.Forms.Form)
@@ -260,7 +260,7 @@ Public Sub SavePosition(FormObject As System.Windows.Forms.Form)
       rectForm.Location = FormObject.Location
       rectForm.Size = FormObject.Size
       wsState = FormObject.WindowState
-      If wsState = FormWindowState.Minimized Then
+      If wsState <> FormWindowState.Normal Then
         rectForm = FormObject.RestoreBounds
       End If
 
