@@ -240,8 +240,8 @@ Public Class FormRestore
     End Sub
 
     ''' <summary>
-    ''' Location and Size are whatever the form reports in its current state, so a maximized form
-    ''' stores its maximized bounds.
+    ''' Location and Size are whatever the form reports in its current state, except that a maximized
+    ''' or minimized form stores its normal-state bounds.
     ''' </summary>
     Public Sub SavePosition(ByVal FormObject As Form)
         Dim formname As String = ""
@@ -267,6 +267,7 @@ Public Class FormRestore
                 ' get the bounds
                 r.Location = FormObject.Location
                 r.Size = FormObject.Size
+                If FormObject.WindowState <> FormWindowState.Normal Then r = FormObject.RestoreBounds
                 Dim lngWindowstate As FormWindowState = FormObject.WindowState
                 With m_oAppSettings_HKCU
                     ' don't use m_oAppSettings_HKCU.Write ( URM_HOME, FormObject, KeyPath )
