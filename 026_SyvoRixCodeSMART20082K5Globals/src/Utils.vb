@@ -139,7 +139,7 @@ Public Class Utils
     If oE Is Nothing Then Return ""
     Dim oInner As System.Exception = oE.InnerException
     If Not oInner Is Nothing Then
-      Return System.Environment.NewLine & "INNER EXCEPTION: <" & oInner.GetType.ToString & ">, " & oInner.Message & GetInnerExceptionMessage(oInner.InnerException)
+      Return System.Environment.NewLine & "INNER EXCEPTION: <" & oInner.GetType.ToString & ">, " & oInner.Message & GetInnerExceptionMessage(oInner)
     End If
     Return ""
   End Function
@@ -210,7 +210,7 @@ Public Class Utils
     On Error Resume Next
     sLine = epX.GetText(epX.LineLength)
     On Error GoTo 0
-    While Right(sLine, 2).Equals(" _")
+    While Right(sLine, 2).Equals(" _") And epX.Line < epX.Parent.EndPoint.Line
       epX.LineDown()
       sLine = epX.GetText(epX.LineLength)
     End While
