@@ -168,7 +168,7 @@ Public Class Utils
 
         InnerException = e.InnerException
         If Not InnerException Is Nothing Then
-            Return Environment.NewLine + "INNER EXCEPTION: <" + InnerException.GetType().ToString() + ">, " + InnerException.Message + GetInnerExceptionMessage(InnerException.InnerException)
+            Return Environment.NewLine + "INNER EXCEPTION: <" + InnerException.GetType().ToString() + ">, " + InnerException.Message + GetInnerExceptionMessage(InnerException)
         Else
             Return String.Empty
         End If
@@ -251,7 +251,7 @@ Public Class Utils
         Catch
         End Try
 
-        Do While Right$(sLine, 2).Equals(" _")
+        Do While Right$(sLine, 2).Equals(" _") And epX.Line < epX.Parent.EndPoint.Line
 
             epX.LineDown()
             With epX
@@ -1134,6 +1134,7 @@ Public Class Utils
 
         Catch ex As Exception
             Utils.ExceptionMessage("There was an error creating the '" + sFileName + "' database.", ex)
+            Return False
         End Try
 
         Return True
