@@ -41,7 +41,7 @@ Public Class DAOWrapper
 
         fieldX = tableX.CreateField(Name, DataType, Size)
         fieldX.Attributes = Attributes
-        fieldX.OrdinalPosition = Nothing
+        fieldX.OrdinalPosition = CShort(tableX.Fields.Count)
         fieldX.Required = Required
         fieldX.DefaultValue = DefaultValue
         fieldX.ValidationRule = ValidationRule
