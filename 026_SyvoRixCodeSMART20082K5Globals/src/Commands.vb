@@ -343,8 +343,7 @@ Public Class DAOWrapper
         Dim fldX As DAO.Field = tableX.CreateField(Name, CType(DataType, DAO.DataTypeEnum), CType(Size, Integer))
         With fldX
             .Attributes = Attributes
-            ' Nothing converts to 0 for this numeric property.
-            .OrdinalPosition = Nothing
+            .OrdinalPosition = CShort(tableX.Fields.Count)
             .Required = Required
             .DefaultValue = DefaultValue
             .ValidationRule = ValidationRule
