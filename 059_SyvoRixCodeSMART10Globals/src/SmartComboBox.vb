@@ -40,7 +40,7 @@ Public Class SmartComboBox
             If KeyName.Length = 0 Then _
             Throw New SmartComboBoxException(S_ERR_InvalidKeyName)
             m_sKeyName = KeyName
-            If m_iMaxCount <= 0 Then _
+            If MaxCount <= 0 Then _
             Throw New SmartComboBoxException(S_ERR_InvalidMaxCount)
             m_iMaxCount = MaxCount
         End If
@@ -128,6 +128,9 @@ Public Class SmartComboBox
                 iIndex = m_oComboBox.FindStringExact(sItem)
                 If iIndex <> -1 Then .Items.RemoveAt(iIndex)
                 .Items.Add(sItem)
+                Do While .Items.Count > m_iMaxCount
+                    .Items.RemoveAt(0)
+                Loop
             End If
             ' Changing Items can alter the edit text, so the typed text is written back.
             .Text = sItem
