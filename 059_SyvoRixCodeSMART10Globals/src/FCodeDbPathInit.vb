@@ -208,9 +208,11 @@ Public Class FCodeDbPathInit
   End Sub
   '
   Private Overloads Sub FCodeDbPathInit_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-    ' Closing the window runs the same logic as OK with whichever option is checked, so a file or
-    ' folder dialog may open again. The close is not cancelled, so whatever m_sDbPath holds
-    ' afterwards is what ResolvePath returns.
-    cmdOK_Click(Nothing, Nothing)
+    ' Closing the window runs the same logic as OK only when the offline option is checked, since
+    ' browsing or creating must not start again once the dialog is dismissed. The close is not
+    ' cancelled, so whatever m_sDbPath holds afterwards is what ResolvePath returns.
+    If rdbOffline.Checked Then
+      cmdOK_Click(Nothing, Nothing)
+    End If
   End Sub
 End Class
