@@ -111,6 +111,7 @@ Public Class FColors
         AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
 
         m_oFormRestore.GetPosition(Me)
+        MyBase.OnLoad(e)
     End Sub
 
     Protected Overrides Sub OnClosing(ByVal e As CancelEventArgs)
