@@ -12,13 +12,13 @@ Partial Friend NotInheritable Class MySettings
             ' so that two threads racing here create only one MySettings.
             If m_Value Is Nothing Then
                 System.Threading.Monitor.Enter(m_SyncObject)
-                If m_Value Is Nothing Then
-                    Try
+                Try
+                    If m_Value Is Nothing Then
                         m_Value = New MySettings
-                    Finally
-                        System.Threading.Monitor.Exit(m_SyncObject)
-                    End Try
-                End If
+                    End If
+                Finally
+                    System.Threading.Monitor.Exit(m_SyncObject)
+                End Try
             End If
             Return m_Value
         End Get
