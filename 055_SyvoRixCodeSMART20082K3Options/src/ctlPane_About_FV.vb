@@ -239,6 +239,7 @@ Friend Class ctlPane_About_FV
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         ' Stop then Start restarts the 500 ms countdown, so only the last change within half a
@@ -248,8 +249,8 @@ Friend Class ctlPane_About_FV
     End Sub
 
     ''' <summary>
-    ''' A System.Timers.Timer with no SynchronizingObject raises Elapsed on a pool thread, so
-    ''' ShowHint handlers here may not run on the UI thread.
+    ''' The pane is the timer's SynchronizingObject, so Elapsed and the ShowHint handlers run on the
+    ''' UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next
