@@ -265,6 +265,14 @@ Partial Class FOptions
 
     End Sub
 
+    Private Function MatchesSearch(ByVal sText As String, ByVal sSearch As String) As Boolean
+        Try
+            Return sText.ToLower Like "*" & sSearch.ToLower & "*"
+        Catch
+            Return sText.ToLower.Contains(sSearch.ToLower)
+        End Try
+    End Function
+
 #End Region
 
 #Region "public methods"
@@ -304,6 +312,13 @@ Partial Class FOptions
             Globals.Utils.ExceptionMessage("Exception while saving the settings.", ex)
         End Try
 
+    End Sub
+
+    Private Sub FOptions_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If Not (oFont_Normal Is Nothing) Then oFont_Normal.Dispose()
+        If Not (oFont_Bold Is Nothing) Then oFont_Bold.Dispose()
+        oFont_Normal = Nothing
+        oFont_Bold = Nothing
     End Sub
 
     Public Sub FormLoadHelper(ByVal oDteMain As EnvDTE.DTE)
@@ -623,7 +638,7 @@ Partial Class FOptions
                     ' Like runs on lowercased text, so ?, # and [ ] in the search text act as Like
                     ' patterns rather than literals. A matching root is cloned with all its
                     ' children.
-                    If oNode.Text.ToLower Like "*" & sText.ToLower & "*" Then
+                    If MatchesSearch(oNode.Text, sText) Then
                         'Add root if root level text matches expression
 
                         oNewParent = oNode.Clone
@@ -645,7 +660,7 @@ Partial Class FOptions
 
                         For Each oChildNode In oNode.Nodes
 
-                            If oChildNode.Text.ToLower Like "*" & sText.ToLower & "*" Then
+                            If MatchesSearch(oChildNode.Text, sText) Then
 
                                 ' Contains checks this exact copy. The parent is therefore added
                                 ' at its first matching child and stays out when no child matches.
@@ -701,6 +716,7 @@ Partial Class FOptions
                     pnlControls.Visible = False
                     ' With no matches, both the pane area and the folder prompt are emptied.
                     Label1.Text = ""
+                    m_sLastNodeTag = ""
                 End If
 
                 ' Only one tree is active at a time; the selector stays hidden while a filter is
@@ -884,9 +900,13 @@ Partial Class FOptions
             ' Ignore
         End Try
 
-        ' Every activation reruns the filter. Returning to the dialog with a filter typed
-        ' re-selects the first match.
-        txtSearch_TextChanged(Nothing, Nothing)
+        ' Without a filter every activation reruns it; with one, the search tree's own selection
+        ' is applied again, so returning to the dialog keeps the chosen pane.
+        If Trim(txtSearch.Text).Length > 0 Then
+            If Not tvwSearch.SelectedNode Is Nothing Then tvwSearch_AfterSelect(Nothing, Nothing)
+        Else
+            txtSearch_TextChanged(Nothing, Nothing)
+        End If
     End Sub
 
     Private Sub ctlOptionsSelector1_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctlOptionsSelector1.Enter
