@@ -217,6 +217,13 @@ Friend Class FOptions
 
   End Sub
 
+  Private Sub FOptions_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    If Not (oFont_Normal Is Nothing) Then oFont_Normal.Dispose()
+    If Not (oFont_Bold Is Nothing) Then oFont_Bold.Dispose()
+    oFont_Normal = Nothing
+    oFont_Bold = Nothing
+  End Sub
+
   Public Sub FormLoadHelper(ByVal odteMain As EnvDTE80.DTE2)
 
     ' These two fonts mark the selected folder in the search tree: bold for the current folder,
@@ -430,6 +437,14 @@ Friend Class FOptions
     End If
   End Sub
 
+  Private Function MatchesSearch(ByVal sText As String, ByVal sSearch As String) As Boolean
+    Try
+      Return sText.ToLower Like "*" & sSearch.ToLower & "*"
+    Catch
+      Return sText.ToLower.Contains(sSearch.ToLower)
+    End Try
+  End Function
+
   Private Sub txtSearch_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSearch.TextChanged
     Dim oNode, oNode2, oTreeNode1, oTreeNode2 As TreeNode
     Dim oTreeView1 As TreeView
@@ -446,7 +461,7 @@ Friend Class FOptions
         For Each oNode In oTreeView1.Nodes
           ' The filter is used as a Like pattern, so *, ?, # and [ act as wildcards. For example,
           ' "t?ps" matches "Tips".
-          If oNode.Text.ToLower Like "*" & sFilter.ToLower & "*" Then
+          If MatchesSearch(oNode.Text, sFilter) Then
             ' A matching top-level node is cloned with all of its children.
             oNode2 = oNode.Clone
             tvwSearch.Nodes.Add(oNode2)
@@ -459,7 +474,7 @@ Friend Class FOptions
               .Tag = oNode.Tag
             End With
             For Each oTreeNode1 In oNode.Nodes
-              If oTreeNode1.Text.ToLower Like "*" & sFilter.ToLower & "*" Then
+              If MatchesSearch(oTreeNode1.Text, sFilter) Then
                 ' The parent copy is added on the first matching child only. Later matches are
                 ' appended to it.
                 If tvwSearch.Nodes.Contains(oNode2) Then
@@ -495,6 +510,7 @@ Friend Class FOptions
           ' With no matches, both the pane and the folder message are hidden.
           pnlControls.Visible = False
           Label1.Text = ""
+          m_sLastNodeTag = ""
         End If
 
         ' While a filter is active, the search tree stands in for the selector at the same place.
@@ -605,9 +621,14 @@ Friend Class FOptions
 
     End Try
 
-    ' Each activation reruns the filter, which rebuilds the search tree and re-syncs the pane. The
-    ' handler does not use its arguments, so Nothing is passed.
-    Me.txtSearch_TextChanged(Nothing, Nothing)
+    ' Without a filter each activation reruns it, which re-syncs the pane; with one, the search
+    ' tree's own selection is applied again, so the chosen pane stays. The handlers do not use
+    ' their arguments, so Nothing is passed.
+    If Trim(txtSearch.Text).Length > 0 Then
+      If Not tvwSearch.SelectedNode Is Nothing Then tvwSearch_AfterSelect(Nothing, Nothing)
+    Else
+      Me.txtSearch_TextChanged(Nothing, Nothing)
+    End If
 
   End Sub
 
@@ -703,6 +724,7 @@ Friend Class FOptions
         If oTmrDelayedHint Is Nothing Then
           oTmrDelayedHint = New Timers.Timer
           oTmrDelayedHint.Interval = 500
+          oTmrDelayedHint.SynchronizingObject = Me
         End If
         ' Stop followed by Start restarts the full 500 ms countdown.
         oTmrDelayedHint.Stop()
