@@ -135,6 +135,20 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
     End Sub
 
     <Fact>
+    Public Sub ADatabaseWhoseFolderCantBeMadeIsReportedAndNotCreated()
+        Dim sFile As String = Path.Combine(NewFolder(), "Data")
+        File.WriteAllText(sFile, "")
+        Dim sCaption As String = ""
+        WhenShown(Of Form)(Sub(f)
+                               sCaption = f.Text
+                               f.Close()
+                           End Sub)
+
+        Assert.False(Utils.CreateDatabaseFromDtd(False, Path.GetDirectoryName(GetType(Utils).Assembly.Location), sFile & "\Db\"))
+        Assert.Equal("CodeSMART", sCaption)
+    End Sub
+
+    <Fact>
     Public Sub AMissingPersonalDatabaseIsTakenFromTheOfflineCopyWithoutLosingItsPath()
         Dim sTemplates As String = Path.GetDirectoryName(GetType(Utils).Assembly.Location)
         Dim sOnline As String = NewFolder() & "\"
