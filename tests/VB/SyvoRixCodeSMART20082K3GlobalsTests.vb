@@ -414,6 +414,23 @@ Public Class SyvoRixCodeSMART20082K3GlobalsTests
     End Sub
 
     <Fact>
+    Public Sub SmartComboBoxKeepsItsNewestEntriesWhenMoreThanItsCountAreAdded()
+        Dim dValues As New Dictionary(Of String, Object)
+        Using oBox As New ComboBox()
+            Dim oSmart As New SmartComboBox(oBox, True, False, NewSettings(dValues), "Inherits", 2)
+            For Each sItem As String In {"A", "B", "C"}
+                oBox.Text = sItem
+                oSmart.AddCurrentItem()
+            Next
+            oSmart.Save()
+        End Using
+        Using oBox As New ComboBox()
+            Call New SmartComboBox(oBox, True, False, NewSettings(dValues), "Inherits", 2).Load()
+            Assert.Equal({"B", "C"}, oBox.Items.Cast(Of String)())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AMissingPersonalDatabaseIsCreatedFromItsTemplateInTheFolderChosen()
         Dim sDir As String = NewFolder()
         Dim dValues As New Dictionary(Of String, Object) From {{"Databases\PersonalDbPath", sDir & "\"}, {"Databases\TeamDbPath", sDir & "\"},
