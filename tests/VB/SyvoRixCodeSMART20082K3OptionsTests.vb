@@ -222,6 +222,18 @@ Public Class SyvoRixCodeSMART20082K3OptionsTests
         Assert.True(bTreeBack)
     End Sub
 
+    <Fact>
+    Public Sub ClearingASearchWithoutMatchShowsThePaneAgain()
+        Dim sShown As String = ""
+        RunOptions(Sub(f)
+                       Find(Of TextBox)(f, "txtSearch").Text = "no such category"
+                       Find(Of TextBox)(f, "txtSearch").Text = ""
+                       sShown = If(Find(Of Panel)(f, "pnlControls").Visible, VisiblePane(f), "")
+                   End Sub)
+
+        Assert.Equal("ctlpane_about_ld1", sShown)
+    End Sub
+
     ''' <summary>The personal and team databases made from their templates in the folder, where the add-in's settings name them.</summary>
     Private Function DatabasesIn(ByVal sDir As String) As DbServer
         Dim sTemplates As String = Path.GetDirectoryName(GetType(Utils).Assembly.Location)
