@@ -53,6 +53,15 @@ Public Class SyvoRixCodeSMART20082K5GlobalsTests
     End Sub
 
     <Fact>
+    Public Sub AStatementContinuedOnTheLastLineEndsThere()
+        Dim sFolder As String = IdeFolder("Last.vb", "s = 1 _" & vbCrLf & "  + 2 _")
+        Dim ide As StandInIde = StandInIde.Open(Path.Combine(sFolder, "Last.vb"))
+        Dim ep As EnvDTE.EditPoint = CType(ide.Dte.ActiveDocument.Object("TextDocument"), EnvDTE.TextDocument).StartPoint.CreateEditPoint()
+        Assert.True(System.Threading.Tasks.Task.Run(Sub() Utils.InsureItIsValidLine(ep)).Wait(5000))
+        Assert.Equal(2, ep.Line)
+    End Sub
+
+    <Fact>
     Public Sub GeneratedCommentsUseTheLanguagesDelimiterOnEveryLine()
         Assert.Equal("''' <summary>" & vbCrLf & "'''     A" & vbCrLf & "'''     B" & vbCrLf & "''' </summary>" & vbCrLf,
                      Utils.GetXmlComment("A" & vbCrLf & "B" & vbCrLf, "", True))
