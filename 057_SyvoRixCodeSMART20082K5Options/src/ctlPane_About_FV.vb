@@ -296,6 +296,7 @@ Friend Class ctlPane_About_FV
                 oTmrDelayedHint = New System.Timers.Timer
                 ' The hint appears 500 ms after the last change of hint text.
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             ' *** Reset the timer
@@ -309,8 +310,8 @@ Friend Class ctlPane_About_FV
     End Sub
 
     ''' <summary>
-    ''' With no SynchronizingObject set, Elapsed runs on a thread-pool thread, so ShowHint handlers
-    ''' are called off the UI thread.
+    ''' The pane is the timer's SynchronizingObject, so Elapsed and the ShowHint handlers run on the
+    ''' UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next
@@ -385,4 +386,11 @@ Friend Class ctlPane_About_FV
 
 #End Region
 
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If Not oTmrDelayedHint Is Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
 End Class
