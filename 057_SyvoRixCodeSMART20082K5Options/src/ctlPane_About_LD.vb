@@ -119,6 +119,7 @@ Friend Class ctlPane_About_LD                                    '<---- OPTIONAL
       sDelayedHint = sHint
       If oTmrDelayedHint Is Nothing Then
         oTmrDelayedHint = New System.Timers.Timer
+        oTmrDelayedHint.SynchronizingObject = Me
         oTmrDelayedHint.Interval = 500
       End If
       ' Stopping and then starting resets the 500 ms countdown, so a hint appears only after the
@@ -130,8 +131,8 @@ Friend Class ctlPane_About_LD                                    '<---- OPTIONAL
 
   End Sub 'SetDelayedHint
   ''' <summary>
-  ''' No SynchronizingObject is set on this timer, so this runs on a thread-pool thread, and
-  ''' ShowHint handlers raised here run off the UI thread.
+  ''' The pane is this timer's SynchronizingObject, so this and the ShowHint handlers raised here
+  ''' run on the UI thread.
   ''' </summary>
   Private Sub oTmrDelayedHint_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
     On Error Resume Next
