@@ -44,6 +44,7 @@ Friend Class ctlPane_CA_Settings
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500.0
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
@@ -51,8 +52,8 @@ Friend Class ctlPane_CA_Settings
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so this runs on a thread-pool thread; ShowHint handlers must
-    ''' marshal to the UI thread.
+    ''' The pane is the timer's SynchronizingObject, so this and the ShowHint handlers run on the UI
+    ''' thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next
