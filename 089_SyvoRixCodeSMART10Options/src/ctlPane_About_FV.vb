@@ -249,6 +249,7 @@ Partial Friend Class ctlPane_About_FV
                 oTmrDelayedHint = New System.Timers.Timer
                 'very short delay, a hint is cleared when moving to another settings item immediately
                 oTmrDelayedHint.Interval = 500 'msec
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop then Start restarts the 500 ms wait, so the hint appears only after the pointer
             ' has settled.
@@ -260,8 +261,8 @@ Partial Friend Class ctlPane_About_FV
     End Sub
 
     ''' <summary>
-    ''' System.Timers.Timer raises Elapsed on a thread-pool thread when no SynchronizingObject is
-    ''' set, so ShowHint handlers run off the UI thread here. Stop makes each Start fire only once.
+    ''' The pane is the timer's SynchronizingObject, so Elapsed and the ShowHint handlers run on the
+    ''' UI thread. Stop makes each Start fire only once.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next
@@ -321,4 +322,11 @@ Partial Friend Class ctlPane_About_FV
         ClearDescription(-1, -1)
     End Sub
 
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If Not oTmrDelayedHint Is Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
 End Class
