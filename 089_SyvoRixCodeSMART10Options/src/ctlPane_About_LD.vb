@@ -118,6 +118,7 @@ Friend Class ctlPane_About_LD
         sDelayedHint = sHint
         If oTmrDelayedHint Is Nothing Then
           oTmrDelayedHint = New System.Timers.Timer
+          oTmrDelayedHint.SynchronizingObject = Me
           oTmrDelayedHint.Interval = 500
         End If
         ' Stopping before starting restarts the 500 ms wait, so a hint shows only after the mouse
@@ -131,8 +132,8 @@ Friend Class ctlPane_About_LD
   'Event launched after a given timeout
   Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) _
   Handles oTmrDelayedHint.Elapsed
-    ' With no SynchronizingObject set, Elapsed runs on a thread-pool thread, so ShowHint handlers
-    ' are raised off the UI thread.
+    ' The pane is the timer's SynchronizingObject, so Elapsed and the ShowHint handlers run on the
+    ' UI thread.
     On Error Resume Next
     ' AutoReset is left on, so the timer must be stopped to fire once.
     oTmrDelayedHint.Stop()
