@@ -58,6 +58,7 @@ Class ctlPane_CA_Settings
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer()
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop then Start restarts the 500 ms count, so the hint appears only after the
             ' pointer rests.
@@ -68,8 +69,8 @@ Class ctlPane_CA_Settings
     End Sub
 
     ''' <summary>
-    ''' Elapsed runs on a thread-pool thread because no SynchronizingObject is set, so ShowHint
-    ''' handlers are called off the UI thread.
+    ''' The pane is the timer's SynchronizingObject, so Elapsed and the ShowHint handlers run on the
+    ''' UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next
