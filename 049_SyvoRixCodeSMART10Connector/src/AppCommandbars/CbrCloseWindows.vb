@@ -215,9 +215,9 @@ Namespace AppCommandbars
 
                 ' Close the "parent" code window.
                 Try
-                    ' This runs even after a cancel, so the active window still gets its own save
-                    ' prompt. Unlike the loop, it does not check for a code model language.
-                    If oMainDocWin.Type = EnvDTE.vsWindowType.vsWindowTypeDocument AndAlso _
+                    ' A cancel in the loop leaves it open too. Unlike the loop, it does not check for
+                    ' a code model language.
+                    If Not bDone AndAlso oMainDocWin.Type = EnvDTE.vsWindowType.vsWindowTypeDocument AndAlso _
                        TypeName(oMainDocWin.Object).Equals("TextWindow") Then
                         Try
                             oMainDocWin.Close(EnvDTE.vsSaveChanges.vsSaveChangesPrompt)
@@ -325,7 +325,7 @@ Namespace AppCommandbars
                     Try
                         ' If there was no active document, oMainWin is Nothing and this throws
                         ' into the empty Catch.
-                        If oMainWin.Type = EnvDTE.vsWindowType.vsWindowTypeDocument Then
+                        If Not bDone AndAlso oMainWin.Type = EnvDTE.vsWindowType.vsWindowTypeDocument Then
                             sWinType = TypeName(oMainWin.Object)
                             If InStr(sWinType, "Designer") > 0 OrElse _
                                InStr(sWinType, "HTMLWindow") > 0 OrElse _
