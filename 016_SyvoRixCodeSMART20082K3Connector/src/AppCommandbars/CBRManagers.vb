@@ -130,10 +130,10 @@ Namespace AppCommandbars
 			Catch
 			End Try
 
+			' If this runs again while a call is still showing the manager, the nested call
+			' leaves here instead of opening it a second time.
+			If m_fDoingSmartComplete Then Exit Sub
 			Try
-				' If this runs again while a call is still showing the manager, the nested call
-				' leaves here instead of opening it a second time.
-				If m_fDoingSmartComplete Then Exit Sub
 				m_fDoingSmartComplete = True
 
 				g_oCodeManagers.ShowTextSuggestManager()
@@ -146,8 +146,8 @@ Namespace AppCommandbars
 				Globals.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: " & _
 						"SyvoRix.CodeSMART2008_2K3.Connector.AppCommandbars.CbrManagers.TextSuggest", ex)
 			Finally
-				' This runs on every exit path, including the early Exit Sub and a rethrow, so the
-				' flag is always False once the call ends.
+				' This runs on every exit path from the Try, including a rethrow, so the flag is
+				' always False once the call ends.
 				m_fDoingSmartComplete = False
 			End Try
 		End Sub
@@ -160,10 +160,10 @@ Namespace AppCommandbars
 			Catch
 			End Try
 
+			' This is the same guard as in TextSuggest, with its own flag, so the three tools
+			' do not block each other.
+			If m_fDoingAutoText Then Exit Sub
 			Try
-				' This is the same guard as in TextSuggest, with its own flag, so the three tools
-				' do not block each other.
-				If m_fDoingAutoText Then Exit Sub
 				m_fDoingAutoText = True
 
 				g_oCodeManagers.ShowAutotextManager()
@@ -188,8 +188,8 @@ Namespace AppCommandbars
 			Catch
 			End Try
 
+			If m_fDoingSolutionLib Then Exit Sub
 			Try
-				If m_fDoingSolutionLib Then Exit Sub
 				m_fDoingSolutionLib = True
 
 				g_oCodeManagers.ShowCodeLibraryExplorer()
