@@ -168,11 +168,11 @@ Namespace AppCommandbars
             Catch
             End Try
 
+            ' Leaves at once when this method already has its dialog in progress.
+            If s_bAlreadyShowingDialog = True Then
+                Exit Sub
+            End If
             Try
-                ' Leaves at once when this method already has its dialog in progress.
-                If s_bAlreadyShowingDialog = True Then
-                    Exit Sub
-                End If
 
                 ' The flag is set before the project and document checks. Every exit after this
                 ' point, including those checks, passes through Finally, which clears the flag
@@ -234,10 +234,10 @@ Namespace AppCommandbars
             Catch
             End Try
 
+            If s_bAlreadyShowingDialog = True Then
+                Exit Sub
+            End If
             Try
-                If s_bAlreadyShowingDialog = True Then
-                    Exit Sub
-                End If
 
                 s_bAlreadyShowingDialog = True
 
@@ -336,10 +336,10 @@ Namespace AppCommandbars
             Catch
             End Try
 
+            If s_bAlreadyShowingDialog = True Then
+                Exit Sub
+            End If
             Try
-                If s_bAlreadyShowingDialog = True Then
-                    Exit Sub
-                End If
 
                 s_bAlreadyShowingDialog = True
 
