@@ -357,9 +357,8 @@ Friend Class CbrBookmarks
         Catch
         End Try
 
+        If bBusy_FindBookmarks Then Exit Sub
         Try
-            ' Exit Sub inside this Try still runs the Finally block below.
-            If bBusy_FindBookmarks Then Exit Sub
             bBusy_FindBookmarks = True
 
             ' Unlike the other commands, this does no project, document or language check before
