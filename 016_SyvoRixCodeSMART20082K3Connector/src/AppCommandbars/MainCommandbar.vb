@@ -1205,8 +1205,8 @@ Friend Class MainCommandbar
         Catch
         End Try
 
+        If bExecuting Then Exit Sub
         Try
-            If bExecuting Then Exit Sub
             bExecuting = True
 
             'Requires a Project
@@ -1247,8 +1247,8 @@ Friend Class MainCommandbar
         Catch
         End Try
 
+        If bExecuting Then Exit Sub
         Try
-            If bExecuting Then Exit Sub
             bExecuting = True
 
             'Requires a Project
@@ -1617,8 +1617,8 @@ Friend Class MainCommandbar
         Catch
         End Try
 
+        If bXMLAnalyzerRunning Then Exit Sub
         Try
-            If bXMLAnalyzerRunning Then Exit Sub
             bXMLAnalyzerRunning = True
 
             Timers_FullStop(False, True, False)
@@ -1683,9 +1683,9 @@ Friend Class MainCommandbar
         Catch
         End Try
 
+        If bReviewStringsRunning Then Exit Sub
         Try
 
-            If bReviewStringsRunning Then Exit Sub
             bReviewStringsRunning = True
 
             Timers_FullStop(False, True, False)
