@@ -227,11 +227,11 @@ Namespace AppCommandbars
 
         Private Sub FindBookmarks()
 
+            ' Re-entrancy guard: a second FindBookmarks invocation that arrives while one is
+            ' still running returns here without starting another search.
+            If (m_FindBookmarksActive = True) Then Exit Sub
             Try
 
-                ' Re-entrancy guard: a second FindBookmarks invocation that arrives while one is
-                ' still running returns here without starting another search.
-                If (m_FindBookmarksActive = True) Then Exit Sub
                 m_FindBookmarksActive = True
 
                 ' Unlike the other commands, this one does not check for an open project or an
