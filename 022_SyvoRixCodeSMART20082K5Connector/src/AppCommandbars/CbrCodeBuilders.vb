@@ -157,16 +157,16 @@ Namespace AppCommandbars
             ' the call before a CodeBuilders object is made.
             Dim oCodeBuilders As CodeBuilders.CodeBuilders
 
+            'to be safer on this, adding in optional reentrancy protection
+            If m_bAddNewPropertyRunning = True Then
+                Exit Sub
+            Else
+                ' Set before the checks below, so the Finally block clears it however the call
+                ' ends.
+                m_bAddNewPropertyRunning = True
+            End If
             Try
 
-                'to be safer on this, adding in optional reentrancy protection
-                If m_bAddNewPropertyRunning = True Then
-                    Exit Sub
-                Else
-                    ' Set before the checks below, so the Finally block clears it however the call
-                    ' ends.
-                    m_bAddNewPropertyRunning = True
-                End If
 
                 If Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) = False Then Exit Sub
 
@@ -211,14 +211,14 @@ Namespace AppCommandbars
             ' rules as AddProperty.
             Dim oCodeBuilders As CodeBuilders.CodeBuilders
 
+            'to be safer on this, adding in optional reentrancy protection
+            If m_bAddNewMethodRunning = True Then
+                Exit Sub
+            Else
+                m_bAddNewMethodRunning = True
+            End If
             Try
 
-                'to be safer on this, adding in optional reentrancy protection
-                If m_bAddNewMethodRunning = True Then
-                    Exit Sub
-                Else
-                    m_bAddNewMethodRunning = True
-                End If
 
                 If Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) = False Then Exit Sub
 
@@ -289,14 +289,14 @@ Namespace AppCommandbars
             ' inserted.
             Dim oCodeBuilders As CodeBuilders.CodeBuilders
 
+            'to be safer on this, adding in optional reentrancy protection
+            If m_bInsertNewClassRunning = True Then
+                Exit Sub
+            Else
+                m_bInsertNewClassRunning = True
+            End If
             Try
 
-                'to be safer on this, adding in optional reentrancy protection
-                If m_bInsertNewClassRunning = True Then
-                    Exit Sub
-                Else
-                    m_bInsertNewClassRunning = True
-                End If
 
                 If Utils.IsProjectOpen(GlobalTypes.g_dteMain, False) = False Then Exit Sub
 
