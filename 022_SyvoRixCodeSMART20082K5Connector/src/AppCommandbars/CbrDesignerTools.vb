@@ -210,13 +210,13 @@ Namespace AppCommandbars
         Private Sub TabOrderDesigner()
             Dim oTO As Various.SubsystemDesigner.TabOrder
 
+            '--- Check if this procedure is IN process.
+            If m_TabOrderDesigner_InProcess = True Then
+                Exit Sub
+            Else
+                m_TabOrderDesigner_InProcess = True
+            End If
             Try
-                '--- Check if this procedure is IN process.
-                If m_TabOrderDesigner_InProcess = True Then
-                    Exit Sub
-                Else
-                    m_TabOrderDesigner_InProcess = True
-                End If
 
                 '--- Anti-idle (load) mode.
                 m_TabOrderDesigner_Counter_10 += 1
@@ -355,13 +355,13 @@ Namespace AppCommandbars
         Private Sub ChangeNameAndText()
             Dim oSet As Various.NewControlSpy
 
+            '--- Check if this procedure is IN process.
+            If m_ChangeNameAndText_InProcess = True Then
+                Exit Sub
+            Else
+                m_ChangeNameAndText_InProcess = True
+            End If
             Try
-                '--- Check if this procedure is IN process.
-                If m_ChangeNameAndText_InProcess = True Then
-                    Exit Sub
-                Else
-                    m_ChangeNameAndText_InProcess = True
-                End If
 
                 If Globals.Utils.IsProjectOpen(g_dteMain, False) = False Then
                     Exit Sub
@@ -470,13 +470,13 @@ Namespace AppCommandbars
         Private Sub HotKeyDesigner()
             Dim oTO As Various.SubsystemDesigner.HotKey
 
+            '--- Check if this procedure is IN process.
+            If m_HotKeyDesigner_InProcess = True Then
+                Exit Sub
+            Else
+                m_HotKeyDesigner_InProcess = True
+            End If
             Try
-                '--- Check if this procedure is IN process.
-                If m_HotKeyDesigner_InProcess = True Then
-                    Exit Sub
-                Else
-                    m_HotKeyDesigner_InProcess = True
-                End If
 
                 '--- Anti-idle (load) mode.
                 m_HotKeyDesigner_Counter_10 += 1
