@@ -271,17 +271,14 @@ Namespace AppCommandbars
 
         Private Sub EncloseSelectionInSpecificTryCatch()
             Dim oEHFix As ErrorHandling.ErrorHandling
+            ' Re-entrancy guard. A second call made while this one is still running, for
+            ' example through the message pump or a repeated click, returns at once.
+            If m_blnIsWorking_EncloseSelectionInSpecificTryCatch Then Return
             Try
-                ' Re-entrancy guard. A second call made while this one is still running, for
-                ' example through the message pump or a repeated click, returns at once.
-                If m_blnIsWorking_EncloseSelectionInSpecificTryCatch Then
-                    Return
-                Else
-                    m_blnIsWorking_EncloseSelectionInSpecificTryCatch = True
-                    ' Messages are pumped only after the flag is set, so a queued repeat of this
-                    ' command hits the guard instead of starting a second run.
-                    System.Windows.Forms.Application.DoEvents()
-                End If
+                m_blnIsWorking_EncloseSelectionInSpecificTryCatch = True
+                ' Messages are pumped only after the flag is set, so a queued repeat of this
+                ' command hits the guard instead of starting a second run.
+                System.Windows.Forms.Application.DoEvents()
 
                 If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
                     Globals.Utils.StdNoDocActiveMessage(False)
@@ -314,15 +311,12 @@ Namespace AppCommandbars
         Private Sub TryCatchTemplatesManager()
             Dim oEHFix As ErrorHandling.ErrorHandling
 
+            If m_blnIsWorking_TryCatchTemplatesManager Then Return
             Try
-                If m_blnIsWorking_TryCatchTemplatesManager Then
-                    Return
-                Else
-                    m_blnIsWorking_TryCatchTemplatesManager = True
-                    ' Messages are pumped after the flag is set, for the same reason as in
-                    ' EncloseSelectionInSpecificTryCatch.
-                    System.Windows.Forms.Application.DoEvents()
-                End If
+                m_blnIsWorking_TryCatchTemplatesManager = True
+                ' Messages are pumped after the flag is set, for the same reason as in
+                ' EncloseSelectionInSpecificTryCatch.
+                System.Windows.Forms.Application.DoEvents()
 
                 oEHFix = New SyvoRix.CodeSMART2008_2K5.ErrorHandling.ErrorHandling(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_WindowHandler)
                 oEHFix.OpenTryCatchTemplatesManager()
@@ -348,12 +342,12 @@ Namespace AppCommandbars
         Private Sub InsertTryCatchBulk()
             Dim oInstance As ErrorHandling.BulkProcessor
 
+            If m_blnIsWorking_InsertTryCatchBulk Then
+                Return
+            Else
+                m_blnIsWorking_InsertTryCatchBulk = True
+            End If
             Try
-                If m_blnIsWorking_InsertTryCatchBulk Then
-                    Return
-                Else
-                    m_blnIsWorking_InsertTryCatchBulk = True
-                End If
 
                 If Globals.Utils.IsProjectOpen(g_dteMain, False) = False Then
                     Exit Sub
@@ -490,15 +484,15 @@ Namespace AppCommandbars
         Private Sub EncloseEachLineInSpecificTryCatch_Menu()
             Dim oEH As SyvoRix.CodeSMART2008_2K5.ErrorHandling.ErrorHandling
 
-            Try
-                ' Same guard as EncloseSelectionInSpecificTryCatch, but no messages are pumped
-                ' after the flag is set.
-                If m_blnIsWorking_EncloseEachLineInSpecificTryCatch Then
-                    Return
-                Else
-                    m_blnIsWorking_EncloseEachLineInSpecificTryCatch = True
+            ' Same guard as EncloseSelectionInSpecificTryCatch, but no messages are pumped
+            ' after the flag is set.
+            If m_blnIsWorking_EncloseEachLineInSpecificTryCatch Then
+                Return
+            Else
+                m_blnIsWorking_EncloseEachLineInSpecificTryCatch = True
 
-                End If
+            End If
+            Try
 
                 If Globals.Utils.IsActiveDocumentLanguageSupported(g_dteMain, ELanguageType.eltVBasic) = False Then
                     Globals.Utils.StdNoDocActiveMessage(False)
