@@ -434,10 +434,10 @@ Namespace AppCommandbars
 
         ' Perform the quick find only if there is a project open
         Private Sub PerformFindLocally()
+            ' A re-entrant call returns at once without touching the flag, so the outer call
+            ' still owns it and still clears it when it finishes.
+            If m_bFindLocalStarted Then Exit Sub
             Try
-                ' A re-entrant call returns at once without touching the flag, so the outer call
-                ' still owns it and still clears it when it finishes.
-                If m_bFindLocalStarted Then Exit Sub
                 ' The flag is set before the project check, but the Finally block clears it on
                 ' every way out, including the Exit Sub below and any exception. So it only blocks
                 ' a request that arrives while FindLocally is still running on the same thread,
@@ -468,9 +468,9 @@ Namespace AppCommandbars
         ' Perform the find and replace only if there is a project open
         Private Sub PerformFindReplace()
 
+            If m_bFindReplaceStarted Then Exit Sub
             Try
 
-                If m_bFindReplaceStarted Then Exit Sub
                 ' Same guard as PerformFindLocally. The Finally below clears the flag even when no
                 ' project is open or ShowFindDialog throws. Only a request arriving while the
                 ' dialog call is still on the stack is ignored.
