@@ -50,10 +50,10 @@ Friend Class CbrWindowLayouts
 
         Dim oWinLayouts As AxCsWindowLayoutsNet2K5.CWindowLayouts
 
+        ' Re-entry guard: a call made while a previous call is still running returns at once.
+        If m_bExecuting_Cbr_WindowLayoutsManager Then Exit Sub
         Try
 
-            ' Re-entry guard: a call made while a previous call is still running returns at once.
-            If m_bExecuting_Cbr_WindowLayoutsManager Then Exit Sub
             m_bExecuting_Cbr_WindowLayoutsManager = True
 
             Dim oResult As String = ""
