@@ -1410,8 +1410,8 @@ Namespace AppCommandbars
         Private bCheckingSpelling As Boolean
         Private Sub CheckSpelling_Click()
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
+            If (bCheckingSpelling) Then Return
             Try
-                If (bCheckingSpelling) Then Return
                 bCheckingSpelling = True
                 If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Return
                 Timers_FullStop(, True)
@@ -1474,8 +1474,8 @@ Namespace AppCommandbars
         Private Sub CodeStatistics_Click()
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             Dim oStats As AxCsStatsNet2K5.CStatistics
+            If bCodeStatistics_Click Then Return
             Try
-                If bCodeStatistics_Click Then Return
                 bCodeStatistics_Click = True
                 If Not Globals.Utils.IsProjectOpen(g_dteMain) Then Return
                 oStats = New AxCsStatsNet2K5.CStatistics
@@ -1753,8 +1753,8 @@ Namespace AppCommandbars
         Private bReviewingStringsConsts As Boolean
         Private Sub ReviewStrings_Click()
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
+            If (bReviewingStringsConsts) Then Return
             Try
-                If (bReviewingStringsConsts) Then Return
                 bReviewingStringsConsts = True
                 Timers_FullStop(, True)
                 g_oRevStr.BrowseStringConsts()
@@ -1883,8 +1883,8 @@ Namespace AppCommandbars
         Private bShowPreviewXML_Click As Boolean
         Private Sub PreviewXML_Click()
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
+            If (bShowPreviewXML_Click) Then Return
             Try
-                If (bShowPreviewXML_Click) Then Return
                 bShowPreviewXML_Click = True
                 Timers_FullStop(, True)
                 g_oPreviewXML.ShowResults()
@@ -1905,8 +1905,8 @@ Namespace AppCommandbars
         Private bShowXMLAnalyzer As Boolean
         Private Sub XMLAnalyzer_Click()
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
+            If (bShowXMLAnalyzer) Then Return
             Try
-                If (bShowXMLAnalyzer) Then Return
                 bShowXMLAnalyzer = True
                 Timers_FullStop(, True)
                 g_oXMLAnalyzer.Find()
