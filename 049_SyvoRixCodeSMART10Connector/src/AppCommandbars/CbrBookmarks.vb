@@ -347,9 +347,9 @@ Namespace AppCommandbars
 
         Private Sub FindBookmarks()
 
+            If mbIsInBmkFind Then Exit Sub
             Try
 
-                If mbIsInBmkFind Then Exit Sub
 
                 mbIsInBmkFind = True
 
