@@ -121,9 +121,8 @@ Namespace AppCommandbars
 
     Private Sub AddProperty()
 
+      If mbBusyAddProperty Then Exit Sub
       Try
-        ' Exit Sub inside Try still runs Finally, which clears the flag.
-        If mbBusyAddProperty Then Exit Sub
         mbBusyAddProperty = True
 
         ' The checks run in this order: open project, then a code editor window, then a supported
@@ -159,8 +158,8 @@ Namespace AppCommandbars
 
     Private Sub AddMethod()
 
+      If mbBusyAddMethod Then Exit Sub
       Try
-        If mbBusyAddMethod Then Exit Sub
         mbBusyAddMethod = True
 
         If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
@@ -221,8 +220,8 @@ Namespace AppCommandbars
 
     Private Sub InsertClass()
 
+      If mbBusyInsertClass Then Exit Sub
       Try
-        If mbBusyInsertClass Then Exit Sub
         mbBusyInsertClass = True
 
         If Not Globals.Utils.IsProjectOpen(g_dteMain, False) Then Exit Sub
