@@ -161,9 +161,9 @@ Namespace AppCommandbars
 
         Private Sub TabOrderDesigner()
 
+            ' A repeat invocation while the Tab Order form is open returns at once.
+            If m_blnGridBusy Then Exit Sub
             Try
-                ' A repeat invocation while the Tab Order form is open returns at once.
-                If m_blnGridBusy Then Exit Sub
                 m_blnGridBusy = True
 
                 ' Test project state.
@@ -237,8 +237,8 @@ Namespace AppCommandbars
 
         Private Sub ChangeNameAndText()
 
+            If m_blnChngNTBusy Then Exit Sub
             Try
-                If m_blnChngNTBusy Then Exit Sub
                 m_blnChngNTBusy = True
 
                 ' Test project state.
@@ -295,8 +295,8 @@ Namespace AppCommandbars
         ' Show the HotKey Designer.
         Private Sub HotKeyDesigner()
 
+            If m_blnHotKeyBusy Then Exit Sub
             Try
-                If m_blnHotKeyBusy Then Exit Sub
                 ' A repeat invocation while the HotKey dialog is open returns at once.
                 m_blnHotKeyBusy = True
 
