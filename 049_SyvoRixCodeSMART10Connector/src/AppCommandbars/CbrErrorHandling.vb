@@ -275,12 +275,12 @@ Namespace AppCommandbars
             ' command on this instance.
             Static bEncloseSelectionInSpecificTryCatch_Running As Boolean
 
+            ' The Static flag keeps its value between calls on this instance. It is set before
+            ' Application.DoEvents, so a second invocation arriving through the message pump
+            ' stops at this check.
+            If bEncloseSelectionInSpecificTryCatch_Running = True Then Exit Sub
             Try
 
-                ' The Static flag keeps its value between calls on this instance. It is set before
-                ' Application.DoEvents, so a second invocation arriving through the message pump
-                ' stops at this check.
-                If bEncloseSelectionInSpecificTryCatch_Running = True Then Exit Sub
                 bEncloseSelectionInSpecificTryCatch_Running = True
 
                 'Hack: to allow timers to execute any code.
@@ -313,8 +313,8 @@ Namespace AppCommandbars
 
             Finally
 
-                ' Finally runs on every exit, including the Exit Sub taken when the flag was
-                ' already set and the one taken when no Visual Basic document is active.
+                ' Finally runs on every exit from the Try, including the Exit Sub taken when no
+                ' Visual Basic document is active.
                 bEncloseSelectionInSpecificTryCatch_Running = False
 
             End Try
@@ -326,9 +326,9 @@ Namespace AppCommandbars
             ' Static re-entry flag for the templates manager. It is reset in Finally.
             Static bTryCatchTemplatesManager_Running As Boolean
 
+            If bTryCatchTemplatesManager_Running = True Then Exit Sub
             Try
 
-                If bTryCatchTemplatesManager_Running = True Then Exit Sub
                 bTryCatchTemplatesManager_Running = True
 
                 'Hack: to allow timers to execute any code.
@@ -370,9 +370,9 @@ Namespace AppCommandbars
             ' timer restart.
             Static bInsertTryCatchBulk_Running As Boolean
 
+            If bInsertTryCatchBulk_Running = True Then Exit Sub
             Try
 
-                If bInsertTryCatchBulk_Running = True Then Exit Sub
                 bInsertTryCatchBulk_Running = True
 
                 'check if any project is present in the current solution
@@ -555,11 +555,11 @@ Namespace AppCommandbars
             ' Static re-entry flag for the per-line specific enclose. It is reset in Finally.
             Static bEncloseEachLineInSpecificTryCatch_Menu_Running As Boolean
 
+            ' There is no Application.DoEvents call in this method, unlike the other guarded
+            ' commands. The flag still stops a nested call to this same command.
+            If bEncloseEachLineInSpecificTryCatch_Menu_Running = True Then Exit Sub
             Try
 
-                ' There is no Application.DoEvents call in this method, unlike the other guarded
-                ' commands. The flag still stops a nested call to this same command.
-                If bEncloseEachLineInSpecificTryCatch_Menu_Running = True Then Exit Sub
                 bEncloseEachLineInSpecificTryCatch_Menu_Running = True
 
                 'Check for the current active document
