@@ -182,11 +182,11 @@ Namespace AppCommandbars
         ''' document to the solution.
         ''' </summary>
         Private Sub PerformFindLocally(ByVal entireSol As Boolean, Optional ByVal paneNo As Short = 1)
+            'PROCEDURE level control to avoid reentrancy problems
+
+            If m_running Then Return
             Try
 
-                'PROCEDURE level control to avoid reentrancy problems
-
-                If m_running Then Return
                 ' Set before the project check, so a second call arriving while this one runs
                 ' returns at once.
                 m_running = True
@@ -212,6 +212,9 @@ Namespace AppCommandbars
 
         Private m_running2 As Boolean
         Private Sub PerformFindReplace()
+            'PROCEDURE level control to avoid reentrancy problems
+
+            If m_running2 Then Return
             Try
 
                 ' Only writes a trace; it does not stop the call, and the dialog is still reached
@@ -220,9 +223,6 @@ Namespace AppCommandbars
                     Trace.Write("CS10: goe is null")
                 End If
 
-                'PROCEDURE level control to avoid reentrancy problems
-
-                If m_running2 Then Return
                 ' A separate flag from m_running, so find-replace and find-locally do not block
                 ' each other.
                 m_running2 = True
