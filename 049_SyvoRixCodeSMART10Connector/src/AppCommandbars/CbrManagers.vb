@@ -136,8 +136,8 @@ Namespace AppCommandbars
         Private Sub AutoText(ByVal seek As Boolean, ByVal [add] As Boolean)
             Dim ssel As String
 
+            If m_inAutoText Then Exit Sub
             Try
-                If m_inAutoText Then Exit Sub
                 m_inAutoText = True
 
                 If [add] Then
@@ -200,8 +200,8 @@ Namespace AppCommandbars
 #Region " 'Code Library Explorer' manager "
 
         Private Sub CodeLibraryManager()
+            If m_inCodeLibraryManager Then Exit Sub
             Try
-                If m_inCodeLibraryManager Then Exit Sub
                 m_inCodeLibraryManager = True
 
                 GlobalTypes.g_oCodeManagers.ShowCodeLibraryManager()
