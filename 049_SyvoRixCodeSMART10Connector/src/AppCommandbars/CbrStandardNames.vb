@@ -75,8 +75,8 @@ Friend Class CbrStandardNames
     ' Static keeps the flag between calls on this instance.
     Static bThreadCalled As Boolean
 
+    If bThreadCalled Then Exit Sub
     Try
-      If bThreadCalled Then Exit Sub
       bThreadCalled = True
       g_dteMain.StatusBar.Text = "Loading the Naming Standards Manager..."
 
