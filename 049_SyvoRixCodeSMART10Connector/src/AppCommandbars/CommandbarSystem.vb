@@ -1159,8 +1159,8 @@ Namespace AppCommandbars
             ' on every exit.
             Static m_bUseInternalHandling As Boolean
 
+            If m_bUseInternalHandling Then Exit Sub
             Try
-                If m_bUseInternalHandling Then Exit Sub
                 m_bUseInternalHandling = True
 
                 If Not (Globals.Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
@@ -1186,8 +1186,8 @@ Namespace AppCommandbars
         Private Sub CodeStatistics_Click()
             Static m_bUseInternalHandling As Boolean
 
+            If m_bUseInternalHandling Then Exit Sub
             Try
-                If m_bUseInternalHandling Then Exit Sub
                 m_bUseInternalHandling = True
 
                 If Not (Globals.Utils.IsProjectOpen(g_dteMain)) Then Exit Sub
@@ -1478,8 +1478,8 @@ Namespace AppCommandbars
         Private Sub ReviewStrings_Click()
             Static m_bCancel As Boolean
 
+            If m_bCancel Then Exit Sub
             Try
-                If m_bCancel Then Exit Sub
                 m_bCancel = True
 
                 Timers_FullStop()
@@ -1503,8 +1503,8 @@ Namespace AppCommandbars
         Private Sub PreviewXML_Click()
             Static m_bCancelPreview As Boolean
 
+            If m_bCancelPreview Then Exit Sub
             Try
-                If m_bCancelPreview Then Exit Sub
 
                 m_bCancelPreview = True
 
@@ -1529,8 +1529,8 @@ Namespace AppCommandbars
         Private Sub XMLAnalyzer_Click()
             Static m_bCancelAnalyze As Boolean
 
+            If m_bCancelAnalyze Then Exit Sub
             Try
-                If m_bCancelAnalyze Then Exit Sub
                 m_bCancelAnalyze = True
 
                 Timers_FullStop()
