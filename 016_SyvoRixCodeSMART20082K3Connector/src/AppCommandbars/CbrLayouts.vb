@@ -244,11 +244,11 @@ Namespace AppCommandbars
             Catch
             End Try
 
+            ' A call that arrives while the flag is set returns at once without opening a
+            ' second Window Layouts Manager. The flag is set before the manager is created and
+            ' cleared in the Finally block below.
+            If m_bIsWindowLayoutsLoaded Then Exit Sub Else m_bIsWindowLayoutsLoaded = True
             Try
-                ' A call that arrives while the flag is set returns at once without opening a
-                ' second Window Layouts Manager. The flag is set before the manager is created and
-                ' cleared in the Finally block below.
-                If m_bIsWindowLayoutsLoaded Then Exit Sub Else m_bIsWindowLayoutsLoaded = True
 
                 Dim strMsgGen As String = ""
                 Dim objWindowLayouts As AxCsWindowLayoutsNet2K3.CWindowLayouts = New AxCsWindowLayoutsNet2K3.CWindowLayoutsClass
@@ -362,11 +362,11 @@ Namespace AppCommandbars
             Catch
             End Try
 
+            ' This is the same guard as in WindowLayoutsManager: while the flag is set, a new
+            ' call returns without building another StandardsManager. The Finally block clears
+            ' it on both success and failure.
+            If m_bIsStandardsManagerLoaded Then Exit Sub Else m_bIsStandardsManagerLoaded = True
             Try
-                ' This is the same guard as in WindowLayoutsManager: while the flag is set, a new
-                ' call returns without building another StandardsManager. The Finally block clears
-                ' it on both success and failure.
-                If m_bIsStandardsManagerLoaded Then Exit Sub Else m_bIsStandardsManagerLoaded = True
 
                 g_dteMain.StatusBar.Text = "Loading the Naming Standards Manager..."
 
