@@ -202,8 +202,11 @@ Namespace AppCommandbars
                 oEH = New AxCsEHNet2K5.CEH
                 oEH.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer.gDbCode, g_oDbServer.gDbTeam)
                 ' Both line-number commands pass 0 to their CEH call.
-                oEH.InsertLNUnattended(0)
-                oEH.Shutdown()
+                Try
+                    oEH.InsertLNUnattended(0)
+                Finally
+                    oEH.Shutdown()
+                End Try
                 oEH = Nothing
 
             Catch ex As SyvoRixException
