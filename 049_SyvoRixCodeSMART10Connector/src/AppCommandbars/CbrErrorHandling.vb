@@ -180,9 +180,11 @@ Namespace AppCommandbars
 
                 Call o_EH.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer.gDbCode, g_oDbServer.gDbTeam)
 
-                Call o_EH.InsertLNUnattended(Globals.ESPCCodes.spccOK)
-
-                Call o_EH.Shutdown()
+                Try
+                    Call o_EH.InsertLNUnattended(Globals.ESPCCodes.spccOK)
+                Finally
+                    Call o_EH.Shutdown()
+                End Try
 
             Catch ex As SyvoRixException
 
