@@ -492,11 +492,11 @@ Namespace AppCommandbars
 
                     ' Only the comment kind differs among the header and embrace handlers. The
                     ' guard checks, Init and Shutdown sequence is the same in each.
-                    oCmts.InsertComment(ECmt_type.SC_CMT_DOCUMENT_HEADER)
-
-                    ' This runs only when InsertComment returns normally. An exception jumps
-                    ' straight to the inner Catch and does not reach this line.
-                    oCmts.Shutdown()
+                    Try
+                        oCmts.InsertComment(ECmt_type.SC_CMT_DOCUMENT_HEADER)
+                    Finally
+                        oCmts.Shutdown()
+                    End Try
                     oCmts = Nothing
 
                 Catch ex As Exception
@@ -553,6 +553,7 @@ Namespace AppCommandbars
                                g_oAppSettings_HKCU, _
                                g_oAppSettings_HKLM, _
                                g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
+                    Try
 
 
 
@@ -606,9 +607,11 @@ Namespace AppCommandbars
                         End If
                     End If
 
-                    ' Reached even when no header was inserted, so the CCommentsClass instance is
-                    ' still shut down on that path.
-                    oCmts.Shutdown()
+                    Finally
+                        ' Reached also when no header was inserted or inserting failed, so the
+                        ' CCommentsClass instance is always shut down.
+                        oCmts.Shutdown()
+                    End Try
                     oCmts = Nothing
 
                 Catch ex As Exception
@@ -667,9 +670,11 @@ Namespace AppCommandbars
 
                     ' Same guard, Init and Shutdown sequence as InsertDocumentHeader. Only
                     ' SC_CMT_MEMBER_HEADER is specific to this handler.
-                    oCmts.InsertComment(ECmt_type.SC_CMT_MEMBER_HEADER)
-
-                    oCmts.Shutdown()
+                    Try
+                        oCmts.InsertComment(ECmt_type.SC_CMT_MEMBER_HEADER)
+                    Finally
+                        oCmts.Shutdown()
+                    End Try
                     oCmts = Nothing
 
                 Catch ex As Exception
@@ -727,9 +732,11 @@ Namespace AppCommandbars
                                g_oAppSettings_HKLM, _
                                g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
 
-                    oCmts.InsertComment(ECmt_type.SC_CMT_EMBRACE_ADDED_BY)
-
-                    oCmts.Shutdown()
+                    Try
+                        oCmts.InsertComment(ECmt_type.SC_CMT_EMBRACE_ADDED_BY)
+                    Finally
+                        oCmts.Shutdown()
+                    End Try
                     oCmts = Nothing
 
                 Catch ex As Exception
@@ -786,9 +793,11 @@ Namespace AppCommandbars
                                g_oAppSettings_HKLM, _
                                g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
 
-                    oCmts.InsertComment(ECmt_type.SC_CMT_EMBRACE_MODIFIED_BY)
-
-                    oCmts.Shutdown()
+                    Try
+                        oCmts.InsertComment(ECmt_type.SC_CMT_EMBRACE_MODIFIED_BY)
+                    Finally
+                        oCmts.Shutdown()
+                    End Try
                     oCmts = Nothing
 
                 Catch ex As Exception
@@ -846,9 +855,11 @@ Namespace AppCommandbars
                                g_oAppSettings_HKLM, _
                                g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
 
-                    oCmts.InsertComment(ECmt_type.SC_CMT_EMBRACE_REMOVED_BY)
-
-                    oCmts.Shutdown()
+                    Try
+                        oCmts.InsertComment(ECmt_type.SC_CMT_EMBRACE_REMOVED_BY)
+                    Finally
+                        oCmts.Shutdown()
+                    End Try
                     oCmts = Nothing
 
                 Catch ex As Exception
@@ -908,9 +919,11 @@ Namespace AppCommandbars
 
                     ' The custom embrace comment uses its own method instead of InsertComment with
                     ' an ECmt_type value.
-                    oCmts.InsertEmbraceCustomComment()
-
-                    oCmts.Shutdown()
+                    Try
+                        oCmts.InsertEmbraceCustomComment()
+                    Finally
+                        oCmts.Shutdown()
+                    End Try
                     oCmts = Nothing
 
                 Catch ex As Exception
@@ -970,9 +983,11 @@ Namespace AppCommandbars
                                g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
 
                     ' The inline command maps to InsertRightComment rather than to InsertComment.
-                    oCmts.InsertRightComment()
-
-                    oCmts.Shutdown()
+                    Try
+                        oCmts.InsertRightComment()
+                    Finally
+                        oCmts.Shutdown()
+                    End Try
                     oCmts = Nothing
 
                 Catch ex As Exception
