@@ -349,8 +349,11 @@ Namespace AppCommandbars
                               g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
                         ' Uses template selector 0. The other header and embrace commands pass 2,
                         ' 3, 4 and 5.
-                        .InsertComment(0)
-                        .Shutdown()
+                        Try
+                            .InsertComment(0)
+                        Finally
+                            .Shutdown()
+                        End Try
                     End With
 
                 Catch ex As Exception
@@ -397,6 +400,7 @@ Namespace AppCommandbars
                     Dim oComments As LordeRiaCommentsNet10.CComments = New LordeRiaCommentsNet10.CCommentsClass
                     oComments.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, _
                                    g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
+                    Try
 
                     Dim txtStart As TextPoint
                     Dim txtEdit As EditPoint
@@ -440,9 +444,11 @@ Namespace AppCommandbars
                         End If
                     End If
 
-                    ' Reached whether or not a comment was inserted, so Shutdown runs for every
-                    ' path that gets past Init without an exception.
-                    oComments.Shutdown()                                                ' Shutdown
+                    Finally
+                        ' Reached whether or not a comment was inserted, so Shutdown runs for every
+                        ' path that gets past Init.
+                        oComments.Shutdown()                                                ' Shutdown
+                    End Try
                     oComments = Nothing                                                 ' Destroy the object
 
                 Catch ex As Exception
@@ -483,8 +489,11 @@ Namespace AppCommandbars
                     With New LordeRiaCommentsNet10.CCommentsClass
                         .Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, _
                               g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
-                        .InsertComment(2)
-                        .Shutdown()
+                        Try
+                            .InsertComment(2)
+                        Finally
+                            .Shutdown()
+                        End Try
                     End With
 
                 Catch ex As Exception
@@ -525,8 +534,11 @@ Namespace AppCommandbars
                     With New LordeRiaCommentsNet10.CCommentsClass
                         .Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, _
                               g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
-                        .InsertComment(3)
-                        .Shutdown()
+                        Try
+                            .InsertComment(3)
+                        Finally
+                            .Shutdown()
+                        End Try
                     End With
 
                 Catch ex As Exception
@@ -567,8 +579,11 @@ Namespace AppCommandbars
                     With New LordeRiaCommentsNet10.CCommentsClass
                         .Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, _
                               g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
-                        .InsertComment(4)
-                        .Shutdown()
+                        Try
+                            .InsertComment(4)
+                        Finally
+                            .Shutdown()
+                        End Try
                     End With
 
                 Catch ex As Exception
@@ -609,8 +624,11 @@ Namespace AppCommandbars
                     With New LordeRiaCommentsNet10.CCommentsClass
                         .Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, _
                               g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
-                        .InsertComment(5)
-                        .Shutdown()
+                        Try
+                            .InsertComment(5)
+                        Finally
+                            .Shutdown()
+                        End Try
                     End With
 
                 Catch ex As Exception
@@ -651,8 +669,11 @@ Namespace AppCommandbars
                     With New LordeRiaCommentsNet10.CCommentsClass
                         .Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, _
                               g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
-                        .InsertEmbraceCustomComment()
-                        .Shutdown()
+                        Try
+                            .InsertEmbraceCustomComment()
+                        Finally
+                            .Shutdown()
+                        End Try
                     End With
 
                 Catch ex As Exception
@@ -693,8 +714,11 @@ Namespace AppCommandbars
                     With New LordeRiaCommentsNet10.CCommentsClass
                         .Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, _
                               g_oDbServer.gDbCode, g_oDbServer.gDbTeam, g_oWorkspace)
-                        .InsertRightComment()
-                        .Shutdown()
+                        Try
+                            .InsertRightComment()
+                        Finally
+                            .Shutdown()
+                        End Try
                     End With
 
                 Catch ex As Exception
