@@ -377,11 +377,14 @@ Namespace AppCommandbars
                 ' change refreshes that control in the designer explorer. The handler is removed
                 ' before Shutdown, so ApplyChanges events raised from then on no longer reach it.
                 AddHandler oSet.ApplyChanges, AddressOf OnApplyChanges
-                oSet.HandleSelectedControl(True)
-                RemoveHandler oSet.ApplyChanges, AddressOf OnApplyChanges
-                '--- ReSharper complains but with diverse sub-lines it might never exit with ending scope 
-                '--- on that way triggering the event handler.
-                oSet.Shutdown()
+                Try
+                    oSet.HandleSelectedControl(True)
+                Finally
+                    RemoveHandler oSet.ApplyChanges, AddressOf OnApplyChanges
+                    '--- ReSharper complains but with diverse sub-lines it might never exit with ending scope 
+                    '--- on that way triggering the event handler.
+                    oSet.Shutdown()
+                End Try
                 oSet = Nothing
 
             Catch ex As SyvoRixException
