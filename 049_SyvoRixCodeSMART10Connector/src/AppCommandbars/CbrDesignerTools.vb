@@ -260,11 +260,14 @@ Namespace AppCommandbars
                 AddHandler sngNameAndText.ApplyChanges, AddressOf OnApplyChanges
 
                 ' Show the dialog.
-                sngNameAndText.HandleSelectedControl(True)
-                RemoveHandler sngNameAndText.ApplyChanges, AddressOf OnApplyChanges
+                Try
+                    sngNameAndText.HandleSelectedControl(True)
+                Finally
+                    RemoveHandler sngNameAndText.ApplyChanges, AddressOf OnApplyChanges
 
-                ' Shutdown.
-                sngNameAndText.Shutdown()
+                    ' Shutdown.
+                    sngNameAndText.Shutdown()
+                End Try
 
             Catch SyvoRixEx As SyvoRix.CodeSMART10.Utility.SyvoRixException : Throw
             Catch Ex As Exception : AxGl.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrDesignerTools.ChangeNameAndText", Ex)
