@@ -320,7 +320,7 @@ Friend Class MainCommandbar
 
         sFileName = sFolderName & sFileName
         Try
-            System.IO.File.Create(sFileName)
+            System.IO.File.Create(sFileName).Close()
         Catch ex As Exception
 
         End Try
