@@ -214,6 +214,19 @@ Public Class SyvoRixCodeSMART20082K3ConnectorTests
     End Sub
 
     <Fact>
+    Public Sub TabOrderDesignerCalledTwiceMoreWhileItsListIsOpenOpensNoSecondList()
+        Dim oHost = StartOnForm()
+
+        Dim aNested As List(Of String) = Nothing
+        ' A second list, if one opens, is the last modal form; it is closed first.
+        Dim CloseLast As Action(Of Form) = Sub(g) Application.OpenForms.Cast(Of Form)().Last(Function(x) x.Modal AndAlso x.Visible).Close()
+        Exec("TabOrderDesigner", Sub(f) aNested = Exec("TabOrderDesigner", CloseLast).Concat(Exec("TabOrderDesigner", CloseLast)).ToList())
+
+        Assert.True(aNested.Count = 0, String.Join(vbLf, aNested))
+        CType(oHost.GetService(GetType(ComponentModel.Design.DesignSurface)), ComponentModel.Design.DesignSurface).Dispose()
+    End Sub
+
+    <Fact>
     Public Sub McpBuffersPasteTheTextCopiedIntoABuffer()
         Start("Sample.vb", S_VB)
         m_oIde.Select(3, 13, 3, 29)
