@@ -106,6 +106,7 @@ Namespace Global.SyvoRix.CodeSMART10.XmlAnalyzer
                     End Try
                 End If
             Catch ex As Exception
+                m_oXMLAnalyzerCOM = Nothing
                 Utils.ExceptionMessage("Exception while creating the 'Code Commenting Analyzer' objects.", ex)
             End Try
         End Sub
