@@ -253,6 +253,7 @@ namespace SyvoRix.CodeSMART2008_2K5.XmlAnalyzer
             }
             catch (Exception ex)
             {
+                m_oXMLAnalyzerCOM = null;
                 SyvoRix.CodeSMART2008_2K5.Globals.Utils.ExceptionMessage("Exception while creating the 'Code Commenting Analyzer' objects.", ex);
             }
         }
