@@ -127,8 +127,8 @@ namespace SyvoRix.CodeSMART2008_2K5.ExtFind
             CreateCommandbars();
             Globals.CbrButtonInitializer.CommandbarFaceCopierEngine_Process();
             // Any failure while creating or initialising the COM object is reported rather than
-            // rethrown. If it happens after the assignment above, m_oExtFindCOM stays non-null
-            // even though the windows may not have been fetched.
+            // rethrown, and m_oExtFindCOM is cleared, so IsCreated is false and the next call
+            // creates it again.
             try
             {
                 m_oExtFindCOM = new ObteVio.CExtFindClass();
@@ -172,6 +172,7 @@ namespace SyvoRix.CodeSMART2008_2K5.ExtFind
             }
             catch (Exception ex)
             {
+                m_oExtFindCOM = null;
                 Globals.Utils.ExceptionMessage("Exception while creating the 'Extended Find and Replace' objects.", ex);
             }
 
@@ -506,10 +507,9 @@ namespace SyvoRix.CodeSMART2008_2K5.ExtFind
                         // (either case) selects GroupByThisField (100), anything else RemoveGroup
                         // (200). The rest of the tag is parsed as an integer field index and
                         // added, so "C3" gives command 103 and "R2" gives 202. A tag shorter than
-                        // two characters or with a non-numeric tail throws here. The command
-                        // always goes to pane 1, whatever iPaneID is.
+                        // two characters or with a non-numeric tail throws here.
                         eCommandId += Convert.ToInt32(sTag.Substring(1));
-                        m_oExtFindCOM.ExecuteCommand((int)eCommandId, 1);
+                        m_oExtFindCOM.ExecuteCommand((int)eCommandId, iPaneID);
                         break;
                     }
 
