@@ -332,6 +332,18 @@ Public Class SyvoRixCodeSMART10XmlCommentsTests
             "    Public Function Total(ByVal count As Integer, ByVal price As Decimal) As Decimal" & vbCrLf, oIde.ActiveText.Substring(0, oIde.ActiveText.IndexOf("        Return")))
     End Sub
 
+    ''' <summary>The slash of an end tag closes the open tag around an inner element that is closed already.</summary>
+    <Fact>
+    Public Sub TypingTheSlashOfAnEndTagClosesTheOpenOuterTag()
+        Dim sText As String = S_VB_CLASS.Replace("Public Class Order" & vbCrLf, "Public Class Order" & vbCrLf & "    ''' <summary>" & vbCrLf & "    ''' <c>Total</c> <" & vbCrLf)
+        Dim oIde As StandInIde = OpenIde("Order.vb", sText, 3, 23)
+        Dim tdX As EnvDTE.TextDocument = CType(oIde.Dte.ActiveDocument.Object("TextDocument"), EnvDTE.TextDocument)
+
+        Assert.True(NewInserter(oIde).IsXMLSpecialKey(0, 0, "/", tdX, S_VB))
+
+        Assert.Contains("    ''' <c>Total</c> </summary>" & vbCrLf, oIde.ActiveText)
+    End Sub
+
     <Fact>
     Public Sub TypingTheThirdSlashAboveACSharpMethodExpandsItsTemplate()
         Dim sText As String = S_CS_CLASS.Replace("    {" & vbCrLf & "        public", "    {" & vbCrLf & "        //" & vbCrLf & "        public")
