@@ -101,6 +101,7 @@ Public Class BookmarksBrowser
             End If
 
         Catch ex As Exception
+            m_oBmkCOM = Nothing
             ENV.Utils.ExceptionMessage("Exception while creating the 'Find Bookmarks' objects.", ex)
         End Try
     End Sub
