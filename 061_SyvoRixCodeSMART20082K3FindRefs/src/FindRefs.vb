@@ -347,6 +347,7 @@ Public Class CrossReferences
 				End Try
 			End If
 		Catch ex As Exception
+			m_oXRefCOM = Nothing
 			Utils.ExceptionMessage("Exception while creating the 'Find References' objects.", ex)
 		End Try
 	End Sub
