@@ -100,6 +100,7 @@ Public Class BookmarksBrowser
                 End Try
             End If
         Catch exX As Exception
+            m_oBmkCOM = Nothing
             SyvoRix.CodeSMART2008_2K5.Globals.Utils.ExceptionMessage("Exception while creating the 'Find Bookmarks' objects.", exX)
         End Try
     End Sub
