@@ -172,6 +172,7 @@ Public Class CrossReferences
 				End Try
 			End If
 		Catch exc As Exception
+			m_oXRefCOM = Nothing
 			Utils.ExceptionMessage("Exception while creating the 'Find References'" & _
 				   " objects.", exc)
 		End Try
