@@ -15,16 +15,16 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeBuilders
                 if ((m_Value == null))
                 {
                     System.Threading.Monitor.Enter(m_SyncObject);
-                    if ((m_Value == null))
+                    try
                     {
-                        try
+                        if ((m_Value == null))
                         {
                             m_Value = new MySettings();
                         }
-                        finally
-                        {
-                            System.Threading.Monitor.Exit(m_SyncObject);
-                        }
+                    }
+                    finally
+                    {
+                        System.Threading.Monitor.Exit(m_SyncObject);
                     }
                 }
                 return m_Value;
