@@ -17,16 +17,16 @@ namespace SyvoRix.CodeSMART2008_2K5.ExtFind {
         		if ((m_Value == null))
         		{
         			global::System.Threading.Monitor.Enter(m_SyncObject);
-        			if ((m_Value == null))
+        			try
         			{
-        				try
+        				if ((m_Value == null))
         				{
         					m_Value = new MySettings();
         				}
-        				finally
-        				{
-        					global::System.Threading.Monitor.Exit(m_SyncObject);
-        				}
+        			}
+        			finally
+        			{
+        				global::System.Threading.Monitor.Exit(m_SyncObject);
         			}
         		}
         		return m_Value;
