@@ -168,11 +168,13 @@ namespace DeploymentSupport
             }
             catch (Exception ex)
             {
+                if (regkeyProfiles != null) regkeyProfiles.Close();
                 return false;
             }
 
             if (asProfiles.Length == 0)
             {
+                regkeyProfiles.Close();
                 return false; /* should never happen */
             }
 
@@ -195,6 +197,7 @@ namespace DeploymentSupport
                     catch (Exception ex)
                     {
                     }
+                    if (profilePath != null) profilePath.Close();
                     if (sProfilePath.Length > 0)
                     {
                         // ProfileImagePath can hold environment variables such as %SystemDrive%,
@@ -227,6 +230,7 @@ namespace DeploymentSupport
                 }
             }
 
+            regkeyProfiles.Close();
             return true;
         }
 
@@ -321,11 +325,17 @@ namespace DeploymentSupport
 
             sStartupFolder = GetStartupFolderFromProfile(ProfilePath);
             // If the install batch never ran for this user, nothing was registered there, so
-            // deleting it is enough and no uninstall batch is written. This Delete is not wrapped,
-            // so a failure here propagates.
+            // deleting it is enough and no uninstall batch is written. A failed Delete is
+            // ignored, so the other profiles still get theirs.
             if (System.IO.File.Exists(sStartupFolder + "\\" + sFinalizeInstallFileName))
             {
-                System.IO.File.Delete(sStartupFolder + "\\" + sFinalizeInstallFileName);
+                try
+                {
+                    System.IO.File.Delete(sStartupFolder + "\\" + sFinalizeInstallFileName);
+                }
+                catch (Exception ex)
+                {
+                }
                 return;
             }
 
@@ -424,13 +434,13 @@ namespace DeploymentSupport
                         sw.WriteLine("");
                     }
                 }
-                sw.WriteLine("@del \"" + sStartupFolder + "\\" + sFinalizeUninstallFileName + "\"");
                 sw.WriteLine("@echo.");
                 sw.WriteLine("@echo * Finished. Thank you again.");
                 sw.WriteLine("@echo.");
                 sw.WriteLine("@echo Press any key to close this window...");
                 sw.WriteLine("@echo off");
                 sw.WriteLine("@pause");
+                sw.WriteLine("@del \"" + sStartupFolder + "\\" + sFinalizeUninstallFileName + "\"");
                 sw.Flush();
                 sw.Close();
             }
