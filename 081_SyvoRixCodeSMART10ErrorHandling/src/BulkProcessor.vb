@@ -607,8 +607,7 @@ Dim m_bOperationStopped As Boolean
                             Try
                                 ' For scope 6 the project must itself be a solution folder or sit
                                 ' directly in one; otherwise cdPr is cleared and nothing runs.
-                                ' cdPr is kept as found either way, so in the second case only
-                                ' that project is walked.
+                                ' cdPr is replaced by the folder, so all its projects are walked.
                                 oSolutionFolder = cdPr.Object
                             Catch
                             End Try
@@ -620,6 +619,8 @@ Dim m_bOperationStopped As Boolean
                             End If
                             If oSolutionFolder Is Nothing Then
                                 cdPr = Nothing
+                            Else
+                                cdPr = oSolutionFolder.Parent
                             End If
                         End If
                     Catch
@@ -734,6 +735,7 @@ Dim m_bOperationStopped As Boolean
             ' show & log error message               
             SyvoRix.CodeSMART10.Globals.Utils.ExceptionMessage("Exception caught in SyvoRix.CodeSMART10.ErrorHandling.BulkProcessor.InsertInScope", ex)
         Finally
+            If Not undoContext Is Nothing AndAlso undoContext.IsOpen Then undoContext.CloseContext()
             ' release objects            
             m_oParamParser = Nothing
             m_OpenDocs = Nothing
@@ -1060,6 +1062,8 @@ Dim m_bOperationStopped As Boolean
                             End If
                             If oSolutionFolder Is Nothing Then
                                 cdPr = Nothing
+                            Else
+                                cdPr = oSolutionFolder.Parent
                             End If
                         End If
                     Catch
@@ -1343,6 +1347,7 @@ Dim m_bOperationStopped As Boolean
                     MsgBox(SyvoRix.CodeSMART10.Globals.Utils.STANDARD_SCC_MESSAGE, _
                         MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, _
                         "CodeSMART")
+                    If bDocOpenedBySTS Then oWindow.Close(vsSaveChanges.vsSaveChangesNo)
                     Exit Sub
                 End If
 
@@ -2260,6 +2265,7 @@ NothinThere:
                     MsgBox(SyvoRix.CodeSMART10.Globals.Utils.STANDARD_SCC_MESSAGE, _
                         MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, _
                         "CodeSMART")
+                    If bDocOpenedBySTS Then oWindow.Close(vsSaveChanges.vsSaveChangesNo)
                     Exit Sub
                 End If
 
