@@ -637,6 +637,7 @@ exit4_:
                 ex)
 
         Finally
+            If Not oUndo Is Nothing AndAlso oUndo.IsOpen Then oUndo.CloseContext()
             m_oParamParser = Nothing
             m_OpenDocs = Nothing
             ' The Finally clears the status bar on every path out, including the GoTo exits and
@@ -1175,6 +1176,7 @@ exit4_:
                 ' project scope the walk moves on, so the message can appear once per item.
                 If Not Utl.InsureDocumentIsModifiable(m_DteMain, oTextDoc.Parent) Then
                     MsgBox(Globals.Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, "CodeSMART")
+                    If bDocOpened Then oWin.Close(vsSaveChanges.vsSaveChangesNo)
                     Exit Sub
                 End If
 
@@ -1937,6 +1939,7 @@ exit_:
                 ' Here we check if a project item is Source Safe checked out or not
                 If Not Utl.InsureDocumentIsModifiable(m_DteMain, oTextDoc.Parent) Then
                     MsgBox(Globals.Utils.STANDARD_SCC_MESSAGE, MsgBoxStyle.Exclamation, "CodeSMART")
+                    If bDocOpened Then oWin.Close(vsSaveChanges.vsSaveChangesNo)
                     GoTo exit_
                 End If
 
