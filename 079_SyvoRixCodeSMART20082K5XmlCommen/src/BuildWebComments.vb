@@ -313,7 +313,7 @@ Public Class BuildWebComments
 
         ' Projects of this kind are not listed themselves; their items are searched for nested
         ' projects.
-        If prjX.Kind.Equals("{7D353B21-6E36-11D2-B35A-0000F81F0C06}") Then
+        If prjX.Kind.Equals(EnvDTE80.ProjectKinds.vsProjectKindSolutionFolder, StringComparison.OrdinalIgnoreCase) Then
             LoadFormHelper_AddProjectToList(prjX.ProjectItems)
         Else
             'Some projects are not code projects, and have no code model
@@ -524,8 +524,9 @@ Public Class BuildWebComments
         ' Files already in the folder are never overwritten, so a changed resource does not
         ' replace an older copy.
         If Not File.Exists(sFilePath) Then
-            exImage = System.Drawing.Image.FromHbitmap(bmp.GetHbitmap)
+            exImage = New System.Drawing.Bitmap(bmp)
             exImage.Save(cPath & "\" & name)
+            exImage.Dispose()
         End If
 
     End Sub
@@ -686,6 +687,7 @@ Public Class BuildWebComments
 
         stW.Write(TAGTABLE)
         stW.Write(TAGBODY)
+        stW.Write(TAGHTML)
         stW.Close()
 
         ' Quoted so that a path with spaces reaches the browser command as one argument.
@@ -1465,7 +1467,6 @@ Public Class BuildWebComments
     Private Sub WriteHeader(ByVal stw As StreamWriter, ByVal slnName As String)
         stw.Write(HTMLHEADER, slnName, "")
         stw.Write(TAGHEAD)
-        stw.Write(TAGHTML)
         stw.Write("<BODY>")
         stw.Write(BANNER, DARK_BKGRD, "Code Comment Web Report")
     End Sub
@@ -1909,6 +1910,7 @@ Public Class BuildWebComments
 
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
+                oTmrDelayedHint.SynchronizingObject = Me
 
                 oTmrDelayedHint.Interval = 500.0R
             End If
