@@ -564,6 +564,7 @@ Public Class BuildWebComments
 
         sw1.Write(TAGTABLE)
         sw1.Write(TAGBODY)
+        sw1.Write(TAGHTML)
         sw1.Close()
 
         Dim scommand As String
@@ -1361,7 +1362,6 @@ Public Class BuildWebComments
         stw.Write(HTMLHEADER, slnName, "")
 
         stw.Write(TAGHEAD)
-        stw.Write(TAGHTML)
         stw.Write("<BODY>")
         'Next write the banner
         stw.Write(BANNER, DARK_BKGRD, "Code Comment Web Report")
