@@ -598,6 +598,7 @@ Public Class XmlCommentsInserter
             End If
 
         Catch
+            If Not uctX Is Nothing AndAlso uctX.IsOpen Then uctX.CloseContext()
         End Try
 
     End Sub
