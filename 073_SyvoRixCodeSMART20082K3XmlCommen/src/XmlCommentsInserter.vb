@@ -1760,7 +1760,7 @@ Public Class XmlCommentsInserter
             End If
 
         Catch oEx As Exception
-
+            If Not oUndoContext Is Nothing AndAlso oUndoContext.IsOpen Then oUndoContext.CloseContext()
         End Try
 
     End Sub
