@@ -803,7 +803,7 @@ Public Class CSortProcedures
       Dim TypesSList As New SortedList
 
       If LNG = __VB Then
-        iMax = VB_NoOfTYPES
+        iMax = MAX_NofTYPES
         sReg = S_VB_SORTER_REGKEY
       Else
         iMax = CS_NoOfTYPES
