@@ -1099,6 +1099,7 @@ Public Sub GetOptions()
                             If IsNothing(oFolderParent) Then
                                 Try
                                     oFolderParent = CType(p.ParentProjectItem.ContainingProject.Object, SolutionFolder)
+                                    If Not IsNothing(oFolderParent) Then p = p.ParentProjectItem.ContainingProject
                                 Catch
                                 End Try
                             End If
@@ -1723,9 +1724,9 @@ Private Sub SortCodeEL_Step0_BuildDirectiveList(ByVal tdX As TextDocument, _
                     Catch ex As Exception
                     End Try
 
-                    epStartInner.LineDown()
-
                     If epStartInner.Line = LastInner Then Exit Do
+
+                    epStartInner.LineDown()
                 Loop
 
             End If
@@ -2927,6 +2928,7 @@ Private Sub VBGetFirstLine(ByRef epX As EditPoint)
         ' Reads the line above. If it ends with " _", it continues into the current line and
         ' is taken too. The final LineDown undoes the one extra step up.
         Do
+            If epX.Line = 1 Then Exit Sub
             epX.LineUp()
 
             With epX
