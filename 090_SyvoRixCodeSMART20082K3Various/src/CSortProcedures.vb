@@ -580,8 +580,8 @@ Public Class CSortProcedures
                             End If
                         Catch ex As Exception
                         End Try
-                        epTemp.LineDown()
                         If epTemp.Line = e Then Exit While
+                        epTemp.LineDown()
                     End While
                 End If
             Catch ex As Exception
@@ -1578,6 +1578,7 @@ Public Class CSortProcedures
         ' Reads the line above first and stops after the first line that does not end in " _". The
         ' final LineDown therefore lands on the topmost continued line.
         Do
+            If epX.Line = 1 Then Exit Sub
             epX.LineUp()
             sLine = epX.GetLines(epX.Line, epX.Line + 1)
             sLine = sLine.Trim
