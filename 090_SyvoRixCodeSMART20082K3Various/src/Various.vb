@@ -85,6 +85,7 @@ Public Class CodeLibrary
 		' this prefix.
 		If Not CommandName.StartsWith( "CodeLibrary_" ) Then Return False
 		If WindowCreated = False Then CreateWindow()
+		If m_oCodeLibraryCOM Is Nothing Then Return False
 		Return m_oCodeLibraryCOM.HandleCommand( CommandName )
 
 	End Function
@@ -126,6 +127,7 @@ Public Class CodeLibrary
                End If
 
            Catch ex As Exception
+               m_oCodeLibraryCOM = Nothing
                SyvoRix.CodeSMART2008_2K3.Globals.Utils.ExceptionMessage( "Exception while creating the 'Code Library Explorer' objects.", ex )
            End Try
 
