@@ -204,6 +204,7 @@ Namespace SubsystemAutoText
 						tsSel.Insert(sInsert, EnvDTE.vsInsertFlags.vsInsertFlagsCollapseToEnd)
 						tsSel.CharLeft(False, 1)
 					Catch ex As Exception
+						Return
 					End Try
 				Else
 					Try
