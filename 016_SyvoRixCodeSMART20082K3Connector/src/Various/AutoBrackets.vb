@@ -187,6 +187,7 @@ Public Class AutoBrackets
           TS.Insert(sBracket, vsInsertFlags.vsInsertFlagsCollapseToEnd)
           TS.CharLeft()
         Catch
+          Exit Sub
         End Try
       Else
         Try
