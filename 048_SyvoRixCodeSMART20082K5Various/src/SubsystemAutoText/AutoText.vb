@@ -1309,7 +1309,7 @@ Partial Public Class AutoText
 			
 			With rs
 				
-				.MoveFirst()
+				If Not (.BOF And .EOF) Then .MoveFirst()
 				Do While Not .EOF
 					
 					If CBool(.Fields("Enabled").Value) Then
