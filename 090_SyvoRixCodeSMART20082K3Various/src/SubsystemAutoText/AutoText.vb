@@ -201,7 +201,7 @@ Namespace SubsystemAutoText
 
 				If Not (rsX Is Nothing) Then
 					With rsX
-						.MoveFirst()
+						If Not (.BOF And .EOF) Then .MoveFirst()
 						While Not .EOF
 							' Disabled rows and rows whose Code is null or empty are never loaded.
 							If Not CBool(.Fields("Enabled").Value) Then _
@@ -554,7 +554,7 @@ ErrExit:
 				sTmp = epX.GetLines(iLine, iLine + 1)
 
 				'-- If Cursor is one Column behind word:
-				If epX.LineCharOffset < sTmp.Length Then
+				If epX.LineCharOffset <= sTmp.Length Then
 					sBuffer = sTmp.Substring((epX.LineCharOffset - 1), 1)
 					If sBuffer <> " " And sBuffer <> vbTab And sBuffer <> vbCr Then _
 					GoTo lExit
