@@ -187,11 +187,11 @@ Public Class PreviewXML
 
     ' --- Private subs
     Private Sub InsureCreated()
-        ' A Static local keeps its value per instance across calls, so creation is attempted at
-        ' most once per PreviewXML, even when it fails.
+        ' A Static local keeps its value per instance across calls, so later calls create the
+        ' objects again only when no preview object exists, as after Shutdown.
         Static Shared_bHasBeenCreated As Boolean
 
-        If Shared_bHasBeenCreated = True Then
+        If Shared_bHasBeenCreated = True AndAlso Me.m_PreviewXMLCOM Is Nothing = False Then
             Exit Sub
         End If
 
@@ -217,7 +217,7 @@ Public Class PreviewXML
 
         End Try
 
-        ' Set even after a failed creation, so a failed attempt is not repeated.
+        ' Set even after a failed creation; only a missing preview object makes it try again.
         Shared_bHasBeenCreated = True
     End Sub
 
