@@ -77,8 +77,7 @@ Public Class PreviewXML
     End Property
 
     ''' <summary>
-    ''' After this call IsCreated returns False. InsureCreated will not rebuild the object for this
-    ''' instance, because its guard flag stays set.
+    ''' After this call IsCreated returns False, and the next InsureCreated builds the object again.
     ''' </summary>
     Public Sub Shutdown()
         If Not (m_PreviewXMLCOM Is Nothing) Then
@@ -167,14 +166,14 @@ Public Class PreviewXML
 
 
     ''' <summary>
-    ''' Builds the preview COM object and its tool window at most once per instance. Later calls
-    ''' return at the guard below.
+    ''' Builds the preview COM object and its tool window. Later calls return at the guard below
+    ''' while the object exists.
     ''' </summary>
     Private Sub InsureCreated()
         Static bInCall As Boolean = False
         Dim oTabImages As AxCsTinyToolsNet2K3.CTabImages
 
-        If bInCall = True Then Exit Sub
+        If bInCall = True AndAlso Not m_PreviewXMLCOM Is Nothing Then Exit Sub
 
         Try
             'Create the xml comments preview com object
