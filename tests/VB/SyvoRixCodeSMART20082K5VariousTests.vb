@@ -188,6 +188,27 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
                      "End Class" & vbCrLf, ide.ActiveText)
     End Sub
 
+    <Fact>
+    Public Sub SortProceduresLeaveAMemberInTheIfBlockThatEndsTheClass()
+        Dim ide = OpenIde("Class1.vb", "Public Class Class1" & vbCrLf & _
+                          "    Public Sub Zeta()" & vbCrLf & "    End Sub" & vbCrLf & _
+                          "#If Not DEBUG Then" & vbCrLf & _
+                          "    Public Sub Alpha()" & vbCrLf & "    End Sub" & vbCrLf & _
+                          "#End If" & vbCrLf & _
+                          "End Class" & vbCrLf)
+        ide.MoveTo(2, 10)
+        Using tmrAnswer = Answer("SortProcedures", Sub(f)
+                                                       CType(f.Controls("cboScope"), ComboBox).SelectedIndex = 1
+                                                       CType(f.Controls("cmdOK"), Button).PerformClick()
+                                                   End Sub)
+            Call New CSortProcedures(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, Nothing, Nothing, Nothing, Nothing).GetOptions()
+        End Using
+
+        ' Alpha stays inside its conditional block.
+        Dim sAfter As String = ide.ActiveText
+        Assert.InRange(sAfter.IndexOf("Public Sub Alpha()"), sAfter.IndexOf("#If Not DEBUG Then"), sAfter.IndexOf("#End If"))
+    End Sub
+
     Private Function Setting(ByVal sSection As String, ByVal sKey As String) As Integer
         Return CInt(m_oSettings.GetSetting(sSection, sKey, -1))
     End Function
