@@ -209,6 +209,20 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
         Assert.InRange(sAfter.IndexOf("Public Sub Alpha()"), sAfter.IndexOf("#If Not DEBUG Then"), sAfter.IndexOf("#End If"))
     End Sub
 
+    <Fact>
+    Public Sub SortProceduresMoveATypeThatStartsOnTheFirstLineWhole()
+        Dim ide = OpenIde("Class1.vb", "Public Class Zeta" & vbCrLf & "End Class" & vbCrLf & "Public Class Alpha" & vbCrLf & "End Class" & vbCrLf)
+        ide.MoveTo(3, 3)
+        Using tmrAnswer = Answer("SortProcedures", Sub(f)
+                                                       CType(f.Controls("cboScope"), ComboBox).SelectedIndex = 1
+                                                       CType(f.Controls("cmdOK"), Button).PerformClick()
+                                                   End Sub)
+            Call New CSortProcedures(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, Nothing, Nothing, Nothing, Nothing).GetOptions()
+        End Using
+
+        Assert.Equal("Public Class Alpha" & vbCrLf & "End Class" & vbCrLf & "Public Class Zeta" & vbCrLf & "End Class" & vbCrLf, ide.ActiveText)
+    End Sub
+
     Private Function Setting(ByVal sSection As String, ByVal sKey As String) As Integer
         Return CInt(m_oSettings.GetSetting(sSection, sKey, -1))
     End Function
