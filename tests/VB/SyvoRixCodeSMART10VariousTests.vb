@@ -188,6 +188,13 @@ Public Class SyvoRixCodeSMART10VariousTests
         Assert.Equal("MessageBox.Show("""");", BodyAt(NewAutoText(ideCs, New Settings), ideCs, 3, 8))
     End Sub
 
+    <Fact>
+    Public Sub AutoTextReadsNoWordWithTheCaretBeforeTheLastLetterOfAWord()
+        Dim ide = OpenIde("Module1.vb", "Module Module1" & vbCrLf & "    Sub Main()" & vbCrLf & "        msgx" & vbCrLf & "    End Sub" & vbCrLf & "End Module" & vbCrLf)
+
+        Assert.Null(BodyAt(NewAutoText(ide, New Settings), ide, 3, 12))
+    End Sub
+
     Private Shared Function DifferencesWindow() As Form
         For Each oForm As Form In Application.OpenForms
             If oForm.Name = "ShowDiff" Then Return oForm
