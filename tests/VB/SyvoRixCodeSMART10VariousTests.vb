@@ -195,6 +195,22 @@ Public Class SyvoRixCodeSMART10VariousTests
         Assert.Null(BodyAt(NewAutoText(ide, New Settings), ide, 3, 12))
     End Sub
 
+    <Fact>
+    Public Sub AutoTextStartsOnAnEmptySnippetTable()
+        Dim ide = OpenIde("Module1.vb", "Module Module1" & vbCrLf & "    Sub Main()" & vbCrLf & "        ife" & vbCrLf & "    End Sub" & vbCrLf & "End Module" & vbCrLf)
+        Dim oServer As DbServer = NewDbServer()
+        Dim rs As DAO.Recordset = oServer.gDbCode.OpenRecordset("MacroDefs", DAO.RecordsetTypeEnum.dbOpenTable)
+        Do While rs.RecordCount > 0
+            rs.MoveFirst()
+            rs.Delete()
+        Loop
+        rs.Close()
+
+        ComStandIns.ComStandIns.Register()
+        Dim oAutoText As New AutoText(ide.Dte, Nothing, New Settings, New Settings, oServer, Nothing, Nothing)
+        Assert.Equal("", BodyAt(oAutoText, ide, 3, 12))
+    End Sub
+
     Private Shared Function DifferencesWindow() As Form
         For Each oForm As Form In Application.OpenForms
             If oForm.Name = "ShowDiff" Then Return oForm
