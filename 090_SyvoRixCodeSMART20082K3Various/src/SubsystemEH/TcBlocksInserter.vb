@@ -109,6 +109,7 @@ Public Class TcBlocksInserter
         ' One undo context covers the whole document, so a single Undo removes every inserted
         ' block.
         dteMain.UndoContext.Open("Insert try..catch blocks in entire document")
+        Try
 
         For Each ceCI In dteMain.ActiveDocument.ProjectItem.FileCodeModel.CodeElements
 
@@ -127,12 +128,14 @@ Public Class TcBlocksInserter
 
         Next ceCI
 
+        Finally
         dteMain.UndoContext.Close()
 
         '----
         Call oEnvSB.Clear()
         oEnvSB = Nothing
         '----
+        End Try
     End Sub
 #End Region
 
@@ -277,6 +280,7 @@ Public Class TcBlocksInserter
                             epRet.LineUp(1)
                             iCurrLine = iCurrLine + 1
                         Loop
+                        epRet.Indent(Nothing, 1)
                     End If
                     '----
                     Call InsertLineAndIndent(epX, "Try", iIndent + 1, bX)
@@ -286,12 +290,14 @@ Public Class TcBlocksInserter
                 Else
                     bX = CBool(oAppSettings_HKCU.GetSetting("Settings\AutoText\CSharp", "TryCatchIndent", 1))
                     '----
+                    Dim iLines As Integer = tpX.Line - tpY.Line
+                    epX = tdX.CreateEditPoint(tpY)
                     Dim epFwd As EnvDTE.EditPoint = epX
                     '----
                     Call InsertLineAndIndent(epX, "try", iIndent, bX)
                     Call InsertLineAndIndent(epX, "{", iIndent, bX)
                     '----
-                    Do While (iCurrLine <= tpX.Line - tpY.Line - 1)
+                    Do While (iCurrLine <= iLines)
                         epFwd.Indent(Nothing, 1)
                         epFwd.LineDown(1)
                         iCurrLine = iCurrLine + 1
