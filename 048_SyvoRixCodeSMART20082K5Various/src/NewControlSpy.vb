@@ -48,12 +48,12 @@ Public Class NewControlSpy
         Me.oWorkspace = csWorkspace
         Me.m_wndActiveWindow = WindowObject
 
-        ' The form is created once here and reused for every call; Shutdown only drops the
-        ' reference.
+        ' The form is created once here and reused for every call; Shutdown disposes it.
         Me.m_frmX = New NewControlSpyForm(Me.dteMain, Me.addinMain, Me.oAppSettings_HKCU, Me.oAppSettings_HKLM, Me.oDbServer, Me.oWorkspace)
     End Sub
 
     Public Sub Shutdown()
+        If Not Me.m_frmX Is Nothing Then Me.m_frmX.Dispose()
         Me.m_frmX = Nothing
     End Sub
 #End Region
