@@ -59,8 +59,9 @@ Public Class NewControlSpy
     '===============================================================================
     Public Sub Shutdown()
 
-        ' Drops the form reference only. HandleNewControl or HandleSelectedControl called after
+        ' Disposes the form. HandleNewControl or HandleSelectedControl called after
         ' this will throw inside their own Try blocks.
+        If Not m_frmX Is Nothing Then m_frmX.Dispose()
         m_frmX = Nothing
 
     End Sub
