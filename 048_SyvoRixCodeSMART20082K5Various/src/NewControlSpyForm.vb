@@ -643,11 +643,8 @@ Friend Class NewControlSpyForm
         sUniqueNewName = Me.GetNameFromText_ApplyNameSettings(NewName)
         sNewName = PrevName  ' must return in every case a non empty string
 
-        If Not m_bUseStandards Then
-            Return sNewName
-        Else
-            ' In designers without standard support, the converted text is used without an affix.
-            If Not m_bStdNotSupportedInThisDesigner Then
+            ' With standards off, or in designers without standard support, the converted text is used without an affix.
+            If m_bUseStandards AndAlso Not m_bStdNotSupportedInThisDesigner Then
                 Try
                     sUniqueNewName = m_oNameBuilder.GetStdControlName(sUniqueNewName, System.ComponentModel.TypeDescriptor.GetClassName(m_Control), m_FileType).Trim()
                 Catch ex As System.Exception
@@ -672,7 +669,6 @@ Friend Class NewControlSpyForm
             Else
                 Return PrevName
             End If
-        End If
 
     End Function
 
@@ -821,6 +817,7 @@ Friend Class NewControlSpyForm
 
         Next
 
+        If sNewNameNoStd.Length <= 1 Then Return sText
         sChar = CStr(Mid(sNewNameNoStd, sNewNameNoStd.Length, 1))
 
         If sChar.Equals(sChar.ToUpper) Then
