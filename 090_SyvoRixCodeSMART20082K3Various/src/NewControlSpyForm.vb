@@ -284,8 +284,8 @@ Public Class NewControlSpyForm
 
             Me.ShowDialog()
 
-            ' The name in the box is returned only while Apply is still enabled.
-            If btnApply.Enabled = True Then
+            ' The name in the box is returned only while Apply is still enabled and OK closed the dialog.
+            If btnApply.Enabled = True AndAlso Me.DialogResult = System.Windows.Forms.DialogResult.OK Then
                 HandleSelectedControl = txtName.Text
             End If
 
@@ -564,7 +564,7 @@ Public Class NewControlSpyForm
     '   - mechanism in txtText_Change.
     Private Function GetNameFromText(ByVal PrevName As String, ByVal NewName As String) As String
         ' Builds a name from text; blank text gives an empty name. With standards on, the
-        ' settings-built name goes through the name builder and is then made unique. If no unique
+        ' settings-built name goes through the name builder; it is then made unique. If no unique
         ' variant is found, illegal characters are stripped instead.
         Dim sNewName As String
         Dim sSource As String = ""
@@ -579,9 +579,8 @@ Public Class NewControlSpyForm
         sNewName = PrevName
 
         'add standards if required
-        If m_bUseStandards = True Then
             'it is disabled?
-            If m_bStdNotSupportedInThisDesigner = False Then
+            If m_bUseStandards = True AndAlso m_bStdNotSupportedInThisDesigner = False Then
                 Try
                     sSource = m_oNameBuilder.GetStdControlName(sSource, _
                                                                  ComponentModel.TypeDescriptor.GetClassName(m_Control), _
@@ -616,8 +615,6 @@ Public Class NewControlSpyForm
                 'Newly generated name is empty
                 sNewName = PrevName
             End If
-
-        End If
 
         Return sNewName
 
@@ -845,6 +842,7 @@ Public Class NewControlSpyForm
 
 
         ' The last character has no right neighbour and is handled on its own.
+        If sNewText.Length <= 1 Then Return sModText
         sChar = Mid(sNewText, sNewText.Length, 1)
         If sChar.Equals(sChar.ToUpper) Then
             If sNewText.Length <= 1 Then
@@ -1593,6 +1591,7 @@ Public Class NewControlSpyForm
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         ' Stop followed by Start restarts the 500 ms countdown.
