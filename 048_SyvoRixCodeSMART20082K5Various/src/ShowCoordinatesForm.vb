@@ -64,7 +64,7 @@ Public Class ShowCoordinatesForm
         End With
 
         ' The dialog is modal, so the settings below are read only after it has gone away. m_OK
-        ' must be set by the button handlers before the form hides or closes.
+        ' must be set by the button handlers before the form closes.
         Me.ShowDialog()
 
 
@@ -89,7 +89,7 @@ Public Class ShowCoordinatesForm
     Private Sub cmdInsert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
 
         m_OK = True
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
