@@ -105,7 +105,7 @@ Public Class ShowCoordinatesForm
     Private Sub cmdInsert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
 
         m_OK = True
-        Me.Hide()
+        Me.Close()
 
     End Sub
 
@@ -317,6 +317,7 @@ Public Class ShowCoordinatesForm
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop then Start restarts the full 500 ms countdown for the new hint.
             oTmrDelayedHint.Stop()
