@@ -920,6 +920,7 @@ Public Partial Class QuickControlsRenamer
                 ' The hint appears 500 ms after the pointer settles on a control with a different
                 ' hint.
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
