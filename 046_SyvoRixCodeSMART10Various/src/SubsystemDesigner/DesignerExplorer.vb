@@ -1749,7 +1749,7 @@ Public Class DesignerExplorer
                 .CanSortByLocationAndByTabOrder = False
             ElseIf _IsSubclassOf(tX, "System.Windows.Forms.ToolStripItem") Then
                 .CanSortByLocationAndByTabOrder = False
-            ElseIf _IsSubclassOf(tX, "System.ComponentModel.IContainer") Then
+            ElseIf GetType(System.ComponentModel.IContainer).IsAssignableFrom(tX) Then
                 .CanSortByLocationAndByTabOrder = True
             ElseIf _IsSubclassOf(tX, "System.Windows.Forms.ScrollableControl") Then
                 ' 09-09-05      Case 22113 (N/A).
@@ -1969,8 +1969,8 @@ Public Class DesignerExplorer
             ' And evaluates every operand. If Member or a value is Nothing, the exception leaves
             ' bOut False, so such a change always goes on to a refresh.
             If e.Member.Name.ToLower().Equals(m_PropName.ToLower()) And _
-                e.NewValue.ToString().ToLower().Equals(m_NewValue.ToLower()) And _
-                e.OldValue.ToString().ToLower().Equals(m_OldValue.ToLower()) Then
+                e.NewValue.ToString().Equals(m_NewValue) And _
+                e.OldValue.ToString().Equals(m_OldValue) Then
                 bOut = True
             End If
         Catch ex As Exception
@@ -2013,8 +2013,8 @@ Public Class DesignerExplorer
                 ' During a designer transaction only the selection key is recorded.
                 ' TransactionClosed schedules the refresh with that key.
                 If Not m_bTransactionInProgress Then
-                    ' A change that repeats the previous one exactly (same property name, new
-                    ' value and old value, compared case-insensitively) starts no second refresh.
+                    ' A change that repeats the previous one exactly (same property name ignoring
+                    ' case, new value and old value) starts no second refresh.
                     If SamePropertyChangedEventTriggeredAgain(e) = False Then
                         Call CacheChangedProperty(e)
                         Call StartRefreshTimer(m_sSelCompKey)
