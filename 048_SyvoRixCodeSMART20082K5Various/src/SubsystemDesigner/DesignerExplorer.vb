@@ -1906,6 +1906,7 @@ Public Class DesignerExplorer
       m_bInTransaction = False
 
     Catch ex As Exception
+      Globals.Utils.ExceptionMessage("Exception while handling the new component.", ex)
     Finally
       m_bInTransaction = False
     End Try
