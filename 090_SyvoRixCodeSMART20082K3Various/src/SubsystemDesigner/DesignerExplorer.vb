@@ -523,6 +523,12 @@ Public Class DesignerExplorer
         ' The tree will be first sorted by alphabetic order.
         m_tmrRefresh = New Timers.Timer(TMR_INTERVAL)
 
+        ' Elapsed is raised on the thread that owns this hidden control, so each refresh runs on
+        ' the UI thread.
+        Dim ctlSync As New System.Windows.Forms.Control
+        Dim hSync As IntPtr = ctlSync.Handle
+        m_tmrRefresh.SynchronizingObject = ctlSync
+
         m_ComponentItems = New ArrayList
         m_SortedComponentItems = New ArrayList
     End Sub
@@ -607,6 +613,7 @@ Public Class DesignerExplorer
         'Whatever the method - bubble it to the ActiveDocumentHandler 
         'which will look into its list of handlers or its ActiveHandler
         InsureCreated()
+        If m_oDesignerExplorerCOM Is Nothing Then Return (False)
         Return (m_oDesignerExplorerCOM.HandleCommand(CommandName))
 
     End Function
@@ -637,6 +644,9 @@ Public Class DesignerExplorer
         ' released tree.
         If m_tmrRefresh Is Nothing = False Then
             m_tmrRefresh.Stop()
+            If m_tmrRefresh.SynchronizingObject Is Nothing = False Then
+                DirectCast(m_tmrRefresh.SynchronizingObject, System.Windows.Forms.Control).Dispose()
+            End If
             m_tmrRefresh = Nothing
         End If
 
@@ -1342,6 +1352,10 @@ Public Class DesignerExplorer
             If bSaved Then m_oDesignerExplorerCOM.RestoreState()
             m_bCanRefresh = True
         End Try
+
+        If bSaved AndAlso String.IsNullOrEmpty(SelComponentKey) = False Then
+            SelectComponent_InTree(SelComponentKey)
+        End If
     End Sub
 
     Private Sub RebuildTree()
@@ -1643,7 +1657,7 @@ Public Class DesignerExplorer
             ' Sets the .CanSortByLocationAndByTabOrder value.
             If t.IsSubclassOf(GetType(System.Windows.Forms.Menu)) Then
                 .CanSortByLocationAndByTabOrder = False
-            ElseIf t.IsSubclassOf(GetType(System.ComponentModel.IContainer)) Then
+            ElseIf GetType(System.ComponentModel.IContainer).IsAssignableFrom(t) Then
                 .CanSortByLocationAndByTabOrder = True
             ElseIf t.IsSubclassOf(GetType(System.Windows.Forms.ScrollableControl)) Then
                 .CanSortByLocationAndByTabOrder = True
@@ -1851,7 +1865,7 @@ Public Class DesignerExplorer
         Dim bRet As Boolean = False
 
         Try
-            If (e.Member.Name.ToLower.Equals(m_PropName.ToLower) And e.NewValue.ToString.ToLower.Equals(m_NewValue.ToLower) And e.OldValue.ToString.ToLower.Equals(m_OldValue.ToLower)) Then
+            If (e.Member.Name.ToLower.Equals(m_PropName.ToLower) And e.NewValue.ToString.Equals(m_NewValue) And e.OldValue.ToString.Equals(m_OldValue)) Then
                 bRet = True
             End If
         Catch ex As Exception
@@ -2020,9 +2034,10 @@ Public Class DesignerExplorer
             End If
 
             m_oNewComponent = Nothing
-            m_bInTransaction = False
         Catch ex As Exception
-
+            SyvoRix.CodeSMART2008_2K3.Globals.Utils.ExceptionMessage("Exception while handling the new component.", ex)
+        Finally
+            m_bInTransaction = False
         End Try
     End Sub
 
@@ -2049,8 +2064,7 @@ Public Class DesignerExplorer
     ' - One refresh after all the transaction has been finished, in this way the contols and panel can be modified in one transaction.
     Private Sub m_tmrRefresh_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles m_tmrRefresh.Elapsed
         ' The timer repeats by default, so it is stopped first and fires again only after
-        ' StartRefreshTimer. No SynchronizingObject is set on it, so Elapsed runs on a thread-pool
-        ' thread.
+        ' StartRefreshTimer. Its SynchronizingObject runs Elapsed on the UI thread.
         m_tmrRefresh.Stop()
         RefreshTree(m_sSelCompKey)
     End Sub
