@@ -72,7 +72,9 @@ Public Class TabOrder
                     End If
 
                 End If
-            Catch
+            Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, "CodeSMART")
+                Exit Sub
             End Try
             If m_DesX Is Nothing Then
                 MsgBox("A designer window must be active when using this tool.", MsgBoxStyle.Information, "CodeSMART")
