@@ -82,12 +82,12 @@ Public Class TabOrder
                     MsgBox(S_NO_CONTROLS, 48, "CodeSMART")
                 End If
             End If
-        Catch
-
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "CodeSMART")
+            Exit Sub
         End Try
         '----
         If (m_DesX Is Nothing) Then
-            ' Also reached when getting the host throws, since the catch above is silent.
             MsgBox("A designer window must be active when using this tool.", MsgBoxStyle.Information, "CodeSMART")
         End If
         '----
@@ -348,8 +348,8 @@ Public Class TabOrder
             pdX.SetValue(cX, Index)
             '----
             pdX = TypeDescriptor.GetProperties(cX).Item("TabStop")
-            ' TabStop is written for every item, so the dialog's value replaces the control's.
-            pdX.SetValue(cX, TabStop)
+            ' TabStop is written for every item that has it, so the dialog's value replaces the control's.
+            If Not pdX Is Nothing Then pdX.SetValue(cX, TabStop)
             '----
         End If
         '----
