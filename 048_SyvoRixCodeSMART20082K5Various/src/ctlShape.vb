@@ -18,6 +18,7 @@ Public Class ctlShape
 
 	Private Sub ctlShape_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
 
+		Me.Invalidate()
 		DrawBounds()
 
 	End Sub
