@@ -25,6 +25,7 @@ Public Class ctlShape
 
 	Private Sub ctlShape_Resize( ByVal sender As Object, ByVal e As System.EventArgs ) Handles MyBase.Resize
 
+		Me.Invalidate()
 		DrawBounds()
 
 	End Sub
@@ -41,7 +42,10 @@ Public Class ctlShape
 		m_iLastHeight = (Me.Height - 2)
 
 		' Draw the new frame.
-		gTemp.DrawRectangle( New Pen( System.Drawing.SystemColors.ControlDark ), New Rectangle( 0, 0, ( m_iLastWidth + 1 ), ( m_iLastHeight + 1 ) ) )
+		Dim pTemp As New Pen( System.Drawing.SystemColors.ControlDark )
+		gTemp.DrawRectangle( pTemp, New Rectangle( 0, 0, ( m_iLastWidth + 1 ), ( m_iLastHeight + 1 ) ) )
+		pTemp.Dispose()
+		gTemp.Dispose()
 	End Sub
 
 #End Region
