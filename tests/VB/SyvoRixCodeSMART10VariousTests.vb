@@ -558,6 +558,37 @@ Public Class SyvoRixCodeSMART10VariousTests
         oSpy.Shutdown()
     End Sub
 
+    <Fact>
+    Public Sub ChangeNameAndTextNamesAfterTheTextWithTheStandardsOffAndReportsNoCancelledName()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = NewDesigner()
+        Dim btnX = CType(oHost.CreateComponent(GetType(Button), "Button1"), Button)
+        CType(oHost.RootComponent, Form).Controls.Add(btnX)
+        Dim oSettings As New Settings
+        oSettings.Values("Naming Standards\Enable") = 0
+        Dim oSpy As New NewControlSpy(ide.Dte, Nothing, oSettings, New Settings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"))
+        SelectOnDesigner(btnX)
+
+        ' Name << Text without the standards: the text's name, with no prefix; OK returns it.
+        Answer("NewControlSpyForm", Sub(f)
+                                        Find(Of RadioButton)(f, "rdbNoAutoFill").Checked = True
+                                        Find(Of TextBox)(f, "txtText").Text = "Save"
+                                        Click(f, "btnSyncName")
+                                        Click(f, "btnOK")
+                                    End Sub)
+        Assert.Equal("Save", oSpy.HandleSelectedControl(True))
+        Assert.Equal("Save", btnX.Site.Name)
+
+        ' A name edited and then cancelled is no new name.
+        Answer("NewControlSpyForm", Sub(f)
+                                        Find(Of TextBox)(f, "txtName").Text = "btnOther"
+                                        Click(f, "btnCancel")
+                                    End Sub)
+        Assert.Equal("", oSpy.HandleSelectedControl(True))
+        oSpy.Shutdown()
+    End Sub
+
     Private Shared Function Lines(ByVal aNodes As TreeNodeCollection, Optional ByVal sIndent As String = "") As IEnumerable(Of String)
         Return aNodes.Cast(Of TreeNode)().SelectMany(Function(n) {sIndent & n.Text}.Concat(Lines(n.Nodes, sIndent & "  ")))
     End Function
