@@ -358,6 +358,40 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
     End Sub
 
     <Fact>
+    Public Sub ControlSpyNamesAfterTheTextWithTheStandardsOffAndReportsNoCancelledName()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "End Class" & vbCrLf)
+        Dim oHost = NewDesigner()
+        Dim btnX = CType(oHost.CreateComponent(GetType(Button), "Button1"), Button)
+        CType(oHost.RootComponent, Form).Controls.Add(btnX)
+        m_oSettings.SaveSetting("Naming Standards", "Enable", 0)
+        Dim oSpy As New NewControlSpy(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, NewDbServer(), Nothing, ide.OpenDesigner(oHost, "Form1.vb [Design]"))
+        CType(btnX.Site.GetService(GetType(ISelectionService)), ISelectionService).SetSelectedComponents({btnX})
+
+        ' Name << Text without the standards: the text's name, with no prefix; OK returns it.
+        Dim sName As String
+        Using tmrAnswer = Answer("NewControlSpyForm", Sub(f)
+                                                          CType(f.Controls.Find("rdbNoAutoFill", True)(0), RadioButton).Checked = True
+                                                          f.Controls.Find("txtText", True)(0).Text = "Save"
+                                                          CType(f.Controls.Find("btnSyncName", True)(0), Button).PerformClick()
+                                                          CType(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                                                      End Sub)
+            sName = oSpy.HandleSelectedControl(True)
+        End Using
+        Assert.Equal("Save", sName)
+        Assert.Equal("Save", btnX.Site.Name)
+
+        ' A name edited and then cancelled is no new name.
+        Using tmrAnswer = Answer("NewControlSpyForm", Sub(f)
+                                                          f.Controls.Find("txtName", True)(0).Text = "btnOther"
+                                                          CType(f.Controls.Find("btnCancel", True)(0), Button).PerformClick()
+                                                      End Sub)
+            sName = oSpy.HandleSelectedControl(True)
+        End Using
+        Assert.Equal("", sName)
+        oSpy.Shutdown()
+    End Sub
+
+    <Fact>
     Public Sub AutoBracketsCloseTheBracketTypedAtTheEndOfALineOnly()
         Dim ide = OpenIde("Module1.vb", "Module Module1" & vbCrLf & "    Sub Main()" & vbCrLf & "        Foo" & vbCrLf & "        ' Bar" & vbCrLf & "    End Sub" & vbCrLf & "End Module" & vbCrLf)
         For Each sKey In {"EnableAutoBrackets", "EnableRound"}
