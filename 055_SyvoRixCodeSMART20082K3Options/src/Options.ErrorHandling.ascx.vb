@@ -167,6 +167,7 @@ Friend Class ctlPane_General_ErrorReporting
         If oTmrDelayedHint Is Nothing Then      'Initialize the timer if needed
             oTmrDelayedHint = New System.Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
         ' Stopping before starting restarts the 500 ms wait, so the hint appears only once the
         ' pointer stays on one setting for that long.

@@ -725,6 +725,7 @@ Partial Friend Class ctlOptionsSelector
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             ' Stop then Start restarts the 500 ms countdown. The restart happens only when the
@@ -736,9 +737,8 @@ Partial Friend Class ctlOptionsSelector
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so System.Timers.Timer raises Elapsed on a thread-pool
-    ''' thread. ShowHint handlers therefore run off the UI thread and must marshal before touching
-    ''' controls. Stop keeps the AutoReset timer from firing again every 500 ms, so each switch
+    ''' The timer's SynchronizingObject is the pane, so Elapsed and ShowHint handlers run on the UI
+    ''' thread. Stop keeps the AutoReset timer from firing again every 500 ms, so each switch
     ''' gives one hint.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed

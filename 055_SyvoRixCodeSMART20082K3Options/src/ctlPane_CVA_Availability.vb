@@ -66,6 +66,7 @@ Friend Class ctlPane_CVA_Availability
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             oTmrDelayedHint.Stop()
@@ -74,7 +75,7 @@ Friend Class ctlPane_CVA_Availability
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so this runs on a thread-pool thread. Stopping makes each
+    ''' The timer's SynchronizingObject is the pane, so this runs on the UI thread. Stopping makes each
     ''' hint fire once, and an empty hint shows the general guidance.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed

@@ -121,6 +121,7 @@ Friend Class ctlPane_CVA_Features
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             oTmrDelayedHint.Stop()
@@ -129,7 +130,7 @@ Friend Class ctlPane_CVA_Features
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so this runs on a thread-pool thread rather than the UI
+    ''' The timer's SynchronizingObject is the pane, so this runs on the pane's UI
     ''' thread. Stopping makes each hint fire once.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, _

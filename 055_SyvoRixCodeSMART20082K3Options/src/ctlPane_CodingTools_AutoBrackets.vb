@@ -138,6 +138,7 @@ Friend Class ctlPane_CodingTools_AutoBrackets
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop then Start resets the full 500 ms wait, so only the last hint chosen within
             ' that time is shown.
@@ -147,8 +148,8 @@ Friend Class ctlPane_CodingTools_AutoBrackets
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so this handler, and any ShowHint handler it triggers, runs
-    ''' on a thread-pool thread rather than the UI thread.
+    ''' The timer's SynchronizingObject is the pane, so this handler, and any ShowHint handler it
+    ''' triggers, runs on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) _
     Handles oTmrDelayedHint.Elapsed

@@ -230,6 +230,7 @@ Partial Friend Class ctlPane_CodingTools_AutoText
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500 '0.5 second
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             ' Stop then Start resets the countdown, so the hint appears 500 ms after the last
@@ -241,8 +242,8 @@ Partial Friend Class ctlPane_CodingTools_AutoText
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so this runs on a thread-pool thread and ShowHint handlers
-    ''' run off the UI thread.
+    ''' The timer's SynchronizingObject is the pane, so this and the ShowHint handlers run on the UI
+    ''' thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

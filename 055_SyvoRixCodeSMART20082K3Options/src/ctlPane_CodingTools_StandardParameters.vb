@@ -234,10 +234,11 @@ Partial Friend Class ctlPane_CodingTools_StandardParameters
       If sHint <> sDelayedHint Then
          sDelayedHint = sHint
          If oTmrDelayedHint Is Nothing Then
-            ' No SynchronizingObject is set, so Elapsed, and the ShowHint raised from it, run on a
-            ' thread-pool thread.
+            ' The timer's SynchronizingObject is the pane, so Elapsed, and the ShowHint raised from
+            ' it, run on the UI thread.
             oTmrDelayedHint = New System.Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
          End If
          ' Stop then Start restarts the full 500 ms wait, so a hint appears only after the pointer
          ' settles on a control for half a second.

@@ -290,6 +290,7 @@ Friend Class ctlPane_CodingTools_TextSuggest
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         oTmrDelayedHint.Stop()
@@ -299,8 +300,8 @@ Friend Class ctlPane_CodingTools_TextSuggest
     End Sub
 
     ''' <summary>
-    ''' Elapsed is raised on a thread-pool thread because no SynchronizingObject is set, so ShowHint
-    ''' handlers reached from here run off the UI thread.
+    ''' Elapsed is raised on the UI thread because the timer's SynchronizingObject is the pane, so
+    ''' ShowHint handlers reached from here run on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
 

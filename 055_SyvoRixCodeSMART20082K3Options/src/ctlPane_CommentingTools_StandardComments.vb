@@ -100,6 +100,7 @@ Partial Friend Class ctlPane_CommentingTools_StandardComments
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 ' Stop before Start resets a countdown that is already running.
                 oTmrDelayedHint.Stop()
@@ -109,8 +110,8 @@ Partial Friend Class ctlPane_CommentingTools_StandardComments
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so this runs on a thread-pool thread and ShowHint is raised
-    ''' off the UI thread.
+    ''' The timer's SynchronizingObject is the pane, so this runs, and ShowHint is raised, on the UI
+    ''' thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

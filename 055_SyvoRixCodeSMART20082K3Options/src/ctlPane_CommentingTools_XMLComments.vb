@@ -134,6 +134,7 @@ Friend Class ctlPane_CommentingTools_XMLComments
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
         ' Stopping before starting restarts the 500 ms countdown, so the hint shows half a second
         ' after the pointer last moved onto a different setting.
@@ -142,8 +143,8 @@ Friend Class ctlPane_CommentingTools_XMLComments
     End Sub
 
     ''' <summary>
-    ''' System.Timers.Timer raises Elapsed on a thread-pool thread because no SynchronizingObject is
-    ''' set, so ShowHint handlers reached from here run off the UI thread.
+    ''' System.Timers.Timer raises Elapsed on the UI thread because its SynchronizingObject is the
+    ''' pane, so ShowHint handlers reached from here run on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

@@ -64,6 +64,7 @@ Friend Class ctlPane_DA_Settings
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()

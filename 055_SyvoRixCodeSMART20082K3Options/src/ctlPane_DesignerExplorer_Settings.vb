@@ -127,6 +127,7 @@ Friend Class ctlPane_DesignerExplorer_Settings
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
@@ -134,7 +135,7 @@ Friend Class ctlPane_DesignerExplorer_Settings
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so System.Timers.Timer raises Elapsed on a thread-pool
+    ''' The timer's SynchronizingObject is the pane, so System.Timers.Timer raises Elapsed on the UI
     ''' thread, and ShowHint handlers run there.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed

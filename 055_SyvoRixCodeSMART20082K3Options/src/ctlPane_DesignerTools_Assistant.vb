@@ -101,6 +101,7 @@ Friend Class ctlPane_DesignerTools_Assistant
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             'Start it
             oTmrDelayedHint.Stop()
@@ -109,8 +110,8 @@ Friend Class ctlPane_DesignerTools_Assistant
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so this handler and the ShowHint it raises run on a
-    ''' thread-pool thread, not the UI thread.
+    ''' The timer's SynchronizingObject is the pane, so this handler and the ShowHint it raises run
+    ''' on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         'Display a hint or a description when the timer has elapsed

@@ -58,6 +58,7 @@ Friend Class ctlPane_DesignerTools_NewControl
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             'Start it
             oTmrDelayedHint.Stop()

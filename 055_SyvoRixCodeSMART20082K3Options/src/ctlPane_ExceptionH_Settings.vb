@@ -212,6 +212,7 @@ Friend Class ctlPane_ExceptionH_Settings
 
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
 
             End If
 

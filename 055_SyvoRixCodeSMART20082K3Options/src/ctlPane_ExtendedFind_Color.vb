@@ -98,6 +98,7 @@ Friend Class ctlPane_ExtendedFind_Color
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop before Start so the countdown begins again from zero.
             oTmrDelayedHint.Stop()

@@ -157,6 +157,7 @@ Friend Class ctlPane_General_ID
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         ' Stop before Start resets the countdown, so the hint appears 500 ms after the last change

@@ -328,6 +328,7 @@ Friend Class ctlPane_General_Offline
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             With oTmrDelayedHint 'interval in milliseconds: set off interval
                 ' Stopping before starting resets the countdown, so a hint shows only after the

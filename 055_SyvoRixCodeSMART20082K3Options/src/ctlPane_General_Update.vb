@@ -355,6 +355,7 @@ Friend Class ctlPane_General_Update : Inherits System.Windows.Forms.UserControl
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New Timers.Timer()
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         ' Stop then Start restarts the countdown. For example, moving from txtAddress to txtPort

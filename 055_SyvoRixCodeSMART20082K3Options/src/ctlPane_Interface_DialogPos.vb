@@ -193,6 +193,7 @@ Friend Class ctlPane_Interface_DialogPos
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Restart timer so the hint shows after the delay.
             oTmrDelayedHint.Stop()

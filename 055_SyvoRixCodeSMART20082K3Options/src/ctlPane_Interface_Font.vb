@@ -87,6 +87,7 @@ Public Class ctlPane_Interface_Font
     If oTmrDelayedHint Is Nothing Then
       oTmrDelayedHint = New Timers.Timer
       oTmrDelayedHint.Interval = 500
+      oTmrDelayedHint.SynchronizingObject = Me
     End If
 
     ' Stop then Start restarts the 500 ms countdown, so the hint appears only after the pointer

@@ -70,6 +70,7 @@ Friend Class ctlPane_Interface_Messages
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         ' Stop then Start restarts the 500 ms countdown, so the hint appears only once the

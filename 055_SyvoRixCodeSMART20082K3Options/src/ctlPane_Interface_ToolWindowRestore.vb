@@ -132,6 +132,7 @@ Partial Friend Class ctlPane_Interface_ToolWindowRestore
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             '// Restart the timer
@@ -143,8 +144,8 @@ Partial Friend Class ctlPane_Interface_ToolWindowRestore
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so Elapsed and the ShowHint it raises run on a thread-pool
-    ''' thread rather than the UI thread. Stopping here makes each restart fire only once; AutoReset
+    ''' The timer's SynchronizingObject is the pane, so Elapsed and the ShowHint it raises run on the
+    ''' UI thread. Stopping here makes each restart fire only once; AutoReset
     ''' is true by default, so otherwise it would repeat every 500 ms.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed

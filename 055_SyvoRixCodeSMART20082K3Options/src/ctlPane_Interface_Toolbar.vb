@@ -107,6 +107,7 @@ Friend Class ctlPane_Interface_Toolbar
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer()
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             With oTmrDelayedHint
                 ' Stop then Start resets the countdown, so only the last hint chosen within 500 ms

@@ -85,6 +85,7 @@ Friend Class ctlPane_Naming_Standards
             If oTmrDelayedHint Is Nothing Then
                 ' Create the timer and wire it up
                 oTmrDelayedHint = New System.Timers.Timer
+                oTmrDelayedHint.SynchronizingObject = Me
                 ' The hint appears 500 ms after the last change. For example, crossing the button
                 ' in 300 ms and leaving it shows only the default message.
                 oTmrDelayedHint.Interval = 500

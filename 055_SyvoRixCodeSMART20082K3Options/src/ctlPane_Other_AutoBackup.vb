@@ -90,6 +90,7 @@ Friend Class ctlPane_Other_AutoBackup
             If oTmrDelayedHint Is Nothing Then
 
                 oTmrDelayedHint = New System.Timers.Timer
+                oTmrDelayedHint.SynchronizingObject = Me
 
                 'set initial time to 500 ms
                 oTmrDelayedHint.Interval = 500

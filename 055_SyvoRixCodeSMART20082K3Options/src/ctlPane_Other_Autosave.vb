@@ -162,6 +162,7 @@ Friend Class ctlPane_Other_Autosave
             If oTmrDelayedHint Is Nothing Then
 
                 oTmrDelayedHint = New System.Timers.Timer
+                oTmrDelayedHint.SynchronizingObject = Me
 
                 'set initial time to 500 ms
                 oTmrDelayedHint.Interval = 500

@@ -389,6 +389,7 @@ Friend Class ctlPane_SP_Languages
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         ' Stop then Start restarts the 500 ms countdown, so the hint appears half a second after
@@ -400,8 +401,8 @@ Friend Class ctlPane_SP_Languages
     'Show a default tooltip if no control specific tooltip is displayed
     Private WithEvents oTmrDelayedHint As System.Timers.Timer
     ''' <summary>
-    ''' SynchronizingObject is not set, so this runs on a thread-pool thread and ShowHint handlers
-    ''' are called off the UI thread.
+    ''' SynchronizingObject is the pane, so this runs on the UI thread and ShowHint handlers
+    ''' are called on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         'Show the specific control hint, if available and needed

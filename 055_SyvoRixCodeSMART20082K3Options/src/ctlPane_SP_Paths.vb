@@ -47,8 +47,8 @@ Friend Class ctlPane_SP_Paths
 #Region " Current GUI controls' properties as needed "
 
     ''' <summary>
-    ''' Elapsed is raised on a thread-pool thread because no SynchronizingObject is set, so ShowHint
-    ''' handlers run off the UI thread for delayed hints.
+    ''' Elapsed is raised on the UI thread because the SynchronizingObject is the pane, so ShowHint
+    ''' handlers run on the UI thread for delayed hints.
     ''' </summary>
     Private WithEvents oTmrDelayedHint As System.Timers.Timer
 
@@ -343,6 +343,7 @@ Friend Class ctlPane_SP_Paths
             ' deferred until the first hint change.
             oTmrDelayedHint = New System.Timers.Timer
             oTmrDelayedHint.Interval = 500  ' msec
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         ' Stop followed by Start resets the countdown, so the hint appears 500 ms after the last

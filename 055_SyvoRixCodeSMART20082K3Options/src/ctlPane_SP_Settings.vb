@@ -55,6 +55,7 @@ Friend Class ctlPane_SP_Settings
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             'Reset the delayed hint timer:
             oTmrDelayedHint.Stop()
@@ -63,8 +64,8 @@ Friend Class ctlPane_SP_Settings
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so Elapsed runs on a thread-pool thread, and ShowHint
-    ''' handlers raised here run off the UI thread.
+    ''' The timer's SynchronizingObject is the pane, so Elapsed runs on the UI thread, and ShowHint
+    ''' handlers raised here run on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, _
                                         ByVal e As Timers.ElapsedEventArgs) _

@@ -228,6 +228,7 @@ Partial Friend Class ctlPane_SolutionExplorer_Behavior
       Me.sDelayedHint = sHint
       If Me.oTmrDelayedHint Is Nothing Then
         Me.oTmrDelayedHint = New System.Timers.Timer
+        Me.oTmrDelayedHint.SynchronizingObject = Me
         ' Delay in milliseconds before a hovered hint is shown.
         Me.oTmrDelayedHint.Interval = 500
       End If

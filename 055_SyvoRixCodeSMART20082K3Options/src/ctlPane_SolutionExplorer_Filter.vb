@@ -11,8 +11,8 @@ Public Class ctlPane_SolutionExplorer_Filter
     Inherits System.Windows.Forms.UserControl
 
     ''' <summary>
-    ''' Created on first use in SetDelayedHint with a 500 ms interval. Elapsed runs on a thread-pool
-    ''' thread, because no SynchronizingObject is set.
+    ''' Created on first use in SetDelayedHint with a 500 ms interval. Elapsed runs on the UI
+    ''' thread, because the SynchronizingObject is the pane.
     ''' </summary>
     Private WithEvents oTmrDelayedHint As System.Timers.Timer
     Public Shadows Event ShowHint(ByVal HintMsg As String)
@@ -197,6 +197,7 @@ Public Class ctlPane_SolutionExplorer_Filter
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop followed by Start resets the 500 ms countdown. The hint appears only after the
             ' pointer has settled on a new target for half a second.
@@ -206,7 +207,7 @@ Public Class ctlPane_SolutionExplorer_Filter
     End Sub
 
     ''' <summary>
-    ''' This handler may run off the UI thread, so ShowHint handlers must not touch controls
+    ''' This handler runs on the UI thread, so ShowHint handlers may touch controls
     ''' directly.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed

@@ -160,6 +160,7 @@ Friend Class ctlPane_SolutionExplorer_ResultPanes
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop then Start restarts the 500 ms countdown, so a hint appears only after the
             ' pointer stays on one control for half a second.
@@ -169,8 +170,8 @@ Friend Class ctlPane_SolutionExplorer_ResultPanes
     End Sub
 
     ''' <summary>
-    ''' System.Timers.Timer raises Elapsed on a thread-pool thread when no SynchronizingObject is
-    ''' set, so ShowHint handlers run off the UI thread here.
+    ''' System.Timers.Timer raises Elapsed on the UI thread as the SynchronizingObject is the
+    ''' pane, so ShowHint handlers run on the UI thread here.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

@@ -183,6 +183,7 @@ Friend Class ctlPane_SolutionExplorer_Sorting
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             oTmrDelayedHint.Stop()
@@ -191,8 +192,8 @@ Friend Class ctlPane_SolutionExplorer_Sorting
     End Sub
 
     ''' <summary>
-    ''' System.Timers.Timer raises Elapsed on a thread-pool thread when no SynchronizingObject is
-    ''' set, so ShowHint handlers may run off the UI thread.
+    ''' System.Timers.Timer raises Elapsed on the UI thread as the SynchronizingObject is the
+    ''' pane, so ShowHint handlers run on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

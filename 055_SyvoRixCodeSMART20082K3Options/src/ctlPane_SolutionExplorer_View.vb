@@ -33,8 +33,8 @@ Friend Class ctlPane_SolutionExplorer_View
 #Region "Events"
 
     ''' <summary>
-    ''' This is raised from Enter handlers on the UI thread, and from the hint timer on a
-    ''' thread-pool thread.
+    ''' This is raised from Enter handlers and from the hint timer, both on the UI
+    ''' thread.
     ''' </summary>
     Public Event ShowHint(ByVal HintMsg As String)
 #End Region
@@ -438,6 +438,7 @@ Friend Class ctlPane_SolutionExplorer_View
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500 '(ms)
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             With oTmrDelayedHint
@@ -452,8 +453,8 @@ Friend Class ctlPane_SolutionExplorer_View
 
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next
-        ' No SynchronizingObject is set, so System.Timers.Timer raises Elapsed on a thread-pool
-        ' thread. ShowHint handlers called from here are not on the UI thread.
+        ' The timer's SynchronizingObject is the pane, so System.Timers.Timer raises Elapsed on the
+        ' UI thread. ShowHint handlers called from here are on the UI thread.
         With oTmrDelayedHint
             .Stop()
 

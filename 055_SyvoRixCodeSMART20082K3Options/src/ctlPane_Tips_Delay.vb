@@ -204,6 +204,7 @@ Friend Class ctlPane_Tips_Delay
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             ' Stop then Start restarts the countdown, so the hint appears 500 ms after the last
@@ -214,8 +215,8 @@ Friend Class ctlPane_Tips_Delay
     End Sub
 
     ''' <summary>
-    ''' System.Timers.Timer raises Elapsed on a thread-pool thread because no SynchronizingObject is
-    ''' set, so ShowHint handlers run off the UI thread.
+    ''' System.Timers.Timer raises Elapsed on the UI thread because its SynchronizingObject is the
+    ''' pane, so ShowHint handlers run on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

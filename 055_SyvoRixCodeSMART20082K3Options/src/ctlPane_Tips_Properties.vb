@@ -183,6 +183,7 @@ Friend Class ctlPane_Tips_Properties
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval() = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop then Start restarts the full 500 ms wait, so the hint appears only after the
             ' pointer settles.
@@ -192,8 +193,8 @@ Friend Class ctlPane_Tips_Properties
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so this runs on a thread-pool thread. ShowHint subscribers
-    ''' are therefore called off the UI thread.
+    ''' The timer's SynchronizingObject is the pane, so this runs on the UI thread. ShowHint
+    ''' subscribers are therefore called on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

@@ -64,6 +64,7 @@ Friend Class ctlPane_Tips_Status
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer 'this timer will generate an event if no mousemove code event fires
                 oTmrDelayedHint.Interval = 500 'control how often the timer fires by setting its interval to 1/2 second
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             ' Stop then Start restarts the countdown, so the hint appears only after it stays
