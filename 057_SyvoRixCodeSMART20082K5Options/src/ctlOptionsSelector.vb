@@ -729,6 +729,7 @@ Friend Class ctlOptionsSelector
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             oTmrDelayedHint.Stop()
@@ -737,9 +738,8 @@ Friend Class ctlOptionsSelector
     End Sub
 
     ''' <summary>
-    ''' A System.Timers.Timer with no SynchronizingObject raises Elapsed on a thread-pool thread, so
-    ''' ShowHint raised here reaches its handlers off the UI thread. Any handler that touches
-    ''' controls has to marshal back to the UI thread. The timer auto-resets, so stopping it first
+    ''' The timer's SynchronizingObject is this control, so Elapsed, and the ShowHint raised here,
+    ''' run on the UI thread. The timer auto-resets, so stopping it first
     ''' makes each hint fire only once.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed

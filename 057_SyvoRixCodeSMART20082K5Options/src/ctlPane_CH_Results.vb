@@ -279,6 +279,7 @@ Friend Class ctlPane_CH_Results
 
                 ' 500 ms delay before a hovered setting's hint is shown.
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop before Start resets the countdown, so the hint appears 500 ms after the last
             ' change of target rather than at the end of an earlier interval.
@@ -289,8 +290,8 @@ Friend Class ctlPane_CH_Results
     End Sub
 
     ''' <summary>
-    ''' With no SynchronizingObject set, System.Timers.Timer raises Elapsed on a thread-pool thread,
-    ''' so ShowHint handlers reached from here do not run on the UI thread.
+    ''' The timer's SynchronizingObject is the pane, so Elapsed, and the ShowHint handlers reached
+    ''' from here, run on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
 

@@ -131,6 +131,7 @@ Friend Class ctlPane_CH_TypeName
 
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
 
             End If
 

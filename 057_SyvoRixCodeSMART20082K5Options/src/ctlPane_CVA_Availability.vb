@@ -61,13 +61,14 @@ Friend Class ctlPane_CVA_Availability
             If (oTmrDelayedHint Is Nothing) Then
                 oTmrDelayedHint = New System.Timers.Timer  'timer objects
                 oTmrDelayedHint.Interval = 500 '.5 second
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
         End If
     End Sub
     ''' <summary>
-    ''' No SynchronizingObject is set, so this runs on a thread-pool thread. Stopping here makes
+    ''' The SynchronizingObject is the pane, so this runs on the UI thread. Stopping here makes
     ''' each start fire once.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed 'timer object used to delay descriptions

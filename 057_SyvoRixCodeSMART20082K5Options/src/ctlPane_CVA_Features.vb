@@ -152,14 +152,15 @@ Friend Class ctlPane_CVA_Features
             If (oTmrDelayedHint Is Nothing) Then
                 oTmrDelayedHint = New System.Timers.Timer  'timer objects
                 oTmrDelayedHint.Interval = 500 '.5 second
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
         End If
     End Sub
     ''' <summary>
-    ''' No SynchronizingObject is set, so this runs on a thread-pool thread and ShowHint handlers
-    ''' raised from here are not on the UI thread. Stopping first makes each start fire once.
+    ''' The SynchronizingObject is the pane, so this and the ShowHint handlers raised from here
+    ''' run on the UI thread. Stopping first makes each start fire once.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed 'timer object used to delay descriptions
         On Error Resume Next

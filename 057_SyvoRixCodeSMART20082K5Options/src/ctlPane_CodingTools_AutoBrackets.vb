@@ -94,6 +94,7 @@ Friend Class ctlPane_CodingTools_AutoBrackets
       If oTmrDelayedHint Is Nothing Then
         oTmrDelayedHint = New System.Timers.Timer
         oTmrDelayedHint.Interval = 500 'ms
+        oTmrDelayedHint.SynchronizingObject = Me
       End If
       oTmrDelayedHint.Stop()
       oTmrDelayedHint.Start()

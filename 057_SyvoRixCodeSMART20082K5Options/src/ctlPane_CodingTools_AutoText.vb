@@ -157,8 +157,8 @@ Partial Friend Class ctlPane_CodingTools_AutoText
 
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so Elapsed runs on a thread-pool thread. ShowHint raised from
-    ''' the timer therefore reaches listeners off the UI thread.
+    ''' The timer's SynchronizingObject is the pane, so Elapsed, and the ShowHint raised from it,
+    ''' run on the UI thread.
     ''' </summary>
     Private WithEvents oTmrDelayedHint As System.Timers.Timer
     Private sDelayedHint As String
@@ -227,6 +227,7 @@ Partial Friend Class ctlPane_CodingTools_AutoText
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop before Start restarts the full 500 ms interval when the pointer reaches a
             ' different control before the previous hint fires.

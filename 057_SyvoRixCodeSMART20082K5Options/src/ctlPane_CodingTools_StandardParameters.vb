@@ -290,6 +290,7 @@ Friend Class ctlPane_CodingTools_StandardParameters
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop then Start restarts the full 500 ms countdown, so a hint appears only after the
             ' pointer stays on one control that long.
@@ -299,8 +300,8 @@ Friend Class ctlPane_CodingTools_StandardParameters
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so this runs on a thread-pool thread; ShowHint handlers that
-    ''' touch controls must marshal to the UI thread.
+    ''' The SynchronizingObject is the pane, so this and its ShowHint handlers run on the UI
+    ''' thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

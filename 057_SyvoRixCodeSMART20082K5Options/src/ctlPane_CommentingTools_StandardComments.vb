@@ -104,9 +104,10 @@ Friend Class ctlPane_CommentingTools_StandardComments
             sDelayedHint = sHint
 
             If oTmrDelayedHint Is Nothing Then
-                ' No SynchronizingObject is set, so Elapsed runs on a thread-pool thread.
+                ' The SynchronizingObject is the pane, so Elapsed runs on the UI thread.
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500.0!
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             oTmrDelayedHint.Stop()

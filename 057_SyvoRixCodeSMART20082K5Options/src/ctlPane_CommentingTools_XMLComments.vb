@@ -122,6 +122,7 @@ Friend Class ctlPane_CommentingTools_XMLComments
       If oTmrDelayedHint Is Nothing Then
         oTmrDelayedHint = New Timers.Timer
         oTmrDelayedHint.Interval = 500
+        oTmrDelayedHint.SynchronizingObject = Me
       End If
 
       ' Stopping before starting resets the 500 ms countdown, so only the last hint chosen within

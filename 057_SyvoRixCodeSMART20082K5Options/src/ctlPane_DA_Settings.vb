@@ -92,6 +92,7 @@ Friend Class ctlPane_DA_Settings
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         oTmrDelayedHint.Stop()
@@ -99,7 +100,7 @@ Friend Class ctlPane_DA_Settings
     End Sub
 
     ''' <summary>
-    ''' Runs on a thread-pool thread, since no SynchronizingObject is set. Errors are swallowed.
+    ''' Runs on the UI thread, since the SynchronizingObject is the pane. Errors are swallowed.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

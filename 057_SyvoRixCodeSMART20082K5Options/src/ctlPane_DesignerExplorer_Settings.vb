@@ -105,8 +105,8 @@ Friend Class ctlPane_DesignerExplorer_Settings
     End Sub
 
     ''' <summary>
-    ''' SynchronizingObject is never set, so Elapsed, and the ShowHint it raises, run on a
-    ''' thread-pool thread.
+    ''' SynchronizingObject is the pane, so Elapsed, and the ShowHint it raises, run on the
+    ''' UI thread.
     ''' </summary>
     Private WithEvents oTmrDelayedHint As System.Timers.Timer
     Private sDelayedHint As String
@@ -177,6 +177,7 @@ Friend Class ctlPane_DesignerExplorer_Settings
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         ' Restarting resets the 500 ms wait, so a hint appears only once the pointer settles on

@@ -90,6 +90,7 @@ Friend Class ctlPane_DesignerTools_NewControl
         If Me.oTmrDelayedHint Is Nothing Then
             Me.oTmrDelayedHint = New System.Timers.Timer
             Me.oTmrDelayedHint.Interval = 500
+            Me.oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         ' Stop then Start restarts the 500 ms countdown, so a hint appears only once the mouse

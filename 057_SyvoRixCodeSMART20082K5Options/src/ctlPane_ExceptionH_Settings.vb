@@ -191,6 +191,7 @@ Friend Class ctlPane_ExceptionH_Settings
 			If oTmrDelayedHint Is Nothing Then
 				oTmrDelayedHint = New Timers.Timer
 				oTmrDelayedHint.Interval = 500
+				oTmrDelayedHint.SynchronizingObject = Me
 			End If
 			' Stop then Start resets the countdown, so the hint appears 500 ms after the pointer
 			' settles on a new setting.

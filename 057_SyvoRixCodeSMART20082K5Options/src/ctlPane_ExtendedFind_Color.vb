@@ -84,6 +84,7 @@ Friend Class ctlPane_ExtendedFind_Color
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             ' Stopping before starting resets the 500 ms countdown.
@@ -92,8 +93,8 @@ Friend Class ctlPane_ExtendedFind_Color
         End If
     End Sub
     ''' <summary>
-    ''' No SynchronizingObject is set, so this runs on a thread-pool thread and ShowHint handlers
-    ''' are raised off the UI thread.
+    ''' The SynchronizingObject is the pane, so this runs on the UI thread and ShowHint handlers
+    ''' are raised there too.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

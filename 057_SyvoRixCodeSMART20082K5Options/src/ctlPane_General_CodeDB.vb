@@ -599,6 +599,7 @@ Handles lblPersonalDbPath.TextChanged
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
 
         oTmrDelayedHint.Stop()
@@ -608,8 +609,8 @@ Handles lblPersonalDbPath.TextChanged
 
 #Region " EVENT: oTmrDelayedHint_Elapsed () "
     ''' <summary>
-    ''' System.Timers.Timer raises Elapsed on a thread-pool thread when no SynchronizingObject is
-    ''' set, so ShowHint handlers run off the UI thread here.
+    ''' The timer's SynchronizingObject is the pane, so Elapsed and its ShowHint handlers run on
+    ''' the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

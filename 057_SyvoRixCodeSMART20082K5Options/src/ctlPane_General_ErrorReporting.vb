@@ -200,6 +200,7 @@ Friend Class ctlPane_General_ErrorReporting
       If oTmrDelayedHint Is Nothing Then
         oTmrDelayedHint = New System.Timers.Timer
         oTmrDelayedHint.Interval = 500
+        oTmrDelayedHint.SynchronizingObject = Me
       End If
       oTmrDelayedHint.Stop()
       oTmrDelayedHint.Start()

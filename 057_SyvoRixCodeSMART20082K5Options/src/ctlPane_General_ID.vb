@@ -99,7 +99,7 @@ Friend Class ctlPane_General_ID
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so Elapsed, and the ShowHint it raises, runs on a thread-pool
+    ''' The SynchronizingObject is the pane, so Elapsed, and the ShowHint it raises, run on the UI
     ''' thread.
     ''' </summary>
     Private WithEvents oTmrDelayedHint As System.Timers.Timer
@@ -160,6 +160,7 @@ Friend Class ctlPane_General_ID
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             ' Stop then Start resets the 500 ms wait; only the last hint chosen within that time

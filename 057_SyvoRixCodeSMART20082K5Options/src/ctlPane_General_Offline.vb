@@ -237,8 +237,8 @@ Friend Class ctlPane_General_Offline
 #Region "delayed hint description"
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so Elapsed runs on a thread-pool thread and ShowHint handlers
-    ''' raised from it run off the UI thread.
+    ''' The SynchronizingObject is the pane, so Elapsed runs on the UI thread and ShowHint handlers
+    ''' raised from it run there too.
     ''' </summary>
     Private WithEvents oTmrDelayedHint As System.Timers.Timer
     Private sDelayedHint As String
@@ -296,6 +296,7 @@ Friend Class ctlPane_General_Offline
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             ' Stop then Start restarts the 500 ms countdown from zero.

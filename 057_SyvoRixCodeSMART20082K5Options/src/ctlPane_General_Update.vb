@@ -333,6 +333,7 @@ Friend Class ctlPane_General_Update
 			If oTmrDelayedHint Is Nothing Then
 				oTmrDelayedHint = New System.Timers.Timer()
 				oTmrDelayedHint.Interval = 500
+				oTmrDelayedHint.SynchronizingObject = Me
 			End If
 
 			oTmrDelayedHint.Stop()

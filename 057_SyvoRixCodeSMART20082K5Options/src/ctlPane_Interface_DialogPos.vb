@@ -155,6 +155,7 @@ Partial Class ctlPane_Interface_DialogPos
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
         ' Stop then Start restarts the 500 ms countdown, so a hint appears only after the pointer
         ' settles on one control.

@@ -139,6 +139,7 @@ Public Class ctlPane_Interface_Font
                 oTmrDelayedHint = New System.Timers.Timer
 
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
@@ -147,8 +148,8 @@ Public Class ctlPane_Interface_Font
     End Sub
 
     ''' <summary>
-    ''' With no SynchronizingObject set, System.Timers.Timer raises Elapsed on a thread-pool thread,
-    ''' so ShowHint handlers run off the UI thread.
+    ''' With the pane as SynchronizingObject, System.Timers.Timer raises Elapsed on the UI thread,
+    ''' so ShowHint handlers run there too.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
 

@@ -102,6 +102,7 @@ Friend Class ctlPane_Interface_Messages
                 oTmrDelayedHint = New System.Timers.Timer
 
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
@@ -110,8 +111,7 @@ Friend Class ctlPane_Interface_Messages
     End Sub
 
     ''' <summary>
-    ''' With no SynchronizingObject set, this runs on a thread-pool thread. ShowHint handlers that
-    ''' touch controls need to marshal to the UI thread.
+    ''' With the pane as SynchronizingObject, this and the ShowHint handlers run on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
 

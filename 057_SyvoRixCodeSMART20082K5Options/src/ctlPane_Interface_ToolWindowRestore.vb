@@ -172,10 +172,11 @@ Friend Class ctlPane_Interface_ToolWindowRestore
       sDelayedHint = sHint
 
       If oTmrDelayedHint Is Nothing Then
-        ' No SynchronizingObject is set, so Elapsed fires on a thread-pool thread and ShowHint
-        ' handlers run off the UI thread.
+        ' The SynchronizingObject is the pane, so Elapsed fires on the UI thread and ShowHint
+        ' handlers run there too.
         oTmrDelayedHint = New System.Timers.Timer
         oTmrDelayedHint.Interval = 500
+        oTmrDelayedHint.SynchronizingObject = Me
       End If
 
       ' Stop then Start restarts the 500 ms wait, so a hint appears only once the pointer has

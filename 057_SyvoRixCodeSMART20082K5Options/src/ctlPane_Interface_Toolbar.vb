@@ -181,6 +181,7 @@ Friend Class ctlPane_Interface_Toolbar
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop before Start restarts the full 500 ms countdown, so only the last hint chosen
             ' inside that window is shown.

@@ -35,6 +35,7 @@ Friend Class ctlPane_Naming_Standards
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stopping first resets the 500 ms countdown even if an earlier one is still running.
             oTmrDelayedHint.Stop()

@@ -320,6 +320,7 @@ Friend Class ctlPane_SP_Languages
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             ' Stop then Start restarts the 500 ms countdown, so only a hint that stays put is
@@ -331,8 +332,8 @@ Friend Class ctlPane_SP_Languages
 
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next
-        ' The timer auto-resets, so stopping it here makes each hint fire once. Since no
-        ' SynchronizingObject is set, this handler runs on a thread-pool thread, and ShowHint
+        ' The timer auto-resets, so stopping it here makes each hint fire once. Since the
+        ' SynchronizingObject is the pane, this handler runs on the UI thread, and ShowHint
         ' handlers run there too.
         oTmrDelayedHint.Stop()
 

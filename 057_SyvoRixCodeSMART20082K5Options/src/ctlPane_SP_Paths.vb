@@ -199,6 +199,7 @@ Friend Class ctlPane_SP_Paths
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
@@ -206,8 +207,8 @@ Friend Class ctlPane_SP_Paths
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so this handler and the ShowHint it raises run on a
-    ''' thread-pool thread, not the UI thread.
+    ''' The SynchronizingObject is the pane, so this handler and the ShowHint it raises run on the
+    ''' UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         ' Show the delayed description

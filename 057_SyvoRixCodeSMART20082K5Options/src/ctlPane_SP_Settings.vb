@@ -76,6 +76,7 @@ Friend Class ctlPane_SP_Settings
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
@@ -83,8 +84,7 @@ Friend Class ctlPane_SP_Settings
     End Sub
 
     ''' <summary>
-    ''' Runs on a thread-pool thread because no SynchronizingObject is set, so ShowHint handlers
-    ''' must allow for that.
+    ''' Runs on the UI thread because the SynchronizingObject is the pane.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         ' Show the delayed description

@@ -225,10 +225,11 @@ Friend Class ctlPane_SolutionExplorer_Behavior
         If sHint <> sDelayedHint Then       'Restart the timer on label/hint change
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
-                ' No SynchronizingObject is set, so Elapsed runs on a thread-pool thread and
-                ' ShowHint raised from the timer reaches handlers off the UI thread.
+                ' The SynchronizingObject is the pane, so Elapsed runs on the UI thread and
+                ' ShowHint raised from the timer reaches handlers there too.
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()

@@ -382,6 +382,7 @@ End Sub
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             'if the timer hasn't expired yet, this will stop the timer so it starts fresh with the value of 
             'the interval property of 500. This is how it delays while action is being taken.
@@ -391,9 +392,8 @@ End Sub
     End Sub
 
     ''' <summary>
-    ''' System.Timers.Timer raises Elapsed on a thread-pool thread when no SynchronizingObject is
-    ''' set, as here, so ShowHint handlers reached from this method run off the UI thread and must
-    ''' marshal any control access themselves.
+    ''' The timer's SynchronizingObject is the pane, so Elapsed and the ShowHint handlers reached
+    ''' from this method run on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         ' An error here, including one thrown by a ShowHint handler, is swallowed so it cannot

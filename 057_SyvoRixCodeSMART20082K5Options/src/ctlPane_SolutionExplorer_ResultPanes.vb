@@ -251,7 +251,7 @@ Partial Friend Class ctlPane_SolutionExplorer_ResultPanes
         If sHint <> sDelayedHint Then
             sDelayedHint = sHint
             ' The timer is created on first use with a 500 ms delay.
-            If oTmrDelayedHint Is Nothing Then oTmrDelayedHint = New System.Timers.Timer : oTmrDelayedHint.Interval = 500
+            If oTmrDelayedHint Is Nothing Then oTmrDelayedHint = New System.Timers.Timer : oTmrDelayedHint.Interval = 500 : oTmrDelayedHint.SynchronizingObject = Me
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
         End If

@@ -168,6 +168,7 @@ Friend Class ctlPane_SolutionExplorer_Sorting
 			If oTmrDelayedHint Is Nothing Then
 				oTmrDelayedHint = New System.Timers.Timer
 				oTmrDelayedHint.Interval = 500
+				oTmrDelayedHint.SynchronizingObject = Me
 			End If
 			' Stop then Start restarts the full 500 ms wait, so the hint shows only after the
 			' mouse settles on one control.
@@ -177,7 +178,7 @@ Friend Class ctlPane_SolutionExplorer_Sorting
 	End Sub
 	
 	''' <summary>
-	''' No SynchronizingObject is set, so Elapsed runs on a thread-pool thread and ShowHint
+	''' The SynchronizingObject is the pane, so Elapsed runs on the UI thread and ShowHint
 	''' subscribers are called there.
 	''' </summary>
 	Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed

@@ -49,6 +49,7 @@ Friend Class ctlPane_TFS_Lockup
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer()
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop then Start restarts the 500 ms countdown, so a hint appears only once the
             ' pointer has rested that long.
@@ -58,8 +59,8 @@ Friend Class ctlPane_TFS_Lockup
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so this runs on a thread-pool thread and ShowHint is raised
-    ''' off the UI thread.
+    ''' The SynchronizingObject is the pane, so this runs on the UI thread and ShowHint is raised
+    ''' there too.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

@@ -26,7 +26,7 @@ Friend Class ctlPane_Tips_Delay
 #Region "   Events"
     
     ''' <summary>
-    ''' Raised on Enter from the UI thread and on timer expiry from a pool thread.
+    ''' Raised on Enter and on timer expiry, both on the UI thread.
     ''' </summary>
     Public Event ShowHint(ByVal HintMsg As String)
 
@@ -254,6 +254,7 @@ Friend Class ctlPane_Tips_Delay
                 ' This is a fixed 500 ms and is set only when the timer is first created. It is
                 ' not the Delay value edited on this page.
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             ' Stop then Start restarts the full 500 ms wait, so only the last hint chosen within
@@ -266,8 +267,8 @@ Friend Class ctlPane_Tips_Delay
 
 
     ''' <summary>
-    ''' SynchronizingObject is never set, so this runs on a thread-pool thread. ShowHint handlers
-    ''' are called off the UI thread, and any error is swallowed.
+    ''' SynchronizingObject is the pane, so this runs on the UI thread. ShowHint handlers
+    ''' are called there too, and any error is swallowed.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
 

@@ -205,8 +205,7 @@ Friend Class ctlPane_Tips_Properties
     #Region "Description Mgmt"
 
     ''' <summary>
-    ''' With no SynchronizingObject, Elapsed runs on a thread-pool thread, so ShowHint is raised off
-    ''' the UI thread.
+    ''' With the pane as SynchronizingObject, Elapsed, and so ShowHint, run on the UI thread.
     ''' </summary>
     Private WithEvents oTmrDelayedHint As Timers.Timer
     Private sDelayedHint As String
@@ -248,6 +247,7 @@ Friend Class ctlPane_Tips_Properties
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()  'avoid previous event being raised
             oTmrDelayedHint.Start() 'start a fresh countdown

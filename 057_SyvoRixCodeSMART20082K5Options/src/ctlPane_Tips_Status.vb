@@ -39,7 +39,7 @@ Friend Class ctlPane_Tips_Status
     #Region "Description Mgmt"
 
     ''' <summary>
-    ''' Elapsed comes on a thread-pool thread because no SynchronizingObject is set.
+    ''' Elapsed comes on the UI thread because the SynchronizingObject is the pane.
     ''' </summary>
     Private WithEvents oTmrDelayedHint As Timers.Timer
     Private sDelayedHint As String
@@ -69,6 +69,7 @@ Friend Class ctlPane_Tips_Status
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()  'avoid previous event being raised
             oTmrDelayedHint.Start() 'start a fresh countdown
