@@ -737,6 +737,7 @@ Friend Class ctlOptionsSelector
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 ' Stop followed by Start resets the interval, so the hint appears 500 ms after the
                 ' last change.

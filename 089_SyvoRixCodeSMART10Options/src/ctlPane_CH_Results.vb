@@ -258,6 +258,7 @@ Friend Class ctlPane_CH_Results
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 ' Stop then Start restarts the full interval rather than keeping the time already
                 ' elapsed.
@@ -268,8 +269,8 @@ Friend Class ctlPane_CH_Results
     End Sub
 
     ''' <summary>
-    ''' With no SynchronizingObject set, System.Timers.Timer raises Elapsed on a thread-pool thread,
-    ''' so ShowHint raised from here does not arrive on the UI thread.
+    ''' With the pane as SynchronizingObject, System.Timers.Timer raises Elapsed on the UI thread,
+    ''' so ShowHint raised from here arrives on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

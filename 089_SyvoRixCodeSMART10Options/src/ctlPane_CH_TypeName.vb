@@ -101,6 +101,7 @@ Friend Class ctlPane_CH_TypeName
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
 
                 ' Stop then Start resets the countdown, so only the latest hint is raised.

@@ -90,6 +90,7 @@ Friend Class ctlPane_CodingTools_AutoBrackets
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 ' Stopping before Start makes the 500 ms count again from this change.
                 oTmrDelayedHint.Stop()
@@ -99,8 +100,8 @@ Friend Class ctlPane_CodingTools_AutoBrackets
         End If
     End Sub
     ''' <summary>
-    ''' No SynchronizingObject is set, so Elapsed runs on a thread-pool thread and ShowHint is
-    ''' raised off the UI thread.
+    ''' The pane is the SynchronizingObject, so Elapsed runs on the UI thread and ShowHint is
+    ''' raised there.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

@@ -299,6 +299,7 @@ Friend Class ctlPane_CodingTools_AutoText
                 ' 500 ms pause before the hint appears, so sweeping the mouse across the page does
                 ' not flicker through every hint.
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop then Start resets the countdown, so only the last hint requested within 500 ms
             ' is shown.
@@ -308,8 +309,8 @@ Friend Class ctlPane_CodingTools_AutoText
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so Elapsed runs on a thread-pool thread and ShowHint
-    ''' subscribers receive this call off the UI thread.
+    ''' The pane is the SynchronizingObject, so Elapsed runs on the UI thread and ShowHint
+    ''' subscribers receive this call there.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) _
     Handles oTmrDelayedHint.Elapsed

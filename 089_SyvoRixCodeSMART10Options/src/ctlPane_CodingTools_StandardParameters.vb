@@ -248,6 +248,7 @@ Friend Class ctlPane_CodingTools_StandardParameters
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
             ' Stop then Start makes the 500 ms count again from now.
@@ -257,8 +258,8 @@ Friend Class ctlPane_CodingTools_StandardParameters
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so Elapsed runs on a thread-pool thread and ShowHint handlers
-    ''' run off the UI thread.
+    ''' The pane is the SynchronizingObject, so Elapsed runs on the UI thread and ShowHint handlers
+    ''' run there too.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

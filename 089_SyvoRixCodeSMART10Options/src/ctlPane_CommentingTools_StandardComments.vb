@@ -85,6 +85,7 @@ Friend Class ctlPane_CommentingTools_StandardComments
                 If (oTmrDelayedHint Is Nothing) Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500.0#
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 ' Stop then Start resets the 500 ms countdown. Moving from the button to the pane
                 ' and back within that time shows only the last hint.

@@ -138,6 +138,7 @@ Partial Friend Class ctlPane_CommentingTools_XMLComments
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 oTmrDelayedHint.Stop()
                 oTmrDelayedHint.Start()
@@ -146,8 +147,8 @@ Partial Friend Class ctlPane_CommentingTools_XMLComments
     End Sub
 
     ''' <summary>
-    ''' Elapsed is raised on a thread-pool thread, because no SynchronizingObject is set. ShowHint
-    ''' listeners therefore run off the UI thread.
+    ''' Elapsed is raised on the UI thread, because the pane is the SynchronizingObject. ShowHint
+    ''' listeners therefore run on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

@@ -8,8 +8,8 @@ Imports EnvDTE80
 Friend Partial Class ctlPane_DA_Settings
 
     ''' <summary>
-    ''' Raised with the text the host should display. It is also raised from the hint timer, so a
-    ''' handler may run off the UI thread.
+    ''' Raised with the text the host should display. It is also raised from the hint timer, on
+    ''' the UI thread.
     ''' </summary>
     Public Event ShowHint(ByVal HintMsg As String)
 #Region "Click"
@@ -70,6 +70,7 @@ Friend Partial Class ctlPane_DA_Settings
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 oTmrDelayedHint.Stop()
                 oTmrDelayedHint.Start()
@@ -77,7 +78,7 @@ Friend Partial Class ctlPane_DA_Settings
         End If
     End Sub
     ''' <summary>
-    ''' System.Timers.Timer has no SynchronizingObject here, so this runs on a thread-pool thread.
+    ''' System.Timers.Timer has the pane as SynchronizingObject here, so this runs on the UI thread.
     ''' Any error is skipped.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed

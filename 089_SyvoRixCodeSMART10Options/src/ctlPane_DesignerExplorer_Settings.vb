@@ -125,6 +125,7 @@ Friend Partial Class ctlPane_DesignerExplorer_Settings
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 oTmrDelayedHint.Stop()
                 oTmrDelayedHint.Start()
@@ -132,7 +133,7 @@ Friend Partial Class ctlPane_DesignerExplorer_Settings
         End If
     End Sub
     ''' <summary>
-    ''' Runs on a thread-pool thread because the timer has no SynchronizingObject. Any error is
+    ''' Runs on the UI thread because the timer's SynchronizingObject is the pane. Any error is
     ''' skipped.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed

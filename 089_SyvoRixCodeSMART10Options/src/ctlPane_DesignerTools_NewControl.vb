@@ -86,6 +86,7 @@ Friend Class ctlPane_DesignerTools_NewControl
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 ' Stop before Start restarts a running countdown, so the shown hint is the last
                 ' one requested after the pointer stayed on it for 500 ms.
@@ -97,8 +98,8 @@ Friend Class ctlPane_DesignerTools_NewControl
 
     'Once this delayed hint timer expires, it'll update the Options' hin section
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
-        ' No SynchronizingObject is set, so Elapsed runs on a thread-pool thread and ShowHint
-        ' handlers are called off the UI thread.
+        ' The pane is the SynchronizingObject, so Elapsed runs on the UI thread and ShowHint
+        ' handlers are called there too.
         On Error Resume Next
 
         ' Stopping here makes the timer fire once per hint change.

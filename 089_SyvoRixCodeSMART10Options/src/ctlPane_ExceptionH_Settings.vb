@@ -186,6 +186,7 @@ Friend Class ctlPane_ExceptionH_Settings
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer()
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop then Start restarts the 500 ms countdown, so only a hint that stays unchanged
             ' for half a second is shown.
@@ -195,8 +196,8 @@ Friend Class ctlPane_ExceptionH_Settings
     End Sub
 
     ''' <summary>
-    ''' This timer has no SynchronizingObject, so Elapsed runs on a thread-pool thread, and ShowHint
-    ''' handlers are called off the UI thread.
+    ''' This timer's SynchronizingObject is the pane, so Elapsed runs on the UI thread, and ShowHint
+    ''' handlers are called there too.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

@@ -121,10 +121,11 @@ Friend Class ctlPane_ExtendedFind_Color
             If sHint <> sDelayedHint Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
-                    ' A Timers.Timer with no SynchronizingObject raises Elapsed on a worker
-                    ' thread, so ShowHint handlers may run off the UI thread.
+                    ' A Timers.Timer with the pane as SynchronizingObject raises Elapsed on the
+                    ' UI thread, so ShowHint handlers run there too.
                     oTmrDelayedHint = New Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 Else
                     'Reset timer
                 End If

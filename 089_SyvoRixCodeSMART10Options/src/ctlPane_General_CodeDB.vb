@@ -536,6 +536,7 @@ Friend Class ctlPane_General_CodeDB
         oTmrDelayedHint = New System.Timers.Timer()
         ' Hints appear 500 ms after the last change of hint.
         oTmrDelayedHint.Interval = 500
+        oTmrDelayedHint.SynchronizingObject = Me
       End If
 
       ' Stop then Start restarts the full interval on every new hint.
@@ -545,8 +546,8 @@ Friend Class ctlPane_General_CodeDB
   End Sub
   
   ''' <summary>
-  ''' No SynchronizingObject is set, so this runs on a thread-pool thread. ShowHint handlers reached
-  ''' from here must marshal to the UI thread themselves.
+  ''' The pane is the SynchronizingObject, so this runs on the UI thread. ShowHint handlers reached
+  ''' from here run on the UI thread too.
   ''' </summary>
   Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
     On Error Resume Next

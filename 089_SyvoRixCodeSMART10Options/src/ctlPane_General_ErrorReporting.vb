@@ -160,6 +160,7 @@ Friend Class ctlPane_General_ErrorReporting
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 ' Stop followed by Start restarts the 500 ms countdown, so a hint appears only
                 ' after the mouse has rested on a new setting for half a second.

@@ -291,6 +291,7 @@ Friend Class ctlPane_General_ID
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
 
                 ' Stop before Start so the full 500 ms wait begins again from the latest change of
@@ -308,8 +309,8 @@ Friend Class ctlPane_General_ID
 #Region " oTmrDelayedHint_Elapsed "
 
     ''' <summary>
-    ''' System.Timers.Timer raises Elapsed on a thread-pool thread when no SynchronizingObject is
-    ''' set, and none is set here, so ShowHint handlers can run off the UI thread.
+    ''' System.Timers.Timer raises Elapsed on its SynchronizingObject's thread, here the pane's,
+    ''' so ShowHint handlers run on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

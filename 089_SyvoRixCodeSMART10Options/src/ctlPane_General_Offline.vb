@@ -255,6 +255,7 @@ Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVa
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
             oTmrDelayedHint.Interval = 500
+            oTmrDelayedHint.SynchronizingObject = Me
         End If
         ' Stop then Start restarts the 500 ms countdown, so only the last hint within that time is
         ' shown.
@@ -265,8 +266,8 @@ End Sub
 
 Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
     On Error Resume Next
-    ' Stopped so each scheduled hint is raised once. With no SynchronizingObject set,
-    ' System.Timers.Timer raises Elapsed on a pool thread.
+    ' Stopped so each scheduled hint is raised once. With the pane as SynchronizingObject,
+    ' System.Timers.Timer raises Elapsed on the UI thread.
     oTmrDelayedHint.Stop()
     If sDelayedHint.Length > 0 Then
         RaiseEvent ShowHint(sDelayedHint)

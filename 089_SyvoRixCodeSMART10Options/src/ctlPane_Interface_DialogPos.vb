@@ -151,6 +151,7 @@ Friend Class ctlPane_Interface_DialogPos
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 ' Stop before Start resets the countdown when the hint changes before the previous
                 ' one was shown.
@@ -160,8 +161,8 @@ Friend Class ctlPane_Interface_DialogPos
         End If
     End Sub
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
-        ' Elapsed is raised on a thread-pool thread because no SynchronizingObject is set, so
-        ' ShowHint handlers are called off the UI thread.
+        ' Elapsed is raised on the UI thread because the pane is the SynchronizingObject, so
+        ' ShowHint handlers are called there too.
         On Error Resume Next  ' To allow receiving events even after the form is closed
         ' Stopping here makes the timer one-shot; otherwise AutoReset would repeat the hint every
         ' 500 ms.

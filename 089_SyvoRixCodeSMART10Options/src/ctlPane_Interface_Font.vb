@@ -93,6 +93,7 @@ Public Class ctlPane_Interface_Font
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             With oTmrDelayedHint
                 ' Stopping before starting restarts the 500 ms wait, so a hint shows only once the
@@ -104,8 +105,8 @@ Public Class ctlPane_Interface_Font
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so Elapsed and the ShowHint raised from it run on a
-    ''' thread-pool thread, not the UI thread.
+    ''' The pane is the SynchronizingObject, so Elapsed and the ShowHint raised from it run on
+    ''' the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) _
         Handles oTmrDelayedHint.Elapsed

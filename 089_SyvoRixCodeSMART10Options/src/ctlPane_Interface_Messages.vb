@@ -53,6 +53,7 @@ Friend Class ctlPane_Interface_Messages
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             oTmrDelayedHint.Stop()
             oTmrDelayedHint.Start()
@@ -61,7 +62,7 @@ Friend Class ctlPane_Interface_Messages
     End Sub
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so Elapsed and the ShowHint handlers run on a thread-pool
+    ''' The pane is the SynchronizingObject, so Elapsed and the ShowHint handlers run on the UI
     ''' thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed

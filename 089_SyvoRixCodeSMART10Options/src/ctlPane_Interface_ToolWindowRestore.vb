@@ -124,6 +124,7 @@ Friend Class ctlPane_Interface_ToolWindowRestore
             If oTmrDelayedHint Is Nothing Then
                oTmrDelayedHint = New Timers.Timer
                oTmrDelayedHint.Interval = 500
+               oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stopping before starting restarts the 500 ms countdown, so only the last hint asked
             ' for within half a second gets shown.
@@ -135,8 +136,8 @@ Friend Class ctlPane_Interface_ToolWindowRestore
    End Sub
 
    ''' <summary>
-   ''' The timer's SynchronizingObject is never set, so this runs on a thread-pool thread, and
-   ''' ShowHint handlers get called off the UI thread.
+   ''' The timer's SynchronizingObject is the pane, so this runs on the UI thread, and
+   ''' ShowHint handlers get called there too.
    ''' </summary>
    Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
       On Error Resume Next

@@ -122,6 +122,7 @@ Friend Class ctlPane_Interface_Toolbar
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop before Start restarts the 500 ms countdown, so quickly crossing several options
             ' shows only the last one.

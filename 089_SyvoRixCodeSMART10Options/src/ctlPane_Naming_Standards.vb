@@ -66,6 +66,7 @@ Friend Class ctlPane_Naming_Standards
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
 
 
@@ -79,8 +80,8 @@ Friend Class ctlPane_Naming_Standards
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         ' this delay often seems to make the likelihood of exceptions much greater... 
         On Error Resume Next
-        ' Stopping makes each Start fire once. No SynchronizingObject is set, so Elapsed and the
-        ' ShowHint handlers run on a thread-pool thread, not the UI thread.
+        ' Stopping makes each Start fire once. The pane is the SynchronizingObject, so Elapsed and
+        ' the ShowHint handlers run on the UI thread.
         oTmrDelayedHint.Stop()
 
         ' An empty hint, as passed by ClearDescription, shows the default text.

@@ -396,6 +396,7 @@ Friend Class ctlPane_SP_Languages
 
             If (oTmrDelayedHint Is Nothing) Then
                 oTmrDelayedHint = New Timers.Timer
+                oTmrDelayedHint.SynchronizingObject = Me
                 ' The 500 ms wait means a hint appears only after the pointer rests over the same
                 ' element for half a second.
                 oTmrDelayedHint.Interval = 500 'Milliseconds

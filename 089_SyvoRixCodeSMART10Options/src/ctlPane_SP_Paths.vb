@@ -5,8 +5,8 @@ Friend Class ctlPane_SP_Paths
 #Region "Delegates and events" '=========================================
 
     ''' <summary>
-    ''' Enter handlers raise this on the UI thread at once. Delayed hints raise it from the timer
-    ''' thread.
+    ''' Enter handlers raise this on the UI thread at once. Delayed hints raise it there from the
+    ''' timer.
     ''' </summary>
     Public Event ShowHint(ByVal HintMsg As String)
 
@@ -180,6 +180,7 @@ Friend Class ctlPane_SP_Paths
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             ' Stop then Start restarts the full 500 ms wait for a new hint.
             oTmrDelayedHint.Stop()
@@ -188,8 +189,8 @@ Friend Class ctlPane_SP_Paths
     End Sub
 
     ''' <summary>
-    ''' Elapsed runs on a thread-pool thread, since no SynchronizingObject is set, so ShowHint
-    ''' handlers reached from here run off the UI thread and must marshal any control updates
+    ''' Elapsed runs on the UI thread, since the pane is the SynchronizingObject, so ShowHint
+    ''' handlers reached from here run on the UI thread and need not marshal any control updates
     ''' themselves.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed

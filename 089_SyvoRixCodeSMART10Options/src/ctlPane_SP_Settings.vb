@@ -69,6 +69,7 @@ Friend Class ctlPane_SP_Settings
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
 
                 ' Restarting resets the 500 ms wait, so if the hint changes quickly only the last
@@ -80,8 +81,8 @@ Friend Class ctlPane_SP_Settings
     End Sub
 
     ''' <summary>
-    ''' System.Timers.Timer raises Elapsed on a thread-pool thread here, so ShowHint handlers run
-    ''' off the UI thread.
+    ''' Elapsed runs on the pane's thread (the timer's SynchronizingObject), so ShowHint handlers
+    ''' run on the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

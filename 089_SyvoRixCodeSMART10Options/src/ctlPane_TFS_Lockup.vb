@@ -65,6 +65,7 @@ Friend Class ctlPane_TFS_Lockup
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
 
                 ' Stop then Start restarts the 500 ms countdown, so rapid hint changes show only
@@ -76,7 +77,7 @@ Friend Class ctlPane_TFS_Lockup
     End Sub
 
     ''' <summary>
-    ''' Without a SynchronizingObject this runs on a thread-pool thread, so ShowHint is raised off
+    ''' With the pane as SynchronizingObject this runs on the UI thread, so ShowHint is raised on
     ''' the UI thread.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed

@@ -161,6 +161,7 @@ Friend Class ctlPane_Tips_Delay
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New Timers.Timer
                     oTmrDelayedHint.Interval = 500
+                    oTmrDelayedHint.SynchronizingObject = Me
                 End If
                 oTmrDelayedHint.Stop()
                 oTmrDelayedHint.Start()
@@ -169,9 +170,8 @@ Friend Class ctlPane_Tips_Delay
     End Sub
 
     ''' <summary>
-    ''' With no SynchronizingObject set, System.Timers.Timer raises Elapsed on a thread-pool thread,
-    ''' so ShowHint from here arrives off the UI thread. Handlers that touch controls must marshal
-    ''' back to it.
+    ''' With the pane as SynchronizingObject, System.Timers.Timer raises Elapsed on the UI thread,
+    ''' so ShowHint from here arrives there. Handlers that touch controls need not marshal.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         On Error Resume Next

@@ -217,6 +217,7 @@ Friend Class ctlPane_Tips_Properties
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             Call oTmrDelayedHint.Stop()
             Call oTmrDelayedHint.Start()
@@ -226,7 +227,7 @@ Friend Class ctlPane_Tips_Properties
 
 #Region "Set delayed hint timer handler"
     ''' <summary>
-    ''' No SynchronizingObject is set, so Elapsed and the ShowHint it raises run on a thread-pool
+    ''' The pane is the SynchronizingObject, so Elapsed and the ShowHint it raises run on the UI
     ''' thread. Stopping the timer here makes each restart fire only once.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(sender As Object, e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed

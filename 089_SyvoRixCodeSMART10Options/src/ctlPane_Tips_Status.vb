@@ -77,6 +77,7 @@ Friend Class ctlPane_Tips_Status
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
                 oTmrDelayedHint.Interval = 500
+                oTmrDelayedHint.SynchronizingObject = Me
             End If
             Call oTmrDelayedHint.Stop()
             Call oTmrDelayedHint.Start()
@@ -86,8 +87,8 @@ Friend Class ctlPane_Tips_Status
 
 #Region "Set delayed hint timer handler"
     ''' <summary>
-    ''' As in the property list pane, Elapsed runs on a thread-pool thread, so ShowHint is raised
-    ''' off the UI thread. Stopping the timer makes each restart fire only once.
+    ''' As in the property list pane, Elapsed runs on the pane's thread, so ShowHint is raised
+    ''' on the UI thread. Stopping the timer makes each restart fire only once.
     ''' </summary>
     Private Sub oTmrDelayedHint_Elapsed(sender As Object, e As System.Timers.ElapsedEventArgs) Handles oTmrDelayedHint.Elapsed
         'Prepare to bail out on error
