@@ -104,8 +104,8 @@ Public Class ReviewStrings
 		CbrButtonInitializer.CommandbarFaceCopierEngine_Process()
 
 		Try
-			' The object is assigned before Init runs, so if Init throws, IsCreated still
-			' returns True and later calls will not create it again.
+			' The object is assigned before Init runs; if Init throws, the Catch clears it, so
+			' IsCreated returns False and a later call creates it again.
 			m_oRevStrCOM = New GarveRix.CRevStr
 			Me.m_oRevStrCOM.Init(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oWorkspace, EmptyGrid)
 
@@ -121,6 +121,7 @@ Public Class ReviewStrings
 				End Try
 			End If
 		Catch ex As Exception
+			m_oRevStrCOM = Nothing
 			Utils.ExceptionMessage("Exception while creating the 'Strings Review' objects.", ex)
 		End Try
 	End Sub
