@@ -176,6 +176,7 @@ Public Class ReviewStrings
         End Try
       End If
     Catch ex As Exception
+      m_oRevStrCOM = Nothing
       Utils.ExceptionMessage("Exception while creating the 'Strings Review' objects.", ex)
     End Try
   End Sub
