@@ -649,8 +649,8 @@ Partial Friend Class FCustomException
     Protected Overrides Sub OnClosing(ByVal e As System.ComponentModel.CancelEventArgs)
         If Not oTmrDelayedHint Is Nothing Then
             Try
-                ' System.Timers.Timer raises Elapsed on a thread-pool thread. Stopping it first
-                ' keeps a pending hint from writing to lblHint while the form closes.
+                ' Stopping the timer first keeps a pending hint from writing to lblHint while the form
+                ' closes.
                 oTmrDelayedHint.Stop()
             Catch ex As Exception
             End Try
