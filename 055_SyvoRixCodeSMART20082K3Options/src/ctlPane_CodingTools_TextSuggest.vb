@@ -87,6 +87,10 @@ Friend Class ctlPane_CodingTools_TextSuggest
 
     End Sub
 
+    Private Sub Option_Changed(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkEnableText.CheckedChanged, chkADd.CheckedChanged, chkAddStatements.CheckedChanged, chkAddUser.CheckedChanged, textMaxList.TextChanged, textMaxCol.TextChanged
+        m_IsDirty = True
+    End Sub
+
     ''' <summary>
     ''' Click runs after Checked has toggled, so Checked already holds the new state.
     ''' </summary>
@@ -129,8 +133,8 @@ Friend Class ctlPane_CodingTools_TextSuggest
     ''' <summary>
     ''' Non-numeric text makes CInt throw, so i stays 0 and the box shows "0", which the range check
     ''' then replaces with the default. Example: "abc" becomes "0", then "8"; "25" becomes "8".
-    ''' Numeric text too large for an Integer throws in the range check, and the outer Try leaves it
-    ''' as typed.
+    ''' Numeric text too large for an Integer throws in the range check, and the outer Catch
+    ''' replaces it with the default.
     ''' </summary>
     Private Sub textMaxList_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles textMaxList.Leave
         Try
@@ -150,7 +154,7 @@ Friend Class ctlPane_CodingTools_TextSuggest
                 textMaxList.Text = "8"
             End If
         Catch e1 As Exception
-
+            textMaxList.Text = "8"
         End Try
 
     End Sub
@@ -182,7 +186,7 @@ Friend Class ctlPane_CodingTools_TextSuggest
             End If
 
         Catch e1 As Exception
-
+            textMaxCol.Text = "60"
         End Try
     End Sub
 
