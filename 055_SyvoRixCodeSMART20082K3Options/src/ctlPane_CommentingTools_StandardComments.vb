@@ -48,7 +48,9 @@ Partial Friend Class ctlPane_CommentingTools_StandardComments
             Utils.ExceptionMessage("Exception while opening the Customize Comment Templates dialog.", oEx)
         Finally
             ' Shutdown runs whether CustomizeTemplates succeeds or throws.
-            Call oComments.Shutdown()
+            If oComments IsNot Nothing Then
+                Call oComments.Shutdown()
+            End If
             oComments = Nothing
         End Try
 
@@ -154,6 +156,14 @@ Partial Friend Class ctlPane_CommentingTools_StandardComments
         On Error Resume Next
         SetHintVariables()
         ClearDescription(-1, -1)
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
 #End Region
