@@ -180,6 +180,13 @@ Friend Class ctlPane_DesignerExplorer_Settings
         SetHintVariables()
         ClearDescription(-1, -1)
     End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If Not oTmrDelayedHint Is Nothing Then
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
     Public Event ShowHint(ByVal HintMsg As String)
 
     'CodeSMART/W Code (end)
