@@ -338,7 +338,7 @@ Friend Class ctlPane_General_CodeDB
         sPathDefault = oSuppGlobal.MyCsDocsFolder & "Databases\"
         oSuppGlobal = Nothing
 
-        sPathRegistry = CStr(g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "PersonalDbPath", _
+        sPathRegistry = CStr(g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "TeamDbPath", _
             CObj(sPathDefault))).Trim()
         If Not sPathRegistry.EndsWith("\") Then sPathRegistry = sPathRegistry & "\"
 
