@@ -76,6 +76,7 @@ Friend Class ctlPane_General_Offline
                 End Try
             End If
             oCSet.SaveSetting(S_REG_KEY, "OfflineDbPath", sNoDBsPath)
+            m_sInitialRegSetting = sNoDBsPath
         End If
 
         ValidateOffline()
@@ -169,13 +170,13 @@ Friend Class ctlPane_General_Offline
         End If
         ' The interval is kept within 1 to 96 hours, and 48 is also the default read in
         ' InitOptions.
-        If CInt(txtAutoSave.Text) < 1 Or CInt(txtAutoSave.Text) > 96 Then txtAutoSave.Text = "48"
+        If CDbl(txtAutoSave.Text) < 1 Or CDbl(txtAutoSave.Text) > 96 Then txtAutoSave.Text = "48"
     End Sub
 
     Private Sub cmdUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdUpdate.Click
         Dim RegCSettings As CAppSettings
-        ' With Resume Next, the old path is still restored and the done message still shows if the
-        ' update raises an error.
+        ' With Resume Next, the old path is still restored if the update raises an error, and the
+        ' error is reported instead of the done message.
         On Error Resume Next
 
 
@@ -189,7 +190,11 @@ Friend Class ctlPane_General_Offline
             ' only while the update runs.
             g_oDbServer.UpdateOfflineDatabases(g_oAppSettings_HKCU)
             g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "OfflineDbPath", m_sPath)
-            MsgBox("Update offline databases operation - done.", MsgBoxStyle.Information, "CodeSMART")
+            If Err.Number <> 0 Then
+                MsgBox("Update offline databases operation failed." & vbCrLf & vbCrLf & "Error message: " & Err.Description, MsgBoxStyle.Critical, "CodeSMART")
+            Else
+                MsgBox("Update offline databases operation - done.", MsgBoxStyle.Information, "CodeSMART")
+            End If
         End If
     End Sub
 
