@@ -24,6 +24,7 @@ Partial Class ctlPane_Interface_Font
         Me.Panel2 = New System.Windows.Forms.Panel()
         Me.radResultCustom = New System.Windows.Forms.RadioButton()
         Me.radResultDefault = New System.Windows.Forms.RadioButton()
+        Me.pnlResult = New System.Windows.Forms.Panel()
         Me.lblLabel2 = New System.Windows.Forms.Label()
         Me.PicImage = New System.Windows.Forms.PictureBox()
         Me.Label2 = New System.Windows.Forms.Label()
@@ -63,7 +64,7 @@ Partial Class ctlPane_Interface_Font
         'radResultCustom
         '
         Me.radResultCustom.FlatStyle = System.Windows.Forms.FlatStyle.System
-        Me.radResultCustom.Location = New System.Drawing.Point(250, 33)
+        Me.radResultCustom.Location = New System.Drawing.Point(0, 24)
         Me.radResultCustom.Name = "radResultCustom"
         Me.radResultCustom.Size = New System.Drawing.Size(98, 15)
         Me.radResultCustom.TabIndex = 7
@@ -72,7 +73,7 @@ Partial Class ctlPane_Interface_Font
         'radResultDefault
         '
         Me.radResultDefault.FlatStyle = System.Windows.Forms.FlatStyle.System
-        Me.radResultDefault.Location = New System.Drawing.Point(250, 9)
+        Me.radResultDefault.Location = New System.Drawing.Point(0, 0)
         Me.radResultDefault.Name = "radResultDefault"
         Me.radResultDefault.Size = New System.Drawing.Size(85, 15)
         Me.radResultDefault.TabIndex = 10
@@ -126,13 +127,21 @@ Partial Class ctlPane_Interface_Font
         Me.Panel1.Size = New System.Drawing.Size(2, 90)
         Me.Panel1.TabIndex = 0
         '
+        'pnlResult
+        '
+        Me.pnlResult.Controls.Add(Me.radResultCustom)
+        Me.pnlResult.Controls.Add(Me.radResultDefault)
+        Me.pnlResult.Location = New System.Drawing.Point(250, 9)
+        Me.pnlResult.Name = "pnlResult"
+        Me.pnlResult.Size = New System.Drawing.Size(98, 39)
+        Me.pnlResult.TabIndex = 7
+        '
         'ctlPane_Interface_Font
         '
         Me.Controls.Add(Me.Panel2)
         Me.Controls.Add(Me.radExplorerDefault)
         Me.Controls.Add(Me.radExplorerCustom)
-        Me.Controls.Add(Me.radResultCustom)
-        Me.Controls.Add(Me.radResultDefault)
+        Me.Controls.Add(Me.pnlResult)
         Me.Controls.Add(Me.lblLabel2)
         Me.Controls.Add(Me.PicImage)
         Me.Controls.Add(Me.Label2)
@@ -151,6 +160,7 @@ Partial Class ctlPane_Interface_Font
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents radResultCustom As System.Windows.Forms.RadioButton
     Friend WithEvents radResultDefault As System.Windows.Forms.RadioButton
+    Friend WithEvents pnlResult As System.Windows.Forms.Panel
     Friend WithEvents lblLabel2 As System.Windows.Forms.Label
     Friend WithEvents PicImage As System.Windows.Forms.PictureBox
     Friend WithEvents Label2 As System.Windows.Forms.Label
