@@ -46,7 +46,7 @@ Friend Class ctlPane_Tips_Delay
     End Sub
 
     Private Sub txtAutoClose_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtAutoClose.LostFocus
-        Dim lNum As Integer
+        Dim lNum As Integer = -1
 
         Try
             If IsNumeric(txtAutoClose.Text) Then _
@@ -72,7 +72,7 @@ Friend Class ctlPane_Tips_Delay
     End Sub
 
     Private Sub txtPixels_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPixels.LostFocus
-        Dim lNum As Integer
+        Dim lNum As Integer = -1
 
         Try
             If IsNumeric(txtPixels.Text) Then _
@@ -197,7 +197,7 @@ Friend Class ctlPane_Tips_Delay
         'In cases when SetDelayedHint is incidentally raised with the same value of sHint many times in a row,
         'the following tests would exclude these occurences. This would save unnecessary invocations
         'of oTmrDelayedHint_Elapsed
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             'Store the whole string to be shown in 500ms
             sDelayedHint = sHint
 
