@@ -41,5 +41,7 @@ Public Class ctlShape
         rOutside = New System.Drawing.Rectangle(0, 0, m_iLastWidth + 1, m_iLastHeight + 1)
         oRectNet = rOutside
         oForeGround.DrawRectangle(oPen, oRectNet)
+        oPen.Dispose()
+        oForeGround.Dispose()
     End Sub
 End Class
