@@ -39,7 +39,7 @@ Friend Class ctlPane_CA_Settings
         If ShowDescription(X, Y) = False Then Return
         ' Restart the 500 ms countdown only when the hint text changes, so moving within one
         ' control does not keep postponing it.
-        If Not sHint = sDelayedHint Then
+        If Not String.Equals(sHint, sDelayedHint) Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
