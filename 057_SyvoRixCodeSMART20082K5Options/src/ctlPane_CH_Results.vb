@@ -269,10 +269,10 @@ Friend Class ctlPane_CH_Results
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         ' The timer restarts only when the hint text changes, so moving within one checkbox does
         ' not keep postponing its hint.
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
