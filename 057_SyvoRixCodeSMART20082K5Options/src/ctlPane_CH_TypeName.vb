@@ -195,6 +195,10 @@ Friend Class ctlPane_CH_TypeName
         SetHintVariables()
         ClearDescription(-1, -1)
     End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If oTmrDelayedHint IsNot Nothing Then oTmrDelayedHint.Dispose()
+    End Sub
 #End Region
 
     Private Sub chkEnableNamespace_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkEnableNamespace.Enter
