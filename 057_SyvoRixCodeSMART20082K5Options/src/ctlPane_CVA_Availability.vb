@@ -26,10 +26,8 @@ Friend Class ctlPane_CVA_Availability
         ' to save the options for the CVA pane to registry
         g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "Enabled", IIf(chkEnable.Checked, 1, 0))
         ' After this, m_bEnable is True if the box differs from the loaded state, and otherwise
-        ' still holds the loaded state. EnableChanged returns this field.
-        If (chkEnable.Checked <> m_bEnable) Then
-            m_bEnable = True
-        End If
+        ' False. EnableChanged returns this field.
+        m_bEnable = (chkEnable.Checked <> m_bEnable)
     End Sub
     Private Sub chkEnable_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkEnable.Enter
         RaiseEvent ShowHint(sHintchkEnable)
@@ -98,5 +96,12 @@ Friend Class ctlPane_CVA_Availability
         '''' define description of settings here
         SetHintVariables()
         ClearDescription(-1, -1)
+    End Sub
+    Private Sub Me_Disposed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If (oTmrDelayedHint IsNot Nothing) Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 End Class
