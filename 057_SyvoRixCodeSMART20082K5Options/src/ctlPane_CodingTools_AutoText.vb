@@ -99,19 +99,19 @@ Partial Friend Class ctlPane_CodingTools_AutoText
         chkEnableInComments.Enabled = bEnabled
         chkSpace.Enabled = bEnabled
         chkEnter.Enabled = bEnabled
-        cmbSpace.Enabled = bEnabled
-        cmbEnter.Enabled = bEnabled
+        cmbSpace.Enabled = bEnabled And chkSpace.Checked
+        cmbEnter.Enabled = bEnabled And chkEnter.Checked
 
     End Sub
 
     Private Sub chkSpace_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSpace.CheckedChanged
         ' The modifier choice can only be changed while its key is enabled as a trigger.
-        cmbSpace.Enabled = (chkSpace.Checked)
+        cmbSpace.Enabled = (chkSpace.Checked And chkAutoText.Checked)
         m_IsDirty = True
     End Sub
 
     Private Sub chkEnter_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkEnter.CheckedChanged
-        cmbEnter.Enabled = (chkEnter.Checked)
+        cmbEnter.Enabled = (chkEnter.Checked And chkAutoText.Checked)
         m_IsDirty = True
     End Sub
 
