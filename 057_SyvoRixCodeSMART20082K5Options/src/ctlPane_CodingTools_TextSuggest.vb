@@ -11,7 +11,7 @@ Friend Class ctlPane_CodingTools_TextSuggest
 #End Region
 
     ''' <summary>
-    ''' Only InitOptions and SaveOptions touch m_IsDirty in this class, and both clear it.
+    ''' The checkbox clicks set m_IsDirty; InitOptions and NeedMessage clear it.
     ''' </summary>
     Private m_IsDirty As Boolean
     ''' <summary>
@@ -83,8 +83,6 @@ Friend Class ctlPane_CodingTools_TextSuggest
                 IIf(chkAddUser.Checked, 1, 0))
 
         End With
-        m_IsDirty = False
-
     End Sub
 
     Public Sub NeedMessage()
@@ -99,6 +97,7 @@ Friend Class ctlPane_CodingTools_TextSuggest
                "CodeSMART by using the 'Add-In Manager' in each " & _
                "of these instances.", vbExclamation, _
                "CodeSMART")
+            m_IsDirty = False
 
         End If
 
@@ -119,10 +118,12 @@ Friend Class ctlPane_CodingTools_TextSuggest
             chkAddUser.Enabled = True
         End If
         m_bEnableChanged = True
+        m_IsDirty = True
     End Sub
 
     Private Sub chkADd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkADd.Click
         m_bEnableChanged = True
+        m_IsDirty = True
 
     End Sub
 
@@ -139,6 +140,7 @@ Friend Class ctlPane_CodingTools_TextSuggest
 
     Private Sub chkAddStatements_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkAddStatements.Click
         m_bEnableChanged = True
+        m_IsDirty = True
 
     End Sub
 
@@ -149,6 +151,7 @@ Friend Class ctlPane_CodingTools_TextSuggest
 
     Private Sub chkAddUser_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkAddUser.Click
         m_bEnableChanged = True
+        m_IsDirty = True
 
     End Sub
 
