@@ -58,7 +58,7 @@ Friend Class ctlPane_CommentingTools_StandardComments
                  "Templates dialog.", ex)
 
         Finally
-            oComments.Shutdown()
+            If oComments IsNot Nothing Then oComments.Shutdown()
             oComments = Nothing
         End Try
     End Sub
