@@ -237,4 +237,15 @@ Friend Class ctlPane_DesignerExplorer_Settings
         ClearDescription(-1, -1)
     End Sub
 
+    Private Sub Me_Disposed( _
+        ByVal sender As Object, _
+        ByVal e As System.EventArgs _
+        ) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
+
 End Class
