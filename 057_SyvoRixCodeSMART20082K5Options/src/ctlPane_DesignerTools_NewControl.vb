@@ -84,7 +84,7 @@ Friend Class ctlPane_DesignerTools_NewControl
 
         ' Repeated moves over the same setting leave a pending hint alone, so its countdown is not
         ' pushed back.
-        If sHint = sDelayedHint Then Exit Sub
+        If String.Equals(sHint, sDelayedHint) Then Exit Sub
         sDelayedHint = sHint
 
         If Me.oTmrDelayedHint Is Nothing Then
@@ -149,5 +149,12 @@ Friend Class ctlPane_DesignerTools_NewControl
         SetHintVariables()
         ' An empty hint makes the default explanation appear after the delay.
         ClearDescription(-1, -1)
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If Me.oTmrDelayedHint IsNot Nothing Then
+            Me.oTmrDelayedHint.Dispose()
+            Me.oTmrDelayedHint = Nothing
+        End If
     End Sub
 End Class
