@@ -184,7 +184,7 @@ Friend Class ctlPane_ExceptionH_Settings
 		If ShowDescription(X, Y) = False Then
 			Return
 		End If
-		If sHint <> sDelayedHint Then
+		If Not String.Equals(sHint, sDelayedHint) Then
 			'Set hint var and start timer
 			sDelayedHint = sHint
 			' The timer is created on first use and reused afterwards.
