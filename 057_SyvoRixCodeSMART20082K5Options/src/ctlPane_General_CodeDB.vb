@@ -445,7 +445,7 @@ Friend Class ctlPane_General_CodeDB
         oSuppGlobalNet = Nothing
 
         ' STEP 2: Check to see if the user or the admin specified a different location.
-        sPath2 = CStr(g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "PersonalDbPath", sMyDbFolder)).Trim
+        sPath2 = CStr(g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "TeamDbPath", sMyDbFolder)).Trim
         If Not sPath2.EndsWith("\") Then
             sPath2 &= "\"
         End If
