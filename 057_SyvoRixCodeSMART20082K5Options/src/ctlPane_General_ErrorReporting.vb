@@ -38,6 +38,7 @@ Friend Class ctlPane_General_ErrorReporting
       End With
       ' The file name is appended directly to the folder string, with no separator added here.
       lblLogFileLocation.Text = sFolder & "ErrorLog.txt"
+      chkLogging_Click(chkLogging, System.EventArgs.Empty)
 
     End With
   End Sub
@@ -58,7 +59,7 @@ Friend Class ctlPane_General_ErrorReporting
     With g_oAppSettings_HKCU
       .SaveSetting(S_REG_KEY, "ReportErrors", IIf(chkReportErrors.Checked, 1, 0))
       .SaveSetting(S_REG_KEY, "Logging", IIf(chkLogging.Checked, 1, 0))
-      .SaveSetting(S_REG_KEY, "DebugLog", IIf(chkLogging.Checked, 1, 0))
+      .SaveSetting(S_REG_KEY, "DebugLog", IIf(chkDebugTrace.Checked, 1, 0))
       .SaveSetting(S_REG_KEY, "LogFileSize", CStr(sAmount))
     End With
   End Sub
