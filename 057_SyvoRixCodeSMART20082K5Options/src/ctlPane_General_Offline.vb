@@ -52,6 +52,7 @@ Friend Class ctlPane_General_Offline
             ' The default folder is stored at once, so the registry holds a path even if the
             ' dialog is never saved.
             g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "OfflineDbPath", sDefPath)
+            Me.m_sInitialRegSetting = sDefPath
         End If
 
         Me.ValidateOffline()
@@ -138,7 +139,7 @@ Friend Class ctlPane_General_Offline
 
         ' The accepted interval is 1 to 96 hours. Anything outside it falls back to 48, the same
         ' default InitOptions uses.
-        If CInt(txtAutoSave.Text) < 1 Or CInt(txtAutoSave.Text) > 96 Then
+        If CDbl(txtAutoSave.Text) < 1 Or CDbl(txtAutoSave.Text) > 96 Then
             txtAutoSave.Text = "48"
         End If
     End Sub
@@ -152,9 +153,15 @@ Friend Class ctlPane_General_Offline
         If lblOfflinePath.Text.Trim.Length > 0 Then
             g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "OfflineDbPath", lblOfflinePath.Text.Trim)
             g_oDbServer.UpdateOfflineDatabases(g_oAppSettings_HKCU)
+            Dim sUpdateError As String = ""
+            If Err.Number <> 0 Then sUpdateError = Err.Description & " "
             g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "OfflineDbPath", m_sPath)
 
-            MsgBox("Update offline databases operation - done.", MsgBoxStyle.Information, "CodeSMART")
+            If sUpdateError.Length > 0 Then
+                MsgBox("Update offline databases operation failed." & vbCrLf & vbCrLf & "Error message: " & sUpdateError, MsgBoxStyle.Critical, "CodeSMART")
+            Else
+                MsgBox("Update offline databases operation - done.", MsgBoxStyle.Information, "CodeSMART")
+            End If
         End If
     End Sub
 
@@ -291,7 +298,7 @@ Friend Class ctlPane_General_Offline
 
         ' Re-sending the current hint does not restart the timer, so moving inside one control
         ' does not keep delaying it.
-        If sHint <> sDelayedHint Then
+        If Not String.Equals(sHint, sDelayedHint) Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
