@@ -128,6 +128,15 @@ Friend Class ctlPane_SP_Settings
         ClearDescription(-1, -1)
     End Sub
 
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        ' Release the description timer along with the pane
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
+
 #End Region
 
 End Class
