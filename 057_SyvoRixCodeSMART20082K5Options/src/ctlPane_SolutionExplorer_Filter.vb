@@ -375,7 +375,7 @@ End Sub
 
         ' Repeating the pending hint does not restart the timer, so moving within one control does
         ' not keep postponing its hint.
-        If sHint <> sDelayedHint Then
+        If Not String.Equals(sHint, sDelayedHint) Then
             sDelayedHint = sHint
             ' The timer is created on first use and AutoReset stays at its default, which is why
             ' Elapsed stops it.
