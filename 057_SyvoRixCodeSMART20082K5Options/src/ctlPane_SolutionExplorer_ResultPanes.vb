@@ -75,6 +75,7 @@ Partial Friend Class ctlPane_SolutionExplorer_ResultPanes
             If iHistoryPaneHeight < 2 Or iHistoryPaneHeight > 20 Then
                 iHistoryPaneHeight = 6
             End If
+            .SaveSetting(S_REG_KEY, "HistoryPaneHeight", CStr(iHistoryPaneHeight))
             iHistoryMaxItems = CInt(txtMaxVisible.Text)
             If iHistoryMaxItems < 2 Or iHistoryMaxItems > 100 Then
                 iHistoryMaxItems = 20
