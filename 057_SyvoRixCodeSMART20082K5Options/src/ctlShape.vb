@@ -32,6 +32,8 @@ Friend Class ctlShape
         ' puts the right and bottom lines on the last pixel column and row.
         Dim aObjRect As New Rectangle(CInt(spacing), CInt(spacing), CInt(m_iLastWidth) + 1, CInt(m_iLastHeight) + 1)
         g.DrawRectangle(aObjPen, aObjRect)
+        aObjPen.Dispose()
+        g.Dispose()
 
     End Sub
 
