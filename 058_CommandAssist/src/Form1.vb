@@ -38,6 +38,10 @@ Public Class Form1
         ' Only the Setup keys decide which versions are listed.
         m_bDevEnv80 = (Not RegSubKey Is Nothing)
         m_bDevEnv90 = (Not RegSubKey90 Is Nothing)
+        If Not RegSubKey Is Nothing Then RegSubKey.Close()
+        If Not RegSubKey90 Is Nothing Then RegSubKey90.Close()
+        If Not RegSubKeyCodeSMART2k5 Is Nothing Then RegSubKeyCodeSMART2k5.Close()
+        If Not RegSubKeyCodeSMART2k8 Is Nothing Then RegSubKeyCodeSMART2k8.Close()
 
     End Sub
 
@@ -111,7 +115,9 @@ Public Class Form1
             ToolStripStatusLabel1.Text = "Finished."
             MessageBox.Show("Done removing. Commands should be regenerated upon the first CodeSMART load." & Environment.NewLine & Environment.NewLine & "Press OK to close.", "Command Assist", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
-        Catch
+        Catch ex As Exception
+            btnCancel.Enabled = True
+            MessageBox.Show(ex.Message & vbCrLf & "Call stack:" & vbCrLf & ex.StackTrace, CStr(Start.S_EXCEPTION_CAPTION), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
