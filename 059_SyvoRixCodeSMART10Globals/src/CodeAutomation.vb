@@ -179,6 +179,9 @@ Public Class CodeAutomation
             End If
 
             If sPath.Length > 0 Then
+                ' Databases opened by an earlier call are closed first, so no handle or file lock
+                ' is left open. (The gDbCode getter would reopen through InitCodeAutomation.)
+                m_oDbServer.Release()
                 Try
                     m_oDbServer.gDbCode = m_oWorkspace.OpenDatabase(sPath & "Personal.mdb")
                 Catch ex As Exception
