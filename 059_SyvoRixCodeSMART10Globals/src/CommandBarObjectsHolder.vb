@@ -23,5 +23,6 @@ Public Class CommandBarObjectsHolder
                 SyvoRix.VS10X.Common.Xout.LogExc("Problem deleting commandbarbutton", ex)
             End Try
         Next
+        _instance._listButtons.Clear()
     End Sub
 End Class
