@@ -332,10 +332,14 @@ Public Class CommandbarGlobals
                 End Try
                 If Not String.IsNullOrEmpty(ShortcutString) Then
                     Try
-                        ' The binding is scoped globally by putting "Global::" in front of
-                        ' whatever ShortcutString holds. If creation failed, MyCommand is Nothing
-                        ' and this assignment fails inside the Try.
-                        MyCommand.Bindings = "Global::" & ShortcutString
+                        ' An unscoped binding is scoped globally by putting "Global::" in front
+                        ' of ShortcutString; a scoped one is used as given. If creation failed,
+                        ' MyCommand is Nothing and this assignment fails inside the Try.
+                        If ShortcutString.Contains("::") Then
+                            MyCommand.Bindings = ShortcutString
+                        Else
+                            MyCommand.Bindings = "Global::" & ShortcutString
+                        End If
                     Catch
                     End Try
                 End If
