@@ -138,14 +138,14 @@ Public Class FormRestore
                 End Try
 
                 Dim nLeft As Long = AppSet.GetSetting(sKeyPath, "Left", FormObject.Left)
-                Dim nTop As Long = AppSet.GetSetting(sKeyPath, "Top", FormObject.Left)
+                Dim nTop As Long = AppSet.GetSetting(sKeyPath, "Top", FormObject.Top)
                 ' If the stored rectangle reaches outside the virtual screen, AlwaysCenter is
                 ' written as 1 under "Settings". That key is shared, so from then on every form is
                 ' centred, not just this one. Or (not OrElse) means every GetSetting here is
                 ' always evaluated.
                 If ScreenX > nLeft Or ScreenY > nTop Or _
-                   ScreenX + ScreenWidth < CLng(AppSet.GetSetting(sKeyPath, "Width", FormObject.Left)) + nLeft Or _
-                   ScreenY + ScreenHeight < CLng(AppSet.GetSetting(sKeyPath, "Height", FormObject.Left)) + nTop Then
+                   ScreenX + ScreenWidth < CLng(AppSet.GetSetting(sKeyPath, "Width", FormObject.Width)) + nLeft Or _
+                   ScreenY + ScreenHeight < CLng(AppSet.GetSetting(sKeyPath, "Height", FormObject.Height)) + nTop Then
                     AppSet.SaveSetting("Settings", "AlwaysCenter", 1)
                 End If
 
