@@ -174,7 +174,8 @@ Public Class SolutionExplorer
 
             ' Do some stuff that could NOT be done prior to making the window visible
             If bMustDoFinalProcessingOnFirstShow Then
-                ' The flag stays set, so every later Show repeats the final processing.
+                ' The flag is cleared, so only the first Show runs the final processing.
+                bMustDoFinalProcessingOnFirstShow = False
                 FinalProcessing_NowOrOnFirstShow()
             End If
 
@@ -185,6 +186,7 @@ Public Class SolutionExplorer
         ' without creating anything.
         If Not CommandName.StartsWith("CodeExp_") Then Return False
         InsureCreated()
+        If m_oSolExpCOM Is Nothing Then Return False
         Return m_oSolExpCOM.HandleCommand(CommandName)
     End Function
     Public Function IsVisible() As Boolean
