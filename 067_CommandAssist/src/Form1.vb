@@ -50,6 +50,10 @@ Partial Public Class Form1
         End Try
         m_bDevEnv70 = Not (vs70InstalledKey Is Nothing)
         m_bDevEnv71 = Not (vs71InstalledKey Is Nothing)
+        If vs70InstalledKey IsNot Nothing Then vs70InstalledKey.Close()
+        If vs71InstalledKey IsNot Nothing Then vs71InstalledKey.Close()
+        If keyAxtDTE70 IsNot Nothing Then keyAxtDTE70.Close()
+        If keyAxtDTE71 IsNot Nothing Then keyAxtDTE71.Close()
     End Sub
 
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -98,7 +102,12 @@ Partial Public Class Form1
                 "Press OK to close.", _
                 "Command Assist", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
-        Catch
+        Catch ex As Exception
+            btnRepair.Enabled = True
+            btnRemoVe.Enabled = True
+            btnCancel.Enabled = True
+            Me.StatusBarPanel1.Text = "Failed."
+            MessageBox.Show(ex.Message, "Command Assist", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -127,7 +136,12 @@ Partial Public Class Form1
                 "Press OK to close.", _
                 "Command Assist", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
-        Catch
+        Catch ex As Exception
+            btnRepair.Enabled = True
+            btnRemoVe.Enabled = True
+            btnCancel.Enabled = True
+            Me.StatusBarPanel1.Text = "Failed."
+            MessageBox.Show(ex.Message, "Command Assist", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
