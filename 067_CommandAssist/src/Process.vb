@@ -74,6 +74,7 @@ Public Class Process
                 m_bDevEnv71 = False
             Else
                 m_bDevEnv71 = True
+                oKey.Close()
             End If
         End If
 
@@ -92,6 +93,7 @@ Public Class Process
                 m_bDevEnv70 = False
             Else
                 m_bDevEnv70 = True
+                oKey.Close()
             End If
         End If
 
@@ -119,6 +121,7 @@ Public Class Process
                     oKeyToolbar.SetValue("Initialized", 0)
                 Catch
                 End Try
+                oKeyToolbar.Close()
             End If
         End If
     End Sub
@@ -168,20 +171,20 @@ Public Class Process
             Call Start.ExceptionMessage("Exception while creating the VS object. Will not be able to do the job.", ex)
         End Try
 
-        ' Leaving here also skips the restore below, so on repair the add-in keeps the values
-        ' written above.
-        If dteMain Is Nothing Then Exit Sub
+        ' Without a session the cleanup is skipped, but the restore below still runs on repair.
+        If Not dteMain Is Nothing Then
 
-        ' Lets the form repaint the status text before the long cleanup.
-        System.Windows.Forms.Application.DoEvents()
-        Me.RemoveCodeSMART_UI(dteMain, sDescriptiveVsVersion & " - ")
+            ' Lets the form repaint the status text before the long cleanup.
+            System.Windows.Forms.Application.DoEvents()
+            Me.RemoveCodeSMART_UI(dteMain, sDescriptiveVsVersion & " - ")
 
-        frmX.UpdateStatus(sDescriptiveVsVersion & " - closing session...")
-        Try
-            ' Failures to quit are ignored, so the restore step still runs.
-            dteMain.Quit()
-        Catch
-        End Try
+            frmX.UpdateStatus(sDescriptiveVsVersion & " - closing session...")
+            Try
+                ' Failures to quit are ignored, so the restore step still runs.
+                dteMain.Quit()
+            Catch
+            End Try
+        End If
 
         ' On remove the saved values are not restored, and the add-in stays disabled.
         If ((Start.m_sArgs(2).Equals("/repair")) AndAlso (Not oKey Is Nothing)) Then
@@ -194,6 +197,7 @@ Public Class Process
                 Call Start.ExceptionMessage("Exception while writing to the registry. You will have to manually re-enable CodeSMART from the VS 'Add-in Manager'.", ex)
             End Try
         End If
+        If Not oKey Is Nothing Then oKey.Close()
     End Sub
 
     Private Sub RemoveCodeSMART_UI(ByVal dteMain As EnvDto, ByVal StatusPart As String)
