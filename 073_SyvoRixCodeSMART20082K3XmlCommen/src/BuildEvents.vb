@@ -158,15 +158,15 @@ Friend Class BuildEvents
                            ' Only the projects directly in the solution are searched.
                            For Each prj In m_dteMain.Solution.Projects
                                Try
-                                   sTmp = prj.FullName
+                                   sTmp = System.IO.Path.GetFileName(prj.FullName)
                                Catch ex As Exception
                                    sTmp = ""
                                End Try
-                               ' Matching is by a case-insensitive file-name suffix, so
+                               ' Matching is by the whole file name, ignoring case, so
                                ' "C:\Src\App.vbproj" matches the project name "App.vbproj". When
-                               ' several projects end with that name, the first in solution order
+                               ' several projects have that name, the first in solution order
                                ' wins.
-                               If Not sTmp Is Nothing AndAlso sTmp.Length > 0 AndAlso sTmp.ToLower().EndsWith(sPrjName.ToLower()) Then
+                               If Not sTmp Is Nothing AndAlso sTmp.Length > 0 AndAlso sTmp.ToLower().Equals(sPrjName.ToLower()) Then
                                    bLookup = True
                                    project2k3 = prj
                                    Exit For
