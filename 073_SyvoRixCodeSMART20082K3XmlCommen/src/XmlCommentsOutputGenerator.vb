@@ -268,10 +268,15 @@ Friend Class XmlCommentsOutputGenerator
         m_XMLWriter.WriteComment("The members collection")
 
         Dim cmX As CodeModel, celX As CodeElement
-        cmX = prjX.CodeModel
-        For Each celX In cmX.CodeElements
-            AnalyzeCodeElement(celX)
-        Next
+        Try
+            cmX = prjX.CodeModel
+            For Each celX In cmX.CodeElements
+                AnalyzeCodeElement(celX)
+            Next
+        Catch
+            m_XMLWriter.Close()
+            Throw
+        End Try
 
         m_XMLWriter.WriteEndElement()
         m_XMLWriter.WriteEndDocument()
@@ -718,7 +723,7 @@ Friend Class XmlCommentsOutputGenerator
             End Try
             If cepX Is Nothing Then
                 Try
-                    cepX = CType(cpX.Getter.Parameters, CodeElements)
+                    cepX = CType(cpX.Setter.Parameters, CodeElements)
                 Catch ex As System.Exception
                     cepX = Nothing
                 End Try
@@ -923,7 +928,7 @@ Friend Class XmlCommentsOutputGenerator
                 Try
                     m_wndOutput.Visible = Value
                 Catch ex As System.Exception
-                    m_wndOutput.Visible = False
+                    If Not m_wndOutput Is Nothing Then m_wndOutput.Visible = False
                 End Try
             End Set
         End Property
