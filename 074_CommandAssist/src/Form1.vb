@@ -99,6 +99,13 @@ Public Class Form1
 
         m_bDevEnv12 = Not vs12RegKey Is Nothing
 
+        If Not vs10RegKey Is Nothing Then vs10RegKey.Close()
+        If Not vs11RegKey Is Nothing Then vs11RegKey.Close()
+        If Not vs12RegKey Is Nothing Then vs12RegKey.Close()
+        If Not vs10RegKeyAddIn Is Nothing Then vs10RegKeyAddIn.Close()
+        If Not vs11RegKeyAddIn Is Nothing Then vs11RegKeyAddIn.Close()
+        If Not vs12RegKeyAddIn Is Nothing Then vs12RegKeyAddIn.Close()
+
     End Sub
 
 
@@ -209,7 +216,15 @@ Public Class Form1
 
             Me.Close()
 
-        Catch
+        Catch x As Exception
+
+            Me.btnCancel.Enabled = True
+
+            MessageBox.Show(x.Message & vbCrLf & "Call stack:" & vbCrLf & x.StackTrace, _
+                               S_EXCEPTION_CAPTION, _
+                               MessageBoxButtons.OK, _
+                               MessageBoxIcon.Error)
+
         End Try
     End Sub
 
