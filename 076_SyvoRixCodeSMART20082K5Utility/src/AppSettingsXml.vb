@@ -192,10 +192,10 @@ Public Class AppSettingsXml
 
 				If Not xmlnodeKey Is Nothing Then
 					' Key exists, check for value
-					If StrComp(xmlnodeKey.InnerXml, [Value], CompareMethod.Binary) <> 0 Then
-						' The value is assigned as InnerXml, so it is parsed as markup rather
-						' than stored as plain text.
-						xmlnodeKey.InnerXml = [Value]
+					If StrComp(xmlnodeKey.InnerText, [Value], CompareMethod.Binary) <> 0 Then
+						' The value is escaped before it is assigned as InnerXml, so it is
+						' stored as plain text.
+						xmlnodeKey.InnerXml = System.Security.SecurityElement.Escape([Value])
 
 						m_bIsDirty = True
 					End If
@@ -209,7 +209,7 @@ Public Class AppSettingsXml
 					xmlnodeKey.Attributes.SetNamedItem(CType(attX, XmlNode))
 					xmlnodeSection.AppendChild(xmlnodeKey)
 
-					xmlnodeKey.InnerXml = [Value]
+					xmlnodeKey.InnerXml = System.Security.SecurityElement.Escape([Value])
 
 					' Retrieve key new node
 					xmlnodeKey = Me.GetNodeFromName(Section, Key)
