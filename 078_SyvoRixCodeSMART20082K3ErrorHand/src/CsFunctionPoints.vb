@@ -46,7 +46,9 @@ Friend Class CsFunctionPoints
                 Do
                     pStart.CharRight(1)
                     sLine = pStart.GetText(1)
-                Loop Until sLine.Equals("{")
+                Loop Until sLine.Equals("{") OrElse pStart.AtEndOfDocument OrElse pStart.GreaterThan(cfX.EndPoint)
+                ' No '{' inside the accessor: give Nothing.
+                If Not sLine.Equals("{") Then Exit Function
                 pStart.CharRight()
             End If
             GetStartPoint = pStart
