@@ -137,6 +137,7 @@ Public Class TryCatchHandler
 					If lLanguageCategID > 0 Then
 						Dim rs As DAO.Recordset = Me.m_DBTeam.OpenRecordset("SELECT * FROM EHTemplates WHERE " & _
 																			"(CategID = " & CStr(lLanguageCategID) & ")", DAO.RecordsetTypeEnum.dbOpenDynaset)
+						Try
 						If (Not (rs Is Nothing)) Then
 							' An empty recordset has BOF and EOF both true, so the loop body
 							' never runs and eiDefault keeps its initial data.
@@ -164,12 +165,15 @@ Public Class TryCatchHandler
 								End If
 							Loop
 						End If
-						rs.Close()
+						Finally
+							rs.Close()
+						End Try
 						rs = Nothing
 					End If
 				End If
 			End If
 		Catch exX As Exception
+			eiDefault.SetInitialData()
 		End Try
 
 		GetDefaultScheme = eiDefault
@@ -575,7 +579,7 @@ Public Class TryCatchHandler
 				Dim CodePropX As EnvDTE.CodeProperty = CType(ceX, EnvDTE.CodeProperty)
 				CElem = CodePropX.Getter
 				'Search into it's getter
-				If (Me.GetScheme_GetParentHandler_CodeElExists(CElem, sName, colTree) = True) Then
+				If (CElem IsNot Nothing) AndAlso (Me.GetScheme_GetParentHandler_CodeElExists(CElem, sName, colTree) = True) Then
 					'Update collection and add the current code element to it
 					Call colTree.Add(CElem)
 					ReturnedValue = True
@@ -686,6 +690,7 @@ Public Class TryCatchHandler
 																			"(CategID = " & CStr(lLanguageCategID) & ") AND " & _
 																			"(Name = '" & HandlerName.Substring(1, HandlerName.Length - 2).Replace("'", "''") & "')", _
 																			DAO.RecordsetTypeEnum.dbOpenDynaset)
+						Try
 						If (Not (rs Is Nothing)) Then
 							Do While ((rs.EOF <> True) And (rs.BOF <> True) And (rs.RecordCount <> 0))
 								' A row is taken only if "<" + Name + ">" equals the marker
@@ -706,12 +711,15 @@ Public Class TryCatchHandler
 								End If
 							Loop
 						End If
-						rs.Close()
+						Finally
+							rs.Close()
+						End Try
 						rs = Nothing
 					End If
 				End If
 			End If
 		Catch exX As Exception
+			ReturnScheme.SetInitialData()
 		End Try
 
 		'set the returned value
@@ -969,10 +977,15 @@ Public Class TryCatchHandler
 		' Everything until CloseContext, including removal of an old marker in
 		' InsertHandler_GetInsertionLine, forms one undo step.
 		csUtilUndo.OpenContext("Insert '" & sHandler & "' exception handler in '" & ceX.Name & "'")
-		'Insert the handler
-		epII = ceX.StartPoint.CreateEditPoint()
-		lInsertLine = Me.InsertHandler_GetInsertionLine(epII, sLanguage)
-		epII.MoveToLineAndOffset(lInsertLine, 1)
+		Try
+			'Insert the handler
+			epII = ceX.StartPoint.CreateEditPoint()
+			lInsertLine = Me.InsertHandler_GetInsertionLine(epII, sLanguage)
+			epII.MoveToLineAndOffset(lInsertLine, 1)
+		Catch exPos As Exception
+			If (csUtilUndo.IsOpen) Then csUtilUndo.CloseContext()
+			Throw
+		End Try
 
 		'Move at first column
 		epII.StartOfLine()
