@@ -866,9 +866,9 @@ Partial Friend Class CbrsSolutionExplorer
 
             Select Case strCommand
                 Case "CodeExp_ViewCode"
-                    ' Uses Or, so when bIsNode is False the button still shows for any non-project
-                    ' NodeType. SelectInTree below uses And and needs both conditions.
-                    cbc.Visible = bIsNode Or (NodeType <> ECodeNodeType.VSNODETYPE_PROJECT)
+                    ' Uses And, so the button shows only for a non-project node. SelectInTree
+                    ' below uses the same rule and needs both conditions.
+                    cbc.Visible = bIsNode And (NodeType <> ECodeNodeType.VSNODETYPE_PROJECT)
                 Case "CodeExp_SelectInTree"
                     cbc.Visible = bIsNode And (NodeType <> ECodeNodeType.VSNODETYPE_PROJECT)
                 Case "CodeExp_ClearNavi"
