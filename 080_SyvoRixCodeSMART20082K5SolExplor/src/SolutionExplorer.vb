@@ -372,6 +372,8 @@ Public Class SolutionExplorer
 
         InsureCreated()
 
+        If Me.m_oSolExpCOM Is Nothing Then Return False
+
         Return Me.m_oSolExpCOM.HandleCommand(CommandName)
 
     End Function
