@@ -1163,6 +1163,7 @@ Dim m_bOperationStopped As Boolean
 
             ' release objects           
         Finally
+            If Not undoContext Is Nothing AndAlso undoContext.IsOpen Then undoContext.CloseContext()
             m_OpenDocs = Nothing
             m_oPI = Nothing
             If Not m_oStatus Is Nothing Then m_oStatus.Clear()
@@ -1296,6 +1297,7 @@ Dim m_bOperationStopped As Boolean
         Dim iNumElements As Integer
         ' and a flag to see if have to close it
         Dim bDocOpenedBySTS As Boolean
+        Dim oWindow As EnvDTE.Window = Nothing
         Dim iIndex As Integer
 
         Try
@@ -1318,8 +1320,6 @@ Dim m_bOperationStopped As Boolean
             End If
 
             oName = m_oSupp.GetStatusName(piX)
-
-            Dim oWindow As EnvDTE.Window = Nothing
 
             Dim tdX As TextDocument = Nothing
             bDocOpenedBySTS = False
@@ -1347,7 +1347,6 @@ Dim m_bOperationStopped As Boolean
                     MsgBox(SyvoRix.CodeSMART10.Globals.Utils.STANDARD_SCC_MESSAGE, _
                         MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, _
                         "CodeSMART")
-                    If bDocOpenedBySTS Then oWindow.Close(vsSaveChanges.vsSaveChangesNo)
                     Exit Sub
                 End If
 
@@ -1406,13 +1405,17 @@ Dim m_bOperationStopped As Boolean
 
 
             End If
+        Catch
+        Finally
             ' close the document if was opened by STS
             If bDocOpenedBySTS Then
                 ' Reached for documents opened here that were not kept open above. They are closed
                 ' without saving.
-                oWindow.Close(vsSaveChanges.vsSaveChangesNo)
+                Try
+                    oWindow.Close(vsSaveChanges.vsSaveChangesNo)
+                Catch
+                End Try
             End If
-        Catch
         End Try
 
     End Sub
