@@ -87,7 +87,10 @@ Public Class ReviewStrings
       ' The top-level menu command shares its name with the registry key and starts a new search.
       Case S_REVSTR_REG_KEY
         ' Menu
-        m_oRevStrCOM.ExecuteCommand(ERevStrCommands.NewSearch) ' 3 (add a default empty constraint)
+        If m_oRevStrCOM Is Nothing Then CreateWindow()
+        If m_oRevStrCOM IsNot Nothing Then
+          m_oRevStrCOM.ExecuteCommand(ERevStrCommands.NewSearch) ' 3 (add a default empty constraint)
+        End If
 
         #Region "ResultPane:Browse, Clear, Groupby, GroupByField, Hide, LoadFile, Print_, Refresh, SaveFile, ShowFields, SortBy"
 
