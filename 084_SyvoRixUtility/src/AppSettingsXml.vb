@@ -100,7 +100,7 @@ Public Class AppSettingsXml
         ' the same key.
         Key = LCase(Key)
         ' Gets xml node
-        oNode = m_XmlDoc.SelectSingleNode("sections/section[@name='" & Section & "']/key[@name='" & Key & "']")
+        oNode = m_XmlDoc.SelectSingleNode("sections/section[@name=" & XPathLiteral(Section) & "]/key[@name=" & XPathLiteral(Key) & "]")
         ' Gets level by level
         If Not (oNode Is Nothing) Then
             If oNode.HasChildNodes Then
@@ -149,8 +149,8 @@ Public Class AppSettingsXml
                 oNode = GetNodeFromName(Section, Key)
                 If Not (oNode Is Nothing) Then
                     'we get the node, lets change it value
-                    If StrComp(oNode.InnerXml, Value) <> 0 Then
-                        oNode.InnerXml = Value
+                    If StrComp(oNode.InnerText, Value) <> 0 Then
+                        oNode.InnerText = Value
                         m_bIsDirty = True
                     End If
                 Else
@@ -164,7 +164,7 @@ Public Class AppSettingsXml
                     ' Inserts key inside section node
                     oSectionNode.AppendChild(oNode)
                     'now we set the value to the key
-                    oNode.InnerXml = Value
+                    oNode.InnerText = Value
                     oNode = GetNodeFromName(Section, Key)
                     m_bIsDirty = True
                 End If
@@ -356,10 +356,20 @@ Public Class AppSettingsXml
         ' Collects section tree
         If Key.Length = 0 Then
             ' Names are used as given. Callers lowercase them first to match the stored names.
-            GetNodeFromName = m_XmlDoc.SelectSingleNode("sections/section[@name='" & Section & "']")
+            GetNodeFromName = m_XmlDoc.SelectSingleNode("sections/section[@name=" & XPathLiteral(Section) & "]")
         Else
-            GetNodeFromName = m_XmlDoc.SelectSingleNode("sections/section[@name='" & Section & "']/key[@name='" & Key & "']")
+            GetNodeFromName = m_XmlDoc.SelectSingleNode("sections/section[@name=" & XPathLiteral(Section) & "]/key[@name=" & XPathLiteral(Key) & "]")
         End If
+    End Function
+
+    Private Function XPathLiteral(ByVal Text As String) As String
+        If Text.IndexOf("'"c) < 0 Then
+            Return "'" & Text & "'"
+        End If
+        If Text.IndexOf(""""c) < 0 Then
+            Return """" & Text & """"
+        End If
+        Return "concat('" & Text.Replace("'", "',""'"",'") & "')"
     End Function
 
 End Class
