@@ -151,6 +151,9 @@ End Function
 
 Public ReadOnly Property ActiveWindow() As Window
     Get
+        If m_wndActiveWindow Is Nothing Then
+            Call LookForLastEditorWindow()
+        End If
         Return m_wndActiveWindow
     End Get
 End Property
