@@ -120,7 +120,6 @@ Friend Class FAddFields
         Catch
         End Try
 
-        bOK = True
         If IsDuplicate() = True Then
             MsgBox("The current class already contains a definition for """ & txtName.Text.Trim & """." & Environment.NewLine & "You must use a different name.", MsgBoxStyle.Exclamation)
             txtName.SelectAll()
@@ -128,6 +127,7 @@ Friend Class FAddFields
             bOK = False
         Else
 
+            bOK = True
             Me.Close()
         End If
 
