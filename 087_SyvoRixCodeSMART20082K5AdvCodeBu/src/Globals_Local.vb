@@ -90,6 +90,8 @@ Friend Module Globals_Local
                         End Try
 
                 End Select
+            Else
+                CheckInsertionPoint = Not AcceptsInsertionOutsideClass
             End If
         Else
             ' Outside every element the location is valid only when the caller allows insertion
@@ -143,7 +145,7 @@ Friend Module Globals_Local
             ' returns an empty string.
             sProto = cvX.Prototype(CType(vsCMPrototype.vsCMPrototypeType, vsCMPrototype)).ToString.Trim
             sProtoRv = ""
-            sProtoRv = sProto
+            sProtoRv = sProto.Replace(", ", ",")
             sParts = sProtoRv.Split(New Char() {" "c})
             sProto = sParts(0)
             sProto = sProto.Trim
