@@ -99,7 +99,7 @@ Partial Friend Class ImplementInterface
             Dim r As New System.Random()
             Static i As Integer = r.Next(10000000, 99999999)
 
-            iShw = System.Convert.ToInt32(IIf(bShowNsp, i, -i))
+            iShw = bShowNsp.GetHashCode()
 
             Try
                 Return Me.sAsm.GetHashCode() Xor _
