@@ -462,10 +462,10 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 						cpx = ceX
 						sType = cpx.Prototype(EnvDTE.vsCMPrototype.vsCMPrototypeType)
 				End Select
-				' Keeps the text before the first space, e.g. "Integer x" gives "Integer"; a space
-				' at index 0 leaves the text whole.
-				If sType.IndexOf(" "c) > 0 Then
-					sType = sType.Substring(0, sType.IndexOf(" "))
+				' Keeps the text before the first space outside brackets, e.g. "Integer x" gives
+				' "Integer"; a space at index 0 leaves the text whole.
+				If IndexOfTopLevelSpace(sType) > 0 Then
+					sType = sType.Substring(0, IndexOfTopLevelSpace(sType))
 				End If
 				If LangType = Globals.ELanguageType.eltVBasic Then
 					sType = GetVBType(sType)
@@ -476,6 +476,22 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 				' name.
 				sType = sType.Trim & " "
 				Return sType
+			End Function
+			Private Shared Function IndexOfTopLevelSpace(ByVal s As String) As Integer
+				Dim iDepth As Integer = 0
+				For i As Integer = 0 To s.Length - 1
+					Select Case s(i)
+						Case "("c, "<"c, "["c
+							iDepth += 1
+						Case ")"c, ">"c, "]"c
+							iDepth -= 1
+						Case " "c
+							If iDepth = 0 Then
+								Return i
+							End If
+					End Select
+				Next
+				Return -1
 			End Function
 			Private Shared Function GetParamsString(ByVal ceX As EnvDTE.CodeElement, ByVal LangType As ELanguageType) As String
 				Dim cfX As EnvDTE.CodeFunction
