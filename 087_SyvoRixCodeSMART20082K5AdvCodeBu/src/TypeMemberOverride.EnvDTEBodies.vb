@@ -156,8 +156,7 @@ Partial Class TypeMemberOverride
                 sX = ""
 
                 ' Any other element kind returns an empty string.
-                If ceX.Kind = EnvDTE.vsCMElement.vsCMElementFunction Or _
-                            ceX.Kind = EnvDTE.vsCMElement.vsCMElementProperty Then
+                If ceX.Kind = EnvDTE.vsCMElement.vsCMElementFunction Then
                     Dim mfX As EnvDTE.CodeFunction
 
                     'Parse the string by hand to find out which parameter includes "ref"/"out" and which don't
