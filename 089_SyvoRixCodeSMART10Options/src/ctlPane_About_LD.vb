@@ -173,6 +173,14 @@ Friend Class ctlPane_About_LD
     ClearDescription(-1, -1)
   End Sub
 
+  Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+    If oTmrDelayedHint IsNot Nothing Then
+      oTmrDelayedHint.Stop()
+      oTmrDelayedHint.Dispose()
+      oTmrDelayedHint = Nothing
+    End If
+  End Sub
+
   Private Sub btnCheckFor1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCheckFor1.Click
 
     'Save state of button during update
