@@ -52,7 +52,7 @@ Class ctlPane_CA_Settings
             Optional ByVal sHint As String = "" _
         )
         ' set delayed hint text  
-        If ShowDescription(X, Y) AndAlso sHint <> sDelayedHint Then
+        If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
             ' Restarting only on a changed hint keeps moves within one control from postponing it.
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
@@ -119,5 +119,11 @@ Class ctlPane_CA_Settings
             -1, _
             -1 _
         )
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Dispose()
+        End If
     End Sub
 End Class
