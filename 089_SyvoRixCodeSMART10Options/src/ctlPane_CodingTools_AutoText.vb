@@ -105,8 +105,8 @@ Friend Class ctlPane_CodingTools_AutoText
         chkEnableInComments.Enabled = chkAutoText.Checked
         chkSpace.Enabled = chkAutoText.Checked
         chkEnter.Enabled = chkAutoText.Checked
-        cmbSpace.Enabled = chkAutoText.Checked
-        cmbEnter.Enabled = chkAutoText.Checked
+        cmbSpace.Enabled = chkAutoText.Checked AndAlso chkSpace.Checked
+        cmbEnter.Enabled = chkAutoText.Checked AndAlso chkEnter.Checked
 
     End Sub
 
@@ -115,7 +115,7 @@ Friend Class ctlPane_CodingTools_AutoText
     ByVal e As System.EventArgs) Handles chkSpace.CheckedChanged
 
         ' The modifier combo is only usable while its trigger key is enabled.
-        cmbSpace.Enabled = chkSpace.Checked
+        cmbSpace.Enabled = chkSpace.Checked AndAlso chkAutoText.Checked
         m_IsDirty = True
     End Sub
 
@@ -123,7 +123,7 @@ Friend Class ctlPane_CodingTools_AutoText
     ByVal sender As System.Object, _
     ByVal e As System.EventArgs) Handles chkEnter.CheckedChanged
 
-        cmbEnter.Enabled = chkEnter.Checked
+        cmbEnter.Enabled = chkEnter.Checked AndAlso chkAutoText.Checked
         m_IsDirty = True
     End Sub
 
@@ -292,7 +292,7 @@ Friend Class ctlPane_CodingTools_AutoText
 
         ' The timer restarts only when the hint text changes and the pointer has actually moved,
         ' so small moves within one control keep the pending hint instead of delaying it again.
-        If ShowDescription(X, Y) AndAlso sHint <> sDelayedHint Then
+        If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
