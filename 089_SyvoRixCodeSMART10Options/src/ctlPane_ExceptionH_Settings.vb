@@ -181,7 +181,7 @@ Friend Class ctlPane_ExceptionH_Settings
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         ' Repeated moves at the same position, or moves that would show the hint already pending,
         ' do not restart the timer.
-        If ShowDescription(X, Y) AndAlso sHint <> sDelayedHint Then
+        If ShowDescription(X, Y) AndAlso (sDelayedHint Is Nothing OrElse sHint <> sDelayedHint) Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer()
@@ -251,6 +251,12 @@ Friend Class ctlPane_ExceptionH_Settings
         SetHintVariables()
         ClearDescription(-1, -1)
 
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Dispose()
+        End If
     End Sub
 
 #End Region
