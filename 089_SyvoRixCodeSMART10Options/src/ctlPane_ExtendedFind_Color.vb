@@ -118,7 +118,7 @@ Friend Class ctlPane_ExtendedFind_Color
             ' Restart the delay only when the hint text changes. Moving within one checkbox keeps
             ' the pending hint on its original schedule, while an empty hint from the pane
             ' background counts as a change.
-            If sHint <> sDelayedHint Then
+            If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
                     ' A Timers.Timer with the pane as SynchronizingObject raises Elapsed on the
