@@ -428,7 +428,7 @@ Friend Class ctlPane_General_CodeDB
     Dim sAppPath As String
     Dim sRegistryPath As String = ""
     sAppPath = New CSuppGlobal().MyCsDocsFolder & "Databases\"
-    sRegistryPath = CStr(GlobalTypes.g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "PersonalDbPath", sAppPath)).Trim
+    sRegistryPath = CStr(GlobalTypes.g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "TeamDbPath", sAppPath)).Trim
     If Not sRegistryPath.EndsWith("\") Then
       sRegistryPath &= "\"
     End If
