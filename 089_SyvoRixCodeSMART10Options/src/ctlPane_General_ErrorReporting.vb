@@ -56,7 +56,7 @@ Friend Class ctlPane_General_ErrorReporting
         With g_oAppSettings_HKCU
             .SaveSetting(S_REG_KEY, "ReportErrors", IIf(chkReportErrors.Checked, 1, 0))
             .SaveSetting(S_REG_KEY, "Logging", IIf(chkLogging.Checked, 1, 0))
-            .SaveSetting(S_REG_KEY, "DebugLog", IIf(chkLogging.Checked, 1, 0))
+            .SaveSetting(S_REG_KEY, "DebugLog", IIf(chkDebugTrace.Checked, 1, 0))
             .SaveSetting(S_REG_KEY, "LogFileSize", sLogSize)
         End With
     End Sub
