@@ -55,6 +55,7 @@ Public Sub InitOptions()
             ' The default is stored right away, even if the folder could not be created, so later
             ' reads find a path before the user ever saves.
             .SaveSetting(S_REG_KEY, "OfflineDbPath", sPath)
+            m_sInitialRegSetting = sPath
         End If
 
         'Check for the database files:
@@ -129,29 +130,38 @@ Private Sub txtAutoSave_Leave(ByVal sender As Object, ByVal e As System.EventArg
         txtAutoSave.Text = lVal.ToString
     End If
     ' Allowed range is 1 to 96 hours.
-    If (CInt(txtAutoSave.Text) < 1) Or (CInt(txtAutoSave.Text) > 96) Then
+    Try
+        If (CInt(txtAutoSave.Text) < 1) Or (CInt(txtAutoSave.Text) > 96) Then
+            txtAutoSave.Text = "48"
+        End If
+    Catch
         txtAutoSave.Text = "48"
-    End If
+    End Try
 End Sub
 
 Private Sub cmdUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdUpdate.Click
-    ' Any error moves on to the next statement. Even if the update fails, the stored path is still
-    ' put back and the "done" message still shows.
-    On Error Resume Next
+    ' Errors are reported to the user. Even if the update fails, the stored path is still
+    ' put back.
+    Try
 
     If lblOfflinePath.Text.Trim.Length > 0 Then
         With g_oAppSettings_HKCU
             .SaveSetting(S_REG_KEY, "OfflineDbPath", lblOfflinePath.Text.Trim)
         End With
 
-        g_oDbServer.UpdateOfflineDatabases(g_oAppSettings_HKCU)
-
-        With g_oAppSettings_HKCU
-            .SaveSetting(S_REG_KEY, "OfflineDbPath", m_sPath)
-        End With
+        Try
+            g_oDbServer.UpdateOfflineDatabases(g_oAppSettings_HKCU)
+        Finally
+            With g_oAppSettings_HKCU
+                .SaveSetting(S_REG_KEY, "OfflineDbPath", m_sPath)
+            End With
+        End Try
 
         MsgBox("Update offline databases operation - done.", MsgBoxStyle.Information, "CodeSMART")
     End If
+    Catch ex As Exception
+        Utils.ExceptionMessage("Exception while updating the offline databases.", ex)
+    End Try
 End Sub
 
 Private Sub ValidateOffline()
