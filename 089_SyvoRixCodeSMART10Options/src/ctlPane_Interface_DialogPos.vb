@@ -146,7 +146,7 @@ Friend Class ctlPane_Interface_DialogPos
         If ShowDescription(X, Y) Then
             ' Repeating the current hint does not restart the timer, so a hint appears 500 ms
             ' after the pointer moves to a different option.
-            If sHint <> sDelayedHint Then
+            If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
