@@ -88,7 +88,7 @@ Public Class ctlPane_Interface_Font
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         ' X and Y are relative to whichever control raised the mouse move, so equal numbers from
         ' this control and a radio button count as the same spot.
-        If ShowDescription(X, Y) AndAlso sHint <> sDelayedHint Then
+        If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
