@@ -47,7 +47,7 @@ Friend Class ctlPane_Interface_Messages
 
         If ShowDescription(X, Y) Then
             ' An unchanged hint keeps the pending countdown instead of restarting it.
-            If sHint = sDelayedHint Then Return
+            If String.Equals(sHint, sDelayedHint) Then Return
             sDelayedHint = sHint
 
             If oTmrDelayedHint Is Nothing Then
