@@ -118,7 +118,7 @@ Friend Class ctlPane_Interface_ToolWindowRestore
       If ShowDescription(X, Y) Then
          ' The timer is only restarted when the hint text changes, so moving around inside the
          ' list does not push the hint back.
-         If sHint <> sDelayedHint Then
+         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
 
             If oTmrDelayedHint Is Nothing Then
