@@ -175,7 +175,7 @@ Friend Class ctlPane_SP_Paths
         If ShowDescription(X, Y) Then
             ' Moving within the same setting keeps the pending countdown, so continued movement
             ' never postpones the hint.
-            If sDelayedHint = sHint Then Exit Sub 'don't reset the timer
+            If sDelayedHint IsNot Nothing AndAlso sDelayedHint = sHint Then Exit Sub 'don't reset the timer
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
