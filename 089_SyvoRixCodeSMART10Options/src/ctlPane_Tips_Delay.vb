@@ -36,7 +36,7 @@ Friend Class ctlPane_Tips_Delay
 
 #Region "Events"
     Private Sub txtAutoClose_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtAutoClose.LostFocus
-        Dim iValue As Integer
+        Dim iValue As Integer = -1
 
         Try
             If IsNumeric(txtAutoClose.Text) Then
@@ -60,7 +60,7 @@ Friend Class ctlPane_Tips_Delay
     End Sub
 
     Private Sub txtPixels_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtPixels.LostFocus
-        Dim iValue As Integer
+        Dim iValue As Integer = -1
 
         Try
             If IsNumeric(txtPixels.Text) Then iValue = CInt(txtPixels.Text)
