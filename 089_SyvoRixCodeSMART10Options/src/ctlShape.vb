@@ -34,6 +34,8 @@ Friend Class ctlShape
         ' column 173, the last visible one.
         Dim rec As New Rectangle(0, 0, m_iLastWidth + 1, m_iLastHeight + 1)
         g.DrawRectangle(p, rec)
+        p.Dispose()
+        g.Dispose()
 
 
     End Sub
