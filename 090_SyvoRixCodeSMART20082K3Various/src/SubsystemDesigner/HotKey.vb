@@ -44,13 +44,13 @@ Public Class HotKey
     End Sub
 
     Public Sub ShutDown()
-        ' m_DesX is cleared only here, and only when the tool was created. While m_DesX is set,
+        ' m_DesX is cleared only here. While m_DesX is set,
         ' SetHotKey does nothing.
         If Not oHotKey Is Nothing Then
             oHotKey.Shutdown()
             oHotKey = Nothing
-            m_DesX = Nothing
         End If
+        m_DesX = Nothing
     End Sub
 #End Region
 
@@ -118,7 +118,11 @@ Public Class HotKey
                     End If
                 End If
             Catch ex As Exception
-
+                If Not (m_DesX Is Nothing) Then
+                    MsgBox(ex.Message, MsgBoxStyle.Exclamation, "CodeSMART")
+                    ShutDown()
+                    Exit Sub
+                End If
             End Try
 
             ' Also reached when an exception was swallowed above before the host was found.
