@@ -143,9 +143,9 @@ Public Class TabOrder
                 Try
 
                     ctlActual = CType(compX, Control)
-                    ' Positions are made form-relative using only the immediate parent. A button
+                    ' Positions are made form-relative using every enclosing container. A button
                     ' at Left 10 inside a panel at Left 100 lists at 110; a further enclosing
-                    ' container adds nothing, and a form parent adds nothing.
+                    ' container adds its own offset, and a form parent adds nothing.
                     ctlParent = ctlActual.Parent
                     '----
                     Try
@@ -156,14 +156,21 @@ Public Class TabOrder
                         sClassName = ""
                     End Try
                     '----
-                    If ((sClassName.Length > 0) AndAlso _
-                         Not (sClassName.ToLower.Equals("system.windows.forms.form"))) Then
+                    Do While ((sClassName.Length > 0) AndAlso _
+                         Not (sClassName.ToLower.Equals("system.windows.forms.form")))
                         '----
                         'Parent of control must be a Panel, a GroupBox or a TabPage
-                        iPX = ctlParent.Left
-                        iPY = ctlParent.Top
+                        iPX += ctlParent.Left
+                        iPY += ctlParent.Top
                         '----
-                    End If
+                        If (ctlParent Is m_DesX.RootComponent) Then Exit Do
+                        ctlParent = ctlParent.Parent
+                        Try
+                            sClassName = TypeDescriptor.GetClassName(ctlParent)
+                        Catch ex As Exception
+                            sClassName = ""
+                        End Try
+                    Loop
 
                 Catch
                     '----
