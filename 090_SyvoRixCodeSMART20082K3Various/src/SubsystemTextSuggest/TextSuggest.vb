@@ -128,11 +128,15 @@ Public Class TextSuggest
 
         ' Arguments go by reference, so a return value or handle set by the suggestion component
         ' is passed back to the hook.
-        m_TextSuggestCOM.CodeWindowMessageEx(MsgVal, _
-                                             wParam, _
-                                             lParam, _
-                                             lplRetVal, _
-                                             msghkHwnd)
+        If Not (m_TextSuggestCOM Is Nothing) Then
+
+            m_TextSuggestCOM.CodeWindowMessageEx(MsgVal, _
+                                                 wParam, _
+                                                 lParam, _
+                                                 lplRetVal, _
+                                                 msghkHwnd)
+
+        End If
 
 
     End Sub
