@@ -122,14 +122,14 @@ Partial Friend Class ctlPane_CodingTools_AutoText
     End Sub
 
     Private Sub chkAutoText_CheckedChanged(ByVal sender As System.Object, ByVal e As EventArgs) Handles chkAutoText.CheckedChanged
-        ' The master switch enables or disables every other setting at once, and both combos
-        ' follow it directly.
+        ' The master switch enables or disables every other setting at once, and each combo
+        ' also follows its own trigger key.
         chkKeys.Enabled = chkAutoText.Checked
         chkEnableInComments.Enabled = chkAutoText.Checked
         chkSpace.Enabled = chkAutoText.Checked
         chkEnter.Enabled = chkAutoText.Checked
-        cmbSpace.Enabled = chkAutoText.Checked
-        cmbEnter.Enabled = chkAutoText.Checked
+        cmbSpace.Enabled = chkAutoText.Checked AndAlso chkSpace.Checked
+        cmbEnter.Enabled = chkAutoText.Checked AndAlso chkEnter.Checked
     End Sub
 
     Private Sub chkSpace_CheckedChanged(ByVal sender As System.Object, ByVal e As EventArgs) Handles chkSpace.CheckedChanged
@@ -221,7 +221,7 @@ Partial Friend Class ctlPane_CodingTools_AutoText
 
         ' The timer is restarted only when the hint text changes, so moving within one control
         ' keeps the countdown already running.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
 
             sDelayedHint = sHint
 
@@ -291,6 +291,14 @@ Partial Friend Class ctlPane_CodingTools_AutoText
         ' Moving over the pane itself, outside any setting, clears the pending hint so the general
         ' prompt follows.
         ClearDescription(e.X, e.Y)
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
     Private Sub Me_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
