@@ -185,7 +185,7 @@ Friend Class ctlPane_Interface_DialogPos
 
         ' The timer restarts only when the hint text changes, so moving within one option does not
         ' postpone its hint.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             ' TO HANDLE AN ACTUAL CHANGE IN THE HINT...
             ' keep the hint...
             sDelayedHint = sHint
