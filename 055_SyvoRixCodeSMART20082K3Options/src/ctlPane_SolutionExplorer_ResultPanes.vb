@@ -52,11 +52,11 @@ Friend Class ctlPane_SolutionExplorer_ResultPanes
         Dim iHistoryPaneHeight As Integer
         Dim iHistoryMaxItems As Integer
         With g_oAppSettings_HKCU
-            iHistoryPaneHeight = CType(Me.txtMax.Text, Integer)
+            If IsNumeric(Me.txtMax.Text) Then iHistoryPaneHeight = CType(Me.txtMax.Text, Integer)
             If (iHistoryPaneHeight < 2) Or (iHistoryPaneHeight > 20) Then iHistoryPaneHeight = 6
             .SaveSetting(S_REG_KEY, "HistoryPaneHeight", CStr(iHistoryPaneHeight))
 
-            iHistoryMaxItems = CType(Me.txtMaxVisible.Text, Integer)
+            If IsNumeric(Me.txtMaxVisible.Text) Then iHistoryMaxItems = CType(Me.txtMaxVisible.Text, Integer)
             If (iHistoryMaxItems < 2) Or (iHistoryMaxItems > 100) Then iHistoryMaxItems = 20
             .SaveSetting(S_REG_KEY, "HistoryMaxItems", CStr(iHistoryMaxItems))
 
@@ -154,7 +154,7 @@ Friend Class ctlPane_SolutionExplorer_ResultPanes
         If Not ShowDescription(X, Y) Then Exit Sub
         ' The timer restarts only when the hint text changes, so moving within one control does
         ' not postpone its hint.
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             Me.sDelayedHint = sHint
             'delayed hint
             If oTmrDelayedHint Is Nothing Then
@@ -211,6 +211,14 @@ Friend Class ctlPane_SolutionExplorer_ResultPanes
         On Error Resume Next
         SetHintVariables()
         ClearDescription(-1, -1)
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
     Private Sub txtMaxVisible_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtMaxVisible.Validated
