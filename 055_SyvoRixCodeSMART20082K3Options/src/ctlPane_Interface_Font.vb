@@ -41,9 +41,9 @@ Public Class ctlPane_Interface_Font
     radExplorerDefault.Checked = (_bExplorer = False)
     radExplorerCustom.Checked = _bExplorer
 
-    _bResults = True
+    _bResults = False
     Try
-      ' A missing value defaults to 0, the default font. If the read throws, the True set above
+      ' A missing value defaults to 0, the default font. If the read throws, the False set above
       ' stays.
       _bResults = g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "Results", 0)
     Catch
@@ -80,7 +80,7 @@ Public Class ctlPane_Interface_Font
 
     ' Both buttons of a pair share one hint text. Moving between them keeps the pending
     ' countdown.
-    If sHint = sDelayedHint Then Exit Sub
+    If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then Exit Sub
 
     sDelayedHint = sHint
 
@@ -140,6 +140,14 @@ Public Class ctlPane_Interface_Font
     ' The hint texts must be set before any Enter or MouseMove handler reads them.
     SetHintVariables()
     ClearDescription(-1, -1)
+  End Sub
+
+  Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    If oTmrDelayedHint IsNot Nothing Then
+      oTmrDelayedHint.Stop()
+      oTmrDelayedHint.Dispose()
+      oTmrDelayedHint = Nothing
+    End If
   End Sub
 
   Private Sub radExplorer_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles radExplorerDefault.Enter, radExplorerCustom.Enter
