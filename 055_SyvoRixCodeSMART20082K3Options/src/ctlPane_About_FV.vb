@@ -233,7 +233,7 @@ Friend Class ctlPane_About_FV
 
         ' Moving within the list repeats the same text, so the countdown only restarts when the
         ' text changes, not on every pixel.
-        If sHint = sDelayedHint Then Exit Sub
+        If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then Exit Sub
         sDelayedHint = sHint
 
         If oTmrDelayedHint Is Nothing Then
