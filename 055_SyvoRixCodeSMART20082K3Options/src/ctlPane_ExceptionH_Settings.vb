@@ -204,7 +204,7 @@ Friend Class ctlPane_ExceptionH_Settings
 
         ' The delay restarts only when the hint text changes. Moving the mouse within one
         ' checkbox does not keep postponing the hint.
-        If Not sHint = sDelayedHint Then
+        If Not sHint = sDelayedHint OrElse sDelayedHint Is Nothing Then
 
             sDelayedHint = sHint
 
@@ -298,6 +298,14 @@ Friend Class ctlPane_ExceptionH_Settings
 
     End Sub
 #End Region
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
 
 #Region " Me_Load"
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
