@@ -53,7 +53,7 @@ Friend Class ctlPane_DesignerTools_NewControl
         ' Repeated MouseMove events at unchanged coordinates return here, so the countdown is not
         ' restarted.
         If Not ShowDescription(X, Y) Then Exit Sub
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
