@@ -327,7 +327,7 @@ Friend Class ctlPane_General_Offline
         If ShowDescription(X, Y) = False Then Exit Sub
         ' The timer is restarted only when the hint changes, so moving within one control does not
         ' reset the 500 ms delay.
-        If sHint <> sDelayedHint Then 'hint changed
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then 'hint changed
 
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
