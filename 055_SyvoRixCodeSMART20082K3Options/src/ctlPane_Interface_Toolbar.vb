@@ -101,7 +101,7 @@ Friend Class ctlPane_Interface_Toolbar
 
         ' The delay restarts only when the hint text changes, so moving within one checkbox does
         ' not keep postponing its hint.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             ' The timer is created on first use with a 500 ms delay.
             If oTmrDelayedHint Is Nothing Then
