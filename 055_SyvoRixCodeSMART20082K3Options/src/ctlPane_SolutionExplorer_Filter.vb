@@ -192,7 +192,7 @@ Public Class ctlPane_SolutionExplorer_Filter
         If ShowDescription(X, Y) = False Then Exit Sub
         ' The countdown restarts only when the hint text changes, so moving within one control
         ' does not postpone its hint.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
