@@ -57,9 +57,9 @@ Friend Class ctlPane_Tips_Status
         If ShowDescription(X, Y) = False Then Exit Sub
 
         ' Parsed as (sHint = sDelayedHint) = False, so the timer restarts only when the hint text
-        ' changes. Nothing and "" compare equal here, so an empty hint before any other hint
-        ' starts no timer.
-        If sHint = sDelayedHint = False Then
+        ' changes. Nothing and "" compare equal here, so the unset hint is tested on its own and
+        ' an empty hint before any other hint still starts the timer.
+        If sHint = sDelayedHint = False OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer 'this timer will generate an event if no mousemove code event fires
