@@ -93,7 +93,7 @@ Friend Class ctlPane_ExtendedFind_Color
         If Not ShowDescription(X, Y) Then Exit Sub
         ' The 500 ms delay restarts only when the hint text changes, so moving within one control
         ' keeps the pending hint; an empty hint makes the timer show the default prompt.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timer
