@@ -63,7 +63,7 @@ Friend Class ctlPane_Interface_Messages
 
         ' If this hint is already pending, the running countdown is kept rather than
         ' restarted.
-        If sHint = sDelayedHint Then Exit Sub
+        If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then Exit Sub
 
         sDelayedHint = sHint
 
