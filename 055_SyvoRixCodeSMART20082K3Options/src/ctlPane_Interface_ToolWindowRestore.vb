@@ -123,7 +123,7 @@ Partial Friend Class ctlPane_Interface_ToolWindowRestore
 
         ' The timer restarts only when the hint text changes, so moving within one area does not
         ' keep postponing it.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
 
             '// Set new description
             sDelayedHint = sHint
