@@ -379,7 +379,7 @@ Friend Class ctlPane_SP_Languages
 
         ' An unchanged hint does not restart the timer, so moving within one control does not keep
         ' delaying it.
-        If sHint = sDelayedHint Then
+        If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then
             'do not set a hint again if already set
             Exit Sub
         End If
