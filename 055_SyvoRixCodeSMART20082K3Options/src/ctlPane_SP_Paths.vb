@@ -329,10 +329,10 @@ Friend Class ctlPane_SP_Paths
             Exit Sub
         End If
 
-        ' VB string equality treats Nothing as "", so an empty hint matches the initial unset
-        ' sDelayedHint and starts no timer. A repeat of the current hint also does not restart the
-        ' countdown.
-        If sHint = sDelayedHint Then
+        ' VB string equality treats Nothing as "", so the initial unset sDelayedHint is tested on
+        ' its own and an empty hint still starts the timer. A repeat of the current hint does not
+        ' restart the countdown.
+        If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
 
