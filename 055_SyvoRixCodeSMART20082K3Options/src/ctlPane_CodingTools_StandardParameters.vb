@@ -278,6 +278,14 @@ Partial Friend Class ctlPane_CodingTools_StandardParameters
       End If
    End Function
 
+   Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+      If oTmrDelayedHint IsNot Nothing Then
+         oTmrDelayedHint.Stop()
+         oTmrDelayedHint.Dispose()
+         oTmrDelayedHint = Nothing
+      End If
+   End Sub
+
    Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
       On Error Resume Next
       SetHintVariables()
