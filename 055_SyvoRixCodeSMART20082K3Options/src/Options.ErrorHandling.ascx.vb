@@ -38,6 +38,7 @@ Friend Class ctlPane_General_ErrorReporting
             ' The folder is joined to the file name with no separator added.
             lblLogFileLocation.Text = zMyCsDocsFolder & "ErrorLog.txt"
         End With
+        chkLogging_Click(chkLogging, System.EventArgs.Empty)
     End Sub
 
     Public Sub SaveOptions()
