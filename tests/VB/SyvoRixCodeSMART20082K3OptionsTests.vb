@@ -297,4 +297,30 @@ Public Class SyvoRixCodeSMART20082K3OptionsTests
         Assert.True(File.Exists(Path.Combine(sOffline, "Team.mdb")))
     End Sub
 
+    <Fact>
+    Public Sub OKKeepsTheExplorerFontWhileTheResultsUseTheDefaultOne()
+        m_oHKCU.SaveSetting("Settings\Fonts", "Explorer", 1)
+        m_oHKCU.SaveSetting("Settings\Fonts", "Results", 0)
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_Interface_Font")
+                       Find(Of Button)(f, "cmdOK").PerformClick()
+                   End Sub)
+
+        Assert.Equal(1, CInt(m_oHKCU.GetSetting("Settings\Fonts", "Explorer", -1)))
+        Assert.Equal(0, CInt(m_oHKCU.GetSetting("Settings\Fonts", "Results", -1)))
+    End Sub
+
+    <Fact>
+    Public Sub ALetterInTheHistoryHeightStillSavesTheResultPanesOptions()
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_SolutionExplorer_ResultPanes")
+                       Find(Of TextBox)(f, "txtMax").Text = "abc"
+                       Find(Of TextBox)(f, "txtMaxVisible").Text = "50"
+                       Find(Of Button)(f, "cmdOK").PerformClick()
+                   End Sub)
+
+        Assert.Equal("6", m_oHKCU.GetSetting("Solution Explorer", "HistoryPaneHeight", "none"))
+        Assert.Equal("50", m_oHKCU.GetSetting("Solution Explorer", "HistoryMaxItems", "none"))
+    End Sub
+
 End Class
