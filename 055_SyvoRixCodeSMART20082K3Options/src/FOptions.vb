@@ -848,10 +848,10 @@ Friend Class FOptions
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         If Not ShowDescription(X, Y) Then Exit Sub
-        ' VB string comparison treats Nothing as equal to "", so the empty hint passed from OnLoad
-        ' matches the unset sDelayedHint and starts no timer. The timer is only restarted when the
-        ' hint text actually changes.
-        If sHint <> sDelayedHint Then
+        ' VB string comparison treats Nothing as equal to "", so the unset sDelayedHint is tested
+        ' on its own and the empty hint passed from OnLoad starts the timer. The timer is only
+        ' restarted when the hint text actually changes.
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
 
             If Not Me.oTmrDelayedHint Is Nothing Then
