@@ -161,7 +161,7 @@ Friend Class ctlPane_General_ErrorReporting
         'the hint is show only for a control the mouse hasn't left
         If ShowDescription(X, Y) = False Then Exit Sub
         'If we are already showing the same hint, exit the sub
-        If sHint = sDelayedHint Then Exit Sub
+        If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then Exit Sub
 
         sDelayedHint = sHint  'Set the value of the hint to be shown
 
@@ -213,6 +213,14 @@ Friend Class ctlPane_General_ErrorReporting
     ''' </summary>
     Private Sub Me_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
         ClearDescription(e.X, e.Y)
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
