@@ -125,7 +125,7 @@ Friend Class ctlPane_About_LD
 
         ' Only a change of hint restarts the timer, so a hint appears 500 ms after the pointer
         ' reaches a new control, not after it stops moving.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
