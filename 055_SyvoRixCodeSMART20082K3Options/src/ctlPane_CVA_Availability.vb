@@ -60,7 +60,7 @@ Friend Class ctlPane_CVA_Availability
 
         ' Only a changed hint restarts the 500 ms wait, so hovering within one control does not
         ' delay it further.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
 
             If oTmrDelayedHint Is Nothing Then
