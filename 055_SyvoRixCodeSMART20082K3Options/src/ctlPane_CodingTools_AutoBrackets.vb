@@ -133,7 +133,7 @@ Friend Class ctlPane_CodingTools_AutoBrackets
         If Not ShowDescription(X, Y) Then Exit Sub
         ' The countdown restarts only when the hint text changes, so moving within one checkbox
         ' does not keep postponing its hint.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
@@ -189,6 +189,14 @@ Friend Class ctlPane_CodingTools_AutoBrackets
     Private Sub Me_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) _
     Handles MyBase.MouseMove
         ClearDescription(e.X, e.Y)
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
