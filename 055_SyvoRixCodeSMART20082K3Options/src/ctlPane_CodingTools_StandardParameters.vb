@@ -231,7 +231,7 @@ Partial Friend Class ctlPane_CodingTools_StandardParameters
       End If
       ' The timer is restarted only when the pointer brings a different hint. Moving within one
       ' control keeps the pending countdown.
-      If sHint <> sDelayedHint Then
+      If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
          sDelayedHint = sHint
          If oTmrDelayedHint Is Nothing Then
             ' The timer's SynchronizingObject is the pane, so Elapsed, and the ShowHint raised from
