@@ -287,7 +287,7 @@ Friend Class ctlPane_CodingTools_TextSuggest
         ' sending control, so the same X,Y over another control also counts as no move.
         If ShowDescription(X, Y) = False Then Exit Sub
         ' When the hint equals the pending one, the running countdown is left alone.
-        If StrComp(sHint, sDelayedHint) = 0 Then Exit Sub
+        If sDelayedHint IsNot Nothing AndAlso StrComp(sHint, sDelayedHint) = 0 Then Exit Sub
 
         sDelayedHint = sHint
 
@@ -352,6 +352,14 @@ Friend Class ctlPane_CodingTools_TextSuggest
 
     Private Sub Me_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         ClearDescription(e.X, e.Y)
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
