@@ -95,7 +95,7 @@ Partial Friend Class ctlPane_CommentingTools_StandardComments
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         If ShowDescription(X, Y) Then
-            If sHint = sDelayedHint Then
+            If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then
             Else
                 sDelayedHint = sHint
                 ' One timer is created on first use and reused afterwards.
