@@ -124,7 +124,7 @@ Friend Class ctlPane_CommentingTools_XMLComments
         If Not ShowDescription(X, Y) Then Return
 
         ' Do not reload hint if it currently exists.
-        If sHint = sDelayedHint Then
+        If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
         ' The timer is only ever started after this assignment, and sHint defaults to an empty
