@@ -59,7 +59,7 @@ Friend Class ctlPane_DA_Settings
         If Not ShowDescription(X, Y) Then Exit Sub
         ' The timer restarts only when the hint text changes, so the hint shows after the mouse
         ' rests 500 ms on the button.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
