@@ -122,7 +122,7 @@ Friend Class ctlPane_DesignerExplorer_Settings
         If Not ShowDescription(X, Y) Then Exit Sub
         ' The timer restarts only when the hint text changes, so a hint appears after the mouse
         ' stays over one control for 500 ms. Moving to another control resets the countdown.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
