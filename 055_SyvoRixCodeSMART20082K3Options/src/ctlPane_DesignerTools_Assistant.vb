@@ -96,7 +96,7 @@ Friend Class ctlPane_DesignerTools_Assistant
         If Not ShowDescription(X, Y) Then Exit Sub
         ' Only a change of hint restarts the timer, so moving within one check box keeps the
         ' pending countdown.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
@@ -152,6 +152,14 @@ Friend Class ctlPane_DesignerTools_Assistant
     Private Sub Me_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         ClearDescription(e.X, e.Y)
     End Sub
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
+
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         On Error Resume Next
         SetHintVariables()
