@@ -589,7 +589,7 @@ Friend Class ctlPane_General_CodeDB
         ' Drops repeated MouseMove events at the same coordinates.
         If Not ShowDescription(X, Y) Then Exit Sub
 
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
@@ -648,6 +648,14 @@ Friend Class ctlPane_General_CodeDB
 
         ClearDescription(e.X, e.Y)
 
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
     Private Sub Me_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) _
