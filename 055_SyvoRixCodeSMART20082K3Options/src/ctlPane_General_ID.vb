@@ -148,7 +148,7 @@ Friend Class ctlPane_General_ID
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         If Not ShowDescription(X, Y) Then Exit Sub
 
-        If sHint = sDelayedHint Then
+        If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
 
@@ -205,6 +205,14 @@ Friend Class ctlPane_General_ID
 
     Private Sub Me_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         ClearDescription(e.X, e.Y)
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
     Private Sub Me_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
