@@ -348,7 +348,7 @@ Friend Class ctlPane_General_Update : Inherits System.Windows.Forms.UserControl
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         If ShowDescription(X, Y) = False Then Exit Sub
-        If sHint = sDelayedHint Then
+        If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
         sDelayedHint = sHint
@@ -401,6 +401,14 @@ Friend Class ctlPane_General_Update : Inherits System.Windows.Forms.UserControl
         ClearDescription(e.X, e.Y)
     End Sub
 
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
 
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         On Error Resume Next
