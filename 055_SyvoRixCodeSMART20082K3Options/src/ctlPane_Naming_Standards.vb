@@ -78,7 +78,7 @@ Friend Class ctlPane_Naming_Standards
 
         ' The timer restarts only when the hint text changes, so moving within one area does not
         ' keep postponing it.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
 
             sDelayedHint = sHint
 
@@ -145,6 +145,14 @@ Friend Class ctlPane_Naming_Standards
 
     Private Sub Me_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         ClearDescription(e.X, e.Y)
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
