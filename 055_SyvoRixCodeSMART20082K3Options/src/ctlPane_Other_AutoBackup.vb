@@ -83,7 +83,7 @@ Friend Class ctlPane_Other_AutoBackup
 
         ' Only a change of hint text restarts the 500 ms countdown. Stop followed by Start resets
         ' the countdown.
-        If StrComp(sHint, sDelayedHint) <> 0 Then
+        If StrComp(sHint, sDelayedHint) <> 0 OrElse sDelayedHint Is Nothing Then
 
             sDelayedHint = sHint
 
@@ -159,6 +159,14 @@ Friend Class ctlPane_Other_AutoBackup
 
         ClearDescription(e.X, e.Y)
 
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
