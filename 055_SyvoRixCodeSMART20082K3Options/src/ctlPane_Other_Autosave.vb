@@ -155,7 +155,7 @@ Friend Class ctlPane_Other_Autosave
 
         ' The countdown restarts only when the pointer reaches a different setting. The hint then
         ' appears 500 ms later, and moving within one setting does not push it back.
-        If StrComp(sHint, sDelayedHint) <> 0 Then
+        If StrComp(sHint, sDelayedHint) <> 0 OrElse sDelayedHint Is Nothing Then
 
             sDelayedHint = sHint
 
@@ -231,6 +231,14 @@ Friend Class ctlPane_Other_Autosave
 
         ClearDescription(e.X, e.Y)
 
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
