@@ -447,6 +447,14 @@ Friend Class ctlPane_SP_Languages
         ClearDescription(e.X, e.Y)
     End Sub
 
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
+
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         On Error Resume Next
 
