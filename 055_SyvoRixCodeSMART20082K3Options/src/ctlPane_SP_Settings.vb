@@ -49,7 +49,7 @@ Friend Class ctlPane_SP_Settings
         If Not ShowDescription(X, Y) Then Exit Sub
         ' Only a change of hint text restarts the countdown. Moving within the same control lets
         ' the pending hint still fire.
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             'Create the delayed hint timer if it doesn't exists:
             If oTmrDelayedHint Is Nothing Then
