@@ -223,7 +223,7 @@ Partial Friend Class ctlPane_SolutionExplorer_Behavior
 
     ' The timer is restarted only when the hint text changes. Moving within the same setting keeps
     ' the countdown already running.
-    If sHint <> Me.sDelayedHint Then  ' If this hint different from the last one, 
+    If sHint <> Me.sDelayedHint OrElse Me.sDelayedHint Is Nothing Then  ' If this hint different from the last one, 
       ' then restart the timer.
       Me.sDelayedHint = sHint
       If Me.oTmrDelayedHint Is Nothing Then
@@ -288,6 +288,14 @@ Partial Friend Class ctlPane_SolutionExplorer_Behavior
   Private Sub Me_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
     ' Pointing at the page background rather than a setting clears the hint.
     Me.ClearDescription(e.X, e.Y)
+  End Sub
+
+  Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+    If oTmrDelayedHint IsNot Nothing Then
+      oTmrDelayedHint.Stop()
+      oTmrDelayedHint.Dispose()
+      oTmrDelayedHint = Nothing
+    End If
   End Sub
 
   Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
