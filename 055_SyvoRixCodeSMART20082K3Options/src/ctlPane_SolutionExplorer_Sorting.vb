@@ -177,7 +177,7 @@ Friend Class ctlPane_SolutionExplorer_Sorting
         If Not ShowDescription(X, Y) Then Exit Sub
 
         'if not same show message after some time
-        If sHint <> sDelayedHint Then
+        If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             ' Assigning the WithEvents field connects oTmrDelayedHint_Elapsed to the timer.
             If oTmrDelayedHint Is Nothing Then
