@@ -432,7 +432,7 @@ Friend Class ctlPane_SolutionExplorer_View
         ' The timer restarts only when the hint text changes. Moving within one combo box does not
         ' postpone its hint, while crossing to another box resets the 500 ms wait. Only the last
         ' hint chosen within that wait is raised.
-        If Not (sHint = sDelayedHint) Then
+        If Not (sHint = sDelayedHint) OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
 
             If oTmrDelayedHint Is Nothing Then
@@ -490,6 +490,14 @@ Friend Class ctlPane_SolutionExplorer_View
     End Sub
 
 #End Region
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
 
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         On Error Resume Next
