@@ -110,6 +110,14 @@ Friend Class ctlPane_Tips_Status
         Call ClearDescription(eventArgs.X, eventArgs.Y)
     End Sub
 
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
+
     Private Sub Me_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         On Error Resume Next
         ' Hint texts must be set before any Enter or MouseMove handler reads them.
