@@ -270,6 +270,8 @@ Friend Class FOptions
         If Not (oFont_Bold Is Nothing) Then oFont_Bold.Dispose()
         oFont_Normal = Nothing
         oFont_Bold = Nothing
+        If Not (oTmrDelayedHint Is Nothing) Then oTmrDelayedHint.Dispose()
+        oTmrDelayedHint = Nothing
     End Sub
 
     ''' <summary>
