@@ -176,7 +176,7 @@ Friend Class ctlPane_Interface_Toolbar
         ' Moves reported at the last recorded coordinates are ignored. The call with (-1, -1)
         ' always passes this check.
         If Not ShowDescription(X, Y) Then Exit Sub
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
