@@ -64,7 +64,7 @@ Friend Class ctlPane_Tips_Status
 
         ' The 500 ms countdown restarts only when the hint changes. The page background passes "",
         ' which later shows the general prompt.
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
