@@ -83,10 +83,10 @@ Friend Class ctlPane_Tips_Delay
 
         With txtAutoClose
 
-            Dim tmp As Integer
+            Dim tmp As Integer = -1
             Try
-                ' As with txtPixels, non-numeric text gives tmp = 0, which is in range, so the
-                ' text stays as typed.
+                ' As with txtPixels, non-numeric text leaves tmp at -1, which is out of range, so
+                ' the text is reset to the default.
                 If IsNumeric(.Text) Then tmp = CInt(.Text)
             Catch
                 .Text = "5"
@@ -115,10 +115,10 @@ Friend Class ctlPane_Tips_Delay
 
         With txtPixels
 
-            Dim tmp As Integer
+            Dim tmp As Integer = -1
             Try
-                ' Non-numeric text leaves tmp at 0, which is inside 0-20, so the text is kept
-                ' here. SaveOptions then skips it.
+                ' Non-numeric text leaves tmp at -1, which is outside 0-20, so the text is reset
+                ' to the default.
                 If IsNumeric(.Text) Then tmp = CInt(.Text)
             Catch
                 .Text = "10"
@@ -244,7 +244,7 @@ Friend Class ctlPane_Tips_Delay
         If Me.ShowDescription(X, Y) = False Then Exit Sub
 
         'Only start a timer to show a hint if the text is new
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
 
             'Set the new sDelayedHint and start the timer
             'Note: instantiate the timer if required
