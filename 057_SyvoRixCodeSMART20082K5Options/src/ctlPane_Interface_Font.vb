@@ -53,9 +53,9 @@ Public Class ctlPane_Interface_Font
 
 
         '----- Results font
-        _bResults = True
+        _bResults = False
         Try
-            ' A missing value reads as 0, the Tahoma default. If the read throws, the True set
+            ' A missing value reads as 0, the Tahoma default. If the read throws, the False set
             ' above is kept.
             _bResults = g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "Results", 0)
         Catch
@@ -133,7 +133,7 @@ Public Class ctlPane_Interface_Font
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
         If Not ShowDescription(X, Y) Then Exit Sub
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
@@ -205,6 +205,14 @@ Public Class ctlPane_Interface_Font
         ' (-1, -1) bypasses the unchanged-position check.
         ClearDescription(-1, -1)
 
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
 
