@@ -85,7 +85,7 @@ Friend Class ctlPane_General_ID
         RaiseEvent ShowHint(sHintoptDefaultUserName)
     End Sub
     Private Sub optDefaultUserName_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles optDefaultUserName.Validated
-        RaiseEvent ShowHint("Use this option if you want the {ComputerName} standard parameter value to be the local computer default name.")
+        RaiseEvent ShowHint(sHintoptDefaultUserName)
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
