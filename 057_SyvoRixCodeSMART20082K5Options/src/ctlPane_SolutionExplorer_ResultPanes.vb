@@ -64,19 +64,19 @@ Partial Friend Class ctlPane_SolutionExplorer_ResultPanes
     End Sub
 
     ''' <summary>
-    ''' CInt raises an error when a box text is not numeric, so this relies on the boxes holding
-    ''' numbers.
+    ''' A box text that is not numeric, such as an empty box, counts as out of range and saves the
+    ''' default.
     ''' </summary>
     Public Sub SaveOptions()
         Dim iHistoryPaneHeight As Integer
         Dim iHistoryMaxItems As Integer
         With g_oAppSettings_HKCU
-            iHistoryPaneHeight = CInt(txtMax.Text)
+            If IsNumeric(txtMax.Text) Then iHistoryPaneHeight = CInt(txtMax.Text)
             If iHistoryPaneHeight < 2 Or iHistoryPaneHeight > 20 Then
                 iHistoryPaneHeight = 6
             End If
             .SaveSetting(S_REG_KEY, "HistoryPaneHeight", CStr(iHistoryPaneHeight))
-            iHistoryMaxItems = CInt(txtMaxVisible.Text)
+            If IsNumeric(txtMaxVisible.Text) Then iHistoryMaxItems = CInt(txtMaxVisible.Text)
             If iHistoryMaxItems < 2 Or iHistoryMaxItems > 100 Then
                 iHistoryMaxItems = 20
             End If
@@ -93,7 +93,7 @@ Partial Friend Class ctlPane_SolutionExplorer_ResultPanes
             .SaveSetting(S_REG_KEY, "AddToHistoryOnEdit", IIf(chkOnEdit.Checked, 1, 0))
             .SaveSetting(S_REG_KEY, "AddToHistoryOnView", IIf(chkOnView.Checked, 1, 0))
             ' Same reuse of the variable for the time span as in InitOptions.
-            iHistoryPaneHeight = CInt(txtOnView.Text)
+            If IsNumeric(txtOnView.Text) Then iHistoryPaneHeight = CInt(txtOnView.Text) Else iHistoryPaneHeight = 0
             If iHistoryPaneHeight < 3 Or iHistoryPaneHeight > 30 Then
                 iHistoryPaneHeight = 10
             End If
@@ -249,7 +249,7 @@ Partial Friend Class ctlPane_SolutionExplorer_ResultPanes
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         If Not ShowDescription(X, Y) Then Exit Sub
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             ' The timer is created on first use with a 500 ms delay.
             If oTmrDelayedHint Is Nothing Then oTmrDelayedHint = New System.Timers.Timer : oTmrDelayedHint.Interval = 500 : oTmrDelayedHint.SynchronizingObject = Me
@@ -330,6 +330,14 @@ Partial Friend Class ctlPane_SolutionExplorer_ResultPanes
         SetHintVariables()
         ' Passing -1, -1 makes ShowDescription accept the call whatever the last stored position.
         ClearDescription(-1, -1)
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
     Private Sub chkOnDblClick_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkOnDblClick.Enter
