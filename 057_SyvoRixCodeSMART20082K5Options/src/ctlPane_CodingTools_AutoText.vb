@@ -219,9 +219,9 @@ Partial Friend Class ctlPane_CodingTools_AutoText
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         If Not ShowDescription(X, Y) Then Exit Sub
 
-        ' VB string comparison treats Nothing as "". The first empty hint therefore matches the
-        ' initial sDelayedHint and starts no timer.
-        If sHint <> sDelayedHint Then
+        ' VB string comparison treats Nothing as "", so the first empty hint is let through
+        ' explicitly and starts the timer.
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
 
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
@@ -285,6 +285,14 @@ Partial Friend Class ctlPane_CodingTools_AutoText
         ' MouseMove handler uses them.
         SetHintVariables()
         ClearDescription(-1, -1)
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
     Private Sub RadioButton1_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton1.Enter
