@@ -150,7 +150,7 @@ Partial Class ctlPane_Interface_DialogPos
         If ShowDescription(X, Y) = False Then Exit Sub
         ' Moving within the same control keeps the same hint, and returning here avoids restarting
         ' the countdown on every mouse move.
-        If sHint = sDelayedHint Then Exit Sub
+        If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then Exit Sub
         sDelayedHint = sHint
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
