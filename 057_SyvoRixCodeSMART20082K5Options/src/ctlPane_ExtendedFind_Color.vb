@@ -79,7 +79,7 @@ Friend Class ctlPane_ExtendedFind_Color
         End If
         ' The timer restarts only when the hint text changes, so moving within one checkbox does
         ' not delay its hint further.
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
