@@ -96,7 +96,7 @@ Friend Class ctlPane_Interface_Messages
         ' A mouse move that reports the same coordinates as last time is ignored.
         If Not ShowDescription(X, Y) Then Exit Sub
         ' Only a change of hint text restarts the 500 ms countdown.
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
