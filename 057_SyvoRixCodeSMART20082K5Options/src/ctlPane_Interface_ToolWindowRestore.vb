@@ -167,7 +167,7 @@ Friend Class ctlPane_Interface_ToolWindowRestore
 
     ' The timer restarts only when the hint text changes. Further moves within the same area do
     ' not postpone it.
-    If sHint <> sDelayedHint Then
+    If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
 
       sDelayedHint = sHint
 
