@@ -312,9 +312,9 @@ Friend Class ctlPane_SP_Languages
         ' stored position.
         If Not ShowDescription(X, Y) Then Return
 
-        ' In VB, Nothing compares equal to "", so the Load call with an empty hint starts no
-        ' timer.
-        If sHint <> sDelayedHint Then
+        ' In VB, Nothing compares equal to "", so the Load call with an empty hint is let through
+        ' explicitly and starts the timer.
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
 
             If oTmrDelayedHint Is Nothing Then
