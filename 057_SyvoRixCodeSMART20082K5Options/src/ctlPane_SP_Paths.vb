@@ -192,7 +192,7 @@ Friend Class ctlPane_SP_Paths
         ' Change the delayed description, restarting the timer.
         If Not ShowDescription(X, Y) Then Exit Sub
 
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             'first time initialization of the timer
             ' Start or restart the description timer.
             sDelayedHint = sHint
