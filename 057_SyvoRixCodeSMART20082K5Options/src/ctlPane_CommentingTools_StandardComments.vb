@@ -100,7 +100,7 @@ Friend Class ctlPane_CommentingTools_StandardComments
         ' First check whether the X and Y has changed, otherwise no need to spend CPU time in setting a new hint.
         If Not ShowDescription(X, Y) Then Exit Sub
 
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
 
             If oTmrDelayedHint Is Nothing Then
@@ -164,6 +164,14 @@ Friend Class ctlPane_CommentingTools_StandardComments
 
         SetHintVariables()
         ClearDescription(-1, -1)
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
 #End Region
