@@ -117,7 +117,7 @@ Friend Class ctlPane_CommentingTools_XMLComments
     If Not ShowDescription(X, Y) Then Return
     ' The timer is restarted only when the hint text changes, so moving within one setting does
     ' not push the hint further back.
-    If sHint <> sDelayedHint Then
+    If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
       sDelayedHint = sHint
       If oTmrDelayedHint Is Nothing Then
         oTmrDelayedHint = New Timers.Timer
@@ -175,6 +175,14 @@ Friend Class ctlPane_CommentingTools_XMLComments
     ' The hint strings stay Nothing until this runs.
     SetHintVariables()
     ClearDescription(-1, -1)
+  End Sub
+
+  Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+    If oTmrDelayedHint IsNot Nothing Then
+      oTmrDelayedHint.Stop()
+      oTmrDelayedHint.Dispose()
+      oTmrDelayedHint = Nothing
+    End If
   End Sub
 
 End Class
