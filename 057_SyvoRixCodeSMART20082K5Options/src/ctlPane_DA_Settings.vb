@@ -82,8 +82,8 @@ Friend Class ctlPane_DA_Settings
         ' ms wait.
         If ShowDescription(X, Y) = False Then Exit Sub
 
-        ' Nothing equals "" here, so the Load call returns before any timer exists.
-        If sHint = sDelayedHint Then
+        ' Nothing equals "" here, so the first empty hint, from the Load call, is let through.
+        If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
 
@@ -148,6 +148,14 @@ Friend Class ctlPane_DA_Settings
         Call SetHintVariables()
         Call ClearDescription(-1, -1)
 
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 
 End Class
