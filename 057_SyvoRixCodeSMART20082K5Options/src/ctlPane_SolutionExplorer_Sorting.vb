@@ -162,8 +162,8 @@ Friend Class ctlPane_SolutionExplorer_Sorting
 		If Not ShowDescription(X, Y) Then Exit Sub
 		
 		' The timer restarts only when the hint text changes. VB string equality treats Nothing as
-		' "", so the blank hint passed at load does not start it.
-		If Not (sHint = sDelayedHint) Then
+		' "", so the blank hint passed at load is let through explicitly and starts it.
+		If sDelayedHint Is Nothing OrElse Not (sHint = sDelayedHint) Then
 			sDelayedHint = sHint
 			If oTmrDelayedHint Is Nothing Then
 				oTmrDelayedHint = New System.Timers.Timer
@@ -220,5 +220,13 @@ Friend Class ctlPane_SolutionExplorer_Sorting
 		On Error Resume Next
 		SetHintVariables()
 		ClearDescription(-1, -1)
+	End Sub
+
+	Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+		If oTmrDelayedHint IsNot Nothing Then
+			oTmrDelayedHint.Stop()
+			oTmrDelayedHint.Dispose()
+			oTmrDelayedHint = Nothing
+		End If
 	End Sub
 End Class
