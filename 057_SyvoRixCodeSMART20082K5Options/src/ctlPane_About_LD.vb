@@ -115,7 +115,7 @@ Friend Class ctlPane_About_LD                                    '<---- OPTIONAL
     If ShowDescription(X, Y) = False Then Exit Sub 'only set hint if different
     ' The timer restarts only when the hint text changes. Moving within the same control keeps the
     ' pending countdown.
-    If sHint <> sDelayedHint Then
+    If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
       sDelayedHint = sHint
       If oTmrDelayedHint Is Nothing Then
         oTmrDelayedHint = New System.Timers.Timer
@@ -168,6 +168,14 @@ Friend Class ctlPane_About_LD                                    '<---- OPTIONAL
     ClearDescription(-1, -1)
 
   End Sub 'Me_Load
+
+  Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+    If oTmrDelayedHint IsNot Nothing Then
+      oTmrDelayedHint.Stop()
+      oTmrDelayedHint.Dispose()
+      oTmrDelayedHint = Nothing
+    End If
+  End Sub
 
   Private Sub btnCheckFor1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCheckFor1.Click
     ' The saved caption is restored afterwards, keeping its & access key.
