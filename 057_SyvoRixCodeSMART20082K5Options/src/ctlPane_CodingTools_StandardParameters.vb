@@ -280,7 +280,7 @@ Friend Class ctlPane_CodingTools_StandardParameters
 
         ' The timer is only restarted when the hint text changes, so moving within the same
         ' control does not delay its hint again.
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             'Doing this here will stop mysHint from being set if the _
                     'timer never elapses. Move to sub if you want _
                     'delayed mysHint unless a new control is _
@@ -355,5 +355,13 @@ Friend Class ctlPane_CodingTools_StandardParameters
         On Error Resume Next
         SetHintVariables()
         ClearDescription(-1, -1)
+    End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
     End Sub
 End Class
