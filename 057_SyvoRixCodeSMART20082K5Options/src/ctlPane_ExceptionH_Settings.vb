@@ -246,5 +246,13 @@ Friend Class ctlPane_ExceptionH_Settings
 		ClearDescription(-1, -1)
 	End Sub
 
+	Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+		If oTmrDelayedHint IsNot Nothing Then
+			oTmrDelayedHint.Stop()
+			oTmrDelayedHint.Dispose()
+			oTmrDelayedHint = Nothing
+		End If
+	End Sub
+
 #End Region
 End Class
