@@ -124,7 +124,7 @@ Friend Class ctlPane_CH_TypeName
         If Not ShowDescription(X, Y) Then Exit Sub
         ' The timer is restarted only when the pending hint text changes, so moving within one
         ' check box does not push the hint back.
-        If Not sHint = sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse Not sHint = sDelayedHint Then
 
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
