@@ -54,7 +54,7 @@ Friend Class ctlPane_CVA_Availability
         If (Not ShowDescription(X, Y)) Then Return
         ' Restarts the timer only when the hint text changes, so further movement over the same
         ' control does not postpone its hint.
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             If (oTmrDelayedHint Is Nothing) Then
                 oTmrDelayedHint = New System.Timers.Timer  'timer objects
