@@ -147,7 +147,7 @@ Friend Class ctlPane_CVA_Features
         ' The timer restarts only when the hint text differs from the pending one. The hint
         ' therefore appears 500 ms after the pointer reaches a different control or blank area.
         ' Movement over the same control does not postpone it.
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             If (oTmrDelayedHint Is Nothing) Then
                 oTmrDelayedHint = New System.Timers.Timer  'timer objects
