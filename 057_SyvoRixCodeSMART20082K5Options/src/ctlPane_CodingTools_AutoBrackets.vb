@@ -89,7 +89,7 @@ Friend Class ctlPane_CodingTools_AutoBrackets
   ''' </summary>
   Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
     If Not ShowDescription(X, Y) Then Exit Sub
-    If sHint <> sDelayedHint Then
+    If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
       sDelayedHint = sHint
       If oTmrDelayedHint Is Nothing Then
         oTmrDelayedHint = New System.Timers.Timer
