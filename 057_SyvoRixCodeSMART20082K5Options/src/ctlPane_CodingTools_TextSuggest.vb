@@ -207,13 +207,13 @@ Friend Class ctlPane_CodingTools_TextSuggest
     ''' <summary>
     ''' A repeat of the last coordinates is ignored. The timer restarts only when the text changes,
     ''' so a hint shows 500 ms after the pointer settles on a new target. VB compares Nothing and ""
-    ''' as equal, so an empty hint before any hint was stored starts no timer.
+    ''' as equal, so an empty hint before any hint was stored is let through explicitly.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         ' First check whether the X and Y has changed, otherwise no need to spend CPU time in setting a new hint.
         If Not ShowDescription(X, Y) Then Exit Sub
 
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
 
             If oTmrDelayedHint Is Nothing Then
