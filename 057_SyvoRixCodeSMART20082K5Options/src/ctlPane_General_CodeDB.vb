@@ -592,7 +592,7 @@ Handles lblPersonalDbPath.TextChanged
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         If ShowDescription(X, Y) = False Then Exit Sub
-        If sHint = sDelayedHint Then Exit Sub
+        If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then Exit Sub
 
         sDelayedHint = sHint
 
