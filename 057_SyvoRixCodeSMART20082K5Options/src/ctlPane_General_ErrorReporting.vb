@@ -196,7 +196,7 @@ Friend Class ctlPane_General_ErrorReporting
     ' Changing the hint restarts the 500 ms countdown, so a hint appears only after the pointer
     ' has stayed on one setting for half a second. Stop before Start resets any countdown already
     ' running.
-    If sHint <> sDelayedHint Then
+    If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
       sDelayedHint = sHint
       If oTmrDelayedHint Is Nothing Then
         oTmrDelayedHint = New System.Timers.Timer
