@@ -154,7 +154,7 @@ Friend Class ctlPane_General_ID
 
         ' The delay restarts only when the hint text changes, so moving within one control keeps
         ' the pending countdown.
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
 
             If oTmrDelayedHint Is Nothing Then
