@@ -30,7 +30,7 @@ Friend Class ctlPane_Naming_Standards
         If ShowDescription(X, Y) = False Then Exit Sub
         ' The timer restarts only when the hint text changes, so moving within one control does
         ' not keep postponing the hint.
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
