@@ -69,7 +69,7 @@ Friend Class ctlPane_SP_Settings
         ' Change the delayed description, restarting the timer.
         If Not ShowDescription(X, Y) Then Exit Sub
 
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             'first time initialization of the timer
             ' Start or restart the description timer.
             sDelayedHint = sHint
@@ -124,7 +124,8 @@ Friend Class ctlPane_SP_Settings
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         On Error Resume Next
         SetHintVariables()
-        ' sDelayedHint is still Nothing, which VB treats as "", so this starts no timer.
+        ' sDelayedHint is still Nothing here; SetDelayedHint lets this first empty hint start the
+        ' timer.
         ClearDescription(-1, -1)
     End Sub
 
