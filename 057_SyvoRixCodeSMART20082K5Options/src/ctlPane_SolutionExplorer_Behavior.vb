@@ -222,7 +222,7 @@ Friend Class ctlPane_SolutionExplorer_Behavior
         ' The timer restarts only when the hint text changes. Moving within one setting therefore
         ' does not push the hint back, and it appears 500 ms after the pointer reaches a new
         ' setting.
-        If sHint <> sDelayedHint Then       'Restart the timer on label/hint change
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then       'Restart the timer on label/hint change
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 ' The SynchronizingObject is the pane, so Elapsed runs on the UI thread and
