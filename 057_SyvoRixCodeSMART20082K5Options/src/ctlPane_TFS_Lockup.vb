@@ -44,7 +44,7 @@ Friend Class ctlPane_TFS_Lockup
 
         ' The timer restarts only when the hint text changes, so moving within one option does not
         ' delay it again.
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer()
