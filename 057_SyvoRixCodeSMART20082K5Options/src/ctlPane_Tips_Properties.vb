@@ -242,7 +242,7 @@ Friend Class ctlPane_Tips_Properties
 
         ' Only a change of hint restarts the 500 ms countdown. Moving onto the page background
         ' passes "" and later shows the general prompt.
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
