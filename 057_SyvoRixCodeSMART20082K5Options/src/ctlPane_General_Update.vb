@@ -327,7 +327,7 @@ Friend Class ctlPane_General_Update
 			Return
 		End If
 
-		If sDelayedHint <> sHint Then
+		If sDelayedHint Is Nothing OrElse sDelayedHint <> sHint Then
 			sDelayedHint = sHint
 
 			If oTmrDelayedHint Is Nothing Then
