@@ -724,7 +724,7 @@ Friend Class ctlOptionsSelector
         ' 500 ms interval. Moving between the tree and the control surface shows the new hint half
         ' a second after the last change. Further motion over the same area leaves the timer
         ' alone.
-        If Not sHint = sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse Not sHint = sDelayedHint Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New Timers.Timer
@@ -791,7 +791,7 @@ Friend Class ctlOptionsSelector
         SetHintVariables()
 
         ' (-1, -1) bypasses the repeated-position check. VB's = treats a Nothing string as equal
-        ' to "", so this first empty hint matches the unset sDelayedHint and starts no timer.
+        ' to "", so SetDelayedHint lets this first empty hint through explicitly to start the timer.
         ClearDescription(-1, -1)
     End Sub
 
