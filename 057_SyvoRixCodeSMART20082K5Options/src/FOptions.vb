@@ -934,8 +934,8 @@ Partial Class FOptions
         SetControlFont(lblNodeSearch1, g_dteMain)
 
         SetHintVariables()
-        ' sDelayedHint is still Nothing here, and VB string comparison treats Nothing as "". So
-        ' this first call does not start the timer.
+        ' sDelayedHint is still Nothing here, and VB string comparison treats Nothing as "", so
+        ' SetDelayedHint lets this first call through explicitly to start the timer.
         ClearDescription(-1, -1)
 
     End Sub
@@ -1033,7 +1033,7 @@ Partial Class FOptions
 
         ' The 500 ms timer restarts only when the target hint changes. The hint therefore appears
         ' once the pointer has stayed on one control that long.
-        If sHint <> sDelayedHint Then
+        If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
 
             sDelayedHint = sHint
 
