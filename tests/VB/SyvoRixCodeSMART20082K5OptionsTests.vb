@@ -311,4 +311,41 @@ Public Class SyvoRixCodeSMART20082K5OptionsTests
         Assert.True(File.Exists(Path.Combine(sOffline, "Team.mdb")))
     End Sub
 
+    <Fact>
+    Public Sub TheDebugTraceChoiceIsSavedApartFromLogging()
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_General_ErrorReporting")
+                       Find(Of CheckBox)(f, "chkLogging").Checked = False
+                       Find(Of CheckBox)(f, "chkDebugTrace").Checked = True
+                       Find(Of Button)(f, "cmdOK").PerformClick()
+                   End Sub)
+
+        Assert.Equal(0, CInt(m_oHKCU.GetSetting("General", "Logging", -1)))
+        Assert.Equal(1, CInt(m_oHKCU.GetSetting("General", "DebugLog", -1)))
+    End Sub
+
+    <Fact>
+    Public Sub TheHistoryPaneHeightIsSavedOnOK()
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_SolutionExplorer_ResultPanes")
+                       Find(Of TextBox)(f, "txtMax").Text = "10"
+                       Find(Of Button)(f, "cmdOK").PerformClick()
+                   End Sub)
+
+        Assert.Equal(10, CInt(m_oHKCU.GetSetting("Solution Explorer", "HistoryPaneHeight", 0)))
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyHistoryBoxStillLetsTheResultPanesSettingsBeSaved()
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_SolutionExplorer_ResultPanes")
+                       Find(Of TextBox)(f, "txtMaxVisible").Text = ""
+                       Find(Of CheckBox)(f, "chkOnEdit").Checked = False
+                       Find(Of Button)(f, "cmdOK").PerformClick()
+                   End Sub)
+
+        Assert.Equal(20, CInt(m_oHKCU.GetSetting("Solution Explorer", "HistoryMaxItems", 0)))
+        Assert.Equal(0, CInt(m_oHKCU.GetSetting("Solution Explorer", "AddToHistoryOnEdit", 1)))
+    End Sub
+
 End Class
