@@ -166,9 +166,9 @@ Friend Class ctlPane_DesignerExplorer_Settings
         ' shared by all of them.
         If ShowDescription(X, Y) = False Then Exit Sub
 
-        ' VB string equality treats Nothing as "", so clearing before any hint was set returns
-        ' here without creating the timer.
-        If sHint = sDelayedHint Then
+        ' VB string equality treats Nothing as "", so clearing before any hint was set is let
+        ' through explicitly and creates the timer.
+        If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
 
