@@ -1025,9 +1025,9 @@ Partial Class FOptions
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        ' A mouse move that reports the same point as last time neither changes nor restarts the
-        ' hint.
-        If ShowDescription(X, Y) = False Then
+        ' A mouse move that reports the same point as last time, with the same hint, neither
+        ' changes nor restarts the hint.
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
 
