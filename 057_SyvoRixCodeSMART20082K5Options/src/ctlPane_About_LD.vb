@@ -112,7 +112,7 @@ Friend Class ctlPane_About_LD                                    '<---- OPTIONAL
     SetDelayedHint(X, Y, "")
   End Sub
   Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-    If ShowDescription(X, Y) = False Then Exit Sub 'only set hint if different
+    If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub 'only set hint if different
     ' The timer restarts only when the hint text changes. Moving within the same control keeps the
     ' pending countdown.
     If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
