@@ -36,7 +36,7 @@ Friend Class ctlPane_CA_Settings
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) = False Then Return
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Return
         ' Restart the 500 ms countdown only when the hint text changes, so moving within one
         ' control does not keep postponing it.
         If Not String.Equals(sHint, sDelayedHint) Then
