@@ -121,7 +121,7 @@ Friend Class ctlPane_CH_TypeName
     Private sDelayedHint As String
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         ' The timer is restarted only when the pending hint text changes, so moving within one
         ' check box does not push the hint back.
         If sDelayedHint Is Nothing OrElse Not sHint = sDelayedHint Then
