@@ -51,7 +51,7 @@ Friend Class ctlPane_CVA_Availability
         ' continous movement(due to different currPos) does not cause the object to be off but only causes sDelayedDescription to continously change
         ' the oTmrDelayedDescription only times out after 500 mSeconds of STATIC mouse-movements
         ' thus the timer does not fire until mouse is static for 500 mS
-        If (Not ShowDescription(X, Y)) Then Return
+        If (Not ShowDescription(X, Y)) AndAlso sHint = sDelayedHint Then Return
         ' Restarts the timer only when the hint text changes, so further movement over the same
         ' control does not postpone its hint.
         If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
