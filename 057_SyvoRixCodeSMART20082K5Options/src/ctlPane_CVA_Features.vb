@@ -143,7 +143,7 @@ Friend Class ctlPane_CVA_Features
         ' continous movement(due to different currPos) does not cause the object to be off but only causes sDelayedDescription to continously change
         ' the oTmrDelayedDescription only times out after 500 mSeconds of STATIC mouse-movements
         ' thus the timer does not fire until mouse is static for 500 mS
-        If (Not ShowDescription(X, Y)) Then Return
+        If (Not ShowDescription(X, Y)) AndAlso sHint = sDelayedHint Then Return
         ' The timer restarts only when the hint text differs from the pending one. The hint
         ' therefore appears 500 ms after the pointer reaches a different control or blank area.
         ' Movement over the same control does not postpone it.
