@@ -88,7 +88,7 @@ Friend Class ctlPane_CodingTools_AutoBrackets
   ''' on one setting; the same hint again does not restart the countdown.
   ''' </summary>
   Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-    If Not ShowDescription(X, Y) Then Exit Sub
+    If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
     If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
       sDelayedHint = sHint
       If oTmrDelayedHint Is Nothing Then
