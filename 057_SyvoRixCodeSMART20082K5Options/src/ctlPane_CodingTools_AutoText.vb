@@ -217,7 +217,7 @@ Partial Friend Class ctlPane_CodingTools_AutoText
     ''' hint text changes, so moving within one control doesn't delay its hint further.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' VB string comparison treats Nothing as "", so the first empty hint is let through
         ' explicitly and starts the timer.
