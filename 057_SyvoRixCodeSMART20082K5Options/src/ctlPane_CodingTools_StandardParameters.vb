@@ -276,7 +276,7 @@ Friend Class ctlPane_CodingTools_StandardParameters
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         'Approach 2 - App only redraws when necessary
-        If Not ShowDescription(X, Y) Then Exit Sub 'Didn't move to a new control. Thus, no need to redraw
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub 'Didn't move to a new control. Thus, no need to redraw
 
         ' The timer is only restarted when the hint text changes, so moving within the same
         ' control does not delay its hint again.
