@@ -98,7 +98,7 @@ Friend Class ctlPane_CommentingTools_StandardComments
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         ' First check whether the X and Y has changed, otherwise no need to spend CPU time in setting a new hint.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
         If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
