@@ -113,8 +113,8 @@ Friend Class ctlPane_CommentingTools_XMLComments
 
   ' CodeSMART method to set a Hint - Hint is delayed for 500 msecs to avoid flicker
   Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-    ' Nothing happens unless the pointer has moved since the last call.
-    If Not ShowDescription(X, Y) Then Return
+    ' Nothing happens unless the pointer has moved since the last call or the hint changed.
+    If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Return
     ' The timer is restarted only when the hint text changes, so moving within one setting does
     ' not push the hint further back.
     If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
