@@ -80,7 +80,7 @@ Friend Class ctlPane_DA_Settings
 
         ' Repeated positions and unchanged hints are skipped, and each new hint restarts the 500
         ' ms wait.
-        If ShowDescription(X, Y) = False Then Exit Sub
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' Nothing equals "" here, so the first empty hint, from the Load call, is let through.
         If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then
