@@ -164,7 +164,7 @@ Friend Class ctlPane_DesignerExplorer_Settings
 
         ' Coordinates are relative to whichever control raised MouseMove, and one last position is
         ' shared by all of them.
-        If ShowDescription(X, Y) = False Then Exit Sub
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' VB string equality treats Nothing as "", so clearing before any hint was set is let
         ' through explicitly and creates the timer.
