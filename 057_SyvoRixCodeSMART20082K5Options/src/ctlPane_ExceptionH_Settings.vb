@@ -181,7 +181,7 @@ Friend Class ctlPane_ExceptionH_Settings
 	''' pending hint instead of postponing it again and again.
 	''' </summary>
 	Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-		If ShowDescription(X, Y) = False Then
+		If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then
 			Return
 		End If
 		If Not String.Equals(sHint, sDelayedHint) Then
