@@ -74,7 +74,7 @@ Friend Class ctlPane_ExtendedFind_Color
         SetDelayedHint(X, Y)
     End Sub
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If Not ShowDescription(X, Y) Then
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then
             Return
         End If
         ' The timer restarts only when the hint text changes, so moving within one checkbox does
