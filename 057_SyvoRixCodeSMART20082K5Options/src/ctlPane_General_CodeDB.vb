@@ -591,7 +591,7 @@ Handles lblPersonalDbPath.TextChanged
     ''' a new hint. Calls at the same mouse position, or with the hint already pending, are ignored.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) = False Then Exit Sub
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
         If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then Exit Sub
 
         sDelayedHint = sHint
