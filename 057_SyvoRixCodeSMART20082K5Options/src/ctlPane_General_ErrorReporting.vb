@@ -192,7 +192,7 @@ Friend Class ctlPane_General_ErrorReporting
   End Sub
 
   Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-    If Not ShowDescription(X, Y) Then Exit Sub
+    If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
     ' Changing the hint restarts the 500 ms countdown, so a hint appears only after the pointer
     ' has stayed on one setting for half a second. Stop before Start resets any countdown already
     ' running.
