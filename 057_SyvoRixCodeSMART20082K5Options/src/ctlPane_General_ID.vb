@@ -147,8 +147,8 @@ Friend Class ctlPane_General_ID
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        ' Repeated mouse events at the same coordinates are ignored.
-        If ShowDescription(X, Y) = False Then
+        ' Repeated mouse events at the same coordinates are ignored unless the hint changes.
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
 
