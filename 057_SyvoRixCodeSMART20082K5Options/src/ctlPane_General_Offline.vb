@@ -293,8 +293,8 @@ Friend Class ctlPane_General_Offline
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        'a hint change is ignored if X,Y have not changed
-        If Not ShowDescription(X, Y) Then Exit Sub
+        'a repeated hint is ignored if X,Y have not changed
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' Re-sending the current hint does not restart the timer, so moving inside one control
         ' does not keep delaying it.
