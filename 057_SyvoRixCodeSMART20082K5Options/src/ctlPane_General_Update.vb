@@ -323,7 +323,7 @@ Friend Class ctlPane_General_Update
 		'---when you get to show the hint
 
 		'---we only show a hint info once per control
-		If ShowDescription(X, Y) = False Then
+		If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then
 			Return
 		End If
 
