@@ -147,7 +147,7 @@ Partial Class ctlPane_Interface_DialogPos
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         'Start a delayed hint timer to show the description text
-        If ShowDescription(X, Y) = False Then Exit Sub
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
         ' Moving within the same control keeps the same hint, and returning here avoids restarting
         ' the countdown on every mouse move.
         If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then Exit Sub
