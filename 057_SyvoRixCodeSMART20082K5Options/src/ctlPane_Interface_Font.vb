@@ -132,7 +132,7 @@ Public Class ctlPane_Interface_Font
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
