@@ -93,8 +93,8 @@ Friend Class ctlPane_Interface_Messages
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        ' A mouse move that reports the same coordinates as last time is ignored.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        ' A mouse move that reports the same coordinates and hint as last time is ignored.
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         ' Only a change of hint text restarts the 500 ms countdown.
         If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
