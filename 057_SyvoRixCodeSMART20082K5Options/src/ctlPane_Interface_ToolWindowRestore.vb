@@ -162,8 +162,9 @@ Friend Class ctlPane_Interface_ToolWindowRestore
   End Sub
   Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-    ' Repeated mouse events at an unchanged position are ignored. (-1, -1) always passes.
-    If Not ShowDescription(X, Y) Then Exit Sub
+    ' Repeated mouse events at an unchanged position, with an unchanged hint, are ignored. (-1, -1)
+    ' always passes.
+    If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
     ' The timer restarts only when the hint text changes. Further moves within the same area do
     ' not postpone it.
