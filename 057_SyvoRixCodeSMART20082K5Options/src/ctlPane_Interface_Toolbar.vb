@@ -173,9 +173,9 @@ Friend Class ctlPane_Interface_Toolbar
     ''' prompt after the delay.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' Moves reported at the last recorded coordinates are ignored. The call with (-1, -1)
-        ' always passes this check.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        ' Moves reported at the last recorded coordinates are ignored unless the hint changes. The
+        ' call with (-1, -1) always passes this check.
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
