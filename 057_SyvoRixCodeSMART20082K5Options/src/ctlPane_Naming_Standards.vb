@@ -26,8 +26,8 @@ Friend Class ctlPane_Naming_Standards
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' Nothing changes when the mouse reports the same point as the previous call.
-        If ShowDescription(X, Y) = False Then Exit Sub
+        ' Nothing changes when the mouse reports the same point and hint as the previous call.
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
         ' The timer restarts only when the hint text changes, so moving within one control does
         ' not keep postponing the hint.
         If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
