@@ -310,7 +310,7 @@ Friend Class ctlPane_SP_Languages
 
         ' The control and the pane call this with their own client coordinates but share one
         ' stored position.
-        If Not ShowDescription(X, Y) Then Return
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Return
 
         ' In VB, Nothing compares equal to "", so the Load call with an empty hint is let through
         ' explicitly and starts the timer.
