@@ -67,7 +67,7 @@ Friend Class ctlPane_SP_Settings
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         ' Change the delayed description, restarting the timer.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
         If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             'first time initialization of the timer
