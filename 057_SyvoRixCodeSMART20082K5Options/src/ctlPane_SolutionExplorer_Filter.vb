@@ -369,7 +369,7 @@ End Sub
     'until it expires before displaying that text. This forces the user to hold 
     'the mouse over a control for 1/2 a second before the hint text is displayed.
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) = False Then
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
 
