@@ -248,7 +248,7 @@ Partial Friend Class ctlPane_SolutionExplorer_ResultPanes
     ''' not delay its hint again. The text appears 500 ms after the last change.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
             sDelayedHint = sHint
             ' The timer is created on first use with a 500 ms delay.
