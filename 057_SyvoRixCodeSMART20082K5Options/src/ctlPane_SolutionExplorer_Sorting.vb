@@ -159,7 +159,7 @@ Friend Class ctlPane_SolutionExplorer_Sorting
 	End Sub
 	
 	Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-		If Not ShowDescription(X, Y) Then Exit Sub
+		If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 		
 		' The timer restarts only when the hint text changes. VB string equality treats Nothing as
 		' "", so the blank hint passed at load is let through explicitly and starts it.
