@@ -39,8 +39,8 @@ Friend Class ctlPane_TFS_Lockup
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' Repeated moves at the same point do nothing; (-1, -1) always passes.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        ' Repeated moves at the same point with the same hint do nothing; (-1, -1) always passes.
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' The timer restarts only when the hint text changes, so moving within one option does not
         ' delay it again.
