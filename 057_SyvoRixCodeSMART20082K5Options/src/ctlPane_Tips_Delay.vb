@@ -240,8 +240,8 @@ Friend Class ctlPane_Tips_Delay
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        'Only start a delayed hint if the mouse has moved
-        If Me.ShowDescription(X, Y) = False Then Exit Sub
+        'Only start a delayed hint if the mouse has moved or the hint changed
+        If Me.ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
 
         'Only start a timer to show a hint if the text is new
         If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
