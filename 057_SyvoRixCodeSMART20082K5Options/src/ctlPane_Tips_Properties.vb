@@ -238,7 +238,7 @@ Friend Class ctlPane_Tips_Properties
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        If ShowDescription(X, Y) = False Then Return
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Return
 
         ' Only a change of hint restarts the 500 ms countdown. Moving onto the page background
         ' passes "" and later shows the general prompt.
