@@ -60,7 +60,7 @@ Friend Class ctlPane_Tips_Status
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        If ShowDescription(X, Y) = False Then Return
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Return
 
         ' The 500 ms countdown restarts only when the hint changes. The page background passes "",
         ' which later shows the general prompt.
