@@ -131,7 +131,7 @@ Friend Class FOptions
 
   Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOK.Click
     ' An error in one pane's SaveOptions moves on to the next line, so the remaining panes still
-    ' save and bOK is still set.
+    ' save; bOK is set only when no error occurred.
     On Error Resume Next
 
     Me.Cursor = Cursors.WaitCursor
@@ -178,7 +178,7 @@ Friend Class FOptions
     m_bColorExtFindChanged = ctlPane_ExtendedFind_Color1.SettingsChanged
     m_bDesignerExplorerChanged = ctlPane_DesignerExplorer_Settings1.SettingsChanged
 
-    bOK = True
+    bOK = (Err.Number = 0)
 
     Me.Close()
   End Sub
