@@ -74,7 +74,7 @@ Friend Class ctlPane_CH_TypeName
     End Sub
 #End Region
 
-    Private Sub chkEnableMethod_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub chkEnableMethod_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles chkEnableMethod.MouseMove
         SetDelayedHint(e.X, e.Y, sHintchkEnableMethod)
     End Sub
 
