@@ -49,7 +49,7 @@ Friend Class ctlPane_CommentingTools_StandardComments
             ' Errors are reported here and not rethrown, so the options page stays usable.
             Utils.ExceptionMessage("Exception while opening the Customize Comment Templates dialog.", exCookedToDeath)
         Finally
-            oComments.Shutdown()
+            If oComments IsNot Nothing Then oComments.Shutdown()
             oComments = Nothing
         End Try
 
