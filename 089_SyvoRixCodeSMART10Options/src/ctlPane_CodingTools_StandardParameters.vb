@@ -304,6 +304,14 @@ Friend Class ctlPane_CodingTools_StandardParameters
         SetHintVariables()
         ClearDescription(-1, -1)
     End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If Not oTmrDelayedHint Is Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
 #End Region
 
 End Class
