@@ -719,7 +719,7 @@ Friend Class FOptions
     If ShowDescription(X, Y) Then
       ' The countdown restarts only when the hint text changes, so moving within one control does
       ' not postpone it.
-      If sHint <> sDelayedHint Then
+      If Not String.Equals(sHint, sDelayedHint) Then
         sDelayedHint = sHint
         If oTmrDelayedHint Is Nothing Then
           oTmrDelayedHint = New Timers.Timer
