@@ -241,7 +241,7 @@ Partial Friend Class ctlPane_About_FV
 
 
             ' An unchanged hint does not restart the timer.
-            If sHint = sDelayedHint Then Exit Sub
+            If String.Equals(sHint, sDelayedHint) Then Exit Sub
             sDelayedHint = sHint
 
 
