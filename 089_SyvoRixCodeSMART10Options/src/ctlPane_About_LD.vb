@@ -114,7 +114,7 @@ Friend Class ctlPane_About_LD
   Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
     ' Repeated mouse moves at the same point are ignored; (-1, -1) always passes.
     If ShowDescription(X, Y) Then
-      If sHint <> sDelayedHint Then
+      If Not String.Equals(sHint, sDelayedHint) Then
         sDelayedHint = sHint
         If oTmrDelayedHint Is Nothing Then
           oTmrDelayedHint = New System.Timers.Timer
