@@ -252,7 +252,7 @@ Friend Class ctlPane_CH_Results
             ' checkbox does not delay its hint. For example, moving onto chkFindRefs starts 500
             ' ms. Crossing to chkRevSrings after 300 ms restarts the countdown, so only the
             ' strings review hint appears, 500 ms later.
-            If sHint <> sDelayedHint Then
+            If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 ' The timer is created on first use with a 500 ms interval.
                 If oTmrDelayedHint Is Nothing Then
