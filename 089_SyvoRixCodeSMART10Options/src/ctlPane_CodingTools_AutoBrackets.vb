@@ -85,7 +85,7 @@ Friend Class ctlPane_CodingTools_AutoBrackets
         ' The delay is restarted only when the hint text changes. The hint appears after 500 ms
         ' without a change to another hint.
         If ShowDescription(X, Y) Then
-            If sHint <> sDelayedHint Then
+            If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New Timers.Timer
