@@ -243,7 +243,7 @@ Friend Class ctlPane_CodingTools_StandardParameters
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         ' The timer restarts only when the pointer has moved and the hint changed. The hint then
         ' appears once the pointer rests for 500 ms.
-        If ShowDescription(X, Y) AndAlso sHint <> sDelayedHint Then
+        If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
