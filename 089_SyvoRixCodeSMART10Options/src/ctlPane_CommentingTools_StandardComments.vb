@@ -80,7 +80,7 @@ Friend Class ctlPane_CommentingTools_StandardComments
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         If ShowDescription(X, Y) Then
             '--- the mouse really moved to new contol/position/label
-            If sHint <> sDelayedHint Then
+            If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If (oTmrDelayedHint Is Nothing) Then
                     oTmrDelayedHint = New System.Timers.Timer
