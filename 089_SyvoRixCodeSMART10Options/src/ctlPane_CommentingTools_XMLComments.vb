@@ -133,7 +133,7 @@ Partial Friend Class ctlPane_CommentingTools_XMLComments
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         If ShowDescription(X, Y) Then
-            If sHint <> sDelayedHint Then
+            If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
