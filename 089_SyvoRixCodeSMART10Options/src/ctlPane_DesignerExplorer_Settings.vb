@@ -120,7 +120,7 @@ Friend Partial Class ctlPane_DesignerExplorer_Settings
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Int32, ByVal Y As Int32, Optional ByVal sHint As String = "")
         If ShowDescription(X, Y) Then
-            If sHint <> sDelayedHint Then
+            If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
