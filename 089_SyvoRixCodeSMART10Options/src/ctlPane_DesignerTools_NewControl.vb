@@ -81,7 +81,7 @@ Friend Class ctlPane_DesignerTools_NewControl
         ' Only the text change restarts the 500 ms countdown. Moving within the same control keeps
         ' the pending hint and does not postpone it.
         If ShowDescription(X, Y) Then
-            If sHint <> sDelayedHint Then
+            If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New System.Timers.Timer
