@@ -529,7 +529,7 @@ Friend Class ctlPane_General_CodeDB
 
   Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
     ' don't show hints if mouse position has not changed
-    If ShowDescription(X, Y) AndAlso sHint <> sDelayedHint Then
+    If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
       sDelayedHint = sHint
 
       If oTmrDelayedHint Is Nothing Then
@@ -587,8 +587,8 @@ Friend Class ctlPane_General_CodeDB
   Private Sub Me_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     On Error Resume Next
     Me.SetHintVariables()
-    ' VB's <> treats Nothing as empty, so while sDelayedHint is still Nothing this call starts no
-    ' timer.
+    ' String.Equals tells Nothing from empty, so while sDelayedHint is still Nothing this call
+    ' starts the timer and the generic prompt shows.
     Me.ClearDescription(-1, -1)
   End Sub
 
