@@ -155,7 +155,7 @@ Friend Class ctlPane_General_ErrorReporting
         If ShowDescription(X, Y) Then
             ' An unchanged hint does not restart the timer, so moving within the same setting does
             ' not postpone its hint.
-            If sHint <> sDelayedHint Then
+            If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New Timer
