@@ -285,7 +285,7 @@ Friend Class ctlPane_General_ID
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
         If ShowDescription(X, Y) Then
-            If sHint <> sDelayedHint Then
+            If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
 
                 If oTmrDelayedHint Is Nothing Then
