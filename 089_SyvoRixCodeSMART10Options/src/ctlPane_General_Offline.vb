@@ -260,7 +260,7 @@ End Sub
 ''' shows the generic text.
 ''' </summary>
 Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-    If ShowDescription(X, Y) AndAlso sHint <> sDelayedHint Then
+    If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
         sDelayedHint = sHint
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
