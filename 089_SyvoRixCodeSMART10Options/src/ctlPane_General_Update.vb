@@ -269,7 +269,7 @@ Partial Class ctlPane_General_Update
         End If
 
         ' if no change in description, don't change
-        If sHint = sDelayedHint Then
+        If String.Equals(sHint, sDelayedHint) Then
             Exit Sub
         End If
 
