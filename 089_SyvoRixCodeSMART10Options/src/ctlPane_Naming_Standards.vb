@@ -59,7 +59,7 @@ Friend Class ctlPane_Naming_Standards
         If bShow Then
 
             ' Moving within the same item keeps the running countdown instead of restarting it.
-            If sHint = sDelayedHint Then Return
+            If String.Equals(sHint, sDelayedHint) Then Return
 
             sDelayedHint = sHint
 
