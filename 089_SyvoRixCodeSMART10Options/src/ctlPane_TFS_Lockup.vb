@@ -58,7 +58,7 @@ Friend Class ctlPane_TFS_Lockup
         If ShowDescription(X, Y) Then
             ' The same hint again keeps the running countdown, so the delay counts from the first
             ' move onto the control.
-            If sHint <> sDelayedHint Then
+            If Not String.Equals(sHint, sDelayedHint) Then
                 'set the delayed hint
                 sDelayedHint = sHint
 
