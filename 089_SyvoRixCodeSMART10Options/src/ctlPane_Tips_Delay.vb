@@ -156,7 +156,7 @@ Friend Class ctlPane_Tips_Delay
             ' The timer restarts only when the hint text changes, so further moves inside the same
             ' field do not postpone it. A new hint appears 500 ms after the mouse enters a
             ' different area.
-            If sHint <> sDelayedHint Then
+            If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
                     oTmrDelayedHint = New Timers.Timer
@@ -231,8 +231,8 @@ Friend Class ctlPane_Tips_Delay
     Private Sub Me_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         On Error Resume Next
         SetHintVariables()
-        ' sDelayedHint is still Nothing here, and VB string comparison treats Nothing as equal to
-        ' "", so this call does not start the timer.
+        ' sDelayedHint is still Nothing here, and String.Equals tells Nothing from "", so this
+        ' call starts the timer and the generic prompt shows.
         ClearDescription(-1, -1)
     End Sub
 #End Region
