@@ -116,7 +116,7 @@ Friend Class ctlPane_Interface_Toolbar
     ''' that keep the same text leave the running countdown alone.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) AndAlso sHint <> sDelayedHint Then
+        If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
             sDelayedHint = sHint
             ' The timer is created on the first hint change and reused afterwards.
             If oTmrDelayedHint Is Nothing Then
