@@ -37,6 +37,7 @@ Friend Class ctlPane_General_ErrorReporting
             sLogFileLocation = New CSuppGlobalClass().MyCsDocsFolder
             ' The file name is appended with no separator added here.
             lblLogFileLocation.Text = sLogFileLocation & "ErrorLog.txt"
+            chkLogging_Click(chkLogging, System.EventArgs.Empty)
         End With
     End Sub
 
