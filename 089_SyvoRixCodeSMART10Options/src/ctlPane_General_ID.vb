@@ -170,7 +170,7 @@ Friend Class ctlPane_General_ID
 #Region " optDefaultUserName_Validated "
 
     Private Sub optDefaultUserName_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optDefaultUserName.Validated
-        RaiseEvent ShowHint("Use this option if you want the {ComputerName} standard parameter value to be the local computer default name.")
+        RaiseEvent ShowHint(sHintoptDefaultUserName)
     End Sub
 
 #End Region
