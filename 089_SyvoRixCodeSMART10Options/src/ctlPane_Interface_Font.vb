@@ -42,7 +42,7 @@ Public Class ctlPane_Interface_Font
         radExplorerCustom.Checked = _bExplorer
 
         ' Result.
-        _bResults = True
+        _bResults = False
         Try
             _bResults = GlobalTypes.g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "Results", 0)
         Catch
