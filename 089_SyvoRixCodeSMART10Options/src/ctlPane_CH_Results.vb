@@ -246,8 +246,8 @@ Friend Class ctlPane_CH_Results
     ''' <param name="Y">"Y" coordinate.</param>
     ''' <param name="sHint">Text to show.</param>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' Repeated MouseMove events at an unchanged position do nothing.
-        If ShowDescription(X, Y) = True Then
+        ' Repeated MouseMove events at an unchanged position do nothing, unless the hint changed.
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             ' The countdown restarts only when the hint text changes, so moving within one
             ' checkbox does not delay its hint. For example, moving onto chkFindRefs starts 500
             ' ms. Crossing to chkRevSrings after 300 ms restarts the countdown, so only the
@@ -304,7 +304,8 @@ Friend Class ctlPane_CH_Results
             ShowDescription = True
         Else
             ' The coordinates are relative to whichever control raised the event. The same X and Y
-            ' coming from a different checkbox therefore also counts as unchanged.
+            ' coming from a different checkbox therefore also counts as unchanged; SetDelayedHint
+            ' then goes by the hint text.
             If l = X And m = Y Then
                 ShowDescription = False
             Else
