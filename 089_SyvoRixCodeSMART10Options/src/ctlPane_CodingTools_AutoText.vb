@@ -395,4 +395,12 @@ Friend Class ctlPane_CodingTools_AutoText
     ByVal e As System.Windows.Forms.MouseEventArgs) Handles RadioButton2.MouseMove
         SetDelayedHint(e.X, e.Y, sHintRB2)
     End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
 End Class
