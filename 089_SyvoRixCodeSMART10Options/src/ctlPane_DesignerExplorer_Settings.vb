@@ -171,5 +171,13 @@ Friend Partial Class ctlPane_DesignerExplorer_Settings
         ' -1, -1 bypasses the position check.
         ClearDescription(-1, -1)
     End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
 #End Region
 End Class
