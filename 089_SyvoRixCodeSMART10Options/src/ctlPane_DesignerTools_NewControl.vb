@@ -179,5 +179,13 @@ Friend Class ctlPane_DesignerTools_NewControl
         ClearDescription(-1, -1)
     End Sub
 
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
+
 #End Region
 End Class
