@@ -175,6 +175,14 @@ Public Class ctlPane_Interface_Font
         Call Me.SetDelayedHint(e.X, e.Y, sHintradResults)
     End Sub
 
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
+
 #End Region
 
 End Class
