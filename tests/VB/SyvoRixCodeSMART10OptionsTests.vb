@@ -218,6 +218,15 @@ Public Class SyvoRixCodeSMART10OptionsTests
         oDbServer.Release()
     End Sub
 
+    <Fact>
+    Public Sub OKKeepsTheDebugTraceSettingApartFromLogging()
+        m_oHKCU.SaveSetting("General", "Logging", 1)
+        m_oHKCU.SaveSetting("General", "DebugLog", 0)
+        RunOptions(Sub(f) Find(Of Button)(f, "cmdOK").PerformClick())
+
+        Assert.Equal(0, CInt(m_oHKCU.GetSetting("General", "DebugLog", -1)))
+    End Sub
+
     ''' <summary>Selects the pane in the categories tree, as a click on it does.</summary>
     Private Shared Sub ShowPane(ByVal oForm As Form, ByVal sTag As String)
         Dim tv = Find(Of TreeView)(oForm, "tv")
