@@ -227,6 +227,27 @@ Public Class SyvoRixCodeSMART10OptionsTests
         Assert.Equal(0, CInt(m_oHKCU.GetSetting("General", "DebugLog", -1)))
     End Sub
 
+    <Fact>
+    Public Sub AnUpdateIntervalTooLargeForAnIntegerIsResetOnLeavingTheBox()
+        Dim sInterval As String = ""
+        Dim oError As Exception = Nothing
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_General_Offline")
+                       Dim txtAutoSave = Find(Of TextBox)(f, "txtAutoSave")
+                       f.ActiveControl = txtAutoSave
+                       txtAutoSave.Text = "99999999999"
+                       Try
+                           f.ActiveControl = Find(Of CheckBox)(f, "chkAskFor")
+                       Catch ex As Exception
+                           oError = ex
+                       End Try
+                       sInterval = txtAutoSave.Text
+                   End Sub)
+
+        Assert.Null(oError)
+        Assert.Equal("48", sInterval)
+    End Sub
+
     ''' <summary>Selects the pane in the categories tree, as a click on it does.</summary>
     Private Shared Sub ShowPane(ByVal oForm As Form, ByVal sTag As String)
         Dim tv = Find(Of TreeView)(oForm, "tv")
