@@ -221,4 +221,12 @@ Friend Class ctlPane_General_ErrorReporting
         SetHintVariables()
         ClearDescription(-1, -1)  ' Show generic text in the hint panel
     End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
 End Class
