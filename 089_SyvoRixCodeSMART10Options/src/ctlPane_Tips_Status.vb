@@ -139,6 +139,14 @@ Friend Class ctlPane_Tips_Status
         Call SetHintVariables()
         Call ClearDescription(-1, -1)
     End Sub
+
+    Private Sub Me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If oTmrDelayedHint IsNot Nothing Then
+            oTmrDelayedHint.Stop()
+            oTmrDelayedHint.Dispose()
+            oTmrDelayedHint = Nothing
+        End If
+    End Sub
 #End Region
 
 #End Region
