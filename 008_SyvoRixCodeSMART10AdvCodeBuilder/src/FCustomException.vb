@@ -557,8 +557,11 @@ Partial Friend Class FCustomException
         Dim iPos As Integer
         Dim lstResult As ListBox = New ListBox
 
-        ' With no active type the result is empty. It is returned before the dialog's own fields
-        ' are copied.
+        For iPos = 0 To lstFields.Items.Count - 1
+            lstResult.Items.Add(lstFields.Items(iPos))
+        Next
+
+        ' With no active type only the dialog's own fields are listed.
         If m_CodeType Is Nothing Then
             Return lstResult
         End If
@@ -573,10 +576,6 @@ Partial Friend Class FCustomException
                     lstResult.Items.Add(oElement.Name & ":  ")
                 End If
             End If
-        Next
-
-        For iPos = 0 To lstFields.Items.Count - 1
-            lstResult.Items.Add(lstFields.Items(iPos))
         Next
 
         FieldsList = lstResult
