@@ -1405,8 +1405,8 @@ Friend Class FCustomException
 
 
     ''' <summary>
-    ''' Names FAddFields must not reuse: the non-constant fields of the containing type, then the
-    ''' fields already in the list. Without a containing type the list is returned empty.
+    ''' Names FAddFields must not reuse: the fields already in the list, then the non-constant
+    ''' fields of the containing type. Without a containing type only the list's fields are returned.
     ''' </summary>
     Private Function FieldsList() As ListBox
 
@@ -1417,11 +1417,16 @@ Friend Class FCustomException
         Dim component As EnvDTE.CodeElement
         Dim lst As ListBox = New ListBox()
 
+        ' First, the other fields already added
+        For i As Integer = 0 To lstFields.Items.Count - 1
+            lst.Items.Add(lstFields.Items(i))
+        Next
+
         If m_CodeType Is Nothing Then
             Return lst
         End If
 
-        ' First, get the variables of the containing type
+        ' Then, get the variables of the containing type
         For Each component In m_CodeType.Members
             If TypeOf component Is EnvDTE.CodeVariable Then
                 Dim member As EnvDTE.CodeVariable = CType(component, EnvDTE.CodeVariable)
@@ -1431,11 +1436,6 @@ Friend Class FCustomException
                     lst.Items.Add(component.Name & ":  ")
                 End If
             End If
-        Next
-
-        ' Now, add the other fields
-        For i As Integer = 0 To lstFields.Items.Count - 1
-            lst.Items.Add(lstFields.Items(i))
         Next
 
         Return lst
