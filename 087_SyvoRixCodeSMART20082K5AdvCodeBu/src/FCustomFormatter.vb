@@ -827,9 +827,8 @@ Friend Class FCustomFormatter
             ' InputBox returns an empty string when cancelled, which ends here.
             If sType.Length = 0 Then Return
 
-            ' The duplicate test matches case exactly and covers only the available list, not
-            ' types already moved to lstTypes.
-            If Me.lstAvailableTypes.Items.IndexOf(sType) >= 0 Then
+            ' The duplicate test matches case exactly and covers the types in both lists.
+            If m_oFormCollection.Contains(sType) Then
                 MsgBox("Type already exists.")
                 Return
             End If
