@@ -857,10 +857,8 @@ Partial Friend Class FCustomFormatter
             ' InputBox returns "" both on Cancel and on empty input. Both leave without changes.
             strTestType = InputBox("Add new type:", "CodeSMART", "")
             If strTestType.Length = 0 Then Exit Sub
-            ' IndexOf matches exact text, and only in lstAvailableTypes. A name that is currently
-            ' in lstTypes is not found here. m_oFormCollection.Add then rejects the duplicate key,
-            ' and the exception is reported.
-            If lstAvailableTypes.Items.IndexOf(strTestType) >= 0 Then
+            ' Contains matches exact text, in both lists: m_oFormCollection holds every type shown.
+            If m_oFormCollection.Contains(strTestType) Then
                 MsgBox("Type already exists.", )
                 Exit Sub
             End If
