@@ -769,10 +769,8 @@ Partial Friend Class FCustomFormatter
             ' here.
             If sEntry.Length = 0 Then Exit Sub
 
-            ' An exact-text check against the available list only. A name that currently sits
-            ' only in "Types to format" passes this check; the collection Add below then
-            ' throws on the duplicate key, the catch reports it, and nothing is added.
-            If lstAvailableTypes.Items.IndexOf(sEntry) >= 0 Then
+            ' An exact-text check against the types of both lists, which the collection holds.
+            If m_oFormCollection.Contains(sEntry) Then
                 MsgBox("Type already exists.")
                 Exit Sub
             End If
