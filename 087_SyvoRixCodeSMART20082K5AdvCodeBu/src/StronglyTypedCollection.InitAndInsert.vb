@@ -298,7 +298,7 @@ Partial Friend Class StronglyTypedCollection
 			m_sCode = ""
 		End If
 
-		cmdInsert.Enabled = bOK And m_bDocumentOK
+		cmdInsert.Enabled = bOK And m_bDocumentOK And Not m_bReadOnly
 
 		CheckValidations()
 
