@@ -301,9 +301,9 @@ Partial Friend Class StronglyTypedCollection
             m_sCode = ""
         End If
 
-        ' m_bDocumentOK is fixed in Init, so an unusable document keeps Insert disabled whatever
-        ' is typed.
-        cmdInsert.Enabled = bOK And m_bDocumentOK
+        ' m_bDocumentOK and m_bReadOnly are fixed in Init, so an unusable or read-only document
+        ' keeps Insert disabled whatever is typed.
+        cmdInsert.Enabled = bOK And m_bDocumentOK And Not m_bReadOnly
 
         ' Every edit also refreshes the enabled state of the override checkboxes.
         CheckValidations()
