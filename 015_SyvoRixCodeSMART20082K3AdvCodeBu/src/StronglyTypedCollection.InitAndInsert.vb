@@ -232,7 +232,7 @@ Partial Friend Class StronglyTypedCollection
 		If bEntriesAreValid = False Then
 			m_sCode = ""
 		End If
-		cmdInsert.Enabled = bEntriesAreValid And m_bDocumentOK
+		cmdInsert.Enabled = bEntriesAreValid And m_bDocumentOK And Not m_bReadOnly
 		CheckValidations()
 		Return bEntriesAreValid
 	End Function
