@@ -399,7 +399,7 @@ Friend Class FCommonObjOps
             oTextSelection.ActivePoint.TryToShow()
 
         Catch ex As Exception
-            ' If the insertion fails, then no error, just don't move the cursor
+            Utils.ExceptionMessage("Exception while inserting the generated code.", ex)
         Finally
             m_dteMain.UndoContext.Close()
         End Try
