@@ -422,4 +422,37 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
         Assert.Equal({"}", "}", "}", "}"}, asLines.Skip(asLines.Length - 4))
     End Sub
 
+    <Fact>
+    Public Sub CustomExceptionOutsideAClassRefusesAFieldAddedTwice()
+        ' The caret in the namespace, outside every class: the exception class goes in there.
+        Dim abStillOpen As New List(Of Boolean)
+        Dim sText As String = RunBuilder("Shop.vb", _
+            "Namespace Shop" & vbCrLf & "    Public Class Customer" & vbCrLf & "    End Class" & vbCrLf & "|" & vbCrLf & "End Namespace" & vbCrLf, _
+            New Dictionary(Of String, Action(Of Form)) From { _
+                {"FCustomException", Sub(frm)
+                                         Find(Of TextBox)(frm, "txtClassName").Text = "OrderException"
+                                         Find(Of CheckBox)(frm, "chkFields").Checked = True
+                                         ' A field added before, as the add button lists it.
+                                         Find(Of ListBox)(frm, "lstFields").Items.Add("OrderId : Integer")
+                                         Find(Of Button)(frm, "cmdAdd").PerformClick()
+                                         Find(Of CheckBox)(frm, "chkSerialization").Checked = False
+                                         Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                                         Find(Of Button)(frm, "btnInsert").PerformClick()
+                                     End Sub}, _
+                {"FAddFields", Sub(frm)
+                                   Find(Of TextBox)(frm, "txtName").Text = "OrderId"
+                                   Find(Of ComboBox)(frm, "cmbDataType").SelectedItem = "Integer"
+                                   Find(Of Button)(frm, "cmdOK").PerformClick()
+                                   abStillOpen.Add(frm.Visible)
+                                   If frm.Visible Then Find(Of Button)(frm, "cmdCancel").PerformClick()
+                               End Sub}}, _
+            Sub(oEngine) oEngine.InsertCustomExceptionClass())
+        ' The name already added is refused and the window stays open; the class gets the field once.
+        Assert.Equal({True}, abStillOpen)
+        Assert.Equal({"The current class already contains a definition for ""OrderId""." & Environment.NewLine & "You must use a different name."}, m_asMessages)
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Contains("Public Class OrderException", asLines)
+        Assert.Equal(1, asLines.Count(Function(l) l = "Private m_iOrderId As  Integer"))
+    End Sub
+
 End Class
