@@ -537,4 +537,23 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
         Assert.EndsWith("#End Region" & vbLf & vbLf & "    End Class" & vbLf & "End Namespace" & vbLf, sText)
     End Sub
 
+    <Fact>
+    Public Sub StronglyTypedCollectionLeavesAReadOnlyDocumentAsItWas()
+        Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
+        oIde.Dte.ActiveDocument.ReadOnly = True
+        Dim abInsertEnabled As New List(Of Boolean)
+        Dim aMessages As List(Of String) = WhenShown("StronglyTypedCollection",
+            Sub(f)
+                Control(Of TextBox)(f, "txtBaseName").Text = "Order"
+                abInsertEnabled.Add(Control(Of Button)(f, "cmdInsert").Enabled)
+                If abInsertEnabled(0) Then Control(Of Button)(f, "cmdInsert").PerformClick() Else Control(Of Button)(f, "cmdClose").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).InsertCollectionClass()
+
+        Assert.Empty(aMessages)
+        Assert.Equal({False}, abInsertEnabled)
+        Assert.Equal(S_CS_CLASS.Replace(vbCr, ""), oIde.ActiveText.Replace(vbCr, ""))
+    End Sub
+
 End Class
