@@ -1239,7 +1239,7 @@ Public Class NewControlSpyForm
             ' the two handlers call each other without end.
             m_bAllowChangingName = False
             Try
-                txtText.Text = GetTextFromName(m_sPrevText)
+                txtText.Text = GetTextFromName(txtName.Text.Trim)
             Catch ex As Exception
                 Call Utils.ExceptionMessage("Exception while changing the Text property.", ex)
             End Try
