@@ -458,11 +458,13 @@ Public Class CSortProcedures
             ' and Step5.
             SortCodeEL_Step0_BuildDirectiveList(Nothing, CodeEl, DirectiveList)
             SortCodeEL_Step1_BuildCodeElList(CodeEls, True, DirectiveList, NewOrderList, oOldOrderList)
-            Levels = SortCodeEL_Step2_BuildRegionList(Nothing, CodeEl, RegionList, NewOrderList, oOldOrderList, DirectiveList)
-            SortCodeEL_Step3_ModifyCodeElKeys(RegionList, NewOrderList, Levels)
-            SortCodeEL_Step4_AddRegionsToCodeEls(RegionList, NewOrderList)
-            SortCodeEL_Step5_DeleteCodeElsInOldOrder(TextDoc, oOldOrderList)
-            SortCodeEL_Step6_AddCodeElsInNewOrder(Nothing, CodeEl, NewOrderList, oOldOrderList)
+            If oOldOrderList.Count > 0 Then
+                Levels = SortCodeEL_Step2_BuildRegionList(Nothing, CodeEl, RegionList, NewOrderList, oOldOrderList, DirectiveList)
+                SortCodeEL_Step3_ModifyCodeElKeys(RegionList, NewOrderList, Levels)
+                SortCodeEL_Step4_AddRegionsToCodeEls(RegionList, NewOrderList)
+                SortCodeEL_Step5_DeleteCodeElsInOldOrder(TextDoc, oOldOrderList)
+                SortCodeEL_Step6_AddCodeElsInNewOrder(Nothing, CodeEl, NewOrderList, oOldOrderList)
+            End If
             NewOrderList = Nothing
             oOldOrderList = Nothing
             RegionList = Nothing
@@ -918,6 +920,8 @@ Public Class CSortProcedures
             ' m_iFirstLine is 0 unless SortDocument has set it.
             If tmpRegion.StartLine > m_iFirstLine Then
                 RegionList.Add(tmpRegion.StartLine, tmpRegion)
+            Else
+                slRegionStartToDelete.Remove(tmpRegion.EndLine - tmpRegion.LinesBeforeEndLine)
             End If
         Next
         ' Region directive ranges join the member ranges in OldOrderList here, so Step5 removes
