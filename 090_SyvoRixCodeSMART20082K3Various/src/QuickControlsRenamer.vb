@@ -123,6 +123,7 @@ Public Partial Class QuickControlsRenamer
                         ' again in the Finally block.
                         m_colControlNames = New Collection()
                         Call RenameControlsHelper()
+                        Call RenameInCode(docActive, m_oDesignerHost.RootComponent.Site.Name)
                     Catch
                         ' control exception
                     Finally
