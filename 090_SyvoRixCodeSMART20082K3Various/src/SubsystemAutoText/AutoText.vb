@@ -200,6 +200,7 @@ Namespace SubsystemAutoText
 				End Try
 
 				If Not (rsX Is Nothing) Then
+					Try
 					With rsX
 						If Not (.BOF And .EOF) Then .MoveFirst()
 						While Not .EOF
@@ -234,8 +235,10 @@ fldBreak:
 						End While
 					End With
 
+					Finally
 					rsX.Close()
 					rsX = Nothing
+					End Try
 				End If
 			End If
 		End Sub
@@ -428,7 +431,8 @@ ErrExit:
 				For i = 1 To KEYS_COUNT
 					' Indexes run from 1 to KEYS_COUNT to match the layout built in
 					' LoadAutoTextKeys.
-					If m_AutoTextKeys(2, i).Equals("1") AndAlso m_AutoTextKeys(1, i).Equals(sChar) Then
+					' Slots 3 and 4 hold Up and Down, which are never typed characters.
+					If i <> 3 AndAlso i <> 4 AndAlso m_AutoTextKeys(2, i).Equals("1") AndAlso m_AutoTextKeys(1, i).Equals(sChar) Then
 						bRet = True
 						GoTo ErrExit
 					End If
