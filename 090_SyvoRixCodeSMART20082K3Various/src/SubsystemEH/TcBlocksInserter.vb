@@ -52,6 +52,7 @@ Public Class TcBlocksInserter
 
         oMIF = oDTEX.GetCurrentMemberInfo(dteMain)
 
+        Try
         If (oMIF.IsValid) Then
             '----
             dteMain.UndoContext.Open("Insert try..catch block in member '" & oMIF.CodeElementObject.FullName & "'")
@@ -62,10 +63,13 @@ Public Class TcBlocksInserter
             '----
         End If
 
+        Finally
+        If dteMain.UndoContext.IsOpen Then dteMain.UndoContext.Close()
         '----
         Call oEnvSB.Clear()
         oEnvSB = Nothing
         '----
+        End Try
     End Sub
 #End Region
 
@@ -80,6 +84,7 @@ Public Class TcBlocksInserter
 
         oCIF = oDTEX.GetCurrentClassInfo(dteMain)
 
+        Try
         If (oCIF.IsValid) Then
             '----
             dteMain.UndoContext.Open("Insert try..catch blocks in class '" & oCIF.CodeElementObject.FullName & "'")
@@ -90,10 +95,13 @@ Public Class TcBlocksInserter
             '----
         End If
 
+        Finally
+        If dteMain.UndoContext.IsOpen Then dteMain.UndoContext.Close()
         '----
         Call oEnvSB.Clear()
         oEnvSB = Nothing
         '----
+        End Try
     End Sub
 #End Region
 
