@@ -45,6 +45,7 @@ Public Class TcBlocksInserter
         ' Increment on oEnvSB.
         oEnvSB.Init(dteMain, oDTESupport.MemberCount(SupportCode.eScopeX.SXMember, dteMain))
         oMInfo = oDTESupport.GetCurrentMemberInfo(dteMain)
+        Try
         If oMInfo.IsValid Then
             ' The whole insertion becomes one undo step. The context is opened only for a valid
             ' member and closed straight after.
@@ -52,8 +53,11 @@ Public Class TcBlocksInserter
             InsertInMember(oMInfo.CodeElementObject)
             dteMain.UndoContext.Close()
         End If
+        Finally
+        If dteMain.UndoContext.IsOpen Then dteMain.UndoContext.Close()
         oEnvSB.Clear()
         oEnvSB = Nothing
+        End Try
     End Sub
 
     Private Sub InsertInCurrentClass()
@@ -65,13 +69,17 @@ Public Class TcBlocksInserter
         oEnvSB = New CyvaTor.CEnvStatusBarClass
         oEnvSB.Init(dteMain, oDTESupport.MemberCount(SupportCode.eScopeX.SXClass, dteMain))
         oCInfo = oDTESupport.GetCurrentClassInfo(dteMain)
+        Try
         If oCInfo.IsValid Then
             dteMain.UndoContext.Open("Insert try..catch blocks in class '" & oCInfo.CodeElementObject.FullName & "'", False)
             InsertInClass(CType(oCInfo.CodeElementObject, EnvDTE.CodeClass))
             dteMain.UndoContext.Close()
         End If
+        Finally
+        If dteMain.UndoContext.IsOpen Then dteMain.UndoContext.Close()
         oEnvSB.Clear()
         oEnvSB = Nothing
+        End Try
     End Sub
 
     Private Sub InsertInCurrentComponent()
