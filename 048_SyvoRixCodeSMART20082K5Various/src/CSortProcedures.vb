@@ -2031,6 +2031,8 @@ Public Class CSortProcedures
       sr = RegionListFound(RegionListFound.GetKey(I))
       If sr.StartLine > m_iFirstLine Then
         RegionList.Add(sr.StartLine, sr)
+      Else
+        RegionListTemp.Remove(sr.EndLine - sr.LinesBeforeEndLine)
       End If
     Next
 
