@@ -105,6 +105,7 @@ Public Class QuickControlsRenamer
             ' The collection lives only for one pass and is released in Finally.
             m_colControlNames = New Collection
             RenameControlsHelper()
+            RenameInCode(docX, m_oDesignerHost.RootComponent.Site.Name)
         Catch
         Finally
             m_colControlNames = Nothing
