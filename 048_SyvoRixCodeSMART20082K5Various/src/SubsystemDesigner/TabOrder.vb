@@ -129,14 +129,21 @@ Public Class TabOrder
                             Catch
                                 sTypeName = ""
                             End Try
-                            ' Only the immediate parent's Left/Top is added, and not when the
-                            ' parent is the Form. For example, a button at (10,20) in a panel at
-                            ' (100,50) is listed at (110,70).
-                            If sTypeName.Length > 0 AndAlso _
-                                Not sTypeName.ToLower.Equals("system.windows.forms.form") Then
-                                iParentLeft = ctParent.Left
-                                iParentTop = ctParent.Top
-                            End If
+                            ' Every enclosing container's Left/Top is added, and not the
+                            ' Form's. For example, a button at (10,20) in a panel at (100,50) is
+                            ' listed at (110,70).
+                            Do While sTypeName.Length > 0 AndAlso _
+                                Not sTypeName.ToLower.Equals("system.windows.forms.form")
+                                iParentLeft += ctParent.Left
+                                iParentTop += ctParent.Top
+                                If ctParent Is m_DesX.RootComponent Then Exit Do
+                                ctParent = ctParent.Parent
+                                Try
+                                    sTypeName = System.ComponentModel.TypeDescriptor.GetClassName(ctParent)
+                                Catch
+                                    sTypeName = ""
+                                End Try
+                            Loop
                         Catch
                         End Try
                         If oDHelper.IsPropertyBrowsable(asst, "TabIndex") = 1 Then
