@@ -118,7 +118,11 @@ Public Class HotKey
                     End If
                 End If
             Catch eX As Exception
-                ' Ignore
+                If Me.m_DesX Is Nothing = False Then
+                    MsgBox(eX.Message, MsgBoxStyle.Exclamation, "CodeSMART")
+                    Me.ShutDown()
+                    Exit Sub
+                End If
             End Try
             ' Also reached when GetDesignerHost throws, since that exception is swallowed above.
             If Me.m_DesX Is Nothing Then
