@@ -1560,12 +1560,14 @@ Private Sub SortCodeEL(ByVal CodeEl As CodeElement, _
         SortCodeEL_Step0_BuildDirectiveList(Nothing, CodeEl, Directives)
 
         SortCodeEL_Step1_BuildCodeElList(Members, True, Directives, NewOrderList, OldOrderList)
-        LevelsOfRegions = SortCodeEL_Step2_BuildRegionList(Nothing, CodeEl, RegionList, NewOrderList, OldOrderList, Directives)
-        SortCodeEL_Step3_ModifyCodeElKeys(RegionList, NewOrderList, LevelsOfRegions)
-        SortCodeEL_Step4_AddRegionsToCodeEls(RegionList, NewOrderList)
+        If OldOrderList.Count > 0 Then
+            LevelsOfRegions = SortCodeEL_Step2_BuildRegionList(Nothing, CodeEl, RegionList, NewOrderList, OldOrderList, Directives)
+            SortCodeEL_Step3_ModifyCodeElKeys(RegionList, NewOrderList, LevelsOfRegions)
+            SortCodeEL_Step4_AddRegionsToCodeEls(RegionList, NewOrderList)
 
-        SortCodeEL_Step5_DeleteCodeElsInOldOrder(TextDoc, OldOrderList)
-        SortCodeEL_Step6_AddCodeElsInNewOrder(Nothing, CodeEl, NewOrderList, OldOrderList)
+            SortCodeEL_Step5_DeleteCodeElsInOldOrder(TextDoc, OldOrderList)
+            SortCodeEL_Step6_AddCodeElsInNewOrder(Nothing, CodeEl, NewOrderList, OldOrderList)
+        End If
 
         NewOrderList = Nothing
         OldOrderList = Nothing
@@ -2097,7 +2099,7 @@ BACK:
 
         ' Only regions starting below m_iFirstLine are rebuilt; earlier ones are left in the
         ' text.
-        If REg.StartLine > m_iFirstLine Then RegionList.Add(REg.StartLine, REg)
+        If REg.StartLine > m_iFirstLine Then RegionList.Add(REg.StartLine, REg) Else ToDeleteList.Remove(REg.EndLine - REg.LinesBeforeEndLine)
     Next
 
     ' Directive spans join OldOrderList only after the gap scan, because the scan indexes
