@@ -197,6 +197,7 @@ Public Class QuickControlsRenamer
                 '//Make sure we re-generate the collection that holds the list of renamed controls
                 m_colControlNames = New Collection
                 Call RenameControlsHelper()
+                Call RenameInCode(DocX, m_oDesignerHost.RootComponent.Site.Name)
             Catch
             Finally
                 '//Release the allocated object
