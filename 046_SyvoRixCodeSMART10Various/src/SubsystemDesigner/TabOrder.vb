@@ -122,21 +122,27 @@ Public Class TabOrder
                 If Not oDesignerHelper.HasProperty(oComponent, "TabIndex") Then Continue For
                 ' keep full left top counts
                 Try
-                    ' Only the immediate parent's Left/Top is added, and not when the parent is
-                    ' the form. For example, a button at (10,5) inside a group box at (20,40) is
-                    ' listed at (30,45).
+                    ' Every enclosing container's Left/Top is added, and not the form's. For
+                    ' example, a button at (10,5) inside a group box at (20,40) is listed at
+                    ' (30,45).
                     oCol = CType(oComponent, Control).Parent
                     Try
                         sControl = System.ComponentModel.TypeDescriptor.GetClassName(oCol)
                     Catch
                         sControl = ""
                     End Try
-                    If sControl.Length > 0 Then
-                        If Not sControl.ToLower.Equals("system.windows.forms.form") Then
-                            lAddLeft = (oCol).Left
-                            lAddTop = (oCol).Top
-                        End If
-                    End If
+                    Do While sControl.Length > 0
+                        If sControl.ToLower.Equals("system.windows.forms.form") Then Exit Do
+                        lAddLeft += (oCol).Left
+                        lAddTop += (oCol).Top
+                        If oCol Is m_DesX.RootComponent Then Exit Do
+                        oCol = oCol.Parent
+                        Try
+                            sControl = System.ComponentModel.TypeDescriptor.GetClassName(oCol)
+                        Catch
+                            sControl = ""
+                        End Try
+                    Loop
 
                 Catch
                 End Try
