@@ -68,13 +68,13 @@ Public Class HotKey
 #Region " "
 
     Public Sub ShutDown()
-        ' This only acts once SetHotKey has created the dialog. Clearing m_DesX lets a later
+        ' The dialog is shut only once SetHotKey has created it. Clearing m_DesX lets a later
         ' SetHotKey call build it again.
         If (Not oHotKey Is Nothing) Then
             oHotKey.Shutdown()
             oHotKey = Nothing
-            m_DesX = Nothing
         End If
+        m_DesX = Nothing
     End Sub
 
 
@@ -153,7 +153,12 @@ Public Class HotKey
                         Exit Sub
                     End If
                 End If
-            Catch
+            Catch ex As Exception
+                If Not (m_DesX Is Nothing) Then
+                    MsgBox(ex.Message, MsgBoxStyle.Exclamation, "CodeSMART")
+                    ShutDown()
+                    Exit Sub
+                End If
             End Try
             If m_DesX Is Nothing Then
                 MsgBox("A designer window must be active when using this tool.", MsgBoxStyle.Information, "CodeSMART")
