@@ -238,6 +238,22 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
         Assert.Equal(sText, ide.ActiveText)
     End Sub
 
+    <Fact>
+    Public Sub SortProceduresKeepTheEndOfARegionThatOpensInTheHeader()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Class1.vb", "#Region ""Types""" & vbCrLf & "Public Class Class1" & vbCrLf & "    Public Sub Zeta()" & vbCrLf & "    End Sub" & vbCrLf & vbCrLf &
+                          "    Public Sub Alpha()" & vbCrLf & "    End Sub" & vbCrLf & "End Class" & vbCrLf & "#End Region" & vbCrLf)
+        Answer("SortProcedures", Sub(f)
+                                     Find(Of ComboBox)(f, "cboScope").SelectedIndex = 1
+                                     Find(Of Button)(f, "cmdOK").PerformClick()
+                                 End Sub)
+        Dim oSorter As New CSortProcedures(ide.Dte, Nothing, New Settings, New Settings, Nothing, Nothing, Nothing)
+        oSorter.GetOptions()
+
+        Assert.Equal({"#Region ""Types""", "Public Class Class1", "    Public Sub Alpha()", "    End Sub", "    Public Sub Zeta()", "    End Sub", "End Class", "#End Region"},
+                     ide.ActiveText.Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries))
+    End Sub
+
     ''' <summary>
     ''' The names of four controls of a designer's form after the quick renamer's dialog is answered with the button.
     ''' </summary>
@@ -272,6 +288,25 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
     <Fact>
     Public Sub QuickControlsRenamerCancelledRenamesNothing()
         Assert.Equal({"Button1", "Label1", "Label2", "TextBox1"}, RenameOnDesigner("btnCancel"))
+    End Sub
+
+    <Fact>
+    Public Sub QuickControlsRenamerRenamesTheControlsInTheFormsCodeToo()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "    Inherits System.Windows.Forms.Form" & vbCrLf &
+                          "    Friend WithEvents Button1 As System.Windows.Forms.Button" & vbCrLf & "    Private Sub InitializeComponent()" & vbCrLf &
+                          "        Me.Button1 = New System.Windows.Forms.Button()" & vbCrLf & "        Me.Button1.Text = ""&Save as file...""" & vbCrLf &
+                          "        Me.Controls.Add(Me.Button1)" & vbCrLf & "    End Sub" & vbCrLf &
+                          "    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click" & vbCrLf &
+                          "        Button1.Enabled = False" & vbCrLf & "    End Sub" & vbCrLf & "End Class" & vbCrLf)
+        Dim wndDesigner As EnvDTE.Window = ide.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner)
+
+        Answer("QuickControlsRenamer", Sub(f) Find(Of Button)(f, "btnRename").PerformClick())
+        Dim oRenamer As New QuickControlsRenamer(ide.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing, wndDesigner, 0)
+        oRenamer.RenameControls()
+        ' The form's code names the control by its new name, so it still compiles.
+        Assert.Contains("Handles btnSave_As.Click", ide.ActiveText)
+        Assert.Contains("        btnSave_As.Enabled = False", ide.ActiveText)
     End Sub
 
     <Fact>
