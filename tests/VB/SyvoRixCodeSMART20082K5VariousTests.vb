@@ -139,6 +139,24 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
         ' Two words at most, in title case, after the prefix of the control's type; a name taken gets a number.
         Assert.Equal({"btnSave_As", "lblFirst_Name", "lblFirst_Name1"}, aControls.Select(Function(c) c.Site.Name).ToArray())
     End Sub
+    <Fact>
+    Public Sub QuickControlsRenamerRenamesTheControlsInTheFormsCodeToo()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "    Inherits System.Windows.Forms.Form" & vbCrLf &
+                          "    Friend WithEvents Button1 As System.Windows.Forms.Button" & vbCrLf & "    Private Sub InitializeComponent()" & vbCrLf &
+                          "        Me.Button1 = New System.Windows.Forms.Button()" & vbCrLf & "        Me.Button1.Text = ""&Save as file...""" & vbCrLf &
+                          "        Me.Controls.Add(Me.Button1)" & vbCrLf & "    End Sub" & vbCrLf &
+                          "    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click" & vbCrLf &
+                          "        Button1.Enabled = False" & vbCrLf & "    End Sub" & vbCrLf & "End Class" & vbCrLf)
+        Dim wndDesigner As EnvDTE.Window = ide.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner)
+
+        Using tmrAnswer = Answer("QuickControlsRenamer", Sub(f) CType(f.Controls.Find("btnRename", True)(0), Button).PerformClick())
+            Call New QuickControlsRenamer(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, NewDbServer(), Nothing, wndDesigner, 0).RenameControls()
+        End Using
+        ' The form's code names the control by its new name, so it still compiles.
+        Assert.Contains("Handles btnSave_As.Click", ide.ActiveText)
+        Assert.Contains("        btnSave_As.Enabled = False", ide.ActiveText)
+    End Sub
+
     ''' <summary>
     ''' Acts on the next modal dialog of the name (or caption, as a message box's) once it shows (its modal loop runs the timer), and closes it if it is
     ''' still open.
@@ -221,6 +239,24 @@ Public Class SyvoRixCodeSMART20082K5VariousTests
         End Using
 
         Assert.Equal("Public Class Alpha" & vbCrLf & "End Class" & vbCrLf & "Public Class Zeta" & vbCrLf & "End Class" & vbCrLf, ide.ActiveText)
+    End Sub
+
+    <Fact>
+    Public Sub SortProceduresKeepTheEndOfARegionThatOpensInTheHeader()
+        Dim ide = OpenIde("Class1.vb", "#Region ""Types""" & vbCrLf & "Public Class Class1" & vbCrLf & _
+                          "    Public Sub Zeta()" & vbCrLf & "    End Sub" & vbCrLf & vbCrLf & _
+                          "    Public Sub Alpha()" & vbCrLf & "    End Sub" & vbCrLf & _
+                          "End Class" & vbCrLf & "#End Region" & vbCrLf)
+        ide.MoveTo(3, 10)
+        Using tmrAnswer = Answer("SortProcedures", Sub(f)
+                                                       CType(f.Controls("cboScope"), ComboBox).SelectedIndex = 1
+                                                       CType(f.Controls("cmdOK"), Button).PerformClick()
+                                                   End Sub)
+            Call New CSortProcedures(CType(ide.Dte, EnvDTE.DTE), Nothing, m_oSettings, m_oSettings, Nothing, Nothing, Nothing, Nothing).GetOptions()
+        End Using
+
+        Assert.Equal({"#Region ""Types""", "Public Class Class1", "    Public Sub Alpha()", "    End Sub", "    Public Sub Zeta()", "    End Sub", "End Class", "#End Region"},
+                     ide.ActiveText.Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries))
     End Sub
 
     Private Function Setting(ByVal sSection As String, ByVal sKey As String) As Integer
