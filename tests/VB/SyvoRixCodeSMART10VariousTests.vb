@@ -423,6 +423,25 @@ Public Class SyvoRixCodeSMART10VariousTests
         Assert.Equal({"btnSave_As", "lblFirst_Name", "lblFirst_Name1", "TextBox1"}, aControls.Select(Function(c) c.Site.Name).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub QuickControlsRenamerRenamesTheControlsInTheFormsCodeToo()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Form1.vb", "Public Class Form1" & vbCrLf & "    Inherits System.Windows.Forms.Form" & vbCrLf &
+                          "    Friend WithEvents Button1 As System.Windows.Forms.Button" & vbCrLf & "    Private Sub InitializeComponent()" & vbCrLf &
+                          "        Me.Button1 = New System.Windows.Forms.Button()" & vbCrLf & "        Me.Button1.Text = ""&Save as file...""" & vbCrLf &
+                          "        Me.Controls.Add(Me.Button1)" & vbCrLf & "    End Sub" & vbCrLf &
+                          "    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click" & vbCrLf &
+                          "        Button1.Enabled = False" & vbCrLf & "    End Sub" & vbCrLf & "End Class" & vbCrLf)
+        Dim wndDesigner As EnvDTE.Window = ide.Dte.ActiveDocument.ProjectItem.Open(EnvDTE.Constants.vsViewKindDesigner)
+
+        Answer("QuickControlsRenamer", Sub(f) Click(f, "btnRename"))
+        Dim oRenamer As New QuickControlsRenamer(ide.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing, wndDesigner, 0)
+        oRenamer.RenameControls()
+        ' The form's code names the control by its new name, so it still compiles.
+        Assert.Contains("Handles btnSave_As.Click", ide.ActiveText)
+        Assert.Contains("        btnSave_As.Enabled = False", ide.ActiveText)
+    End Sub
+
     ''' <summary>
     ''' Acts on the next dialog of the name (or caption, as a message box's) once it shows (its modal loop runs the
     ''' timer), and closes it if it is still open.
