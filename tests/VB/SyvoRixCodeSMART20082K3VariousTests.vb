@@ -254,6 +254,27 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
                      ide.ActiveText.Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries))
     End Sub
 
+    <Fact>
+    Public Sub SortProceduresSortTheNestedClassOfAClassWhoseMembersAllLieInAnIfBlock()
+        ComStandIns.ComStandIns.Register()
+        Dim ide = OpenIde("Class1.vb", "Public Class Class1" & vbCrLf & "#If True Then" & vbCrLf & "    Public Class Inner" & vbCrLf &
+                          "        Public Sub Zeta()" & vbCrLf & "        End Sub" & vbCrLf & vbCrLf & "        Public Sub Alpha()" & vbCrLf & "        End Sub" & vbCrLf &
+                          "    End Class" & vbCrLf & "#End If" & vbCrLf & "End Class" & vbCrLf)
+        Answer("SortProcedures", Sub(f)
+                                     Find(Of ComboBox)(f, "cboScope").SelectedIndex = 1
+                                     Find(Of Button)(f, "cmdOK").PerformClick()
+                                 End Sub)
+        Dim bErrorShown As Boolean = False
+        Answer("CodeSMART", Sub(f) bErrorShown = True)
+        Dim oSorter As New CSortProcedures(ide.Dte, Nothing, New Settings, New Settings, Nothing, Nothing, Nothing)
+        oSorter.GetOptions()
+
+        Assert.False(bErrorShown)
+        ' Inner's members are sorted (the line indents are the formatter's).
+        Assert.Equal({"Public Class Class1", "#If True Then", "Public Class Inner", "Public Sub Alpha()", "End Sub", "Public Sub Zeta()", "End Sub", "End Class", "#End If", "End Class"},
+                     ide.ActiveText.Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Trim()).ToArray())
+    End Sub
+
     ''' <summary>
     ''' The names of four controls of a designer's form after the quick renamer's dialog is answered with the button.
     ''' </summary>
