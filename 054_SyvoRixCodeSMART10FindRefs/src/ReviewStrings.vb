@@ -52,7 +52,10 @@ Public Class ReviewStrings
     Public Function HandleCommand(ByVal CmdName As String) As Boolean
         Select Case CmdName
             Case S_REVSTR_REG_KEY
-                m_oRevStrCOM.ExecuteCommand(ERevStrCommands.NewSearch)
+                If m_oRevStrCOM Is Nothing Then CreateWindow()
+                If m_oRevStrCOM IsNot Nothing Then
+                    m_oRevStrCOM.ExecuteCommand(ERevStrCommands.NewSearch)
+                End If
             Case "ResultPane_BrowseInCode"
                 m_oRevStrCOM.ExecuteCommand(ERevStrCommands.BrowseInCode)
             Case "ResultPane_Clear"
