@@ -28,11 +28,13 @@ Public Class ReviewStrings
 
 	'command handler
 	Public Function HandleCommand(ByVal CmdName As String) As Boolean
-		' Requires CreateWindow to have set m_oRevStrCOM, because no branch here checks it for
-		' Nothing. Returns False only for names this pane does not handle, so the caller can
-		' offer them elsewhere.
+		' The result pane commands require CreateWindow to have set m_oRevStrCOM; the menu
+		' command creates it when missing. Returns False only for names this pane does not
+		' handle, so the caller can offer them elsewhere.
 		Select Case CmdName
-			Case S_REVSTR_REG_KEY : m_oRevStrCOM.ExecuteCommand(CType(ERevStrCommands.NewSearch, Integer))
+			Case S_REVSTR_REG_KEY
+				If m_oRevStrCOM Is Nothing Then CreateWindow()
+				If Not m_oRevStrCOM Is Nothing Then m_oRevStrCOM.ExecuteCommand(CType(ERevStrCommands.NewSearch, Integer))
 			Case "ResultPane_BrowseInCode" : m_oRevStrCOM.ExecuteCommand(CType(ERevStrCommands.BrowseInCode, Integer))
 			Case "ResultPane_Clear" : m_oRevStrCOM.ExecuteCommand(CType(ERevStrCommands.Clear, Integer))
 			Case "ResultPane_GroupBy" : m_oRevStrCOM.ExecuteCommand(CType(ERevStrCommands.GroupBy, Integer))
