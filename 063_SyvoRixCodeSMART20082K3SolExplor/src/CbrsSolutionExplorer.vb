@@ -518,8 +518,8 @@ Friend Class CbrsSolutionExplorer
       strItem = CmbUtils.GetCommandNameFromControl(m_dteMain, m_addInMain, cbcControl)
       Select Case (strItem)
         Case "CodeExp_ViewCode"
-          ' View Code is hidden only for a non-node with NodeType 2.
-          cbcControl.Visible = (bIsNode Or (NodeType <> 2))
+          ' View Code shows only for a node whose NodeType is not 2, as Select In Tree below.
+          cbcControl.Visible = (bIsNode And (NodeType <> 2))
         Case "CodeExp_SelectInTree"
           cbcControl.Visible = (bIsNode And (NodeType <> 2))
         Case "CodeExp_ClearNavi"
