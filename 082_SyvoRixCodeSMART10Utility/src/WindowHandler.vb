@@ -110,6 +110,7 @@ Public Class WindowHandler
 
     Public ReadOnly Property ActiveWindow() As EnvDTE.Window
         Get
+            If m_wndActiveWindow Is Nothing Then LookForLastEditorWindow()
             Return (m_wndActiveWindow)
         End Get
     End Property
