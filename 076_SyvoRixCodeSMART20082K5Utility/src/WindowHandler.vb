@@ -104,6 +104,7 @@ Public Class WindowHandler
 
     Public ReadOnly Property ActiveWindow() As Window
         Get
+            If m_wndActiveWindow Is Nothing Then LookForLastEditorWindow()
             ActiveWindow = m_wndActiveWindow
         End Get
     End Property
