@@ -123,8 +123,8 @@ Public Class AppSettingsXml
 		' written through SaveSetting.
 		Section = LCase(Section)
 		Key = LCase(Key)
-		xmlnodeX = m_XmlDoc.SelectSingleNode("sections/section[@name='" & _
-			 Section & "']/key[@name='" & Key & "']")
+		xmlnodeX = m_XmlDoc.SelectSingleNode("sections/section[@name=" & _
+			 XPathLiteral(Section) & "]/key[@name=" & XPathLiteral(Key) & "]")
 
 		If Not xmlnodeX Is Nothing Then
 			' A key with no child nodes, such as one saved with an empty value, returns
@@ -457,14 +457,23 @@ Public Class AppSettingsXml
 
 		' An empty key selects the section node; otherwise the key node inside that section.
 		If Key.Length = 0 Then
-			nodeX = m_XmlDoc.SelectSingleNode("sections/section[@name='" + _
-				Section + "']")
+			nodeX = m_XmlDoc.SelectSingleNode("sections/section[@name=" + _
+				XPathLiteral(Section) + "]")
 		Else
-			nodeX = m_XmlDoc.SelectSingleNode("sections/section[@name='" + _
-				Section + "']/key[@name='" + Key + "']")
+			nodeX = m_XmlDoc.SelectSingleNode("sections/section[@name=" + _
+				XPathLiteral(Section) + "]/key[@name=" + XPathLiteral(Key) + "]")
 		End If
 
 		Return nodeX
+	End Function
+
+	''' <summary>
+	''' Quotes a section or key name for an XPath query, also when it holds an apostrophe.
+	''' </summary>
+	Private Function XPathLiteral(ByVal Text As String) As String
+		If Text.IndexOf("'"c) < 0 Then Return "'" & Text & "'"
+		If Text.IndexOf(""""c) < 0 Then Return """" & Text & """"
+		Return "concat('" & Text.Replace("'", "',""'"",'") & "')"
 	End Function
 
 End Class
