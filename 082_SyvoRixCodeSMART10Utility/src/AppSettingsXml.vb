@@ -106,7 +106,7 @@ Public Class AppSettingsXml
         Key = LCase$(Key)
 
         ' Select the node
-        xmlNodeX = Me.m_XmlDoc.SelectSingleNode("sections/section[@name='" & Section & "']/key[@name='" & Key & "']")
+        xmlNodeX = Me.m_XmlDoc.SelectSingleNode("sections/section[@name=" & XPathLiteral(Section) & "]/key[@name=" & XPathLiteral(Key) & "]")
 
         ' Set result only if node does exist and has children
         If Not xmlNodeX Is Nothing Then
@@ -120,8 +120,7 @@ Public Class AppSettingsXml
     End Function
 
     ''' <summary>
-    ''' Value is assigned as InnerXml, so it is parsed as markup. Literal &lt; or &amp; must arrive
-    ''' already escaped; "a &amp;amp; b" is stored and read back as "a &amp; b".
+    ''' Value is stored as plain text, so "a &amp; b" is stored and read back as "a &amp; b".
     ''' </summary>
     Public Sub SaveSetting(ByVal Section As String, ByVal Key As String, ByVal Value As String)
         ' ====================================================
@@ -197,7 +196,7 @@ Public Class AppSettingsXml
             ' putting the value, otherwise a simple text/plain node will be used
             ' and will raise an exception when the write method will write the
             ' node and then the value
-            xmlNodeX.InnerXml = Value
+            xmlNodeX.InnerText = Value
 
             ' Set again the xmlNodeX. Otherwise the node does not have children
             ' and the value is not inserted in the dom
@@ -210,12 +209,12 @@ Public Class AppSettingsXml
             ' Key does exist, but is the key value different than the old one?
             ' We have to avoid flagging xmlDoc as dirty if not required
             ' Since xmlNodeX has just one child node it's enough to test its value
-            If StrComp(xmlNodeX.InnerXml, Value) <> 0 Then
+            If StrComp(xmlNodeX.InnerText, Value) <> 0 Then
                 ' Key does exist, set its value
-                ' Setting InnerXml string updates the XmlDoc's internal state
-                xmlNodeX.InnerXml = Value
+                ' Setting InnerText string updates the XmlDoc's internal state
+                xmlNodeX.InnerText = Value
                 ' Only a changed value marks the document dirty. The comparison is case-sensitive
-                ' on the raw InnerXml, so "A" and "a" count as different.
+                ' on the text, so "A" and "a" count as different.
                 Me.m_bIsDirty = True
             End If
         End If
@@ -486,14 +485,20 @@ Public Class AppSettingsXml
     Private Function GetNodeFromName(ByVal Section As String, Optional ByVal Key As String = "") As XmlNode
         ' Find the Xml node 
         Dim xmlNodeX As XmlNode = Nothing
-        ' No case conversion happens here, so callers pass lowercased names. Names are placed
-        ' between single quotes in the XPath, so they must not contain a single quote.
+        ' No case conversion happens here, so callers pass lowercased names.
         If Key.Length = 0 Then
-            xmlNodeX = m_XmlDoc.SelectSingleNode("sections/section[@name='" & Section & "']")
+            xmlNodeX = m_XmlDoc.SelectSingleNode("sections/section[@name=" & XPathLiteral(Section) & "]")
         Else
-            xmlNodeX = m_XmlDoc.SelectSingleNode("sections/section[@name='" & Section & "']/key[@name='" & Key & "']")
+            xmlNodeX = m_XmlDoc.SelectSingleNode("sections/section[@name=" & XPathLiteral(Section) & "]/key[@name=" & XPathLiteral(Key) & "]")
         End If
         GetNodeFromName = xmlNodeX
+    End Function
+
+    ' quotes a section or key name for an XPath query, also when it holds an apostrophe
+    Private Function XPathLiteral(ByVal Text As String) As String
+        If Text.IndexOf("'"c) < 0 Then Return "'" & Text & "'"
+        If Text.IndexOf(""""c) < 0 Then Return """" & Text & """"
+        Return "concat('" & Text.Replace("'", "',""'"",'") & "')"
     End Function
 
 End Class
