@@ -55,6 +55,7 @@ Public Class Process
                 Return False
             End Try
             m_bDevEnv90 = Not RegKey Is Nothing
+            If Not RegKey Is Nothing Then RegKey.Close()
         End If
 
         If m_bDevEnv80 Then
@@ -68,6 +69,7 @@ Public Class Process
                 Return False
             End Try
             m_bDevEnv80 = Not RegKey Is Nothing
+            If Not RegKey Is Nothing Then RegKey.Close()
         End If
 
         Return True
@@ -104,6 +106,7 @@ Public Class Process
                 Catch
 
                 End Try
+                RegKey.Close()
             End If
         End If
 
@@ -145,22 +148,23 @@ Public Class Process
         Catch exc As Exception
             ExceptionMessage("Exception while creating the VS object. Will not be able to do the job.", exc)
         End Try
-        If dteMain Is Nothing Then Exit Sub
+        ' Without a session the cleanup is skipped, but the restore below still runs on repair.
+        If Not dteMain Is Nothing Then
+            ' Lets the form repaint the status text before the long COM work starts.
+            Application.DoEvents()
 
-        ' Lets the form repaint the status text before the long COM work starts.
-        Application.DoEvents()
+            'Remove CodeSMART 
+            RemoveCodeSMART_UI(dteMain, sDescriptiveVsVersion & " - ")
 
-        'Remove CodeSMART 
-        RemoveCodeSMART_UI(dteMain, sDescriptiveVsVersion & " - ")
+            frmX.UpdateStatus(sDescriptiveVsVersion & " - closing session...")
 
-        frmX.UpdateStatus(sDescriptiveVsVersion & " - closing session...")
+            'Close instance 
+            Try
+                dteMain.Quit()
+            Catch
 
-        'Close instance 
-        Try
-            dteMain.Quit()
-        Catch
-
-        End Try
+            End Try
+        End If
 
         'Reset state of addin
         If m_sArgs(2).Equals("/repair") AndAlso (Not RegKeyAddin Is Nothing) Then
@@ -172,6 +176,7 @@ Public Class Process
                 ExceptionMessage("Exception while writing to the registry. You will have to manually re-enable CodeSMART from the VS 'Add-in Manager'.", exc)
             End Try
         End If
+        If Not RegKeyAddin Is Nothing Then RegKeyAddin.Close()
     End Sub
 
     Private Sub RemoveCodeSMART_UI(ByVal dteMain As EnvDTE.DTE, ByVal StatusPart As String)
