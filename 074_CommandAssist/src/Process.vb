@@ -68,6 +68,7 @@ Public Class Process
             ' False here when neither registry view has the Setup key, so DoMain skips that
             ' version.
             m_bDevEnv10 = (oRoot IsNot Nothing)
+            If oRoot IsNot Nothing Then oRoot.Close()
         End If
         oRoot = Nothing
         If m_bDevEnv11 = True Then
@@ -85,6 +86,7 @@ Public Class Process
                 Return False
             End Try
             m_bDevEnv11 = (oRoot IsNot Nothing)
+            If oRoot IsNot Nothing Then oRoot.Close()
         End If
         oRoot = Nothing
         If m_bDevEnv12 = True Then
@@ -102,6 +104,7 @@ Public Class Process
                 Return False
             End Try
             m_bDevEnv12 = (oRoot IsNot Nothing)
+            If oRoot IsNot Nothing Then oRoot.Close()
         End If
         Return True
     End Function
@@ -140,6 +143,7 @@ Public Class Process
                     oBar.SetValue("Initialized", 0)
                 Catch
                 End Try
+                oBar.Close()
             End If
         End If
     End Sub
@@ -194,21 +198,22 @@ Public Class Process
         Catch oEx As Security.SecurityException
         Catch oEx As Exception
         End Try
-        ' A session that cannot be created skips this version silently. This return comes before
-        ' the restore below, so a LoadBehavior zeroed above stays 0.
-        If oDte Is Nothing Then Exit Sub
-        frmX.UpdateStatus(sDescriptiveVsVersion + " - session created")
+        ' A session that cannot be created skips this version's cleanup silently; the restore
+        ' below still runs, so a LoadBehavior zeroed above is set back on repair.
+        If oDte Is Nothing = False Then
+            frmX.UpdateStatus(sDescriptiveVsVersion + " - session created")
 
-        ' Remove CodeSMART commands from VS
-        RemoveCodeSMART_UI(oDte, sDescriptiveVsVersion + " - ")
+            ' Remove CodeSMART commands from VS
+            RemoveCodeSMART_UI(oDte, sDescriptiveVsVersion + " - ")
 
-        ' close instance
-        frmX.UpdateStatus(sDescriptiveVsVersion + " - closing session...")
-        Try
-            ' Quit errors are ignored so that the restore below still runs.
-            oDte.Quit()
-        Catch
-        End Try
+            ' close instance
+            frmX.UpdateStatus(sDescriptiveVsVersion + " - closing session...")
+            Try
+                ' Quit errors are ignored so that the restore below still runs.
+                oDte.Quit()
+            Catch
+            End Try
+        End If
 
         ' re-set the LoadBehavior to the value it had 
         ' originally, before we 'snuck in' at runtime and 
@@ -223,6 +228,7 @@ Public Class Process
                 ExceptionMessage("Exception while writing to the registry. You will have to manually re-enable CodeSMART from the VS 'Add-in Manager'.", oEx)
             End Try
         End If
+        If oRegAddInKey Is Nothing = False Then oRegAddInKey.Close()
 
     End Sub
 
