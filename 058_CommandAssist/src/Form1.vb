@@ -88,7 +88,7 @@ Public Class Form1
             MessageBox.Show("Done repairing. Commands should be regenerated upon the first CodeSMART load." & Environment.NewLine & Environment.NewLine & "Press OK to close.", "Command Assist", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
         Catch ex As Exception
-            ' The buttons stay disabled after a failure.
+            btnCancel.Enabled = True
             MessageBox.Show(ex.Message & vbCrLf & "Call stack:" & vbCrLf & ex.StackTrace, CStr(Start.S_EXCEPTION_CAPTION), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
