@@ -177,6 +177,8 @@ Public Class Form1
 
         Catch x As Exception
 
+            Me.btnCancel.Enabled = True
+
             MessageBox.Show(x.Message & vbCrLf & "Call stack:" & vbCrLf & x.StackTrace, _
                                S_EXCEPTION_CAPTION, _
                                MessageBoxButtons.OK, _
