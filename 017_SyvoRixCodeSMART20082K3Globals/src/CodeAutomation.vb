@@ -244,6 +244,9 @@ Public Class CodeAutomation
             If sPersonalDbNameAndPath.Length > 0 Then
                 'Attempt to open the personal database that is either at the newly resolved
                 'location or already exists at the previously resolved location
+                ' Databases opened by an earlier call are closed first, so no handle or file lock
+                ' is left open.
+                m_oDbServer.Release()
                 Try
                     'Open the personal database
                     m_oDbServer.gDbCode = m_oWorkspace.OpenDatabase(sPersonalDbNameAndPath & "Personal.mdb")
