@@ -154,6 +154,9 @@ Public Class CodeAutomation
 			End If
 
 			If DbPath.Length > 0 Then
+				' Databases opened by an earlier call are closed first, so no handle or file lock
+				' is left open.
+				m_oDbServer.Release()
 				Try
 					m_oDbServer.gDbCode = m_oWorkspace.OpenDatabase(DbPath + "Personal.mdb")
 				Catch ex As Exception
