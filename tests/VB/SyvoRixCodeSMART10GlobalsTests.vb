@@ -120,6 +120,29 @@ Public Class SyvoRixCodeSMART10GlobalsTests
     End Sub
 
     <Fact>
+    Public Sub AFormFirstShownWithinTheScreenLeavesTheOtherFormsUncentred()
+        ComStandIns.ComStandIns.Register()
+        Dim sAppName As String = "cs10restore_" & Guid.NewGuid().ToString("N")
+        Dim oSettings As DraraRen.CAppSettings = New DraraRen.CAppSettingsClass()
+        oSettings.RootKey = DraraRen.ESettingsRoot.eSettingsRoot_HKeyCurrentUser
+        oSettings.MainBranch = "Software"
+        oSettings.CompanyName = "SyvoRix"
+        oSettings.AppName = sAppName
+        Try
+            ' No size or place is stored for it yet; it lies in the right half of the screen, inside it.
+            Dim rScreen As Rectangle = SystemInformation.VirtualScreen
+            Using fNew As New Form With {.Name = "FNew", .StartPosition = FormStartPosition.Manual,
+                                         .Bounds = New Rectangle(rScreen.Left + rScreen.Width * 3 \ 5, rScreen.Top + 10, rScreen.Width \ 5, rScreen.Height \ 5)}
+                Call New FormRestore(oSettings, Nothing).GetPosition(fNew)
+            End Using
+
+            Assert.Equal("unset", CStr(oSettings.GetSetting("Settings", "AlwaysCenter", "unset")))
+        Finally
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\SyvoRix\" & sAppName, False)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EstimateCountsFunctionsAndPropertyAccessorsOfVisualBasicAndCSharpCode()
         Dim ide As StandInIde = StandInIde.Open(IdeFolder(
             "Shapes.vb", "Public Class Shapes" & vbCrLf &

@@ -109,4 +109,18 @@ Public Class SyvoRixCodeSMART20082K5FindRefsTests
         Assert.Empty(Rows("Find References"))
     End Sub
 
+    ''' <summary>The Strings Review menu command, run before its pane was made, makes it and reviews the solution.</summary>
+    <Fact>
+    Public Sub StringsReviewMenuCommandMakesItsPaneWhenNoneWasMade()
+        Dim oRevStr As New ReviewStrings(CType(m_oIde.Dte, EnvDTE.DTE), m_oIde.AddAddIn("AxtCs2008_2K5.Connect", Nothing), Nothing, Nothing, Nothing, Nothing)
+        Try
+            Assert.True(oRevStr.HandleCommand("ReviewStrings"))
+
+            Assert.True(oRevStr.IsCreated())
+            Assert.Empty(Rows("Strings Review"))
+        Finally
+            oRevStr.Shutdown()
+        End Try
+    End Sub
+
 End Class

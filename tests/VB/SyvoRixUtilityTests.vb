@@ -55,6 +55,21 @@ Public Class SyvoRixUtilityTests
     End Sub
 
     <Fact>
+    Public Sub SettingsWithMarkupCharactersAndApostrophesAreReadBackAsSaved()
+        Dim sFile As String = NewTempFile()
+        Dim oSettings As New AppSettingsXml(sFile)
+        oSettings.LoadFile()
+        oSettings.SaveSetting("Find & Replace", "Pattern", "a < b & <c/>")
+        oSettings.SaveSetting("User's Tools", "Tom's Key", "Tom's value")
+        oSettings.SaveFile()
+
+        Dim oReread As New AppSettingsXml(sFile)
+        oReread.LoadFile()
+        Assert.Equal("a < b & <c/>", oReread.GetSetting("Find & Replace", "Pattern"))
+        Assert.Equal("Tom's value", oReread.GetSetting("User's Tools", "Tom's Key"))
+    End Sub
+
+    <Fact>
     Public Sub WindowHandlerFollowsTheLastEditorWindow()
         ComStandIns.ComStandIns.Register()
         Dim sFolder As String = IdeFolder("A.vb", "Module A" & vbCrLf & "End Module" & vbCrLf, "F.vb", "Public Class F" & vbCrLf & "End Class" & vbCrLf)
