@@ -590,8 +590,8 @@ exit4_:
                                 "Insert try..catch member blocks in scope: current project", False)
 
                         Try
-                            ' The handler is built without a language. Insert_InProject sets
-                            ' LanguageName for each project before walking it.
+                            ' The handler is built without a language. Insert_InProjectItem sets
+                            ' LanguageName for each file before walking it.
                             oTCHandler = New TryCatchHandler(m_DteMain, m_DbServer.gDbTeam, m_Settings)
                         Catch
                             oTCHandler = Nothing 'We do not want that error
@@ -1148,6 +1148,8 @@ exit4_:
             Catch ex As Exception
                 Exit Sub
             End Try
+
+            oTCHandler.LanguageName = fcm.Language
 
             sProjItemName = m_oSupp.GetStatusName(piX)
 
