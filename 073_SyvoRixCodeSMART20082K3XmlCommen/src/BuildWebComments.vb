@@ -443,8 +443,15 @@ Public Class BuildWebComments
             ' Manifest resource names are the assembly name plus the file name and are
             ' case-sensitive, so these lower-case names must match the embedded names exactly. The
             ' pages refer to the files in other casing, which the Windows file system accepts.
-            img = Image.FromStream(asm.GetManifestResourceStream(asm.GetName.Name & "." & name))
-            img.Save(cPath & "\" & name)
+            Dim resStream As System.IO.Stream = asm.GetManifestResourceStream(asm.GetName.Name & "." & name)
+            img = Nothing
+            Try
+                img = Image.FromStream(resStream)
+                img.Save(cPath & "\" & name)
+            Finally
+                If Not img Is Nothing Then img.Dispose()
+                If Not resStream Is Nothing Then resStream.Close()
+            End Try
         End If
 
     End Sub
@@ -452,11 +459,18 @@ Public Class BuildWebComments
         Dim txtpath As String = cPath & "\" & name
         If Not System.IO.File.Exists(txtpath) Then
             Dim txtStream As New System.IO.StreamReader(asm.GetManifestResourceStream(asm.GetName.Name & "." & name))
-            Dim txtFile As New System.IO.FileStream(cPath & "\" & name, IO.FileMode.Create)
-            Dim txtWriter As New System.IO.StreamWriter(txtFile)
-            Console.SetOut(txtWriter)
-            txtWriter.Write(txtStream.ReadToEnd)
-            txtWriter.Close()
+            Try
+                Dim txtFile As New System.IO.FileStream(cPath & "\" & name, IO.FileMode.Create)
+                Dim txtWriter As New System.IO.StreamWriter(txtFile)
+                Try
+                    Console.SetOut(txtWriter)
+                    txtWriter.Write(txtStream.ReadToEnd)
+                Finally
+                    txtWriter.Close()
+                End Try
+            Finally
+                txtStream.Close()
+            End Try
         End If
 
     End Sub
@@ -773,11 +787,8 @@ Public Class BuildWebComments
             End Select
 
         Next
-        ' Closes the Globals child DIV only when it was opened.
-        If m_bGlobalsAdded Then
-            Console.SetOut(swf1)
-            swf1.Write(TAGDIV)
-        End If
+        ' The Globals child DIV stays open. The next namespace header or the final close in
+        ' GenerateProjectInFrame1 closes it.
     End Sub
 
     ' creates the subproject document
