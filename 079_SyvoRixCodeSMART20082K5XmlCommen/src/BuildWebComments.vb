@@ -893,11 +893,8 @@ Public Class BuildWebComments
             End Select
         Next
 
-        ' Closes the Globals child DIV only when one was opened.
-        If m_bGlobalsAdded Then
-            Console.SetOut(swf1)
-            swf1.Write(TAGDIV)
-        End If
+        ' The Globals child DIV stays open. The next namespace header or the final close in
+        ' GenerateProjectInFrame1 closes it.
     End Sub
 
     Private Sub GenerateProjectNamePage(ByVal ProjectName As String)
