@@ -167,6 +167,9 @@ Public Class TryCatchHandler
 
         End If
       Catch
+        ' A row that can't be read gives no half-filled scheme, and its recordset is closed.
+        .SetInitialData()
+        If rsEHTemplates IsNot Nothing Then rsEHTemplates.Close()
       End Try
 
       GetDefaultScheme = Result
@@ -722,7 +725,7 @@ Public Class TryCatchHandler
         Exit Sub
       End If
 
-      ' Any DAO error below is swallowed and leaves the scheme as filled so far. When no row
+      ' Any DAO error below is swallowed and leaves the initial scheme. When no row
       ' matches, it stays as SetInitialData left it.
       Try
         ' Here we have to get the active scheme.
@@ -785,6 +788,9 @@ Public Class TryCatchHandler
 
         End If
       Catch
+        ' A row that can't be read gives no half-filled scheme, and its recordset is closed.
+        .SetInitialData()
+        If rsEHTemplates IsNot Nothing Then rsEHTemplates.Close()
       End Try
 
       ResultedScheme = InvalidScheme
@@ -1052,9 +1058,14 @@ Public Class TryCatchHandler
     ' Everything from here on, including removal of an older marker, forms one undo entry.
     undoContext.OpenContext("Insert '" & sHandler & "' exception handler in '" & ceX.Name() & "'", False)
 
-    epStart = Globals.Utils.GetStartPoint(ceX)
-    lInsertionLine = InsertHandler_GetInsertionLine(epStart, sLanguage)
-    epStart.MoveToLineAndOffset(lInsertionLine, 1)
+    Try
+      epStart = Globals.Utils.GetStartPoint(ceX)
+      lInsertionLine = InsertHandler_GetInsertionLine(epStart, sLanguage)
+      epStart.MoveToLineAndOffset(lInsertionLine, 1)
+    Catch
+      If undoContext.IsOpen Then undoContext.CloseContext()
+      Throw
+    End Try
     epStart.StartOfLine()
     epStop = epStart.CreateEditPoint
 
