@@ -173,6 +173,9 @@ Public Class TryCatchHandler
                 End If
             Catch
                 'sorry, no default handler for you
+                ' A row that can't be read gives no half-filled scheme, and its recordset is closed.
+                tDefaultEHScheme.SetInitialData()
+                If Not rsTemplates Is Nothing Then rsTemplates.Close()
             End Try
             Return tDefaultEHScheme
         End If
@@ -676,6 +679,9 @@ Public Class TryCatchHandler
             End If
         Catch
             'sorry, no handler for you
+            ' A row that can't be read gives no half-filled scheme, and its recordset is closed.
+            tHandlerScheme.SetInitialData()
+            If Not rsTemplates Is Nothing Then rsTemplates.Close()
         End Try
 
         ResultedScheme = tHandlerScheme
@@ -882,9 +888,14 @@ SkipKeyword:
         ' call deletes any existing marker line. The deletion and the new insertion then undo
         ' as one step.
         cuX.OpenContext("Insert '" & sHandler & "' exception handler in '" & ceX.Name & "'", True)
-        epStart = Globals.Utils.GetStartPoint(ceX)
-        lLine = InsertHandler_GetInsertionLine(epStart, sLanguage)
-        epStart.MoveToLineAndOffset(lLine, 1)
+        Try
+            epStart = Globals.Utils.GetStartPoint(ceX)
+            lLine = InsertHandler_GetInsertionLine(epStart, sLanguage)
+            epStart.MoveToLineAndOffset(lLine, 1)
+        Catch
+            If cuX.IsOpen Then cuX.CloseContext()
+            Throw
+        End Try
         epStart.StartOfLine()
 
         epEnd = epStart.CreateEditPoint
