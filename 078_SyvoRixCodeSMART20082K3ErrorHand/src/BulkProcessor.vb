@@ -1242,6 +1242,7 @@ exit4_:
             Exit Sub
 
         Catch ex As Exception
+            If bDocOpened Then oWin.Close(vsSaveChanges.vsSaveChangesNo)
         End Try
 
     End Sub
