@@ -1234,6 +1234,8 @@ Public Class BulkProcessor
         Dim epX As EditPoint
         Dim cfmX As FileCodeModel
         Dim FileName As String = ""
+        Dim oWin As Window = Nothing
+        Dim WasItClosed As Boolean = False
         '
         If Utils.IsOperationStopRequested() Then
             ' Setting the flag here lets every caller's loop stop after this item.
@@ -1257,9 +1259,7 @@ Public Class BulkProcessor
             If iTmp = 0 Then Exit Sub
             FileName = m_oSupp.GetStatusName(piX)
 
-            Dim oWin As Window = Nothing
             Dim tdX As TextDocument = Nothing
-            Dim WasItClosed As Boolean = False
 
             If piX.IsOpen(EnvDTE.Constants.vsViewKindCode) Then
 
@@ -1336,6 +1336,7 @@ Public Class BulkProcessor
             If WasItClosed Then oWin.Close(vsSaveChanges.vsSaveChangesYes)
             '
         Catch
+            If WasItClosed Then oWin.Close(vsSaveChanges.vsSaveChangesYes)
         End Try
         '
     End Sub
