@@ -359,6 +359,36 @@ Public Class SyvoRixCodeSMART20082K3XmlCommentsTests
     End Sub
 
     ''' <summary>
+    ''' A build of one of two projects whose file names end alike (BigShop.vbproj listed before Shop.vbproj) goes to
+    ''' the comments generator for the project built.
+    ''' </summary>
+    <Fact>
+    Public Sub ABuiltVbProjectGoesToTheCommentsGeneratorByItsWholeFileName()
+        Dim sSolution As String = IdeFolder(
+            "Shop.sln",
+            "Project(""{F184B08F-C81C-45F6-A57F-5ABD9991F28F}"") = ""BigShop"", ""BigShop\BigShop.vbproj"", ""{1}""" & vbCrLf &
+            "Project(""{F184B08F-C81C-45F6-A57F-5ABD9991F28F}"") = ""Shop"", ""Shop\Shop.vbproj"", ""{2}""" & vbCrLf,
+            "BigShop/BigShop.vbproj", "<Project Sdk=""Microsoft.NET.Sdk"" />",
+            "BigShop/Store.vb", "Public Class Store" & vbCrLf & "End Class" & vbCrLf,
+            "Shop/Shop.vbproj", "<Project Sdk=""Microsoft.NET.Sdk"" />",
+            "Shop/Order.vb", "Public Class Order" & vbCrLf & "End Class" & vbCrLf)
+        ComStandIns.ComStandIns.Register()
+        Dim oIde As StandInIde = StandInIde.Open(sSolution)
+        Dim oInserter As New XmlCommentsInserter(oIde.Dte, Nothing, New Settings, New Settings, NewDbServer(), Nothing, True, Nothing)
+        Dim oConsole As TextWriter = Console.Out
+        Dim oWriter As New StringWriter
+        Console.SetOut(oWriter)
+        Try
+            oIde.Events.BuildEvents.Raise(EnvDTE.vsBuildScope.vsBuildScopeSolution, EnvDTE.vsBuildAction.vsBuildActionBuild, (Path.Combine("Shop", "Shop.vbproj"), True))
+        Finally
+            Console.SetOut(oConsole)
+            oInserter.Shutdown()
+        End Try
+
+        Assert.StartsWith("Building XML comments file for VB project Shop (by CodeSMART)... ", oWriter.ToString())
+    End Sub
+
+    ''' <summary>
     ''' Build Web Comment Pages, confirmed in its dialog, writes the report of the solution's VB projects into the
     ''' folder chosen: the solution page, and per project its frames and a page for each type.
     ''' </summary>
@@ -381,6 +411,33 @@ Public Class SyvoRixCodeSMART20082K3XmlCommentsTests
         Dim sProject As String = Path.Combine(sReport, "Shop")
         Assert.Contains("<FRAME NAME=""BARFRAME"" SRC=""CWP0.HTM"">", File.ReadAllText(Path.Combine(sProject, "Shop.HTM")))
         Assert.Contains("An order of the shop.", File.ReadAllText(Path.Combine(sProject, "CWP3.HTM")))
+    End Sub
+
+    ''' <summary>
+    ''' A project with a type outside any namespace and a namespace: the navigation page closes the Globals block once,
+    ''' so each DIV it opens is closed.
+    ''' </summary>
+    <Fact>
+    Public Sub CreateWebCommentsClosesEachDivOfTheNavigationPageOnce()
+        Dim sSolution As String = IdeFolder(
+            "Shop.sln", "Project(""{F184B08F-C81C-45F6-A57F-5ABD9991F28F}"") = ""Shop"", ""Shop\Shop.vbproj"", ""{1}""" & vbCrLf,
+            "Shop/Shop.vbproj", "<Project Sdk=""Microsoft.NET.Sdk"" />",
+            "Shop/Basket.vb", "Public Class Basket" & vbCrLf & "End Class" & vbCrLf,
+            "Shop/Order.vb", "Namespace Sales" & vbCrLf & "    Public Class Order" & vbCrLf & "    End Class" & vbCrLf & "End Namespace" & vbCrLf)
+        ComStandIns.ComStandIns.Register()
+        Dim oIde As StandInIde = StandInIde.Open(sSolution)
+        Dim sReport As String = Path.Combine(IdeFolder(), "Report")
+        Dim oSettings As New Settings
+        oSettings.Values("XML Comments\LastOutputPath") = sReport
+        Dim aMessages As List(Of String) = WhenShown("BuildWebComments", Sub(f) CType(f.Controls.Find("btnOK", True).Single(), Button).PerformClick())
+
+        NewCommands(oIde, oSettings).CreateWebComments()
+
+        Assert.Empty(aMessages)
+        Dim sNavigation As String = File.ReadAllText(Path.Combine(sReport, "Shop", "CWP0.HTM"))
+        Assert.Contains(">" & vbCrLf & "Globals" & vbCrLf, sNavigation)
+        Assert.Contains(">" & vbCrLf & "Sales" & vbCrLf, sNavigation)
+        Assert.Equal(sNavigation.Split({"<DIV"}, StringSplitOptions.None).Length, sNavigation.Split({"</DIV>"}, StringSplitOptions.None).Length)
     End Sub
 
     <Fact>
