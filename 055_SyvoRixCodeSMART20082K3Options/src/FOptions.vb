@@ -844,12 +844,12 @@ Friend Class FOptions
     End Sub
 
     ''' <summary>
-    ''' Ignores repeated MouseMove at the same point. Moving within one control keeps the same hint
-    ''' and does not restart the 500 ms wait. Moving onto the form background schedules the default
-    ''' text.
+    ''' Ignores repeated MouseMove at the same point with the same hint. Moving within one control
+    ''' keeps the same hint and does not restart the 500 ms wait. Moving onto the form background
+    ''' schedules the default text.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         ' VB string comparison treats Nothing as equal to "", so the unset sDelayedHint is tested
         ' on its own and the empty hint passed from OnLoad starts the timer. The timer is only
         ' restarted when the hint text actually changes.
