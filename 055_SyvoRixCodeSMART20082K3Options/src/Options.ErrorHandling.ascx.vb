@@ -159,7 +159,7 @@ Friend Class ctlPane_General_ErrorReporting
 
         'This is to avoid flickering when the mouse passes over an ever changing series of controls - this way 
         'the hint is show only for a control the mouse hasn't left
-        If ShowDescription(X, Y) = False Then Exit Sub
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
         'If we are already showing the same hint, exit the sub
         If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then Exit Sub
 
