@@ -717,7 +717,7 @@ Partial Friend Class ctlOptionsSelector
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If Not ShowDescription(X, Y) Then Exit Sub 'if mouse hasn't moved, don't bother
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub 'if mouse hasn't moved and hint is the same, don't bother
 
         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
