@@ -227,9 +227,9 @@ Friend Class ctlPane_About_FV
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        ' Drops calls whose position equals the last one seen, so a MouseMove without real
+        ' Drops calls whose position and hint equal the last ones seen, so a MouseMove without real
         ' movement neither changes the hint nor restarts the timer.
-        If ShowDescription(X, Y) = False Then Exit Sub
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' Moving within the list repeats the same text, so the countdown only restarts when the
         ' text changes, not on every pixel.
