@@ -119,9 +119,9 @@ Friend Class ctlPane_About_LD
     Private sDelayedHint As String
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        ' Repeated MouseMove events at the same point return here, so they never restart the
-        ' timer.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        ' Repeated MouseMove events at the same point with the same hint return here, so they never
+        ' restart the timer.
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' Only a change of hint restarts the timer, so a hint appears 500 ms after the pointer
         ' reaches a new control, not after it stops moving.
