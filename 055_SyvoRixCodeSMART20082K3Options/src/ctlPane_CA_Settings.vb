@@ -36,9 +36,9 @@ Partial Friend Class ctlPane_CA_Settings
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' Repeated MouseMove events at the same coordinates are dropped; the pair -1, -1 always
-        ' passes.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        ' Repeated MouseMove events at the same coordinates with the same hint are dropped; the pair
+        ' -1, -1 always passes.
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         ' The wait restarts only when the hint text changes, so moving within one control never
         ' postpones it.
         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
