@@ -56,7 +56,7 @@ Friend Class ctlPane_CVA_Availability
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         'If indicated that a hint needn't be set, then just exit.
-        If ShowDescription(X, Y) = False Then Exit Sub
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' Only a changed hint restarts the 500 ms wait, so hovering within one control does not
         ' delay it further.
