@@ -111,7 +111,7 @@ Friend Class ctlPane_CVA_Features
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         'If indicated that a hint needn't be set, then just exit.
-        If ShowDescription(X, Y) = False Then Exit Sub
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' Only a changed hint restarts the timer, so moving within one control does not push the
         ' hint back. Stop before Start restarts the full 500 ms wait.
