@@ -128,9 +128,9 @@ Friend Class ctlPane_CodingTools_AutoBrackets
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' Only the first MouseMove at a given point counts. Repeats at the same X,Y are ignored,
-        ' while (-1,-1) always gets through.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        ' Only the first MouseMove at a given point counts. Repeats at the same X,Y with the same
+        ' hint are ignored, while (-1,-1) always gets through.
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         ' The countdown restarts only when the hint text changes, so moving within one checkbox
         ' does not keep postponing its hint.
         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
