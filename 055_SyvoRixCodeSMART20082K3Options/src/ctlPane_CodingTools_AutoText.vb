@@ -217,7 +217,7 @@ Partial Friend Class ctlPane_CodingTools_AutoText
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        If ShowDescription(X, Y) = False Then Exit Sub
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' The timer is restarted only when the hint text changes, so moving within one control
         ' keeps the countdown already running.
