@@ -226,7 +226,7 @@ Partial Friend Class ctlPane_CodingTools_StandardParameters
    End Sub
 
    Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-      If Not ShowDescription(X, Y) Then
+      If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then
          Return
       End If
       ' The timer is restarted only when the pointer brings a different hint. Moving within one
