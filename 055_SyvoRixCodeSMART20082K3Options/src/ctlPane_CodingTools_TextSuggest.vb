@@ -283,9 +283,10 @@ Friend Class ctlPane_CodingTools_TextSuggest
     ''' half a second, only the last hint is shown.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' A repeated MouseMove at the same position is ignored. Coordinates are local to the
-        ' sending control, so the same X,Y over another control also counts as no move.
-        If ShowDescription(X, Y) = False Then Exit Sub
+        ' A repeated MouseMove at the same position with the same hint is ignored. Coordinates are
+        ' local to the sending control, so the same X,Y over another control counts as no move and
+        ' only its different hint lets it through.
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
         ' When the hint equals the pending one, the running countdown is left alone.
         If sDelayedHint IsNot Nothing AndAlso StrComp(sHint, sDelayedHint) = 0 Then Exit Sub
 
