@@ -94,7 +94,7 @@ Partial Friend Class ctlPane_CommentingTools_StandardComments
     ''' onto a different control, not after every move.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) OrElse sHint <> sDelayedHint Then
             If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then
             Else
                 sDelayedHint = sHint
