@@ -121,7 +121,7 @@ Friend Class ctlPane_CommentingTools_XMLComments
     ''' general prompt instead.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If Not ShowDescription(X, Y) Then Return
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Return
 
         ' Do not reload hint if it currently exists.
         If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then
