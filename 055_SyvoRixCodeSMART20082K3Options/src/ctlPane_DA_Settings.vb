@@ -56,7 +56,7 @@ Friend Class ctlPane_DA_Settings
 
     Private WithEvents oTmrDelayedHint As System.Timers.Timer
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         ' The timer restarts only when the hint text changes, so the hint shows after the mouse
         ' rests 500 ms on the button.
         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
