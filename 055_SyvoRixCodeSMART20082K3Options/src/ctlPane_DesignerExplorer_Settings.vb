@@ -118,8 +118,8 @@ Friend Class ctlPane_DesignerExplorer_Settings
 
     Private WithEvents oTmrDelayedHint As System.Timers.Timer
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' Repeated MouseMove events at the same point are dropped.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        ' Repeated MouseMove events at the same point with the same hint are dropped.
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         ' The timer restarts only when the hint text changes, so a hint appears after the mouse
         ' stays over one control for 500 ms. Moving to another control resets the countdown.
         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
