@@ -93,7 +93,7 @@ Friend Class ctlPane_DesignerTools_Assistant
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         ' Only a change of hint restarts the timer, so moving within one check box keeps the
         ' pending countdown.
         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
