@@ -50,9 +50,9 @@ Friend Class ctlPane_DesignerTools_NewControl
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' Repeated MouseMove events at unchanged coordinates return here, so the countdown is not
-        ' restarted.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        ' Repeated MouseMove events at unchanged coordinates with an unchanged hint return here, so
+        ' the countdown is not restarted.
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
