@@ -198,9 +198,9 @@ Friend Class ctlPane_ExceptionH_Settings
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
         ' The position filter compares only X and Y, which are relative to whichever control
-        ' raised the event. A move to the same local point on another checkbox is dropped
-        ' here.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        ' raised the event, so a repeated point is dropped here only when the hint is unchanged
+        ' too. A move to the same local point on another checkbox gets through.
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' The delay restarts only when the hint text changes. Moving the mouse within one
         ' checkbox does not keep postponing the hint.
