@@ -90,7 +90,7 @@ Friend Class ctlPane_ExtendedFind_Color
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         ' The 500 ms delay restarts only when the hint text changes, so moving within one control
         ' keeps the pending hint; an empty hint makes the timer show the default prompt.
         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
