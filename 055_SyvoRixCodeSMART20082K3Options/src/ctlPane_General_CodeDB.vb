@@ -586,8 +586,8 @@ Friend Class ctlPane_General_CodeDB
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        ' Drops repeated MouseMove events at the same coordinates.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        ' Drops repeated MouseMove events at the same coordinates with the same hint.
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
             sDelayedHint = sHint
