@@ -146,7 +146,7 @@ Friend Class ctlPane_General_ID
     ''' show the general prompt.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
         If sDelayedHint IsNot Nothing AndAlso sHint = sDelayedHint Then
             Exit Sub
