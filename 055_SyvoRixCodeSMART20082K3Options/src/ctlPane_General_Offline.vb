@@ -324,7 +324,8 @@ Friend Class ctlPane_General_Offline
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         'calling again the same function to see if the pointer is still on the same control
-        If ShowDescription(X, Y) = False Then Exit Sub
+        'with the same hint
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
         ' The timer is restarted only when the hint changes, so moving within one control does not
         ' reset the 500 ms delay.
         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then 'hint changed
