@@ -176,10 +176,10 @@ Friend Class ctlPane_Interface_DialogPos
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         Dim blnShowDelayedHint As Boolean
 
-        ' A repeat report at the same coordinates exits here and neither changes the hint nor
-        ' restarts the timer.
+        ' A repeat report at the same coordinates with the same hint exits here and neither changes
+        ' the hint nor restarts the timer.
         blnShowDelayedHint = ShowDescription(X, Y)
-        If blnShowDelayedHint = False Then
+        If blnShowDelayedHint = False AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
 
