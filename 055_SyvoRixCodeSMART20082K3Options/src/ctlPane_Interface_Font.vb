@@ -76,7 +76,7 @@ Public Class ctlPane_Interface_Font
   End Sub
 
   Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-    If ShowDescription(X, Y) = False Then Exit Sub
+    If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
 
     ' Both buttons of a pair share one hint text. Moving between them keeps the pending
     ' countdown.
