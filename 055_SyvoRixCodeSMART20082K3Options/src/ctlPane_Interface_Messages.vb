@@ -59,7 +59,7 @@ Friend Class ctlPane_Interface_Messages
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) = False Then Exit Sub
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' If this hint is already pending, the running countdown is kept rather than
         ' restarted.
