@@ -118,8 +118,9 @@ Partial Friend Class ctlPane_Interface_ToolWindowRestore
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        ' MouseMove can repeat at the same point; such calls are dropped here.
-        If ShowDescription(X, Y) = False Then Exit Sub
+        ' MouseMove can repeat at the same point; such calls with an unchanged hint are dropped
+        ' here.
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' The timer restarts only when the hint text changes, so moving within one area does not
         ' keep postponing it.
