@@ -97,7 +97,7 @@ Friend Class ctlPane_Interface_Toolbar
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' The delay restarts only when the hint text changes, so moving within one checkbox does
         ' not keep postponing its hint.
