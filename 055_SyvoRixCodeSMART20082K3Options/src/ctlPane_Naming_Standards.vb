@@ -72,7 +72,7 @@ Friend Class ctlPane_Naming_Standards
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        If (Not ShowDescription(X, Y)) Then
+        If (Not ShowDescription(X, Y)) AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
 
