@@ -149,7 +149,7 @@ Friend Class ctlPane_Other_Autosave
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        If Not ShowDescription(X, Y) Then
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
 
