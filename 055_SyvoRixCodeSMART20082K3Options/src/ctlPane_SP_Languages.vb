@@ -374,8 +374,9 @@ Friend Class ctlPane_SP_Languages
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' Repeated events at the same coordinates are ignored, and (-1, -1) always passes.
-        If ShowDescription(X, Y) = False Then Exit Sub
+        ' Repeated events at the same coordinates with the same hint are ignored, and (-1, -1)
+        ' always passes.
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' An unchanged hint does not restart the timer, so moving within one control does not keep
         ' delaying it.
