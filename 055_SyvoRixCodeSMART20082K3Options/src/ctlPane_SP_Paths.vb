@@ -325,7 +325,7 @@ Friend Class ctlPane_SP_Paths
                          Optional ByVal sHint As String = "")
 
 
-        If Not ShowDescription(X, Y) Then
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
 
