@@ -46,7 +46,7 @@ Friend Class ctlPane_SP_Settings
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, _
                                Optional ByVal sHint As String = "")
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         ' Only a change of hint text restarts the countdown. Moving within the same control lets
         ' the pending hint still fire.
         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
