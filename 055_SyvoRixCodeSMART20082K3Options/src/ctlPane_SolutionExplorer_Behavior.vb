@@ -218,8 +218,9 @@ Partial Friend Class ctlPane_SolutionExplorer_Behavior
 
   Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-    ' MouseMove fires for every pixel, so repeated positions are filtered out first.
-    If Not ShowDescription(X, Y) Then Exit Sub              ' Mouse did not move to new cell.
+    ' MouseMove fires for every pixel, so repeated positions with an unchanged hint are filtered
+    ' out first.
+    If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub              ' Mouse did not move to new cell or hint.
 
     ' The timer is restarted only when the hint text changes. Moving within the same setting keeps
     ' the countdown already running.
