@@ -188,8 +188,9 @@ Public Class ctlPane_SolutionExplorer_Filter
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' Repeated events at the same coordinates are ignored. The pair (-1, -1) always passes.
-        If ShowDescription(X, Y) = False Then Exit Sub
+        ' Repeated events at the same coordinates with the same hint are ignored. The pair (-1, -1)
+        ' always passes.
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
         ' The countdown restarts only when the hint text changes, so moving within one control
         ' does not postpone its hint.
         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
