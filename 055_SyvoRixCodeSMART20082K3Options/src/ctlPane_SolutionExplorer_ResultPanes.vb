@@ -150,8 +150,9 @@ Friend Class ctlPane_SolutionExplorer_ResultPanes
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' MouseMove can fire with an unchanged position; such repeats are ignored.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        ' MouseMove can fire with an unchanged position; such repeats are ignored unless the hint
+        ' changes.
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
         ' The timer restarts only when the hint text changes, so moving within one control does
         ' not postpone its hint.
         If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
