@@ -172,9 +172,9 @@ Friend Class ctlPane_SolutionExplorer_Sorting
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' Repeated MouseMove events at the same coordinates are ignored, so the countdown is not
-        ' restarted while the mouse rests.
-        If Not ShowDescription(X, Y) Then Exit Sub
+        ' Repeated MouseMove events at the same coordinates with the same hint are ignored, so the
+        ' countdown is not restarted while the mouse rests.
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
         'if not same show message after some time
         If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
