@@ -427,7 +427,7 @@ Friend Class ctlPane_SolutionExplorer_View
         '******************************************************************************
         'Purpose: Sets a hint as soon as a specified time interval has elapsed.
         '******************************************************************************
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' The timer restarts only when the hint text changes. Moving within one combo box does not
         ' postpone its hint, while crossing to another box resets the 500 ms wait. Only the last
