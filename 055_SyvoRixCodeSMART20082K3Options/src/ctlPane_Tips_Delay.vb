@@ -192,7 +192,7 @@ Friend Class ctlPane_Tips_Delay
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
         'Verify Whether a hint should be displayed for this position
-        If Not ShowDescription(X, Y) Then Exit Sub
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then Exit Sub
 
         'In cases when SetDelayedHint is incidentally raised with the same value of sHint many times in a row,
         'the following tests would exclude these occurences. This would save unnecessary invocations
