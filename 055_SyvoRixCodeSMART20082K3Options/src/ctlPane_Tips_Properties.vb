@@ -171,9 +171,9 @@ Friend Class ctlPane_Tips_Properties
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' A MouseMove at the last recorded point does nothing, so the pending hint is not
-        ' restarted.
-        If Not ShowDescription(X, Y) Then
+        ' A MouseMove at the last recorded point with the same hint does nothing, so the pending
+        ' hint is not restarted.
+        If Not ShowDescription(X, Y) AndAlso sHint = sDelayedHint Then
             Exit Sub
         End If
         ' Moving within the same control keeps the hint text unchanged, so the countdown is not
