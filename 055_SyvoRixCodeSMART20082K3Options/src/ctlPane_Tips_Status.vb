@@ -53,8 +53,8 @@ Friend Class ctlPane_Tips_Status
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        ' A repeat at the same mouse position is ignored. -1, -1 always passes.
-        If ShowDescription(X, Y) = False Then Exit Sub
+        ' A repeat at the same mouse position with the same hint is ignored. -1, -1 always passes.
+        If ShowDescription(X, Y) = False AndAlso sHint = sDelayedHint Then Exit Sub
 
         ' Parsed as (sHint = sDelayedHint) = False, so the timer restarts only when the hint text
         ' changes. Nothing and "" compare equal here, so the unset hint is tested on its own and
