@@ -715,8 +715,8 @@ Friend Class FOptions
 
   Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-    ' Repeated MouseMove events at the same coordinates do not restart the delay.
-    If ShowDescription(X, Y) Then
+    ' Repeated MouseMove events at the same coordinates with the same hint do not restart the delay.
+    If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
       ' The countdown restarts only when the hint text changes, so moving within one control does
       ' not postpone it.
       If Not String.Equals(sHint, sDelayedHint) Then
