@@ -726,12 +726,12 @@ Friend Class ctlOptionsSelector
     End Sub
 
     ''' <summary>
-    ''' Restarts the countdown only when the pointer has moved and the hint text has changed. Moving
+    ''' Restarts the countdown only when the hint text has changed. Moving
     ''' around inside the tree therefore does not keep delaying a hint that is already waiting. The
     ''' timer is created on first use.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
