@@ -237,7 +237,7 @@ Partial Friend Class ctlPane_About_FV
 
     Private Sub SetDelayedHint(ByVal X As Int32, ByVal Y As Int32, Optional ByVal sHint As String = "")
 
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
 
 
             ' An unchanged hint does not restart the timer.
