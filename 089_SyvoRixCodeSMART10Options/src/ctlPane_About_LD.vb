@@ -112,8 +112,8 @@ Friend Class ctlPane_About_LD
 
   'Call the delayed hint with the hint to display
   Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-    ' Repeated mouse moves at the same point are ignored; (-1, -1) always passes.
-    If ShowDescription(X, Y) Then
+    ' Repeated mouse moves at the same point with the same hint are ignored; (-1, -1) always passes.
+    If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
       If Not String.Equals(sHint, sDelayedHint) Then
         sDelayedHint = sHint
         If oTmrDelayedHint Is Nothing Then
