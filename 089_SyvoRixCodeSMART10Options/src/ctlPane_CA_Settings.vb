@@ -52,7 +52,7 @@ Class ctlPane_CA_Settings
             Optional ByVal sHint As String = "" _
         )
         ' set delayed hint text  
-        If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
+        If (ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint)) AndAlso Not String.Equals(sHint, sDelayedHint) Then
             ' Restarting only on a changed hint keeps moves within one control from postponing it.
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
