@@ -95,7 +95,7 @@ Friend Class ctlPane_CH_TypeName
     ''' from the pending one, so a hint shows 500 ms after the last change.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Int32, ByVal Y As Int32, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
@@ -127,8 +127,8 @@ Friend Class ctlPane_CH_TypeName
 
     ''' <summary>
     ''' Returns False when called again with the same coordinates as the last call, so a MouseMove
-    ''' that reports an unchanged point does not restart the hint timer. Passing -1, -1 skips the
-    ''' check and leaves the stored point unchanged.
+    ''' that reports an unchanged point does not restart the hint timer, unless the hint changed.
+    ''' Passing -1, -1 skips the check and leaves the stored point unchanged.
     ''' </summary>
     Private Function ShowDescription(Optional ByVal X As Int32 = -1, Optional ByVal Y As Int32 = -1) As Boolean
         If X = -1 And Y = -1 Then
