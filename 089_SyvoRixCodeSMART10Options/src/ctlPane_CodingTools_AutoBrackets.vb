@@ -84,7 +84,7 @@ Friend Class ctlPane_CodingTools_AutoBrackets
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         ' The delay is restarted only when the hint text changes. The hint appears after 500 ms
         ' without a change to another hint.
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
