@@ -290,9 +290,9 @@ Friend Class ctlPane_CodingTools_AutoText
     End Sub
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        ' The timer restarts only when the hint text changes and the pointer has actually moved,
+        ' The timer restarts only when the hint text changes,
         ' so small moves within one control keep the pending hint instead of delaying it again.
-        If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
+        If (ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint)) AndAlso Not String.Equals(sHint, sDelayedHint) Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
