@@ -241,9 +241,9 @@ Friend Class ctlPane_CodingTools_StandardParameters
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' The timer restarts only when the pointer has moved and the hint changed. The hint then
+        ' The timer restarts only when the hint changed. The hint then
         ' appears once the pointer rests for 500 ms.
-        If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
+        If (ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint)) AndAlso Not String.Equals(sHint, sDelayedHint) Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
