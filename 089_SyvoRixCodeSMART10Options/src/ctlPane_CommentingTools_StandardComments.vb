@@ -78,8 +78,8 @@ Friend Class ctlPane_CommentingTools_StandardComments
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) Then
-            '--- the mouse really moved to new contol/position/label
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
+            '--- the mouse really moved to new contol/position/label, or the hint changed
             If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If (oTmrDelayedHint Is Nothing) Then
