@@ -132,7 +132,7 @@ Partial Friend Class ctlPane_CommentingTools_XMLComments
     ''' box within 400 ms shows only the C# hint. An empty hint means the default message.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
