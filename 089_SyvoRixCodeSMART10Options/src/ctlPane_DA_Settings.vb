@@ -64,7 +64,7 @@ Friend Partial Class ctlPane_DA_Settings
     ''' onto the page background within 400 ms swaps in the empty hint and starts the wait over.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Int32, ByVal Y As Int32, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
