@@ -119,7 +119,7 @@ Friend Partial Class ctlPane_DesignerExplorer_Settings
     ''' mouse rests over one setting for half a second.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Int32, ByVal Y As Int32, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
