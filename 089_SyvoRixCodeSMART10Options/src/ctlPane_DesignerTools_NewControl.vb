@@ -80,7 +80,7 @@ Friend Class ctlPane_DesignerTools_NewControl
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         ' Only the text change restarts the 500 ms countdown. Moving within the same control keeps
         ' the pending hint and does not postpone it.
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
                 If oTmrDelayedHint Is Nothing Then
