@@ -179,9 +179,9 @@ Friend Class ctlPane_ExceptionH_Settings
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' Repeated moves at the same position, or moves that would show the hint already pending,
+        ' Moves that would show the hint already pending, at the same position or not,
         ' do not restart the timer.
-        If ShowDescription(X, Y) AndAlso (sDelayedHint Is Nothing OrElse sHint <> sDelayedHint) Then
+        If (ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint)) AndAlso (sDelayedHint Is Nothing OrElse sHint <> sDelayedHint) Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer()
