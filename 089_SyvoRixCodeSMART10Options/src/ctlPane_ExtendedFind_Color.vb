@@ -113,8 +113,8 @@ Friend Class ctlPane_ExtendedFind_Color
     '*******************************************************************************
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         ' X and Y are relative to whichever control raised the move, but the checkboxes and the
-        ' pane share one stored last position.
-        If ShowDescription(X, Y) Then
+        ' pane share one stored last position, so a changed hint passes the check regardless.
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             ' Restart the delay only when the hint text changes. Moving within one checkbox keeps
             ' the pending hint on its original schedule, while an empty hint from the pane
             ' background counts as a change.
