@@ -528,8 +528,8 @@ Friend Class ctlPane_General_CodeDB
   End Sub
 
   Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-    ' don't show hints if mouse position has not changed
-    If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
+    ' don't show hints if mouse position and hint have not changed
+    If (ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint)) AndAlso Not String.Equals(sHint, sDelayedHint) Then
       sDelayedHint = sHint
 
       If oTmrDelayedHint Is Nothing Then
