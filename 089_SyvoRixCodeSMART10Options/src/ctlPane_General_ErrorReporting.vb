@@ -153,7 +153,7 @@ Friend Class ctlPane_General_ErrorReporting
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         ' Added for CodeSMART 2.5: Delayed hints
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             ' An unchanged hint does not restart the timer, so moving within the same setting does
             ' not postpone its hint.
             If Not String.Equals(sHint, sDelayedHint) Then
