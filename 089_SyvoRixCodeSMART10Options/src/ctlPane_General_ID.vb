@@ -284,7 +284,7 @@ Friend Class ctlPane_General_ID
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             If Not String.Equals(sHint, sDelayedHint) Then
                 sDelayedHint = sHint
 
