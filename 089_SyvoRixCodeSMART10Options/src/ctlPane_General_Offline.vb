@@ -256,11 +256,11 @@ Private Sub ClearDescription(ByVal X As Integer, ByVal Y As Integer)
 End Sub
 
 ''' <summary>
-''' The hint is only rescheduled when the pointer has moved and the hint text differs. An empty hint
+''' The hint is only rescheduled when the hint text differs. An empty hint
 ''' shows the generic text.
 ''' </summary>
 Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-    If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
+    If (ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint)) AndAlso Not String.Equals(sHint, sDelayedHint) Then
         sDelayedHint = sHint
         If oTmrDelayedHint Is Nothing Then
             oTmrDelayedHint = New System.Timers.Timer
