@@ -263,8 +263,9 @@ Partial Class ctlPane_General_Update
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        ' if ShowDescription returns false (the pointer remained at the same location), exit
-        If Me.ShowDescription(X, Y) = False Then
+        ' if ShowDescription returns false (the pointer remained at the same location) and the hint
+        ' is unchanged, exit
+        If Me.ShowDescription(X, Y) = False AndAlso String.Equals(sHint, sDelayedHint) Then
             Exit Sub
         End If
 
