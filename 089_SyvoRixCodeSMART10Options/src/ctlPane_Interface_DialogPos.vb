@@ -143,7 +143,7 @@ Friend Class ctlPane_Interface_DialogPos
         SetDelayedHint(X, Y)
     End Sub
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             ' Repeating the current hint does not restart the timer, so a hint appears 500 ms
             ' after the pointer moves to a different option.
             If sDelayedHint Is Nothing OrElse sHint <> sDelayedHint Then
