@@ -87,8 +87,8 @@ Public Class ctlPane_Interface_Font
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
         ' X and Y are relative to whichever control raised the mouse move, so equal numbers from
-        ' this control and a radio button count as the same spot.
-        If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
+        ' this control and a radio button count as the same spot; a changed hint passes anyway.
+        If (ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint)) AndAlso Not String.Equals(sHint, sDelayedHint) Then
             sDelayedHint = sHint
             If oTmrDelayedHint Is Nothing Then
                 oTmrDelayedHint = New System.Timers.Timer
