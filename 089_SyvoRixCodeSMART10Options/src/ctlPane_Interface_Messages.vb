@@ -45,7 +45,7 @@ Friend Class ctlPane_Interface_Messages
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             ' An unchanged hint keeps the pending countdown instead of restarting it.
             If String.Equals(sHint, sDelayedHint) Then Return
             sDelayedHint = sHint
