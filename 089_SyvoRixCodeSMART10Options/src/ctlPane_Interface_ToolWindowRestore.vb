@@ -115,7 +115,7 @@ Friend Class ctlPane_Interface_ToolWindowRestore
 
    Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
 
-      If ShowDescription(X, Y) Then
+      If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
          ' The timer is only restarted when the hint text changes, so moving around inside the
          ' list does not push the hint back.
          If sHint <> sDelayedHint OrElse sDelayedHint Is Nothing Then
