@@ -116,7 +116,7 @@ Friend Class ctlPane_Interface_Toolbar
     ''' that keep the same text leave the running countdown alone.
     ''' </summary>
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
+        If (ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint)) AndAlso Not String.Equals(sHint, sDelayedHint) Then
             sDelayedHint = sHint
             ' The timer is created on the first hint change and reused afterwards.
             If oTmrDelayedHint Is Nothing Then
@@ -150,8 +150,9 @@ Friend Class ctlPane_Interface_Toolbar
     Private iLastY As Integer
 
     ''' <summary>
-    ''' Filters repeated MouseMove reports at an unchanged position, so only real movement can
-    ''' restart the hint. (-1, -1) always passes and is not stored as the last position.
+    ''' Filters repeated MouseMove reports at an unchanged position, so only real movement or a
+    ''' changed hint can restart the hint. (-1, -1) always passes and is not stored as the last
+    ''' position.
     ''' </summary>
     Private Function ShowDescription(Optional ByVal X As Integer = -1, Optional ByVal Y As Integer = -1) As Boolean
         If X = -1 And Y = -1 Then
