@@ -56,7 +56,7 @@ Friend Class ctlPane_Naming_Standards
         bShow = ShowDescription(X, Y)
 
 
-        If bShow Then
+        If bShow Or Not String.Equals(sHint, sDelayedHint) Then
 
             ' Moving within the same item keeps the running countdown instead of restarting it.
             If String.Equals(sHint, sDelayedHint) Then Return
