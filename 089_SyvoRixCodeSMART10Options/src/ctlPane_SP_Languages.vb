@@ -387,9 +387,9 @@ Friend Class ctlPane_SP_Languages
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' The timer only restarts when the hint text changes and the mouse has really moved.
+        ' The timer only restarts when the hint text changes.
         ' Repeated MouseMove events with the same text do not keep postponing the hint.
-        If (ShowDescription(X, Y) AndAlso (sDelayedHint Is Nothing OrElse sHint <> sDelayedHint)) Then
+        If ((ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint)) AndAlso (sDelayedHint Is Nothing OrElse sHint <> sDelayedHint)) Then
             'Don't show anything when we just landed under the button we need
             'this (otherwise duplicate tooltips will pop-up)
             sDelayedHint = sHint
