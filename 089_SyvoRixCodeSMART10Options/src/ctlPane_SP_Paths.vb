@@ -172,7 +172,7 @@ Friend Class ctlPane_SP_Paths
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             ' Moving within the same setting keeps the pending countdown, so continued movement
             ' never postpones the hint.
             If sDelayedHint IsNot Nothing AndAlso sDelayedHint = sHint Then Exit Sub 'don't reset the timer
