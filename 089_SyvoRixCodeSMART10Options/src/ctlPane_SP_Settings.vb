@@ -61,7 +61,7 @@ Friend Class ctlPane_SP_Settings
 
     Private Sub SetDelayedHint(X As Integer, Y As Integer, Optional sHint As String = "")
         'set the delayed hint text
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             If Not String.Equals(sHint, sDelayedHint) Then
                 'set the delayed hint
                 sDelayedHint = sHint
