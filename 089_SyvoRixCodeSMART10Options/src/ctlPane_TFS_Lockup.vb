@@ -55,7 +55,7 @@ Friend Class ctlPane_TFS_Lockup
 
     Private Sub SetDelayedHint(X As Integer, Y As Integer, Optional sHint As String = "")
         'set the delayed hint text
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             ' The same hint again keeps the running countdown, so the delay counts from the first
             ' move onto the control.
             If Not String.Equals(sHint, sDelayedHint) Then
