@@ -152,7 +152,7 @@ Friend Class ctlPane_Tips_Delay
     End Sub
 
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        If ShowDescription(X, Y) Then
+        If ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint) Then
             ' The timer restarts only when the hint text changes, so further moves inside the same
             ' field do not postpone it. A new hint appears 500 ms after the mouse enters a
             ' different area.
