@@ -208,9 +208,9 @@ Friend Class ctlPane_Tips_Properties
 
 #Region "Set delayed hint method"
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' The hint is queued again only when the pointer moved and the hint text changed; Stop
+        ' The hint is queued again only when the hint text changed; Stop
         ' then Start restarts the 500 ms wait.
-        If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
+        If (ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint)) AndAlso Not String.Equals(sHint, sDelayedHint) Then
             'Update hint
             sDelayedHint = sHint
             'Set delayed hint handler
