@@ -68,9 +68,9 @@ Friend Class ctlPane_Tips_Status
 
 #Region "Set delayed hint method"
     Private Sub SetDelayedHint(ByVal X As Integer, ByVal Y As Integer, Optional ByVal sHint As String = "")
-        ' The hint is queued again only on pointer movement with a changed hint; Stop then Start
+        ' The hint is queued again only on a changed hint; Stop then Start
         ' restarts the 500 ms wait.
-        If ShowDescription(X, Y) AndAlso Not String.Equals(sHint, sDelayedHint) Then
+        If (ShowDescription(X, Y) Or Not String.Equals(sHint, sDelayedHint)) AndAlso Not String.Equals(sHint, sDelayedHint) Then
             'Update hint
             sDelayedHint = sHint
             'Set delayed hint handler
