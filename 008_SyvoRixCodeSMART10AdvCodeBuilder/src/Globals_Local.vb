@@ -86,6 +86,8 @@ Friend Module Globals_Local
                             bError = True
                         End Try
                 End Select
+            Else
+                bError = Not AcceptsInsertionOutsideClass
             End If
         Else
             ' With no code element under the caret, this succeeds only when insertion outside a
