@@ -110,6 +110,8 @@ Friend Module Globals_Local
                                 bInvalid = True
                             End Try
                     End Select
+                Else
+                    bInvalid = Not AcceptsInsertionOutsideClass
                 End If
             Else
                 ' Codeelement cannot be receive from awp... lets check a different way
