@@ -27,9 +27,9 @@ Partial Friend Class TypeMemberOverride
                         rs = CType(ceX, CodeProperty).Prototype(vsCMPrototype.vsCMPrototypeType)
                 End Select
 
-                ' Only the first space-separated word is kept, so "int x" gives "int".
-                If rs.IndexOf(" "c) > 0 Then
-                    rs = rs.Substring(0, rs.IndexOf(" "c))
+                ' Only the first space-separated word outside brackets is kept, so "int x" gives "int".
+                If IndexOfTopLevelSpace(rs) > 0 Then
+                    rs = rs.Substring(0, IndexOfTopLevelSpace(rs))
                 End If
 
                 If LangType = ELanguageType.eltVBasic Then
@@ -42,6 +42,23 @@ Partial Friend Class TypeMemberOverride
                 ' directly. An unrecognized element kind gives " ".
                 rs = rs.Trim & " "
                 Return rs
+            End Function
+
+            Private Shared Function IndexOfTopLevelSpace(ByVal s As String) As Integer
+                Dim iDepth As Integer = 0
+                For i As Integer = 0 To s.Length - 1
+                    Select Case s(i)
+                        Case "("c, "<"c, "["c
+                            iDepth += 1
+                        Case ")"c, ">"c, "]"c
+                            iDepth -= 1
+                        Case " "c
+                            If iDepth = 0 Then
+                                Return i
+                            End If
+                    End Select
+                Next
+                Return -1
             End Function
 
             Private Shared Function GetParamsString(ByVal ceX As EnvDTE.CodeElement, ByVal LangType As ELanguageType) As String
