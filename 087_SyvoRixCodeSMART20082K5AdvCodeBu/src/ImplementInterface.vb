@@ -681,8 +681,8 @@ Partial Friend Class ImplementInterface
                     For i = 0 To implementedInterfaces.Length - 1
                         ' Base interfaces get their own prefix from the same setting, e.g.
                         ' "IEnumerable_", and run with bFirstCall False.
-                        GenerateCode_ImplIntfVB(implementedInterfaces(i), clsX, implementedInterfaces(i).Name & _
-                                       CStr(IIf(CBool(m_oAppSettings_HKCU.GetSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", True)), "_", "")), bEncloseInRegion)
+                        GenerateCode_ImplIntfVB(implementedInterfaces(i), clsX, _
+                                       CStr(IIf(CBool(m_oAppSettings_HKCU.GetSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", True)), implementedInterfaces(i).Name & "_", "")), bEncloseInRegion)
                     Next
                 End If
             End If
@@ -811,8 +811,8 @@ Partial Friend Class ImplementInterface
             If Not implementedInterfaces Is Nothing Then
                 If implementedInterfaces.Length > 0 Then
                     For i = 0 To implementedInterfaces.Length - 1
-                        GenerateCode_ImplIntfCS(implementedInterfaces(i), clsX, implementedInterfaces(i).Name & _
-                            CStr(IIf(CBool(m_oAppSettings_HKCU.GetSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", True)), "_", "")), bEncloseInRegion)
+                        GenerateCode_ImplIntfCS(implementedInterfaces(i), clsX, _
+                            CStr(IIf(CBool(m_oAppSettings_HKCU.GetSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", True)), implementedInterfaces(i).Name & "_", "")), bEncloseInRegion)
                     Next
                 End If
             End If
@@ -1050,7 +1050,7 @@ Partial Friend Class ImplementInterface
                     sContent = """"""
                 Case TypeCode.DateTime
                     sType = IIf(bVB, "Date", "DateTime")
-                    sContent = "retVal.Now()"
+                    sContent = "System.DateTime.Now"
                 Case TypeCode.DBNull
                 Case TypeCode.Object
                     ' Every other class or struct, arrays included, falls here and uses FullName,
@@ -1824,9 +1824,9 @@ Partial Friend Class ImplementInterface
 
             md.Signature = snp & g
             Try
-                ' Modifiers come from the public getter. When mi is Nothing,
-                ' GetMethodBody_Modifiers returns an empty string and the declaration has no
-                ' modifier.
+                ' Modifiers come from the public getter, or from the public setter when there is
+                ' no getter. When mi is Nothing, GetMethodBody_Modifiers returns an empty string
+                ' and the declaration has no modifier.
                 mi = piX.GetGetMethod()
                 If mi Is Nothing Then mi = piX.GetSetMethod()
             Catch
@@ -1859,7 +1859,7 @@ Partial Friend Class ImplementInterface
         End Function
 
         ''' <summary>
-        ''' C# twin of the VB modifier builder, with the same last-rule-wins order and overload
+        ''' C# twin of the VB modifier builder, with the same rule order and overload
         ''' test.
         ''' </summary>
         Private Function GetMethodBody_Modifiers(ByVal miX As MethodInfo) As String
@@ -1907,7 +1907,7 @@ Partial Friend Class ImplementInterface
             Try
                 Dim testMethod As MethodInfo = miX.ReflectedType.GetMethod(miX.Name)
             Catch
-                s = "new "
+                s = s & "new "
             End Try
 
             Return s
