@@ -709,8 +709,8 @@ Partial Friend Class ImplementInterface
                         For iInt = 0 To miX_Interface.Length - 1
                             ' Each base interface gets its own member prefix, under the same
                             ' PrependInterfaceName setting as the top-level call.
-                            GenerateCode_ImplIntfVB(miX_Interface(iInt), clsX, miX_Interface(iInt).Name & _
-                                CStr(IIf(CBool(m_oAppSettings_HKCU.GetSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", True)), "_", "")), bEncloseInRegion)
+                            GenerateCode_ImplIntfVB(miX_Interface(iInt), clsX, _
+                                CStr(IIf(CBool(m_oAppSettings_HKCU.GetSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", True)), miX_Interface(iInt).Name & "_", "")), bEncloseInRegion)
                         Next
 
                     End If
@@ -858,8 +858,8 @@ Partial Friend Class ImplementInterface
                     If miX_Interface.Length > 0 Then
 
                         For iInt = 0 To miX_Interface.Length - 1
-                            GenerateCode_ImplIntfCS(miX_Interface(iInt), clsX, miX_Interface(iInt).Name & _
-                                CStr(IIf(CBool(m_oAppSettings_HKCU.GetSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", True)), "_", "")), bEncloseInRegion)
+                            GenerateCode_ImplIntfCS(miX_Interface(iInt), clsX, _
+                                CStr(IIf(CBool(m_oAppSettings_HKCU.GetSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", True)), miX_Interface(iInt).Name & "_", "")), bEncloseInRegion)
                         Next
 
                     End If
