@@ -591,10 +591,10 @@ Friend Class ImplementInterface
             End If
             Try
                 ' GetMethod by name alone throws AmbiguousMatchException when several methods
-                ' share the name. That case produces "new ".
+                ' share the name. That case adds "new ".
                 miX.ReflectedType.GetMethod(miX.Name)
             Catch ex As Exception
-                sMods = "new "
+                sMods = sMods & "new "
             End Try
 
             Return sMods
@@ -1187,7 +1187,7 @@ Friend Class ImplementInterface
                         ' Recursive calls rebuild the prefix from the setting for each base
                         ' interface. They pass no bFirstCall, so formatting and duplicate messages
                         ' happen only once.
-                        Me.GenerateCode_ImplIntfVB(ty(nCntr), clsX, ty(nCntr).Name & IIf(CType(m_oAppSettings_HKCU.GetSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", True), Boolean), "_", ""), bEncloseInRegion)
+                        Me.GenerateCode_ImplIntfVB(ty(nCntr), clsX, IIf(CType(m_oAppSettings_HKCU.GetSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", True), Boolean), ty(nCntr).Name & "_", ""), bEncloseInRegion)
                     Next nCntr
                 End If
             End If
@@ -1298,7 +1298,7 @@ Friend Class ImplementInterface
             If Not ty Is Nothing Then
                 If ty.Length > 0 Then
                     For nCntr = 0 To ty.Length - 1
-                        Me.GenerateCode_ImplIntfCS(ty(nCntr), clsX, ty(nCntr).Name & IIf(CType(m_oAppSettings_HKCU.GetSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", True), Boolean), "_", ""), bEncloseInRegion)
+                        Me.GenerateCode_ImplIntfCS(ty(nCntr), clsX, IIf(CType(m_oAppSettings_HKCU.GetSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", True), Boolean), ty(nCntr).Name & "_", ""), bEncloseInRegion)
                     Next nCntr
                 End If
             End If
@@ -1511,7 +1511,7 @@ Friend Class ImplementInterface
                     sDefaultValue = Chr(34) & Chr(34)
                 Case TypeCode.DateTime
                     sTypeCast = IIf(bVB, "Date", "DateTime")
-                    sDefaultValue = "retVal.Now()"
+                    sDefaultValue = "System.DateTime.Now"
                 Case TypeCode.DBNull
                 Case TypeCode.Empty
                 Case TypeCode.Object
