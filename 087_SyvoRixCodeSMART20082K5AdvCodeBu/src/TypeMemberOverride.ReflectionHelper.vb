@@ -254,17 +254,17 @@ Partial Friend Class TypeMemberOverride
                             Dim oPropertyInfo As PropertyInfo = DirectCast(mmX, PropertyInfo)
                             Dim sAccess As String
                             Try
-                                ' GetMethod(String) searches public members only, so a non-public
-                                ' or missing getter yields Nothing and the recursive call throws
+                                ' The lookup covers public and non-public accessors, so a
+                                ' missing getter yields Nothing and the recursive call throws
                                 ' on it. The Catch then tries the setter, and if that fails too
                                 ' the stub falls back to Public. An accessor name with several
                                 ' overloads, as with indexed properties, also lands here through
                                 ' AmbiguousMatchException.
-                                oMethodInfo = oPropertyInfo.DeclaringType.GetMethod("get_" & oPropertyInfo.Name)
+                                oMethodInfo = oPropertyInfo.DeclaringType.GetMethod("get_" & oPropertyInfo.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                 sAccess = GetAccessString(oMethodInfo, LangType)
                             Catch
                                 Try
-                                    oMethodInfo = oPropertyInfo.DeclaringType.GetMethod("set_" & oPropertyInfo.Name)
+                                    oMethodInfo = oPropertyInfo.DeclaringType.GetMethod("set_" & oPropertyInfo.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                     sAccess = GetAccessString(oMethodInfo, LangType)
                                 Catch
                                     Return "Public "
@@ -278,11 +278,11 @@ Partial Friend Class TypeMemberOverride
                                 ' Events take their access from the add accessor, then from the
                                 ' remove accessor, and fall back to Public through the same
                                 ' exception path as properties.
-                                oMethodInfo = oEventInfo.DeclaringType.GetMethod("add_" & oEventInfo.Name)
+                                oMethodInfo = oEventInfo.DeclaringType.GetMethod("add_" & oEventInfo.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                 sAccess = GetAccessString(oMethodInfo, LangType)
                             Catch
                                 Try
-                                    oMethodInfo = oEventInfo.DeclaringType.GetMethod("remove_" & oEventInfo.Name)
+                                    oMethodInfo = oEventInfo.DeclaringType.GetMethod("remove_" & oEventInfo.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                     sAccess = GetAccessString(oMethodInfo, LangType)
                                 Catch
                                     Return "Public "
@@ -311,11 +311,11 @@ Partial Friend Class TypeMemberOverride
                             Try
                                 ' Same getter, setter, then public fallback as the VB branch, with
                                 ' C# keywords.
-                                oMethodInfo = oPropertyInfo.DeclaringType.GetMethod("get_" & oPropertyInfo.Name)
+                                oMethodInfo = oPropertyInfo.DeclaringType.GetMethod("get_" & oPropertyInfo.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                 sAccess = GetAccessString(oMethodInfo, LangType)
                             Catch
                                 Try
-                                    oMethodInfo = oPropertyInfo.DeclaringType.GetMethod("set_" & oPropertyInfo.Name)
+                                    oMethodInfo = oPropertyInfo.DeclaringType.GetMethod("set_" & oPropertyInfo.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                     sAccess = GetAccessString(oMethodInfo, LangType)
                                 Catch
                                     Return "public "
@@ -326,11 +326,11 @@ Partial Friend Class TypeMemberOverride
                             Dim sAccess As String
                             oEventInfo = DirectCast(mmX, EventInfo)
                             Try
-                                oMethodInfo = oEventInfo.DeclaringType.GetMethod("add_" & oEventInfo.Name)
+                                oMethodInfo = oEventInfo.DeclaringType.GetMethod("add_" & oEventInfo.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                 sAccess = GetAccessString(oMethodInfo, LangType)
                             Catch
                                 Try
-                                    oMethodInfo = oEventInfo.DeclaringType.GetMethod("remove_" & oEventInfo.Name)
+                                    oMethodInfo = oEventInfo.DeclaringType.GetMethod("remove_" & oEventInfo.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                     sAccess = GetAccessString(oMethodInfo, LangType)
                                 Catch
                                     Return "public "
@@ -411,10 +411,10 @@ Partial Friend Class TypeMemberOverride
                             oMethodInfo = DirectCast(mmX, MethodInfo)
                         Case MemberTypes.Event
                             Dim oEventInfo As EventInfo = DirectCast(mmX, EventInfo)
-                            ' An event's parameter list comes from its public add accessor, so an
+                            ' An event's parameter list comes from its add accessor, so an
                             ' event stub gets the single delegate parameter that accessor takes.
                             ' A property gives its index parameters.
-                            oMethodInfo = oEventInfo.DeclaringType.GetMethod("add_" & oEventInfo.Name)
+                            oMethodInfo = oEventInfo.DeclaringType.GetMethod("add_" & oEventInfo.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Case Else
                     End Select
                 Catch
