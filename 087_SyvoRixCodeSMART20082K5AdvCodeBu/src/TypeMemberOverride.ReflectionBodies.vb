@@ -168,7 +168,7 @@ Partial Friend Class TypeMemberOverride
                                 eThis = CType(mmX, System.Reflection.EventInfo)
                                 ' An event's arguments are taken from its add accessor on the
                                 ' declaring type.
-                                mForParams = eThis.DeclaringType.GetMethod("add_" & eThis.Name)
+                                mForParams = eThis.DeclaringType.GetMethod("add_" & eThis.Name, System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.NonPublic)
                         End Select
                     End With
 
