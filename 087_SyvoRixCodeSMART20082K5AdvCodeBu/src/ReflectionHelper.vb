@@ -86,7 +86,7 @@ Partial Class TypeMemberOverride
                         ' checked only when add is not found. If neither is found, control
                         ' falls through to bRet, which is False.
                         Try
-                            emAdd = eM.DeclaringType.GetMethod("add_" & eM.Name)
+                            emAdd = eM.DeclaringType.GetMethod("add_" & eM.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
                             'Nothing
                         End Try
@@ -97,7 +97,7 @@ Partial Class TypeMemberOverride
 
 
                         Try
-                            emRemove = eM.DeclaringType.GetMethod("remove_" & eM.Name)
+                            emRemove = eM.DeclaringType.GetMethod("remove_" & eM.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
                             'Nothing
                         End Try
