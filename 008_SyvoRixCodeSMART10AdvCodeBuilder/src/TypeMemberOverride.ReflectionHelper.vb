@@ -457,16 +457,16 @@ Partial Friend Class TypeMemberOverride
                             oTemp = CType(mmX, PropertyInfo)
 
                             Try
-                                ' GetMethod with a name alone finds only public methods. When the
+                                ' GetMethod finds public and non-public methods here. When the
                                 ' getter is not found, the recursive call fails on Nothing and the
                                 ' Catch falls through to the setter, then to "Public ".
-                                Return GetAccessString(oTemp.DeclaringType.GetMethod("get_" & oTemp.Name), LangType)
+                                Return GetAccessString(oTemp.DeclaringType.GetMethod("get_" & oTemp.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic), LangType)
 
                             Catch
                             End Try
 
                             Try
-                                Return GetAccessString(oTemp.DeclaringType.GetMethod("set_" & oTemp.Name), LangType)
+                                Return GetAccessString(oTemp.DeclaringType.GetMethod("set_" & oTemp.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic), LangType)
 
                             Catch
                             End Try
@@ -481,13 +481,13 @@ Partial Friend Class TypeMemberOverride
                             Try
                                 ' Events take the access of their add accessor, then of their
                                 ' remove accessor.
-                                Return GetAccessString(oTemp.DeclaringType.GetMethod("add_" & oTemp.Name), LangType)
+                                Return GetAccessString(oTemp.DeclaringType.GetMethod("add_" & oTemp.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic), LangType)
 
                             Catch
                             End Try
 
                             Try
-                                Return GetAccessString(oTemp.DeclaringType.GetMethod("remove_" & oTemp.Name), LangType)
+                                Return GetAccessString(oTemp.DeclaringType.GetMethod("remove_" & oTemp.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic), LangType)
 
                             Catch
                             End Try
@@ -520,13 +520,13 @@ Partial Friend Class TypeMemberOverride
                             Try
                                 ' Same accessor fallback as the VB.NET branch: getter, then
                                 ' setter, then "public ".
-                                Return GetAccessString(oTemp.DeclaringType.GetMethod("get_" & oTemp.Name), LangType)
+                                Return GetAccessString(oTemp.DeclaringType.GetMethod("get_" & oTemp.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic), LangType)
 
                             Catch
                             End Try
 
                             Try
-                                Return GetAccessString(oTemp.DeclaringType.GetMethod("set_" & oTemp.Name), LangType)
+                                Return GetAccessString(oTemp.DeclaringType.GetMethod("set_" & oTemp.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic), LangType)
 
                             Catch
                             End Try
@@ -538,13 +538,13 @@ Partial Friend Class TypeMemberOverride
                             oTemp = CType(mmX, EventInfo)
 
                             Try
-                                Return GetAccessString(oTemp.DeclaringType.GetMethod("add_" & oTemp.Name), LangType)
+                                Return GetAccessString(oTemp.DeclaringType.GetMethod("add_" & oTemp.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic), LangType)
 
                             Catch
                             End Try
 
                             Try
-                                Return GetAccessString(oTemp.DeclaringType.GetMethod("remove_" & oTemp.Name), LangType)
+                                Return GetAccessString(oTemp.DeclaringType.GetMethod("remove_" & oTemp.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic), LangType)
 
                             Catch
                             End Try
@@ -626,9 +626,9 @@ Partial Friend Class TypeMemberOverride
                         Case (MemberTypes.Event)
                             oEX = CType(mmX, EventInfo)
                             ' An event's parameters are those of its add accessor, which takes the
-                            ' handler delegate. GetMethod finds only a public accessor; otherwise
+                            ' handler delegate. When GetMethod finds no accessor,
                             ' oMX stays Nothing and no parameters are written.
-                            oMX = oEX.DeclaringType().GetMethod("add_" & oEX.Name)
+                            oMX = oEX.DeclaringType().GetMethod("add_" & oEX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
 
                     End Select
 
