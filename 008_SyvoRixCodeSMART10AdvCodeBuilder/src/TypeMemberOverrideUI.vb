@@ -125,7 +125,7 @@ Private Shared Function GetParamsString_Simple(mmX As MemberInfo,
                 eiThis = CType(mmX, EventInfo)
                 ' An event has no parameter list of its own, so the add accessor's parameters are
                 ' used instead. In effect, this is the handler delegate.
-                miThis = eiThis.DeclaringType.GetMethod("add_" & eiThis.Name)
+                miThis = eiThis.DeclaringType.GetMethod("add_" & eiThis.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
         End Select
 
     Catch ex As Exception
@@ -326,7 +326,7 @@ Private Shared Function MemberInfoFilter(mmX As MemberInfo, _
             Try
                 ' A lookup that throws, for example on an ambiguous match, is treated the same as
                 ' no getter, so the setter is still checked.
-                miGetX = tp_OwnerClass.GetMethod("get_" & mmX.Name)
+                miGetX = tp_OwnerClass.GetMethod("get_" & mmX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
             Catch
             End Try
 
@@ -339,7 +339,7 @@ Private Shared Function MemberInfoFilter(mmX As MemberInfo, _
             End If
 
             Try
-                miSetX = tp_OwnerClass.GetMethod("set_" & mmX.Name)
+                miSetX = tp_OwnerClass.GetMethod("set_" & mmX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
             Catch
             End Try
 
@@ -357,7 +357,7 @@ Private Shared Function MemberInfoFilter(mmX As MemberInfo, _
             Dim miRemoveX As MethodInfo = Nothing
 
             Try
-                miAddX = tp_OwnerClass.GetMethod("add_" & mmX.Name)
+                miAddX = tp_OwnerClass.GetMethod("add_" & mmX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
             Catch
             End Try
             If Not (miAddX Is Nothing) AndAlso _
@@ -368,7 +368,7 @@ Private Shared Function MemberInfoFilter(mmX As MemberInfo, _
             End If
 
             Try
-                miRemoveX = tp_OwnerClass.GetMethod("remove_" & mmX.Name)
+                miRemoveX = tp_OwnerClass.GetMethod("remove_" & mmX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
             Catch
             End Try
             If Not (miRemoveX Is Nothing) AndAlso _
