@@ -472,20 +472,20 @@ Partial Friend Class TypeMemberOverride
                                 Dim st As System.Reflection.MethodInfo = Nothing
 
                                 Try
-                                    ' GetMethod with only a name finds public methods only, and it
+                                    ' GetMethod finds public and non-public methods here, and it
                                     ' throws AmbiguousMatchException when the name is overloaded.
                                     ' Any exception here is swallowed and treated as no getter.
-                                    gt = .DeclaringType.GetMethod("get_" & .Name)
+                                    gt = .DeclaringType.GetMethod("get_" & .Name, System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.NonPublic)
                                 Catch ex As Exception
                                 End Try
 
                                 If Not gt Is Nothing Then
                                     ' The getter decides on its own. The setter is checked only
-                                    ' when no public getter is found.
+                                    ' when no getter is found.
                                     rs = gt.IsVirtual And Not gt.IsStatic And Not gt.IsFinal
                                 Else
                                     Try
-                                        st = .DeclaringType.GetMethod("set_" & .Name)
+                                        st = .DeclaringType.GetMethod("set_" & .Name, System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.NonPublic)
                                     Catch ex As Exception
                                     End Try
                                     If Not st Is Nothing Then
@@ -507,8 +507,8 @@ Partial Friend Class TypeMemberOverride
 
                             Try
                                 ' Events are judged by the add accessor. The remove accessor is
-                                ' checked only when no public add accessor is found.
-                                ad = .DeclaringType.GetMethod("add_" & .Name)
+                                ' checked only when no add accessor is found.
+                                ad = .DeclaringType.GetMethod("add_" & .Name, System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.NonPublic)
                             Catch ex As Exception
                             End Try
 
@@ -517,7 +517,7 @@ Partial Friend Class TypeMemberOverride
                                 rs = ad.IsVirtual And Not ad.IsStatic And Not ad.IsFinal
                             Else
                                 Try
-                                    rm = .DeclaringType.GetMethod("remove_" & .Name)
+                                    rm = .DeclaringType.GetMethod("remove_" & .Name, System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.NonPublic)
                                 Catch ex As Exception
                                 End Try
                                 If Not rm Is Nothing Then
