@@ -299,19 +299,19 @@ Partial Friend Class TypeMemberOverride
 
                             Try
 
-                                ' GetMethod with only a name finds public methods alone, so a
-                                ' non-public getter yields Nothing. Passing Nothing to the
+                                ' GetMethod finds public and non-public methods here, so only a
+                                ' missing getter yields Nothing. Passing Nothing to the
                                 ' recursive call throws, which drops to the setter lookup. An
                                 ' overloaded accessor such as an indexer getter makes GetMethod
                                 ' throw AmbiguousMatchException, with the same result.
-                                moAddAccess = mom.DeclaringType.GetMethod("get_" + mom.Name)
+                                moAddAccess = mom.DeclaringType.GetMethod("get_" + mom.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                 sAddAccess = GetAccessString(moAddAccess, LangType)
 
                             Catch ex As Exception
 
                                 Try
 
-                                    moRemoveAccess = mom.DeclaringType.GetMethod("set_" + mom.Name)
+                                    moRemoveAccess = mom.DeclaringType.GetMethod("set_" + mom.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                     sAddAccess = GetAccessString(moRemoveAccess, LangType)
 
                                 Catch ex2 As Exception
@@ -328,14 +328,14 @@ Partial Friend Class TypeMemberOverride
 
                             Try
 
-                                moAddAccess = [me].DeclaringType.GetMethod("add_" + [me].Name)
+                                moAddAccess = [me].DeclaringType.GetMethod("add_" + [me].Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                 sAddAccess = GetAccessString(moAddAccess, LangType)
 
                             Catch ex As Exception
 
                                 Try
 
-                                    moRemoveAccess = [me].DeclaringType.GetMethod("remove_" + [me].Name)
+                                    moRemoveAccess = [me].DeclaringType.GetMethod("remove_" + [me].Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                     sAddAccess = GetAccessString(moRemoveAccess, LangType)
 
                                 Catch ex2 As Exception
@@ -370,14 +370,14 @@ Partial Friend Class TypeMemberOverride
 
                             Try
 
-                                moAddAccess = mom.DeclaringType.GetMethod("get_" + mom.Name)
+                                moAddAccess = mom.DeclaringType.GetMethod("get_" + mom.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                 sAddAccess = GetAccessString(moAddAccess, LangType)
 
                             Catch ex As Exception
 
                                 Try
 
-                                    moRemoveAccess = mom.DeclaringType.GetMethod("set_" + mom.Name)
+                                    moRemoveAccess = mom.DeclaringType.GetMethod("set_" + mom.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                     sAddAccess = GetAccessString(moRemoveAccess, LangType)
 
                                 Catch ex2 As Exception
@@ -392,14 +392,14 @@ Partial Friend Class TypeMemberOverride
 
                             Try
 
-                                moAddAccess = [me].DeclaringType.GetMethod("add_" + [me].Name)
+                                moAddAccess = [me].DeclaringType.GetMethod("add_" + [me].Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                 sAddAccess = GetAccessString(moAddAccess, LangType)
 
                             Catch ex As Exception
 
                                 Try
 
-                                    moRemoveAccess = [me].DeclaringType.GetMethod("remove_" + [me].Name)
+                                    moRemoveAccess = [me].DeclaringType.GetMethod("remove_" + [me].Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                                     sAddAccess = GetAccessString(moRemoveAccess, LangType)
 
                                 Catch ex2 As Exception
@@ -508,10 +508,10 @@ Partial Friend Class TypeMemberOverride
                         Case MemberTypes.Event
 
                             [me] = mmX
-                            ' An event takes its parameters from the public add_ accessor, which
-                            ' means the handler delegate. A non-public accessor gives Nothing, and
+                            ' An event takes its parameters from the add_ accessor, which
+                            ' means the handler delegate. A missing accessor gives Nothing, and
                             ' the list comes out empty.
-                            mo = [me].DeclaringType.GetMethod("add_" + [me].Name)
+                            mo = [me].DeclaringType.GetMethod("add_" + [me].Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
 
                         Case MemberTypes.Property
 
