@@ -455,7 +455,7 @@ Partial Friend Class TypeMemberOverride
                         Try
                             ' Events follow the same rule, using the add accessor first and
                             ' the remove accessor only when no add accessor is found.
-                            m1 = eiX.DeclaringType.GetMethod("add_" + eiX.Name)
+                            m1 = eiX.DeclaringType.GetMethod("add_" + eiX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
                             m1 = Nothing
 
@@ -469,7 +469,7 @@ Partial Friend Class TypeMemberOverride
 
 
                         Try
-                            m2 = eiX.DeclaringType.GetMethod("remove_" + eiX.Name)
+                            m2 = eiX.DeclaringType.GetMethod("remove_" + eiX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
                             m2 = Nothing
                         End Try
