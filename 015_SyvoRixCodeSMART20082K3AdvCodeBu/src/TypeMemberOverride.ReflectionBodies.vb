@@ -114,7 +114,7 @@ Partial Friend Class TypeMemberOverride
                             ' the declaring type supplies the arguments. An exception here leaves
                             ' mi as Nothing and the result empty. Properties also give an empty
                             ' list.
-                            mi = ei.DeclaringType.GetMethod("add_" & ei.Name)
+                            mi = ei.DeclaringType.GetMethod("add_" & ei.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                     End Select
                 Catch
                 End Try
