@@ -120,6 +120,44 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
     End Sub
 
     <Fact>
+    Public Sub ImplementInterfaceInCSharpKeepsOverloadsPublicAndGivesADateTimeAValue()
+        Dim sText As String = RunBuilder("Shop.cs", _
+            "namespace Shop" & vbCrLf & "{" & vbCrLf & "    public class Converter" & vbCrLf & "    {" & vbCrLf & "        private int count;|" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, _
+            "ImplementInterface", _
+            Sub(frm)
+                Dim cmb As ComboBox = Find(Of ComboBox)(frm, "cmbInterfaces")
+                cmb.SelectedItem = cmb.Items.Cast(Of Object)().First(Function(i) i.ToString() = "IFormatterConverter (System.Runtime.Serialization)")
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdOK").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementInterface())
+        ' The two Convert overloads are public, as an implicit implementation must be; a DateTime result starts as now.
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Equal(2, asLines.Count(Function(l) l.StartsWith("public ") AndAlso l.Contains(" object Convert(object value, ")))
+        Assert.Contains("retValue = System.DateTime.Now;", asLines)
+    End Sub
+
+    <Fact>
+    Public Sub ImplementInterfaceWithoutThePrefixNamesTheBaseInterfacesMembersPlainly()
+        m_oSettings.SaveSetting("CodeBuilders\ImplementInterface", "PrependInterfaceName", 0)
+        Dim sText As String = RunBuilder("Shop.vb", _
+            "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf, _
+            "ImplementInterface", _
+            Sub(frm)
+                Dim cmb As ComboBox = Find(Of ComboBox)(frm, "cmbInterfaces")
+                cmb.SelectedItem = cmb.Items.Cast(Of Object)().First(Function(i) i.ToString() = "IList (System.Collections)")
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdOK").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementInterface())
+        ' With the prefix off, the members of IList's base interfaces are named as in their interface, like IList's own.
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Contains("Public Sub Clear() _", asLines)
+        Assert.Contains("Public Sub CopyTo(ByVal array As System.Array, ByVal index As Integer) _", asLines)
+        Assert.Contains("Public Function GetEnumerator() As System.Collections.IEnumerator _", asLines)
+    End Sub
+
+    <Fact>
     Public Sub StronglyTypedCollectionIsWrittenIntoTheClass()
         Dim sText As String = RunBuilder("Shop.vb", _
             "Public Class Shop" & vbCrLf & "    Private m_iCount As Integer|" & vbCrLf & "End Class" & vbCrLf, _
