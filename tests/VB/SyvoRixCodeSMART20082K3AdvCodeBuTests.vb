@@ -120,6 +120,22 @@ Public Class SyvoRixCodeSMART20082K3AdvCodeBuTests
     End Sub
 
     <Fact>
+    Public Sub ImplementInterfaceInCSharpKeepsOverloadsPublicAndGivesADateTimeAValue()
+        Dim sText As String = RunBuilder("Customer.cs", S_CS_SOURCE, "ImplementInterface", _
+            Sub(frm)
+                Dim cmb As ComboBox = Find(Of ComboBox)(frm, "cmbInterfaces")
+                cmb.SelectedItem = cmb.Items.Cast(Of Object)().First(Function(i) i.ToString() = "IFormatterConverter (System.Runtime.Serialization)")
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "cmdOK").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementInterface())
+        ' The two Convert overloads are public, as an implicit implementation must be; a DateTime result starts as now.
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Equal(2, asLines.Count(Function(l) l.StartsWith("public ") AndAlso l.Contains(" object Convert(object value, ")))
+        Assert.Contains("retValue = System.DateTime.Now;", asLines)
+    End Sub
+
+    <Fact>
     Public Sub StronglyTypedCollectionIsWrittenIntoTheCSharpClass()
         Dim sText As String = RunBuilder("Customer.cs", S_CS_SOURCE, "StronglyTypedCollection", _
             Sub(frm)
