@@ -120,6 +120,22 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
     End Sub
 
     <Fact>
+    Public Sub ObjectConstructionOnADelegateOutsideEveryTypeSaysItCannotInsert()
+        Dim sSource As String = "Public Delegate Sub Notify()|" & vbCrLf & vbCrLf & "Public Class Shop" & vbCrLf & "End Class" & vbCrLf
+        Dim bShown As Boolean = False
+        Dim sText As String = RunBuilder("Shop.vb", sSource, "ObjConstrDestr", _
+                                         Sub(frm)
+                                             bShown = True
+                                             frm.Close()
+                                         End Sub, _
+                                         Sub(oEngine) oEngine.ImplementObjectConstruction())
+        ' The delegate's parent is the file, no type: the spot is refused as one outside every type.
+        Assert.False(bShown)
+        Assert.Equal(sSource.Replace("|", ""), sText)
+        Assert.Equal({"Cannot insert the requested code here. Not a valid insertion location."}, m_asMessages)
+    End Sub
+
+    <Fact>
     Public Sub ImplementInterfaceInCSharpKeepsOverloadsPublicAndGivesADateTimeAValue()
         Dim sText As String = RunBuilder("Shop.cs", _
             "namespace Shop" & vbCrLf & "{" & vbCrLf & "    public class Converter" & vbCrLf & "    {" & vbCrLf & "        private int count;|" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, _
