@@ -136,6 +136,26 @@ Public Class SyvoRixCodeSMART20082K5AdvCodeBuTests
     End Sub
 
     <Fact>
+    Public Sub MemberOverrideKeepsAGenericReturnTypeOfABaseInTheSourceWhole()
+        Dim sSource As String = "using System.Collections.Generic;" & vbCrLf & "namespace Shop" & vbCrLf & "{" & vbCrLf & _
+            "    public class Store" & vbCrLf & "    {" & vbCrLf & _
+            "        public virtual Dictionary<string, int> Stock() { return null; }" & vbCrLf & "    }" & vbCrLf & _
+            "    public class Shop : Store" & vbCrLf & "    {" & vbCrLf & "        private int count;|" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf
+        Dim sText As String = RunBuilder("Shop.cs", sSource, "TypeMemberOverride", _
+            Sub(frm)
+                Dim tvw As TreeView = Find(Of TreeView)(frm, "tvw")
+                tvw.SelectedNode = tvw.Nodes(0)
+                Find(Of ListView)(frm, "lst").Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "Stock()").Checked = True
+                Find(Of CheckBox)(frm, "chkEncloseTheInsertedTextInARegion").Checked = False
+                Find(Of Button)(frm, "btnInsert").PerformClick()
+            End Sub, _
+            Sub(oEngine) oEngine.ImplementMemberOverride())
+        Dim asLines() As String = CodeLines(sText)
+        Assert.Contains("public override Dictionary<string, int> Stock()", asLines)
+        Assert.Contains("Dictionary<string, int> retVal;", asLines)
+    End Sub
+
+    <Fact>
     Public Sub ImplementInterfaceInCSharpKeepsOverloadsPublicAndGivesADateTimeAValue()
         Dim sText As String = RunBuilder("Shop.cs", _
             "namespace Shop" & vbCrLf & "{" & vbCrLf & "    public class Converter" & vbCrLf & "    {" & vbCrLf & "        private int count;|" & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, _
