@@ -150,6 +150,26 @@ Public Class SyvoRixCodeSMART10AdvCodeBuilderTests
     End Sub
 
     <Fact>
+    Public Sub MemberOverrideKeepsAGenericReturnTypeOfABaseInTheSourceWhole()
+        Dim oIde As StandInIde = OpenIde(".cs", "using System.Collections.Generic;" & vbCrLf & "namespace Shop" & vbCrLf & "{" & vbCrLf &
+            "    public class Store" & vbCrLf & "    {" & vbCrLf &
+            "        public virtual Dictionary<string, int> Stock() { return null; }" & vbCrLf & "    }" & vbCrLf &
+            "    public class Shop : Store" & vbCrLf & "    {" & vbCrLf & vbCrLf & "    }" & vbCrLf & "}" & vbCrLf, 10, 1)
+        Dim aMessages As List(Of String) = WhenShown("TypeMemberOverride",
+            Sub(f)
+                For Each oItem As ListViewItem In Control(Of ListView)(f, "lst").Items
+                    oItem.Checked = True
+                Next
+                Control(Of Button)(f, "btnInsert").PerformClick()
+            End Sub)
+
+        NewEngine(oIde).ImplementMemberOverride()
+
+        Assert.Empty(aMessages)
+        Assert.Contains("override Dictionary<string, int> Stock()", oIde.ActiveText)
+    End Sub
+
+    <Fact>
     Public Sub CommonObjectOperationsWriteEqualsOperatorsAndACloneIntoTheClass()
         Dim oIde As StandInIde = OpenIde(".cs", S_CS_CLASS, 6, 1)
         Dim aMessages As List(Of String) = WhenShown("FCommonObjOps",
