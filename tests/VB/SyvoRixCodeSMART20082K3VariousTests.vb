@@ -265,9 +265,11 @@ Public Class SyvoRixCodeSMART20082K3VariousTests
                                      Find(Of Button)(f, "cmdOK").PerformClick()
                                  End Sub)
         Dim bErrorShown As Boolean = False
-        Answer("CodeSMART", Sub(f) bErrorShown = True)
-        Dim oSorter As New CSortProcedures(ide.Dte, Nothing, New Settings, New Settings, Nothing, Nothing, Nothing)
-        oSorter.GetOptions()
+        ' The watcher for an error box is stopped at the end: left running, it would close a later test's box.
+        Using tmrError As Timer = Answer("CodeSMART", Sub(f) bErrorShown = True)
+            Dim oSorter As New CSortProcedures(ide.Dte, Nothing, New Settings, New Settings, Nothing, Nothing, Nothing)
+            oSorter.GetOptions()
+        End Using
 
         Assert.False(bErrorShown)
         ' Inner's members are sorted (the line indents are the formatter's).
