@@ -253,8 +253,8 @@ Friend Class ctlPane_ExceptionH_Settings
     ''' <summary>
     ''' Last mouse position accepted by ShowDescription, shared by all controls on the pane.
     ''' </summary>
-    Private bi As Integer
-    Private bj As Integer
+    Private m_iLastX As Integer
+    Private m_iLastY As Integer
 #End Region
 
 #Region " Private subs"
@@ -272,13 +272,13 @@ Friend Class ctlPane_ExceptionH_Settings
 
         Else
 
-            If (bi = X And bj = Y) Then
+            If (m_iLastX = X And m_iLastY = Y) Then
 
                 ShowDescription = False
 
             Else
 
-                bi = X : bj = Y
+                m_iLastX = X : m_iLastY = Y
                 ShowDescription = True
 
 
