@@ -192,8 +192,8 @@ Friend Class ctlPane_SolutionExplorer_Sorting
 		End If
 	End Sub
 	
-	Private bx As Integer
-	Private bz As Integer
+	Private m_iLastX As Integer
+	Private m_iLastY As Integer
 	''' <summary>
 	''' Coordinates (-1, -1) always pass and are not remembered. Otherwise a repeat of the last
 	''' position returns False: moves to (5, 5) and then (5, 5) again count once.
@@ -201,11 +201,11 @@ Friend Class ctlPane_SolutionExplorer_Sorting
 	Private Function ShowDescription(Optional ByVal X As Integer = -1, Optional ByVal Y As Integer = -1) As Boolean
 		If X = -1 And Y = -1 Then
 			ShowDescription = True
-		ElseIf bx = X And bz = Y Then 
+		ElseIf m_iLastX = X And m_iLastY = Y Then 
 			ShowDescription = False
 		Else
-			bx = X
-			bz = Y
+			m_iLastX = X
+			m_iLastY = Y
 			ShowDescription = True
 		End If
 	End Function
