@@ -72,16 +72,16 @@ Friend Class ctlPane_TFS_Lockup
         End If
     End Sub
 
-    Dim ci As Integer
-    Dim cj As Integer
+    Dim m_iLastX As Integer
+    Dim m_iLastY As Integer
     Private Function ShowDescription(Optional ByVal X As Integer = -1, Optional ByVal Y As Integer = -1) As Boolean
         If X = -1 And Y = -1 Then
             ShowDescription = True
-        ElseIf ci = X And cj = Y Then
+        ElseIf m_iLastX = X And m_iLastY = Y Then
             ShowDescription = False
         Else
-            ci = X
-            cj = Y
+            m_iLastX = X
+            m_iLastY = Y
             ShowDescription = True
         End If
     End Function
