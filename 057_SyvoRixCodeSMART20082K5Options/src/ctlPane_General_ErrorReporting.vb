@@ -212,7 +212,7 @@ Friend Class ctlPane_General_ErrorReporting
   '********************************************************************************************************
   'ShowDescription
   '********************************************************************************************************
-  Dim ax As Integer, ay As Integer
+  Dim m_iLastX As Integer, m_iLastY As Integer
   ''' <summary>
   ''' (-1, -1) always passes. Any other point passes only if it differs from the last point seen. X
   ''' and Y are relative to whichever control raised MouseMove, so the same local point repeated on
@@ -222,11 +222,11 @@ Friend Class ctlPane_General_ErrorReporting
     If X = -1 And Y = -1 Then
       ShowDescription = True
     Else
-      If ax = X And ay = Y Then
+      If m_iLastX = X And m_iLastY = Y Then
         ShowDescription = False
       Else
-        ax = X
-        ay = Y
+        m_iLastX = X
+        m_iLastY = Y
         ShowDescription = True
       End If
     End If
