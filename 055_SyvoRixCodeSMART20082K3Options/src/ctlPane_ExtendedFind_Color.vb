@@ -14,8 +14,8 @@ Friend Class ctlPane_ExtendedFind_Color
 #End Region
 
 #Region "Member Variables"
-    Private m_bVal1 As Boolean
-    Private m_bVal2 As Boolean
+    Private m_bColorMatches As Boolean
+    Private m_bTrimResults As Boolean
     Private m_bSettingChanged As Boolean = False
 
 #End Region
@@ -27,8 +27,8 @@ Friend Class ctlPane_ExtendedFind_Color
         Me.chkLeftTrim.Checked = CInt(g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "TrimResults", 1)) <> 0
 
         ' Set setting local variables to the current (reloaded) value for leaving check criteria.
-        m_bVal1 = Me.chkColorMatches.Checked
-        m_bVal2 = Me.chkLeftTrim.Checked
+        m_bColorMatches = Me.chkColorMatches.Checked
+        m_bTrimResults = Me.chkLeftTrim.Checked
     End Sub
 
     Public Sub SaveOptions()
@@ -38,7 +38,7 @@ Friend Class ctlPane_ExtendedFind_Color
         End With
 
         'Setting check for each change.
-        If ((Not (m_bVal1 = Me.chkColorMatches.Checked)) Or (Not (m_bVal2 = Me.chkLeftTrim.Checked))) Then
+        If ((Not (m_bColorMatches = Me.chkColorMatches.Checked)) Or (Not (m_bTrimResults = Me.chkLeftTrim.Checked))) Then
             m_bSettingChanged = True
         End If
     End Sub

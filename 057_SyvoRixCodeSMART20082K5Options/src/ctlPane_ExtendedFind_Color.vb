@@ -9,8 +9,8 @@ Friend Class ctlPane_ExtendedFind_Color
         End Get
     End Property
 
-    Private m_bVal1 As Boolean
-    Private m_bVal2 As Boolean
+    Private m_bColorMatches As Boolean
+    Private m_bTrimResults As Boolean
     Private m_bSettingsChanged As Boolean = False
     ''' <summary>
     ''' Missing values default to 1, so both options start checked. Any nonzero stored value counts
@@ -26,8 +26,8 @@ Friend Class ctlPane_ExtendedFind_Color
                                            "TrimResults", 1)) <> 0
 
         ' These snapshots are what SaveOptions compares against to detect a change.
-        m_bVal1 = Me.chkColorMatches.Checked
-        m_bVal2 = Me.chkTrimMatches.Checked
+        m_bColorMatches = Me.chkColorMatches.Checked
+        m_bTrimResults = Me.chkTrimMatches.Checked
     End Sub
     ''' <summary>
     ''' Both values are always written, as 1 or 0, whether or not they changed.
@@ -45,7 +45,7 @@ Friend Class ctlPane_ExtendedFind_Color
 
         ' The flag is only ever set here, never cleared, so once a save differs from the loaded
         ' values it stays True.
-        If (m_bVal1 <> Me.chkColorMatches.Checked) Or (m_bVal2 <> Me.chkTrimMatches.Checked) Then
+        If (m_bColorMatches <> Me.chkColorMatches.Checked) Or (m_bTrimResults <> Me.chkTrimMatches.Checked) Then
             m_bSettingsChanged = True
         End If
     End Sub

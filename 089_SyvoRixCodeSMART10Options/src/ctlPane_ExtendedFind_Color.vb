@@ -3,8 +3,8 @@ Imports System.Timers
 Friend Class ctlPane_ExtendedFind_Color
     Public Event ShowHint(ByVal HintMsg As String)
     Private Const S_REG_KEY As String = "ExtendedFindReplace"
-    Private m_bVal1 As Boolean
-    Private m_bVal2 As Boolean
+    Private m_bColorMatches As Boolean
+    Private m_bTrimResults As Boolean
     Private m_bSettingsChanged As Boolean = False
 
     Public ReadOnly Property SettingsChanged() As Boolean
@@ -19,8 +19,8 @@ Friend Class ctlPane_ExtendedFind_Color
         chkColorMatches.Checked = CInt(GlobalTypes.g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "ColorResultPane", 1)) <> 0
         chkTrimMatches.Checked = CInt(GlobalTypes.g_oAppSettings_HKCU.GetSetting(S_REG_KEY, "TrimResults", 1)) <> 0
         ' Snapshot the loaded state so SaveOptions can tell whether anything changed.
-        m_bVal1 = chkColorMatches.Checked
-        m_bVal2 = chkTrimMatches.Checked
+        m_bColorMatches = chkColorMatches.Checked
+        m_bTrimResults = chkTrimMatches.Checked
     End Sub
 
     Public Sub SaveOptions()
@@ -28,8 +28,8 @@ Friend Class ctlPane_ExtendedFind_Color
         GlobalTypes.g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "TrimResults", IIf(chkTrimMatches.Checked, 1, 0))
         ' Both values are written on every save. The flag compares against the snapshot from
         ' InitOptions; without that call the snapshot is False, False.
-        If m_bVal1 <> chkColorMatches.Checked Or _
-           m_bVal2 <> chkTrimMatches.Checked Then
+        If m_bColorMatches <> chkColorMatches.Checked Or _
+           m_bTrimResults <> chkTrimMatches.Checked Then
             ' This flag is only ever set, never cleared, so once any save differs from the loaded
             ' values it stays True for the life of the pane.
             m_bSettingsChanged = True
