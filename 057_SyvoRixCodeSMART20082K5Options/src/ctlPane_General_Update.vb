@@ -46,8 +46,8 @@ Friend Class ctlPane_General_Update
 		'---with data from the registry or custom settings file
 
 		'---check if we should automatically check for updates
-		Dim bTemp As CAppSettings = New CAppSettings
-		With bTemp
+		Dim oAppSettings As CAppSettings = New CAppSettings
+		With oAppSettings
 			.RootKey = ESettingsRoot.HKEY_CURRENT_USER
 			.MainBranch = "Software"
 			.CompanyName = "SyvoRix"
@@ -58,8 +58,8 @@ Friend Class ctlPane_General_Update
 
 			'---check if the proxy settings are configured automatically or manually
 
-			Dim bManualSettings As Boolean = CInt(.GetSetting(S_REG_KEY_PROXY, "ConfigurationType", 1)) <> 0
-			If bManualSettings = True Then
+			Dim bUseProxyAutodetection As Boolean = CInt(.GetSetting(S_REG_KEY_PROXY, "ConfigurationType", 1)) <> 0
+			If bUseProxyAutodetection = True Then
 				radDetectSettings.Checked = True
 				radManualConfiguration.Checked = False
 				pnlPanel2.Enabled = False
@@ -86,13 +86,13 @@ Friend Class ctlPane_General_Update
 			End If
 
 		End With
-		bTemp = Nothing
+		oAppSettings = Nothing
 	End Sub
 
 	Public Sub SaveOptions()
 
-		Dim bTemp As CAppSettings = New CAppSettings
-		With bTemp
+		Dim oAppSettings As CAppSettings = New CAppSettings
+		With oAppSettings
 			.RootKey = ESettingsRoot.HKEY_CURRENT_USER
 			.MainBranch = "Software"
 			.CompanyName = "SyvoRix"
@@ -123,7 +123,7 @@ Friend Class ctlPane_General_Update
 			End If
 
 		End With
-		bTemp = Nothing
+		oAppSettings = Nothing
 
 	End Sub
 
