@@ -69,15 +69,15 @@ Friend Class ctlPane_CVA_Features
     ''' "81".
     ''' </summary>
     Private Sub txtRight_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRight.Leave
-        Dim iDummy As Integer
+        Dim iRightMargin As Integer
 
         Try
-            iDummy = CInt(txtRight.Text)
-            If iDummy < 20 Or iDummy > 400 Then iDummy = 80
+            iRightMargin = CInt(txtRight.Text)
+            If iRightMargin < 20 Or iRightMargin > 400 Then iRightMargin = 80
         Catch
-            iDummy = 80
+            iRightMargin = 80
         Finally
-            txtRight.Text = iDummy.ToString
+            txtRight.Text = iRightMargin.ToString
         End Try
     End Sub
 
