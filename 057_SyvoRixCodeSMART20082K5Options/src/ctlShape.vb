@@ -30,7 +30,7 @@ Friend Class ctlShape
         Dim spacing As Single = aObjPen.Width / 2.0F
         ' CInt(0.5) rounds to 0, so a 174x85 control gets the rectangle (0, 0, 173, 84), which
         ' puts the right and bottom lines on the last pixel column and row.
-        Dim aObjRect As New Rectangle(CInt(spacing), CInt(spacing), CInt(m_iLastWidth) + 1, CInt(m_iLastHeight) + 1)
+        Dim aObjRect As New Rectangle(CInt(spacing), CInt(spacing), m_iLastWidth + 1, m_iLastHeight + 1)
         g.DrawRectangle(aObjPen, aObjRect)
         aObjPen.Dispose()
         g.Dispose()
