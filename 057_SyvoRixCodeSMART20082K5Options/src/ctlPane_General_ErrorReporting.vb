@@ -60,7 +60,7 @@ Friend Class ctlPane_General_ErrorReporting
       .SaveSetting(S_REG_KEY, "ReportErrors", IIf(chkReportErrors.Checked, 1, 0))
       .SaveSetting(S_REG_KEY, "Logging", IIf(chkLogging.Checked, 1, 0))
       .SaveSetting(S_REG_KEY, "DebugLog", IIf(chkDebugTrace.Checked, 1, 0))
-      .SaveSetting(S_REG_KEY, "LogFileSize", CStr(sAmount))
+      .SaveSetting(S_REG_KEY, "LogFileSize", sAmount)
     End With
   End Sub
 
