@@ -369,7 +369,7 @@ Friend Class ctlPane_General_CodeDB
                 End If
             End With
         Catch ex As Exception
-            SyvoRix.CodeSMART2008_2K5.Globals.Utils.ExceptionMessage("Exception while locating the 'Personal.mdb' database file.", CType(ex, Exception))
+            SyvoRix.CodeSMART2008_2K5.Globals.Utils.ExceptionMessage("Exception while locating the 'Personal.mdb' database file.", ex)
         End Try
 
         oControl = Nothing
@@ -402,7 +402,7 @@ Friend Class ctlPane_General_CodeDB
                 End If
             End With
         Catch ex As Exception
-            SyvoRix.CodeSMART2008_2K5.Globals.Utils.ExceptionMessage("Exception while locating the 'Team.mdb' database file.", CType(ex, Exception))
+            SyvoRix.CodeSMART2008_2K5.Globals.Utils.ExceptionMessage("Exception while locating the 'Team.mdb' database file.", ex)
         End Try
 
         oControl = Nothing
