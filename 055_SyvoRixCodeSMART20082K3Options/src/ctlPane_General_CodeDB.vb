@@ -79,7 +79,7 @@ Friend Class ctlPane_General_CodeDB
         Dim dbX As Database
         Dim tdX As TableDef
 
-        sFolder = CStr(lblLabelPathPersonal.Text).Trim()
+        sFolder = lblLabelPathPersonal.Text.Trim()
         ' Labels normally end in "\" already. This covers a hand-typed or stored path without one,
         ' so the file name is not glued onto the last folder name.
         If Not sFolder.EndsWith("\") Then sFolder = sFolder & "\"
@@ -122,7 +122,7 @@ Friend Class ctlPane_General_CodeDB
         Dim dbX As Database
         Dim tdX As TableDef
 
-        sFolder = CStr(lblLabelPathTeam.Text).Trim()
+        sFolder = lblLabelPathTeam.Text.Trim()
         If Not sFolder.EndsWith("\") Then sFolder = sFolder & "\"
         If Not File.Exists(sFolder & "Team.mdb") Then
             lblTeamDBStatus.Text = S_NOFILE_TEAM
@@ -481,8 +481,8 @@ Friend Class ctlPane_General_CodeDB
 
         ' Baseline for SaveOptions, taken after the trailing-"\" normalization and lowercased. A
         ' path that differs only in case counts as unchanged.
-        m_sDB1 = CStr(lblLabelPathPersonal.Text).ToLower
-        m_sDB2 = CStr(lblLabelPathTeam.Text).ToLower
+        m_sDB1 = lblLabelPathPersonal.Text.ToLower
+        m_sDB2 = lblLabelPathTeam.Text.ToLower
 
         m_bCanRaise = True
 
@@ -498,7 +498,7 @@ Friend Class ctlPane_General_CodeDB
         Dim sFolder As String = ""
         With g_oAppSettings_HKCU
             If lblPersonalDBStatus.Text.Equals(S_YESFILE_PERS) Then
-                sFolder = CStr(lblLabelPathPersonal.Text).Trim
+                sFolder = lblLabelPathPersonal.Text.Trim
                 ' A path that was left unchanged or is empty writes nothing. This keeps the
                 ' existing "SetByUser" marker as it is.
                 If sFolder.Length > 0 AndAlso Not sFolder.ToLower.Equals(m_sDB1) Then
@@ -510,7 +510,7 @@ Friend Class ctlPane_General_CodeDB
                 End If
             End If
             If lblTeamDBStatus.Text.Equals(S_YESFILE_TEAM) Then
-                sFolder = CStr(lblLabelPathTeam.Text).Trim
+                sFolder = lblLabelPathTeam.Text.Trim
                 If sFolder.Length > 0 AndAlso Not sFolder.ToLower.Equals(m_sDB2) Then
                     m_bDatabasesModified = True
                     .SaveSetting(S_REG_KEY, "TeamDbPath", CObj(sFolder))
