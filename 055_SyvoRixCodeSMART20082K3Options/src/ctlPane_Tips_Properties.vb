@@ -113,7 +113,7 @@ Friend Class ctlPane_Tips_Properties
             If Not PropertyExists(sNewProperty) Then
                 clbProperties.Items.Add(sNewProperty)
             Else
-                MsgBox("The '" & sNewProperty & "' property already exists.", 48, "CodeSMART")
+                MsgBox("The '" & sNewProperty & "' property already exists.", MsgBoxStyle.Exclamation, "CodeSMART")
             End If
         End If
     End Sub
