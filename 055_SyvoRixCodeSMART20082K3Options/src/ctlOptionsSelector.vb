@@ -65,9 +65,9 @@ Partial Friend Class ctlOptionsSelector
                         ' default here, so this split must use the same character. A one-part path
                         ' throws on d(1), and the Catch falls back to d(0).
                         d = Split(Me.tv.SelectedNode.FullPath, "\")
-                        m_sCurrNodeFullPath = CStr(d(0)) & Separator & CStr(d(1))
+                        m_sCurrNodeFullPath = d(0) & Separator & d(1)
                     Catch
-                        m_sCurrNodeFullPath = CStr(d(0))
+                        m_sCurrNodeFullPath = d(0)
                     End Try
                     vTemp = m_sCurrNodeFullPath
                 End If
