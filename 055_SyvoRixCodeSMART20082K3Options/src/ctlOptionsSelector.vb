@@ -50,7 +50,7 @@ Partial Friend Class ctlOptionsSelector
     ''' </summary>
     Public ReadOnly Property CurrNodeFullPath(Optional ByVal Separator As String = "") As String
         Get
-            Dim d(2) As String
+            Dim sSeparatedString(2) As String
             Dim vTemp As String
             Dim oTemp As System.Windows.Forms.TreeNode
 
@@ -63,11 +63,11 @@ Partial Friend Class ctlOptionsSelector
                     Try
                         ' FullPath joins levels with the tree's PathSeparator, which keeps its "\"
                         ' default here, so this split must use the same character. A one-part path
-                        ' throws on d(1), and the Catch falls back to d(0).
-                        d = Split(Me.tv.SelectedNode.FullPath, "\")
-                        m_sCurrNodeFullPath = d(0) & Separator & d(1)
+                        ' throws on sSeparatedString(1), and the Catch falls back to sSeparatedString(0).
+                        sSeparatedString = Split(Me.tv.SelectedNode.FullPath, "\")
+                        m_sCurrNodeFullPath = sSeparatedString(0) & Separator & sSeparatedString(1)
                     Catch
-                        m_sCurrNodeFullPath = d(0)
+                        m_sCurrNodeFullPath = sSeparatedString(0)
                     End Try
                     vTemp = m_sCurrNodeFullPath
                 End If

@@ -54,19 +54,19 @@ Friend Class ctlOptionsSelector
     ''' </summary>
     Public ReadOnly Property CurrNodeFullPath(Optional ByVal Separator As String = "") As String
         Get
-            Dim V() As String = New String(2) {}
+            Dim sSeparatedString() As String = New String(2) {}
 
             If Not tv.SelectedNode Is Nothing Then
                 If CStr(tv.SelectedNode.Tag).Substring(0, 1).Equals("#") Then
                     CurrNodeFullPath = tv.SelectedNode.FullPath
                 Else
                     Try
-                        ' FullPath is split on "\". If it yields only one part, V(1) throws and
-                        ' the catch keeps just V(0).
-                        V = Split(tv.SelectedNode.FullPath, "\")
-                        m_sCurrNodeFullPath = V(0) & Separator & V(1)
+                        ' FullPath is split on "\". If it yields only one part, sSeparatedString(1) throws and
+                        ' the catch keeps just sSeparatedString(0).
+                        sSeparatedString = Split(tv.SelectedNode.FullPath, "\")
+                        m_sCurrNodeFullPath = sSeparatedString(0) & Separator & sSeparatedString(1)
                     Catch
-                        m_sCurrNodeFullPath = V(0)
+                        m_sCurrNodeFullPath = sSeparatedString(0)
                     End Try
                     CurrNodeFullPath = m_sCurrNodeFullPath
                 End If
