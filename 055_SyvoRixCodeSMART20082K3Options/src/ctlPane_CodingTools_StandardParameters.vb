@@ -80,8 +80,7 @@ Partial Friend Class ctlPane_CodingTools_StandardParameters
       ''' The combo box shows this text for each item.
       ''' </summary>
       Public Overrides Function ToString() As String
-         Dim s As String = sParameterName
-         Return s
+         Return sParameterName
       End Function
 
    End Class

@@ -89,8 +89,7 @@ Friend Class ctlPane_CodingTools_StandardParameters
         ''' The combo box shows this text, for example "{Date}".
         ''' </summary>
         Public Overrides Function ToString() As String
-            Dim sReturn As String = sParameterName
-            Return sReturn
+            Return sParameterName
         End Function
     End Class
 
