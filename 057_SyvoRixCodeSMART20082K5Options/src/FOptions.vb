@@ -92,12 +92,10 @@ Partial Class FOptions
 
     Public Function BoldMemebers() As Boolean
         'Will booldace the finds members.
-        Dim bVal As Boolean
 
         ' Reads the live radio button, so the result includes unsaved edits whether or not OK was
         ' clicked.
-        bVal = CtlPane_SolutionExplorer_Behavior1.radBoldPublic.Checked
-        Return bVal
+        Return CtlPane_SolutionExplorer_Behavior1.radBoldPublic.Checked
     End Function
 
 
