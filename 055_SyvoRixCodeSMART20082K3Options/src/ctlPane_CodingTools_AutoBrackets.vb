@@ -108,10 +108,8 @@ Friend Class ctlPane_CodingTools_AutoBrackets
     End Sub
 
     Private Sub SetHintVariables()
-        Dim Criteria As String = "Check this option in order to turn on the AutoBrackets feature."
-        sHintchkAutoBrackets = Criteria
-        Criteria = "Check this option to turn the AutoBrackets feature on only for the indicated character pair."
-        sHintchkCustomEnables = Criteria
+        sHintchkAutoBrackets = "Check this option in order to turn on the AutoBrackets feature."
+        sHintchkCustomEnables = "Check this option to turn the AutoBrackets feature on only for the indicated character pair."
 
     End Sub
 
