@@ -27,7 +27,6 @@ Public Class ctlShape
         Dim oForeGround As System.Drawing.Graphics
         Dim oPen As System.Drawing.Pen
         Dim oRectNet As System.Drawing.Rectangle
-        Dim rOutside As System.Drawing.Rectangle
 
         ' A new Graphics is used so Resize can call this without PaintEventArgs.
         oForeGround = CreateGraphics
@@ -38,8 +37,7 @@ Public Class ctlShape
         oPen = New System.Drawing.Pen(System.Drawing.SystemColors.ControlDark)
         ' DrawRectangle covers width + 1 pixels, so Width - 2 + 1 ends on the last pixel. For
         ' example, Width 174 spans columns 0 to 173.
-        rOutside = New System.Drawing.Rectangle(0, 0, m_iLastWidth + 1, m_iLastHeight + 1)
-        oRectNet = rOutside
+        oRectNet = New System.Drawing.Rectangle(0, 0, m_iLastWidth + 1, m_iLastHeight + 1)
         oForeGround.DrawRectangle(oPen, oRectNet)
         oPen.Dispose()
         oForeGround.Dispose()
