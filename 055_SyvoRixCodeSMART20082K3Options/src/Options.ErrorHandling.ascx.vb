@@ -31,36 +31,36 @@ Friend Class ctlPane_General_ErrorReporting
             chkDebugTrace.Checked = CInt(.GetSetting(S_REG_KEY, "DebugLog", 0)) <> 0
             Text1.Text = .GetSetting(S_REG_KEY, "LogFileSize", "512")
 
-            Dim zMyCsDocsFolder As String = ""
+            Dim sMyCsDocsFolder As String = ""
             With New CSuppGlobal
-                zMyCsDocsFolder = .MyCsDocsFolder
+                sMyCsDocsFolder = .MyCsDocsFolder
             End With
             ' The folder is joined to the file name with no separator added.
-            lblLogFileLocation.Text = zMyCsDocsFolder & "ErrorLog.txt"
+            lblLogFileLocation.Text = sMyCsDocsFolder & "ErrorLog.txt"
         End With
         chkLogging_Click(chkLogging, System.EventArgs.Empty)
     End Sub
 
     Public Sub SaveOptions()
-        Dim zText1 As String = ""
+        Dim sLogSize As String = ""
 
-        zText1 = Text1.Text
+        sLogSize = Text1.Text
         ' The saved size must be greater than 0 and less than 100000. Anything else, including
         ' text that is not a number, is saved as "512". For example, "0" and "100000" both become
         ' "512", while "2048" is kept.
-        If IsNumeric(zText1) Then
-            If Not (Val(zText1) > 0 And Val(zText1) < 100000) Then
-                zText1 = "512"
+        If IsNumeric(sLogSize) Then
+            If Not (Val(sLogSize) > 0 And Val(sLogSize) < 100000) Then
+                sLogSize = "512"
             End If
         Else
-            zText1 = "512"
+            sLogSize = "512"
         End If
 
         With GlobalTypes.g_oAppSettings_HKCU
             .SaveSetting(S_REG_KEY, "ReportErrors", IIf(chkReportErrors.Checked = True, 1, 0))
             .SaveSetting(S_REG_KEY, "Logging", IIf(chkLogging.Checked = True, 1, 0))
             .SaveSetting(S_REG_KEY, "DebugLog", IIf(chkDebugTrace.Checked = True, 1, 0))
-            .SaveSetting(S_REG_KEY, "LogFileSize", zText1)
+            .SaveSetting(S_REG_KEY, "LogFileSize", sLogSize)
         End With
     End Sub
 
