@@ -40,21 +40,21 @@ Friend Class ctlPane_Other_Autosave
 
     Public Sub SaveOptions()
 
-        Dim li_Temp As Integer = 0
+        Dim iAutoSaveInterval As Integer = 0
 
         g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "Enabled", IIf(Me.chkAutoSave.Checked, 1, 0))
 
         Try
-            li_Temp = CInt(Me.txtAutoSave.Text)
+            iAutoSaveInterval = CInt(Me.txtAutoSave.Text)
         Catch ex As Exception
-            li_Temp = 0
+            iAutoSaveInterval = 0
         End Try
 
         ' Keeps the stored interval within 1 to 120. Blank, non-numeric or out-of-range text, such
         ' as "0" or "150", is saved as 5.
-        If li_Temp <= 0 Or li_Temp > 120 Then li_Temp = 5
+        If iAutoSaveInterval <= 0 Or iAutoSaveInterval > 120 Then iAutoSaveInterval = 5
 
-        g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "Interval", CObj(li_Temp))
+        g_oAppSettings_HKCU.SaveSetting(S_REG_KEY, "Interval", CObj(iAutoSaveInterval))
 
     End Sub
 
@@ -92,17 +92,17 @@ Friend Class ctlPane_Other_Autosave
 
     Private Sub txtAutoSave_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtAutoSave.Leave
 
-        Dim li_Temp As Integer = 0
+        Dim iAutoSaveInterval As Integer = 0
 
         Try
-            li_Temp = CInt(Me.txtAutoSave.Text)
+            iAutoSaveInterval = CInt(Me.txtAutoSave.Text)
         Catch ex As Exception
-            li_Temp = 0
+            iAutoSaveInterval = 0
         End Try
 
         ' Uses the same 1 to 120 rule as SaveOptions, so the box never shows a value that would be
         ' saved differently. MaxLength 3 still lets "999" reach here.
-        If li_Temp <= 0 Or li_Temp > 120 Then
+        If iAutoSaveInterval <= 0 Or iAutoSaveInterval > 120 Then
             Me.txtAutoSave.Text = "5"
         End If
 
