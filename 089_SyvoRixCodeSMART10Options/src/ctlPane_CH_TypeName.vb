@@ -122,8 +122,8 @@ Friend Class ctlPane_CH_TypeName
         End If
     End Sub
 
-    Dim xx As Integer
-    Dim yy As Integer
+    Dim m_iLastX As Integer
+    Dim m_iLastY As Integer
 
     ''' <summary>
     ''' Returns False when called again with the same coordinates as the last call, so a MouseMove
@@ -134,11 +134,11 @@ Friend Class ctlPane_CH_TypeName
         If X = -1 And Y = -1 Then
             ShowDescription = True
         Else
-            If xx = X And yy = Y Then
+            If m_iLastX = X And m_iLastY = Y Then
                 ShowDescription = False
             Else
-                xx = X
-                yy = Y
+                m_iLastX = X
+                m_iLastY = Y
                 ShowDescription = True
             End If
         End If
