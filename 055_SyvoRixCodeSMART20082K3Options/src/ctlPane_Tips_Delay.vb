@@ -237,8 +237,8 @@ Friend Class ctlPane_Tips_Delay
     ''' <summary>
     ''' Last mouse position seen by ShowDescription.
     ''' </summary>
-    Private i As Integer
-    Private j As Integer
+    Private m_iLastX As Integer
+    Private m_iLastY As Integer
 
     ''' <summary>
     ''' Passing -1,-1 always returns True and leaves the stored position alone. Any other position
@@ -249,11 +249,11 @@ Friend Class ctlPane_Tips_Delay
 
         If X = -1 And Y = -1 Then
             ShowDescription = True
-        ElseIf i = X And j = Y Then
+        ElseIf m_iLastX = X And m_iLastY = Y Then
             ShowDescription = False
         Else
-            i = X
-            j = Y
+            m_iLastX = X
+            m_iLastY = Y
             ShowDescription = True
         End If
 
