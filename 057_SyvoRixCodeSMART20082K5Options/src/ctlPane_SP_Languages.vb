@@ -346,19 +346,19 @@ Friend Class ctlPane_SP_Languages
     End Sub
 
     Private Function ShowDescription(Optional ByVal X As Integer = -1, Optional ByVal Y As Integer = -1) As Boolean
-        Static cc As Integer
-        Static cd As Integer
+        Static iLastX As Integer
+        Static iLastY As Integer
         ' (-1, -1) always passes and is not stored, so it never blocks a later real position.
         If X = -1 And Y = -1 Then
             ' Called only once from Form_Load to clear any description
             ShowDescription = True
-        ElseIf cc = X And cd = Y Then
-            ' cc and cd are the Cursor Column and Cursor Row of the last time we were called
+        ElseIf iLastX = X And iLastY = Y Then
+            ' iLastX and iLastY are the Cursor Column and Cursor Row of the last time we were called
             ' skip the processing since the cursor has not moved
             ShowDescription = False
         Else
-            cc = X
-            cd = Y
+            iLastX = X
+            iLastY = Y
             ShowDescription = True
         End If
     End Function
