@@ -763,22 +763,22 @@ Friend Class ctlOptionsSelector
 
     ''' <summary>
     ''' Returns False only when called again with the same X and Y as the previous call. (-1, -1)
-    ''' always returns True and leaves the stored point unchanged. b and c keep the last point
+    ''' always returns True and leaves the stored point unchanged. iLastX and iLastY keep the last point
     ''' between calls, and the tree and the control share them even though their coordinates differ.
     ''' </summary>
     Private Function ShowDescription(Optional ByVal X As Integer = -1, Optional ByVal Y As Integer = -1) As Boolean
 
-        Static b As Integer
-        Static c As Integer
+        Static iLastX As Integer
+        Static iLastY As Integer
 
         If X = -1 And Y = -1 Then
             ShowDescription = True
         Else
-            If b = X And c = Y Then
+            If iLastX = X And iLastY = Y Then
                 ShowDescription = False
             Else
-                b = X
-                c = Y
+                iLastX = X
+                iLastY = Y
                 ShowDescription = True
             End If
         End If
