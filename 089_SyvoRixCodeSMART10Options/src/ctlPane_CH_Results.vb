@@ -289,8 +289,8 @@ Friend Class ctlPane_CH_Results
     ''' <summary>
     ''' Last mouse position seen by ShowDescription. Both start at 0.
     ''' </summary>
-    Private Dim l As Integer
-    Private Dim m As Integer
+    Private Dim m_iLastX As Integer
+    Private Dim m_iLastY As Integer
 
     ''' <summary>
     ''' Shows hint.
@@ -306,11 +306,11 @@ Friend Class ctlPane_CH_Results
             ' The coordinates are relative to whichever control raised the event. The same X and Y
             ' coming from a different checkbox therefore also counts as unchanged; SetDelayedHint
             ' then goes by the hint text.
-            If l = X And m = Y Then
+            If m_iLastX = X And m_iLastY = Y Then
                 ShowDescription = False
             Else
-                l = X
-                m = Y
+                m_iLastX = X
+                m_iLastY = Y
                 ShowDescription = True
             End If
         End If
