@@ -80,7 +80,7 @@ Friend Class ctlPane_DesignerTools_NewControl
         RaiseEvent ShowHint(sMsg)
     End Sub
 
-    Private sPrevDescriptionX, sPrevDescriptionY As Integer
+    Private iPrevDescriptionX, iPrevDescriptionY As Integer
     Private Function ShowDescription(Optional ByVal X As Integer = -1, Optional ByVal Y As Integer = -1) As Boolean
         'This one makes sure that the hint appear only ONCE at a time.
         'We support Mouse_Move for Description Displaying, and we do not want the
@@ -88,11 +88,11 @@ Friend Class ctlPane_DesignerTools_NewControl
         'appears once...
         If X = -1 And Y = -1 Then
             ShowDescription = True
-        ElseIf sPrevDescriptionX = X And sPrevDescriptionY = Y Then
+        ElseIf iPrevDescriptionX = X And iPrevDescriptionY = Y Then
             ShowDescription = False
         Else
-            sPrevDescriptionX = X
-            sPrevDescriptionY = Y
+            iPrevDescriptionX = X
+            iPrevDescriptionY = Y
             ShowDescription = True
         End If
     End Function
