@@ -213,16 +213,16 @@ Friend Class ctlPane_Tips_Properties
     ''' starts at 0,0 and is shared by every caller, whichever control reports the coordinates.
     ''' </summary>
     Private Function ShowDescription(Optional ByVal X As Integer = (-1), Optional ByVal Y As Integer = (-1)) As Boolean
-        Static sX As Integer
-        Static sY As Integer
+        Static iLastX As Integer
+        Static iLastY As Integer
         Dim ShowDesc_ As Boolean
 
         If X = -1 And Y = -1 Then
             ShowDesc_ = True
-        ElseIf sX = X And sY = Y Then
+        ElseIf iLastX = X And iLastY = Y Then
             ShowDesc_ = False
         Else
-            sX = X : sY = Y
+            iLastX = X : iLastY = Y
             ShowDesc_ = True
         End If
 
