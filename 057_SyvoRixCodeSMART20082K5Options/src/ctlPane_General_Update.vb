@@ -357,17 +357,17 @@ Friend Class ctlPane_General_Update
 
 	End Sub
 
-	Private bOnceMouseX As Integer
-	Private bOnceMouseY As Integer
+	Private m_iLastX As Integer
+	Private m_iLastY As Integer
 	Private Function ShowDescription(Optional ByVal X As Integer = -1, Optional ByVal Y As Integer = -1) As Boolean
 
 		'---check if the hint was already shown
 		If X = -1 And Y = -1 Then
 			ShowDescription = True
-		ElseIf bOnceMouseX = X And bOnceMouseY = Y Then
+		ElseIf m_iLastX = X And m_iLastY = Y Then
 			ShowDescription = False
 		Else
-			bOnceMouseX = X : bOnceMouseY = Y
+			m_iLastX = X : m_iLastY = Y
 			ShowDescription = True
 		End If
 
