@@ -97,8 +97,8 @@ Friend Class ctlPane_SP_Settings
         End If
     End Sub
 
-    Dim MaxX As Integer
-    Dim MaxY As Integer
+    Dim m_iLastX As Integer
+    Dim m_iLastY As Integer
 
     ''' <summary>
     ''' (-1, -1) always passes, and otherwise an event at the last recorded point is dropped.
@@ -107,11 +107,11 @@ Friend Class ctlPane_SP_Settings
         If X = -1 And Y = -1 Then
             ShowDescription = True
         Else
-            If MaxX = X And MaxY = Y Then
+            If m_iLastX = X And m_iLastY = Y Then
                 ShowDescription = False
             Else
-                MaxX = X
-                MaxY = Y
+                m_iLastX = X
+                m_iLastY = Y
                 ShowDescription = True
             End If
         End If
