@@ -289,18 +289,18 @@ Partial Friend Class ctlPane_About_FV
     ''' (0, 0) also returns False.
     ''' </summary>
     Private Function ShowDescription(Optional ByVal X As Int32 = -1, Optional ByVal Y As Int32 = -1) As Boolean
-        Static dLastX As Int32
-        Static dLastY As Int32
+        Static iLastX As Int32
+        Static iLastY As Int32
 
         If X = -1 And Y = -1 Then
             Return True ' if no X or Y passed, we always show DESC in requesting pane
         Else
             ' if a new area in pane is visited, we show DESC in requesting pane
-            If dLastX = X And dLastY = Y Then
+            If iLastX = X And iLastY = Y Then
                 Return False ' we don't show again if area not changed
             Else
-                dLastX = X
-                dLastY = Y
+                iLastX = X
+                iLastY = Y
                 Return True
             End If
         End If
