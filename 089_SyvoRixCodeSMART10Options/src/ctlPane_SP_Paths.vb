@@ -210,16 +210,16 @@ Friend Class ctlPane_SP_Paths
     ''' the last pair recorded.
     ''' </summary>
     Private Function ShowDescription(Optional ByVal X As Integer = -1, Optional ByVal Y As Integer = -1) As Boolean
-        Static dX As Integer
-        Static dY As Integer
+        Static iLastX As Integer
+        Static iLastY As Integer
         If (X = -1) And (Y = -1) Then
             Return True
         Else
-            If dX = X And dY = Y Then
+            If iLastX = X And iLastY = Y Then
                 Return False
             Else
-                dX = X
-                dY = Y
+                iLastX = X
+                iLastY = Y
                 Return True
             End If
         End If
