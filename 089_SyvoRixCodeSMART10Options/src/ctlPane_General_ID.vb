@@ -338,20 +338,20 @@ Friend Class ctlPane_General_ID
     ''' coordinates.
     ''' </summary>
     Private Function ShowDescription(Optional ByVal X As Integer = -1, Optional ByVal Y As Integer = -1) As Boolean
-        Static oXPos As Integer
-        Static oYPos As Integer
+        Static iLastX As Integer
+        Static iLastY As Integer
         Dim oResult As Boolean
 
         If X = -1 And Y = -1 Then
             'force the description to appear
             oResult = True
-        ElseIf oXPos = X And oYPos = Y Then
+        ElseIf iLastX = X And iLastY = Y Then
             'Invalid MouseMove event, try later
             oResult = False
         Else
             'First time MouseMove fired => this is the real one
-            oXPos = X
-            oYPos = Y
+            iLastX = X
+            iLastY = Y
             oResult = True
         End If
 
