@@ -186,8 +186,8 @@ Friend Class ctlPane_Tips_Delay
         End If
     End Sub
 
-    Dim iPixelsMoved_X As Integer
-    Dim iPixelsMoved_Y As Integer
+    Dim m_iLastX As Integer
+    Dim m_iLastY As Integer
     ''' <summary>
     ''' Passing -1,-1 always returns True. Otherwise a point equal to the last one is ignored.
     ''' Coordinates come from different controls, so (5,5) in a text box after (5,5) on the pane
@@ -198,11 +198,11 @@ Friend Class ctlPane_Tips_Delay
         If X = -1 And Y = -1 Then
             Return True
 
-        ElseIf iPixelsMoved_X = X And iPixelsMoved_Y = Y Then
+        ElseIf m_iLastX = X And m_iLastY = Y Then
             Return False
         Else
-            iPixelsMoved_X = X
-            iPixelsMoved_Y = Y
+            m_iLastX = X
+            m_iLastY = Y
             Return True
         End If
 
