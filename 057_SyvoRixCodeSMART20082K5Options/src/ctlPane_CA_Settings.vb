@@ -66,7 +66,7 @@ Friend Class ctlPane_CA_Settings
         End If
     End Sub
 
-    Private NewLeft, NewTop As Integer
+    Private m_iLastX, m_iLastY As Integer
     ''' <summary>
     ''' (-1, -1) always returns True without storing the point; a repeat of the last point returns
     ''' False.
@@ -74,11 +74,11 @@ Friend Class ctlPane_CA_Settings
     Private Function ShowDescription(Optional ByVal X As Integer = -1, Optional ByVal Y As Integer = -1) As Boolean
         If X = -1 And Y = -1 Then
             Return True 'force message to show
-        ElseIf NewLeft = X And NewTop = Y Then
+        ElseIf m_iLastX = X And m_iLastY = Y Then
             Return False
         Else
-            NewLeft = X
-            NewTop = Y
+            m_iLastX = X
+            m_iLastY = Y
             Return True
         End If
     End Function
