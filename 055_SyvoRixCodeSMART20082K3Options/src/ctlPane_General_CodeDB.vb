@@ -506,7 +506,7 @@ Friend Class ctlPane_General_CodeDB
                     ' reports True.
                     m_bDatabasesModified = True
                     .SaveSetting(S_REG_KEY, "PersonalDbPath", CObj(sFolder))
-                    .SaveSetting(S_REG_KEY, "PersonalDbPathSetByUser", CStr("Yes"))
+                    .SaveSetting(S_REG_KEY, "PersonalDbPathSetByUser", "Yes")
                 End If
             End If
             If lblTeamDBStatus.Text.Equals(S_YESFILE_TEAM) Then
@@ -514,7 +514,7 @@ Friend Class ctlPane_General_CodeDB
                 If sFolder.Length > 0 AndAlso Not sFolder.ToLower.Equals(m_sDB2) Then
                     m_bDatabasesModified = True
                     .SaveSetting(S_REG_KEY, "TeamDbPath", CObj(sFolder))
-                    .SaveSetting(S_REG_KEY, "TeamDbPathSetByUser", CStr("Yes"))
+                    .SaveSetting(S_REG_KEY, "TeamDbPathSetByUser", "Yes")
                 End If
             End If
             ' Stored as 1 or 0. InitOptions and the CheckedChanged handler read any non-zero value
