@@ -117,17 +117,17 @@ Friend Class ctlPane_General_Update : Inherits System.Windows.Forms.UserControl
 
             ' Writes 1 for auto-detect, matching the nonzero test in InitOptions.
             .SaveSetting(S_REG_KEY_PROXY, "ConfigurationType", IIf(radDetectSettings.Checked, 1, 0))
-            .SaveSetting(S_REG_KEY_PROXY, "Address", txtAddress.Text.ToString)
-            .SaveSetting(S_REG_KEY_PROXY, "Port", txtPort.Text.ToString)
+            .SaveSetting(S_REG_KEY_PROXY, "Address", txtAddress.Text)
+            .SaveSetting(S_REG_KEY_PROXY, "Port", txtPort.Text)
             .SaveSetting(S_REG_KEY_PROXY, "Authentication", IIf(chkProxyRequires.Checked, 1, 0))
-            .SaveSetting(S_REG_KEY_PROXY, "UserName", txtUserName.Text.ToString)
+            .SaveSetting(S_REG_KEY_PROXY, "UserName", txtUserName.Text)
 
             ' The password is encrypted only when it is not empty, matching the length check on
             ' load.
             If txtPassword.Text.Length > 0 Then
                 .SaveSetting(S_REG_KEY_PROXY, "Password", Utils.EncryptData(txtPassword.Text, S_KEY, S_IV))
             Else
-                .SaveSetting(S_REG_KEY_PROXY, "Password", txtPassword.Text.ToString)
+                .SaveSetting(S_REG_KEY_PROXY, "Password", txtPassword.Text)
             End If
         End With
         oAppSettings = Nothing

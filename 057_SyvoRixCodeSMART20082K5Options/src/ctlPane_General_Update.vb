@@ -105,21 +105,21 @@ Friend Class ctlPane_General_Update
 			IIf(radDetectSettings.Checked, 1, 0))
 			'-- address
 			.SaveSetting(S_REG_KEY_PROXY, "Address", _
-			txtAddress.Text.ToString)
+			txtAddress.Text)
 			'-- port
 			.SaveSetting(S_REG_KEY_PROXY, "Port", _
-			txtPort.Text.ToString)
+			txtPort.Text)
 			'-- authentication
 			.SaveSetting(S_REG_KEY_PROXY, "Authentication", _
 			IIf(chkProxyRequires.Checked, 1, 0))
 			.SaveSetting(S_REG_KEY_PROXY, "UserName", _
-			txtUserName.Text.ToString)
+			txtUserName.Text)
 			If txtPassword.Text.Length > 0 Then
 				.SaveSetting(S_REG_KEY_PROXY, "Password", _
 				Utils.EncryptData(txtPassword.Text, S_KEY, S_IV))
 			Else
 				.SaveSetting(S_REG_KEY_PROXY, "Password", _
-				txtPassword.Text.ToString)
+				txtPassword.Text)
 			End If
 
 		End With

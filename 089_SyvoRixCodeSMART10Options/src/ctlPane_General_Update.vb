@@ -62,15 +62,15 @@ Partial Class ctlPane_General_Update
     Public Sub SaveOptions()
         g_oAppSettings_HKCU.SaveSetting(S_REG_KEY_WEB_UPDATE, "Enable", IIf(radAutomaticallyCheck.Checked, 1, 0))
         g_oAppSettings_HKCU.SaveSetting(S_REG_KEY_PROXY, "ConfigurationType", IIf(radDetectSettings.Checked, 1, 0))
-        g_oAppSettings_HKCU.SaveSetting(S_REG_KEY_PROXY, "Address", txtAddress.Text.ToString)
-        g_oAppSettings_HKCU.SaveSetting(S_REG_KEY_PROXY, "Port", txtPort.Text.ToString)
+        g_oAppSettings_HKCU.SaveSetting(S_REG_KEY_PROXY, "Address", txtAddress.Text)
+        g_oAppSettings_HKCU.SaveSetting(S_REG_KEY_PROXY, "Port", txtPort.Text)
         g_oAppSettings_HKCU.SaveSetting(S_REG_KEY_PROXY, "Authentication", IIf(chkProxyRequires.Checked, 1, 0))
-        g_oAppSettings_HKCU.SaveSetting(S_REG_KEY_PROXY, "UserName", txtUserName.Text.ToString)
+        g_oAppSettings_HKCU.SaveSetting(S_REG_KEY_PROXY, "UserName", txtUserName.Text)
         ' encrypting the password keeps it from displaying in plain text to anyone with regedit access
         If txtPassword.Text.Length > 0 Then
             g_oAppSettings_HKCU.SaveSetting(S_REG_KEY_PROXY, "Password", SyvoRix.CodeSMART10.Globals.Utils.EncryptData(txtPassword.Text, S_KEY, S_IV))
         Else
-            g_oAppSettings_HKCU.SaveSetting(S_REG_KEY_PROXY, "Password", txtPassword.Text.ToString)
+            g_oAppSettings_HKCU.SaveSetting(S_REG_KEY_PROXY, "Password", txtPassword.Text)
         End If
     End Sub
 
