@@ -137,7 +137,7 @@ Friend Class FOptions
     ''' non-folder node without a parent, lblExplanation keeps its old text and the rest still runs.
     ''' </summary>
     Private Sub ctlOptionsSelector_NodeSelected(ByVal Node As System.Windows.Forms.TreeNode) Handles ctlOptionsSelector1.NodeSelected
-        Dim h As Control
+        Dim ctlControl As Control
         On Error Resume Next
 
         ' m_sLastNodeTag starts as "", so the first selection always proceeds. Reselecting the
@@ -154,14 +154,14 @@ Friend Class FOptions
         End If
 
         ' #### setting Visible Panes
-        For Each h In Me.pnlControls.Controls
+        For Each ctlControl In Me.pnlControls.Controls
             ' Only controls whose name starts with "ctlpa" (any case) are shown or hidden. Other
             ' controls in the panel are left as they are.
-            If h.Name.Substring(0, 5).ToLower.Equals("ctlPa".ToLower) Then
-                If h.Name.ToLower.Equals(CStr(Node.Tag).ToLower & "1") Then
-                    h.Visible = True
+            If ctlControl.Name.Substring(0, 5).ToLower.Equals("ctlPa".ToLower) Then
+                If ctlControl.Name.ToLower.Equals(CStr(Node.Tag).ToLower & "1") Then
+                    ctlControl.Visible = True
                 Else
-                    h.Visible = False
+                    ctlControl.Visible = False
                 End If
             End If
         Next
