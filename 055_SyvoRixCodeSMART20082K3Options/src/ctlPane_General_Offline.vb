@@ -357,17 +357,17 @@ Friend Class ctlPane_General_Offline
     End Sub
 
     Private Function ShowDescription(Optional ByVal X As Integer = -1, Optional ByVal Y As Integer = -1) As Boolean
-        Static m_cX1 As Integer
-        Static m_cY1 As Integer
+        Static iLastX As Integer
+        Static iLastY As Integer
         ' A position of -1,-1 always passes, so Me_Load can clear the hint without a real mouse
         ' position.
         If X = -1 And Y = -1 Then 'coming from over the control
             ShowDescription = True
-        ElseIf m_cX1 = X And m_cY1 = Y Then 'just changed controls and this is a dummy move event
+        ElseIf iLastX = X And iLastY = Y Then 'just changed controls and this is a dummy move event
             ShowDescription = False
         Else 'new mouse position
-            m_cX1 = X
-            m_cY1 = Y
+            iLastX = X
+            iLastY = Y
             ShowDescription = True
         End If
     End Function
