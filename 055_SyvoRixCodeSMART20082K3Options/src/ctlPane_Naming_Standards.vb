@@ -29,11 +29,11 @@ Friend Class ctlPane_Naming_Standards
     Private Sub btnStandards_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnStandards.Click
 
         Try
-            Dim sNaming As New Standards.StandardsManager(g_dteMain, _
+            Dim oStandardsManager As New Standards.StandardsManager(g_dteMain, _
                         g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace)
 
-            sNaming.ShowManager()
-            sNaming = Nothing
+            oStandardsManager.ShowManager()
+            oStandardsManager = Nothing
 
         Catch oEx As Exception
             ' Errors are shown in a message box so they do not escape into the host.
