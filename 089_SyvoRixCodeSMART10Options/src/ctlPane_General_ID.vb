@@ -340,22 +340,22 @@ Friend Class ctlPane_General_ID
     Private Function ShowDescription(Optional ByVal X As Integer = -1, Optional ByVal Y As Integer = -1) As Boolean
         Static iLastX As Integer
         Static iLastY As Integer
-        Dim oResult As Boolean
+        Dim bResult As Boolean
 
         If X = -1 And Y = -1 Then
             'force the description to appear
-            oResult = True
+            bResult = True
         ElseIf iLastX = X And iLastY = Y Then
             'Invalid MouseMove event, try later
-            oResult = False
+            bResult = False
         Else
             'First time MouseMove fired => this is the real one
             iLastX = X
             iLastY = Y
-            oResult = True
+            bResult = True
         End If
 
-        Return oResult
+        Return bResult
     End Function
 
 #End Region
