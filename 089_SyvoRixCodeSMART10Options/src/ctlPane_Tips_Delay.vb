@@ -14,23 +14,23 @@ Friend Class ctlPane_Tips_Delay
     End Sub
 
     Sub SaveOptions()
-        Dim g_oAS As DraraRen.CAppSettings
+        Dim oAppSettings As DraraRen.CAppSettings
 
-        g_oAS = g_oAppSettings_HKCU
+        oAppSettings = g_oAppSettings_HKCU
         ' Out-of-range or non-numeric entries are skipped, leaving the stored value unchanged. The
         ' text itself is saved, so "250.5" is stored as written. The ranges 100-2000, 0-60 and
         ' 0-20 are repeated in the focus handlers and hint texts and must change together.
         If IsNumeric(txtDelay.Text) AndAlso (Val(txtDelay.Text) >= 100 And Val(txtDelay.Text) <= 2000) Then
-            g_oAS.SaveSetting(S_REG_KEY, "Delay", txtDelay.Text)
+            oAppSettings.SaveSetting(S_REG_KEY, "Delay", txtDelay.Text)
         End If
         If IsNumeric(txtAutoClose.Text) AndAlso (Val(txtAutoClose.Text) >= 0 And Val(txtAutoClose.Text) <= 60) Then
-            g_oAS.SaveSetting(S_REG_KEY, "CloseInterval", txtAutoClose.Text)
+            oAppSettings.SaveSetting(S_REG_KEY, "CloseInterval", txtAutoClose.Text)
         End If
         If IsNumeric(txtPixels.Text) AndAlso (Val(txtPixels.Text) >= 0 And Val(txtPixels.Text) <= 20) Then
-            g_oAS.SaveSetting(S_REG_KEY, "Neighbourhood", txtPixels.Text)
+            oAppSettings.SaveSetting(S_REG_KEY, "Neighbourhood", txtPixels.Text)
         End If
 
-        g_oAS = Nothing
+        oAppSettings = Nothing
     End Sub
 #End Region
 
