@@ -66,11 +66,11 @@ Module GlobalTypes
         Try
             ' Any failure, such as a missing property or a value CByte cannot fit into 0 to 255,
             ' is swallowed and the control keeps its font.
-            Dim b As Byte = CByte(DirectCast(DTEObject, EnvDTE._DTE).Properties("FontsAndColors", "Dialogs and Tool Windows").Item("FontCharacterSet").Value)
+            Dim bCharSet As Byte = CByte(DirectCast(DTEObject, EnvDTE._DTE).Properties("FontsAndColors", "Dialogs and Tool Windows").Item("FontCharacterSet").Value)
             fntX = ctlX.Font
             ' Only the character set changes; name, size, style and unit come from the current
             ' font.
-            ctlX.Font = New Font(fntX.Name, fntX.Size, fntX.Style, fntX.Unit, b)
+            ctlX.Font = New Font(fntX.Name, fntX.Size, fntX.Style, fntX.Unit, bCharSet)
         Catch
         End Try
     End Sub
