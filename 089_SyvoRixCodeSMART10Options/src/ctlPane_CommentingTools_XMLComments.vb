@@ -54,9 +54,9 @@ Partial Friend Class ctlPane_CommentingTools_XMLComments
 
     Private Sub btnWLCommand_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles btnWLCommand.Click
         Try
-            Dim c As New AxCsXmlCommentsNet10.CXMLCommentsClass
-            c.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer.gDbCode, g_oDbServer.gDbTeam, Nothing)
-            c.CustomizeTemplates()
+            Dim oXMLComments As New AxCsXmlCommentsNet10.CXMLCommentsClass
+            oXMLComments.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer.gDbCode, g_oDbServer.gDbTeam, Nothing)
+            oXMLComments.CustomizeTemplates()
         Catch ex As Exception
             ' Failures are shown as a message rather than propagating out of the click handler.
             Utils.ExceptionMessage("Exception while opening the Customize XML Comments dialog.", ex)
