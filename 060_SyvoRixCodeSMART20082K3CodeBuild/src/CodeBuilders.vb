@@ -147,10 +147,10 @@ Public Class CodeBuilders
       objProperties = Nothing
 
       objType = methodInfo.DeclaringType
-      objProperties = objType.GetProperties(CType(System.Reflection.BindingFlags.Instance Or _
+      objProperties = objType.GetProperties(System.Reflection.BindingFlags.Instance Or _
           System.Reflection.BindingFlags.Static Or _
           System.Reflection.BindingFlags.Public Or _
-          System.Reflection.BindingFlags.NonPublic, System.Reflection.BindingFlags))
+          System.Reflection.BindingFlags.NonPublic)
 
     Else
       objProperties = properties
@@ -191,10 +191,10 @@ Public Class CodeBuilders
       objEvents = Nothing
 
       objType = methodInfo.DeclaringType
-      objEvents = objType.GetEvents(CType(System.Reflection.BindingFlags.Instance Or _
+      objEvents = objType.GetEvents(System.Reflection.BindingFlags.Instance Or _
           System.Reflection.BindingFlags.Static Or _
           System.Reflection.BindingFlags.Public Or _
-          System.Reflection.BindingFlags.NonPublic, System.Reflection.BindingFlags))
+          System.Reflection.BindingFlags.NonPublic)
 
     Else
       objEvents = events
