@@ -58,7 +58,7 @@ Partial Friend Class StronglyTypedCollection
 						Return False
 
 					Case Else
-						m_CodeType = DirectCast(cT, CodeType)
+						m_CodeType = cT
 
 				End Select
 			End If
