@@ -72,7 +72,7 @@ Partial Friend Class FCustomAttribute
                 ByVal oWorkspace As DAO.Workspace, _
                 ByVal iTimes As Integer) As Boolean
 
-        Dim cdTmp As CodeType = Nothing
+        Dim oCodeType As CodeType = Nothing
 
         m_iTimes = iTimes
 
@@ -88,17 +88,17 @@ Partial Friend Class FCustomAttribute
 
         ' An enclosing struct or enum is refused with a message and Init returns False. Any other
         ' enclosing type becomes the insertion target for GenerateCode.
-        If CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, cdTmp, _
+        If CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, oCodeType, _
                 m_CodeNamespace, True, False, True) Then
-            If cdTmp IsNot Nothing Then
-                Select Case cdTmp.Kind
+            If oCodeType IsNot Nothing Then
+                Select Case oCodeType.Kind
                     Case EnvDTE.vsCMElement.vsCMElementStruct, _
                             EnvDTE.vsCMElement.vsCMElementEnum
                         MsgBox("Cannot insert the requested code here. Not a valid insertion location.", _
                             MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "CodeSMART")
                         Return False
                     Case Else
-                        m_CodeType = cdTmp
+                        m_CodeType = oCodeType
                 End Select
             End If
 

@@ -89,7 +89,7 @@ Partial Friend Class FCustomFormatter
                          ByVal oDBServer As Globals.DbServer, _
                          ByVal oWorkspace As DAO.Workspace, _
                          ByVal iTimes As Integer) As Boolean
-        Dim tmpType As CodeType = Nothing
+        Dim oCodeType As CodeType = Nothing
 
         m_iTimes = iTimes
 
@@ -114,20 +114,20 @@ Partial Friend Class FCustomFormatter
 
         ' When this check fails, Init returns False before m_oFormCollection is created, so
         ' GenerateCode must not be called.
-        If CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, tmpType, m_CodeNamespace, True, False, True) = False Then
+        If CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, oCodeType, m_CodeNamespace, True, False, True) = False Then
             Return False
         Else
-            ' tmpType is read after the call, so it is expected to come back filled when the caret
+            ' oCodeType is read after the call, so it is expected to come back filled when the caret
             ' is inside a type.
-            If tmpType Is Nothing = False Then
-                Select Case tmpType.Kind
+            If oCodeType Is Nothing = False Then
+                Select Case oCodeType.Kind
                     ' Enums and structures cannot hold the generated class. Any other type kind
                     ' becomes its container.
                     Case vsCMElement.vsCMElementEnum, vsCMElement.vsCMElementStruct
                         MsgBox("Cannot insert the requested code here. Not a valid insertion location.", MsgBoxStyle.Exclamation, "CodeSMART")
                         Return False
                     Case Else
-                        m_CodeType = tmpType
+                        m_CodeType = oCodeType
                 End Select
             End If
 

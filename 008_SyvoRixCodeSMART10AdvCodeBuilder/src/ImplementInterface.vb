@@ -64,7 +64,7 @@ Partial Friend Class ImplementInterface
             ByVal oDBServer As DbServer, ByVal oWorkspace As Workspace, _
             ByVal iTimes As Integer) As Boolean
 
-        Dim tmpTypeCd As CodeType = Nothing
+        Dim oCodeType As CodeType = Nothing
         Dim tmpNamespace As CodeNamespace = Nothing
 
         m_iTimes = iTimes
@@ -84,19 +84,19 @@ Partial Friend Class ImplementInterface
         'called once per session
         m_oSupp.InitHtmlHelp()
 
-        ' CheckInsertionPoint fills m_TextDoc and tmpTypeCd. False means there is no usable type
+        ' CheckInsertionPoint fills m_TextDoc and oCodeType. False means there is no usable type
         ' at the caret or the user cancelled.
         If CheckInsertionPoint(m_dteMain.ActiveDocument, _
-                m_TextDoc, tmpTypeCd, tmpNamespace, True, True, False) Then
+                m_TextDoc, oCodeType, tmpNamespace, True, True, False) Then
 
-            Select Case tmpTypeCd.Kind
+            Select Case oCodeType.Kind
                 ' Enums and modules cannot take Implements, so they are rejected as targets.
                 Case vsCMElement.vsCMElementEnum, vsCMElement.vsCMElementModule  'illegal types
                     MsgBox("Cannot insert the requested code here. Not a valid insertion location.", _
                         MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "CodeSMART")
                     Return False
                 Case Else
-                    m_CodeType = tmpTypeCd
+                    m_CodeType = oCodeType
             End Select
 
             m_bCheckboxEventFlag_DontLoadInterfaces = False

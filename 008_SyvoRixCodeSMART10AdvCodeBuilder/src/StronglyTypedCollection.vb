@@ -54,7 +54,7 @@ Partial Friend Class StronglyTypedCollection
         Dim oCodeNamespace As CodeNamespace = Nothing
         Dim oCDTESupport As New CDTESupport
         Dim oCSuppGlobal As New CSuppGlobal
-        Dim celCodeElem As EnvDTE.CodeType = Nothing
+        Dim oCodeType As EnvDTE.CodeType = Nothing
 
         m_iTimes = iTimes
         m_dteMain = DteObject
@@ -67,12 +67,12 @@ Partial Friend Class StronglyTypedCollection
 
         ' A rejected insertion point ends Init before any control is filled or any setting is
         ' read.
-        If Not (Globals_Local.CheckInsertionPoint(m_dteMain.ActiveDocument, m_tdX, celCodeElem, m_CodeNamespace, True, False, True)) Then
+        If Not (Globals_Local.CheckInsertionPoint(m_dteMain.ActiveDocument, m_tdX, oCodeType, m_CodeNamespace, True, False, True)) Then
             Return False
         End If
 
-        If celCodeElem IsNot Nothing Then
-            Select Case celCodeElem.Kind
+        If oCodeType IsNot Nothing Then
+            Select Case oCodeType.Kind
                 ' A class cannot be inserted into an enum or a structure, so these locations are
                 ' refused with a message.
                 Case vsCMElement.vsCMElementEnum, vsCMElement.vsCMElementStruct
@@ -82,7 +82,7 @@ Partial Friend Class StronglyTypedCollection
                 Case Else
                     ' m_CodeType is kept only to find the namespace name when no namespace element
                     ' was found.
-                    m_CodeType = celCodeElem
+                    m_CodeType = oCodeType
             End Select
         End If
 

@@ -94,7 +94,7 @@ Partial Friend Class FCustomFormatter
      ByVal oDBTeam As DAO.Database, _
      ByVal oWorkspace As DAO.Workspace, _
      ByVal iTimes As Integer) As Boolean
-        Dim e As CodeType
+        Dim oCodeType As CodeType
 
         m_iTimes = iTimes
 
@@ -123,17 +123,17 @@ Partial Friend Class FCustomFormatter
 
         ' On a False return, the fields set below (m_oFormCollection, m_oFormRestore,
         ' m_CodeType) stay unset, and GenerateCode and OnClosing use them.
-        If Not CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, e, m_CodeNamespace, True, False, True) Then Exit Function
+        If Not CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, oCodeType, m_CodeNamespace, True, False, True) Then Exit Function
 
-        If Not (e Is Nothing) Then
+        If Not (oCodeType Is Nothing) Then
             ' An enum or structure cannot hold the generated class, so Init returns False.
-            Select Case e.Kind
+            Select Case oCodeType.Kind
                 Case vsCMElement.vsCMElementEnum, vsCMElement.vsCMElementStruct
                     MsgBox("Cannot insert the requested code here. Not a valid insertion location.", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "CodeSMART")
                     Exit Function
             End Select
 
-            m_CodeType = e
+            m_CodeType = oCodeType
         End If
 
         ' lstTypes is still empty here, so Remove starts disabled.

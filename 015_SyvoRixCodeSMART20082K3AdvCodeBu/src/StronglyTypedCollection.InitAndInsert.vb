@@ -14,7 +14,7 @@ Partial Friend Class StronglyTypedCollection
 		Dim sLanguage As String = ""
 		Dim ccCurrent As EnvDTE.CodeClass
 		Dim cnCurrent As EnvDTE.CodeNamespace
-		Dim cmvX As EnvDTE.CodeType
+		Dim oCodeType As EnvDTE.CodeType
 		Dim cmesCurrent As EnvDTE.CodeElement
         Dim oDTESupp As New CDTESupport
         Dim oGlobalSupp As New CSuppGlobal
@@ -31,14 +31,14 @@ Partial Friend Class StronglyTypedCollection
 		
 		' The insertion point must pass this check first. An enclosing enum or struct is then
 		' rejected below, because a class cannot be placed there.
-		If Globals_Local.CheckInsertionPoint(m_DteMain.ActiveDocument, m_tdX, cmvX, m_CodeNamespace, True, False, True) = False Then Return False
-		If Not cmvX Is Nothing Then
-			Select Case cmvX.Kind
+		If Globals_Local.CheckInsertionPoint(m_DteMain.ActiveDocument, m_tdX, oCodeType, m_CodeNamespace, True, False, True) = False Then Return False
+		If Not oCodeType Is Nothing Then
+			Select Case oCodeType.Kind
 				Case EnvDTE.vsCMElement.vsCMElementEnum, EnvDTE.vsCMElement.vsCMElementStruct
 					MsgBox("Cannot insert the requested code here. Not a valid insertion location.", MsgBoxStyle.Exclamation, "CodeSMART")
 					Return False
 			End Select
-			m_CodeType = cmvX
+			m_CodeType = oCodeType
 		End If
 
 		' The target project is the first active solution project, or else the solution's first

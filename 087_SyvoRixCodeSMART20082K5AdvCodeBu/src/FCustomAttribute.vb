@@ -85,7 +85,7 @@ Friend Class FCustomAttribute
                          ByVal iTimes As Integer) _
     As Boolean
 
-        Dim elemCode As CodeType = Nothing
+        Dim oCodeType As CodeType = Nothing
 
         m_iTimes = iTimes
 
@@ -99,21 +99,21 @@ Friend Class FCustomAttribute
         m_oSupp.InitHtmlHelp()
 
         ' GenerateCode later reads m_TextDoc and m_CodeNamespace, and this call is the only place
-        ' they are given to. When elemCode comes back Nothing, m_CodeType stays Nothing, and
+        ' they are given to. When oCodeType comes back Nothing, m_CodeType stays Nothing, and
         ' insertion falls back to the namespace end or the caret line.
-        If CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, elemCode, m_CodeNamespace, True, False, True) Then
+        If CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, oCodeType, m_CodeNamespace, True, False, True) Then
             'We're in.
-            If Not elemCode Is Nothing Then
+            If Not oCodeType Is Nothing Then
 
                 ' An attribute class cannot be nested here, so these two kinds are refused before
                 ' the dialog opens.
-                Select Case elemCode.Kind
+                Select Case oCodeType.Kind
                     Case vsCMElement.vsCMElementEnum, vsCMElement.vsCMElementStruct
                         MsgBox("Cannot insert the requested code here. Not a valid insertion location.", MsgBoxStyle.Exclamation, "CodeSMART")
                         Return False
                     Case Else
                         'OK.
-                        m_CodeType = elemCode
+                        m_CodeType = oCodeType
                 End Select
 
             End If

@@ -137,7 +137,7 @@ Partial Friend Class FCustomException
                 ByVal oDBServer As DbServer, _
                 ByVal oWorkspace As DAO.Workspace, _
                 ByVal iTimes As Integer) As Boolean
-        Dim o As EnvDTE.CodeType = Nothing
+        Dim oCodeType As EnvDTE.CodeType = Nothing
         Dim bRet As Boolean
 
         m_iTimes = iTimes
@@ -174,13 +174,13 @@ Partial Friend Class FCustomException
         chkEncloseTheInsertedTextInARegion.Checked = m_oAppSettings_HKCU.GetSetting(S_REG_KEY, "EncloseInRegion", 1)
         chkGenerateComments.Checked = m_oAppSettings_HKCU.GetSetting(S_REG_KEY, "GenerateXmlComments", 1)
 
-        ' m_TextDoc, o and m_CodeNamespace are passed to this check and used afterwards as the
-        ' insertion target. o is Nothing when the caret is outside any type.
-        If Globals_Local.CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, o, m_CodeNamespace, True, False, True) = True Then
+        ' m_TextDoc, oCodeType and m_CodeNamespace are passed to this check and used afterwards as the
+        ' insertion target. oCodeType is Nothing when the caret is outside any type.
+        If Globals_Local.CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, oCodeType, m_CodeNamespace, True, False, True) = True Then
 
-            If Not o Is Nothing Then
+            If Not oCodeType Is Nothing Then
                 'Namespace can be empty, so we don't check now for m_oCodeNameSpace (can be nothing)
-                Select Case o.Kind
+                Select Case oCodeType.Kind
                     ' A class cannot be nested in an enum, and structures are refused as well. The
                     ' user gets the message and Init returns False.
                     Case EnvDTE.vsCMElement.vsCMElementEnum, _
@@ -191,7 +191,7 @@ Partial Friend Class FCustomException
                         Exit Function
                 End Select
 
-                m_CodeType = o
+                m_CodeType = oCodeType
 
             End If
 

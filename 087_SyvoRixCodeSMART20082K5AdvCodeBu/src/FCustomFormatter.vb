@@ -77,7 +77,7 @@ Friend Class FCustomFormatter
                          ByVal AppSettingsObject_HKLM As CyvaTor.CAppSettings, ByVal oDBServer As DbServer, ByVal oWorkspace As DAO.Workspace, _
                          ByVal iTimes As Integer) As Boolean
         'vars
-        Dim tcdDummy As CodeType = Nothing
+        Dim oCodeType As CodeType = Nothing
 
         m_iTimes = iTimes
 
@@ -104,19 +104,19 @@ Friend Class FCustomFormatter
         oUserTypes = New CUserTypes(10, m_oAppSettings_HKCU, S_REG_KEY)
 
         'check that a code window is open and that the insertion point is valid
-        If CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, tcdDummy, m_CodeNamespace, True, False, True) Then
+        If CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, oCodeType, m_CodeNamespace, True, False, True) Then
 
             ' Enums and structs cannot hold a nested class, so they are rejected. For any other
             ' container m_CodeType is kept, and when none was found it stays Nothing and insertion
             ' falls back to the namespace or caret.
-            If Not tcdDummy Is Nothing Then
-                Select Case tcdDummy.Kind
+            If Not oCodeType Is Nothing Then
+                Select Case oCodeType.Kind
                     Case vsCMElement.vsCMElementEnum, vsCMElement.vsCMElementStruct
                         MsgBox("Cannot insert the requested code here. Not a valid insertion location.", MsgBoxStyle.Exclamation, "CodeSMART")
                         Return False
                 End Select
 
-                m_CodeType = tcdDummy
+                m_CodeType = oCodeType
             End If
 
             'set button status

@@ -76,7 +76,7 @@ Partial Friend Class ImplementInterface
                          ByVal iTimes As Integer _
                          ) As Boolean
 
-        Dim tp As CodeType = Nothing
+        Dim oCodeType As CodeType = Nothing
         Dim ns As CodeNamespace = Nothing
 
         m_iTimes = iTimes
@@ -91,16 +91,16 @@ Partial Friend Class ImplementInterface
         m_oSupp.InitHtmlHelp()
 
         ' A False result here ends the function without a Return, so Init yields False and the
-        ' caller gets no dialog. On success, tp is the type at the caret.
-        If Globals_Local.CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, tp, ns, True, True, False) Then
-            Select Case tp.Kind
+        ' caller gets no dialog. On success, oCodeType is the type at the caret.
+        If Globals_Local.CheckInsertionPoint(m_dteMain.ActiveDocument, m_TextDoc, oCodeType, ns, True, True, False) Then
+            Select Case oCodeType.Kind
                 ' Enums and modules cannot take an Implements clause, so they are refused here.
                 Case vsCMElement.vsCMElementEnum, vsCMElement.vsCMElementModule
                     MsgBox("Cannot insert the requested code here. Not a valid insertion location.", _
                            MsgBoxStyle.Exclamation, "CodeSMART")
                     Return False
                 Case Else
-                    m_CodeType = tp
+                    m_CodeType = oCodeType
                     m_bCheckboxEventFlag_DontLoadInterfaces = False
                     ' The combo helper exists only once a valid insertion point was found.
                     m_oSmartCombo = New SmartComboBox(Me.cmbInterfaces, False, True, Nothing, "SmartComboBox", 10)
