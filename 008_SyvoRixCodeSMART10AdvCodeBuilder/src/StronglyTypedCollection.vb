@@ -2298,8 +2298,7 @@ Partial Friend Class StronglyTypedCollection
         ''' gives "int value".
         ''' </summary>
         Private Function NewParameter(ByVal ParamName As String, ByVal ParamType As String) As String
-            Dim sResult As String = ParamType & " " & ParamName
-            Return sResult
+            Return ParamType & " " & ParamName
         End Function
 
     End Class

@@ -665,14 +665,10 @@ Partial Friend Class StronglyTypedCollection
 
         '*** This function generates the parameter declaration statement ***
         Private Function NewParameter(ByVal ParamName As String, ByVal ParamType As String) As String
-            Dim sParam As String
-
             ' The result is in C# order, type first: NewParameter("index", "int") gives "int
             ' index". No renaming happens here. The bare name is also spliced into the method
             ' bodies, so any renaming added here would have to be applied to those bodies too.
-            sParam = ParamType & " " & ParamName
-
-            Return sParam
+            Return ParamType & " " & ParamName
         End Function
 
 #End Region
