@@ -546,7 +546,6 @@ Friend Class FCustomAttribute
     ''' </summary>
     Private Function GetAttributesCodeForComment() As String
 
-        Dim sGetAttributesCodeForComment As String = ""
         Dim lIndex As Integer
         Dim sAttributes As String = ""
 
@@ -573,8 +572,7 @@ Friend Class FCustomAttribute
 
 FormatErrorHandler:
 
-        sGetAttributesCodeForComment = sAttributes
-        Return sGetAttributesCodeForComment
+        Return sAttributes
 
     End Function
 
@@ -630,7 +628,6 @@ FormatErrorHandler:
         ''' </summary>
         Private Function GetAttributesCode() As String
 
-            Dim sGetAttributesCode As String = ""
             Dim lIndex As Integer
             Dim sAttributes As String = ""
 
@@ -655,14 +652,12 @@ FormatErrorHandler:
 
 FormatErrorHandler:
 
-            sGetAttributesCode = sAttributes
-            Return sGetAttributesCode
+            Return sAttributes
 
         End Function
 
         Private Function GetAllowMultipleAndInheritedCode() As String
 
-            Dim sGetAllowMultipleAndInheritedCode As String = ""
             Dim cPart As String = ""
 
             cPart = ""
@@ -679,14 +674,12 @@ FormatErrorHandler:
                 cPart &= ", Inherited:=False"
             End If
 
-            sGetAllowMultipleAndInheritedCode = cPart
-            Return sGetAllowMultipleAndInheritedCode
+            Return cPart
 
         End Function
 
         Private Function GetBodyCode(ByVal GenerateXmlComments As Boolean) As String
 
-            Dim sGetBodyCode As String = ""
             Dim cPart As String = ""
 
             cPart = ""
@@ -700,8 +693,7 @@ FormatErrorHandler:
                     "End Sub" & Environment.NewLine & Environment.NewLine & _
                     "End Class" & Environment.NewLine
 
-            sGetBodyCode = cPart
-            Return sGetBodyCode
+            Return cPart
 
         End Function
 
@@ -758,7 +750,6 @@ FormatErrorHandler:
 
         Private Function GetAttributesCode() As String
 
-            Dim sGetAttributesCode As String = ""
             Dim lIndex As Integer
             Dim sAttributes As String = ""
 
@@ -783,14 +774,12 @@ FormatErrorHandler:
 
 FormatErrorHandler:
 
-            sGetAttributesCode = sAttributes
-            Return sGetAttributesCode
+            Return sAttributes
 
         End Function
 
         Private Function GetAllowMultipleAndInheritedCode() As String
 
-            Dim sGetAllowMultipleAndInheritedCode As String = ""
             Dim cPart As String = ""
 
             cPart = ""
@@ -807,14 +796,12 @@ FormatErrorHandler:
                 cPart &= ", Inherited = false"
             End If
 
-            sGetAllowMultipleAndInheritedCode = cPart
-            Return sGetAllowMultipleAndInheritedCode
+            Return cPart
 
         End Function
 
         Private Function GetBodyCode(ByVal GenerateXmlComments As Boolean) As String
 
-            Dim sGetBodyCode As String = ""
             Dim cPart As String = ""
 
             cPart = ""
@@ -829,8 +816,7 @@ FormatErrorHandler:
                     "}" & Environment.NewLine & Environment.NewLine & _
                     "}" & Environment.NewLine
 
-            sGetBodyCode = cPart
-            Return sGetBodyCode
+            Return cPart
 
         End Function
 
