@@ -327,7 +327,6 @@ Partial Friend Class ImplementInterface
 
         Dim oAssembly As System.Reflection.Assembly
         Dim oType() As System.Type = Nothing
-        Dim iLen As Integer
         Dim ex As Exception
 
         Try
@@ -335,8 +334,7 @@ Partial Friend Class ImplementInterface
 
             oAssembly = System.Reflection.Assembly.Load(sRefName)
             oType = oAssembly.GetTypes()
-            iLen = oType.GetLength(0)
-            Return iLen
+            Return oType.GetLength(0)
         Catch ex
             Throw ex
         End Try
