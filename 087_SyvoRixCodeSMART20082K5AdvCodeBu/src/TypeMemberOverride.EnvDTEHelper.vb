@@ -4,7 +4,6 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 	Partial Private Class CGenerateCode
 		Partial Private Class EnvDTEHelper
 			Public Shared Function GetFullBody(ByVal oMember As CBaseMember, ByVal sKey As String, ByVal sParentKey As String, ByVal LangType As ELanguageType) As String
-				Dim sTot As String = ""
 				Dim sDef As String = ""
 				Dim sXMLComment As String = ""
 				Dim sAccess As String = ""
@@ -127,8 +126,7 @@ Partial Friend Class TypeMemberOverride : Inherits System.Windows.Forms.Form
 
 				' Kinds other than function, events declaration and property fall through with an
 				' empty result.
-				sTot = sDef
-				Return sTot
+				Return sDef
 			End Function
 			Public Shared Function GetKey(ByVal ceX As EnvDTE.CodeElement, ByVal ParentKey As String) As String
 				Dim sKey As String = ""
