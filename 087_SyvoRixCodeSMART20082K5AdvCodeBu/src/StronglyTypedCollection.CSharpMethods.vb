@@ -13,8 +13,8 @@ Partial Friend Class StronglyTypedCollection
         Private Function RegularMethods() As String
             ' The parameter names are reused by every block below. Each block assigns them before
             ' use, so no value carries over from one member to the next.
-            Dim m_Param1 As String = ""
-            Dim m_Param2 As String = ""
+            Dim sParam1 As String = ""
+            Dim sParam2 As String = ""
             Dim CsAdd As String = ""
             Dim CsContains As String = ""
             Dim CsCopyTo As String = ""
@@ -33,13 +33,13 @@ Partial Friend Class StronglyTypedCollection
                 If (m_GenerateXMLComments) Then
                     CsAdd = GetXMLComment("Adds a '" & m_BaseName & "' item with the specified value to the '" & m_CollectionName & "' collection.")
                 End If
-                m_Param1 = "value"
+                sParam1 = "value"
                 ' With m_BaseName "Widget" and m_ListName "List" this emits "public int Add(Widget
                 ' value)", whose body returns List.Add(value), so the caller gets the new item's
                 ' index.
-                CsAdd &= "public int Add(" & NewParameter(m_Param1, m_BaseName) & ")" & Environment.NewLine & _
+                CsAdd &= "public int Add(" & NewParameter(sParam1, m_BaseName) & ")" & Environment.NewLine & _
                 "{" & Environment.NewLine & _
-                "    return " & m_ListName & ".Add(" & m_Param1 & ");" & Environment.NewLine & _
+                "    return " & m_ListName & ".Add(" & sParam1 & ");" & Environment.NewLine & _
                 "}" & Environment.NewLine & Environment.NewLine
             Else
 
@@ -47,13 +47,13 @@ Partial Friend Class StronglyTypedCollection
                 If (m_GenerateXMLComments) Then
                     CsAdd = GetXMLComment("Adds a '" & m_BaseName & "' item with the specified value to the '" & m_CollectionName & "' collection.")
                 End If
-                m_Param1 = "key"
-                m_Param2 = "value"
+                sParam1 = "key"
+                sParam2 = "value"
                 ' The keyed Add takes an untyped object key but a typed value, and returns
                 ' nothing.
-                CsAdd &= "public void Add(" & NewParameter(m_Param1, "object") & ", " & NewParameter(m_Param2, m_BaseName) & ")" & Environment.NewLine & _
+                CsAdd &= "public void Add(" & NewParameter(sParam1, "object") & ", " & NewParameter(sParam2, m_BaseName) & ")" & Environment.NewLine & _
                 "{" & Environment.NewLine & _
-                "    " & m_ListName & ".Add(" & m_Param1 & ", " & m_Param2 & ");" & Environment.NewLine & _
+                "    " & m_ListName & ".Add(" & sParam1 & ", " & sParam2 & ");" & Environment.NewLine & _
                 "}" & Environment.NewLine & Environment.NewLine
             End If
 
@@ -66,10 +66,10 @@ Partial Friend Class StronglyTypedCollection
                 If (m_GenerateXMLComments) Then
                     CsContains = GetXMLComment("Gets a value indicating whether the '" & m_CollectionName & "' contains the specified value.")
                 End If
-                m_Param1 = "value"
-                CsContains &= "public bool Contains(" & NewParameter(m_Param1, m_BaseName) & ")" & Environment.NewLine & _
+                sParam1 = "value"
+                CsContains &= "public bool Contains(" & NewParameter(sParam1, m_BaseName) & ")" & Environment.NewLine & _
                 "{" & Environment.NewLine & _
-                "    return " & m_ListName & ".Contains(" & m_Param1 & ");" & Environment.NewLine & _
+                "    return " & m_ListName & ".Contains(" & sParam1 & ");" & Environment.NewLine & _
                 "}" & Environment.NewLine & Environment.NewLine
             Else
 
@@ -77,12 +77,12 @@ Partial Friend Class StronglyTypedCollection
                 If (m_GenerateXMLComments) Then
                     CsContains = GetXMLComment("Gets a value indicating whether the '" & m_CollectionName & "' contains the specified value.")
                 End If
-                m_Param1 = "key"
+                sParam1 = "key"
                 ' The keyed form checks for a key, not a value, so the parameter is typed object
                 ' rather than m_BaseName.
-                CsContains &= "public bool Contains(" & NewParameter(m_Param1, "object") & ")" & Environment.NewLine & _
+                CsContains &= "public bool Contains(" & NewParameter(sParam1, "object") & ")" & Environment.NewLine & _
                 "{" & Environment.NewLine & _
-                "    return " & m_ListName & ".Contains(" & m_Param1 & ");" & Environment.NewLine & _
+                "    return " & m_ListName & ".Contains(" & sParam1 & ");" & Environment.NewLine & _
                 "}" & Environment.NewLine & Environment.NewLine
             End If
 
@@ -93,13 +93,13 @@ Partial Friend Class StronglyTypedCollection
             If (m_GenerateXMLComments) Then
                 CsCopyTo = GetXMLComment("Copies the '" & m_CollectionName & "' values to a one-dimensional System.Array" & Environment.NewLine & "instance starting at the specified array index.")
             End If
-            m_Param1 = "destArray"
-            m_Param2 = "index"
+            sParam1 = "destArray"
+            sParam2 = "index"
             ' CopyTo is emitted in both forms. The destination is typed as an m_BaseName array and
             ' is passed straight through to the list's CopyTo, or to the dictionary's Values.
-            CsCopyTo &= "public void CopyTo(" & NewParameter(m_Param1, m_BaseName & "[]") & ", " & NewParameter(m_Param2, "int") & ")" & Environment.NewLine & _
+            CsCopyTo &= "public void CopyTo(" & NewParameter(sParam1, m_BaseName & "[]") & ", " & NewParameter(sParam2, "int") & ")" & Environment.NewLine & _
             "{" & Environment.NewLine & _
-            "    " & m_ListName & IIf(m_bCollectionBased, "", ".Values").ToString() & ".CopyTo(" & m_Param1 & ", " & m_Param2 & ");" & Environment.NewLine & _
+            "    " & m_ListName & IIf(m_bCollectionBased, "", ".Values").ToString() & ".CopyTo(" & sParam1 & ", " & sParam2 & ");" & Environment.NewLine & _
             "}" & Environment.NewLine & Environment.NewLine
 
             '*********************************************************************
@@ -111,10 +111,10 @@ Partial Friend Class StronglyTypedCollection
                 If (m_GenerateXMLComments) Then
                     CsIndexOf = GetXMLComment("Returns the index of a '" & m_BaseName & "' object in the collection.")
                 End If
-                m_Param1 = "value"
-                CsIndexOf &= "public int IndexOf(" & NewParameter(m_Param1, m_BaseName) & ")" & Environment.NewLine & _
+                sParam1 = "value"
+                CsIndexOf &= "public int IndexOf(" & NewParameter(sParam1, m_BaseName) & ")" & Environment.NewLine & _
                 "{" & Environment.NewLine & _
-                "    return " & m_ListName & ".IndexOf(" & m_Param1 & ");" & Environment.NewLine & _
+                "    return " & m_ListName & ".IndexOf(" & sParam1 & ");" & Environment.NewLine & _
                 "}" & Environment.NewLine & Environment.NewLine
             End If
 
@@ -127,11 +127,11 @@ Partial Friend Class StronglyTypedCollection
                 If (m_GenerateXMLComments) Then
                     CsInsert = GetXMLComment("Inserts an existing '" & m_BaseName & "' into the collection at the specified index.")
                 End If
-                m_Param1 = "index"
-                m_Param2 = "value"
-                CsInsert &= "public void Insert(" & NewParameter(m_Param1, "int") & ", " & NewParameter(m_Param2, m_BaseName) & ")" & Environment.NewLine & _
+                sParam1 = "index"
+                sParam2 = "value"
+                CsInsert &= "public void Insert(" & NewParameter(sParam1, "int") & ", " & NewParameter(sParam2, m_BaseName) & ")" & Environment.NewLine & _
                 "{" & Environment.NewLine & _
-                "    " & m_ListName & ".Insert(" & m_Param1 & ", " & m_Param2 & ");" & Environment.NewLine & _
+                "    " & m_ListName & ".Insert(" & sParam1 & ", " & sParam2 & ");" & Environment.NewLine & _
                 "}" & Environment.NewLine & Environment.NewLine
             End If
 
@@ -144,10 +144,10 @@ Partial Friend Class StronglyTypedCollection
                 If (m_GenerateXMLComments) Then
                     CsRemove = GetXMLComment("Removes a specific item from the '" & m_CollectionName & "'.")
                 End If
-                m_Param1 = "value"
-                CsRemove &= "public void Remove(" & NewParameter(m_Param1, m_BaseName) & ")" & Environment.NewLine & _
+                sParam1 = "value"
+                CsRemove &= "public void Remove(" & NewParameter(sParam1, m_BaseName) & ")" & Environment.NewLine & _
                 "{" & Environment.NewLine & _
-                "    " & m_ListName & ".Remove(" & m_Param1 & ");" & Environment.NewLine & _
+                "    " & m_ListName & ".Remove(" & sParam1 & ");" & Environment.NewLine & _
                 "}" & Environment.NewLine & Environment.NewLine
             Else
 
@@ -155,11 +155,11 @@ Partial Friend Class StronglyTypedCollection
                 If (m_GenerateXMLComments) Then
                     CsRemove = GetXMLComment("Removes a specific item from the '" & m_CollectionName & "'.")
                 End If
-                m_Param1 = "key"
+                sParam1 = "key"
                 ' The keyed form removes by key, the list form by value.
-                CsRemove &= "public void Remove(" & NewParameter(m_Param1, "object") & ")" & Environment.NewLine & _
+                CsRemove &= "public void Remove(" & NewParameter(sParam1, "object") & ")" & Environment.NewLine & _
                 "{" & Environment.NewLine & _
-                "    " & m_ListName & ".Remove(" & m_Param1 & ");" & Environment.NewLine & _
+                "    " & m_ListName & ".Remove(" & sParam1 & ");" & Environment.NewLine & _
                 "}" & Environment.NewLine & Environment.NewLine
             End If
 
@@ -174,9 +174,9 @@ Partial Friend Class StronglyTypedCollection
         Private Function OverridenMethods() As String
             ' The parameter names are reused by every stub below. Each stub assigns them before
             ' use.
-            Dim m_Param1 As String = ""
-            Dim m_Param2 As String = ""
-            Dim m_Param3 As String = ""
+            Dim sParam1 As String = ""
+            Dim sParam2 As String = ""
+            Dim sParam3 As String = ""
             Dim sCSC As String = ""
             Dim sOnSet As String = ""
             Dim sOnInsert As String = ""
@@ -199,22 +199,22 @@ Partial Friend Class StronglyTypedCollection
                         "before setting an item in the collection.")
                     End If
                     If (m_bCollectionBased) Then
-                        m_Param1 = "index"
-                        ' From here m_Param1 holds the full declaration, for example "int index",
+                        sParam1 = "index"
+                        ' From here sParam1 holds the full declaration, for example "int index",
                         ' not the bare name. It is concatenated directly below and must not go
                         ' through NewParameter again.
-                        m_Param1 = NewParameter(m_Param1, "int")
+                        sParam1 = NewParameter(sParam1, "int")
                     Else
 
-                        m_Param1 = "key"
-                        m_Param1 = NewParameter(m_Param1, "object")
+                        sParam1 = "key"
+                        sParam1 = NewParameter(sParam1, "object")
                     End If
-                    m_Param2 = "oldValue"
-                    m_Param3 = "newValue"
+                    sParam2 = "oldValue"
+                    sParam3 = "newValue"
                     ' The old and new values are typed object, not m_BaseName, so the generated
                     ' signature carries untyped values.
-                    sOnSet &= "protected override void OnSet(" & m_Param1 & ", " & NewParameter(m_Param2, "object") & _
-                    ", " & NewParameter(m_Param3, "object") & ")" & Environment.NewLine & _
+                    sOnSet &= "protected override void OnSet(" & sParam1 & ", " & NewParameter(sParam2, "object") & _
+                    ", " & NewParameter(sParam3, "object") & ")" & Environment.NewLine & _
                     "{" & Environment.NewLine & _
                     "    // TODO : Add code here to handle an existing value within" & Environment.NewLine & _
                     "    // the collection be replaced with a new value." & Environment.NewLine & _
@@ -232,14 +232,14 @@ Partial Friend Class StronglyTypedCollection
                         "before inserting an item in the collection.")
                     End If
                     If (m_bCollectionBased) Then
-                        m_Param1 = "index"
-                        m_Param1 = NewParameter(m_Param1, "int")
+                        sParam1 = "index"
+                        sParam1 = NewParameter(sParam1, "int")
                     Else
-                        m_Param1 = "key"
-                        m_Param1 = NewParameter(m_Param1, "object")
+                        sParam1 = "key"
+                        sParam1 = NewParameter(sParam1, "object")
                     End If
-                    m_Param2 = "value"
-                    sOnInsert &= "protected override void OnInsert(" & m_Param1 & ", " & NewParameter(m_Param2, "object") & ")" & Environment.NewLine & _
+                    sParam2 = "value"
+                    sOnInsert &= "protected override void OnInsert(" & sParam1 & ", " & NewParameter(sParam2, "object") & ")" & Environment.NewLine & _
                     "{" & Environment.NewLine & _
                     "    // TODO : Add code here to handle inserting a new item into the collection." & Environment.NewLine & _
                     "}" & Environment.NewLine & Environment.NewLine
@@ -272,15 +272,15 @@ Partial Friend Class StronglyTypedCollection
                         "before removing an item from the collection.")
                     End If
                     If (m_bCollectionBased) Then
-                        m_Param1 = "index"
-                        m_Param1 = NewParameter(m_Param1, "int")
+                        sParam1 = "index"
+                        sParam1 = NewParameter(sParam1, "int")
                     Else
-                        m_Param1 = "key"
-                        m_Param1 = NewParameter(m_Param1, "object")
+                        sParam1 = "key"
+                        sParam1 = NewParameter(sParam1, "object")
                     End If
-                    m_Param2 = GetStdParamName("Value", "System.Object")
-                    m_Param2 = "value"
-                    sOnRemove &= "protected override void OnRemove(" & m_Param1 & ", " & NewParameter(m_Param2, "object") & ")" & Environment.NewLine & _
+                    sParam2 = GetStdParamName("Value", "System.Object")
+                    sParam2 = "value"
+                    sOnRemove &= "protected override void OnRemove(" & sParam1 & ", " & NewParameter(sParam2, "object") & ")" & Environment.NewLine & _
                     "{" & Environment.NewLine & _
                     "    // TODO : Add code here to handle removing an item from the collection." & Environment.NewLine & _
                     "}" & Environment.NewLine & Environment.NewLine
@@ -299,16 +299,16 @@ Partial Friend Class StronglyTypedCollection
                     ' The list form validates the value only. The keyed form also receives the
                     ' key, so the generated signature takes two parameters.
                     If (m_bCollectionBased) Then
-                        m_Param1 = "value"
-                        sOnValidate &= "protected override void OnValidate(" & NewParameter(m_Param1, "object") & ")" & Environment.NewLine & _
+                        sParam1 = "value"
+                        sOnValidate &= "protected override void OnValidate(" & NewParameter(sParam1, "object") & ")" & Environment.NewLine & _
                         "{" & Environment.NewLine & _
                         "    // TODO : You can add code here to impose restrictions on the type of objects." & Environment.NewLine & _
                         "    // that are accepted into the collection or perform other validations." & Environment.NewLine & _
                         "}" & Environment.NewLine & Environment.NewLine
                     Else
-                        m_Param1 = "key"
-                        m_Param2 = "value"
-                        sOnValidate &= "protected override void OnValidate(" & NewParameter(m_Param1, "object") & ", " & NewParameter(m_Param2, "object") & ")" & Environment.NewLine & _
+                        sParam1 = "key"
+                        sParam2 = "value"
+                        sOnValidate &= "protected override void OnValidate(" & NewParameter(sParam1, "object") & ", " & NewParameter(sParam2, "object") & ")" & Environment.NewLine & _
                         "{" & Environment.NewLine & _
                         "    // TODO : You can add code here to impose restrictions on the type of objects." & Environment.NewLine & _
                         "    // that are accepted into the collection or perform other validations." & Environment.NewLine & _
@@ -326,13 +326,13 @@ Partial Friend Class StronglyTypedCollection
                         sOnGet = GetXMLComment("TODO: Describe what custom processing this method does" & Environment.NewLine & _
                         "before retrieving the specified collection item.")
                     End If
-                    m_Param1 = "key"
-                    m_Param2 = "currentValue"
-                    sOnGet &= "protected override object OnGet(" & NewParameter(m_Param1, "object") & ", " & NewParameter(m_Param2, "object") & ")" & Environment.NewLine & _
+                    sParam1 = "key"
+                    sParam2 = "currentValue"
+                    sOnGet &= "protected override object OnGet(" & NewParameter(sParam1, "object") & ", " & NewParameter(sParam2, "object") & ")" & Environment.NewLine & _
                     "{" & Environment.NewLine & _
                     "    // TODO : You can add code here to impose restrictions on the type of objects." & Environment.NewLine & _
                     "    // that are accepted into the collection or perform other validations." & Environment.NewLine & _
-                    "    return " & m_Param2 & ";" & Environment.NewLine & _
+                    "    return " & sParam2 & ";" & Environment.NewLine & _
                     "}" & Environment.NewLine & Environment.NewLine
                 End If
 
