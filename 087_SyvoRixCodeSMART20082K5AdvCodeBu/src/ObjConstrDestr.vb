@@ -419,10 +419,10 @@ Friend Class ObjConstrDestr
             ep1.SmartFormat(ep)
 
             'Place cursor at the beginning of the inserted text
-            Dim xx As TextSelection
-            xx = m_TextDoc.Selection
-            xx.MoveToLineAndOffset(iLine, 1, False)
-            xx.ActivePoint.TryToShow(vsPaneShowHow.vsPaneShowCentered)
+            Dim tsSelection As TextSelection
+            tsSelection = m_TextDoc.Selection
+            tsSelection.MoveToLineAndOffset(iLine, 1, False)
+            tsSelection.ActivePoint.TryToShow(vsPaneShowHow.vsPaneShowCentered)
 
         Catch ex As Exception
 
