@@ -912,8 +912,8 @@ Partial Friend Class ImplementInterface
 
         For iProp = 0 To propertyInfoArray.Length - 1
             With propertyInfoArray(iProp)
-                methX = CType(.GetGetMethod(True), Reflection.MethodInfo)
-                methXs = CType(.GetSetMethod(True), Reflection.MethodInfo)
+                methX = .GetGetMethod(True)
+                methXs = .GetSetMethod(True)
                 If methX Is methodInfo Or methXs Is methodInfo Then
                     Return True
                 End If
