@@ -891,8 +891,8 @@ Partial Friend Class ImplementInterface
         'even with caching, method needs to loop through all properties...
 
         Dim iProp As Integer
-        Dim methX As System.Reflection.MethodInfo
-        Dim methXs As System.Reflection.MethodInfo
+        Dim miGet As System.Reflection.MethodInfo
+        Dim miSet As System.Reflection.MethodInfo
 
         Dim propertyInfoArray() As System.Reflection.PropertyInfo
 
@@ -912,9 +912,9 @@ Partial Friend Class ImplementInterface
 
         For iProp = 0 To propertyInfoArray.Length - 1
             With propertyInfoArray(iProp)
-                methX = .GetGetMethod(True)
-                methXs = .GetSetMethod(True)
-                If methX Is methodInfo Or methXs Is methodInfo Then
+                miGet = .GetGetMethod(True)
+                miSet = .GetSetMethod(True)
+                If miGet Is methodInfo Or miSet Is methodInfo Then
                     Return True
                 End If
             End With

@@ -116,7 +116,7 @@ Friend Class ImplementInterface
             Dim sGetBody As String = ""
             Dim sTypeName As String = ""
             Dim sSetBody As String = ""
-            Dim mi1 As MethodInfo, mi2 As MethodInfo
+            Dim miGet As MethodInfo, miSet As MethodInfo
             Dim indexInfo() As ParameterInfo
             Dim sParameters As String = ""
             Dim retVal As New MemberData(True)
@@ -145,8 +145,8 @@ Friend Class ImplementInterface
 
             sGetBody = ""
             If piX.CanRead Then
-                mi1 = piX.GetGetMethod(True)
-                If Not mi1 Is Nothing Then
+                miGet = piX.GetGetMethod(True)
+                If Not miGet Is Nothing Then
                     sGetBody = vbTab & "Get" & vbCr & vbLf _
                     & GetDefaultReturnSequence(piX.PropertyType, "'" & MakeToDoComment(piX.Name & ".Get", sInterface_noUnderscore), True, sTypeName) _
                     & vbCr & vbLf _
@@ -156,14 +156,14 @@ Friend Class ImplementInterface
 
             sSetBody = ""
             If piX.CanWrite Then
-                mi2 = piX.GetSetMethod(True)
-                If Not mi2 Is Nothing Then
+                miSet = piX.GetSetMethod(True)
+                If Not miSet Is Nothing Then
                     sSetBody = vbTab & "Set("
                     ' A setter's parameters are the index parameters followed by the value.
                     ' Starting at index skips the index parameters, and IsVBProperty renames the
                     ' remaining one to Value. For example, an Item(index) setter has 2 parameters;
                     ' with index = 1 only "ByVal Value As ..." is written.
-                    sSetBody = sSetBody & GetParameters(mi2.GetParameters(), index, True)
+                    sSetBody = sSetBody & GetParameters(miSet.GetParameters(), index, True)
                     sSetBody = sSetBody & ")" & vbCr & vbLf & "'" & MakeToDoComment(piX.Name & ".Set", sInterface_noUnderscore) & vbCr & vbLf & vbTab & "End Set" & vbCr & vbLf
                 End If
             End If
@@ -463,7 +463,7 @@ Friend Class ImplementInterface
             Dim sGet As String = ""
             Dim sSet As String = ""
             Dim sProperty As String = ""
-            Dim mi1 As MethodInfo, mi2 As MethodInfo
+            Dim miGet As MethodInfo, miSet As MethodInfo
             Dim indexInfo() As ParameterInfo
             Dim retVal As New MemberData(True)
 
@@ -490,16 +490,16 @@ Friend Class ImplementInterface
 
             sGet = ""
             If piX.CanRead Then
-                mi1 = piX.GetGetMethod(True)
-                If Not mi1 Is Nothing Then
+                miGet = piX.GetGetMethod(True)
+                If Not miGet Is Nothing Then
                     sGet = vbTab & "get" & vbCr & vbLf & vbTab & "{" & vbCr & vbLf & GetDefaultReturnSequence(piX.PropertyType, "//" & MakeToDoComment(piX.Name & ".get", sInterfaceName), False, "") & vbCr & vbLf & vbTab & "}" & vbCr & vbLf
                 End If
             End If
 
             sSet = ""
             If piX.CanWrite Then
-                mi2 = piX.GetSetMethod(True)
-                If Not mi2 Is Nothing Then
+                miSet = piX.GetSetMethod(True)
+                If Not miSet Is Nothing Then
                     sSet = vbTab & "set" & vbCr & vbLf & vbTab & "{" & vbCr & vbLf _
                         & "//" & MakeToDoComment(piX.Name & ".set", sInterfaceName) & vbCr & vbLf _
                         & vbTab & "}" & vbCr & vbLf
@@ -1320,7 +1320,7 @@ Friend Class ImplementInterface
     ''' </summary>
     Private Function MethodIsProperty(ByVal methodInfo As MethodInfo, ByVal properties As PropertyInfo()) As Boolean
         Dim xType As System.Type = Nothing
-        Dim i As Integer, p As PropertyInfo, pis() As PropertyInfo = Nothing, pi1 As MethodInfo, pi2 As MethodInfo
+        Dim i As Integer, p As PropertyInfo, pis() As PropertyInfo = Nothing, miGet As MethodInfo, miSet As MethodInfo
 
         If properties Is Nothing Then
             If methodInfo.DeclaringType Is Nothing Then Return False
@@ -1332,9 +1332,9 @@ Friend Class ImplementInterface
 
         For i = 0 To pis.Length - 1
             p = pis(i)
-            pi1 = p.GetGetMethod(True)
-            pi2 = p.GetSetMethod(True)
-            If pi1 Is methodInfo Or pi2 Is methodInfo Then Return True
+            miGet = p.GetGetMethod(True)
+            miSet = p.GetSetMethod(True)
+            If miGet Is methodInfo Or miSet Is methodInfo Then Return True
         Next i
         Return False
     End Function

@@ -838,8 +838,8 @@ Partial Friend Class ImplementInterface
     Private Function MethodIsProperty(ByVal methodInfo As System.Reflection.MethodInfo, ByVal properties As System.Reflection.PropertyInfo()) As Boolean
         Dim i As Integer = 0
         Dim t As System.Type
-        Dim g As System.Reflection.MethodInfo
-        Dim s As System.Reflection.MethodInfo
+        Dim miGet As System.Reflection.MethodInfo
+        Dim miSet As System.Reflection.MethodInfo
         Dim props() As PropertyInfo
         Dim prop As PropertyInfo
 
@@ -856,9 +856,9 @@ Partial Friend Class ImplementInterface
         For i = 0 To props.Length - 1
             prop = props(i)
             ' True asks for non-public accessors as well.
-            g = prop.GetGetMethod(True)
-            s = prop.GetSetMethod(True)
-            If (g Is methodInfo) Or (s Is methodInfo) Then Return True
+            miGet = prop.GetGetMethod(True)
+            miSet = prop.GetSetMethod(True)
+            If (miGet Is methodInfo) Or (miSet Is methodInfo) Then Return True
         Next
 
     End Function
@@ -869,21 +869,21 @@ Partial Friend Class ImplementInterface
     Private Function MethodIsEvent(ByVal methodInfo As System.Reflection.MethodInfo, ByVal events As System.Reflection.EventInfo()) As Boolean
         Dim t As System.Type
         Dim i As Integer = 0
-        Dim evname As System.Reflection.EventInfo()
+        Dim evs As System.Reflection.EventInfo()
         Dim ev As System.Reflection.EventInfo
 
         If events Is Nothing Then
             If methodInfo.DeclaringType Is Nothing Then Return False
             t = Nothing
-            evname = Nothing
+            evs = Nothing
             t = methodInfo.DeclaringType
-            evname = t.GetEvents(BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
+            evs = t.GetEvents(BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
         Else
-            evname = events
+            evs = events
         End If
 
-        For i = 0 To evname.Length - 1
-            ev = evname(i)
+        For i = 0 To evs.Length - 1
+            ev = evs(i)
             If ev.GetAddMethod(True) Is methodInfo Or ev.GetRemoveMethod(True) Is methodInfo Or ev.GetRemoveMethod(True) Is methodInfo Then Return True
         Next
 
