@@ -442,13 +442,13 @@ Friend Class FCommonObjOps
 			
             Dim sCode As String
 			
-            Dim sVar1 As String = ""
-            Dim sVar2 As String = ""
-            Dim sVar3 As String = ""
+            Dim sMemoryStreamVar As String = ""
+            Dim sFormatterVar As String = ""
+            Dim sItemCloneVar As String = ""
 			
-            sVar1 = m_oStdNames.GetStdVariableName("buffer", "System.IO.MemoryStream", , EFileType.EFile_CSharp)
-            sVar2 = m_oStdNames.GetStdVariableName("serializer", "System.Runtime.Serialization.Formatters.Binary.BinaryFormatter", , EFileType.EFile_CSharp)
-            sVar3 = m_oStdNames.GetStdVariableName("itemClone", "System.Object", , EFileType.EFile_CSharp)
+            sMemoryStreamVar = m_oStdNames.GetStdVariableName("buffer", "System.IO.MemoryStream", , EFileType.EFile_CSharp)
+            sFormatterVar = m_oStdNames.GetStdVariableName("serializer", "System.Runtime.Serialization.Formatters.Binary.BinaryFormatter", , EFileType.EFile_CSharp)
+            sItemCloneVar = m_oStdNames.GetStdVariableName("itemClone", "System.Object", , EFileType.EFile_CSharp)
 			
             If (ProvideCode) Then
                 ' BinaryFormatter only serializes types marked Serializable. The attribute is
@@ -463,18 +463,18 @@ Friend Class FCommonObjOps
                 ' StreamingContextStates.Clone tells serialization callbacks that the copy is for
                 ' cloning.
                 sCode = _
-					"System.IO.MemoryStream " & sVar1 & " = new System.IO.MemoryStream();" & vbNewLine & _
-					"System.Runtime.Serialization.Formatters.Binary.BinaryFormatter " & sVar2 & " = " & vbNewLine & _
+					"System.IO.MemoryStream " & sMemoryStreamVar & " = new System.IO.MemoryStream();" & vbNewLine & _
+					"System.Runtime.Serialization.Formatters.Binary.BinaryFormatter " & sFormatterVar & " = " & vbNewLine & _
 					"    new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter(" & vbNewLine & _
 					"        null, " & vbNewLine & _
 					"        new System.Runtime.Serialization.StreamingContext(" & vbNewLine & _
 					"            System.Runtime.Serialization.StreamingContextStates.Clone));" & vbNewLine & _
-					"object " & sVar3 & ";" & vbNewLine & _
-					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_SERIALIZE, False) & sVar2 & ".Serialize(" & sVar1 & ", this);" & vbNewLine & _
-					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_MOVEPOINTER, False) & sVar1 & ".Seek(0, System.IO.SeekOrigin.Begin);" & vbNewLine & _
-					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_DESERIALIZE, False) & sVar3 & " = " & sVar2 & ".Deserialize(" & sVar1 & ");" & vbNewLine & _
-					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_RELEASE, False) & sVar1 & ".Close();" & vbNewLine & _
-					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_RETURN, False) & "return " & sVar3 & ";"
+					"object " & sItemCloneVar & ";" & vbNewLine & _
+					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_SERIALIZE, False) & sFormatterVar & ".Serialize(" & sMemoryStreamVar & ", this);" & vbNewLine & _
+					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_MOVEPOINTER, False) & sMemoryStreamVar & ".Seek(0, System.IO.SeekOrigin.Begin);" & vbNewLine & _
+					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_DESERIALIZE, False) & sItemCloneVar & " = " & sFormatterVar & ".Deserialize(" & sMemoryStreamVar & ");" & vbNewLine & _
+					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_RELEASE, False) & sMemoryStreamVar & ".Close();" & vbNewLine & _
+					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_RETURN, False) & "return " & sItemCloneVar & ";"
             Else
                 sCode = ""
             End If
@@ -802,13 +802,13 @@ Friend Class FCommonObjOps
 			
             Dim sCode As String
 			
-            Dim sVar1 As String = ""
-            Dim sVar2 As String = ""
-            Dim sVar3 As String = ""
+            Dim sMemoryStreamVar As String = ""
+            Dim sFormatterVar As String = ""
+            Dim sItemCloneVar As String = ""
 			
-            sVar1 = m_oStdNames.GetStdVariableName("Buffer", "System.IO.MemoryStream",  , EFileType.EFile_Basic)
-            sVar2 = m_oStdNames.GetStdVariableName("Serializer", "System.Runtime.Serialization.Formatters.Binary.BinaryFormatter",  , EFileType.EFile_Basic)
-            sVar3 = m_oStdNames.GetStdVariableName("ItemClone", "System.Object",  , EFileType.EFile_Basic)
+            sMemoryStreamVar = m_oStdNames.GetStdVariableName("Buffer", "System.IO.MemoryStream",  , EFileType.EFile_Basic)
+            sFormatterVar = m_oStdNames.GetStdVariableName("Serializer", "System.Runtime.Serialization.Formatters.Binary.BinaryFormatter",  , EFileType.EFile_Basic)
+            sItemCloneVar = m_oStdNames.GetStdVariableName("ItemClone", "System.Object",  , EFileType.EFile_Basic)
 			
             If (ProvideCode) Then
                 Dim bIsSerial As Boolean = Globals_Local.TypeHasAttribute(mm_CodeType, "Serializable")
@@ -818,17 +818,17 @@ Friend Class FCommonObjOps
                 ' The VB text follows the same serialize, seek, deserialize, close sequence as the
                 ' C# one.
                 sCode = _
-					"Dim " & sVar1 & " As New System.IO.MemoryStream()" & vbNewLine & _
-					"Dim " & sVar2 & " As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter( _" & vbNewLine & _
+					"Dim " & sMemoryStreamVar & " As New System.IO.MemoryStream()" & vbNewLine & _
+					"Dim " & sFormatterVar & " As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter( _" & vbNewLine & _
 					"    Nothing, _" & vbNewLine & _
 					"    New System.Runtime.Serialization.StreamingContext( _" & vbNewLine & _
 					"        System.Runtime.Serialization.StreamingContextStates.Clone))" & vbNewLine & _
-					"Dim " & sVar3 & " As Object" & vbNewLine & _
-					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_SERIALIZE, True) & sVar2 & ".Serialize(" & sVar1 & ", Me)" & vbNewLine & _
-					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_MOVEPOINTER, True) & sVar1 & ".Seek(0, System.IO.SeekOrigin.Begin)" & vbNewLine & _
-					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_DESERIALIZE, True) & sVar3 & " = " & sVar2 & ".Deserialize(" & sVar1 & ")" & vbNewLine & _
-					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_RELEASE, True) & sVar1 & ".Close()" & vbNewLine & _
-					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_RETURN, True) & "Return " & sVar3
+					"Dim " & sItemCloneVar & " As Object" & vbNewLine & _
+					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_SERIALIZE, True) & sFormatterVar & ".Serialize(" & sMemoryStreamVar & ", Me)" & vbNewLine & _
+					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_MOVEPOINTER, True) & sMemoryStreamVar & ".Seek(0, System.IO.SeekOrigin.Begin)" & vbNewLine & _
+					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_DESERIALIZE, True) & sItemCloneVar & " = " & sFormatterVar & ".Deserialize(" & sMemoryStreamVar & ")" & vbNewLine & _
+					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_RELEASE, True) & sMemoryStreamVar & ".Close()" & vbNewLine & _
+					vbNewLine & Utils.GetStdComment(S_DEEPCLONE_RETURN, True) & "Return " & sItemCloneVar
             Else
                 sCode = ""
             End If
