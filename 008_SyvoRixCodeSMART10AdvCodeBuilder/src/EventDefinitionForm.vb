@@ -201,7 +201,7 @@ Friend Class EventDefinitionForm
             m_dteMain.UndoContext.Open("Implement C# event definition code for: " & txtEventName.Text)
 
             ' The code is inserted at the end point of the type's body.
-            Dim ep As TextPoint = CType(m_CodeType.GetEndPoint(vsCMPart.vsCMPartBody), TextPoint)
+            Dim ep As TextPoint = m_CodeType.GetEndPoint(vsCMPart.vsCMPartBody)
 
             'Get the insertion point of the code
             Dim epInsp As EditPoint = ep.CreateEditPoint
