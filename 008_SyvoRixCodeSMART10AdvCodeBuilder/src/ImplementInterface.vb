@@ -1595,7 +1595,7 @@ Partial Friend Class ImplementInterface
                 ' Event parameters are read from the delegate's Invoke method. Example:
                 ' System.EventHandler gives "(ByVal sender As Object, ByVal e As
                 ' System.EventArgs)".
-                miX = CType(sEventHandler.GetMethod("Invoke"), MethodInfo)
+                miX = sEventHandler.GetMethod("Invoke")
                 If Not miX Is Nothing Then
                     sEventParams = GetParameters(miX.GetParameters())
                 End If
