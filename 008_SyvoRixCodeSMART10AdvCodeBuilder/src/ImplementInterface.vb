@@ -1583,19 +1583,19 @@ Partial Friend Class ImplementInterface
 
         Public Function GetEventBody(ByVal EventInfo As EventInfo, ByVal sImplements As String, ByVal sInterfaceName As String) As MemberData
 
-            Dim sEventHandler As Type
+            Dim EventHandlerType As Type
             Dim sEventParams As String = ""
             Dim miX As MethodInfo
             Dim MD As MemberData = New MemberData(True)
 
             Dim GetEventBody_Value As String = "Public Event "
 
-            sEventHandler = EventInfo.EventHandlerType
-            If Not sEventHandler Is Nothing Then
+            EventHandlerType = EventInfo.EventHandlerType
+            If Not EventHandlerType Is Nothing Then
                 ' Event parameters are read from the delegate's Invoke method. Example:
                 ' System.EventHandler gives "(ByVal sender As Object, ByVal e As
                 ' System.EventArgs)".
-                miX = sEventHandler.GetMethod("Invoke")
+                miX = EventHandlerType.GetMethod("Invoke")
                 If Not miX Is Nothing Then
                     sEventParams = GetParameters(miX.GetParameters())
                 End If
