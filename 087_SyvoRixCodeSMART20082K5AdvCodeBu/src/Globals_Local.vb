@@ -143,7 +143,7 @@ Friend Module Globals_Local
         Try
             ' Keeps only the text before the first space of the type prototype. Any failure
             ' returns an empty string.
-            sProto = cvX.Prototype(CType(vsCMPrototype.vsCMPrototypeType, vsCMPrototype)).ToString.Trim
+            sProto = cvX.Prototype(vsCMPrototype.vsCMPrototypeType).ToString.Trim
             sProtoRv = ""
             sProtoRv = sProto.Replace(", ", ",")
             sParts = sProtoRv.Split(New Char() {" "c})
