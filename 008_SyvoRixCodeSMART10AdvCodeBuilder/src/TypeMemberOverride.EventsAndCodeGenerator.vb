@@ -526,7 +526,7 @@ Partial Friend Class TypeMemberOverride
             Try
                 ' Setting SelectedNode raises AfterSelect on the tree, which fills the list for
                 ' the first base. An empty tree throws here, and that exception is swallowed.
-                mm_TVW.SelectedNode = CType(mm_TVW.Nodes(0), System.Windows.Forms.TreeNode)
+                mm_TVW.SelectedNode = mm_TVW.Nodes(0)
             Catch
             End Try
 
