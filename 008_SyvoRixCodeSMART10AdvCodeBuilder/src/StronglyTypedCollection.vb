@@ -343,8 +343,7 @@ Partial Friend Class StronglyTypedCollection
 
         ' A No answer leaves the dialog open and nothing is inserted.
         If m_bAskForParent Then
-            Dim msgResult As MsgBoxResult = MsgBox(S_ASK_PARENT, MsgBoxStyle.YesNo + MsgBoxStyle.Question, "CodeSMART")
-            If msgResult = MsgBoxResult.No Then
+            If MsgBox(S_ASK_PARENT, MsgBoxStyle.YesNo + MsgBoxStyle.Question, "CodeSMART") = MsgBoxResult.No Then
                 Exit Sub
             End If
         End If
