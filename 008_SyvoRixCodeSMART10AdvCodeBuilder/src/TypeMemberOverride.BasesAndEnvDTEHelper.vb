@@ -452,41 +452,41 @@ Partial Friend Class TypeMemberOverride
             ''' <param name="sParentKey">The parent key for the member to be entered into the returned body.</param>
             ''' <param name="LangType">The language to provide the code body of.</param>
             Public Shared Function GetFullBody(ByVal oMember As CBaseMember, ByVal sKey As String, ByVal sParentKey As String, ByVal LangType As ELanguageType) As String
-                Dim aX As String : Dim sX As String = ""
-                Dim s1 As String = "" : Dim s2 As String = "" : Dim s3 As String = "" : Dim s4 As String = "" : Dim s5 As String = "" : Dim s6 As String = ""
+                Dim sXMLComment As String : Dim sDef As String = ""
+                Dim sAccess As String = "" : Dim sModifier As String = "" : Dim sName As String = "" : Dim sParams As String = "" : Dim sRetType As String = "" : Dim sBody As String = ""
 
                 Dim cx As EnvDTE.CodeElement = oMember.AsCodeElement
 
                 ' Only the XML comment and the choice between the VB and C# layouts below follow
                 ' LangType. Access, modifiers, return type, parameters and body come from
                 ' CGenerateCode.mm_LangType.
-                aX = GetTheXMLComment(cx, LangType)
+                sXMLComment = GetTheXMLComment(cx, LangType)
 
-                s1 = GetAccessString(cx, CGenerateCode.mm_LangType)
+                sAccess = GetAccessString(cx, CGenerateCode.mm_LangType)
 
-                s2 = GetModifierString(sParentKey, sKey, oMember.CanBeOverriden, oMember.HasOverloads, CGenerateCode.mm_LangType)
+                sModifier = GetModifierString(sParentKey, sKey, oMember.CanBeOverriden, oMember.HasOverloads, CGenerateCode.mm_LangType)
 
                 ' Get the return type specific information.
-                s5 = GetReturnTypeString(cx, CGenerateCode.mm_LangType)
+                sRetType = GetReturnTypeString(cx, CGenerateCode.mm_LangType)
 
                 ' Get chunks of specific decorated information.
-                s4 = GetParamsString(cx, CGenerateCode.mm_LangType)
-                s6 = GetBodyString(cx, s5, CGenerateCode.mm_LangType)
-                s3 = cx.Name
+                sParams = GetParamsString(cx, CGenerateCode.mm_LangType)
+                sBody = GetBodyString(cx, sRetType, CGenerateCode.mm_LangType)
+                sName = cx.Name
 
                 If LangType = ELanguageType.eltVBasic Then
                     Select Case cx.Kind
                         ' Event declarations take the same layout as methods.
                         Case vsCMElement.vsCMElementFunction, vsCMElement.vsCMElementEventsDeclaration
-                            ' For a Sub, s5 holds the keyword itself and is written where Function
+                            ' For a Sub, sRetType holds the keyword itself and is written where Function
                             ' would otherwise go.
-                            If s5.Trim().Equals("Sub") Then
-                                sX = aX + s1 + s2 + s5 + s3 + "(" + s4 + ")" + Environment.NewLine _
-                                   + s6 + Environment.NewLine _
+                            If sRetType.Trim().Equals("Sub") Then
+                                sDef = sXMLComment + sAccess + sModifier + sRetType + sName + "(" + sParams + ")" + Environment.NewLine _
+                                   + sBody + Environment.NewLine _
                                    + "End Sub"
                             Else
-                                sX = aX + s1 + s2 + "Function " + s3 + "(" + s4 + ") As " + s5 + Environment.NewLine _
-                                   + s6 + Environment.NewLine _
+                                sDef = sXMLComment + sAccess + sModifier + "Function " + sName + "(" + sParams + ") As " + sRetType + Environment.NewLine _
+                                   + sBody + Environment.NewLine _
                                    + "End Function"
                             End If
                         Case vsCMElement.vsCMElementProperty
@@ -505,25 +505,25 @@ Partial Friend Class TypeMemberOverride
                             Catch
                                 bSetterExists = False
                             End Try
-                            ' Only the getter receives the body s6, and a generated setter is left
-                            ' empty. When neither accessor is found, sX stays empty.
+                            ' Only the getter receives the body sBody, and a generated setter is left
+                            ' empty. When neither accessor is found, sDef stays empty.
                             If bGetterExists And bSetterExists Then
-                                sX = aX + s1 + s2 + "Property " + s3 + "() As " + s5 + Environment.NewLine _
+                                sDef = sXMLComment + sAccess + sModifier + "Property " + sName + "() As " + sRetType + Environment.NewLine _
                                    + "Get" + Environment.NewLine _
-                                   + s6 + Environment.NewLine _
+                                   + sBody + Environment.NewLine _
                                    + "End Get" + Environment.NewLine _
-                                   + "Set (Value As " + s5 + ")" + Environment.NewLine + Environment.NewLine _
+                                   + "Set (Value As " + sRetType + ")" + Environment.NewLine + Environment.NewLine _
                                    + "End Set" + Environment.NewLine _
                                    + "End Property"
                             ElseIf bGetterExists Then
-                                sX = aX + s1 + s2 + "ReadOnly Property " + s3 + "() As " + s5 + Environment.NewLine _
+                                sDef = sXMLComment + sAccess + sModifier + "ReadOnly Property " + sName + "() As " + sRetType + Environment.NewLine _
                                    + "Get" + Environment.NewLine _
-                                   + s6 + Environment.NewLine _
+                                   + sBody + Environment.NewLine _
                                    + "End Get" + Environment.NewLine _
                                    + "End Property"
                             ElseIf bSetterExists Then
-                                sX = aX + s1 + s2 + "WriteOnly Property " + s3 + "() As " + s5 + Environment.NewLine _
-                                   + "Set (Value As " + s5 + ")" + Environment.NewLine + Environment.NewLine _
+                                sDef = sXMLComment + sAccess + sModifier + "WriteOnly Property " + sName + "() As " + sRetType + Environment.NewLine _
+                                   + "Set (Value As " + sRetType + ")" + Environment.NewLine + Environment.NewLine _
                                    + "End Set" + Environment.NewLine _
                                    + "End Property"
                             End If
@@ -531,9 +531,9 @@ Partial Friend Class TypeMemberOverride
                 Else ' C#
                     Select Case cx.Kind
                         Case vsCMElement.vsCMElementFunction, vsCMElement.vsCMElementEventsDeclaration
-                            sX = aX + s1 + s2 + s5 + s3 + "(" + s4 + ")" + Environment.NewLine _
+                            sDef = sXMLComment + sAccess + sModifier + sRetType + sName + "(" + sParams + ")" + Environment.NewLine _
                                + "{" + Environment.NewLine _
-                               + s6 + Environment.NewLine _
+                               + sBody + Environment.NewLine _
                                + "}"
                         Case vsCMElement.vsCMElementProperty
                             Dim pX As CodeProperty = DirectCast(cx, CodeProperty)
@@ -551,12 +551,12 @@ Partial Friend Class TypeMemberOverride
                             End Try
                             ' C# properties are written without parentheses. IIf returns Object
                             ' and evaluates both branches, hence ToString, and only the get block
-                            ' receives s6.
-                            sX = aX + s1 + s2 + s5 + s3 + Environment.NewLine _
+                            ' receives sBody.
+                            sDef = sXMLComment + sAccess + sModifier + sRetType + sName + Environment.NewLine _
                                + "{" + Environment.NewLine _
                                + IIf(bGetterExists, "get" + Environment.NewLine _
                                                   + "{" + Environment.NewLine _
-                                                  + s6 + Environment.NewLine _
+                                                  + sBody + Environment.NewLine _
                                                   + "}" + Environment.NewLine, "").ToString _
                                + IIf(bSetterExists, "set" + Environment.NewLine _
                                                   + "{" + Environment.NewLine _
@@ -567,7 +567,7 @@ Partial Friend Class TypeMemberOverride
 
                 ' Any kind other than a method, an event declaration or a property returns an
                 ' empty string.
-                GetFullBody = sX
+                GetFullBody = sDef
             End Function
 
             ''' <summary>
