@@ -587,8 +587,8 @@ Partial Friend Class TypeMemberOverride
             ''' <param name="ParentKey">parent class key</param>
             ''' <returns>key as defined above</returns>
             Public Shared Function GetKey(ByVal ceX As CodeElement, ByVal ParentKey As String) As String
-                Dim sX As String = ""
-                Dim sY As String = ""
+                Dim sProjectName As String = ""
+                Dim sMemberKey As String = ""
 
                 'give it a project name before the fullname, so that if both given objects are from the 
                 'same project the objects fullname will make this key unique
@@ -603,26 +603,26 @@ Partial Friend Class TypeMemberOverride
 
                 'try to get the project name.. only way to do this is using try now
                 Try
-                    sX = ceX.ProjectItem.ContainingProject.Name
+                    sProjectName = ceX.ProjectItem.ContainingProject.Name
                 Catch
                     'ignore since we will just use a "" default value
                 End Try
                 'build the string
-                If sX.Length = 0 Then 'if ceX is from a project created on the fly and not stored in a project, don't use sX in the key.
+                If sProjectName.Length = 0 Then 'if ceX is from a project created on the fly and not stored in a project, don't use sProjectName in the key.
                     ' When no project name can be read, the key starts directly with the full
                     ' name. With project App, full name N.C.M, text M and parent key K, the key is
                     ' App_N.C.M___M___K; without a project it is N.C.M___M___K.
-                    sY = ceX.FullName
+                    sMemberKey = ceX.FullName
                 Else
-                    sY = ceX.ProjectItem.ContainingProject.Name + "_" + ceX.FullName
+                    sMemberKey = ceX.ProjectItem.ContainingProject.Name + "_" + ceX.FullName
                 End If
 
                 ' Overloads share one FullName, so the prototype text from GetText is what keeps
                 ' their keys apart. If Prototype fails and GetText falls back to the bare name,
                 ' two overloads get the same key and Hashtable.Add in GetBaseMembers throws.
-                sY += m_Sep + GetText(ceX) + m_Sep + ParentKey
+                sMemberKey += m_Sep + GetText(ceX) + m_Sep + ParentKey
 
-                GetKey = sY
+                GetKey = sMemberKey
             End Function
 
             ''' <summary>
@@ -633,69 +633,69 @@ Partial Friend Class TypeMemberOverride
             Public Shared Function GetText(ByVal ceX As CodeElement, _
                                            Optional ByVal UseFullName As Boolean = False) As String
                 'returns text that can be displayed for a member
-                Dim sX As String = ""
+                Dim sText As String = ""
 
                 Select Case ceX.Kind
                     Case vsCMElement.vsCMElementClass 'if its a class get the full name
                         If UseFullName Then
-                            sX = ceX.FullName
+                            sText = ceX.FullName
                         Else
-                            sX = ceX.Name
+                            sText = ceX.Name
                         End If
                     Case vsCMElement.vsCMElementInterface 'if its an interface get the full name
                         If UseFullName Then
-                            sX = ceX.FullName
+                            sText = ceX.FullName
                         Else
-                            sX = ceX.Name
+                            sText = ceX.Name
                         End If
                     Case vsCMElement.vsCMElementFunction : Dim f As CodeFunction
                         f = ceX
                         Try
-                            sX = f.Prototype(vsCMPrototype.vsCMPrototypeParamNames Or _
+                            sText = f.Prototype(vsCMPrototype.vsCMPrototypeParamNames Or _
                                              vsCMPrototype.vsCMPrototypeParamTypes)
                         Catch : End Try
-                        If sX.Length = 0 Then sX = ceX.Name 'just in case something fails
+                        If sText.Length = 0 Then sText = ceX.Name 'just in case something fails
                     Case vsCMElement.vsCMElementProperty : Dim p As CodeProperty
                         p = ceX
                         Try
-                            sX = p.Prototype(vsCMPrototype.vsCMPrototypeParamNames Or _
+                            sText = p.Prototype(vsCMPrototype.vsCMPrototypeParamNames Or _
                                              vsCMPrototype.vsCMPrototypeParamTypes)
                         Catch : End Try
-                        If sX.Length = 0 Then sX = ceX.Name 'just in case something fails
+                        If sText.Length = 0 Then sText = ceX.Name 'just in case something fails
                     Case Else
-                        sX = ceX.Name
+                        sText = ceX.Name
                 End Select
 
-                GetText = sX
+                GetText = sText
             End Function
 
             Public Shared Function GetControlLetter(ByVal ceX As CodeElement) As String
                 'returns the control letter (abbreviated tag) for this code element
 
-                Dim sX As String = ""
+                Dim sLetter As String = ""
 
                 Select Case ceX.Kind
                     ' The letter decides the order of kinds in the list: a class (a) before a
                     ' method (e), a method before a property (f), a property before an event
                     ' declaration (g). Namespaces, parameters, attributes and unlisted kinds get
                     ' an empty string.
-                    Case vsCMElement.vsCMElementClass : sX = "a"
-                    Case vsCMElement.vsCMElementInterface : sX = "b"
-                    Case vsCMElement.vsCMElementStruct : sX = "c"
-                    Case vsCMElement.vsCMElementEnum : sX = "d"
-                    Case vsCMElement.vsCMElementFunction : sX = "e"
-                    Case vsCMElement.vsCMElementProperty : sX = "f"
-                    Case vsCMElement.vsCMElementEventsDeclaration : sX = "g"
-                    Case vsCMElement.vsCMElementEvent : sX = "h"
-                    Case vsCMElement.vsCMElementDelegate : sX = "i"
-                    Case vsCMElement.vsCMElementVariable : sX = "j"
-                    Case vsCMElement.vsCMElementOther : sX = "z"
+                    Case vsCMElement.vsCMElementClass : sLetter = "a"
+                    Case vsCMElement.vsCMElementInterface : sLetter = "b"
+                    Case vsCMElement.vsCMElementStruct : sLetter = "c"
+                    Case vsCMElement.vsCMElementEnum : sLetter = "d"
+                    Case vsCMElement.vsCMElementFunction : sLetter = "e"
+                    Case vsCMElement.vsCMElementProperty : sLetter = "f"
+                    Case vsCMElement.vsCMElementEventsDeclaration : sLetter = "g"
+                    Case vsCMElement.vsCMElementEvent : sLetter = "h"
+                    Case vsCMElement.vsCMElementDelegate : sLetter = "i"
+                    Case vsCMElement.vsCMElementVariable : sLetter = "j"
+                    Case vsCMElement.vsCMElementOther : sLetter = "z"
                     Case vsCMElement.vsCMElementNamespace
                     Case vsCMElement.vsCMElementParameter
                     Case vsCMElement.vsCMElementAttribute
                 End Select
 
-                GetControlLetter = sX
+                GetControlLetter = sLetter
             End Function
 
             Public Shared Function GetBaseMembers(ByVal ceBase As CodeElement, _
