@@ -407,11 +407,11 @@ Partial Friend Class TypeMemberOverride
                         End If
 
 
-                        Dim m1 As MethodInfo
-                        Dim m2 As MethodInfo
+                        Dim miGet As MethodInfo
+                        Dim miSet As MethodInfo
 
-                        m1 = Nothing
-                        m2 = Nothing
+                        miGet = Nothing
+                        miSet = Nothing
 
 
                         Try
@@ -420,26 +420,26 @@ Partial Friend Class TypeMemberOverride
                             ' overloaded indexers do. The Catch treats that as not found. The
                             ' getter decides when it is found; the setter is used only when no
                             ' getter is.
-                            m1 = piX.DeclaringType.GetMethod("get_" + piX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
+                            miGet = piX.DeclaringType.GetMethod("get_" + piX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
-                            m1 = Nothing
+                            miGet = Nothing
 
                         End Try
 
 
-                        If Not m1 Is Nothing Then
-                            Return m1.IsVirtual And Not m1.IsStatic And Not m1.IsFinal
+                        If Not miGet Is Nothing Then
+                            Return miGet.IsVirtual And Not miGet.IsStatic And Not miGet.IsFinal
                         End If
 
 
                         Try
-                            m2 = piX.DeclaringType.GetMethod("set_" + piX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
+                            miSet = piX.DeclaringType.GetMethod("set_" + piX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
-                            m2 = Nothing
+                            miSet = Nothing
                         End Try
 
-                        If Not m2 Is Nothing Then
-                            Return m2.IsVirtual And Not m2.IsStatic And Not m2.IsFinal
+                        If Not miSet Is Nothing Then
+                            Return miSet.IsVirtual And Not miSet.IsStatic And Not miSet.IsFinal
                         End If
 
                         Return False
@@ -448,34 +448,34 @@ Partial Friend Class TypeMemberOverride
                         Dim eiX As EventInfo
                         eiX = mmX
 
-                        Dim m1 As MethodInfo
-                        Dim m2 As MethodInfo
+                        Dim miAdd As MethodInfo
+                        Dim miRemove As MethodInfo
 
 
                         Try
                             ' Events follow the same rule, using the add accessor first and
                             ' the remove accessor only when no add accessor is found.
-                            m1 = eiX.DeclaringType.GetMethod("add_" + eiX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
+                            miAdd = eiX.DeclaringType.GetMethod("add_" + eiX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
-                            m1 = Nothing
+                            miAdd = Nothing
 
                         End Try
 
 
-                        If Not m1 Is Nothing Then
-                            Return m1.IsVirtual And Not m1.IsStatic And Not m1.IsFinal
+                        If Not miAdd Is Nothing Then
+                            Return miAdd.IsVirtual And Not miAdd.IsStatic And Not miAdd.IsFinal
                         End If
 
 
 
                         Try
-                            m2 = eiX.DeclaringType.GetMethod("remove_" + eiX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
+                            miRemove = eiX.DeclaringType.GetMethod("remove_" + eiX.Name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
                         Catch
-                            m2 = Nothing
+                            miRemove = Nothing
                         End Try
 
-                        If Not m2 Is Nothing Then
-                            Return m2.IsVirtual And Not m2.IsStatic And Not m2.IsFinal
+                        If Not miRemove Is Nothing Then
+                            Return miRemove.IsVirtual And Not miRemove.IsStatic And Not miRemove.IsFinal
                         End If
 
                         Return False
