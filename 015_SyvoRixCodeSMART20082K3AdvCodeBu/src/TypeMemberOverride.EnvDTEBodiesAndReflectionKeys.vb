@@ -18,12 +18,12 @@ Partial Friend Class TypeMemberOverride
 #Region " Outher Functions                                    "
 
             Public Shared Function GetBodyString(ByVal ceX As CodeElement, ByVal sRetType As String, ByVal LangType As ELanguageType) As String
-                Dim sbRet As String
-                Dim sbRet1 As String
+                Dim sDefaultVal As String
+                Dim sBody As String
                 Dim bIsProperty As Boolean
 
-                sbRet = ""
-                sbRet1 = ""
+                sDefaultVal = ""
+                sBody = ""
                 Try
                     ' TryCast gives Nothing for anything that is not a property. The Try keeps
                     ' a failing automation object from stopping body generation.
@@ -37,26 +37,26 @@ Partial Friend Class TypeMemberOverride
                 ' "0".
                 Select Case sRetType.Trim.ToLower()
                     Case "void", "sub", "system.void"
-                        sbRet = ""
+                        sDefaultVal = ""
                     Case "int", "byte", "decimal", "double", "long", "float", "short", "sbyte", "uint", "ushort", "ulong", "integer", "single", "system.int16", "system.int32", "system.int64", "system.decimal", "system.byte", "system.double", "system.sbyte", "system.single", "system.uint16", "system.uint32", "system.uint64"
-                        sbRet = "0"
+                        sDefaultVal = "0"
                     Case "char", "system.char"
-                        sbRet = """""c"
+                        sDefaultVal = """""c"
                     Case "string", "system.string"
-                        sbRet = """"""
+                        sDefaultVal = """"""
                     Case "bool", "boolean", "system.boolean"
-                        sbRet = "false"
+                        sDefaultVal = "false"
                     Case Else
-                        ' Only the length of sbRet is used below. Empty means no return value;
+                        ' Only the length of sDefaultVal is used below. Empty means no return value;
                         ' anything else, even this single space, makes the body declare,
                         ' assign and return a value variable.
-                        sbRet = " " 'not void, so we return something...
+                        sDefaultVal = " " 'not void, so we return something...
                 End Select
 
                 Dim sValueName As String = ""
                 sValueName = GetStdVariableName("Value", sRetType.Trim(), LangType)
                 If LangType = ELanguageType.eltVBasic Then
-                    If sbRet.Length > 0 Then
+                    If sDefaultVal.Length > 0 Then
                         Dim aBufs() As String
 
 
@@ -73,7 +73,7 @@ Partial Friend Class TypeMemberOverride
                             "Return ", _
                             sValueName}
 
-                        sbRet1 = String.Concat(aBufs)
+                        sBody = String.Concat(aBufs)
                     Else
                         Dim aBufs() As String
                         ' With no return value, the body is only the marker and a call that
@@ -82,10 +82,10 @@ Partial Friend Class TypeMemberOverride
                                               "MyBase." + ceX.Name + "(", _
                                                    GetParamsString_Simple(ceX, LangType), _
                                               ")"}
-                        sbRet1 = String.Concat(aBufs)
+                        sBody = String.Concat(aBufs)
                     End If
                 Else
-                    If sbRet.Length > 0 Then
+                    If sDefaultVal.Length > 0 Then
                         Dim aBufs() As String
                         ' The same in C#: "int value;", a blank line, S_TODO_CS, "value =
                         ' base.Foo(a);", a blank line and "return value;".
@@ -95,20 +95,20 @@ Partial Friend Class TypeMemberOverride
                                                    System.Environment.NewLine, _
                                                    System.Environment.NewLine, _
                                                    "return " + sValueName + ";"}
-                        sbRet1 = String.Concat(aBufs)
+                        sBody = String.Concat(aBufs)
                     Else
                         Dim aBufs() As String
                         aBufs = New String() {S_TODO_CS + System.Environment.NewLine + _
                                               "base." + ceX.Name + "(", _
                                                    GetParamsString_Simple(ceX, LangType), _
                                               ");"}
-                        sbRet1 = String.Concat(aBufs)
+                        sBody = String.Concat(aBufs)
                     End If
 
                 End If
 
 
-                GetBodyString = sbRet1
+                GetBodyString = sBody
 
             End Function
 
