@@ -245,36 +245,36 @@ Friend Class FCustomException
                 ' gives "name " and " type", which are trimmed where used. A colon inside the name
                 ' or type would shift these parts.
                 aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                Dim m_aName As String = ""
+                Dim sVarName As String = ""
                 Try
-                    m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
+                    sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
                 Catch e As Exception
-                    m_aName = "m_" & aux(0)
+                    sVarName = "m_" & aux(0)
                 Finally
                     ' If the naming standard returns the bare field name (compared without case),
                     ' the field would clash with the read-only property of that name, so "m_" is
                     ' prefixed instead. This rule is repeated wherever a field name is rebuilt,
                     ' and all copies must stay in step or the property, constructors and
                     ' serialization code will refer to different names.
-                    If m_aName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                        m_aName = "m_" & aux(0)
+                    If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                        sVarName = "m_" & aux(0)
                     End If
                 End Try
-                sReturn &= "Private " & m_aName & " As " & aux(1) & Environment.NewLine
+                sReturn &= "Private " & sVarName & " As " & aux(1) & Environment.NewLine
             Next
 
             ' Properties definition
             sReturn &= Environment.NewLine & "' Define read-only properties for the additional fields" & Environment.NewLine
             For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                 aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                Dim m_aName As String = ""
+                Dim sVarName As String = ""
                 Try
-                    m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
+                    sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
                 Catch e As Exception
-                    m_aName = "m_" & aux(0)
+                    sVarName = "m_" & aux(0)
                 Finally
-                    If m_aName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                        m_aName = "m_" & aux(0)
+                    If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                        sVarName = "m_" & aux(0)
                     End If
                 End Try
                 ' The property is ReadOnly; the field is set only by the generated constructors.
@@ -282,7 +282,7 @@ Friend Class FCustomException
                                "ReadOnly Property " & aux(0).Trim & "() As " & aux(1).Trim & _
                                Environment.NewLine & Environment.NewLine & _
                                "Get" & Environment.NewLine & _
-                               "Return " & m_aName & Environment.NewLine & _
+                               "Return " & sVarName & Environment.NewLine & _
                                "End Get" & Environment.NewLine & Environment.NewLine & _
                                "End Property" & Environment.NewLine
             Next
@@ -299,20 +299,20 @@ Friend Class FCustomException
                 Dim sSerialCode As String = ""
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                    Dim m_aName As String = ""
+                    Dim sVarName As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
+                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
                     Catch e As Exception
-                        m_aName = "m_" & aux(0)
+                        sVarName = "m_" & aux(0)
                     Finally
-                        If m_aName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_aName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sVarName = "m_" & aux(0)
                         End If
                     End Try
                     ' The key is the trimmed field name. Addit_Deserialization reads with the same
                     ' key, so both must be built the same way. Example: "Code : Integer" writes
                     ' Info.AddValue("Code", <field>).
-                    sSerialCode &= "Info.AddValue(""" & aux(0).Trim & """, " & m_aName & ")" & _
+                    sSerialCode &= "Info.AddValue(""" & aux(0).Trim & """, " & sVarName & ")" & _
                                                Environment.NewLine
                 Next
 
@@ -336,19 +336,19 @@ Friend Class FCustomException
                 Dim sDeserialCode As String = ""
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                    Dim m_aName As String = ""
+                    Dim sVarName As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
+                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
                     Catch e As Exception
-                        m_aName = "m_" & aux(0)
+                        sVarName = "m_" & aux(0)
                     Finally
-                        If m_aName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_aName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sVarName = "m_" & aux(0)
                         End If
                     End Try
                     ' Example for "Code : Integer": <field> = CType(Info.GetValue("Code",
                     ' GetType(Integer)), Integer).
-                    sDeserialCode &= m_aName & " = CType(Info.GetValue(""" & _
+                    sDeserialCode &= sVarName & " = CType(Info.GetValue(""" & _
                                                                aux(0).Trim & _
                                                                """, GetType(" & aux(1).Trim & ")), " & _
                                                                aux(1).Trim & ")" & _
@@ -389,19 +389,19 @@ Friend Class FCustomException
                 ' Check parameters
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                    Dim m_Name As String = ""
+                    Dim sArgName As String = ""
                     Try
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
+                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
                     Catch e As Exception
-                        m_Name = aux(0).Trim & aux(1).Trim
+                        sArgName = aux(0).Trim & aux(1).Trim
                     Finally
                         ' A parameter named like the property would clash with it, so the fallback
                         ' joins name and type. Example: "Code : Integer" gives "CodeInteger".
-                        If m_Name.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_Name = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sArgName = aux(0).Trim & aux(1).Trim
                         End If
                     End Try
-                    sReturn &= "ByVal " & m_Name & " As " & aux(1) & ", "
+                    sReturn &= "ByVal " & sArgName & " As " & aux(1) & ", "
                 Next
                 ' Every parameter was appended with a trailing ", ", so the last two characters
                 ' are cut before the closing parenthesis. bHasAdditionalFields guarantees at least
@@ -418,23 +418,23 @@ Friend Class FCustomException
                 ' Initialize fields
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                    Dim m_aName As String = ""
-                    Dim m_Name As String = ""
+                    Dim sVarName As String = ""
+                    Dim sArgName As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
+                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
+                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
                     Catch e As Exception
-                        m_aName = "m_" & aux(0)
-                        m_Name = aux(0).Trim & aux(1).Trim
+                        sVarName = "m_" & aux(0)
+                        sArgName = aux(0).Trim & aux(1).Trim
                     Finally
-                        If m_aName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_aName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sVarName = "m_" & aux(0)
                         End If
-                        If m_Name.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_Name = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sArgName = aux(0).Trim & aux(1).Trim
                         End If
                     End Try
-                    sReturn &= m_aName & " = " & m_Name & Environment.NewLine
+                    sReturn &= sVarName & " = " & sArgName & Environment.NewLine
                 Next
 
                 ' End Sub
@@ -451,17 +451,17 @@ Friend Class FCustomException
                 End If
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                    Dim m_Name As String = ""
+                    Dim sArgName As String = ""
                     Try
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
+                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
                     Catch e As Exception
-                        m_Name = aux(0).Trim & aux(1).Trim
+                        sArgName = aux(0).Trim & aux(1).Trim
                     Finally
-                        If m_Name.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_Name = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sArgName = aux(0).Trim & aux(1).Trim
                         End If
                     End Try
-                    sReturn &= "ByVal " & m_Name & " As " & aux(1) & ", "
+                    sReturn &= "ByVal " & sArgName & " As " & aux(1) & ", "
                 Next
                 ' Not cut here, because the exception parameter closes the list after the field
                 ' parameters.
@@ -475,23 +475,23 @@ Friend Class FCustomException
                 ' Initialize fields
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                    Dim m_aName As String = ""
-                    Dim m_Name As String = ""
+                    Dim sVarName As String = ""
+                    Dim sArgName As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
+                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
+                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
                     Catch e As Exception
-                        m_aName = "m_" & aux(0)
-                        m_Name = aux(0).Trim & aux(1).Trim
+                        sVarName = "m_" & aux(0)
+                        sArgName = aux(0).Trim & aux(1).Trim
                     Finally
-                        If m_aName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_aName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sVarName = "m_" & aux(0)
                         End If
-                        If m_Name.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_Name = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sArgName = aux(0).Trim & aux(1).Trim
                         End If
                     End Try
-                    sReturn &= m_aName & " = " & m_Name & Environment.NewLine
+                    sReturn &= sVarName & " = " & sArgName & Environment.NewLine
                 Next
 
                 ' End Sub
@@ -698,31 +698,31 @@ Friend Class FCustomException
             sReturn &= "// Define the additional fields" & Environment.NewLine
             For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                 aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                Dim m_aName As String = ""
+                Dim sVarName As String = ""
                 Try
-                    m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                    sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
                 Catch e As Exception
-                    m_aName = "m_" & aux(0).Trim
+                    sVarName = "m_" & aux(0).Trim
                 Finally
-                    If m_aName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                        m_aName = "m_" & aux(0)
+                    If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                        sVarName = "m_" & aux(0)
                     End If
                 End Try
-                sReturn &= "private " & aux(1).Trim & " " & m_aName & ";" & Environment.NewLine
+                sReturn &= "private " & aux(1).Trim & " " & sVarName & ";" & Environment.NewLine
             Next
 
             ' Properties definition
             sReturn &= Environment.NewLine & "// Define read-only properties for the additional fields" & Environment.NewLine
             For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                 aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                Dim m_aName As String = ""
+                Dim sVarName As String = ""
                 Try
-                    m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                    sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
                 Catch e As Exception
-                    m_aName = "m_" & aux(0).Trim
+                    sVarName = "m_" & aux(0).Trim
                 Finally
-                    If m_aName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                        m_aName = "m_" & aux(0)
+                    If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                        sVarName = "m_" & aux(0)
                     End If
                 End Try
                 ' Read-only property: only a getter is generated, and the field is set by the
@@ -732,7 +732,7 @@ Friend Class FCustomException
                                "{" & Environment.NewLine & _
                                "    get" & Environment.NewLine & _
                                "    {" & Environment.NewLine & _
-                               "        return " & m_aName & ";" & Environment.NewLine & _
+                               "        return " & sVarName & ";" & Environment.NewLine & _
                                "    }" & Environment.NewLine & _
                                "}" & Environment.NewLine
             Next
@@ -748,19 +748,19 @@ Friend Class FCustomException
                 Dim sSerialCode As String = ""
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                    Dim m_aName As String = ""
+                    Dim sVarName As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
                     Catch e As Exception
-                        m_aName = "m_" & aux(0).Trim
+                        sVarName = "m_" & aux(0).Trim
                     Finally
-                        If m_aName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_aName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sVarName = "m_" & aux(0)
                         End If
                     End Try
                     ' Same key rule as the VB generator: the trimmed field name, matching the key
                     ' read in Addit_Deserialization.
-                    sSerialCode &= "info.AddValue(""" & aux(0).Trim & """, " & m_aName & ");" & _
+                    sSerialCode &= "info.AddValue(""" & aux(0).Trim & """, " & sVarName & ");" & _
                                                     Environment.NewLine
                 Next
 
@@ -783,19 +783,19 @@ Friend Class FCustomException
                 Dim sDeserialCode As String = ""
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                    Dim m_aName As String = ""
+                    Dim sVarName As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
                     Catch e As Exception
-                        m_aName = "m_" & aux(0).Trim
+                        sVarName = "m_" & aux(0).Trim
                     Finally
-                        If m_aName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_aName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sVarName = "m_" & aux(0)
                         End If
                     End Try
                     ' Example for a field "Code : int": <field> = (int) info.GetValue("Code",
                     ' typeof(int));
-                    sDeserialCode &= m_aName.Trim & " = (" & aux(1).Trim & ") info.GetValue(""" & _
+                    sDeserialCode &= sVarName.Trim & " = (" & aux(1).Trim & ") info.GetValue(""" & _
                                                                aux(0).Trim & _
                                                                """, typeof(" & _
                                                                aux(1).Trim & _
@@ -831,17 +831,17 @@ Friend Class FCustomException
                 ' Check parameters
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                    Dim m_Name As String = ""
+                    Dim sArgName As String = ""
                     Try
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
+                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
                     Catch e As Exception
-                        m_Name = aux(0).Trim & aux(1).Trim
+                        sArgName = aux(0).Trim & aux(1).Trim
                     Finally
-                        If m_Name.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_Name = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sArgName = aux(0).Trim & aux(1).Trim
                         End If
                     End Try
-                    sReturn &= aux(1).Trim & " " & m_Name & ", "
+                    sReturn &= aux(1).Trim & " " & sArgName & ", "
                 Next
                 ' Cuts the trailing ", " after the last parameter; at least one field is
                 ' guaranteed here.
@@ -856,23 +856,23 @@ Friend Class FCustomException
                 ' Initialize fields
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                    Dim m_aName As String = ""
-                    Dim m_Name As String = ""
+                    Dim sVarName As String = ""
+                    Dim sArgName As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
+                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
                     Catch e As Exception
-                        m_aName = "m_" & aux(0).Trim
-                        m_Name = aux(0).Trim & aux(1).Trim
+                        sVarName = "m_" & aux(0).Trim
+                        sArgName = aux(0).Trim & aux(1).Trim
                     Finally
-                        If m_aName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_aName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sVarName = "m_" & aux(0)
                         End If
-                        If m_Name.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_Name = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sArgName = aux(0).Trim & aux(1).Trim
                         End If
                     End Try
-                    sReturn &= m_aName & " = " & m_Name & ";" & Environment.NewLine
+                    sReturn &= sVarName & " = " & sArgName & ";" & Environment.NewLine
                 Next
                 sReturn &= "}" & Environment.NewLine
 
@@ -887,17 +887,17 @@ Friend Class FCustomException
                 End If
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                    Dim m_Name As String = ""
+                    Dim sArgName As String = ""
                     Try
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
+                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
                     Catch e As Exception
-                        m_Name = aux(0).Trim & aux(1).Trim
+                        sArgName = aux(0).Trim & aux(1).Trim
                     Finally
-                        If m_Name.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_Name = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sArgName = aux(0).Trim & aux(1).Trim
                         End If
                     End Try
-                    sReturn &= aux(1).Trim & " " & m_Name & ", "
+                    sReturn &= aux(1).Trim & " " & sArgName & ", "
                 Next
                 ' Not cut here, because the exception parameter closes the list.
                 sReturn &= "System.Exception e) : this("
@@ -909,23 +909,23 @@ Friend Class FCustomException
                 ' Initialize fields
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
                     aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
-                    Dim m_aName As String = ""
-                    Dim m_Name As String = ""
+                    Dim sVarName As String = ""
+                    Dim sArgName As String = ""
                     Try
-                        m_aName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
-                        m_Name = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
+                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
                     Catch e As Exception
-                        m_aName = "m_" & aux(0).Trim
-                        m_Name = aux(0).Trim & aux(1).Trim
+                        sVarName = "m_" & aux(0).Trim
+                        sArgName = aux(0).Trim & aux(1).Trim
                     Finally
-                        If m_aName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_aName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sVarName = "m_" & aux(0)
                         End If
-                        If m_Name.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            m_Name = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
+                            sArgName = aux(0).Trim & aux(1).Trim
                         End If
                     End Try
-                    sReturn &= m_aName & " = " & m_Name & ";" & Environment.NewLine
+                    sReturn &= sVarName & " = " & sArgName & ";" & Environment.NewLine
                 Next
                 sReturn &= "}" & Environment.NewLine
 
