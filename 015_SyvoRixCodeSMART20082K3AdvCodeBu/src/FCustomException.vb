@@ -235,7 +235,7 @@ Friend Class FCustomException
 #Region "Additional fields and methods creation"
 
         Private Function Addit_Definitions(ByVal GenerateXmlComments As Boolean) As String
-            Dim aux As String() = New String(1) {}
+            Dim aData As String() = New String(1) {}
 
             ' Fields definition
             Dim sReturn As String = Environment.NewLine
@@ -244,42 +244,42 @@ Friend Class FCustomException
                 ' Items have the form "name : type", as added by cmdAdd_Click. Splitting on ":"
                 ' gives "name " and " type", which are trimmed where used. A colon inside the name
                 ' or type would shift these parts.
-                aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                 Dim sVarName As String = ""
                 Try
-                    sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
+                    sVarName = m_oNS.GetStdVariableName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.EFile_Basic)
                 Catch e As Exception
-                    sVarName = "m_" & aux(0)
+                    sVarName = "m_" & aData(0)
                 Finally
                     ' If the naming standard returns the bare field name (compared without case),
                     ' the field would clash with the read-only property of that name, so "m_" is
                     ' prefixed instead. This rule is repeated wherever a field name is rebuilt,
                     ' and all copies must stay in step or the property, constructors and
                     ' serialization code will refer to different names.
-                    If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                        sVarName = "m_" & aux(0)
+                    If sVarName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                        sVarName = "m_" & aData(0)
                     End If
                 End Try
-                sReturn &= "Private " & sVarName & " As " & aux(1) & Environment.NewLine
+                sReturn &= "Private " & sVarName & " As " & aData(1) & Environment.NewLine
             Next
 
             ' Properties definition
             sReturn &= Environment.NewLine & "' Define read-only properties for the additional fields" & Environment.NewLine
             For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                 Dim sVarName As String = ""
                 Try
-                    sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
+                    sVarName = m_oNS.GetStdVariableName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.EFile_Basic)
                 Catch e As Exception
-                    sVarName = "m_" & aux(0)
+                    sVarName = "m_" & aData(0)
                 Finally
-                    If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                        sVarName = "m_" & aux(0)
+                    If sVarName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                        sVarName = "m_" & aData(0)
                     End If
                 End Try
                 ' The property is ReadOnly; the field is set only by the generated constructors.
-                sReturn &= Environment.NewLine & CStr(IIf(GenerateXmlComments, Utils.GetXmlComment("TODO: Describe the '" & aux(0).Trim & "' property here", "", True), "")) & _
-                               "ReadOnly Property " & aux(0).Trim & "() As " & aux(1).Trim & _
+                sReturn &= Environment.NewLine & CStr(IIf(GenerateXmlComments, Utils.GetXmlComment("TODO: Describe the '" & aData(0).Trim & "' property here", "", True), "")) & _
+                               "ReadOnly Property " & aData(0).Trim & "() As " & aData(1).Trim & _
                                Environment.NewLine & Environment.NewLine & _
                                "Get" & Environment.NewLine & _
                                "Return " & sVarName & Environment.NewLine & _
@@ -293,26 +293,26 @@ Friend Class FCustomException
         Private Function Addit_Serialization(ByVal GenerateXmlComments As Boolean) As String
 
             If bNeedsSerialization Then
-                Dim aux As String() = New String(1) {}
+                Dim aData As String() = New String(1) {}
 
                 ' Serialization code
                 Dim sSerialCode As String = ""
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                    aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                    aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim sVarName As String = ""
                     Try
-                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
+                        sVarName = m_oNS.GetStdVariableName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.EFile_Basic)
                     Catch e As Exception
-                        sVarName = "m_" & aux(0)
+                        sVarName = "m_" & aData(0)
                     Finally
-                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sVarName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sVarName = "m_" & aData(0)
                         End If
                     End Try
                     ' The key is the trimmed field name. Addit_Deserialization reads with the same
                     ' key, so both must be built the same way. Example: "Code : Integer" writes
                     ' Info.AddValue("Code", <field>).
-                    sSerialCode &= "Info.AddValue(""" & aux(0).Trim & """, " & sVarName & ")" & _
+                    sSerialCode &= "Info.AddValue(""" & aData(0).Trim & """, " & sVarName & ")" & _
                                                Environment.NewLine
                 Next
 
@@ -329,29 +329,29 @@ Friend Class FCustomException
         End Function
 
         Private Function Addit_Deserialization(ByVal GenerateXmlComments As Boolean) As String
-            Dim aux As String() = New String(1) {}
+            Dim aData As String() = New String(1) {}
 
             If bNeedsSerialization Then
                 ' Deserialization code
                 Dim sDeserialCode As String = ""
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                    aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                    aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim sVarName As String = ""
                     Try
-                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
+                        sVarName = m_oNS.GetStdVariableName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.EFile_Basic)
                     Catch e As Exception
-                        sVarName = "m_" & aux(0)
+                        sVarName = "m_" & aData(0)
                     Finally
-                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sVarName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sVarName = "m_" & aData(0)
                         End If
                     End Try
                     ' Example for "Code : Integer": <field> = CType(Info.GetValue("Code",
                     ' GetType(Integer)), Integer).
                     sDeserialCode &= sVarName & " = CType(Info.GetValue(""" & _
-                                                               aux(0).Trim & _
-                                                               """, GetType(" & aux(1).Trim & ")), " & _
-                                                               aux(1).Trim & ")" & _
+                                                               aData(0).Trim & _
+                                                               """, GetType(" & aData(1).Trim & ")), " & _
+                                                               aData(1).Trim & ")" & _
                                                                Environment.NewLine
                 Next
 
@@ -371,7 +371,7 @@ Friend Class FCustomException
         End Function
 
         Private Function Addit_Constructors(ByVal GenerateXmlComments As Boolean) As String
-            Dim aux As String() = New String(1) {}
+            Dim aData As String() = New String(1) {}
 
 
             If bHasAdditionalFields Then
@@ -388,20 +388,20 @@ Friend Class FCustomException
 
                 ' Check parameters
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                    aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                    aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim sArgName As String = ""
                     Try
-                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
+                        sArgName = m_oNS.GetStdArgumentName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "Basic"), EFileType.EFile_Basic)
                     Catch e As Exception
-                        sArgName = aux(0).Trim & aux(1).Trim
+                        sArgName = aData(0).Trim & aData(1).Trim
                     Finally
                         ' A parameter named like the property would clash with it, so the fallback
                         ' joins name and type. Example: "Code : Integer" gives "CodeInteger".
-                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sArgName = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sArgName = aData(0).Trim & aData(1).Trim
                         End If
                     End Try
-                    sReturn &= "ByVal " & sArgName & " As " & aux(1) & ", "
+                    sReturn &= "ByVal " & sArgName & " As " & aData(1) & ", "
                 Next
                 ' Every parameter was appended with a trailing ", ", so the last two characters
                 ' are cut before the closing parenthesis. bHasAdditionalFields guarantees at least
@@ -417,21 +417,21 @@ Friend Class FCustomException
 
                 ' Initialize fields
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                    aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                    aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim sVarName As String = ""
                     Dim sArgName As String = ""
                     Try
-                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
-                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
+                        sVarName = m_oNS.GetStdVariableName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.EFile_Basic)
+                        sArgName = m_oNS.GetStdArgumentName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "Basic"), EFileType.EFile_Basic)
                     Catch e As Exception
-                        sVarName = "m_" & aux(0)
-                        sArgName = aux(0).Trim & aux(1).Trim
+                        sVarName = "m_" & aData(0)
+                        sArgName = aData(0).Trim & aData(1).Trim
                     Finally
-                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sVarName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sVarName = "m_" & aData(0)
                         End If
-                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sArgName = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sArgName = aData(0).Trim & aData(1).Trim
                         End If
                     End Try
                     sReturn &= sVarName & " = " & sArgName & Environment.NewLine
@@ -450,18 +450,18 @@ Friend Class FCustomException
                                "Public Sub New("
                 End If
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                    aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                    aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim sArgName As String = ""
                     Try
-                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
+                        sArgName = m_oNS.GetStdArgumentName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "Basic"), EFileType.EFile_Basic)
                     Catch e As Exception
-                        sArgName = aux(0).Trim & aux(1).Trim
+                        sArgName = aData(0).Trim & aData(1).Trim
                     Finally
-                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sArgName = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sArgName = aData(0).Trim & aData(1).Trim
                         End If
                     End Try
-                    sReturn &= "ByVal " & sArgName & " As " & aux(1) & ", "
+                    sReturn &= "ByVal " & sArgName & " As " & aData(1) & ", "
                 Next
                 ' Not cut here, because the exception parameter closes the list after the field
                 ' parameters.
@@ -474,21 +474,21 @@ Friend Class FCustomException
 
                 ' Initialize fields
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                    aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                    aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim sVarName As String = ""
                     Dim sArgName As String = ""
                     Try
-                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), 1, EFileType.EFile_Basic)
-                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "Basic"), EFileType.EFile_Basic)
+                        sVarName = m_oNS.GetStdVariableName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "Basic"), 1, EFileType.EFile_Basic)
+                        sArgName = m_oNS.GetStdArgumentName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "Basic"), EFileType.EFile_Basic)
                     Catch e As Exception
-                        sVarName = "m_" & aux(0)
-                        sArgName = aux(0).Trim & aux(1).Trim
+                        sVarName = "m_" & aData(0)
+                        sArgName = aData(0).Trim & aData(1).Trim
                     Finally
-                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sVarName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sVarName = "m_" & aData(0)
                         End If
-                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sArgName = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sArgName = aData(0).Trim & aData(1).Trim
                         End If
                     End Try
                     sReturn &= sVarName & " = " & sArgName & Environment.NewLine
@@ -691,44 +691,44 @@ Friend Class FCustomException
 #Region "Additional fields and methods creation"
 
         Private Function Addit_Definitions(ByVal GenerateXmlComments As Boolean) As String
-            Dim aux As String() = New String(1) {}
+            Dim aData As String() = New String(1) {}
 
             ' Fields definition
             Dim sReturn As String = Environment.NewLine
             sReturn &= "// Define the additional fields" & Environment.NewLine
             For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                 Dim sVarName As String = ""
                 Try
-                    sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                    sVarName = m_oNS.GetStdVariableName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.EFile_CSharp)
                 Catch e As Exception
-                    sVarName = "m_" & aux(0).Trim
+                    sVarName = "m_" & aData(0).Trim
                 Finally
-                    If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                        sVarName = "m_" & aux(0)
+                    If sVarName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                        sVarName = "m_" & aData(0)
                     End If
                 End Try
-                sReturn &= "private " & aux(1).Trim & " " & sVarName & ";" & Environment.NewLine
+                sReturn &= "private " & aData(1).Trim & " " & sVarName & ";" & Environment.NewLine
             Next
 
             ' Properties definition
             sReturn &= Environment.NewLine & "// Define read-only properties for the additional fields" & Environment.NewLine
             For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                 Dim sVarName As String = ""
                 Try
-                    sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                    sVarName = m_oNS.GetStdVariableName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.EFile_CSharp)
                 Catch e As Exception
-                    sVarName = "m_" & aux(0).Trim
+                    sVarName = "m_" & aData(0).Trim
                 Finally
-                    If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                        sVarName = "m_" & aux(0)
+                    If sVarName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                        sVarName = "m_" & aData(0)
                     End If
                 End Try
                 ' Read-only property: only a getter is generated, and the field is set by the
                 ' constructors.
-                sReturn &= Environment.NewLine & CStr(IIf(GenerateXmlComments, Utils.GetXmlComment("TODO: Describe the '" & aux(0).Trim & "' property here", "", False), "")) & _
-                               "public " & aux(1).Trim & " " & aux(0).Trim & Environment.NewLine & _
+                sReturn &= Environment.NewLine & CStr(IIf(GenerateXmlComments, Utils.GetXmlComment("TODO: Describe the '" & aData(0).Trim & "' property here", "", False), "")) & _
+                               "public " & aData(1).Trim & " " & aData(0).Trim & Environment.NewLine & _
                                "{" & Environment.NewLine & _
                                "    get" & Environment.NewLine & _
                                "    {" & Environment.NewLine & _
@@ -742,25 +742,25 @@ Friend Class FCustomException
         Private Function Addit_Serialization(ByVal GenerateXmlComments As Boolean) As String
 
             If bNeedsSerialization Then
-                Dim aux As String() = New String(1) {}
+                Dim aData As String() = New String(1) {}
 
                 ' Serialization code
                 Dim sSerialCode As String = ""
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                    aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                    aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim sVarName As String = ""
                     Try
-                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                        sVarName = m_oNS.GetStdVariableName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.EFile_CSharp)
                     Catch e As Exception
-                        sVarName = "m_" & aux(0).Trim
+                        sVarName = "m_" & aData(0).Trim
                     Finally
-                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sVarName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sVarName = "m_" & aData(0)
                         End If
                     End Try
                     ' Same key rule as the VB generator: the trimmed field name, matching the key
                     ' read in Addit_Deserialization.
-                    sSerialCode &= "info.AddValue(""" & aux(0).Trim & """, " & sVarName & ");" & _
+                    sSerialCode &= "info.AddValue(""" & aData(0).Trim & """, " & sVarName & ");" & _
                                                     Environment.NewLine
                 Next
 
@@ -776,29 +776,29 @@ Friend Class FCustomException
         End Function
 
         Private Function Addit_Deserialization(ByVal GenerateXmlComments As Boolean) As String
-            Dim aux As String() = New String(1) {}
+            Dim aData As String() = New String(1) {}
 
             If bNeedsSerialization Then
                 ' Deserialization code
                 Dim sDeserialCode As String = ""
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                    aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                    aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim sVarName As String = ""
                     Try
-                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                        sVarName = m_oNS.GetStdVariableName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.EFile_CSharp)
                     Catch e As Exception
-                        sVarName = "m_" & aux(0).Trim
+                        sVarName = "m_" & aData(0).Trim
                     Finally
-                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sVarName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sVarName = "m_" & aData(0)
                         End If
                     End Try
                     ' Example for a field "Code : int": <field> = (int) info.GetValue("Code",
                     ' typeof(int));
-                    sDeserialCode &= sVarName.Trim & " = (" & aux(1).Trim & ") info.GetValue(""" & _
-                                                               aux(0).Trim & _
+                    sDeserialCode &= sVarName.Trim & " = (" & aData(1).Trim & ") info.GetValue(""" & _
+                                                               aData(0).Trim & _
                                                                """, typeof(" & _
-                                                               aux(1).Trim & _
+                                                               aData(1).Trim & _
                                                                "));" & _
                                                                Environment.NewLine
                 Next
@@ -815,7 +815,7 @@ Friend Class FCustomException
         End Function
 
         Private Function Addit_Constructors(ByVal GenerateXmlComments As Boolean) As String
-            Dim aux As String() = New String(1) {}
+            Dim aData As String() = New String(1) {}
 
             If bHasAdditionalFields Then
                 Dim sReturn As String = ""
@@ -830,18 +830,18 @@ Friend Class FCustomException
 
                 ' Check parameters
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                    aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                    aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim sArgName As String = ""
                     Try
-                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
+                        sArgName = m_oNS.GetStdArgumentName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "CSharp"), EFileType.EFile_CSharp)
                     Catch e As Exception
-                        sArgName = aux(0).Trim & aux(1).Trim
+                        sArgName = aData(0).Trim & aData(1).Trim
                     Finally
-                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sArgName = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sArgName = aData(0).Trim & aData(1).Trim
                         End If
                     End Try
-                    sReturn &= aux(1).Trim & " " & sArgName & ", "
+                    sReturn &= aData(1).Trim & " " & sArgName & ", "
                 Next
                 ' Cuts the trailing ", " after the last parameter; at least one field is
                 ' guaranteed here.
@@ -855,21 +855,21 @@ Friend Class FCustomException
                 sReturn &= ")" & Environment.NewLine & "{" & Environment.NewLine
                 ' Initialize fields
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                    aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                    aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim sVarName As String = ""
                     Dim sArgName As String = ""
                     Try
-                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
-                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
+                        sVarName = m_oNS.GetStdVariableName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                        sArgName = m_oNS.GetStdArgumentName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "CSharp"), EFileType.EFile_CSharp)
                     Catch e As Exception
-                        sVarName = "m_" & aux(0).Trim
-                        sArgName = aux(0).Trim & aux(1).Trim
+                        sVarName = "m_" & aData(0).Trim
+                        sArgName = aData(0).Trim & aData(1).Trim
                     Finally
-                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sVarName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sVarName = "m_" & aData(0)
                         End If
-                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sArgName = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sArgName = aData(0).Trim & aData(1).Trim
                         End If
                     End Try
                     sReturn &= sVarName & " = " & sArgName & ";" & Environment.NewLine
@@ -886,18 +886,18 @@ Friend Class FCustomException
                                                             "public " & sClassName & "("
                 End If
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                    aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                    aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim sArgName As String = ""
                     Try
-                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
+                        sArgName = m_oNS.GetStdArgumentName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "CSharp"), EFileType.EFile_CSharp)
                     Catch e As Exception
-                        sArgName = aux(0).Trim & aux(1).Trim
+                        sArgName = aData(0).Trim & aData(1).Trim
                     Finally
-                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sArgName = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sArgName = aData(0).Trim & aData(1).Trim
                         End If
                     End Try
-                    sReturn &= aux(1).Trim & " " & sArgName & ", "
+                    sReturn &= aData(1).Trim & " " & sArgName & ", "
                 Next
                 ' Not cut here, because the exception parameter closes the list.
                 sReturn &= "System.Exception e) : this("
@@ -908,21 +908,21 @@ Friend Class FCustomException
                                  Environment.NewLine
                 ' Initialize fields
                 For i As Integer = 0 To lstAdditionalFields.Items.Count - 1
-                    aux = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
+                    aData = lstAdditionalFields.Items(i).ToString.Split(CChar(":"))
                     Dim sVarName As String = ""
                     Dim sArgName As String = ""
                     Try
-                        sVarName = m_oNS.GetStdVariableName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), 1, EFileType.EFile_CSharp)
-                        sArgName = m_oNS.GetStdArgumentName(aux(0).Trim, Utils.GetSystemTypeName(aux(1), "CSharp"), EFileType.EFile_CSharp)
+                        sVarName = m_oNS.GetStdVariableName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "CSharp"), 1, EFileType.EFile_CSharp)
+                        sArgName = m_oNS.GetStdArgumentName(aData(0).Trim, Utils.GetSystemTypeName(aData(1), "CSharp"), EFileType.EFile_CSharp)
                     Catch e As Exception
-                        sVarName = "m_" & aux(0).Trim
-                        sArgName = aux(0).Trim & aux(1).Trim
+                        sVarName = "m_" & aData(0).Trim
+                        sArgName = aData(0).Trim & aData(1).Trim
                     Finally
-                        If sVarName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sVarName = "m_" & aux(0)
+                        If sVarName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sVarName = "m_" & aData(0)
                         End If
-                        If sArgName.Trim.ToLower.Equals(aux(0).Trim.ToLower) Then
-                            sArgName = aux(0).Trim & aux(1).Trim
+                        If sArgName.Trim.ToLower.Equals(aData(0).Trim.ToLower) Then
+                            sArgName = aData(0).Trim & aData(1).Trim
                         End If
                     End Try
                     sReturn &= sVarName & " = " & sArgName & ";" & Environment.NewLine
@@ -1467,13 +1467,13 @@ Friend Class FCustomException
     Private Sub btnRename_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRename.Click
         Dim sName As String = ""
         Dim sType As String = ""
-        Dim sAux(1) As String
+        Dim aData(1) As String
 
         Dim idx As Integer = lstFields.SelectedIndex
         ' Edit is only enabled when an item is selected (see CheckIfEmpty), so idx is not -1 here.
-        sAux = CStr(lstFields.Items(idx)).Split(CChar(":"))
-        sName = sAux(0).Trim
-        sType = sAux(1).Trim
+        aData = CStr(lstFields.Items(idx)).Split(CChar(":"))
+        sName = aData(0).Trim
+        sType = aData(1).Trim
 
         Dim oForm As FAddFields = New FAddFields(m_oAppSettings_HKCU, m_dteMain)
         oForm.Text = "Rename Field"
@@ -1576,11 +1576,11 @@ Friend Class FCustomException
         Dim sReturn As String() = Nothing
         If chkFields.Checked AndAlso lstFields.Items.Count > 0 Then
             ReDim sReturn(lstFields.Items.Count - 1)
-            Dim aux(1) As String
+            Dim aData(1) As String
 
             For i As Integer = 0 To lstFields.Items.Count - 1
-                aux = lstFields.Items(i).ToString.Split(CChar(":"))
-                sReturn(i) = aux(0).Trim
+                aData = lstFields.Items(i).ToString.Split(CChar(":"))
+                sReturn(i) = aData(0).Trim
             Next
         End If
         Return sReturn
