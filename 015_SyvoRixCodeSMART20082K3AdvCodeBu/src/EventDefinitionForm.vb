@@ -131,27 +131,27 @@ Friend Class EventDefinitionForm
         Dim objStartPoint As EnvDTE.EditPoint
         Dim objEndPoint As EnvDTE.EditPoint
         Try
-            Dim l As Int32
+            Dim iLine As Int32
             ' All edits go into one undo context, so a single Undo removes the inserted block. The
             ' Finally closes it whether or not the insertion throws.
             m_dteMain.UndoContext.Open("Implement C# event definition code for: " & txtEventName.Text, False)
 
             ' The code goes at the start of the line holding the end of the type body, so it lands
-            ' above that line. l keeps that line number for formatting and for placing the caret.
+            ' above that line. iLine keeps that line number for formatting and for placing the caret.
             objEndPoint = m_CodeType.GetEndPoint(vsCMPart.vsCMPartBody).CreateEditPoint
             objStartPoint = objEndPoint.CreateEditPoint
 
-            l = objEndPoint.Line
+            iLine = objEndPoint.Line
             objStartPoint.StartOfLine()
             objStartPoint.Insert(sCode)
 
-            ' After the insert, objEndPoint is put back at column 1 of line l, where the new text
+            ' After the insert, objEndPoint is put back at column 1 of line iLine, where the new text
             ' begins, so SmartFormat covers the whole inserted block and supplies its indentation.
-            objEndPoint.MoveToLineAndOffset(l, 1)
+            objEndPoint.MoveToLineAndOffset(iLine, 1)
             objEndPoint.SmartFormat(objStartPoint)
 
             With m_TextDoc.Selection
-                .MoveToLineAndOffset(l, 1, False)
+                .MoveToLineAndOffset(iLine, 1, False)
                 .ActivePoint.TryToShow()
             End With
         Catch exc As Exception
