@@ -195,16 +195,16 @@ Public Sub GetPosition(FormObject As System.Windows.Forms.Form)
                 rectRestore.Y = oMonitor.Top + (oMonitor.Height - rectRestore.Height) / 2&
               Else
                 Try
-                  Dim iFileCodeModelHandle As Integer
+                  Dim iMainWindowHandle As Integer
                   Dim cMultiMonitors As CMultiMonitors
                   Dim oMonitor As CMultiMonitor
 
                   ' Centres on the monitor that holds the main IDE window. If this lookup fails, X
                   ' and Y remain 0.
-                  iFileCodeModelHandle = m_oDteMain.MainWindow.HWnd
+                  iMainWindowHandle = m_oDteMain.MainWindow.HWnd
 
                   cMultiMonitors = New CMultiMonitors
-                  oMonitor = cMultiMonitors.get_MonitorForWindow(iFileCodeModelHandle)
+                  oMonitor = cMultiMonitors.get_MonitorForWindow(iMainWindowHandle)
                   rectRestore.X = oMonitor.Left + (oMonitor.Width - rectRestore.Width) / 2&
                   rectRestore.Y = oMonitor.Top + (oMonitor.Height - rectRestore.Height) / 2&
                 Catch
