@@ -1070,16 +1070,16 @@ Public Class Utils
 
     Public Shared Function IsOperationStopRequested() As Boolean
         On Error Resume Next
-        Dim bKeyKDown As Boolean
+        Dim bKeyCDown As Boolean
         Dim bKeyCntrlDown As Boolean
 
         IsOperationStopRequested = False
         ' High bit of GetAsyncKeyState means the key is down right now. Virtual keys 67 ('C')
         ' and 17 (Ctrl) must be held together.
-        bKeyKDown = (GetAsyncKeyState(67) And &H8000) = &H8000
+        bKeyCDown = (GetAsyncKeyState(67) And &H8000) = &H8000
         bKeyCntrlDown = (GetAsyncKeyState(17) And &H8000) = &H8000
 
-        If bKeyKDown And bKeyCntrlDown Then
+        If bKeyCDown And bKeyCntrlDown Then
             ' DefaultButton2 makes No the default, so an accidental Enter does not stop the
             ' operation.
             If MsgBox("Do you want to stop the current operation?", MsgBoxStyle.YesNo Or MsgBoxStyle.Exclamation Or MsgBoxStyle.DefaultButton2, "CodeSMART") = MsgBoxResult.Yes Then
