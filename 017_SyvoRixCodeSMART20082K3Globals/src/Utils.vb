@@ -841,8 +841,7 @@ Public Class Utils
                 sSummaryLine = sSummaryLine.Replace(vbCrLf, vbCrLf + sCommChar + sCommPad)
             End If
             ' False only when the text was just a CRLF; that block is then omitted.
-            Dim bL7 As Boolean = (sSummaryLine.Length > 0)
-            sSummaryLine = IIf(bL7, sCommChar + "<summary>" + vbCrLf + _
+            sSummaryLine = IIf(sSummaryLine.Length > 0, sCommChar + "<summary>" + vbCrLf + _
             sCommChar + sCommPad + sSummaryLine + vbCrLf + sCommChar + "</summary>" + vbCrLf, _
             "")
         End If
@@ -855,8 +854,7 @@ Public Class Utils
             If sRemarksLine.IndexOf(vbCrLf) <> -1 Then
                 sRemarksLine = sRemarksLine.Replace(vbCrLf, vbCrLf + sCommChar + sCommPad)
             End If
-            Dim bL7 As Boolean = (sRemarksLine.Length > 0)
-            sRemarksLine = IIf(bL7, sCommChar + "<remarks>" + vbCrLf + _
+            sRemarksLine = IIf(sRemarksLine.Length > 0, sCommChar + "<remarks>" + vbCrLf + _
             sCommChar + sCommPad + sRemarksLine + vbCrLf + sCommChar + "</remarks>" + vbCrLf, _
             "")
         End If
