@@ -148,9 +148,9 @@ Public Class Utils
     ''' </summary>
     ''' <returns>true if it's writable at the end of the function</returns>
     Public Shared Function InsureFileIsModifiable(ByVal DteObject As EnvDTE.DTE, ByVal FileName As String) As Boolean
-        Dim nVar As SolvaRen.CSuppGlobal
-        nVar = New SolvaRen.CSuppGlobal
-        Return nVar.InsureFileIsModifiable(DteObject, FileName)
+        Dim oSuppGlobal As SolvaRen.CSuppGlobal
+        oSuppGlobal = New SolvaRen.CSuppGlobal
+        Return oSuppGlobal.InsureFileIsModifiable(DteObject, FileName)
     End Function
 
     ''' <summary>
