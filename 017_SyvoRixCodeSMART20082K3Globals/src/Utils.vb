@@ -1072,10 +1072,10 @@ Public Class Utils
         Dim bKeyCntrlDown As Boolean
 
         IsOperationStopRequested = False
-        ' High bit of GetAsyncKeyState means the key is down right now. Virtual keys 67 ('C')
-        ' and 17 (Ctrl) must be held together.
-        bKeyCDown = (GetAsyncKeyState(67) And &H8000) = &H8000
-        bKeyCntrlDown = (GetAsyncKeyState(17) And &H8000) = &H8000
+        ' High bit of GetAsyncKeyState means the key is down right now. The C and Ctrl keys
+        ' must be held together.
+        bKeyCDown = (GetAsyncKeyState(Keys.C) And &H8000) = &H8000
+        bKeyCntrlDown = (GetAsyncKeyState(Keys.ControlKey) And &H8000) = &H8000
 
         If bKeyCDown And bKeyCntrlDown Then
             ' DefaultButton2 makes No the default, so an accidental Enter does not stop the

@@ -1051,7 +1051,7 @@ Public Class Utils
     ' The high bit set means the key is down now. Virtual key codes for letters equal their
     ' uppercase ASCII code, so Asc("C") names the C key.
     blnC = ((GetAsyncKeyState(Asc("C")) And &H8000) = &H8000)
-    blnCtrl = ((GetAsyncKeyState(&H11) And &H8000) = &H8000) 'CTRL key
+    blnCtrl = ((GetAsyncKeyState(Keys.ControlKey) And &H8000) = &H8000) 'CTRL key
 
     If blnC And blnCtrl Then
       ' DefaultButton2 makes No the default, so a stray Enter lets the operation continue.

@@ -1199,8 +1199,8 @@ Public Class Utils
     ''' of GetAsyncKeyState means the key is down now, and both C and Ctrl must be held.
     ''' </summary>
     Public Shared Function IsOperationStopRequested() As Boolean
-        Dim bCKey As Boolean = (GetAsyncKeyState(67) And &H8000) = &H8000
-        Dim bCtrlKey As Boolean = (GetAsyncKeyState(17) And &H8000) = &H8000
+        Dim bCKey As Boolean = (GetAsyncKeyState(Keys.C) And &H8000) = &H8000
+        Dim bCtrlKey As Boolean = (GetAsyncKeyState(Keys.ControlKey) And &H8000) = &H8000
 
         If bCKey And bCtrlKey Then
             ' No is the default button, so a stray Enter keeps the operation running.
