@@ -207,7 +207,7 @@ Public Class SmartComboBox
 
         With Me.m_oComboBox
             ' Reads at most MaxCount slots, Hist0 to Hist(MaxCount-1).
-            For i = 0 To CInt(Me.m_iMaxCount) - 1
+            For i = 0 To Me.m_iMaxCount - 1
                 sValue = CType(Me.m_oAppSettings.GetSetting(Me.m_sKeyName, "Hist" + CStr(i).Trim(), ""), String)
                 If sValue.Length > 0 Then
                     .Items.Add(sValue)
@@ -237,7 +237,7 @@ Public Class SmartComboBox
         End If
 
         With Me.m_oComboBox
-            For i = 0 To CInt(.Items.Count) - 1
+            For i = 0 To .Items.Count - 1
                 sKey = "Hist" + CStr(i).Trim()
                 vValue = CStr(.Items.Item(i))
                 Me.m_oAppSettings.SaveSetting(Me.m_sKeyName, sKey, vValue)
@@ -246,8 +246,8 @@ Public Class SmartComboBox
             ' Blanks the unused slots up to MaxCount so Load does not bring back older
             ' entries. For example, 3 items and MaxCount 10 write Hist0 to Hist2 and clear
             ' Hist3 to Hist9.
-            If CInt(.Items.Count) < CInt(Me.m_iMaxCount) Then
-                For i = CInt(.Items.Count) To CInt(Me.m_iMaxCount) - 1
+            If .Items.Count < Me.m_iMaxCount Then
+                For i = .Items.Count To Me.m_iMaxCount - 1
                     sKey = "Hist" + CStr(i).Trim()
                     vValue = ""
                     Me.m_oAppSettings.SaveSetting(Me.m_sKeyName, sKey, vValue)
