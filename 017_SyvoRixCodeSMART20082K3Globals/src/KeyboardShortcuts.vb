@@ -345,7 +345,7 @@ Public Class KeyboardShortcuts
         iModifiers = (CInt(Shift) * 256) + CInt(KeyCode)
         ' IndexOf returns the first match, so when two commands share an encoding the
         ' lower-numbered one wins.
-        iIndex = Array.IndexOf(Me.m_Shortcuts, CInt(iModifiers))
+        iIndex = Array.IndexOf(Me.m_Shortcuts, iModifiers)
         ' Index 0 is always 0, so a zero input or any cleared entry matches it first and
         ' yields None.
         If iIndex > 0 And iIndex <= I_Shortcuts Then
