@@ -340,7 +340,7 @@ Public Class DAOWrapper
     End Sub
 
     Public Shared Sub CreateField(ByVal tableX As DAO.TableDef, ByVal Name As String, ByVal DataType As DAO.DataTypeEnum, ByVal Size As Integer, ByVal Attributes As Integer, ByVal Required As Boolean, ByVal DefaultValue As String, ByVal ValidationRule As String, ByVal ValidationText As String)
-        Dim fldX As DAO.Field = tableX.CreateField(Name, CType(DataType, DAO.DataTypeEnum), CType(Size, Integer))
+        Dim fldX As DAO.Field = tableX.CreateField(Name, DataType, Size)
         With fldX
             .Attributes = Attributes
             .OrdinalPosition = CShort(tableX.Fields.Count)
@@ -370,7 +370,7 @@ Public Class DAOWrapper
             .IgnoreNulls = IgnoreNulls
             ' The index gets one field named exactly like the index, so Name must also be an
             ' existing field of tableX.
-            fldIndex = .CreateField(CType(Name, String), CType(DataType, DAO.DataTypeEnum), CType(Size, Integer))
+            fldIndex = .CreateField(Name, DataType, Size)
             fldIndex.Attributes = Attributes
             fieldsX = CType(.Fields, DAO.IndexFields)
             fieldsX.Append(fldIndex)
