@@ -314,7 +314,7 @@ Partial Public Class FCodeDbPathInit
 
                     'Create the database here.
                     If Utils.CreateDatabaseFromDtd( _
-                        CBool(m_bUseTeam), _
+                        m_bUseTeam, _
                         strAppPath, m_sDbPath) Then
                         ' The form closes only if the database was created. On failure the path is
                         ' cleared and the form stays open.
