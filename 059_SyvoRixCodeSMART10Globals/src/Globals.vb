@@ -194,7 +194,7 @@ Public Class FormRestore
 
                             If AppSet.GetSetting("Settings", "ContainingMouseCursor", 0) Then 'CC becomes too large for a single display
                                 Dim mon As New CMultiMonitorsClass
-                                Dim moncont As CMultiMonitor = mon.MonitorForPoint(CInt(Cursor.Position.X), CInt(Cursor.Position.Y))
+                                Dim moncont As CMultiMonitor = mon.MonitorForPoint(Cursor.Position.X, Cursor.Position.Y)
                                 ' Centres within the monitor. For example, Left 1920, Width 1920
                                 ' and form width 800 give 1920 + 560 = 2480. The division yields a
                                 ' Double that Option Strict Off rounds into the Integer.
