@@ -174,8 +174,7 @@ Public Partial Class CbrButtonInitializer
             Try
               ' Any failure leaves oCbb as Nothing. CopyFaceToClp then returns False and every
               ' button in this queue gets FaceId 59.
-              Dim ooo As Object = oCommand.AddControl(oFakeToolbar, 1)
-              oCbb = CType(ooo, VsCommandBars.CommandBarButton)
+              oCbb = CType(oCommand.AddControl(oFakeToolbar, 1), VsCommandBars.CommandBarButton)
             Catch
             End Try
 
