@@ -1004,23 +1004,17 @@ Public Class Utils
   End Function
 
   Public Shared Function GetStartPoint(ByVal cfX As EnvDTE.CodeFunction) As EnvDTE.EditPoint
-    Dim epStart As EnvDTE.EditPoint
-    epStart = cfX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartWholeWithAttributes).CreateEditPoint()
-    Return epStart
+    Return cfX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartWholeWithAttributes).CreateEditPoint()
   End Function
 
   Public Shared Function GetStartPoint(ByVal cpX As EnvDTE.CodeProperty) As EnvDTE.EditPoint
-    Dim epStart As EnvDTE.EditPoint
-    epStart = cpX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartWholeWithAttributes).CreateEditPoint()
-    Return epStart
+    Return cpX.GetStartPoint(EnvDTE.vsCMPart.vsCMPartWholeWithAttributes).CreateEditPoint()
   End Function
 
   Public Shared Function GetStartPoint(ByVal clsX As EnvDTE.CodeClass) As EnvDTE.EditPoint
-    Dim epStart As EnvDTE.EditPoint
     ' The cast is what selects the CodeType overload; without it the call would resolve to this
     ' same overload and recurse without end.
-    epStart = GetStartPoint(DirectCast(clsX, EnvDTE.CodeType)).CreateEditPoint()
-    Return epStart
+    Return GetStartPoint(DirectCast(clsX, EnvDTE.CodeType)).CreateEditPoint()
   End Function
 
   Public Shared Function GetStartPoint(ByVal ctX As EnvDTE.CodeType) As EnvDTE.EditPoint
