@@ -380,41 +380,41 @@ Public Class CbrButtonInitializer
     Public Shared Function AddCustomCommand(ByVal dteMain As DTE, ByVal addInMain As AddIn, ByVal CommandName As String, _
             ByVal Text As String, ByVal TooltipText As String, ByVal PictureIndex As Integer, _
             ByVal DefaultShortcutText As String) As String
-        Dim m_cmd As Command = Nothing
-        Dim opt As Array
+        Dim oCmd As Command = Nothing
+        Dim aBindings As Array
         Dim sCurrentShortcut As String = ""
 
         Try
             ' A shortcut is bound only when the command is first created. For an existing command,
             ' its current binding is returned, which keeps any shortcut the user has changed.
-            m_cmd = NamedCommandByName(dteMain, "AxtCs2008_2K3.Connect." & CommandName)
+            oCmd = NamedCommandByName(dteMain, "AxtCs2008_2K3.Connect." & CommandName)
         Catch ex As Exception
-            m_cmd = Nothing
+            oCmd = Nothing
         End Try
-        If m_cmd Is Nothing Then
+        If oCmd Is Nothing Then
 
             Try
                 ' The final 3 is vsCommandStatusSupported plus vsCommandStatusEnabled.
-                m_cmd = dteMain.Commands.AddNamedCommand(addInMain, CommandName, Text, TooltipText, False, PictureIndex, Nothing, 3)
+                oCmd = dteMain.Commands.AddNamedCommand(addInMain, CommandName, Text, TooltipText, False, PictureIndex, Nothing, 3)
             Catch ex As Exception
-                m_cmd = Nothing
+                oCmd = Nothing
             End Try
 
-            If Not m_cmd Is Nothing AndAlso _
+            If Not oCmd Is Nothing AndAlso _
                     DefaultShortcutText IsNot Nothing AndAlso _
                     DefaultShortcutText.Length > 0 Then
                 Try
-                    m_cmd.Bindings = "Global::" & DefaultShortcutText
+                    oCmd.Bindings = "Global::" & DefaultShortcutText
                     sCurrentShortcut = DefaultShortcutText
                 Catch ex As Exception
                     sCurrentShortcut = ""
                 End Try
             End If
         Else
-            opt = CType(m_cmd.Bindings, Array)
+            aBindings = CType(oCmd.Bindings, Array)
             Try
                 ' If the command has no bindings, GetValue(0) throws and the result is "".
-                sCurrentShortcut = CStr(opt.GetValue(0))
+                sCurrentShortcut = CStr(aBindings.GetValue(0))
             Catch ex As Exception
                 sCurrentShortcut = ""
             End Try

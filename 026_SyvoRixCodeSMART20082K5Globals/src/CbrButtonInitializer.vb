@@ -735,7 +735,7 @@ Public Partial Class CbrButtonInitializer
     Dim txtBinding As String = "" 'string for command bindings
 
     Dim oCmd As EnvDTE.Command = Nothing
-    Dim oC As Array
+    Dim aBindings As Array
 
     Try
       ' Lookup uses the fixed prefix "AxtCs2008_2K5.Connect.", while the add below names the
@@ -775,9 +775,9 @@ Public Partial Class CbrButtonInitializer
     Else
 
       ' Only the first binding is read. An empty array makes GetValue(0) throw, which yields "".
-      oC = CType(oCmd.Bindings, System.Array)
+      aBindings = CType(oCmd.Bindings, System.Array)
       Try
-        txtBinding = CType(oC.GetValue(0), String) 'current binding
+        txtBinding = CType(aBindings.GetValue(0), String) 'current binding
       Catch
         txtBinding = ""
       End Try
