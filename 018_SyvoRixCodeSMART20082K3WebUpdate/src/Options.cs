@@ -65,11 +65,11 @@ namespace SyvoRix.CodeSMART2008_2K3.WebUpdate
 
 			sValueName		=	"Address";
 			defaultValue	=	"";
-			Address			=	(string) Convert.ToString(Globals.oWebReg.GetSetting(ref sSubKey, ref sValueName, ref defaultValue));
+			Address			=	Convert.ToString(Globals.oWebReg.GetSetting(ref sSubKey, ref sValueName, ref defaultValue));
 
 			sValueName		=	"Port";
 			defaultValue	=	"";
-			Port			=	(string) Convert.ToString(Globals.oWebReg.GetSetting(ref sSubKey, ref sValueName, ref defaultValue));
+			Port			=	Convert.ToString(Globals.oWebReg.GetSetting(ref sSubKey, ref sValueName, ref defaultValue));
 
 			sValueName		=	"Authentication";
 			defaultValue	=	0;
@@ -77,7 +77,7 @@ namespace SyvoRix.CodeSMART2008_2K3.WebUpdate
 
 			sValueName		=	"UserName";
 			defaultValue	=	"";
-			UserName		=	(string) Convert.ToString(Globals.oWebReg.GetSetting(ref sSubKey, ref sValueName, ref defaultValue));
+			UserName		=	Convert.ToString(Globals.oWebReg.GetSetting(ref sSubKey, ref sValueName, ref defaultValue));
 
 			sValueName		=	"Password";
 			defaultValue	=	"";
