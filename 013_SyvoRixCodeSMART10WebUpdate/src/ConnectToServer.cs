@@ -45,9 +45,7 @@ namespace SyvoRix.CodeSMART10.WebUpdate
                   {
                         if (Options.ConfigType == Options.ConfigurationType.Manually)
                         {
-                              string proxyString = Options.Address + ":" + Options.Port;
-
-                              var proxyObject = new WebProxy(proxyString);
+                              var proxyObject = new WebProxy(Options.Address + ":" + Options.Port);
 
                               if (Options.AuthenticationReq)
                                     proxyObject.Credentials = new NetworkCredential(Options.UserName, Options.Password);

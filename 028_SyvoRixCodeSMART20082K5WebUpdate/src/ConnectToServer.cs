@@ -51,8 +51,7 @@ namespace SyvoRix.CodeSMART2008_2K5.WebUpdate
 			{
 				if (Options.ConfigType == Options.ConfigurationType.Manually)
 				{
-					string px = Options.Address + ":" + Options.Port;
-					WebProxy myProxy = new WebProxy(px);
+					WebProxy myProxy = new WebProxy(Options.Address + ":" + Options.Port);
 
 					if (Options.AuthenticationReq)
 						myProxy.Credentials = new NetworkCredential(Options.UserName, Options.Password);
