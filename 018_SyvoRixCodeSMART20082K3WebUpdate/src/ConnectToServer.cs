@@ -46,10 +46,9 @@ namespace SyvoRix.CodeSMART2008_2K3.WebUpdate
 		public bool GetInformation()
 		{
 			bool		bRet = true;
-			string		data = m_addr;
 			StringBuilder sb = new StringBuilder();
 			byte[]		RecData = new byte[8192];
-			HttpWebRequest request = (HttpWebRequest) WebRequest.Create(data);
+			HttpWebRequest request = (HttpWebRequest) WebRequest.Create(m_addr);
 
 			try
 			{
