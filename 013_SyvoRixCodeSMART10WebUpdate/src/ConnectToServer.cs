@@ -29,7 +29,7 @@ namespace SyvoRix.CodeSMART10.WebUpdate
 
             public bool IsEnabled()
             {
-                  return bool.Parse(Options.Enable.ToString());
+                  return Options.Enable;
             }
 
             public bool GetInformation()
