@@ -13,12 +13,10 @@ namespace SyvoRix.CodeSMART2008_2K3.WebUpdate
 		// information comes in the proper sequence, which is impossible to change (since it is upgradeable)
 		private void GetLocalInformation()
 		{
-			string	s;
 			string[] info;
 			int		first;
 
-			s			= m_sContent;
-			info		= s.Split('|');
+			info		= m_sContent.Split('|');
 			first		= info[0].IndexOf("=");
 			info[0]		= info[0].Substring(first + 1);
 			ThisProductLatestVer = info[0];

@@ -32,12 +32,11 @@ namespace SyvoRix.CodeSMART2008_2K5.WebUpdate
 			string[]lines;
 
 			//process the update information
-			string xx = m_sContent;
 			// The notice is '|'-separated with at least seven fields in a fixed order: latest
 			// version, date, what's-new link and trial link, then the successor's name and its two
 			// links. Each field keeps the text after its first '='; a field without '=' is kept
 			// whole.
-			lines = xx.Split(new Char [] {'|'});
+			lines = m_sContent.Split(new Char [] {'|'});
 			int intPos;
 			//Get the Version Number
 			intPos = lines[0].IndexOf("=");
@@ -63,9 +62,7 @@ namespace SyvoRix.CodeSMART2008_2K5.WebUpdate
 
 		private bool NeedNewUpdate()
 		{
-			int iVersionsMatch;
-			iVersionsMatch = TestForUpdate();
-			if(iVersionsMatch> 0)//A Version is Available
+			if(TestForUpdate()> 0)//A Version is Available
 				return true;
 
 			return false;
@@ -118,8 +115,7 @@ namespace SyvoRix.CodeSMART2008_2K5.WebUpdate
 				return;
 				
 			}
-			bool bContinue = NeedNewUpdate();
-			if(bContinue)
+			if(NeedNewUpdate())
 			{				
 				NewVersion NewVersionForm=new NewVersion();
 				DialogResult result;
