@@ -31,10 +31,10 @@ namespace SyvoRix.CodeSMART2008_2K3.WebUpdate
 			string cc		=	(CCrecipientAddress.Length > 0)		? "&cc=" + CCrecipientAddress : "";
 			string msgBody	=	(body.Length > 0)					? "&body=" + Uri.EscapeDataString(body) : "";
 
-			string		ss		=	"mailto:" + recipientAddress + subj + cc + msgBody;
+			string		mailString		=	"mailto:" + recipientAddress + subj + cc + msgBody;
 
 			ProcessStartInfo startInfo = new ProcessStartInfo("rundll32.exe");
-			startInfo.Arguments	=	"url.dll,FileProtocolHandler " + ss;
+			startInfo.Arguments	=	"url.dll,FileProtocolHandler " + mailString;
 			System.Diagnostics.Process.Start( startInfo );
 		}
 
