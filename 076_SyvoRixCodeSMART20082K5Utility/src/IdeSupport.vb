@@ -93,17 +93,17 @@ Public Class IdeSupport
 	''' </pre></remarks>
 	Public Shared Function IsModalWindowDisplayed(ByVal DteObject As DTE) As Boolean
 		Dim bRet As Boolean = False
-		Dim X As Integer
+		Dim nStyle As Integer
 
 		Try
-			' If the call fails, X keeps its default of 0 and the function reports no modal
+			' If the call fails, nStyle keeps its default of 0 and the function reports no modal
 			' window.
-			X = GetWindowLong(DteObject.MainWindow.HWnd, (-16))
+			nStyle = GetWindowLong(DteObject.MainWindow.HWnd, (-16))
 		Catch ex As Exception
 			' keep quiet about any errors
 		End Try
 
-		If (X And &H8000000) <> 0 Then
+		If (nStyle And &H8000000) <> 0 Then
 			bRet = True
 		End If
 

@@ -26,14 +26,14 @@ Public Class IdeSupport
 
     Public Shared Function IsModalWindowDisplayed(ByVal DteObject As EnvDTE80.DTE2) As Boolean
         Dim bIsModal As Boolean = False
-        Dim nWndLongIndex As Integer
+        Dim nStyle As Integer
         Try
             ' Reads a style value of the IDE main window. If the call throws, the value stays 0
             ' and the result is False.
-            nWndLongIndex = GetWindowLong(DteObject.MainWindow.HWnd, -16)
+            nStyle = GetWindowLong(DteObject.MainWindow.HWnd, -16)
         Catch
         End Try
-        If (nWndLongIndex And &H8000000) <> 0 Then
+        If (nStyle And &H8000000) <> 0 Then
             bIsModal = True
         End If
         Return bIsModal
