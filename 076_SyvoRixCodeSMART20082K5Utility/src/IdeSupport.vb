@@ -214,7 +214,6 @@ Public Class IdeSupport
 	''' </remarks>
 	Public Shared Function FirstProject(ByVal DteObject As DTE) As Project
 
-		Dim returnValue As Project
 		Dim prjRet As Project = Nothing
 		Dim activeProjects As Array = DteObject.ActiveSolutionProjects
 
@@ -223,9 +222,7 @@ Public Class IdeSupport
 			prjRet = CType(activeProjects.GetValue(0), Project)
 		End If
 
-		returnValue = prjRet
-
-		Return returnValue
+		Return prjRet
 	End Function
 
 	''' <summary>
