@@ -11,13 +11,11 @@ Public Class Utils
         Dim lpBuffer As String
         Dim lpnSize As Integer
         Dim sRes As String
-        Dim lR As Integer
         lpBuffer = ""
         sRes = ""
         lpBuffer = Space(50)
         lpnSize = 50
-        lR = APIGetComputerName(lpBuffer, lpnSize)
-        If lR > 0 Then
+        If APIGetComputerName(lpBuffer, lpnSize) > 0 Then
             sRes = lpBuffer
             ' The API writes a Chr(0)-terminated name into the space-filled buffer, so the
             ' trailing spaces and then everything from the terminator onward are dropped.
@@ -33,13 +31,11 @@ Public Class Utils
         Dim lpBuffer As String
         Dim lpnSize As Integer
         Dim sRes As String
-        Dim lR As Integer
         lpBuffer = ""
         sRes = ""
         lpBuffer = Space(50)
         lpnSize = 50
-        lR = APIGetUserName(lpBuffer, lpnSize)
-        If lR > 0 Then
+        If APIGetUserName(lpBuffer, lpnSize) > 0 Then
             sRes = lpBuffer
             sRes = RTrim(sRes)
             sRes = StripStringTerminator(sRes)
