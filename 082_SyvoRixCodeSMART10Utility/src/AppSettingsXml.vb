@@ -228,7 +228,7 @@ Public Class AppSettingsXml
         ' ====================================================
         ' DESCRIPTION: Loads the XML document from disk
         ' ====================================================
-        Dim txtAX As XmlTextWriter
+        Dim writer As XmlTextWriter
 
         If Me.m_FileName.Length = 0 Then
             ' An empty file name reports "not initialized" and leaves the current document and
@@ -240,16 +240,16 @@ Public Class AppSettingsXml
         If Not File.Exists(Me.m_FileName) Then
 
             ' Let's create the file and the main node
-            txtAX = New XmlTextWriter(Me.m_FileName, Nothing)
-            txtAX.Formatting = Formatting.Indented
-            txtAX.WriteStartDocument()
-            txtAX.WriteStartElement("sections")
+            writer = New XmlTextWriter(Me.m_FileName, Nothing)
+            writer.Formatting = Formatting.Indented
+            writer.WriteStartDocument()
+            writer.WriteStartElement("sections")
             ' This <name> element is not a section, so EnumerateAllSections does not list it.
-            txtAX.WriteElementString("name", "Xml settings file")
-            txtAX.WriteEndElement()
-            txtAX.WriteEndDocument()
-            txtAX.Flush()
-            txtAX.Close()
+            writer.WriteElementString("name", "Xml settings file")
+            writer.WriteEndElement()
+            writer.WriteEndDocument()
+            writer.Flush()
+            writer.Close()
         End If
 
         Try
