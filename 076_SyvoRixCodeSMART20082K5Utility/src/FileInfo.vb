@@ -15,12 +15,9 @@ End Sub
 	''' <param name="FileName">Name of the file to check</param>
 	''' <returns>Value indicating whether the file exists</returns>
 	Public Function FileExists(ByVal FileName As String) As Boolean
-		Dim fileX As Boolean
 		Dim bRet As Boolean = False
 
 		' Returns False for an empty or invalid path rather than throwing.
-		fileX = System.IO.File.Exists(FileName)
-
-		Return fileX
+		Return System.IO.File.Exists(FileName)
 	End Function
 End Class
