@@ -299,9 +299,8 @@ Public Class CbrButtonInitializer
                     cmdX = Nothing
                 End If
 
-                ' The final 16 is vsCommandStatusInvisible, which keeps the temporary command
-                ' hidden from the user.
-                cmdX = m_dteMain.Commands.AddNamedCommand(m_addInMain, "TMP" & Trim(Str(ImageIndex)), "", "", False, ImageIndex, Nothing, 16)
+                ' vsCommandStatusInvisible keeps the temporary command hidden from the user.
+                cmdX = m_dteMain.Commands.AddNamedCommand(m_addInMain, "TMP" & Trim(Str(ImageIndex)), "", "", False, ImageIndex, Nothing, vsCommandStatus.vsCommandStatusInvisible)
             Catch
                 cmdX = Nothing
             End Try
@@ -394,8 +393,7 @@ Public Class CbrButtonInitializer
         If oCmd Is Nothing Then
 
             Try
-                ' The final 3 is vsCommandStatusSupported plus vsCommandStatusEnabled.
-                oCmd = dteMain.Commands.AddNamedCommand(addInMain, CommandName, Text, TooltipText, False, PictureIndex, Nothing, 3)
+                oCmd = dteMain.Commands.AddNamedCommand(addInMain, CommandName, Text, TooltipText, False, PictureIndex, Nothing, vsCommandStatus.vsCommandStatusSupported + vsCommandStatus.vsCommandStatusEnabled)
             Catch ex As Exception
                 oCmd = Nothing
             End Try
