@@ -76,10 +76,7 @@ Public Class DAOWrapper
   ''' to dbX.TableDefs.
   ''' </summary>
   Public Shared Function CreateTableDef(ByVal dbX As DAO.Database, ByVal Name As String, ByVal Attributes As Integer, ByVal Source As String, ByVal Connect As String) As DAO.TableDef
-    Dim tableX As DAO.TableDef
-
-    tableX = dbX.CreateTableDef(Name, Attributes, Source, Connect)
-    Return tableX
+    Return dbX.CreateTableDef(Name, Attributes, Source, Connect)
   End Function
 
   Public Shared Function CreateTableDef(ByVal dbX As DAO.Database, ByVal Name As String) As DAO.TableDef

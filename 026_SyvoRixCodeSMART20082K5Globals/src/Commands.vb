@@ -381,9 +381,7 @@ Public Class DAOWrapper
     End Sub
 
     Public Shared Function CreateTableDef(ByVal dbX As DAO.Database, ByVal Name As String, ByVal Attributes As Integer, ByVal Source As String, ByVal Connect As String) As DAO.TableDef
-        Dim newTableDefX As DAO.TableDef
-        newTableDefX = dbX.CreateTableDef(Name, Attributes, Source, Connect)
-        Return newTableDefX
+        Return dbX.CreateTableDef(Name, Attributes, Source, Connect)
     End Function
 
     Public Shared Function CreateTableDef(ByVal dbX As DAO.Database, ByVal Name As String) As DAO.TableDef
