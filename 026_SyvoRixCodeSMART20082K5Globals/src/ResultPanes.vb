@@ -46,8 +46,7 @@ Public Class ResultPanes
 		IsSolutionOpen = oDTE.Solution.Projects.Count > 0
 
 		For Each entryX As CommandBarControl In Cmb.Controls
-			Dim s As String = CmbUtils.GetCommandNameFromControl(oDTE, oAddin, entryX)
-			Select Case s
+			Select Case CmbUtils.GetCommandNameFromControl(oDTE, oAddin, entryX)
 				Case "ResultPane_BrowseInCode"
 					entryX.Enabled = IsSolutionOpen And IsRowSelected
 
