@@ -186,8 +186,8 @@ Public Class CmbUtils
 		Dim entryX As EnvDTE.Command = dteX.Commands.Item(addinX.ProgID + "." + CommandName)
 		If (Not entryX Is Nothing) Then
 			' Retrieves the existing keyboard shortcut (if any)
-			Dim myObj As System.Array = entryX.Bindings
-			ShortcutString = CType(myObj.GetValue(0), String)
+			Dim bindingsArray As System.Array = entryX.Bindings
+			ShortcutString = CType(bindingsArray.GetValue(0), String)
 			If ShortcutString.Length > 0 Then
 				If ShortcutString.LastIndexOf("Global::") > -1 Then ShortcutString = ShortcutString.Substring(ShortcutString.LastIndexOf("::") + 2)
 			End If
