@@ -95,7 +95,7 @@ Public Class FormRestore
         Dim rect As Rectangle
 
         Dim nMonitorCount As Integer
-        Dim nTop As Integer
+        Dim nMultiMonitor As Integer
 
         Dim wState As FormWindowState
         Dim sName As String = ""
@@ -154,14 +154,14 @@ Public Class FormRestore
                 ' get the number of monitors
                 Try
                     ' If this fails, the count stays 0 and the single-monitor path is used.
-                    ' With more than one monitor, nTop becomes 1, so AlwaysCenter defaults to
-                    ' true until it is stored.
+                    ' With more than one monitor, nMultiMonitor becomes 1, so AlwaysCenter defaults
+                    ' to true until it is stored.
                     nMonitorCount = vObjSysMetrics.GetMetric(ESysMetric.SM_CMONITORS)
                 Catch
                 End Try
 
                 ' if there is more than one monitor (e.g. multi monitor support)
-                If nMonitorCount > 1 Then nTop = 1 Else nTop = 0
+                If nMonitorCount > 1 Then nMultiMonitor = 1 Else nMultiMonitor = 0
 
                 ' get the left of the virtual screen
                 Try
@@ -215,7 +215,7 @@ Public Class FormRestore
                 End If
 
                 ' if an existing form name was retrieved and if the forms are not always centered
-                If sName.Length > 0 And Not CBool(.GetSetting("Settings", "AlwaysCenter", nTop)) Then
+                If sName.Length > 0 And Not CBool(.GetSetting("Settings", "AlwaysCenter", nMultiMonitor)) Then
 
                     ' default the rectangle to the setting
                     rect.X = CInt(.GetSetting(sSubKey, "Left", FormObject.Left))
