@@ -441,15 +441,15 @@ Public Class DbServer
         End Set
     End Property
     Public Function InsureDbOpened(Optional ByVal Force As Boolean = False) As Boolean
-        Dim sCopyBufferDb As String = ""
+        Dim sDatabaseName As String = ""
         Try
             ' Reading Name is the open check. It throws when the field is Nothing or the DAO
             ' object can no longer be read, and the empty string left behind triggers
             ' re-initialisation.
-            sCopyBufferDb = Me.m_oDatabasePers.Name
+            sDatabaseName = Me.m_oDatabasePers.Name
         Catch
         End Try
-        If sCopyBufferDb.Length = 0 Then
+        If sDatabaseName.Length = 0 Then
             ' if here, the local database was closed or not properly opened
             Me.m_oDatabasePers = Nothing
             ' The team database is cleared too, even if only the personal one failed, so the
@@ -462,13 +462,13 @@ Public Class DbServer
         End If
     End Function
     Public Function InsureDbTeamOpened(Optional ByVal Force As Boolean = False) As Boolean
-        Dim sCopyBufferDb As String = ""
+        Dim sDatabaseName As String = ""
         Try
-            sCopyBufferDb = Me.m_oDatabaseTeam.Name
+            sDatabaseName = Me.m_oDatabaseTeam.Name
         Catch
         End Try
         ' A failed team check also clears the personal database, mirroring InsureDbOpened.
-        If sCopyBufferDb.Length = 0 Then
+        If sDatabaseName.Length = 0 Then
             ' if here, the team database was closed or not properly opened
             Me.m_oDatabasePers = Nothing
             Me.m_oDatabaseTeam = Nothing
