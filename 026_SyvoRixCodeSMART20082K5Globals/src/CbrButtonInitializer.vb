@@ -412,7 +412,7 @@ Public Partial Class CbrButtonInitializer
         oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.AutoText)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.AutoTextMask)
       Case EResImage.eciCodeLibraryManager
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.CodeLibrary), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.CodeLibrary)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.CodeLibraryMask)
       Case EResImage.eciStandardsManager
         oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.NamingStandards)
@@ -635,58 +635,58 @@ Public Partial Class CbrButtonInitializer
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.UnhideFoldersMask)
 
       Case EResImage.eciWorkbench
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.Workbench), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.Workbench)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.WorkbenchMask)
 
       Case EResImage.eciCodeLibraryItem
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.NewCodeLibItem), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.NewCodeLibItem)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.NewCodeLibItemMask)
       Case EResImage.eciCodeLibraryFolder
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.NewCodeLibFolder), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.NewCodeLibFolder)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.NewCodeLibFolderMask)
 
       Case EResImage.eciGroupByBox
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.GroupByBox), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.GroupByBox)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.GroupByBoxMask)
       Case EResImage.eciGroupByThisField
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.GroupByField), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.GroupByField)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.GroupByFieldMask)
 
       Case EResImage.eciPrint
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.Print), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.Print)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.PrintMask)
 
       Case EResImage.eciMultipleCopyAndPaste
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.MCPB), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.MCPB)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.MCPBMask)
 
 
       Case EResImage.eciCodeViewAssistant
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.CodeViewAssistant), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.CodeViewAssistant)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.CodeViewAssistantMask)
 
       Case EResImage.eciGoToControl
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.OpenComponent), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.OpenComponent)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.OpenComponentMask)
 
       Case EResImage.eciBringToFront
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.BringToFront), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.BringToFront)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.BringToFrontMask)
 
 
       Case EResImage.eciProperties
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.Properties), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.Properties)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.PropertiesMask)
       Case EResImage.eciSendToBack
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.SendToBack), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.SendToBack)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.SendToBackMask)
 
       Case EResImage.eciOpenItem
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.Open), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.Open)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.OpenMask)
 
       Case Else
-        oPicture = CType(AxHost2.GetIPictureDispFromPicture(My.Resources.AutoText), stdole.StdPicture)
+        oPicture = AxHost2.GetIPictureDispFromPicture(My.Resources.AutoText)
         oMask = AxHost2.GetIPictureDispFromPicture(My.Resources.AutoTextMask)
 
     End Select
