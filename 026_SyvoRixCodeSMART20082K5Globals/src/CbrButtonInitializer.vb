@@ -97,7 +97,7 @@ Public Partial Class CbrButtonInitializer
 
       Try
         'And prevent it from running again (reentrancy protection)
-        m_oTimerCheckLock.Change(-1, 500)
+        m_oTimerCheckLock.Change(System.Threading.Timeout.Infinite, 500)
 
         If CInt(oAS.GetSetting("Settings", "CL", 0)) = 0 Then
           ' Write, then read back. If another instance wrote its own ID in between, the read-back
