@@ -816,10 +816,10 @@ Public Partial Class CbrButtonInitializer
   ''' Commands.Item throws for an unknown name, and this maps that to Nothing so callers can test
   ''' for existence.
   ''' </summary>
-  Private Shared Function NamedCommandByName(ByVal dteX As EnvDTE.DTE, ByVal cmdX As String) As EnvDTE.Command
+  Private Shared Function NamedCommandByName(ByVal dteX As EnvDTE.DTE, ByVal sCmdName As String) As EnvDTE.Command
     Dim oCmd As EnvDTE.Command
     Try
-      oCmd = dteX.Commands.Item(cmdX, -1)
+      oCmd = dteX.Commands.Item(sCmdName, -1)
     Catch
       oCmd = Nothing
     End Try
