@@ -51,10 +51,10 @@ Public Class CodeAutomation
 	End Function
 
 	Public Sub UpdateOfflineDatabases()
-		Dim o As AxCsTinyToolsNet2K5.COfflineUpdate = New AxCsTinyToolsNet2K5.COfflineUpdate
-		o.Init(m_dteMain, Nothing, m_oAppSettings_HKCU, Nothing)
-		o.UpdateOfflineDatabases()
-		o = Nothing
+		Dim oOfflineUpdate As AxCsTinyToolsNet2K5.COfflineUpdate = New AxCsTinyToolsNet2K5.COfflineUpdate
+		oOfflineUpdate.Init(m_dteMain, Nothing, m_oAppSettings_HKCU, Nothing)
+		oOfflineUpdate.UpdateOfflineDatabases()
+		oOfflineUpdate = Nothing
 	End Sub
 
 	Private Function InitTeamDB() As Boolean
@@ -186,8 +186,8 @@ Public Class CodeAutomation
 	End Function
 
 	Private Sub CheckLanguages(ByVal dbX As DAO.Database)
-		Dim LocalObj As String = ""
-		Dim Ok As Boolean
+		Dim sName As String = ""
+		Dim bVisualCPPExists As Boolean
 		Dim oRS As DAO.Recordset
 
 		' Nothing is checked or added unless the DbServer confirms a database is open.
@@ -195,21 +195,21 @@ Public Class CodeAutomation
 
 		oRS = dbX.OpenRecordset("Languages", DAO.RecordsetTypeEnum.dbOpenTable)
 		If oRS IsNot Nothing Then
-			Ok = False
+			bVisualCPPExists = False
 			With oRS
 				While Not .EOF
 					If (Not IsDBNull(.Fields("Name").Value)) Then
-						LocalObj = CType(.Fields("Name").Value, String)
+						sName = CType(.Fields("Name").Value, String)
 						' The name match ignores case and surrounding spaces. The whole table is
 						' scanned before deciding.
-						If LocalObj.Trim.ToLower.Equals("visual c++") Then
-							Ok = True
+						If sName.Trim.ToLower.Equals("visual c++") Then
+							bVisualCPPExists = True
 						End If
 					End If
 					.MoveNext()
 				End While
 
-				If (Not Ok) Then
+				If (Not bVisualCPPExists) Then
 					' Won't throw the error box if this occurs
 					On Error Resume Next
 					.MoveFirst()
