@@ -268,7 +268,7 @@ Public Class FormRestore
                 r.Location = FormObject.Location
                 r.Size = FormObject.Size
                 If FormObject.WindowState <> FormWindowState.Normal Then r = FormObject.RestoreBounds
-                Dim lngWindowstate As FormWindowState = FormObject.WindowState
+                Dim wsState As FormWindowState = FormObject.WindowState
                 With m_oAppSettings_HKCU
                     ' don't use m_oAppSettings_HKCU.Write ( URM_HOME, FormObject, KeyPath )
                     .SaveSetting(KeyPath, "Name", formname)
@@ -276,7 +276,7 @@ Public Class FormRestore
                     .SaveSetting(KeyPath, "Top", r.Y)
                     .SaveSetting(KeyPath, "Width", r.Width)
                     .SaveSetting(KeyPath, "Height", r.Height)
-                    .SaveSetting(KeyPath, "WindowState", CInt(lngWindowstate))
+                    .SaveSetting(KeyPath, "WindowState", CInt(wsState))
                 End With
             Catch
 
