@@ -16,7 +16,7 @@ Public Class CommandbarGlobals
                 ByVal ParentCommandbar As CommandBar, _
                 ByVal PopupName As String, Optional ByVal BeginGroup As Boolean = False, _
                 Optional ByVal Position As Integer = 0) As CommandBar
-        Dim txtCmdBar As CommandBar = Nothing
+        Dim oPopupBar As CommandBar = Nothing
         Try
             Dim CommandBarControl As CommandBarPopup = Nothing
             Try
@@ -27,12 +27,12 @@ Public Class CommandbarGlobals
             Catch
             End Try
             If Not CommandBarControl Is Nothing Then
-                txtCmdBar = CommandBarControl.CommandBar
+                oPopupBar = CommandBarControl.CommandBar
                 ' A found popup that was disabled is enabled again before it is returned.
-                If txtCmdBar.Enabled = False Then
-                    txtCmdBar.Enabled = True
+                If oPopupBar.Enabled = False Then
+                    oPopupBar.Enabled = True
                 End If
-                Return txtCmdBar 'item found/exists already, return found object
+                Return oPopupBar 'item found/exists already, return found object
             End If
         Catch ex As Exception
             Xout.LogExc( _
@@ -58,8 +58,8 @@ Public Class CommandbarGlobals
                     cbPx.Caption = PopupName
                     cbPx.BeginGroup = BeginGroup
                     cbPx.Tag = PopupName
-                    txtCmdBar = cbPx.CommandBar
-                    Return txtCmdBar
+                    oPopupBar = cbPx.CommandBar
+                    Return oPopupBar
                 End If
             Catch
                 'exception ignored because it happens when popup already exists
