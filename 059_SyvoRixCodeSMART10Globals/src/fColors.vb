@@ -62,17 +62,13 @@ Public Class FColors
     End Property
 
     Private Sub picEOL_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles picEOL.Click
-        Dim oColor As Color
-
         ' Cancelling the color dialog leaves the stored color unchanged.
         colorDialog1.Color = ColorTranslator.FromWin32(m_intEolColor)
 
         If colorDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            oColor = colorDialog1.Color
-
             ' Alpha is dropped here. The swatch is then set from the stored value, so it shows
             ' exactly what the property returns.
-            m_intEolColor = ColorTranslator.ToWin32(oColor)
+            m_intEolColor = ColorTranslator.ToWin32(colorDialog1.Color)
 
             picEOL.BackColor = ColorTranslator.FromWin32(m_intEolColor)
             lblProcessAllItemsByVal.ForeColor = picEOL.BackColor
@@ -80,14 +76,10 @@ Public Class FColors
     End Sub
 
     Private Sub picHSpot_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles picHSpot.Click
-        Dim oColor As Color
-
         colorDialog1.Color = ColorTranslator.FromWin32(m_intHSpotColor)
 
         If colorDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            oColor = colorDialog1.Color
-
-            m_intHSpotColor = ColorTranslator.ToWin32(oColor)
+            m_intHSpotColor = ColorTranslator.ToWin32(colorDialog1.Color)
 
             picHSpot.BackColor = ColorTranslator.FromWin32(m_intHSpotColor)
             lblHotSpot.ForeColor = picHSpot.BackColor
