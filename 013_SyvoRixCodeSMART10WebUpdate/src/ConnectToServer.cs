@@ -37,7 +37,7 @@ namespace SyvoRix.CodeSMART10.WebUpdate
                   bool bSucceeded = true;
                   const string URL = "http://updates.example/CS12.upd";
                   var UpdateInformation = new StringBuilder();
-                  var ri = new byte[8192];
+                  var RecData = new byte[8192];
                   string returnString = null;
 
                   var httpWReq = (HttpWebRequest) WebRequest.Create(URL);
@@ -81,10 +81,10 @@ namespace SyvoRix.CodeSMART10.WebUpdate
 
                               do
                               {
-                                    count = resStream.Read(ri, 0, ri.Length);
+                                    count = resStream.Read(RecData, 0, RecData.Length);
                                     if (count != 0)
                                     {
-                                          returnString = Encoding.ASCII.GetString(ri, 0, count);
+                                          returnString = Encoding.ASCII.GetString(RecData, 0, count);
                                           UpdateInformation.Append(returnString);
                                     }
                               } while (count > 0);
