@@ -84,26 +84,26 @@ namespace SyvoRix.VS10X.MethodBlockMarker
         if (null != mcs)
         {
           // Create the command for the menu item.
-          CommandID menuCommandIDYellow = new CommandID(Guids.guidMBHighlighterPkgCmdSet, (int)CmdIDs.cmdidMBHighlighterYellow);
+          CommandID menuCommandIDYellow = new CommandID(Guids.guidMBHighlighterPkgCmdSet, CmdIDs.cmdidMBHighlighterYellow);
           // Each color gets its own command ID from the same command set; the IDs must match the
           // ones declared in the menu resource or the menu items stay unbound.
           OleMenuCommand yellowMenuItem = new OleMenuCommand(_MenuCallback_Yellow, menuCommandIDYellow);
           mcs.AddCommand(yellowMenuItem);
 
-          CommandID menuCommandIDGreen = new CommandID(Guids.guidMBHighlighterPkgCmdSet, (int)CmdIDs.cmdidMBHighlighterGreen);
+          CommandID menuCommandIDGreen = new CommandID(Guids.guidMBHighlighterPkgCmdSet, CmdIDs.cmdidMBHighlighterGreen);
           OleMenuCommand greenMenuItem = new OleMenuCommand(_MenuCallback_Green, menuCommandIDGreen);
           mcs.AddCommand(greenMenuItem);
 
-          CommandID menuCommandIDCyan = new CommandID(Guids.guidMBHighlighterPkgCmdSet, (int)CmdIDs.cmdidMBHighlighterCyan);
+          CommandID menuCommandIDCyan = new CommandID(Guids.guidMBHighlighterPkgCmdSet, CmdIDs.cmdidMBHighlighterCyan);
           OleMenuCommand cyanMenuItem = new OleMenuCommand(_MenuCallback_Cyan, menuCommandIDCyan);
           mcs.AddCommand(cyanMenuItem);
 
-          CommandID menuCommandIDMagenta = new CommandID(Guids.guidMBHighlighterPkgCmdSet, (int)CmdIDs.cmdidMBHighlighterMagenta);
+          CommandID menuCommandIDMagenta = new CommandID(Guids.guidMBHighlighterPkgCmdSet, CmdIDs.cmdidMBHighlighterMagenta);
           OleMenuCommand magentaMenuItem = new OleMenuCommand(_MenuCallback_Magenta, menuCommandIDMagenta);
           mcs.AddCommand(magentaMenuItem);
 
           // The "None" command clears the highlight instead of applying a color.
-          CommandID menuCommandIDMultiColor = new CommandID(Guids.guidMBHighlighterPkgCmdSet, (int)CmdIDs.cmdidMBHighlighterNone);
+          CommandID menuCommandIDMultiColor = new CommandID(Guids.guidMBHighlighterPkgCmdSet, CmdIDs.cmdidMBHighlighterNone);
           OleMenuCommand multiColorMenuItem = new OleMenuCommand(_MenuCallback_None, menuCommandIDMultiColor);
           mcs.AddCommand(multiColorMenuItem);
         }
