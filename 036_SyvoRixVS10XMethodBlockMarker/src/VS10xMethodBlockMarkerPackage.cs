@@ -103,9 +103,9 @@ namespace SyvoRix.VS10X.MethodBlockMarker
           mcs.AddCommand(magentaMenuItem);
 
           // The "None" command clears the highlight instead of applying a color.
-          CommandID menuCommandIDMultiColor = new CommandID(Guids.guidMBHighlighterPkgCmdSet, CmdIDs.cmdidMBHighlighterNone);
-          OleMenuCommand multiColorMenuItem = new OleMenuCommand(_MenuCallback_None, menuCommandIDMultiColor);
-          mcs.AddCommand(multiColorMenuItem);
+          CommandID menuCommandIDNone = new CommandID(Guids.guidMBHighlighterPkgCmdSet, CmdIDs.cmdidMBHighlighterNone);
+          OleMenuCommand noneMenuItem = new OleMenuCommand(_MenuCallback_None, menuCommandIDNone);
+          mcs.AddCommand(noneMenuItem);
         }
 
         // Create and register the service
