@@ -407,10 +407,10 @@ namespace SyvoRix.VS10X.Common {
             }
 
             foreach (var obj in coll) {
-                var obj1 = (ProjectItem)obj;
+                var item = (ProjectItem)obj;
                 string kind = string.Empty;
                 try {
-                    kind = obj1.Kind;
+                    kind = item.Kind;
                 }
                 catch {
                 }
@@ -419,25 +419,25 @@ namespace SyvoRix.VS10X.Common {
                 // names compared.
                 if (kind.Equals("{6BB5F8EE-4483-11D3-8BCF-00C04F8EC28C}")) {
                     // EnvDTE file name indices are passed as short and start at 0 in this loop.
-                    for (short i = 0; i < obj1.FileCount; ++i) {
+                    for (short i = 0; i < item.FileCount; ++i) {
                         string curFilePath = string.Empty;
                         try {
-                            curFilePath = obj1.get_FileNames(i);
+                            curFilePath = item.get_FileNames(i);
                         }
                         catch {
                         }
 
                         if ((curFilePath != null) &&
                             curFilePath.Equals(filepath, StringComparison.CurrentCultureIgnoreCase)) {
-                            return obj1;
+                            return item;
                         }
                     }
                 }
 
                 // Items can contain nested items, such as dependent files or folder contents, so
                 // the search recurses depth-first.
-                if (obj1.ProjectItems != null) {
-                    var projectItem = _ProjectItemByFilePath(obj1.ProjectItems, filepath);
+                if (item.ProjectItems != null) {
+                    var projectItem = _ProjectItemByFilePath(item.ProjectItems, filepath);
                     if (projectItem != null) {
                         return projectItem;
                     }
