@@ -118,10 +118,10 @@ namespace SyvoRix.VS10X.Common
         public static System.Drawing.Color GetPlainTextBkgColor(DteAdapter dteAdapter)
         {
             System.Drawing.Color oleNone = System.Drawing.Color.Transparent;
-            IVsFontAndColorStorage ffcs2;
+            IVsFontAndColorStorage fontAndColorStorage;
             try
             {
-                ffcs2 = (IVsFontAndColorStorage)dteAdapter.ServiceProvider.GetService(typeof(SVsFontAndColorStorage));
+                fontAndColorStorage = (IVsFontAndColorStorage)dteAdapter.ServiceProvider.GetService(typeof(SVsFontAndColorStorage));
             }
             catch
             {
@@ -136,19 +136,19 @@ namespace SyvoRix.VS10X.Common
                 // FCSF_NOAUTOCOLORS keeps automatic colours as stored values so crBackground is a
                 // real COLORREF; LOADDEFAULTS fills in items the user never customised; READONLY
                 // avoids changing stored settings.
-                if (ffcs2.OpenCategory(ref category,
+                if (fontAndColorStorage.OpenCategory(ref category,
                                     (uint)(__FCSTORAGEFLAGS.FCSF_NOAUTOCOLORS | __FCSTORAGEFLAGS.FCSF_LOADDEFAULTS |
                                            __FCSTORAGEFLAGS.FCSF_READONLY)) == VSConstants.S_OK)
                 {
                     ColorableItemInfo[] colorInfo = new ColorableItemInfo[1];
-                    if (ffcs2.GetItem("Plain Text", colorInfo) == VSConstants.S_OK)
+                    if (fontAndColorStorage.GetItem("Plain Text", colorInfo) == VSConstants.S_OK)
                     {
                         // crBackground is a COLORREF (0x00BBGGRR), which FromOle converts into an
                         // RGB colour.
                         background = System.Drawing.ColorTranslator.FromOle((int)(colorInfo[0].crBackground));
                         // CloseCategory runs only when GetItem succeeds; if OpenCategory succeeds
                         // but GetItem fails, the category stays open.
-                        ffcs2.CloseCategory();
+                        fontAndColorStorage.CloseCategory();
                     }
                 }
 
