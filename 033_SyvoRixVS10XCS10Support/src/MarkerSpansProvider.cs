@@ -137,7 +137,7 @@ namespace SyvoRix.VS10X.CS10Support
                 // Stays null for a kind not listed below, including markerNotSpecified, so such
                 // calls change nothing.
                 List<SnapshotSpan> walist = null;
-                ScrollMapKind scrollMapKind = (ScrollMapKind)0;
+                ScrollMapKind scrollMapKind = ScrollMapKind.None;
                 switch (markerKind) {
                 case MarkerKind.markerExtFind1:
                     walist = _spansExtFind1;
@@ -183,9 +183,9 @@ namespace SyvoRix.VS10X.CS10Support
                     // also merge it with neighbours.
                     OnTagsChanged(ss);
                 }
-                // Zero means the kind has no scroll map mirror (auto text, bookmarks, super copy
+                // None means the kind has no scroll map mirror (auto text, bookmarks, super copy
                 // paste). The list is still updated for those kinds.
-                if (scrollMapKind != 0 && _GetScrollMapAccessor() != null) {
+                if (scrollMapKind != ScrollMapKind.None && _GetScrollMapAccessor() != null) {
                     // The length is taken from the span's text, so for a span from an older
                     // snapshot both position and length refer to that snapshot, not to the current
                     // buffer.
@@ -201,7 +201,7 @@ namespace SyvoRix.VS10X.CS10Support
         {
             try {
                 List<SnapshotSpan> walist = null;
-                ScrollMapKind scrollMapKind = (ScrollMapKind)0;
+                ScrollMapKind scrollMapKind = ScrollMapKind.None;
                 switch (markerKind) {
                 case MarkerKind.markerExtFind1:
                     walist = _spansExtFind1;
@@ -248,7 +248,7 @@ namespace SyvoRix.VS10X.CS10Support
                     var oldSnapshot = walist[0].Snapshot.TextBuffer.CurrentSnapshot;
                     walist.Clear();
                     _InitNssc(markerKind);
-                    if (scrollMapKind != 0 && _GetScrollMapAccessor() != null) {
+                    if (scrollMapKind != ScrollMapKind.None && _GetScrollMapAccessor() != null) {
                         _GetScrollMapAccessor().Clear(scrollMapKind);
                     }
                     // Raised once for the whole current snapshot rather than per removed span, so
