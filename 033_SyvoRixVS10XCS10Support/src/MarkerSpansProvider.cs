@@ -136,45 +136,45 @@ namespace SyvoRix.VS10X.CS10Support
             try {
                 // Stays null for a kind not listed below, including markerNotSpecified, so such
                 // calls change nothing.
-                List<SnapshotSpan> walist = null;
+                List<SnapshotSpan> spanList = null;
                 ScrollMapKind scrollMapKind = ScrollMapKind.None;
                 switch (markerKind) {
                 case MarkerKind.markerExtFind1:
-                    walist = _spansExtFind1;
+                    spanList = _spansExtFind1;
                     scrollMapKind = ScrollMapKind.ExtFind1;
                     break;
                 case MarkerKind.markerExtFind2:
-                    walist = _spansExtFind2;
+                    spanList = _spansExtFind2;
                     scrollMapKind = ScrollMapKind.ExtFind2;
                     break;
                 case MarkerKind.markerFindRefs:
-                    walist = _spansFindRefs;
+                    spanList = _spansFindRefs;
                     scrollMapKind = ScrollMapKind.FindRefs;
                     break;
                 case MarkerKind.markerCodeAnalyzer:
-                    walist = _spansCodeAnalyzer;
+                    spanList = _spansCodeAnalyzer;
                     scrollMapKind = ScrollMapKind.CodeAnalyzer;
                     break;
                 case MarkerKind.markerSpellingChecker:
-                    walist = _spansSpellingChecker;
+                    spanList = _spansSpellingChecker;
                     scrollMapKind = ScrollMapKind.SpellingChecker;
                     break;
                 case MarkerKind.markerReviewStrings:
-                    walist = _spansReviewStrings;
+                    spanList = _spansReviewStrings;
                     scrollMapKind = ScrollMapKind.ReviewStrings;
                     break;
                 case MarkerKind.markerAutoText:
-                    walist = _spansAutoText;
+                    spanList = _spansAutoText;
                     break;
                 case MarkerKind.markerFindBookmarks:
-                    walist = _spansFindBookmarks;
+                    spanList = _spansFindBookmarks;
                     break;
                 case MarkerKind.markerSuperCopyPaste:
-                    walist = _spansSuperCopyPaste;
+                    spanList = _spansSuperCopyPaste;
                     break;
                 }
-                if (walist != null) {
-                    walist.Add(ss);
+                if (spanList != null) {
+                    spanList.Add(ss);
                     // The public collection is rebuilt from the whole list after each add, because
                     // a normalized collection is immutable and merges overlapping or adjoining
                     // spans. Adding many spans one at a time redoes this work on every call.
@@ -200,53 +200,53 @@ namespace SyvoRix.VS10X.CS10Support
         public void Clear(MarkerKind markerKind)
         {
             try {
-                List<SnapshotSpan> walist = null;
+                List<SnapshotSpan> spanList = null;
                 ScrollMapKind scrollMapKind = ScrollMapKind.None;
                 switch (markerKind) {
                 case MarkerKind.markerExtFind1:
-                    walist = _spansExtFind1;
+                    spanList = _spansExtFind1;
                     scrollMapKind = ScrollMapKind.ExtFind1;
                     break;
                 case MarkerKind.markerExtFind2:
-                    walist = _spansExtFind2;
+                    spanList = _spansExtFind2;
                     scrollMapKind = ScrollMapKind.ExtFind2;
                     break;
                 case MarkerKind.markerFindRefs:
-                    walist = _spansFindRefs;
+                    spanList = _spansFindRefs;
                     scrollMapKind = ScrollMapKind.FindRefs;
                     break;
                 case MarkerKind.markerCodeAnalyzer:
-                    walist = _spansCodeAnalyzer;
+                    spanList = _spansCodeAnalyzer;
                     scrollMapKind = ScrollMapKind.CodeAnalyzer;
                     break;
                 case MarkerKind.markerSpellingChecker:
-                    walist = _spansSpellingChecker;
+                    spanList = _spansSpellingChecker;
                     scrollMapKind = ScrollMapKind.SpellingChecker;
                     break;
                 case MarkerKind.markerReviewStrings:
-                    walist = _spansReviewStrings;
+                    spanList = _spansReviewStrings;
                     scrollMapKind = ScrollMapKind.ReviewStrings;
                     break;
                 case MarkerKind.markerAutoText:
-                    walist = _spansAutoText;
+                    spanList = _spansAutoText;
                     break;
                 case MarkerKind.markerFindBookmarks:
-                    walist = _spansFindBookmarks;
+                    spanList = _spansFindBookmarks;
                     break;
                 case MarkerKind.markerSuperCopyPaste:
-                    walist = _spansSuperCopyPaste;
+                    spanList = _spansSuperCopyPaste;
                     break;
                 }
                 // An empty list returns here without touching the scroll map or raising an event.
                 // Scroll map items for a kind therefore stay until a clear call finds at least one
                 // span of that kind in this provider.
-                if (walist != null && walist.Count > 0) {
+                if (spanList != null && spanList.Count > 0) {
                     // Taken before the list is cleared because the list is the only reference to
                     // the buffer. It uses the buffer's current snapshot rather than the span's own
                     // snapshot, so the change event covers the text as it is now, even if the
                     // spans were recorded against an older version.
-                    var oldSnapshot = walist[0].Snapshot.TextBuffer.CurrentSnapshot;
-                    walist.Clear();
+                    var oldSnapshot = spanList[0].Snapshot.TextBuffer.CurrentSnapshot;
+                    spanList.Clear();
                     _InitNssc(markerKind);
                     if (scrollMapKind != ScrollMapKind.None && _GetScrollMapAccessor() != null) {
                         _GetScrollMapAccessor().Clear(scrollMapKind);
