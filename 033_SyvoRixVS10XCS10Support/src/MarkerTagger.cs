@@ -120,10 +120,10 @@ namespace SyvoRix.VS10X.CS10Support
 			}
 			if (markerSpansProvider.NsscFindRefs != null && markerSpansProvider.NsscFindRefs.Count > 0)
 			{
-				var overlappedNsscFIndRefs = Support.GetOverlappedNssc(ref markerSpansProvider.NsscFindRefs, snapshot, spans, SpanTrackingMode.EdgeExclusive);
-				if (overlappedNsscFIndRefs != null)
+				var overlappedNsscFindRefs = Support.GetOverlappedNssc(ref markerSpansProvider.NsscFindRefs, snapshot, spans, SpanTrackingMode.EdgeExclusive);
+				if (overlappedNsscFindRefs != null)
 				{
-					foreach (var span in overlappedNsscFIndRefs)
+					foreach (var span in overlappedNsscFindRefs)
 					{
 						TagSpan<FindRefsTag> ts = null;
 						try
