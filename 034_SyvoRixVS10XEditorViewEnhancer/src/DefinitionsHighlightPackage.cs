@@ -70,8 +70,8 @@ namespace SyvoRix.VS10X.EditorViewEnhancer
             // The manager is requested through the VsTextManagerClass type, so the service must be
             // registered under that type; a null result is logged and treated the same as no
             // active view.
-            var dte = base.GetService(typeof(Microsoft.VisualStudio.TextManager.Interop.VsTextManagerClass)) as IVsTextManager;
-            if (dte == null)
+            var textManager = base.GetService(typeof(Microsoft.VisualStudio.TextManager.Interop.VsTextManagerClass)) as IVsTextManager;
+            if (textManager == null)
             {
                 Xos.LogExc("Null IVsTextManager in VS10xDefinitionsHighlightPackage._GetWpfTextView", null);
                 return(null);
@@ -81,7 +81,7 @@ namespace SyvoRix.VS10X.EditorViewEnhancer
             
             // Passing 1 as the first argument restricts the result to a view that has focus; when
             // none is active the out value stays null and the method returns null.
-            dte.GetActiveView(1, null, out vsActiveTextView);
+            textManager.GetActiveView(1, null, out vsActiveTextView);
             if(vsActiveTextView != null)
             {
                 // A view that cannot be adapted to an editor view throws; the exception is
