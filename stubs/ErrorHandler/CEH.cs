@@ -213,8 +213,8 @@ namespace ErrorHandlerStandIn
             var parser = new DraraRenStandIn.ParamParser();
             parser.Init(ref dte);
             CodeElement member = null, type = null;
-            try { member = (CodeElement)point.get_CodeElement(vsCMElement.vsCMElementFunction); } catch (Exception) { }
-            try { type = (CodeElement)point.get_CodeElement(vsCMElement.vsCMElementClass); } catch (Exception) { }
+            try { member = point.get_CodeElement(vsCMElement.vsCMElementFunction); } catch (Exception) { }
+            try { type = point.get_CodeElement(vsCMElement.vsCMElementClass); } catch (Exception) { }
             return parser.Parse(code, dte.ActiveDocument.ProjectItem, type?.Name ?? "", member?.Name ?? "");
         }
 
