@@ -63,7 +63,7 @@ namespace QuadaRoStandIn
             bool basic = language == CodeModelLanguageConstants.vsCMLanguageVB;
             if (!basic && language != CodeModelLanguageConstants.vsCMLanguageCSharp)
                 return 1;
-            TextDocument document = (TextDocument)ceX.StartPoint.Parent;
+            TextDocument document = ceX.StartPoint.Parent;
             string source = document.StartPoint.CreateEditPoint().GetText(document.EndPoint);
             SyntaxTree tree = basic ? Microsoft.CodeAnalysis.VisualBasic.VisualBasicSyntaxTree.ParseText(source) : CSharpSyntaxTree.ParseText(source);
             text = tree.GetText();
