@@ -449,7 +449,7 @@ namespace VisualStudioStandIn
 
         public object Parent
         {
-            get { return Popup != null ? Popup.Parent : (object)bars.Ide.Proxy; }
+            get { return Popup != null ? Popup.Parent : bars.Ide.Proxy; }
         }
 
         public object Application
