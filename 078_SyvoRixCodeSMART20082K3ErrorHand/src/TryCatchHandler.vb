@@ -123,7 +123,7 @@ Public Class TryCatchHandler
 						' Seek needs the table-type recordset opened above and an Index set
 						' before it is called.
 						.Index = "LangID"
-						.Seek("=", CInt(iLanguage))
+						.Seek("=", iLanguage)
 						If (.NoMatch = False) Then
 							If CBool(.Fields("SupportsEH").Value) = True Then
 								lLanguageCategID = CLng(.Fields("LangID").Value)
@@ -670,7 +670,7 @@ Public Class TryCatchHandler
 					Dim lLanguageCategID As Long = -1
 					With RecordsetLangs
 						.Index = "LangID"
-						.Seek("=", CInt(iLanguage))
+						.Seek("=", iLanguage)
 						If (.NoMatch = False) Then
 							If CBool(.Fields("SupportsEH").Value) = True Then
 								lLanguageCategID = CLng(.Fields("LangID").Value)
@@ -923,7 +923,7 @@ Public Class TryCatchHandler
 		' Without an element, the code element at the caret of the active document is used.
 		If (ceX Is Nothing) Then
 			Try
-				dX = CType(DirectCast(Me.m_dteMain, EnvDTE._DTE).ActiveDocument, EnvDTE.Document)
+				dX = DirectCast(Me.m_dteMain, EnvDTE._DTE).ActiveDocument
 			Catch exDoc As Exception
 			End Try
 			If dX Is Nothing Then Exit Sub
@@ -931,7 +931,7 @@ Public Class TryCatchHandler
 				Exit Sub
 			End If
 			Try
-				tsX = CType(DirectCast(dX.Selection, EnvDTE.TextSelection), EnvDTE.TextSelection)
+				tsX = DirectCast(dX.Selection, EnvDTE.TextSelection)
 			Catch exTS As Exception
 			End Try
 			If tsX Is Nothing Then Exit Sub
