@@ -854,7 +854,7 @@ SkipKeyword:
                         csX = New DraraRen.CSuppGlobalClass
 
                         'get the parent element
-                        ceX = csX.CEFP(dX, tsX.ActivePoint, CType(130, DraraRen.CEFP_MaxDepth))
+                        ceX = csX.CEFP(dX, tsX.ActivePoint, DraraRen.CEFP_MaxDepth.depthMethods)
                     End If
                 Else
                     Exit Sub
