@@ -1422,8 +1422,8 @@ Public Class BulkProcessor
 
             Case vsCMElement.vsCMElementProperty
                 '===========================================================
-                Dim cfI As CodeFunction = Nothing
-                Dim cfS As CodeFunction = Nothing
+                Dim cfSetter As CodeFunction = Nothing
+                Dim cfGetter As CodeFunction = Nothing
                 ' The property's scheme becomes the parent scheme for both accessors. The
                 ' setter is done before the getter.
                 jhScheme = oTCHandler.GetScheme(ceX, ParentHandlerScheme, RequestedHandlerScheme, m_bShouldLookUpForParentHandler, False, True)
@@ -1433,66 +1433,66 @@ Public Class BulkProcessor
                         Try
                             ' A property may lack either accessor. The failed lookup is
                             ' swallowed and that accessor is skipped.
-                            cfI = cpX.Setter
+                            cfSetter = cpX.Setter
                         Catch
                         End Try
 
                         Try
-                            cfS = cpX.Getter
+                            cfGetter = cpX.Getter
                         Catch
                         End Try
 
-                        If Not cfI Is Nothing Then
-                            If Not LocalUtils.SkipThisFunction(cfI) Then
-                                Call Insert_InCodeEl_InCodeFuncVB(cfI, oTCHandler, jhScheme, RequestedHandlerScheme, ShouldSmartFormat, ChangeSchemeIfNeeded)
+                        If Not cfSetter Is Nothing Then
+                            If Not LocalUtils.SkipThisFunction(cfSetter) Then
+                                Call Insert_InCodeEl_InCodeFuncVB(cfSetter, oTCHandler, jhScheme, RequestedHandlerScheme, ShouldSmartFormat, ChangeSchemeIfNeeded)
                             End If
                         End If
 
                         ' Progress advances once for each accessor that exists, even when
                         ' SkipThisFunction excluded it.
-                        If Not cfI Is Nothing Then
+                        If Not cfSetter Is Nothing Then
                             m_oStatus.IncrementOnly(1)
                         End If
 
-                        If Not cfS Is Nothing Then
-                            If Not LocalUtils.SkipThisFunction(cfS) Then
-                                Call Insert_InCodeEl_InCodeFuncVB(cfS, oTCHandler, jhScheme, RequestedHandlerScheme, ShouldSmartFormat, ChangeSchemeIfNeeded)
+                        If Not cfGetter Is Nothing Then
+                            If Not LocalUtils.SkipThisFunction(cfGetter) Then
+                                Call Insert_InCodeEl_InCodeFuncVB(cfGetter, oTCHandler, jhScheme, RequestedHandlerScheme, ShouldSmartFormat, ChangeSchemeIfNeeded)
                             End If
                         End If
 
-                        If Not cfS Is Nothing Then
+                        If Not cfGetter Is Nothing Then
                             m_oStatus.IncrementOnly(1)
                         End If
 
                     Case CodeModelLanguageConstants.vsCMLanguageCSharp
                         Try
-                            cfI = cpX.Setter
+                            cfSetter = cpX.Setter
                         Catch
                         End Try
 
                         Try
-                            cfS = cpX.Getter
+                            cfGetter = cpX.Getter
                         Catch
                         End Try
 
-                        If Not cfI Is Nothing Then
-                            If Not LocalUtils.SkipThisFunction(cfI) Then
-                                Call Insert_InCodeEl_InCodeFuncCS(cfI, oTCHandler, jhScheme, RequestedHandlerScheme, ShouldSmartFormat, ChangeSchemeIfNeeded)
+                        If Not cfSetter Is Nothing Then
+                            If Not LocalUtils.SkipThisFunction(cfSetter) Then
+                                Call Insert_InCodeEl_InCodeFuncCS(cfSetter, oTCHandler, jhScheme, RequestedHandlerScheme, ShouldSmartFormat, ChangeSchemeIfNeeded)
                             End If
                         End If
 
 
-                        If Not cfI Is Nothing Then
+                        If Not cfSetter Is Nothing Then
                             m_oStatus.IncrementOnly(1)
                         End If
 
-                        If Not cfS Is Nothing Then
-                            If Not LocalUtils.SkipThisFunction(cfS) Then
-                                Call Insert_InCodeEl_InCodeFuncCS(cfS, oTCHandler, jhScheme, RequestedHandlerScheme, ShouldSmartFormat, ChangeSchemeIfNeeded)
+                        If Not cfGetter Is Nothing Then
+                            If Not LocalUtils.SkipThisFunction(cfGetter) Then
+                                Call Insert_InCodeEl_InCodeFuncCS(cfGetter, oTCHandler, jhScheme, RequestedHandlerScheme, ShouldSmartFormat, ChangeSchemeIfNeeded)
                             End If
                         End If
 
-                        If Not cfS Is Nothing Then
+                        If Not cfGetter Is Nothing Then
                             m_oStatus.IncrementOnly(1)
                         End If
 
@@ -2260,20 +2260,20 @@ Public Class BulkProcessor
                         End If
 
                     Case CodeModelLanguageConstants.vsCMLanguageCSharp
-                        Dim cfX1 As CodeFunction = Nothing
-                        Dim cfX2 As CodeFunction = Nothing
+                        Dim cfGetter As CodeFunction = Nothing
+                        Dim cfSetter As CodeFunction = Nothing
                         Try
-                            cfX1 = cpX.Getter
+                            cfGetter = cpX.Getter
                         Catch
                         End Try
                         Try
-                            cfX2 = cpX.Setter
+                            cfSetter = cpX.Setter
                         Catch
                         End Try
 
                         ' C# accessors are probed inside Try blocks because reading a missing
                         ' one can throw.
-                        If Not cfX2 Is Nothing Then
+                        If Not cfSetter Is Nothing Then
                             If Not LocalUtils.SkipThisFunction(cpX.Setter) Then
                                 Call Remove_FromCodeEl_FromCodeFunc(cpX.Setter, NoStatus)
                                 If Not NoStatus Then
@@ -2282,7 +2282,7 @@ Public Class BulkProcessor
                             End If
                         End If
 
-                        If Not cfX1 Is Nothing Then
+                        If Not cfGetter Is Nothing Then
                             If Not LocalUtils.SkipThisFunction(cpX.Getter) Then
                                 Call Remove_FromCodeEl_FromCodeFunc(cpX.Getter, NoStatus)
                                 If Not NoStatus Then
