@@ -1794,7 +1794,7 @@ Public Class BulkProcessor
     '***************************************************************************************************************************************************
     Private Function LookForHeaderAndFooter(ByVal cfX As CodeFunction) As TryCatchBlock
 
-        Dim oDot As vsFindOptions
+        Dim vsFOption As vsFindOptions
 
         Dim epHeaderStart As EditPoint
         Dim epHeaderEnd As EditPoint
@@ -1868,7 +1868,7 @@ Public Class BulkProcessor
 
         ' Whole-word matching keeps a marker from matching inside longer text on the same
         ' line.
-        oDot = oDot Or vsFindOptions.vsFindOptionsMatchWholeWord
+        vsFOption = vsFOption Or vsFindOptions.vsFindOptionsMatchWholeWord
 
         ' Matches are only accepted between iV1 (the header search start) and iV2. For a VB
         ' accessor, iV2 is its own End Get or End Set line, so markers in the other accessor
@@ -1915,7 +1915,7 @@ Public Class BulkProcessor
             iV2 = cfX.EndPoint.Line
         End If
         '
-        If epHeaderStart.FindPattern(sHeaderBegin, oDot, epMidStart) Then
+        If epHeaderStart.FindPattern(sHeaderBegin, vsFOption, epMidStart) Then
             ' Each marker is searched for from the end of the previous match. The order must
             ' be header begin, header end, footer begin, footer end. A missing or out-of-range
             ' marker leaves bIsOK False, and nothing is deleted.
@@ -1925,7 +1925,7 @@ Public Class BulkProcessor
                 tcbHF.epHeaderStart = epHeaderStart.CreateEditPoint
                 '
                 epHeaderStart.MoveToPoint(epMidStart)
-                If epHeaderStart.FindPattern(sHeaderEnd, oDot, epMidStart) Then
+                If epHeaderStart.FindPattern(sHeaderEnd, vsFOption, epMidStart) Then
                     If (epHeaderStart.Line >= iV1) And (epMidStart.Line <= iV2) Then
                         ' The point is moved past the closing marker text so the deleted span
                         ' includes it.
@@ -1933,12 +1933,12 @@ Public Class BulkProcessor
                         tcbHF.epHeaderEnd = epHeaderStart.CreateEditPoint
                         '
                         epHeaderStart.MoveToPoint(epMidStart)
-                        If epHeaderStart.FindPattern(sFooterBegin, oDot, epMidStart) Then
+                        If epHeaderStart.FindPattern(sFooterBegin, vsFOption, epMidStart) Then
                             If (epHeaderStart.Line >= iV1) And (epMidStart.Line <= iV2) Then
                                 tcbHF.epFooterStart = epHeaderStart.CreateEditPoint
                                 '
                                 epHeaderStart.MoveToPoint(epMidStart)
-                                If epHeaderStart.FindPattern(sFooterEnd, oDot, epMidStart) Then
+                                If epHeaderStart.FindPattern(sFooterEnd, vsFOption, epMidStart) Then
                                     If (epHeaderStart.Line >= iV1) And (epMidStart.Line <= iV2) Then
                                         epHeaderStart.CharRight(sFooterEnd.Length)
                                         tcbHF.epFooterEnd = epHeaderStart

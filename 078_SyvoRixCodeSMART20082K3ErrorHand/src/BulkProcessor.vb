@@ -1713,7 +1713,7 @@ exit_:
     Private Function LookForHeaderAndFooter(ByVal cfX As CodeFunction) As TryCatchBlock
 
         LookForHeaderAndFooter.bIsOK = False
-        Dim LH_SEARCH_ALL As vsFindOptions
+        Dim vsFOption As vsFindOptions
         Dim sAddBeginEHH As String = ""
         Dim sAddEndEHH As String = ""
         Dim sAddBeginEHF As String = ""
@@ -1742,31 +1742,31 @@ exit_:
         Dim lpJustAfter As Integer
         Dim lpJustBefore As Integer
         oEPWork = cfX.StartPoint.CreateEditPoint
-        ' LH_SEARCH_ALL starts at zero, so whole-word matching is the only find option in effect.
-        LH_SEARCH_ALL = LH_SEARCH_ALL Or vsFindOptions.vsFindOptionsMatchWholeWord
+        ' vsFOption starts at zero, so whole-word matching is the only find option in effect.
+        vsFOption = vsFOption Or vsFindOptions.vsFindOptionsMatchWholeWord
         'find the lines to search between...
         lpJustAfter = cfX.StartPoint.Line
         lpJustBefore = cfX.EndPoint.Line
         'First look for the header begin marker...
-        If oEPWork.FindPattern(sAddBeginEHH, LH_SEARCH_ALL, oEPRemoBefore, Nothing) Then
+        If oEPWork.FindPattern(sAddBeginEHH, vsFOption, oEPRemoBefore, Nothing) Then
             If oEPWork.Line >= lpJustAfter And oEPRemoBefore.Line <= lpJustBefore Then
                 '...this is the beginning.
                 LookForHeaderAndFooter.epHeaderStart = oEPWork.CreateEditPoint
                 ' The next search starts after the previous match, so a footer marker that appears
                 ' before the header markers is not accepted.
                 oEPWork.MoveToPoint(oEPRemoBefore)
-                If oEPWork.FindPattern(sAddEndEHH, LH_SEARCH_ALL, oEPRemoBefore, Nothing) Then
+                If oEPWork.FindPattern(sAddEndEHH, vsFOption, oEPRemoBefore, Nothing) Then
                     If oEPWork.Line >= lpJustAfter And oEPRemoBefore.Line <= lpJustBefore Then
                         '...and this is the end.
                         oEPWork.CharRight(sAddEndEHH.Length)
                         LookForHeaderAndFooter.epHeaderEnd = oEPWork.CreateEditPoint
                         oEPWork.MoveToPoint(oEPRemoBefore)
-                        If oEPWork.FindPattern(sAddBeginEHF, LH_SEARCH_ALL, oEPRemoBefore, Nothing) Then
+                        If oEPWork.FindPattern(sAddBeginEHF, vsFOption, oEPRemoBefore, Nothing) Then
                             If oEPWork.Line >= lpJustAfter And oEPRemoBefore.Line <= lpJustBefore Then
                                 '...this is the beginning.
                                 LookForHeaderAndFooter.epFooterStart = oEPWork.CreateEditPoint
                                 oEPWork.MoveToPoint(oEPRemoBefore)
-                                If oEPWork.FindPattern(sAddEndEHF, LH_SEARCH_ALL, oEPRemoBefore, Nothing) Then
+                                If oEPWork.FindPattern(sAddEndEHF, vsFOption, oEPRemoBefore, Nothing) Then
                                     If oEPWork.Line >= lpJustAfter And oEPRemoBefore.Line <= lpJustBefore Then
                                         '...and this is the end.
                                         oEPWork.CharRight(sAddEndEHF.Length)
