@@ -324,7 +324,7 @@ Public Class BulkProcessor
         Dim oTCHandler As TryCatchHandler
         Dim oSupport As CSuppGlobal
         Dim oUndoContext As CUndoContext = Nothing
-        Dim ceV As Array
+        Dim oArr As Array
         Dim prjX As Project
         Dim tdX As TextDocument = Nothing
 
@@ -593,8 +593,8 @@ Public Class BulkProcessor
                         ' With no active document, the first selected project in Solution
                         ' Explorer is used. Otherwise the document's own project is used.
                         If m_DteMain.ActiveDocument Is Nothing Then
-                            ceV = m_DteMain.ActiveSolutionProjects
-                            prjX = ceV.GetValue(0)
+                            oArr = m_DteMain.ActiveSolutionProjects
+                            prjX = oArr.GetValue(0)
                         Else
                             tdX = m_DteMain.ActiveDocument.Object("TextDocument")
                             prjX = tdX.Parent.ProjectItem.ContainingProject
@@ -810,7 +810,7 @@ Public Class BulkProcessor
 
         Dim ceX As CodeElement
         Dim epX As EditPoint
-        Dim ceV As Array
+        Dim oArr As Array
         Dim prjX As Project
         Dim tdX As TextDocument = Nothing
 
@@ -1011,8 +1011,8 @@ Public Class BulkProcessor
                         '
                         Try
                             If m_DteMain.ActiveDocument Is Nothing Then
-                                ceV = m_DteMain.ActiveSolutionProjects
-                                prjX = ceV.GetValue(0)
+                                oArr = m_DteMain.ActiveSolutionProjects
+                                prjX = oArr.GetValue(0)
                             Else
                                 tdX = m_DteMain.ActiveDocument.Object("TextDocument")
                                 prjX = tdX.Parent.ProjectItem.ContainingProject
