@@ -1694,9 +1694,9 @@ exit_:
                    (cfX.FunctionKind = vsCMFunction.vsCMFunctionPropertyGet Or _
                     cfX.FunctionKind = vsCMFunction.vsCMFunctionPropertySet) Then
 
-                Dim oy As CodeProperty = cfX.Parent
-                Dim yclass As CodeClass = oy.Parent
-                Dim ycols As CodeElements = yclass.Members
+                Dim cpParent As CodeProperty = cfX.Parent
+                Dim ccParent As CodeClass = cpParent.Parent
+                Dim ceMembers As CodeElements = ccParent.Members
 
             End If
 
