@@ -1041,7 +1041,7 @@ Public Class BuildWebComments
         '----------------------------------------------------- write the options of remarks
         sw.Write(DIVREMARK)
         ' The same flag value is used for the overload prototypes below, so both read alike.
-        Dim sProto As String = cFunction.Prototype(64)
+        Dim sProto As String = cFunction.Prototype(EnvDTE.vsCMPrototype.vsCMPrototypeUniqueSignature)
         sw.Write(SPANREMARKHDR, sProto, "")
 
         sw.Write(TAGDIV)
@@ -1113,7 +1113,7 @@ Public Class BuildWebComments
                     If cfuncX Is cFunction Then
                         sProto = ""
                     Else
-                        sProto = cfuncX.Prototype(64)
+                        sProto = cfuncX.Prototype(EnvDTE.vsCMPrototype.vsCMPrototypeUniqueSignature)
                     End If
                 Catch ex As Exception
                     sProto = ""
@@ -1328,7 +1328,7 @@ Public Class BuildWebComments
         sw.Write(DIVBAR, "../", "")
 
         ' The prototype stands where other pages show the member kind.
-        sw.Write(DESCRIPTION, codeVariable.FullName, codeVariable.Prototype(128), XMLComments.Summary)
+        sw.Write(DESCRIPTION, codeVariable.FullName, codeVariable.Prototype(EnvDTE.vsCMPrototype.vsCMPrototypeType), XMLComments.Summary)
 
         sw.Write(GRAYBAR, "../", "../")
 
