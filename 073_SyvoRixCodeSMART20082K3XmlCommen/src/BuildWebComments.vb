@@ -1006,12 +1006,12 @@ Public Class BuildWebComments
 
     Private Sub GenerateCodeFunctionPage(ByVal ProjectName As String, ByVal fname As String, ByVal celX As EnvDTE.CodeElement, ByVal XMLComments As EXMLCommentsBlock, Optional ByVal sXMLComment As String = "")
         ' project variables
-        Dim [cStr] As String = ""
+        Dim cBaseType As String = ""
         Dim cFunction As EnvDTE.CodeFunction
 
-        Dim code2 As EnvDTE.CodeElement
-        Dim CodeFunction2 As EnvDTE.CodeElement
-        Dim CodeParameter0 As EnvDTE.CodeParameter
+        Dim celVar As EnvDTE.CodeElement
+        Dim celother As EnvDTE.CodeElement
+        Dim celparam As EnvDTE.CodeParameter
 
         Dim j As Integer
 
@@ -1025,7 +1025,7 @@ Public Class BuildWebComments
         '---------------------------------------------- collects useful variables -------------------------------------
         cFunction = CType(celX, EnvDTE.CodeFunction)
         celX = cFunction.Parent
-        [cStr] = celX.Name
+        cBaseType = celX.Name
 
         Console.SetOut(sw)
 
@@ -1035,7 +1035,7 @@ Public Class BuildWebComments
 
         sw.Write(DIVBAR, "../", "")
         ' the code member name and numbers values & members
-        sw.Write(DESCRIPTION, ProjectName & "." & [cStr] & "." & cFunction.Name, "Function", XMLComments.Summary)
+        sw.Write(DESCRIPTION, ProjectName & "." & cBaseType & "." & cFunction.Name, "Function", XMLComments.Summary)
 
         sw.Write(GRAYBAR, "../", "../")
         '----------------------------------------------------- write the options of remarks
@@ -1058,16 +1058,16 @@ Public Class BuildWebComments
         ' Parameters is 1-based, hence j + 1.
         For j = 0 To params.Count - 1
 
-            code2 = params.Item(j + 1)
-            CodeParameter0 = CType(code2, EnvDTE.CodeParameter)
+            celVar = params.Item(j + 1)
+            celparam = CType(celVar, EnvDTE.CodeParameter)
 
             sw.Write(TABLELINK1)
             sw.Write(TABLELINKCOL, LITE_DESC)
-            sw.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, CodeParameter0.Type.AsFullName)
-            sw.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, CodeParameter0.Name)
+            sw.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, celparam.Type.AsFullName)
+            sw.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, celparam.Name)
             ' Looked up by name in the raw comment. Accessor pages receive the property's comment
             ' here.
-            sw.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, GetParamDescription(sXMLComment, CodeParameter0.Name))
+            sw.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, GetParamDescription(sXMLComment, celparam.Name))
             sw.Write(TABLELINK2)
         Next
         sw.Write(TAGTABLE)
@@ -1104,12 +1104,12 @@ Public Class BuildWebComments
             sOverloads = ""
             ' The collection also holds this function itself, which is left out. Members whose
             ' prototype cannot be read add nothing.
-            For Each CodeFunction2 In cFunction.Overloads
+            For Each celother In cFunction.Overloads
                 ' must compare FUNCTIONS, not CodeElement objects, since latter include property functions
                 sProto = ""
                 Try
                     Dim cfuncX As EnvDTE.CodeFunction
-                    cfuncX = CType(CodeFunction2, EnvDTE.CodeFunction)
+                    cfuncX = CType(celother, EnvDTE.CodeFunction)
                     If cfuncX Is cFunction Then
                         sProto = ""
                     Else
@@ -1144,8 +1144,8 @@ Public Class BuildWebComments
     End Sub
 
     Private Sub GenerateCodePropertyPage(ByVal ProjectName As String, ByVal fname As String, ByVal celX As EnvDTE.CodeElement, ByVal XMLComments As EXMLCommentsBlock, Optional ByVal sXMLComment As String = "")
-        Dim CodeProperty1 As EnvDTE.CodeProperty
-        Dim CodeFunction As EnvDTE.CodeFunction
+        Dim celprop As EnvDTE.CodeProperty
+        Dim celAccessor As EnvDTE.CodeFunction
         Dim AccessorComments As EXMLCommentsBlock
 
         Dim sType As String = ""
@@ -1159,10 +1159,10 @@ Public Class BuildWebComments
         Dim sNamespaceAccess As String = "" ' access type of namespace
         Dim sCodePropertyName As String = ""
 
-        CodeProperty1 = CType(celX, EnvDTE.CodeProperty)
+        celprop = CType(celX, EnvDTE.CodeProperty)
         ' Default access shows as "Public" and both Friend kinds as "Project", unlike on the type
         ' page.
-        Select Case CodeProperty1.Access
+        Select Case celprop.Access
             Case vsCMAccess.vsCMAccessAssemblyOrFamily
                 sNamespaceAccess = "Assembly"
             Case vsCMAccess.vsCMAccessDefault
@@ -1181,12 +1181,12 @@ Public Class BuildWebComments
 
         Console.SetOut(sw)
 
-        sw.Write(HTMLHEADER, CodeProperty1.FullName, "../")
+        sw.Write(HTMLHEADER, celprop.FullName, "../")
         sw.Write(TAGHEAD)
 
         sw.Write(DIVBAR, "../", "")
 
-        sw.Write(DESCRIPTION, CodeProperty1.FullName, "Property", XMLComments.Summary)
+        sw.Write(DESCRIPTION, celprop.FullName, "Property", XMLComments.Summary)
 
         sw.Write(GRAYBAR, "../", "../")
 
@@ -1199,7 +1199,7 @@ Public Class BuildWebComments
         sw.Write(SPANREMARKHDR, "", "")
         sw.Write(TAGDIV)
 
-        sType = CodeProperty1.Type.AsString
+        sType = celprop.Type.AsString
 
 
         sw.Write(TABLEHEADER1, "#" & LITE_BKGRD, "../" & LITE_CORNER)
@@ -1231,15 +1231,15 @@ Public Class BuildWebComments
         Try
             ' A property without a getter, or one whose getter cannot be read, gets no Get row.
             ' The setter below follows the same rule.
-            CodeFunction = CodeProperty1.Getter
+            celAccessor = celprop.Getter
         Catch ex As Exception
-            CodeFunction = Nothing
+            celAccessor = Nothing
         End Try
-        If Not CodeFunction Is Nothing Then
+        If Not celAccessor Is Nothing Then
             m_UniqueID += 1
             ' The accessor page takes the next number, which is used for both its file and the
             ' link below.
-            GenerateCodeFunctionPage(ProjectName, "CWP" & CStr(m_UniqueID) & ".HTM", CodeFunction, AccessorComments, sXMLComment)
+            GenerateCodeFunctionPage(ProjectName, "CWP" & CStr(m_UniqueID) & ".HTM", celAccessor, AccessorComments, sXMLComment)
 
             sw.Write(TABLELINK1)
             sw.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, INDENT)
@@ -1251,14 +1251,14 @@ Public Class BuildWebComments
         End If
         ' set element
         Try
-            CodeFunction = CodeProperty1.Setter
+            celAccessor = celprop.Setter
         Catch ex As Exception
-            CodeFunction = Nothing
+            celAccessor = Nothing
         End Try
-        If Not CodeFunction Is Nothing Then
+        If Not celAccessor Is Nothing Then
             m_UniqueID += 1
 
-            GenerateCodeFunctionPage(ProjectName, "CWP" & CStr(m_UniqueID) & ".HTM", CodeFunction, AccessorComments, sXMLComment)
+            GenerateCodeFunctionPage(ProjectName, "CWP" & CStr(m_UniqueID) & ".HTM", celAccessor, AccessorComments, sXMLComment)
 
             sw.Write(TABLELINK1)
             sw.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, INDENT)
