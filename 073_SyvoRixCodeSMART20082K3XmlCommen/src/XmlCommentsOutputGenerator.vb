@@ -153,7 +153,7 @@ Friend Class XmlCommentsOutputGenerator
             Dim dispXMLComments As Object
             Dim iXMLComments As SyvoRix.CodeSMART2008_2K3.XmlExtender.IVBProjXMLExtender
             Try
-                dispXMLComments = CType(prjX.Extender("XMLComments"), Object)
+                dispXMLComments = prjX.Extender("XMLComments")
                 iXMLComments = CType(dispXMLComments, SyvoRix.CodeSMART2008_2K3.XmlExtender.IVBProjXMLExtender)
             Catch ex As System.Exception
                 iXMLComments = Nothing
@@ -261,7 +261,7 @@ Friend Class XmlCommentsOutputGenerator
 
         m_XMLWriter.WriteStartElement("doc")
         m_XMLWriter.WriteStartElement("assembly")
-        m_XMLWriter.WriteElementString("name", CStr(CType(prjX.Properties.Item("AssemblyName").Value, String)))
+        m_XMLWriter.WriteElementString("name", CType(prjX.Properties.Item("AssemblyName").Value, String))
         m_XMLWriter.WriteEndElement()
 
         m_XMLWriter.WriteStartElement("members")
@@ -717,13 +717,13 @@ Friend Class XmlCommentsOutputGenerator
         If Not cpX Is Nothing Then
             Dim cepX As CodeElements
             Try
-                cepX = CType(cpX.Getter.Parameters, CodeElements)
+                cepX = cpX.Getter.Parameters
             Catch ex As System.Exception
                 cepX = Nothing
             End Try
             If cepX Is Nothing Then
                 Try
-                    cepX = CType(cpX.Setter.Parameters, CodeElements)
+                    cepX = cpX.Setter.Parameters
                 Catch ex As System.Exception
                     cepX = Nothing
                 End Try
