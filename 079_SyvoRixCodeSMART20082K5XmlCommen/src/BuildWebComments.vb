@@ -1790,7 +1790,7 @@ Public Class BuildWebComments
         Dim exc As System.Exception
 
         Try
-            oBrowse = CType(New CyvaTor.CBrowseForFolderExClass, CyvaTor.CBrowseForFolderExClass)
+            oBrowse = New CyvaTor.CBrowseForFolderExClass
 
             With oBrowse
                 .DialogTitle = "Select the report's destination folder"
