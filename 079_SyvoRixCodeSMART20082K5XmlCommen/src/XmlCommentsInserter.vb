@@ -319,8 +319,7 @@ Public Class XmlCommentsInserter
     ''' </summary>
     Private Shared Function GetLineIndentString(ByVal Line As String) As String
 
-        Dim sIndent As String = Line.Substring(0, Line.Length - Line.TrimStart.Length)
-        Return sIndent
+        Return Line.Substring(0, Line.Length - Line.TrimStart.Length)
 
     End Function 'GetLineIndentString
 
@@ -617,7 +616,7 @@ Public Class XmlCommentsInserter
         Dim sUserName, sCurrentDate, sCurrentTime As String
         Dim iIgnoreStart, iIgnoreEnd As Integer
         Dim sMemberScope, sReturnType, sPrompt As String
-        Dim sTempl, sReturn As String
+        Dim sTempl As String
         Dim reX As CyvaTor.CParamParser
         Dim suGen As CyvaTor.CSuppGlobal
         Dim mfcX As CodeFunction
@@ -1000,8 +999,7 @@ Public Class XmlCommentsInserter
 
         reX = Nothing
 
-        sReturn = sTempl
-        Return sReturn
+        Return sTempl
 
     End Function 'ParseTemplate
 
