@@ -320,9 +320,7 @@ Public Class BuildWebComments
             m_prjX = prjX
         End Sub
         Public Overrides Function ToString() As String
-            Dim result As String
-            result = m_prjX.Name
-            Return result
+            Return m_prjX.Name
         End Function
     End Class
 #End Region
