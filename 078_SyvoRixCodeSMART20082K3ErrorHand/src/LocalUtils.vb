@@ -34,11 +34,11 @@ Friend Class LocalUtils
 
     Public Shared Function IsDiezLine(ByVal sLine As String) As Boolean
         Dim bRet As Boolean = False
-        Dim sUpperLine As String = ""
-        sUpperLine = sLine.Trim()
+        Dim sTrimmedLine As String = ""
+        sTrimmedLine = sLine.Trim()
         ' Only the "#line" directive matches, case-sensitively. Lines shorter than five characters
         ' give False.
-        If sUpperLine.Length >= 5 AndAlso sUpperLine.Substring(0, 5).Equals("#line") Then
+        If sTrimmedLine.Length >= 5 AndAlso sTrimmedLine.Substring(0, 5).Equals("#line") Then
             bRet = True
         End If
         Return bRet
@@ -74,26 +74,26 @@ Friend Class LocalUtils
 
     ' function get very first line of code in function it can be first line of function
     Public Shared Function GetFirstVbCodeLine(ByVal cfX As EnvDTE.CodeFunction, ByRef epX As EnvDTE.EditPoint) As Utils.LineInfo
-        Dim LineStream As New Utils.LineInfo
+        Dim liX As New Utils.LineInfo
 
         Dim sLine As String = ""
-        Dim sTmp As String = ""
+        Dim sCode As String = ""
         ' epX is passed ByRef and is left on the returned line, so the caller sees the new
         ' position.
         epX.MoveToLineAndOffset(cfX.GetStartPoint(vsCMPart.vsCMPartBody).Line, 1)
         ' get the very first line in function code 
         Do While epX.Line < cfX.GetEndPoint(vsCMPart.vsCMPartBody).Line
             sLine = epX.GetText(epX.LineLength)
-            sTmp = Utils.GetLineWithoutComment(sLine).PureCodeLine.Trim()
-            If sTmp.Length > 0 Then
+            sCode = Utils.GetLineWithoutComment(sLine).PureCodeLine.Trim()
+            If sCode.Length > 0 Then
                 Exit Do
             End If
             epX.LineDown()
         Loop
-        LineStream.OriginalLine = sLine
-        LineStream.PureCodeLine = sTmp
-        LineStream.LineNumber = epX.Line
-        GetFirstVbCodeLine = LineStream
+        liX.OriginalLine = sLine
+        liX.PureCodeLine = sCode
+        liX.LineNumber = epX.Line
+        GetFirstVbCodeLine = liX
     End Function
 
     ''' <summary>
