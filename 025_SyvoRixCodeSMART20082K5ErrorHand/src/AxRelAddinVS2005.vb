@@ -308,14 +308,14 @@ Public Class ErrorHandling
         cStatTxt.Init(dteMain)
         cStatTxt.SetText("Loading the Enclose Each Line in Specific 'Try...Catch' subsystem...")
 
-        Dim i As AxCsEHNet2K5.CEH
-        i = New AxCsEHNet2K5.CEH
+        Dim oEH As AxCsEHNet2K5.CEH
+        oEH = New AxCsEHNet2K5.CEH
         ' Each command builds its own CEH, uses it once and shuts it down, so no state carries
         ' over between commands.
-        i.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
-        i.EncloseEachLineInTryCatch(ShowDialog)
-        i.Shutdown()
-        i = Nothing
+        oEH.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
+        oEH.EncloseEachLineInTryCatch(ShowDialog)
+        oEH.Shutdown()
+        oEH = Nothing
         cStatTxt = Nothing
 
     End Sub
@@ -342,101 +342,101 @@ Public Class ErrorHandling
         cStatTxt.Init(dteMain)
         cStatTxt.SetText("Loading the Enclose Selection in Specific 'Try...Catch' subsystem...")
 
-        Dim i As AxCsEHNet2K5.CEH
-        i = New AxCsEHNet2K5.CEH
-        i.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
-        i.EncloseSelectionInTryCatchEx(ShowDialog)
-        i.Shutdown()
-        i = Nothing
+        Dim oEH As AxCsEHNet2K5.CEH
+        oEH = New AxCsEHNet2K5.CEH
+        oEH.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
+        oEH.EncloseSelectionInTryCatchEx(ShowDialog)
+        oEH.Shutdown()
+        oEH = Nothing
         cStatTxt = Nothing
 
     End Sub
 
     Public Sub InsertLineNumbers()
 
-        Dim i As AxCsEHNet2K5.CEH
+        Dim oEH As AxCsEHNet2K5.CEH
 
-        i = New AxCsEHNet2K5.CEH
+        oEH = New AxCsEHNet2K5.CEH
 
-        i.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
-        i.Shutdown()
-        i = Nothing
+        oEH.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
+        oEH.Shutdown()
+        oEH = Nothing
 
     End Sub
 
     Public Sub InsertLineNumbersUnattended()
 
-        Dim i As AxCsEHNet2K5.CEH
+        Dim oEH As AxCsEHNet2K5.CEH
 
-        i = New AxCsEHNet2K5.CEH
+        oEH = New AxCsEHNet2K5.CEH
 
-        i.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
+        oEH.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
         ' The unattended variants pass 1 where the dialog-driven InsertCustomCode passes 0.
-        i.InsertLNUnattended(1)
-        i.Shutdown()
-        i = Nothing
+        oEH.InsertLNUnattended(1)
+        oEH.Shutdown()
+        oEH = Nothing
 
     End Sub
 
     Public Sub RemoveLineNumbers()
 
-        Dim i As AxCsEHNet2K5.CEH
+        Dim oEH As AxCsEHNet2K5.CEH
 
-        i = New AxCsEHNet2K5.CEH
+        oEH = New AxCsEHNet2K5.CEH
 
-        i.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
-        i.Shutdown()
-        i = Nothing
+        oEH.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
+        oEH.Shutdown()
+        oEH = Nothing
 
     End Sub
 
     Public Sub RemoveLineNumbersUnattended()
 
-        Dim i As AxCsEHNet2K5.CEH
+        Dim oEH As AxCsEHNet2K5.CEH
 
-        i = New AxCsEHNet2K5.CEH
+        oEH = New AxCsEHNet2K5.CEH
 
-        i.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
-        i.RemoveLNUnattended(1)
-        i.Shutdown()
-        i = Nothing
+        oEH.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
+        oEH.RemoveLNUnattended(1)
+        oEH.Shutdown()
+        oEH = Nothing
 
     End Sub
 
     Public Sub InsertCustomCode(Optional ByVal NodeKey As String = "")
 
-        Dim i As AxCsEHNet2K5.CEH = New AxCsEHNet2K5.CEH
+        Dim oEH As AxCsEHNet2K5.CEH = New AxCsEHNet2K5.CEH
         Dim StatusBarText As CyvaTor.CEnvStatusBar = New CyvaTor.CEnvStatusBar
 
         StatusBarText.Init(dteMain)
         StatusBarText.SetText("Loading the Iterative Code Inserter subsystem...")
 
-        i.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
-        i.InsertCC(0, NodeKey)
-        i.Shutdown()
-        i = Nothing
+        oEH.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
+        oEH.InsertCC(0, NodeKey)
+        oEH.Shutdown()
+        oEH = Nothing
         StatusBarText = Nothing
 
     End Sub
 
     Public Sub RemoveCustomCode()
 
-        Dim i As AxCsEHNet2K5.CEH = New AxCsEHNet2K5.CEH
+        Dim oEH As AxCsEHNet2K5.CEH = New AxCsEHNet2K5.CEH
 
-        i.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
-        i.RemoveCC()
-        i.Shutdown()
-        i = Nothing
+        oEH.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
+        oEH.RemoveCC()
+        oEH.Shutdown()
+        oEH = Nothing
 
     End Sub
 
     Public Sub InsertTracing()
         Try
-            Dim i As AxCsEHNet2K5.CEH = New AxCsEHNet2K5.CEH
-            i.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
-            i.InsertTracing()
-            i.Shutdown()
-            i = Nothing
+            Dim oEH As AxCsEHNet2K5.CEH = New AxCsEHNet2K5.CEH
+            oEH.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
+            oEH.InsertTracing()
+            oEH.Shutdown()
+            oEH = Nothing
 
         Catch ex As Utility.SyvoRixException
             Throw
@@ -449,11 +449,11 @@ Public Class ErrorHandling
 
     Public Sub RemoveTracing()
         Try
-            Dim i As AxCsEHNet2K5.CEH = New AxCsEHNet2K5.CEH
-            i.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
-            i.RemoveTracing()
-            i.Shutdown()
-            i = Nothing
+            Dim oEH As AxCsEHNet2K5.CEH = New AxCsEHNet2K5.CEH
+            oEH.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
+            oEH.RemoveTracing()
+            oEH.Shutdown()
+            oEH = Nothing
 
         Catch ex As SyvoRix.CodeSMART2008_2K5.Utility.SyvoRixException
             Throw
@@ -470,11 +470,11 @@ Public Class ErrorHandling
         oStatTxt.Init(dteMain)
         oStatTxt.SetText("Loading the 'Try...Catch' Templates Manager...")
 
-        Dim i As AxCsEHNet2K5.CEH = New AxCsEHNet2K5.CEH
-        i.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
-        i.ShowTryCatchManager()
-        i.Shutdown()
-        i = Nothing
+        Dim oEH As AxCsEHNet2K5.CEH = New AxCsEHNet2K5.CEH
+        oEH.Init(dteMain, addinMain, oAppSettings_HKCU, oAppSettings_HKLM, oDbServer.gDbCode, oDbServer.gDbTeam)
+        oEH.ShowTryCatchManager()
+        oEH.Shutdown()
+        oEH = Nothing
         oStatTxt = Nothing
 
     End Sub
