@@ -298,7 +298,7 @@ Public Class ErrorHandling
         If Not IsProjectOpen(dteMain) Then Exit Sub
 
         'Check for active IDE window
-        If oWindowHandler.ActiveEditorWindowType <> 0 Then
+        If oWindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             StdNoDocActiveMessage()
             Exit Sub
         End If
@@ -332,7 +332,7 @@ Public Class ErrorHandling
         If Not IsProjectOpen(dteMain) Then Exit Sub
 
         'Check for active IDE window
-        If oWindowHandler.ActiveEditorWindowType <> 0 Then
+        If oWindowHandler.ActiveEditorWindowType <> ActiveEditorWindowTypeEnum.wtTextDocument Then
             StdNoDocActiveMessage()
             Exit Sub
         End If
