@@ -204,12 +204,10 @@ Friend Class CsFunctionPoints
 
     Public Shared Function GetStartPoint(ByVal cfX As EnvDTE.CodeFunction) As EnvDTE.EditPoint
         Dim strTemp As String = ""
-        Dim epTemp As EnvDTE.EditPoint
         Dim StartPoint As EnvDTE.EditPoint = Nothing
         ' Any element whose Kind is not vsCMElementFunction gives Nothing.
         If cfX.Kind = vsCMElement.vsCMElementFunction Then
-            epTemp = cfX.GetStartPoint(vsCMPart.vsCMPartBody).CreateEditPoint()
-            StartPoint = epTemp
+            StartPoint = cfX.GetStartPoint(vsCMPart.vsCMPartBody).CreateEditPoint()
         End If
 
         Return StartPoint
@@ -219,12 +217,10 @@ Friend Class CsFunctionPoints
     Public Shared Function GetEndPoint(ByVal cfX As EnvDTE.CodeFunction) As EnvDTE.EditPoint
 
         Dim strTemp As String = ""
-        Dim epTemp As EnvDTE.EditPoint
         Dim EndPoint As EnvDTE.EditPoint = Nothing
 
         If cfX.Kind = vsCMElement.vsCMElementFunction Then
-            epTemp = cfX.GetEndPoint(vsCMPart.vsCMPartBody).CreateEditPoint()
-            EndPoint = epTemp
+            EndPoint = cfX.GetEndPoint(vsCMPart.vsCMPartBody).CreateEditPoint()
         End If
 
         Return EndPoint
