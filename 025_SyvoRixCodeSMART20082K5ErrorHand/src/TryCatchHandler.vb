@@ -966,14 +966,14 @@ Public Class TryCatchHandler
 
   Public Sub InsertHandler(ByVal ceX As CodeElement, ByVal sHandler As String, ByVal sLanguage As String)
     Dim bAccessor As Boolean
-    Dim tdX As Document = Nothing
+    Dim dX As Document = Nothing
     Dim epStart, epStop As EditPoint
     Dim lInsertionLine As Integer
     Dim clsUtility As CyvaTor.CSuppGlobal
     Dim undoContext As CyvaTor.CUndoContext
     Dim TextSel As TextSelection = Nothing
     Dim HandlerHeader As String
-    Dim tcX As CodeFunction
+    Dim cfX As CodeFunction
     Dim cpX As CodeProperty
 
     ' First set the language.
@@ -998,19 +998,19 @@ Public Class TryCatchHandler
     If ceX Is Nothing Then
       ' This is a direct call by the user so: insert at the caret position.
       Try
-        tdX = Me.m_dteMain.ActiveDocument
+        dX = Me.m_dteMain.ActiveDocument
       Catch
       End Try
-      If tdX Is Nothing Then
+      If dX Is Nothing Then
         Exit Sub
       End If
 
-      If IdeSupport.InsureDocumentIsModifiable(Me.m_dteMain, tdX) = False Then
+      If IdeSupport.InsureDocumentIsModifiable(Me.m_dteMain, dX) = False Then
         Exit Sub
       End If
 
       Try
-        TextSel = DirectCast(tdX.Selection, TextSelection)
+        TextSel = DirectCast(dX.Selection, TextSelection)
       Catch
       End Try
       If TextSel Is Nothing Then
@@ -1018,7 +1018,7 @@ Public Class TryCatchHandler
       End If
 
       clsUtility = New CyvaTor.CSuppGlobal
-      ceX = clsUtility.CEFP(tdX, TextSel.ActivePoint, CyvaTor.CEFP_MaxDepth.depthFields)
+      ceX = clsUtility.CEFP(dX, TextSel.ActivePoint, CyvaTor.CEFP_MaxDepth.depthFields)
 
       If ceX Is Nothing Then
         Exit Sub
@@ -1040,8 +1040,8 @@ Public Class TryCatchHandler
       ' any other kind makes DirectCast throw, which leaves bAccessor False.
       If ceX.Kind = vsCMElement.vsCMElementFunction Then
         ' Check to see if it's an property accessor.
-        tcX = DirectCast(ceX, CodeFunction)
-        cpX = DirectCast(tcX.Parent, CodeProperty)
+        cfX = DirectCast(ceX, CodeFunction)
+        cpX = DirectCast(cfX.Parent, CodeProperty)
         bAccessor = (cpX Is Nothing = False)
       End If
     Catch
