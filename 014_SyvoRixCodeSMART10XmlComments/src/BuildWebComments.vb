@@ -905,13 +905,13 @@ Public Class BuildWebComments
         'If this is a class, check if it implements any interfaces.
         If celttype.Kind = EnvDTE.vsCMElement.vsCMElementClass Then
             Dim sIFList As String = ""
-            Dim xl As EnvDTE.CodeClass = celttype
+            Dim celclsX As EnvDTE.CodeClass = celttype
 
-            If xl.ImplementedInterfaces.Count > 0 Then
+            If celclsX.ImplementedInterfaces.Count > 0 Then
                 sIFList = ""
-                For Each xII As EnvDTE.CodeInterface In xl.ImplementedInterfaces
+                For Each celintX As EnvDTE.CodeInterface In celclsX.ImplementedInterfaces
                     ' This builds a comma list, e.g. "IDisposable, ICloneable".
-                    sIFList &= IIf(sIFList.Length > 0, ", ", "") & xII.Name
+                    sIFList &= IIf(sIFList.Length > 0, ", ", "") & celintX.Name
                 Next
 
                 If sIFList IsNot Nothing Then
