@@ -1057,14 +1057,14 @@ Public Class BuildWebComments
         strm.Write(TAGTABLE)
 
         'Print the return value data, if any
-        Dim lReturnValue As String = f.Type.AsString
+        Dim sReturnType As String = f.Type.AsString
         strm.Write(TABLEHEADER1, "#" & LITE_BKGRD, "../graycorner.jpg")
         strm.Write(TABLEHEADERCOL, LITE_LABEL, "", "Return")
         strm.Write(TABLEHEADERCOL, LITE_LABEL, "", "Description")
         strm.Write(TABLELINK2)
         strm.Write(TABLELINK1)
         strm.Write(TABLELINKCOL, LITE_DESC)
-        strm.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, lReturnValue)
+        strm.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, sReturnType)
         strm.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, XMLComments.Returns)
         strm.Write(TABLELINK2)
         strm.Write(TAGTABLE)
@@ -1178,7 +1178,7 @@ Public Class BuildWebComments
         strm.Write(TAGDIV)
 
         'Print return value data
-        Dim lReturnValue As String = propX.Type.AsString
+        Dim sReturnType As String = propX.Type.AsString
         strm.Write(TABLEHEADER1, "#" & LITE_BKGRD, "../graycorner.jpg")
         strm.Write(TABLEHEADERCOL, LITE_LABEL, "width=206", "Type")
         strm.Write(TABLEHEADERCOL, LITE_LABEL, "", "Description")
@@ -1186,7 +1186,7 @@ Public Class BuildWebComments
 
         strm.Write(TABLELINK1)
         strm.Write(TABLELINKCOL, LITE_DESC)
-        strm.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, lReturnValue)
+        strm.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, sReturnType)
         strm.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, "")
         strm.Write(TABLELINK2)
         strm.Write(TAGTABLE)
@@ -1314,7 +1314,7 @@ Public Class BuildWebComments
         strm.Write(TAGDIV)
 
         'Print return value data
-        Dim lReturnValue As String = varX.Type.AsString
+        Dim sReturnType As String = varX.Type.AsString
         strm.Write(TABLEHEADER1, "#" & LITE_BKGRD, "../graycorner.jpg")
         strm.Write(TABLEHEADERCOL, LITE_LABEL, "width=206", "Type")
         strm.Write(TABLEHEADERCOL, LITE_LABEL, "", "Description")
@@ -1322,7 +1322,7 @@ Public Class BuildWebComments
 
         strm.Write(TABLELINK1)
         strm.Write(TABLELINKCOL, LITE_DESC)
-        strm.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, lReturnValue)
+        strm.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, sReturnType)
         strm.Write(TABLEHEADERCOL, LITE_DESC, VALIGN_TOP, "")
         strm.Write(TABLELINK2)
 
