@@ -1071,7 +1071,7 @@ Public Class BuildWebComments
 
         'Print overloaded functions, if any
         Dim lc As Integer                           'Count of other functions, if any
-        Dim ef As EnvDTE.CodeElement
+        Dim celother As EnvDTE.CodeElement
         Dim fx As EnvDTE.CodeFunction
         Dim sOverloadedMembers As String = ""
 
@@ -1089,10 +1089,10 @@ Public Class BuildWebComments
             'Print other overload members
             sOtherOverloads = ""
             sOverloadedMembers = ""
-            For Each ef In f.Overloads
+            For Each celother In f.Overloads
                 sPrototype = ""
                 Try
-                    fx = ef
+                    fx = celother
                     ' An entry that is the same object as f is skipped, so the function is not
                     ' listed among its own overloads.
                     If fx IsNot f Then
