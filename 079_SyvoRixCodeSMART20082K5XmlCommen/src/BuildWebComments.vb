@@ -1470,10 +1470,10 @@ Public Class BuildWebComments
 
     Private Function GetXMLCommentForCodeElement(ByVal celX As CodeElement) As String
         Dim sXMLComment As String = ""
-        Dim clsSmart As CodeClass
-        Dim clsSm As CodeEnum
-        Dim clsSX As CodeInterface
-        Dim clsSc As CodeStruct
+        Dim classX As CodeClass
+        Dim enumX As CodeEnum
+        Dim ifaceX As CodeInterface
+        Dim structX As CodeStruct
         Dim celfunc As CodeFunction
         Dim cProp As CodeProperty
         Dim celVar As CodeVariable
@@ -1487,29 +1487,29 @@ Public Class BuildWebComments
                 Select Case celX.Kind
                     Case vsCMElement.vsCMElementClass
                         Try
-                            clsSmart = celX
-                            sXMLComment = clsSmart.DocComment
+                            classX = celX
+                            sXMLComment = classX.DocComment
                         Catch
                             sXMLComment = ""
                         End Try
                     Case vsCMElement.vsCMElementEnum
                         Try
-                            clsSm = celX
-                            sXMLComment = clsSm.DocComment
+                            enumX = celX
+                            sXMLComment = enumX.DocComment
                         Catch
                             sXMLComment = ""
                         End Try
                     Case vsCMElement.vsCMElementInterface
                         Try
-                            clsSX = celX
-                            sXMLComment = clsSX.DocComment
+                            ifaceX = celX
+                            sXMLComment = ifaceX.DocComment
                         Catch
                             sXMLComment = ""
                         End Try
                     Case vsCMElement.vsCMElementStruct
                         Try
-                            clsSc = celX
-                            sXMLComment = clsSc.DocComment
+                            structX = celX
+                            sXMLComment = structX.DocComment
                         Catch
                             sXMLComment = ""
                         End Try
