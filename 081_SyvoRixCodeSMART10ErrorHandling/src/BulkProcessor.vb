@@ -1938,8 +1938,8 @@ BailVB:
             If cfX.Language = EnvDTE.CodeModelLanguageConstants.vsCMLanguageCSharp _
                 And (cfX.FunctionKind = vsCMFunction.vsCMFunctionPropertyGet _
                     Or cfX.FunctionKind = vsCMFunction.vsCMFunctionPropertySet) Then
-                Dim oSetterOrGetter As EnvDTE.CodeProperty = cfX.Parent
-                Dim oMember As EnvDTE.CodeElements = oSetterOrGetter.Parent.Members
+                Dim cpParent As EnvDTE.CodeProperty = cfX.Parent
+                Dim ceMembers As EnvDTE.CodeElements = cpParent.Parent.Members
             End If
         End If
     End Sub
