@@ -580,11 +580,11 @@ Dim m_bOperationStopped As Boolean
                     m_oStatus.Clear()
 
                 Case 3, 6
-                    Dim oScopeName As String
+                    Dim sScopeName As String
                     If scope = 6 Then
-                        oScopeName = "solution folder"
+                        sScopeName = "solution folder"
                     Else
-                        oScopeName = "project"
+                        sScopeName = "project"
                     End If
 
                     ' Get the current project item. If this returns successful then we
@@ -631,11 +631,11 @@ Dim m_bOperationStopped As Boolean
                         ' create a new undo context
                         undoContext = New DraraRen.CUndoContext
                         undoContext.Init(m_dteMain)
-                        undoContext.OpenContext("Insert try..catch member blocks (entire " & oScopeName & ")")
+                        undoContext.OpenContext("Insert try..catch member blocks (entire " & sScopeName & ")")
 
                         ' write current project name
                         m_owPane.AddTitle("Insert try..catch member blocks in scope: current " & _
-                            oScopeName)
+                            sScopeName)
 
                         'define the processor instance
                         Try
@@ -1028,11 +1028,11 @@ Dim m_bOperationStopped As Boolean
 
                 Case 3, 6
 
-                    Dim oScopeName As String
+                    Dim sScopeName As String
                     If scope = 6 Then
-                        oScopeName = "solution folder"
+                        sScopeName = "solution folder"
                     Else
-                        oScopeName = "project"
+                        sScopeName = "project"
                     End If
 
                     ' Get the current project item. If this returns successful then we
@@ -1074,11 +1074,11 @@ Dim m_bOperationStopped As Boolean
                         ' create a new undo context
                         undoContext = New DraraRen.CUndoContext
                         undoContext.Init(m_dteMain)
-                        undoContext.OpenContext("Remove try..catch member blocks (entire " & oScopeName & ")")
+                        undoContext.OpenContext("Remove try..catch member blocks (entire " & sScopeName & ")")
 
                         ' write current project name
                         m_owPane.AddTitle("Remove try..catch member blocks from scope: current " & _
-                            oScopeName)
+                            sScopeName)
 
                         ' get the file elements for current procedure scope & set up the
                         ' status bar
@@ -1291,7 +1291,7 @@ Dim m_bOperationStopped As Boolean
             Exit Sub
         End If
 
-        Dim oName As String = ""
+        Dim sProjItemName As String = ""
         Dim cdElColl As EnvDTE.CodeElements = Nothing
 
         Dim iNumElements As Integer
@@ -1319,7 +1319,7 @@ Dim m_bOperationStopped As Boolean
                 Exit Sub
             End If
 
-            oName = m_oSupp.GetStatusName(piX)
+            sProjItemName = m_oSupp.GetStatusName(piX)
 
             Dim tdX As TextDocument = Nothing
             bDocOpenedBySTS = False
@@ -1400,7 +1400,7 @@ Dim m_bOperationStopped As Boolean
                 End If
 
                 If Not NoStatusToPane Then
-                    m_owPane.AddLine("Inserted try..catch member blocks in: " & oName, True)
+                    m_owPane.AddLine("Inserted try..catch member blocks in: " & sProjItemName, True)
                 End If
 
 
@@ -1617,8 +1617,8 @@ Dim m_bOperationStopped As Boolean
             Optional ByVal ShouldSmartFormat As Boolean = False, _
             Optional ByVal ChangeSchemeIfNeeded As Boolean = False)
 
-        Dim oHeader As String = ""
-        Dim oFooter As String = ""
+        Dim sHeader As String = ""
+        Dim sFooter As String = ""
 
         If cfX Is Nothing Then
             Exit Sub
@@ -1662,10 +1662,10 @@ Dim m_bOperationStopped As Boolean
         If tcScheme.Name.Equals("Skip") Then GoTo BailVB
 
         ' build try..catch code to be inserted
-        oHeader = TCCode_ParseAndEventuallyEncloseWithinMarkers( _
+        sHeader = TCCode_ParseAndEventuallyEncloseWithinMarkers( _
                 tcScheme.Header, cfX, _
                 S_VB_EHH_BEGIN, S_VB_EHH_END)
-        oFooter = TCCode_ParseAndEventuallyEncloseWithinMarkers( _
+        sFooter = TCCode_ParseAndEventuallyEncloseWithinMarkers( _
                 tcScheme.Footer, cfX, _
                 S_VB_EHF_BEGIN, S_VB_EHF_END)
 
@@ -1773,7 +1773,7 @@ Dim m_bOperationStopped As Boolean
             ' above End Get, End Set or the body's closing line. Doing it before the header keeps
             ' epStart on the line it was computed for.
             .StartOfLine()
-            .Insert(oFooter)
+            .Insert(sFooter)
             If Not m_bDocumentModified Then
                 m_bDocumentModified = True
             End If
@@ -1786,7 +1786,7 @@ Dim m_bOperationStopped As Boolean
         ' next place the header
         With epStart
             .StartOfLine()
-            .Insert(oHeader)
+            .Insert(sHeader)
             ' format the function code
             If ShouldSmartFormat Then
                 Try
@@ -1815,8 +1815,8 @@ BailVB:
             Optional ByVal OnlyIfEventHandler As Boolean = False, _
             Optional ByVal ChangeSchemeIfNeeded As Boolean = False)
 
-        Dim oHeader As String = ""
-        Dim oFooter As String = ""
+        Dim sHeader As String = ""
+        Dim sFooter As String = ""
 
 
         Dim epOpenBrace As EnvDTE.EditPoint
@@ -1845,9 +1845,9 @@ BailVB:
                 ' check for Skip scheme
                 If tcScheme.Name.Equals("Skip") Then Exit Sub
 
-                oHeader = TCCode_ParseAndEventuallyEncloseWithinMarkers(tcScheme.Header, cfX, S_CS_EHH_BEGIN, S_CS_EHH_END)
+                sHeader = TCCode_ParseAndEventuallyEncloseWithinMarkers(tcScheme.Header, cfX, S_CS_EHH_BEGIN, S_CS_EHH_END)
 
-                oFooter = TCCode_ParseAndEventuallyEncloseWithinMarkers(tcScheme.Footer, cfX, S_CS_EHF_BEGIN, S_CS_EHF_END)
+                sFooter = TCCode_ParseAndEventuallyEncloseWithinMarkers(tcScheme.Footer, cfX, S_CS_EHF_BEGIN, S_CS_EHF_END)
 
                 ' remove existing header & footer if necessary
                 ' (not when the existing blocks have already been cleaned up before insertion)
@@ -1868,7 +1868,7 @@ BailVB:
 
 
                 ' insert footer first (as that's the way it's found)
-                epCloseBrace.Insert(oFooter)
+                epCloseBrace.Insert(sFooter)
                 If Not m_bDocumentModified Then
                     m_bDocumentModified = True
                 End If
@@ -1878,7 +1878,7 @@ BailVB:
                 epStart2 = epCloseBrace.CreateEditPoint
 
                 ' next place the header
-                epOpenBrace.Insert(oHeader)
+                epOpenBrace.Insert(sHeader)
 
                 ' format the function code
                 If ShouldSmartFormat = True Then
@@ -1903,15 +1903,15 @@ BailVB:
         ' When bInsertCSComments is False no markers are written, so LookForHeaderAndFooter cannot
         ' find such a block later.
         Dim bWriteMarkers As Boolean = m_Settings.bInsertCSComments
-        Dim oResult As String = m_oParamParser.ParseCodeFunction(sCodeFromTemplate, cfX)
+        Dim sRes As String = m_oParamParser.ParseCodeFunction(sCodeFromTemplate, cfX)
 
         ' Worked example, with markers on and parsed text "Try" + vbCrLf in VB: "'<EhHeader>" +
         ' vbCrLf + "Try" + vbCrLf + "'</EhHeader>" + vbCrLf. With markers off, "Try" becomes "Try"
         ' + vbCrLf, and text that already ends in vbCrLf is left as it is. Both branches end in a
         ' line break, so inserting at the start of a line pushes that line down whole.
         Return _
-        CStr(IIf(bWriteMarkers, sBeginMarker + vbCrLf, "")) + oResult + _
-        CStr(IIf(bWriteMarkers, sEndMarker + vbCrLf, CStr(IIf(oResult.EndsWith(vbCrLf), "", vbCrLf))))
+        CStr(IIf(bWriteMarkers, sBeginMarker + vbCrLf, "")) + sRes + _
+        CStr(IIf(bWriteMarkers, sEndMarker + vbCrLf, CStr(IIf(sRes.EndsWith(vbCrLf), "", vbCrLf))))
 
     End Function
 
@@ -2211,7 +2211,7 @@ NothinThere:
             Exit Sub
         End If
 
-        Dim oName As String = ""
+        Dim sProjItemName As String = ""
         Dim cdElColl As EnvDTE.CodeElements = Nothing
 
         Dim iNumElements As Integer
@@ -2241,7 +2241,7 @@ NothinThere:
                 Exit Sub
             End If
 
-            oName = m_oSupp.GetStatusName(piX)
+            sProjItemName = m_oSupp.GetStatusName(piX)
 
             Dim oWindow As EnvDTE.Window = Nothing
 
@@ -2303,7 +2303,7 @@ NothinThere:
                 ' The Output pane line is written only when DisplayStatusBar is True and
                 ' NoStatusToPane is False.
                 If DisplayStatusBar And Not NoStatusToPane Then
-                    m_owPane.AddLine("Removed try..catch member blocks from: " & oName, True)
+                    m_owPane.AddLine("Removed try..catch member blocks from: " & sProjItemName, True)
                 End If
 
             End If
