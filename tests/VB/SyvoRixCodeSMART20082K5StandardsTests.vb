@@ -30,7 +30,7 @@ Public Class SyvoRixCodeSMART20082K5StandardsTests
     ''' <summary>The renamer's call: a name body made from the caption, the control's type name, the file type.</summary>
     Private Function StdControlName(ByVal sNameBody As String, ByVal oControl As Object) As String
         Dim oNameBuilder As New NameBuilder(Nothing, Nothing, Nothing, Nothing, m_oDbServer, m_oWorkspace)
-        Return oNameBuilder.GetStdControlName(sNameBody, TypeDescriptor.GetClassName(oControl), CType(1, CyvaTor.EFileType)).Trim
+        Return oNameBuilder.GetStdControlName(sNameBody, TypeDescriptor.GetClassName(oControl), CyvaTor.EFileType.EFile_Basic).Trim
     End Function
 
     <Fact>
