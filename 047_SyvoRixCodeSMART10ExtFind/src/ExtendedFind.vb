@@ -294,10 +294,8 @@ Public Class ExtendedFind
         End If
 
         If Not m_oExtFindCOM Is Nothing Then
-            Dim K As Integer
             ' This reads the same setting the constructor reads and WindowActivated writes.
-            K = CInt(m_oAppSettings_HKCU.GetSetting(S_FIND_REG_KEY, "P2", 1))
-            If K = ePanes.P2 Then
+            If CInt(m_oAppSettings_HKCU.GetSetting(S_FIND_REG_KEY, "P2", 1)) = ePanes.P2 Then
                 Me.ShowResults(ePanes.P2, False)
             Else
                 Me.ShowResults(ePanes.P1, False)
