@@ -277,20 +277,20 @@ Public Class ExtendedFind
             Case Control.ResultPane_GrouByBox.ToString()
                 m_oExtFindCOM.ExecuteCommand(CInt(EExtFindCommands.GroupByBox), iPaneID)
             Case Control.ResultPane_GroupByField.ToString()
-                Dim Temp As String = ResultPanes.GroupByFieldTag
+                Dim sGroupByFieldTag As String = ResultPanes.GroupByFieldTag
                 Dim eCommand As Integer
                 ' The tag's first letter picks the base, case-insensitively: "C" gives
                 ' GroupByThisField (100), anything else gives RemoveGroup (200). The rest of
                 ' the tag is added as a field index, so "C3" becomes 103 and "R2" becomes 202.
                 ' A tag that is one character long, or whose tail is not numeric, makes CInt
                 ' throw.
-                If Temp.ToUpper().StartsWith("C") Then
+                If sGroupByFieldTag.ToUpper().StartsWith("C") Then
                     eCommand = 100
                 Else
                     eCommand = 200
                 End If
 
-                eCommand += CInt(Temp.Substring(1))
+                eCommand += CInt(sGroupByFieldTag.Substring(1))
                 ' The computed code is not an EExtFindCommands member, so it is passed to
                 ' ExecuteCommand as a raw Integer.
                 m_oExtFindCOM.ExecuteCommand(eCommand, iPaneID)
