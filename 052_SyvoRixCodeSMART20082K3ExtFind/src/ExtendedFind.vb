@@ -285,9 +285,9 @@ Public Class ExtendedFind
                 ' A tag that is one character long, or whose tail is not numeric, makes CInt
                 ' throw.
                 If sGroupByFieldTag.ToUpper().StartsWith("C") Then
-                    eCommand = 100
+                    eCommand = EExtFindCommands.GroupByThisField
                 Else
-                    eCommand = 200
+                    eCommand = EExtFindCommands.RemoveGroup
                 End If
 
                 eCommand += CInt(sGroupByFieldTag.Substring(1))
