@@ -193,10 +193,10 @@ namespace SyvoRix.CodeSMART2008_2K5.ExtFind
         public void Clear()
         {
 
-            // Command 5 (Clear) is sent to pane 1 and then to pane 2. Unlike most other methods,
+            // Clear is sent to pane 1 and then to pane 2. Unlike most other methods,
             // there is no null check, so calling this before CreateWindows throws.
-            m_oExtFindCOM.ExecuteCommand(5, 1);
-            m_oExtFindCOM.ExecuteCommand(5, 2);
+            m_oExtFindCOM.ExecuteCommand((int)EExtFindCommands.Clear, 1);
+            m_oExtFindCOM.ExecuteCommand((int)EExtFindCommands.Clear, 2);
 
         }
 
@@ -515,8 +515,7 @@ namespace SyvoRix.CodeSMART2008_2K5.ExtFind
 
                 case "ResultPane_Hide":
                     {
-                        // The literal 13 here is the same value as EExtFindCommands.Hide.
-                        m_oExtFindCOM.ExecuteCommand(13, iPaneID);
+                        m_oExtFindCOM.ExecuteCommand((int)EExtFindCommands.Hide, iPaneID);
                         break;
                     }
 
