@@ -638,8 +638,8 @@ namespace SyvoRix.CodeSMART2008_2K5.ExtFind
 
         private void m_wndEvents_WindowActivated(EnvDTE.Window GotFocus, EnvDTE.Window LostFocus)
         {
-            string s;
-            string q;
+            string sSection;
+            string sKey;
             object settingValue;
 
             // Only activations of the two result panes update the remembered pane and the stored
@@ -648,18 +648,18 @@ namespace SyvoRix.CodeSMART2008_2K5.ExtFind
             if (GotFocus == m_wndFind2)
             {
                 m_LastActivePaneWindow = 2;
-                s = "ExtendedFindReplace";
-                q = "P2";
+                sSection = "ExtendedFindReplace";
+                sKey = "P2";
                 settingValue = 2;
-                m_oAppSettings_HKCU.SaveSetting(s, q, settingValue);
+                m_oAppSettings_HKCU.SaveSetting(sSection, sKey, settingValue);
             }
             else if (GotFocus == m_wndFind1)
             {
                 m_LastActivePaneWindow = 1;
-                s = "ExtendedFindReplace";
-                q = "P2";
+                sSection = "ExtendedFindReplace";
+                sKey = "P2";
                 settingValue = 1;
-                m_oAppSettings_HKCU.SaveSetting(s, q, settingValue);
+                m_oAppSettings_HKCU.SaveSetting(sSection, sKey, settingValue);
             }
 
         }
