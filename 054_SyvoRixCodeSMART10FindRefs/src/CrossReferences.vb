@@ -289,8 +289,8 @@ Public Class CrossReferences
     End Sub
 
     Private Function GetComponentName() As String
-        Dim dtarget As System.ComponentModel.Design.IDesignerHost
-        Dim coll As System.ComponentModel.IComponent
+        Dim oDesignerHost As System.ComponentModel.Design.IDesignerHost
+        Dim oComponent As System.ComponentModel.IComponent
 
         ' Any failure below leaves the empty name set on the next line, so callers get "" rather
         ' than an exception.
@@ -298,39 +298,39 @@ Public Class CrossReferences
 
         GetComponentName = ""
 
-        dtarget = CType(m_dteMain.ActiveDocument.ActiveWindow.Object, System.ComponentModel.Design.IDesignerHost)
+        oDesignerHost = CType(m_dteMain.ActiveDocument.ActiveWindow.Object, System.ComponentModel.Design.IDesignerHost)
 
-        If (Not dtarget Is Nothing) Then
-            coll = dtarget.RootComponent
+        If (Not oDesignerHost Is Nothing) Then
+            oComponent = oDesignerHost.RootComponent
 
-            If (Not coll Is Nothing) Then GetComponentName = coll.Site.Name
+            If (Not oComponent Is Nothing) Then GetComponentName = oComponent.Site.Name
         End If
     End Function
 
     Private Function GetControlName() As String
-        Dim dtarget As System.ComponentModel.Design.IDesignerHost
-        Dim coll As System.ComponentModel.IComponent
+        Dim oDesignerHost As System.ComponentModel.Design.IDesignerHost
+        Dim oComponent As System.ComponentModel.IComponent
         Dim cSelectionService As System.ComponentModel.Design.ISelectionService
 
         On Error Resume Next
 
         GetControlName = ""
 
-        dtarget = CType(m_dteMain.ActiveDocument.ActiveWindow.Object, System.ComponentModel.Design.IDesignerHost)
+        oDesignerHost = CType(m_dteMain.ActiveDocument.ActiveWindow.Object, System.ComponentModel.Design.IDesignerHost)
 
-        If (Not dtarget Is Nothing) Then
+        If (Not oDesignerHost Is Nothing) Then
             cSelectionService = Nothing
             ' The selection service is looked up by its assembly-qualified type name. If that
             ' lookup returns Nothing, the control name stays empty.
-            cSelectionService = CType(dtarget.GetService(Type.GetType("System.ComponentModel.Design.ISelectionService,System")), System.ComponentModel.Design.ISelectionService)
+            cSelectionService = CType(oDesignerHost.GetService(Type.GetType("System.ComponentModel.Design.ISelectionService,System")), System.ComponentModel.Design.ISelectionService)
 
             If (Not cSelectionService Is Nothing) Then
-                coll = Nothing
+                oComponent = Nothing
                 ' Only the primary selection is used, so with several controls selected just one
                 ' name is reported.
-                coll = CType(cSelectionService.PrimarySelection, System.ComponentModel.IComponent)
+                oComponent = CType(cSelectionService.PrimarySelection, System.ComponentModel.IComponent)
 
-                If (Not coll Is Nothing) Then GetControlName = coll.Site.Name
+                If (Not oComponent Is Nothing) Then GetControlName = oComponent.Site.Name
             End If
         End If
     End Function
