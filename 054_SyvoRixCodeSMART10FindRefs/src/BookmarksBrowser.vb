@@ -261,9 +261,9 @@ Public Class BookmarksBrowser
                 ' empty tag or a non-numeric suffix throws here, and the exception leaves
                 ' HandleCommand.
                 If sField.ToUpper.StartsWith("C") = True Then
-                    nFieldID = 100
+                    nFieldID = EBmkCommands.GroupByThisField
                 Else
-                    nFieldID = 200
+                    nFieldID = EBmkCommands.RemoveGroup
                 End If
                 nFieldID += CInt(sField.Substring(1))
                 ' This passes the computed integer, not an EBmkCommands member, because

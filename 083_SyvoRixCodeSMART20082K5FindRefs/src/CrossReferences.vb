@@ -104,9 +104,9 @@ Public Class CrossReferences
 				Dim sTag As String = ResultPanes.GroupByFieldTag
 
 				If sTag.ToUpper.StartsWith("C") Then
-					cmd = 100
+					cmd = EXRefCommands.GroupByThisField
 				Else
-					cmd = 200
+					cmd = EXRefCommands.RemoveGroup
 				End If
 				' The tag is a letter followed by a column number. "C3" gives 100 + 3 = 103
 				' (group by column 3) and "L3" gives 200 + 3 = 203 (remove that grouping). Any

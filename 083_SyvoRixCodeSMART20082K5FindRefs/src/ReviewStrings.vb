@@ -111,7 +111,7 @@ Public Class ReviewStrings
         ' The tag's first letter (either case) picks the action: "C" adds a grouping (base 100),
         ' anything else removes one (base 200). The remaining characters must parse as the column
         ' ID, or CInt throws. Example: "c3" gives 103, "R3" gives 203.
-        If sResPaneTagGroupBy.ToUpper().StartsWith("C") Then iCommand = 100 Else iCommand = 200
+        If sResPaneTagGroupBy.ToUpper().StartsWith("C") Then iCommand = ERevStrCommands.GroupByThisField Else iCommand = ERevStrCommands.RemoveGroup
         iCommand = iCommand + CInt(sResPaneTagGroupBy.Substring(1))
         m_oRevStrCOM.ExecuteCommand(iCommand) ' 100 + col ID or 200 + col ID
 
