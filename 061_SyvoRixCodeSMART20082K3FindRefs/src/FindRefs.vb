@@ -40,9 +40,9 @@ Public Class ReviewStrings
 			Case "ResultPane_GroupBy" : m_oRevStrCOM.ExecuteCommand(CType(ERevStrCommands.GroupBy, Integer))
 			Case "ResultPane_GrouByBox" : m_oRevStrCOM.ExecuteCommand(CType(ERevStrCommands.GroupByBox, Integer))
 			Case "ResultPane_GroupByField"
-				Dim nGroupBy As String = ResultPanes.GroupByFieldTag, lCmdNum As Integer
+				Dim sGroupByFieldTag As String = ResultPanes.GroupByFieldTag, lCmdNum As Integer
 
-				If nGroupBy.ToUpper.StartsWith("C") Then
+				If sGroupByFieldTag.ToUpper.StartsWith("C") Then
 					lCmdNum = ERevStrCommands.GroupByThisField
 				Else
 					lCmdNum = ERevStrCommands.RemoveGroup
@@ -51,7 +51,7 @@ Public Class ReviewStrings
 				' else removes the grouping), and the rest must be an integer offset. For
 				' example, "C3" sends 100 + 3 = 103 and "R3" sends 200 + 3 = 203. A
 				' one-character tag leaves an empty suffix, and CInt then throws.
-				lCmdNum += CInt(nGroupBy.Substring(1))
+				lCmdNum += CInt(sGroupByFieldTag.Substring(1))
 				Me.m_oRevStrCOM.ExecuteCommand(lCmdNum)
 			Case "ResultPane_Hide" : m_oRevStrCOM.ExecuteCommand(CType(ERevStrCommands.Hide, Integer))
 			Case "ResultPane_LoadFile" : m_oRevStrCOM.ExecuteCommand(CType(ERevStrCommands.LoadFile, Integer))
@@ -271,9 +271,9 @@ Public Class CrossReferences
 			Case "ResultPane_GroupBy" : m_oXRefCOM.ExecuteCommand(CType(EXRefCommands.GroupBy, Integer))
 			Case "ResultPane_GrouByBox" : m_oXRefCOM.ExecuteCommand(CType(EXRefCommands.GroupByBox, Integer))
 			Case "ResultPane_GroupByField"
-				Dim nGroupBy As String = ResultPanes.GroupByFieldTag, lCmdNum As Integer
+				Dim sGroupByFieldTag As String = ResultPanes.GroupByFieldTag, lCmdNum As Integer
 
-				If nGroupBy.ToUpper.StartsWith("C") Then
+				If sGroupByFieldTag.ToUpper.StartsWith("C") Then
 					lCmdNum = EXRefCommands.GroupByThisField
 				Else
 					lCmdNum = EXRefCommands.RemoveGroup
@@ -281,7 +281,7 @@ Public Class CrossReferences
 				' Same tag rule as the strings pane. For example, "c2" becomes 102 and "x2"
 				' becomes 202. Offsets of 100 or more from the grouping base would land in the
 				' remove-group range.
-				lCmdNum += CInt(nGroupBy.Substring(1))
+				lCmdNum += CInt(sGroupByFieldTag.Substring(1))
 				Me.m_oXRefCOM.ExecuteCommand(lCmdNum)
 			Case "ResultPane_Hide" : m_oXRefCOM.ExecuteCommand(CType(EXRefCommands.Hide, Integer))
 			Case "ResultPane_LoadFile" : m_oXRefCOM.ExecuteCommand(CType(EXRefCommands.LoadFile, Integer))

@@ -279,7 +279,7 @@ Public Class BookmarksBrowser
     Public Function HandleCommand(ByVal CmdName As String) As Boolean
 
         Dim _iCommand As Integer
-        Dim _cIndex As String
+        Dim sGroupByFieldTag As String
         Dim _oGlobal As SolvaRen.CSuppGlobal
         Dim _sMsg As String
 
@@ -304,9 +304,9 @@ Public Class BookmarksBrowser
 
             Case "ResultPane_GroupByField"
 
-                _cIndex = ENV.ResultPanes.GroupByFieldTag
+                sGroupByFieldTag = ENV.ResultPanes.GroupByFieldTag
 
-                If _cIndex.ToUpper().StartsWith("C") Then
+                If sGroupByFieldTag.ToUpper().StartsWith("C") Then
                     _iCommand = EBmkCommands.GroupByThisField
                 Else
                     _iCommand = EBmkCommands.RemoveGroup
@@ -314,7 +314,7 @@ Public Class BookmarksBrowser
                 ' The tag's first letter picks the base and the rest is the field index, so
                 ' "C3" sends 103 and any other first letter with 3 sends 203. The text after
                 ' the first character must parse as an integer, or CInt throws.
-                _iCommand += CInt(_cIndex.Substring(1))
+                _iCommand += CInt(sGroupByFieldTag.Substring(1))
 
                 m_oBmkCOM.ExecuteCommand(_iCommand)
 

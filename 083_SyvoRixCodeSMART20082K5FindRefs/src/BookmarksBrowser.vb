@@ -260,10 +260,10 @@ Public Class BookmarksBrowser
 
             Case "ResultPane_GroupByField"  '     Group by this field / Remove this group
                 Dim iCmd As Integer
-                Dim S As String
+                Dim sGroupByFieldTag As String
 
-                S = SyvoRix.CodeSMART2008_2K5.Globals.ResultPanes.GroupByFieldTag
-                If (S.ToUpper.StartsWith("C")) Then
+                sGroupByFieldTag = SyvoRix.CodeSMART2008_2K5.Globals.ResultPanes.GroupByFieldTag
+                If (sGroupByFieldTag.ToUpper.StartsWith("C")) Then
                     iCmd = CInt(EBmkCommands.GroupByThisField)
                 Else
                     iCmd = CInt(EBmkCommands.RemoveGroup)
@@ -272,7 +272,7 @@ Public Class BookmarksBrowser
                 ' (100), any other letter gives RemoveGroup (200). The rest must be an integer and
                 ' is added to the base, so "C3" sends 103 and "x2" sends 202. A tag shorter than
                 ' two characters or with a non-numeric tail throws here.
-                iCmd = iCmd + CInt(S.Substring(1))
+                iCmd = iCmd + CInt(sGroupByFieldTag.Substring(1))
                 m_oBmkCOM.ExecuteCommand(iCmd)
 
             Case "ResultPane_Hide"          '     Hide
