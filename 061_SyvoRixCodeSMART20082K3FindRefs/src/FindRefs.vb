@@ -457,33 +457,33 @@ Public Class CrossReferences
 		' no root component, or a component without a site.
 		On Error Resume Next
 		GetComponentName = ""
-		Dim mcs As System.ComponentModel.Design.IDesignerHost = Nothing
-		mcs = CType(Me.m_dteMain.ActiveDocument.ActiveWindow.Object, System.ComponentModel.Design.IDesignerHost)
-		If Not mcs Is Nothing Then
-			Dim mcsComp As System.ComponentModel.IComponent = Nothing
+		Dim oDesignerHost As System.ComponentModel.Design.IDesignerHost = Nothing
+		oDesignerHost = CType(Me.m_dteMain.ActiveDocument.ActiveWindow.Object, System.ComponentModel.Design.IDesignerHost)
+		If Not oDesignerHost Is Nothing Then
+			Dim oRootComponent As System.ComponentModel.IComponent = Nothing
 
-			mcsComp = mcs.RootComponent
-			If Not mcsComp Is Nothing Then GetComponentName = mcsComp.Site.Name
+			oRootComponent = oDesignerHost.RootComponent
+			If Not oRootComponent Is Nothing Then GetComponentName = oRootComponent.Site.Name
 		End If
 	End Function
 	Private Function GetControlName() As String
 		On Error Resume Next
 		GetControlName = ""
-		Dim mcs As System.ComponentModel.Design.IDesignerHost = Nothing
-		mcs = CType(Me.m_dteMain.ActiveDocument.ActiveWindow.Object, System.ComponentModel.Design.IDesignerHost)
-		If Not mcs Is Nothing Then
-			Dim mcsSelService As System.ComponentModel.Design.ISelectionService = Nothing
+		Dim oDesignerHost As System.ComponentModel.Design.IDesignerHost = Nothing
+		oDesignerHost = CType(Me.m_dteMain.ActiveDocument.ActiveWindow.Object, System.ComponentModel.Design.IDesignerHost)
+		If Not oDesignerHost Is Nothing Then
+			Dim oSelectionService As System.ComponentModel.Design.ISelectionService = Nothing
 
 			' The service type is resolved by name from the System assembly. If it cannot be
 			' resolved, the call fails and the result stays empty.
-			mcsSelService = CType(mcs.GetService(Type.GetType("System.ComponentModel.Design.ISelectionService,System")), System.ComponentModel.Design.ISelectionService)
-			If Not mcsSelService Is Nothing Then
-				Dim mcsCtlComp As System.ComponentModel.IComponent = Nothing
+			oSelectionService = CType(oDesignerHost.GetService(Type.GetType("System.ComponentModel.Design.ISelectionService,System")), System.ComponentModel.Design.ISelectionService)
+			If Not oSelectionService Is Nothing Then
+				Dim oSelectedComponent As System.ComponentModel.IComponent = Nothing
 
 				' A primary selection that is not an IComponent makes the cast fail. The
 				' variable then stays Nothing and the result is the empty string.
-				mcsCtlComp = CType(mcsSelService.PrimarySelection, System.ComponentModel.IComponent)
-				If Not mcsCtlComp Is Nothing Then GetControlName = mcsCtlComp.Site.Name
+				oSelectedComponent = CType(oSelectionService.PrimarySelection, System.ComponentModel.IComponent)
+				If Not oSelectedComponent Is Nothing Then GetControlName = oSelectedComponent.Site.Name
 			End If
 		End If
 	End Function
