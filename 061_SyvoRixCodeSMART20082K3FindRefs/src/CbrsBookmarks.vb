@@ -72,23 +72,23 @@ Friend Class CbrsBookmarks
         ' between sessions.
         cbMain = CType(dteMain.CommandBars, CommandBars).Add("Bookmarks CommandBar", MsoBarPosition.msoBarPopup, , True)
         If Not (cbMain Is Nothing) Then
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSelect, cbeSelect, "Bro&wse In Code", "Bro&wse In Code", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSelect, cbeSelect, "Bro&wse In Code", "Bro&wse In Code", Globals.EResImage.eciNone, MsoButtonStyle.msoButtonCaption, False, "", 0, "")
             Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcNew, cbeNew, "&New Find Bookmarks...", "&New Find Bookmarks", CType(263, Globals.EResImage), MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcLoadFile, cbeLoadFile, "&Load File", "&Load File", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSaveFile, cbeSaveFile, "Save &As...", "Save &As...", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcLoadFile, cbeLoadFile, "&Load File", "&Load File", Globals.EResImage.eciNone, MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSaveFile, cbeSaveFile, "Save &As...", "Save &As...", Globals.EResImage.eciNone, MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
             cbcSaveFile.FaceId = 3
 
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcRefresh, cbeRefresh, "&Refresh", "&Refresh", CType(251, Globals.EResImage), MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcClear, cbeClear, "&Clear Results", "&Clear Results", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcPrint, cbePrint, "&Print", "&Print", CType(252, Globals.EResImage), MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcRefresh, cbeRefresh, "&Refresh", "&Refresh", Globals.EResImage.eciRefresh, MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcClear, cbeClear, "&Clear Results", "&Clear Results", Globals.EResImage.eciNone, MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcPrint, cbePrint, "&Print", "&Print", Globals.EResImage.eciPrint, MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
 
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByThisFiled, cbeGroupByThisFiled, "&Group By This Field", "&Group By This Field", CType(262, Globals.EResImage), MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByBox, cbeGroupByBox, "Group &By Box", "Group &By Box", CType(254, Globals.EResImage), MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByThisFiled, cbeGroupByThisFiled, "&Group By This Field", "&Group By This Field", Globals.EResImage.eciGroupByThisField, MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByBox, cbeGroupByBox, "Group &By Box", "Group &By Box", Globals.EResImage.eciGroupByBox, MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
 
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcShowFields, cbeShowFields, "Show &Fields...", "Show &Fields...", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, True, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupBy, cbeGroupBy, "Gr&oup By...", "Gr&oup By...", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSort, cbeSort, "Sor&t By...", "Sor&t By...", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcHide, cbeHide, "&Hide", "&Hide", CType(-1, Globals.EResImage), MsoButtonStyle.msoButtonCaption, True, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcShowFields, cbeShowFields, "Show &Fields...", "Show &Fields...", Globals.EResImage.eciNone, MsoButtonStyle.msoButtonCaption, True, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupBy, cbeGroupBy, "Gr&oup By...", "Gr&oup By...", Globals.EResImage.eciNone, MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSort, cbeSort, "Sor&t By...", "Sor&t By...", Globals.EResImage.eciNone, MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+            Globals.CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcHide, cbeHide, "&Hide", "&Hide", Globals.EResImage.eciNone, MsoButtonStyle.msoButtonCaption, True, "", 0, "")
         End If
     End Sub
 

@@ -85,22 +85,22 @@ Friend Class CbrsReviewStrings
       ' sessions.
       cbMain = CType(CType(dteMain.CommandBars, CommandBars).Add("Strings Review CommandBar", MsoBarPosition.msoBarPopup, Type.Missing, True), CommandBar)
       If (Not cbMain Is Nothing) Then
-        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSelect, cbeSelect, "Bro&wse In Code", "Bro&wse In Code", CType(-1, EResImage), MsoButtonStyle.msoButtonCaption, True, "", 0, "")
+        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSelect, cbeSelect, "Bro&wse In Code", "Bro&wse In Code", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, True, "", 0, "")
         CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcNew, cbeNew, "&New Search", "&New Search", EResImage.eciReviewStrings, MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
-        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcLoadFile, cbeLoadFile, "&Load File", "&Load File", CType(-1, EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSaveFile, cbeSaveFile, "Save &As...", "Save &As...", CType(-1, EResImage), MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
+        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcLoadFile, cbeLoadFile, "&Load File", "&Load File", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSaveFile, cbeSaveFile, "Save &As...", "Save &As...", EResImage.eciNone, MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
         ' Must stay after the helper call above. Before that call cbcSaveFile is still Nothing, as
         ' it is for every button on the first Create.
         cbcSaveFile.FaceId = 3
         CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcRefresh, cbeRefresh, "&Refresh", "&Refresh", EResImage.eciRefresh, MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
-        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcClear, cbeClear, "&Clear Results", "&Clear Results", CType(-1, EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcClear, cbeClear, "&Clear Results", "&Clear Results", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, False, "", 0, "")
         CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcPrint, cbePrint, "&Print", "&Print", EResImage.eciPrint, MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
         CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByThisFiled, cbeGroupByThisFiled, "&Group By This Field", "&Group By This Field", EResImage.eciGroupByThisField, MsoButtonStyle.msoButtonIconAndCaption, True, "", 0, "")
         CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupByBox, cbeGroupByBox, "Group &By Box", "Group &By Box", EResImage.eciGroupByBox, MsoButtonStyle.msoButtonIconAndCaption, False, "", 0, "")
-        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcShowFields, cbeShowFields, "Show &Fields...", "Show &Fields...", CType(-1, EResImage), MsoButtonStyle.msoButtonCaption, True, "", 0, "")
-        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupBy, cbeGroupBy, "Gr&oup By...", "Gr&oup By...", CType(-1, EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSort, cbeSort, "Sor&t By...", "Sor&t By...", CType(-1, EResImage), MsoButtonStyle.msoButtonCaption, False, "", 0, "")
-        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcHide, cbeHide, "&Hide", "&Hide", CType(-1, EResImage), MsoButtonStyle.msoButtonCaption, True, "", 0, "")
+        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcShowFields, cbeShowFields, "Show &Fields...", "Show &Fields...", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, True, "", 0, "")
+        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcGroupBy, cbeGroupBy, "Gr&oup By...", "Gr&oup By...", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcSort, cbeSort, "Sor&t By...", "Sor&t By...", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, False, "", 0, "")
+        CbrButtonInitializer.InitCommandBarButtonEx(dteMain, addInMain, cbMain, cbcHide, cbeHide, "&Hide", "&Hide", EResImage.eciNone, MsoButtonStyle.msoButtonCaption, True, "", 0, "")
       End If
     End If
   End Sub
