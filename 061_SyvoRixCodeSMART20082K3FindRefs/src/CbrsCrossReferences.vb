@@ -120,12 +120,12 @@ Friend Class CbrsCrossReferences
         ' If Create was not called, or Add returned Nothing, no menu is shown.
         If (Not cbMain Is Nothing) Then
             ' A project counts as loaded when the solution holds at least one project.
-            Dim tempIsPrjectLoaded As Boolean = (dteMain.Solution.Projects.Count > 0)
-            cbcSelect.Enabled = (tempIsPrjectLoaded And IsRowSelected)
+            Dim hasProjects As Boolean = (dteMain.Solution.Projects.Count > 0)
+            cbcSelect.Enabled = (hasProjects And IsRowSelected)
             cbcRefresh.Enabled = CanRefresh
-            cbcClear.Enabled = (tempIsPrjectLoaded And RowCount > 0)
+            cbcClear.Enabled = (hasProjects And RowCount > 0)
 
-            cbcLoadFile.Enabled = tempIsPrjectLoaded
+            cbcLoadFile.Enabled = hasProjects
 
             ' Save and Print follow Clear: a project is loaded and the grid has at least one row.
             cbcSaveFile.Enabled = cbcClear.Enabled

@@ -112,12 +112,12 @@ Friend Class CbrsReviewStrings
   Public Sub ShowPopup(ByVal iHitTest As jgexHitTestConstants, ByVal Docked As Boolean, ByVal GroupByBoxVisible As Boolean, ByVal RowCount As Integer, ByVal IsRowSelected As Boolean, ByVal CanRefresh As Boolean, ByVal HitExtraInfo As String)
     If (Not cbMain Is Nothing) Then
       ' Most items need a solution with at least one project.
-      Dim p As Boolean = dteMain.Solution.Projects.Count > 0
-      cbcSelect.Enabled = (p And IsRowSelected)
-      cbcNew.Enabled = p
+      Dim hasProjects As Boolean = dteMain.Solution.Projects.Count > 0
+      cbcSelect.Enabled = (hasProjects And IsRowSelected)
+      cbcNew.Enabled = hasProjects
       cbcRefresh.Enabled = CanRefresh
-      cbcClear.Enabled = (p And RowCount > 0)
-      cbcLoadFile.Enabled = p
+      cbcClear.Enabled = (hasProjects And RowCount > 0)
+      cbcLoadFile.Enabled = hasProjects
       ' Save and Print copy Clear's state: enabled only with a project and at least one row, e.g.
       ' RowCount 0 disables all three. These lines must stay after Clear's state is set.
       cbcSaveFile.Enabled = cbcClear.Enabled
