@@ -360,7 +360,7 @@ Public Class DesignerExplorer
   Private Sub InitOptions()
     ' Settings default to sorting by position. An unknown stored value falls back to alphabetic
     ' sorting.
-    Select Case CInt(CType(m_oAppSettings_HKCU, CAppSettings).GetSetting(S_REG_KEY, "SortType", CInt(ESortType.Weight)))
+    Select Case CInt(m_oAppSettings_HKCU.GetSetting(S_REG_KEY, "SortType", CInt(ESortType.Weight)))
       Case ESortType.Alphabetic
         m_SortType = ESortType.Alphabetic
 
@@ -1131,9 +1131,9 @@ Public Class DesignerExplorer
 
       ' Display options are read again on every refresh, so changes to the settings take effect
       ' without reopening the window.
-      m_bShowTextName = CType(m_oAppSettings_HKCU, CAppSettings).GetSetting(S_REG_KEY, "ShowTextName", 1)
-      m_bShowType = CType(m_oAppSettings_HKCU, CAppSettings).GetSetting(S_REG_KEY, "ShowType", 1)
-      m_bShortFormForSWF = CType(m_oAppSettings_HKCU, CAppSettings).GetSetting(S_REG_KEY, "ShortFormForSystemWindowForms", 1)
+      m_bShowTextName = m_oAppSettings_HKCU.GetSetting(S_REG_KEY, "ShowTextName", 1)
+      m_bShowType = m_oAppSettings_HKCU.GetSetting(S_REG_KEY, "ShowType", 1)
+      m_bShortFormForSWF = m_oAppSettings_HKCU.GetSetting(S_REG_KEY, "ShortFormForSystemWindowForms", 1)
 
       m_oDesignerExplorerCOM.ProjectItem = GetActiveProjectItem()
 
@@ -1885,7 +1885,7 @@ Public Class DesignerExplorer
 
       If m_oNewComponent Is Nothing Then Exit Sub
       ' NewControlSpy is on by default when the setting is missing.
-      Dim bEnabled As Boolean = CType(m_oAppSettings_HKCU, CAppSettings).GetSetting("Designer Tools\NewControlSpy", "Enable", 1)
+      Dim bEnabled As Boolean = m_oAppSettings_HKCU.GetSetting("Designer Tools\NewControlSpy", "Enable", 1)
 
       If bEnabled Then
         Dim specControlSpy As NewControlSpy = New NewControlSpy(m_dteMain, m_addinMain, m_oAppSettings_HKCU, m_oAppSettings_HKLM, m_oDBServer, m_oWorkspace, m_dteMain.ActiveWindow)
