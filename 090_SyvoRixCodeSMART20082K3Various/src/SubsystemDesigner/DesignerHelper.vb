@@ -206,7 +206,7 @@ Public Class DesignerHelper
         End If
 
         Try
-            wndX = CType(ActiveWindow, EnvDTE.Window)
+            wndX = ActiveWindow
 
             cd = wndX.Object
 
