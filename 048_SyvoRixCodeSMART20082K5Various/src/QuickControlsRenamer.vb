@@ -160,7 +160,7 @@ Public Class QuickControlsRenamer
 
                 While bFound = False
 
-                    If oStartPoint.FindPattern(sOldName, 2, oEndPoint) = False Then
+                    If oStartPoint.FindPattern(sOldName, vsFindOptions.vsFindOptionsMatchWholeWord, oEndPoint) = False Then
                         bFound = True
                         Exit While
                     End If
@@ -200,7 +200,7 @@ Public Class QuickControlsRenamer
 
                     If bRename = True Then
                         'Replace the old name with the new name in this code pane window.
-                        oStartPoint.ReplacePattern(oEndPoint, sOldName, sNewName, 2)
+                        oStartPoint.ReplacePattern(oEndPoint, sOldName, sNewName, vsFindOptions.vsFindOptionsMatchWholeWord)
                     End If
 
                     'Set the start pointer to the end of the last find or replace.

@@ -175,7 +175,7 @@ Public Partial Class QuickControlsRenamer
                         bError = False
                         While Not bError
 
-                            If ep1.FindPattern(sOldName, 2, ep2) Then
+                            If ep1.FindPattern(sOldName, EnvDTE.vsFindOptions.vsFindOptionsMatchWholeWord, ep2) Then
 
                                 If ep2.Line >= ep4.Line Then
                                     ' premature find - skip
@@ -205,7 +205,7 @@ Public Partial Class QuickControlsRenamer
 
                                     If bOK Then
                                         ' Rename in code
-                                        ep1.ReplacePattern(ep2, sOldName, sNewName, 2)
+                                        ep1.ReplacePattern(ep2, sOldName, sNewName, EnvDTE.vsFindOptions.vsFindOptionsMatchWholeWord)
                                     End If
 
                                     ep1.MoveToLineAndOffset(ep2.Line, ep2.LineCharOffset)
