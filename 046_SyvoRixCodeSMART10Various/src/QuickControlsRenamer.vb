@@ -215,7 +215,7 @@ Public Class QuickControlsRenamer
     Private Sub RenameInCode(ByVal docX As Document, ByVal FormClassName As String)
 
         Dim ceX As CodeClass, ceXX As CodeClass = Nothing
-        Dim pX As EnvDTE.EditPoint, pXX As EnvDTE.EditPoint, pootemp As EnvDTE.EditPoint, pootemp2 As EnvDTE.EditPoint
+        Dim pX As EnvDTE.EditPoint, pXX As EnvDTE.EditPoint, ClassDefBeginEdPt As EnvDTE.EditPoint, ClassDefEndEdPt As EnvDTE.EditPoint
         Dim i As Integer, iCount As Integer
         Dim sValue As String, sNewValue As String
 
@@ -243,8 +243,8 @@ Public Class QuickControlsRenamer
             'Get the start and end points for the class; Dim your EditPoints
             pX = Utils.GetStartPoint(ceX)
             pXX = ceX.EndPoint.CreateEditPoint
-            pootemp = pX.CreateEditPoint()
-            pootemp2 = pXX.CreateEditPoint()
+            ClassDefBeginEdPt = pX.CreateEditPoint()
+            ClassDefEndEdPt = pXX.CreateEditPoint()
 
             'Get number of names in collection
             iCount = m_colControlNames.Count
@@ -255,8 +255,8 @@ Public Class QuickControlsRenamer
             With m_colControlNames
                 For i = 1 To iCount
                     'Reset the looping points back to the saved location.
-                    pX.MoveToLineAndOffset(pootemp.Line, pootemp.LineCharOffset)
-                    pXX.MoveToLineAndOffset(pootemp2.Line, pootemp2.LineCharOffset)
+                    pX.MoveToLineAndOffset(ClassDefBeginEdPt.Line, ClassDefBeginEdPt.LineCharOffset)
+                    pXX.MoveToLineAndOffset(ClassDefEndEdPt.Line, ClassDefEndEdPt.LineCharOffset)
 
                     'Split values from name collection into strings
                     Dim ControlNames() As String = m_colControlNames.Item(i).ToString.Split(":")
@@ -273,7 +273,7 @@ Public Class QuickControlsRenamer
                         'Use Find Pattern to get the point of the match
                         If pX.FindPattern(sValue, vsFindOptions.vsFindOptionsMatchWholeWord, pXX) Then
                             'Determine if name is in the correct class
-                            If pXX.Line >= pootemp2.Line Then
+                            If pXX.Line >= ClassDefEndEdPt.Line Then
                                 Exit While
                             End If
 
@@ -315,7 +315,7 @@ Public Class QuickControlsRenamer
                             End If
                             'Move end point to startpoint
                             pX.MoveToLineAndOffset(pXX.Line, pXX.LineCharOffset)
-                            pXX.MoveToLineAndOffset(pootemp2.Line, pootemp2.LineCharOffset)
+                            pXX.MoveToLineAndOffset(ClassDefEndEdPt.Line, ClassDefEndEdPt.LineCharOffset)
 
                         Else 'No more replacements
                             done = True
@@ -324,13 +324,13 @@ Public Class QuickControlsRenamer
                     End While
 
                     'Reset startpoint to beginning of class
-                    pX.MoveToLineAndOffset(pootemp.Line, pootemp.LineCharOffset)
+                    pX.MoveToLineAndOffset(ClassDefBeginEdPt.Line, ClassDefBeginEdPt.LineCharOffset)
 
                     'Reset end point to end of class
                     If pXX Is Nothing Then
-                        pXX = pootemp2.CreateEditPoint()
+                        pXX = ClassDefEndEdPt.CreateEditPoint()
                     Else
-                        pXX.MoveToLineAndOffset(pootemp2.Line, pootemp2.LineCharOffset)
+                        pXX.MoveToLineAndOffset(ClassDefEndEdPt.Line, ClassDefEndEdPt.LineCharOffset)
                     End If
 
                 Next
@@ -341,8 +341,8 @@ Public Class QuickControlsRenamer
         Finally
             pX = Nothing
             pXX = Nothing
-            pootemp = Nothing
-            pootemp2 = Nothing
+            ClassDefBeginEdPt = Nothing
+            ClassDefEndEdPt = Nothing
         End Try
 
     End Sub

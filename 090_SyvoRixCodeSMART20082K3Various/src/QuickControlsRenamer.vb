@@ -139,19 +139,19 @@ Public Partial Class QuickControlsRenamer
 
     Private Sub RenameInCode(ByVal docX As EnvDTE.Document, _
                              ByVal FormClassName As String)
-        Dim ep1 As EnvDTE.EditPoint
-        Dim ep2 As EnvDTE.EditPoint
-        Dim ep3 As EnvDTE.EditPoint
-        Dim ep4 As EnvDTE.EditPoint
+        Dim oStartPoint As EnvDTE.EditPoint
+        Dim oEndPoint As EnvDTE.EditPoint
+        Dim ClassDefBeginEdPt As EnvDTE.EditPoint
+        Dim ClassDefEndEdPt As EnvDTE.EditPoint
         Try
             System.Windows.Forms.Application.DoEvents()
             Dim cc As EnvDTE.CodeClass = GetFormClass(docX, FormClassName)
 
             If Not cc Is Nothing Then
-                ep1 = cc.StartPoint.CreateEditPoint
-                ep2 = cc.EndPoint.CreateEditPoint
-                ep3 = ep1.CreateEditPoint
-                ep4 = ep2.CreateEditPoint
+                oStartPoint = cc.StartPoint.CreateEditPoint
+                oEndPoint = cc.EndPoint.CreateEditPoint
+                ClassDefBeginEdPt = oStartPoint.CreateEditPoint
+                ClassDefEndEdPt = oEndPoint.CreateEditPoint
                 Dim l1, l2, i As Integer
                 Dim sNames() As String
                 Dim sOldName As String
@@ -165,8 +165,8 @@ Public Partial Class QuickControlsRenamer
                 If l2 > 0 Then
                     For i = 1 To l2
 
-                        ep1.MoveToLineAndOffset(ep3.Line, ep3.LineCharOffset)
-                        ep2.MoveToLineAndOffset(ep4.Line, ep4.LineCharOffset)
+                        oStartPoint.MoveToLineAndOffset(ClassDefBeginEdPt.Line, ClassDefBeginEdPt.LineCharOffset)
+                        oEndPoint.MoveToLineAndOffset(ClassDefEndEdPt.Line, ClassDefEndEdPt.LineCharOffset)
 
                         sNames = m_colControlNames.Item(i).ToString.Split(":"c)
                         sOldName = sNames.GetValue(0).ToString
@@ -175,9 +175,9 @@ Public Partial Class QuickControlsRenamer
                         bError = False
                         While Not bError
 
-                            If ep1.FindPattern(sOldName, EnvDTE.vsFindOptions.vsFindOptionsMatchWholeWord, ep2) Then
+                            If oStartPoint.FindPattern(sOldName, EnvDTE.vsFindOptions.vsFindOptionsMatchWholeWord, oEndPoint) Then
 
-                                If ep2.Line >= ep4.Line Then
+                                If oEndPoint.Line >= ClassDefEndEdPt.Line Then
                                     ' premature find - skip
                                     bError = True
 
@@ -186,7 +186,7 @@ Public Partial Class QuickControlsRenamer
                                     bOK = False
                                     Try
                                         cl = Nothing
-                                        cl = ep1.CodeElement(EnvDTE.vsCMElement.vsCMElementClass)
+                                        cl = oStartPoint.CodeElement(EnvDTE.vsCMElement.vsCMElementClass)
                                     Catch
                                     End Try
                                     If Not cl Is Nothing Then
@@ -205,11 +205,11 @@ Public Partial Class QuickControlsRenamer
 
                                     If bOK Then
                                         ' Rename in code
-                                        ep1.ReplacePattern(ep2, sOldName, sNewName, EnvDTE.vsFindOptions.vsFindOptionsMatchWholeWord)
+                                        oStartPoint.ReplacePattern(oEndPoint, sOldName, sNewName, EnvDTE.vsFindOptions.vsFindOptionsMatchWholeWord)
                                     End If
 
-                                    ep1.MoveToLineAndOffset(ep2.Line, ep2.LineCharOffset)
-                                    ep2.MoveToLineAndOffset(ep4.Line, ep4.LineCharOffset)
+                                    oStartPoint.MoveToLineAndOffset(oEndPoint.Line, oEndPoint.LineCharOffset)
+                                    oEndPoint.MoveToLineAndOffset(ClassDefEndEdPt.Line, ClassDefEndEdPt.LineCharOffset)
 
                                 End If
                             Else
@@ -220,11 +220,11 @@ Public Partial Class QuickControlsRenamer
                         End While
 
                         ' Reset the end point
-                        ep1.MoveToLineAndOffset(ep3.Line, ep3.LineCharOffset)
-                        If ep2 Is Nothing Then
-                            ep2 = ep4.CreateEditPoint()
+                        oStartPoint.MoveToLineAndOffset(ClassDefBeginEdPt.Line, ClassDefBeginEdPt.LineCharOffset)
+                        If oEndPoint Is Nothing Then
+                            oEndPoint = ClassDefEndEdPt.CreateEditPoint()
                         Else
-                            ep2.MoveToLineAndOffset(ep4.Line, ep4.LineCharOffset)
+                            oEndPoint.MoveToLineAndOffset(ClassDefEndEdPt.Line, ClassDefEndEdPt.LineCharOffset)
                         End If
 
                     Next i
@@ -233,10 +233,10 @@ Public Partial Class QuickControlsRenamer
 
         Catch ex As Exception
         Finally
-            ep1 = Nothing
-            ep2 = Nothing
-            ep3 = Nothing
-            ep4 = Nothing
+            oStartPoint = Nothing
+            oEndPoint = Nothing
+            ClassDefBeginEdPt = Nothing
+            ClassDefEndEdPt = Nothing
         End Try
   
     End Sub
