@@ -310,13 +310,11 @@ Public Class CSortProcedures
     End Sub
 
     Private Function Get_EndPoint(ByVal ce As CodeElement, ByVal elt As Globals.ELanguageType) As EditPoint
-        Dim epY As EditPoint = ce.EndPoint.CreateEditPoint
-        Return epY
+        Return ce.EndPoint.CreateEditPoint
     End Function
 
     Private Function Get_StartPoint(ByVal ce As CodeElement, ByVal elt As Globals.ELanguageType) As EditPoint
-        Dim epY As EditPoint = ce.StartPoint.CreateEditPoint
-        Return epY
+        Return ce.StartPoint.CreateEditPoint
     End Function
 
     ''' <summary>
@@ -2229,8 +2227,7 @@ Public Class CSortProcedures
         ''' last two digits, so 100 gives "00".
         ''' </summary>
         Private Function MakeKey(ByVal sOrder As String) As String
-            Dim sKey As String = Right("0" & sOrder, 2)
-            Return sKey
+            Return Right("0" & sOrder, 2)
         End Function
     End Class 'CSortSettings
     Private Structure stDirective
