@@ -1357,10 +1357,7 @@ Public Class DesignerExplorer
   ''' Only the designer's root component has an empty ParentKey.
   ''' </summary>
   Private Shared Function IsRootComponent(ByVal cmpX As AComponent) As Boolean
-    Dim bValue As Boolean
-
-    bValue = (cmpX.ParentKey.Length = 0)
-    Return bValue
+    Return (cmpX.ParentKey.Length = 0)
   End Function
 
   ' The ParentComponent contains the component who will be the Parent node in the
