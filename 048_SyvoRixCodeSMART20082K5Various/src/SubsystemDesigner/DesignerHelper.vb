@@ -299,15 +299,13 @@ ExitHere:
         ''' </summary>
         Public Shared Function GetRootComponent(ByVal desX As IDesignerHost) As IComponent
             Dim objRootComp As IComponent = Nothing
-            Dim objRetRootComp As IComponent
 
             Try
                 objRootComp = desX.RootComponent
             Catch
             End Try
 
-            objRetRootComp = objRootComp
-            Return objRetRootComp
+            Return objRootComp
         End Function
 
         Public Shared Function GetSelectedComponent(ByVal desX As IDesignerHost) As IComponent
