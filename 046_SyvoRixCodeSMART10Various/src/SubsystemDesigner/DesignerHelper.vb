@@ -304,12 +304,10 @@ Public Class DesignerHelper
     Public Overloads Shared Function IsSelectedComponent(ByVal desX As System.ComponentModel.Design.IDesignerHost, ByVal compX As System.ComponentModel.IComponent) As Boolean
         '     REQUIRES: Imports System.ComponentModel
         '			Imports System.ComponentModel.Design
-        Dim bIsSelected As Boolean
         Try
             ' Any failure, including a host without a selection service, reports the component as
             ' not selected.
-            bIsSelected = CType(desX.GetService(System.Type.GetType("System.ComponentModel.Design.ISelectionService,System")), System.ComponentModel.Design.ISelectionService).GetComponentSelected(compX)
-            Return bIsSelected
+            Return CType(desX.GetService(System.Type.GetType("System.ComponentModel.Design.ISelectionService,System")), System.ComponentModel.Design.ISelectionService).GetComponentSelected(compX)
         Catch
             Return False
         End Try
