@@ -242,7 +242,7 @@ Public Class DesignerHelper
     '===============================================================================
     Public Shared Function GetRootComponent(ByVal desX As IDesignerHost) As System.ComponentModel.IComponent
 
-        Dim Result, ComponentX As System.ComponentModel.IComponent
+        Dim ComponentX As System.ComponentModel.IComponent
         ComponentX = Nothing
 
         Try
@@ -251,8 +251,7 @@ Public Class DesignerHelper
         Catch ex As Exception
         End Try
 
-        Result = ComponentX
-        Return Result
+        Return ComponentX
 
     End Function
 
