@@ -596,7 +596,7 @@ Public Class QuickControlsRenamer
         Dim bFirstChar As Boolean
         Dim iCode As Integer
         Dim iCtr, iMaxWords, iWordCount As Integer
-        Dim sResult, sOutChar As String
+        Dim sOutChar As String
         Dim sChar As String = ""
         Dim sLastChar As String
         Dim sChars As String = ""
@@ -686,8 +686,7 @@ Public Class QuickControlsRenamer
 
         ' Separators at the end, or before a word past the limit, leave a trailing underscore;
         ' trimming it means a caption made only of separators yields "".
-        sResult = sChars.TrimEnd(CChar("_"))
-        Return sResult
+        Return sChars.TrimEnd(CChar("_"))
 
     End Function
 
