@@ -256,7 +256,7 @@ Public Class TabOrder
 
         oControl = Nothing
         Try
-            oControl = CType(m_DesX.Container.Components.Item(ControlName), System.ComponentModel.IComponent)
+            oControl = m_DesX.Container.Components.Item(ControlName)
         Catch
             oControl = Nothing
         End Try
@@ -286,7 +286,7 @@ Public Class TabOrder
         oComponent = Nothing
         Try
             ' Unknown names are ignored and the selection is left unchanged.
-            oComponent = CType(m_DesX.Container.Components.Item(Name), System.ComponentModel.IComponent)
+            oComponent = m_DesX.Container.Components.Item(Name)
         Catch
             oComponent = Nothing
         End Try

@@ -308,7 +308,7 @@ Public Class TabOrder
 
             asst = Nothing
             Try
-                asst = CType(m_DesX.Container.Components.Item(ControlName), IComponent)
+                asst = m_DesX.Container.Components.Item(ControlName)
             Catch
                 asst = Nothing
             End Try
@@ -337,7 +337,7 @@ Public Class TabOrder
         If Not m_DesX Is Nothing Then
             asst = Nothing
             Try
-                asst = CType(m_DesX.Container.Components.Item(Name), IComponent)
+                asst = m_DesX.Container.Components.Item(Name)
             Catch
                 asst = Nothing
             End Try
