@@ -479,7 +479,7 @@ Friend Class NewControlSpyForm
       If Not oNameService.IsValidName(Name) Then
         ' cannot tell if name already exists
         Try
-          oExistingComponent = DirectCast(m_oDesignerHost.Container.Components.Item(Name), IComponent)
+          oExistingComponent = m_oDesignerHost.Container.Components.Item(Name)
         Catch ex As Exception
           oExistingComponent = Nothing
         End Try
