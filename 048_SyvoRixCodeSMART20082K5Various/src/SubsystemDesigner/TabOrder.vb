@@ -100,7 +100,7 @@ Public Class TabOrder
         Dim bIsTabStop As Boolean
         Dim bIsContainer As Boolean
         Dim oControl As Control
-        Dim asst As IComponent
+        Dim oComponent As IComponent
         ' TabIndex is read into a Short. A value above 32767, such as 40000, overflows, is caught,
         ' becomes -1, and the control is left out of the list.
         Dim i As Short
@@ -114,15 +114,15 @@ Public Class TabOrder
         oDHelper = New DesignerHelper()
         If Not m_DesX Is Nothing Then
             If m_DesX.Container.Components.Count > 0 Then
-                For Each asst In m_DesX.Container.Components
+                For Each oComponent In m_DesX.Container.Components
                     ' The offsets are reset for every component. A non-Control component, or one
                     ' whose parent lookup fails, therefore keeps the offset (0,0).
                     iParentLeft = 0
                     iParentTop = 0
-                    If Not m_DesX.RootComponent Is asst AndAlso _
-                       oDHelper.HasProperty(asst, "TabIndex") Then
+                    If Not m_DesX.RootComponent Is oComponent AndAlso _
+                       oDHelper.HasProperty(oComponent, "TabIndex") Then
                         Try
-                            oControl = CType(asst, Control)
+                            oControl = CType(oComponent, Control)
                             ctParent = oControl.Parent
                             Try
                                 sTypeName = System.ComponentModel.TypeDescriptor.GetClassName(ctParent)
@@ -146,12 +146,12 @@ Public Class TabOrder
                             Loop
                         Catch
                         End Try
-                        If oDHelper.IsPropertyBrowsable(asst, "TabIndex") = 1 Then
+                        If oDHelper.IsPropertyBrowsable(oComponent, "TabIndex") = 1 Then
                             'test on TabIndex just to make sure for controls who hide this property
                             '(e.g. class Panel in DataDynamics ActiveReports)
                             i = -1
                             Try
-                                i = oDHelper.GetPropertyValue(asst, "TabIndex")
+                                i = oDHelper.GetPropertyValue(oComponent, "TabIndex")
                             Catch ex As Exception
                                 i = -1
                             End Try
@@ -162,9 +162,9 @@ Public Class TabOrder
                                 Try
                                     ' Text is tried first, then Caption. If both are empty or
                                     ' either read throws, the value is "N/A".
-                                    sText = oDHelper.GetPropertyValue(asst, "Text")
+                                    sText = oDHelper.GetPropertyValue(oComponent, "Text")
                                     If sText.Length = 0 Then
-                                        sText = oDHelper.GetPropertyValue(asst, "Caption")
+                                        sText = oDHelper.GetPropertyValue(oComponent, "Caption")
                                     End If
                                     If sText.Length = 0 Then
                                         sText = "N/A"
@@ -173,7 +173,7 @@ Public Class TabOrder
                                     sText = "N/A"
                                 End Try
                                 Try
-                                    sTypeName = System.ComponentModel.TypeDescriptor.GetClassName(asst)
+                                    sTypeName = System.ComponentModel.TypeDescriptor.GetClassName(oComponent)
                                 Catch ex As Exception
                                     sTypeName = ""
                                 End Try
@@ -190,11 +190,11 @@ Public Class TabOrder
                                             ' are always listed, whatever the TabStop filter says.
                                             oTabOrder.AddItemToList(False, _
                                                                     True, _
-                                                                    oDHelper.GetPropertyValue(asst, "Name"), _
+                                                                    oDHelper.GetPropertyValue(oComponent, "Name"), _
                                                                     sText, _
                                                                     i, _
-                                                                    iParentLeft + CType(oDHelper.GetPropertyValue(asst, "Left"), Integer), _
-                                                                    iParentTop + CType(oDHelper.GetPropertyValue(asst, "Top"), Integer))
+                                                                    iParentLeft + CType(oDHelper.GetPropertyValue(oComponent, "Left"), Integer), _
+                                                                    iParentTop + CType(oDHelper.GetPropertyValue(oComponent, "Top"), Integer))
                                         End If
 
                                     Case "system.windows.forms.groupbox"
@@ -202,19 +202,19 @@ Public Class TabOrder
                                         'processing groupboxes
                                         oTabOrder.AddItemToList(False, _
                                                                 True, _
-                                                                oDHelper.GetPropertyValue(asst, "Name"), _
+                                                                oDHelper.GetPropertyValue(oComponent, "Name"), _
                                                                 sText, _
                                                                 i, _
-                                                                iParentLeft + CType(oDHelper.GetPropertyValue(asst, "Left"), Integer), _
-                                                                iParentTop + CType(oDHelper.GetPropertyValue(asst, "Top"), Integer))
+                                                                iParentLeft + CType(oDHelper.GetPropertyValue(oComponent, "Left"), Integer), _
+                                                                iParentTop + CType(oDHelper.GetPropertyValue(oComponent, "Top"), Integer))
 
                                     Case Else
 
                                         'others (normal controls, frames, panels etc)
                                         bIsTabStop = False
-                                        If oDHelper.HasProperty(asst, "TabStop") Then
-                                            If oDHelper.IsPropertyBrowsable(asst, "TabStop") = 1 Then
-                                                bIsTabStop = CType(oDHelper.GetPropertyValue(asst, "TabStop"), Boolean)
+                                        If oDHelper.HasProperty(oComponent, "TabStop") Then
+                                            If oDHelper.IsPropertyBrowsable(oComponent, "TabStop") = 1 Then
+                                                bIsTabStop = CType(oDHelper.GetPropertyValue(oComponent, "TabStop"), Boolean)
                                                 If Not bIsTabStop Then
                                                     If OnlyWithTabStop Then
                                                         ' With OnlyWithTabStop set, a control whose TabStop
@@ -234,33 +234,33 @@ Public Class TabOrder
                                                 End If
                                                 oTabOrder.AddItemToList(bIsTabStop, _
                                                                         False, _
-                                                                        oDHelper.GetPropertyValue(asst, "Name"), _
+                                                                        oDHelper.GetPropertyValue(oComponent, "Name"), _
                                                                         sText, _
                                                                         i, _
-                                                                        iParentLeft + CType(oDHelper.GetPropertyValue(asst, "Left"), Integer), _
-                                                                        iParentTop + CType(oDHelper.GetPropertyValue(asst, "Top"), Integer))
+                                                                        iParentLeft + CType(oDHelper.GetPropertyValue(oComponent, "Left"), Integer), _
+                                                                        iParentTop + CType(oDHelper.GetPropertyValue(oComponent, "Top"), Integer))
                                             Else
                                                 ' A control whose TabStop property exists but is
                                                 ' hidden is listed only when OnlyWithTabStop is off.
                                                 If Not OnlyWithTabStop Then
                                                     oTabOrder.AddItemToList(bIsTabStop, _
                                                                             True, _
-                                                                            oDHelper.GetPropertyValue(asst, "Name"), _
+                                                                            oDHelper.GetPropertyValue(oComponent, "Name"), _
                                                                             sText, _
                                                                             i, _
-                                                                            iParentLeft + CType(oDHelper.GetPropertyValue(asst, "Left"), Integer), _
-                                                                            iParentTop + CType(oDHelper.GetPropertyValue(asst, "Top"), Integer))
+                                                                            iParentLeft + CType(oDHelper.GetPropertyValue(oComponent, "Left"), Integer), _
+                                                                            iParentTop + CType(oDHelper.GetPropertyValue(oComponent, "Top"), Integer))
                                                 End If
                                             End If
                                         Else
                                             If Not OnlyWithTabStop Then
                                                 oTabOrder.AddItemToList(bIsTabStop, _
                                                                         True, _
-                                                                        oDHelper.GetPropertyValue(asst, "Name"), _
+                                                                        oDHelper.GetPropertyValue(oComponent, "Name"), _
                                                                         sText, _
                                                                         i, _
-                                                                        iParentLeft + CType(oDHelper.GetPropertyValue(asst, "Left"), Integer), _
-                                                                        iParentTop + CType(oDHelper.GetPropertyValue(asst, "Top"), Integer))
+                                                                        iParentLeft + CType(oDHelper.GetPropertyValue(oComponent, "Left"), Integer), _
+                                                                        iParentTop + CType(oDHelper.GetPropertyValue(oComponent, "Top"), Integer))
                                             End If
                                         End If
                                 End Select
@@ -298,7 +298,7 @@ Public Class TabOrder
     Private Sub SetControlTabOrder(ByVal ControlName As String, _
                                    ByVal Index As Short, _
                                    ByVal TabStop As Boolean)
-        Dim asst As IComponent
+        Dim oComponent As IComponent
 
         If Not m_DesX Is Nothing Then
             ' A blank name is ignored, and so is a name with no matching component.
@@ -306,20 +306,20 @@ Public Class TabOrder
                 Exit Sub
             End If
 
-            asst = Nothing
+            oComponent = Nothing
             Try
-                asst = m_DesX.Container.Components.Item(ControlName)
+                oComponent = m_DesX.Container.Components.Item(ControlName)
             Catch
-                asst = Nothing
+                oComponent = Nothing
             End Try
 
-            If Not asst Is Nothing Then
+            If Not oComponent Is Nothing Then
                 ' The values are set through property descriptors rather than on the control
                 ' directly, so the designer sees them as property changes.
-                System.ComponentModel.TypeDescriptor.GetProperties(asst).Item("TabIndex").SetValue(asst, Index)
-                Dim pdTabStop As PropertyDescriptor = System.ComponentModel.TypeDescriptor.GetProperties(asst).Item("TabStop")
+                System.ComponentModel.TypeDescriptor.GetProperties(oComponent).Item("TabIndex").SetValue(oComponent, Index)
+                Dim pdTabStop As PropertyDescriptor = System.ComponentModel.TypeDescriptor.GetProperties(oComponent).Item("TabStop")
                 If Not pdTabStop Is Nothing Then
-                    pdTabStop.SetValue(asst, TabStop)
+                    pdTabStop.SetValue(oComponent, TabStop)
                 End If
             End If
         End If
@@ -331,23 +331,23 @@ Public Class TabOrder
     End Sub
 
     Private Sub oTabOrder_SelectControl(ByRef Name As String) Handles oTabOrder.SelectControl
-        Dim asst As IComponent
+        Dim oComponent As IComponent
         Dim oSSrv As ISelectionService
 
         If Not m_DesX Is Nothing Then
-            asst = Nothing
+            oComponent = Nothing
             Try
-                asst = m_DesX.Container.Components.Item(Name)
+                oComponent = m_DesX.Container.Components.Item(Name)
             Catch
-                asst = Nothing
+                oComponent = Nothing
             End Try
 
-            If Not asst Is Nothing Then
+            If Not oComponent Is Nothing Then
                 Try
                     ' The selection service is found by its type-name string, and the selection is
                     ' replaced with this one component. Failures are ignored.
                     oSSrv = CType(m_DesX.GetService(Type.GetType("System.ComponentModel.Design.ISelectionService,System")), ISelectionService)
-                    oSSrv.SetSelectedComponents(New Object() {asst}, SelectionTypes.Replace)
+                    oSSrv.SetSelectedComponents(New Object() {oComponent}, SelectionTypes.Replace)
                 Catch ex As Exception
                 End Try
             End If
