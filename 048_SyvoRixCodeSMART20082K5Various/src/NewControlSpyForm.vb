@@ -317,8 +317,8 @@ Friend Class NewControlSpyForm
         Dim oSite As ComponentModel.ISite
 
         ' Name is trimmed before comparing and saving; Text is kept exactly, spaces included.
-        sNewName = CStr(Me.txtName.Text.Trim())
-        sNewText = CStr(Me.txtText.Text)
+        sNewName = Me.txtName.Text.Trim()
+        sNewText = Me.txtText.Text
 
         ' Ordinal comparison, so a change of case alone counts as a rename.
         bNameDifferent = (StrComp(m_sPrevName, sNewName, CompareMethod.Binary) <> 0)
@@ -492,7 +492,7 @@ Friend Class NewControlSpyForm
             rgNumber = New System.Text.RegularExpressions.Regex("[A-Z]", System.Text.RegularExpressions.RegexOptions.Singleline Or _
                                                                System.Text.RegularExpressions.RegexOptions.RightToLeft)
 
-            sNewText = CStr(txtName.Text.Trim) : sNewName = sNewText
+            sNewText = txtName.Text.Trim : sNewName = sNewText
             MatchNotLatinChars = rgNumber.Matches(sNewName)
             For Each MatchVar In MatchNotLatinChars
                 sNewText = sNewText.Insert(MatchVar.Index, " ")
@@ -552,7 +552,7 @@ Friend Class NewControlSpyForm
     ''' with its trimmed value. The key is not marked handled.
     ''' </summary>
     Private Sub txtText_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtText.KeyDown
-        Dim sTrimText As String = CStr(txtName.Text.Trim)
+        Dim sTrimText As String = txtName.Text.Trim
         Select Case e.KeyCode
             Case System.Windows.Forms.Keys.Delete, System.Windows.Forms.Keys.Back
                 ' delete selection content
@@ -568,7 +568,7 @@ Friend Class NewControlSpyForm
         If Me.m_bAllowChangingName And Me.rdbAutoFillName.Checked Then
             m_bAllowChangingText = False
             Try
-                txtName.Text = Me.GetNameFromText(Me.m_sPrevName, CStr(txtText.Text.Trim))
+                txtName.Text = Me.GetNameFromText(Me.m_sPrevName, txtText.Text.Trim)
             Catch ex As System.Exception
                 Utils.ExceptionMessage("Exception while changing the Name property.", ex)
             End Try
