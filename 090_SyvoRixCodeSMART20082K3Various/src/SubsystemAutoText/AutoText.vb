@@ -584,8 +584,8 @@ ErrExit:
 				If reMatch.Success Then
 					' The last word must end exactly at the cursor. Example: "foo(" fails because
 					' the word ends before the "(".
-					If reMatch.Index + CStr(reMatch.ToString()).Trim.Length = sTmp.Length Then
-						m_sLastWord = CStr(reMatch.ToString()).Trim
+					If reMatch.Index + reMatch.ToString().Trim.Length = sTmp.Length Then
+						m_sLastWord = reMatch.ToString().Trim
 						If m_sLastWord.Length > 0 Then
 							m_iWordCharOffset = reMatch.Index
 							' Keeps the column of the word: tabs and spaces are copied and every
