@@ -1215,7 +1215,7 @@ Public Class QuickControlsRenamer
         ' Stopped at once so the timer fires only once per request.
         oTmrDelayedHint.Stop()
         ' An empty hint, as sent by ClearDescription, restores the default prompt.
-        If CInt(sDelayedHint.Length) > 0 Then
+        If sDelayedHint.Length > 0 Then
             lblHint.Text = sDelayedHint
         Else
             lblHint.Text = "Select or move your mouse over a setting to see a quick explanation here."
