@@ -395,10 +395,10 @@ Friend Class CbrsSolutionExplorer
 
     CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbSolutionFolder, cbcAddNewSolutionFolder2, cbeAddNewSolutionFolder2, _
       "Add New Solution Fol&der", "Adds a new solution folder", EResImage.eciCodeLibraryFolder, , , , cbpAdd2.Index + 1)
-    CType(cbcAddNewSolutionFolder2, CommandBarButton).Tag = "CodeExp"
+    cbcAddNewSolutionFolder2.Tag = "CodeExp"
 
     ' The button is created hidden, and nothing in this class makes it visible.
-    CType(cbcAddNewSolutionFolder2, CommandBarButton).Visible = False
+    cbcAddNewSolutionFolder2.Visible = False
 #End If
   End Sub
 
@@ -419,25 +419,25 @@ Friend Class CbrsSolutionExplorer
 
     CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbSolution, cbcAddNewSolutionFolder, cbeAddNewSolutionFolder, _
       "Add New Solution Fol&der", "Adds a new solution folder", EResImage.eciCodeLibraryFolder, , , , cbpAdd.Index + 1)
-    CType(cbcAddNewSolutionFolder, CommandBarButton).Tag = "CodeExp"
+    cbcAddNewSolutionFolder.Tag = "CodeExp"
 
-    CType(cbcAddNewSolutionFolder, CommandBarButton).Visible = False
+    cbcAddNewSolutionFolder.Visible = False
 
     CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbSolution, cbcRename, cbeRename, _
       "Rena&me", "Rename solution", , , , , cbSolution.Controls.Count - 1)
-    CType(cbcRename, CommandBarButton).Tag = "CodeExp"
-    CType(cbcRename, CommandBarButton).Visible = False
+    cbcRename.Tag = "CodeExp"
+    cbcRename.Visible = False
 
     CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbpAdd, cbcAddNewItem, cbeAddNewItem, _
       "Ne&w Item...", "Adds a new item", EResImage.eciCodeLibraryFolder, , True)
-    CType(cbcAddNewItem, CommandBarButton).Tag = "CodeExp"
+    cbcAddNewItem.Tag = "CodeExp"
 
-    CType(cbcAddNewItem, CommandBarButton).Visible = False
+    cbcAddNewItem.Visible = False
     CbrButtonInitializer.InitCommandBarButtonEx(m_dteMain, m_addInMain, cbpAdd, cbcAddExistingItem, cbeAddExistingItem, _
       "Existin&g Item...", "Adds an existing item", EResImage.eciCodeLibraryFolder)
-    CType(cbcAddExistingItem, CommandBarButton).Tag = "CodeExp"
+    cbcAddExistingItem.Tag = "CodeExp"
 
-    CType(cbcAddExistingItem, CommandBarButton).Visible = False
+    cbcAddExistingItem.Visible = False
   End Sub
 
   ''' <summary>
