@@ -469,15 +469,15 @@ Private Class CRegionKeys
     ''' </summary>
     Public Function EmptyKey(Optional ByVal n As Integer = 1) As String
         Dim i As Integer
-        Dim sErc As String = ""
+        Dim sKey As String = ""
 
         If n < 1 Then
             EmptyKey = m_SubKey
         Else
             For i = 1 To n
-                sErc &= m_SubKey
+                sKey &= m_SubKey
             Next
-            EmptyKey = sErc
+            EmptyKey = sKey
         End If
     End Function
 
@@ -505,7 +505,7 @@ Private Class CRegionKeys
     ''' </summary>
     Public Function MaxKey(Optional ByVal n As Integer = 1) As String
         Dim i As Integer
-        Dim sErc As String = ""
+        Dim sKey As String = ""
         Dim sNines As String = ""
 
         If m_RegionsAtEnd Then
@@ -514,7 +514,7 @@ Private Class CRegionKeys
                 Exit Function
             Else
                 For i = 1 To n
-                    sErc &= m_SubKey
+                    sKey &= m_SubKey
                 Next
             End If
         Else
@@ -527,12 +527,12 @@ Private Class CRegionKeys
                 Exit Function
             Else
                 For i = 1 To n
-                    sErc &= sNines
+                    sKey &= sNines
                 Next
             End If
         End If
 
-        MaxKey = sErc
+        MaxKey = sKey
     End Function
 
 #End Region
@@ -2862,13 +2862,13 @@ Private Function GetProjectItemLanguage(ByVal piX As ProjectItem) As String
 
         If Not ws Is Nothing Then
             ws = Nothing
-            Dim sEst As String = ""
+            Dim sItemName As String = ""
 
-            sEst = piX.Name.ToLower
+            sItemName = piX.Name.ToLower
 
-            If sEst.EndsWith(".vb") Then
+            If sItemName.EndsWith(".vb") Then
                 s = "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}"
-            ElseIf sEst.EndsWith(".cs") Then
+            ElseIf sItemName.EndsWith(".cs") Then
                 s = "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}"
             End If
         End If
