@@ -201,7 +201,7 @@ Public Class DesignerHelper
     Public Overloads Shared Function GetDesignerHost(ByVal ActiveWindow As EnvDTE.Window) As System.ComponentModel.Design.IDesignerHost
         Dim idhDesigner As System.ComponentModel.Design.IDesignerHost = Nothing
         Dim wdwX As EnvDTE.Window
-        Dim ActivendowObject As Object = Nothing
+        Dim ActiveWindowObject As Object = Nothing
 
         ' Every path that does not recognise a designer host returns Nothing.
         GetDesignerHost = Nothing
@@ -212,15 +212,15 @@ Public Class DesignerHelper
         Else
             Try
                 wdwX = ActiveWindow
-                ActivendowObject = wdwX.Object
-                If ActivendowObject Is Nothing Then Return GetDesignerHost
+                ActiveWindowObject = wdwX.Object
+                If ActiveWindowObject Is Nothing Then Return GetDesignerHost
                 Dim sType As String = ""
-                sType = ActivendowObject.ToString.ToLower
+                sType = ActiveWindowObject.ToString.ToLower
                 ' The host is recognised only by the lower-cased ToString of the window object,
                 ' matched against these two type names. Any other window object returns Nothing.
                 If sType.Equals("microsoft.visualstudio.designer.host.designerhost") Or sType.Equals("system.componentmodel.design.designerhost") Then
                     idhDesigner = CType(wdwX.Object, System.ComponentModel.Design.IDesignerHost)
-                ElseIf TypeName(ActivendowObject).ToLower.Equals("htmlwindow") Then
+                ElseIf TypeName(ActiveWindowObject).ToLower.Equals("htmlwindow") Then
                 End If
             Catch
                 'NO DESIGNER HOST?
