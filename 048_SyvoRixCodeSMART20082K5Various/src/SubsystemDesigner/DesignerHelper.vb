@@ -245,14 +245,14 @@ ExitHere:
             objCurrentTabObjDoc = CType(objWindow.Object, EnvDTE.HTMLWindow)
 
             Dim serviceProvider As Microsoft.VisualStudio.OLE.Interop.IServiceProvider
-            Dim documentDateX As mshtml.IHTMLDocument2
+            Dim htmlDocumentX As mshtml.IHTMLDocument2
             Dim pDesignerHost As IntPtr
             Dim serviceX As Guid
             Dim riid As Guid
 
             Dim objCurrentTabObj As Object : objCurrentTabObj = objCurrentTabObjDoc.CurrentTabObject
 
-            documentDateX = CType(objCurrentTabObj, mshtml.IHTMLDocument2)
+            htmlDocumentX = CType(objCurrentTabObj, mshtml.IHTMLDocument2)
             serviceProvider = CType(objCurrentTabObj, Microsoft.VisualStudio.OLE.Interop.IServiceProvider)
 
             serviceX = New Guid("7494682a-37a0-11d2-a273-00c04f8ef4ff")
