@@ -222,9 +222,9 @@ Public Class SolutionExplorer
 
     Public Sub InsureCreated()
 
-        Static bCreating As Boolean
+        Static bCreated As Boolean
 
-        If bCreating Then Exit Sub
+        If bCreated Then Exit Sub
 
         Try
 
@@ -269,7 +269,7 @@ Public Class SolutionExplorer
         Catch ex As Exception
 
             'I want to make sure that if an exception ocurs the object will be "created" anyway, in order to not retry again,
-            'so, no "Finally bCreating = false" in this try-catch block
+            'so, no "Finally bCreated = false" in this try-catch block
 
             Utils.ExceptionMessage("Exception while creating the extended solution explorer objects.", ex)
 
@@ -278,7 +278,7 @@ Public Class SolutionExplorer
         ' The flag is set only after the Try block, so a failed creation also counts as done.
         ' Later calls stop at the check above and never retry, and the error is reported only
         ' once.
-        bCreating = True
+        bCreated = True
 
     End Sub
 
