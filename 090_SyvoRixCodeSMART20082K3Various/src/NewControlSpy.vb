@@ -94,7 +94,7 @@ Public Class NewControlSpy
     Public Function HandleSelectedControl(Optional ByVal bSelectName As Boolean = True) As String
 
         Dim oSelection As ISelectionService
-        Dim bResult As String = ""
+        Dim sResult As String = ""
         Dim Desx As IDesignerHost = Nothing
 
         Try
@@ -136,7 +136,7 @@ Public Class NewControlSpy
                 End Try
 
                 If oSelectedComponent IsNot Nothing Then
-                    bResult = Me.m_frmX.HandleSelectedControl(oSelectedComponent, Desx, bSelectName)
+                    sResult = Me.m_frmX.HandleSelectedControl(oSelectedComponent, Desx, bSelectName)
                 End If
             End If
 
@@ -146,7 +146,7 @@ Public Class NewControlSpy
 
         End Try
 
-        Return bResult
+        Return sResult
 
     End Function
 
