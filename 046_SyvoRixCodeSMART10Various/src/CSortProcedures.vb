@@ -2133,8 +2133,7 @@ Private Function ObtainComments(ByVal tdX As TextDocument, _
             sComSym = "//"
         End If
 
-        Dim sCom As Integer = s.IndexOf(sComSym)
-        sR = s.Substring(sCom)
+        sR = s.Substring(s.IndexOf(sComSym))
     Catch ex As Exception
     End Try
 
