@@ -333,7 +333,7 @@ ExitHere:
             Try
                 Dim objSelSvc As ISelectionService = CType(desX.GetService(Type.GetType("System.ComponentModel.Design.ISelectionService,System")), ISelectionService)
 
-                Return CBool(objSelSvc.GetComponentSelected(compX))
+                Return objSelSvc.GetComponentSelected(compX)
 
             Catch
             End Try
