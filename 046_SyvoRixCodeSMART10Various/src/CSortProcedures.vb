@@ -1362,9 +1362,7 @@ End Sub
 
 Private Function Get_EndPoint(ByVal ce As EnvDTE.CodeElement, _
                               ByVal elt As Globals.ELanguageType) As EnvDTE.EditPoint
-    Dim epX As EnvDTE.EditPoint = ce.EndPoint.CreateEditPoint
-
-    Return epX
+    Return ce.EndPoint.CreateEditPoint
 End Function
 
 ''' <summary>
