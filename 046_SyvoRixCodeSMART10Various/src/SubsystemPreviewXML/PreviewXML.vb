@@ -78,8 +78,7 @@ Public Class PreviewXML
 #End Region
 
   Public Function IsCreated() As Boolean
-    Dim bRet As Boolean = Not (m_PreviewXMLCOM Is Nothing)
-    IsCreated = bRet
+    IsCreated = Not (m_PreviewXMLCOM Is Nothing)
   End Function
   Public Function IsVisible() As Boolean
     If Not m_wndXML Is Nothing Then
