@@ -1369,9 +1369,8 @@ Public Class CSortProcedures
     Dim bRes As Boolean = False
     Dim i As Integer
     Dim d As stDirective
-    Dim n As Integer = 0
 
-    For i = n To DirectiveList.Count - 1
+    For i = 0 To DirectiveList.Count - 1
       d = DirectiveList(DirectiveList.GetKey(i))
       ' The comparisons are strict, so the #If and #End If lines themselves are not inside.
       If d.StartLine < Line And Line < d.EndLine Then
