@@ -71,9 +71,9 @@ Public Class DesignerExplorer
             Dim Ret As Double = 1.79769313486232E+14
 
             If Not (Left = NOTDEFINED Or Top = NOTDEFINED) Then
-                Dim oLoser As Long = 6
-                Dim oFactor As Long = 16
-                Ret = (Top - CDbl(Top) / CDbl(oLoser)) * oFactor + Left
+                Dim horSpacing As Long = 6
+                Dim verSpacing As Long = 16
+                Ret = (Top - CDbl(Top) / CDbl(horSpacing)) * verSpacing + Left
             End If
 
             Return Ret
