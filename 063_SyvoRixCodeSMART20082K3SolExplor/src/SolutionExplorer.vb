@@ -104,7 +104,7 @@ Public Class SolutionExplorer
             Try
                 ' Has its own Try so that a missing tab picture only reports an error and does not
                 ' stop the options and image list from loading.
-                Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndSolExp, 242)
+                Globals.CbrButtonInitializer.SetWindowTabPicture(m_wndSolExp, Globals.EResImage.eciCodeExplorer)
             Catch ex As Exception
                 Globals.Utils.ExceptionMessage("Exception while initializing the 'Code Explorer' tab image.", ex)
             End Try
