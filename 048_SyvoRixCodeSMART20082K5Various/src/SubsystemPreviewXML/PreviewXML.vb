@@ -205,7 +205,7 @@ Public Class PreviewXML
             ' still kept.
             If Me.m_wndXML Is Nothing = False Then
                 Try
-                    Globals.CbrButtonInitializer.SetWindowTabPicture(Me.m_wndXML, CType(315, Globals.EResImage))
+                    Globals.CbrButtonInitializer.SetWindowTabPicture(Me.m_wndXML, Globals.EResImage.eciPreviewXML)
 
                 Catch eX As Exception
                     Globals.Utils.ExceptionMessage("Exception while setting the 'XML Comments Preview' tab image.", eX)
