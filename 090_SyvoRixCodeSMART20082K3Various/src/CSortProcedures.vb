@@ -89,7 +89,7 @@ Public Class CSortProcedures
                     Dim ce As CodeElement
                     With New SolvaRen.CSuppGlobal
                         Try
-                            ce = .CEFP(m_dteMain.ActiveDocument, Nothing, CType(115, SolvaRen.CEFP_MaxDepth))
+                            ce = .CEFP(m_dteMain.ActiveDocument, Nothing, SolvaRen.CEFP_MaxDepth.depthClasses)
                         Catch ex As Exception
                             ce = Nothing
                         End Try
