@@ -119,14 +119,14 @@ Public Class DesignerExplorer
     ''' --------------------------------------------------------------------
     Private Sub InitOptions()
         ' A missing setting defaults to 3, which is location sorting. The numbers match ESortType.
-        Dim nSortType As Integer = m_oAppSettings_HKCU.GetSetting(S_REG_KEY, "SortType", 3)
+        Dim nSortType As Integer = m_oAppSettings_HKCU.GetSetting(S_REG_KEY, "SortType", CInt(ESortType.Weight))
 
         Select Case nSortType
-            Case 1
+            Case ESortType.Alphabetic
                 m_SortType = ESortType.Alphabetic
-            Case 2
+            Case ESortType.TabOrder
                 m_SortType = ESortType.TabOrder
-            Case 3
+            Case ESortType.Weight
                 m_SortType = ESortType.Weight
             ' Any unknown stored value falls back to alphabetic sorting.
             Case Else

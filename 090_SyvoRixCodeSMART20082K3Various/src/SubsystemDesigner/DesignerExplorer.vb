@@ -563,11 +563,11 @@ Public Class DesignerExplorer
         ' m_SortType unchanged.
         Dim iSortType As Integer = CInt(m_oAppSettings_HKCU.GetSetting(S_REG_KEY, "SortType", CInt(ESortType.Weight)))
         Select Case iSortType
-            Case 1
+            Case ESortType.Alphabetic
                 m_SortType = ESortType.Alphabetic
-            Case 2
+            Case ESortType.TabOrder
                 m_SortType = ESortType.TabOrder
-            Case 3
+            Case ESortType.Weight
                 m_SortType = ESortType.Weight
         End Select
     End Sub
