@@ -69,56 +69,56 @@ internal class NestedLoopBlocksEngine : IDisposable
 
         int[] loops = Grammar.FindAll("ForStatement").ToArray();
         
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "For"));
         }
         
         loops = Grammar.FindAll("ForEachStatement").ToArray();
         
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "For Each"));
         }
 
         loops = Grammar.FindAll("WhileStatement").ToArray();
         
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "While"));
         }
 
         loops = Grammar.FindAll("DoWhileLoopStatement").ToArray();
         
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "Do"));
         }
 
         loops = Grammar.FindAll("DoUntilLoopStatement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "Do"));
         }
 
         loops = Grammar.FindAll("DoLoopWhileUntilStatement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "Do"));
         }
 
         loops = Grammar.FindAll("IfThenStatement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "If"));
         }
 
         loops = Grammar.FindAll("ElseIfStatement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             // Empty text marks a block that counts for nesting but is never reported, so ElseIf
             // adds depth to its contents without a problem of its own.
@@ -127,28 +127,28 @@ internal class NestedLoopBlocksEngine : IDisposable
 
         loops = Grammar.FindAll("ElseStatement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, ""));
         }
 
         loops = Grammar.FindAll("SelectStatement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "Select Case"));
         }
 
         loops = Grammar.FindAll("SyncLockStatement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "SyncLock"));
         }
 
         loops = Grammar.FindAll("UsingStatement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "Using"));
         }
@@ -160,21 +160,21 @@ internal class NestedLoopBlocksEngine : IDisposable
             // inside them keeps the depth of the enclosing block.
             loops = Grammar.FindAll("TryStatement").ToArray();
 
-            foreach (int node in (int[])loops)
+            foreach (int node in loops)
             {
                 blocks.Add(new BlockData(node, "Try"));
             }
 
             loops = Grammar.FindAll("CatchStatement").ToArray();
 
-            foreach (int node in (int[])loops)
+            foreach (int node in loops)
             {
                 blocks.Add(new BlockData(node, ""));
             }
 
             loops = Grammar.FindAll("FinallyStatement").ToArray();
 
-            foreach (int node in (int[])loops)
+            foreach (int node in loops)
             {
                 blocks.Add(new BlockData(node, ""));
             }
@@ -208,7 +208,7 @@ internal class NestedLoopBlocksEngine : IDisposable
             if (block.TextToSelect.Length > 0)
             {
                 // adjusting the threshold
-                if (block.HierarchyIndex > (int)Options.CodeComplexity.NestedBlocksValue)
+                if (block.HierarchyIndex > Options.CodeComplexity.NestedBlocksValue)
                 {
                     //adding
                     LocalInfo x = new LocalInfo(ceX, block.NodeIndex);
@@ -237,84 +237,84 @@ internal class NestedLoopBlocksEngine : IDisposable
 
         int[] loops = Grammar.FindAll("for_statement").ToArray();
         
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "for"));
         }
         
         loops = Grammar.FindAll("foreach_statement").ToArray();
         
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "foreach"));
         }
 
         loops = Grammar.FindAll("do_statement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "do"));
         }
         
         loops = Grammar.FindAll("while_statement").ToArray();
         
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "while"));
         }
 
         loops = Grammar.FindAll("if_statement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "if"));
         }
 
         loops = Grammar.FindAll("elseif_statement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, ""));
         }
 
         loops = Grammar.FindAll("else_statement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, ""));
         }
 
         loops = Grammar.FindAll("switch_statement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "switch"));
         }
 
         loops = Grammar.FindAll("lock_statement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "lock"));
         }
 
         loops = Grammar.FindAll("checked_statement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "checked"));
         }
 
         loops = Grammar.FindAll("unchecked_statement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "unchecked"));
         }
 
         loops = Grammar.FindAll("using_statement").ToArray();
 
-        foreach (int node in (int[])loops)
+        foreach (int node in loops)
         {
             blocks.Add(new BlockData(node, "using"));
         }
@@ -324,21 +324,21 @@ internal class NestedLoopBlocksEngine : IDisposable
         {
             loops = Grammar.FindAll("try_statement").ToArray();
 
-            foreach (int node in (int[])loops)
+            foreach (int node in loops)
             {
                 blocks.Add(new BlockData(node, "try"));
             }
 
             loops = Grammar.FindAll("catch_statement").ToArray();
 
-            foreach (int node in (int[])loops)
+            foreach (int node in loops)
             {
                 blocks.Add(new BlockData(node, ""));
             }
 
             loops = Grammar.FindAll("finally_statement").ToArray();
 
-            foreach (int node in (int[])loops)
+            foreach (int node in loops)
             {
                 blocks.Add(new BlockData(node, ""));
             }
@@ -368,7 +368,7 @@ internal class NestedLoopBlocksEngine : IDisposable
             if (block.TextToSelect.Length > 0)
             {
                 // adjusting the threshold
-                if (block.HierarchyIndex > (int)Options.CodeComplexity.NestedBlocksValue)
+                if (block.HierarchyIndex > Options.CodeComplexity.NestedBlocksValue)
                 {
                     //adding
                     LocalInfo x = new LocalInfo(ceX, block.NodeIndex);

@@ -30,7 +30,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
         {
             int[] reDIMstatements = Grammar.FindAll("RedimStatement").ToArray();
 
-            foreach (int reDIMstatement in (int[])reDIMstatements)
+            foreach (int reDIMstatement in reDIMstatements)
             {
                 // Any enclosing loop triggers the report, so a ReDim nested in several loops is
                 // reported once, not once per loop.
