@@ -137,7 +137,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
             {
                 // The collection is a field, so pairs added in an earlier call to Process are
                 // reported again.
-                PairControls myPair = (PairControls)m_pairAlignCollection[i];
+                PairControls myPair = m_pairAlignCollection[i];
                 string sWho = "";
                 if (myPair != null)
                 {

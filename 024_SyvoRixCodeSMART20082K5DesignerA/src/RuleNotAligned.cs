@@ -162,7 +162,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
             {
                 // Pairs are reported in the order they were added. Because the collection is a
                 // field, repeated calls to Process accumulate and re-report earlier pairs.
-                PairControls myPair = (PairControls)m_pairAlignCollection[i];
+                PairControls myPair = m_pairAlignCollection[i];
                 string sWho="";
                 if (myPair != null)
                 {

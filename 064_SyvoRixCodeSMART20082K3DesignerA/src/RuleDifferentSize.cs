@@ -98,7 +98,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
             // add an issue for each pair
             for (int i= 0;i < m_pairAlignCollection.Count;i++)
             {
-                PairControls pairControls = (PairControls) m_pairAlignCollection[i];
+                PairControls pairControls = m_pairAlignCollection[i];
                 string sDirection = "";
                 if (pairControls != null)
                 {
