@@ -219,7 +219,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
                 // reach this class.
                 ConnectToCOMEvents();
                 //
-                m_windowResults = (Window)m_analyzerCOM.WindowObject();
+                m_windowResults = m_analyzerCOM.WindowObject();
                 if (m_windowResults != null)
                 {
                     // Set picture to window, if available
@@ -279,7 +279,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
             }
             set
             {
-                m_windowResults = (Window)value;
+                m_windowResults = value;
             }
         }
         #endregion

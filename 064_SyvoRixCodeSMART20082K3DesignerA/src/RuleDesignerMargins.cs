@@ -25,10 +25,10 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
         /// These initial values are replaced by the options in the constructor. m_iNeighbourhood is
         /// recomputed for every edge check.
         /// </summary>
-        private int m_iStandard = (int)12;
-        private int m_iDeviationFromMargin = (int)1;
-        private int m_iDeviationFromStandard = (int)10;
-        private int m_iNeighbourhood = (int)2;
+        private int m_iStandard = 12;
+        private int m_iDeviationFromMargin = 1;
+        private int m_iDeviationFromStandard = 10;
+        private int m_iNeighbourhood = 2;
 
         public RuleDesignerMargins(DesignerWrapper designerWrapper)
         {

@@ -43,7 +43,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
 		{
 			// This is the inverse of ImageToIPicture. The inherited protected static helper does
 			// the work, so no instance is created.
-			return (System.Drawing.Image) GetPictureFromIPicture(picture);
+			return GetPictureFromIPicture(picture);
 		}
 	}
 }
