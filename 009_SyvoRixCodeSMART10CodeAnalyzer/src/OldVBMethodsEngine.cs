@@ -191,7 +191,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 				}
 
 				// Sequence 1 is used in Replace-only mode, 11 otherwise.
-				CategoryKind kind = (CategoryKind)(m_onlyAnalyzeReplace ? CategoryKind.Optimization : CategoryKind.PotentialProblems);
+				CategoryKind kind = m_onlyAnalyzeReplace ? CategoryKind.Optimization : CategoryKind.PotentialProblems;
 				int sequence = m_onlyAnalyzeReplace ? 1 : 11;
 				string info = usage.Name;
 
@@ -325,7 +325,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 					continue;
 				}
 
-				CategoryKind kind = (CategoryKind)(m_onlyAnalyzeReplace ? CategoryKind.Optimization : CategoryKind.PotentialProblems);
+				CategoryKind kind = m_onlyAnalyzeReplace ? CategoryKind.Optimization : CategoryKind.PotentialProblems;
 				int sequence = m_onlyAnalyzeReplace ? 1 : 11;
 
 				Problem problem = new Problem(locInfo, kind, sequence, usage.Name);
