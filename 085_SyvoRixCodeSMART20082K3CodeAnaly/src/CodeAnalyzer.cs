@@ -222,7 +222,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
 
                 // TextSelection is a property of the Selection object
                 TextDocument tdocX = wX.Document.Object("TextDocument") as TextDocument;
-                TextSelection tselMyDoc = (TextSelection)(tdocX.Selection);
+                TextSelection tselMyDoc = tdocX.Selection;
 
                 // MoveToLineAndOffset is a method of the TextSelection object
                 tselMyDoc.MoveToLineAndOffset(iLine, iCol, false);

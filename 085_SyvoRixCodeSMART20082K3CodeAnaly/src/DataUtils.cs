@@ -124,7 +124,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
             try
             {
                 TextDocument txtDocX = (TextDocument)DteMain.ActiveDocument.Object("TextDocument");
-                EditPoint editX = (EditPoint)txtDocX.Selection.ActivePoint.CreateEditPoint();
+                EditPoint editX = txtDocX.Selection.ActivePoint.CreateEditPoint();
                 CodeElement ceResult = editX.CodeElement[vsCMElement.vsCMElementFunction];
                 return ceResult;
             }

@@ -164,7 +164,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer {
 				EditPoint editpoint;
 				try {
 					codProgram = piX.FileCodeModel.CodeElements.Item(1);
-					txtProgram = codProgram.StartPoint.Parent as TextDocument;
+					txtProgram = codProgram.StartPoint.Parent;
 					iStartLine = codProgram.StartPoint.Line;
 					editpoint = txtProgram.StartPoint.CreateEditPoint();
 				} catch {
