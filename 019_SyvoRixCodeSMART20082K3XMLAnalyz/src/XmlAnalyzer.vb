@@ -95,7 +95,7 @@ Public Class XmlAnalyzer
 					' picks the 100 base and any other letter picks 200. For example, "c3" gives
 					' 103 and "R5" gives 205. An empty or non-numeric rest makes CInt throw, and
 					' nothing here catches it.
-					If (.ToUpper.StartsWith("C")) Then iCmdID = 100 Else iCmdID = 200
+					If (.ToUpper.StartsWith("C")) Then iCmdID = EXMLAnalyzerCommands.GroupByThisField Else iCmdID = EXMLAnalyzerCommands.RemoveGroup
 					iCmdID += CInt(.Substring(1))
 				End With
 				m_oXMLAnalyzerCOM.ExecuteCommand(iCmdID)
