@@ -335,7 +335,7 @@ namespace SyvoRix.CodeSMART10.VtenGoodies
                 Object windowObject;
                 Object windowCodeWindow;
                 int VSFPROPID_ExtWindowObject = -5003;
-                int VSFPROPID_DocCookie = -3001;
+                int VSFPROPID_DocView = -3001;
 
                 for (int i = 0; i < pSizeObtained; i++)
                 {
@@ -352,7 +352,7 @@ namespace SyvoRix.CodeSMART10.VtenGoodies
                             //Find the first DocumentWindow that contains our text:
                             windowCodeWindow = null;
 
-                            if (f.GetProperty(VSFPROPID_DocCookie, out windowCodeWindow) == VSConstants.S_OK)
+                            if (f.GetProperty(VSFPROPID_DocView, out windowCodeWindow) == VSConstants.S_OK)
                             {
                                 if (windowCodeWindow != null)
                                 {
