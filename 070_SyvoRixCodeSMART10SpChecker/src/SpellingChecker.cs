@@ -100,7 +100,7 @@ namespace SyvoRix.CodeSMART10.SpChecker
 		/// </summary>
 		public bool HandleCommand(string CmdName)
 		{
-			bool objCommandResult = false;
+			bool bCommandResult = false;
 			int intCommand;
 
 			switch (CmdName)
@@ -139,13 +139,13 @@ namespace SyvoRix.CodeSMART10.SpChecker
 					}
 				case "ResultPane_GroupByField":
 				{
-					string objGroupByField;
+					string sGroupByField;
 
-					objGroupByField = Globals.ResultPanes.GroupByFieldTag;
+					sGroupByField = Globals.ResultPanes.GroupByFieldTag;
 
 					// Only a leading "C" selects grouping; any other first letter falls through to
 					// removing a group.
-					if (objGroupByField.ToUpper().StartsWith("C"))
+					if (sGroupByField.ToUpper().StartsWith("C"))
 					{
 						intCommand = (int)ESpellCommands.GroupByThisField;
 					}
@@ -158,7 +158,7 @@ namespace SyvoRix.CodeSMART10.SpChecker
 					// Example: "C3" gives 0x64 + 3 = 103, "R3" gives 0xC8 + 3 = 203. An empty tag
 					// throws, a non-numeric suffix throws, and checked makes an overflowing sum
 					// throw instead of wrapping.
-					intCommand = checked(intCommand + Conversions.ToInteger(objGroupByField.Substring(1)));
+					intCommand = checked(intCommand + Conversions.ToInteger(sGroupByField.Substring(1)));
 
 					m_oSpCheckerCOM.ExecuteCommand(ref intCommand);
 					break;
@@ -207,14 +207,14 @@ namespace SyvoRix.CodeSMART10.SpChecker
 					}
 				default:
 				{
-					objCommandResult = false;
-					return objCommandResult;
+					bCommandResult = false;
+					return bCommandResult;
 					}
 			}
 
-			objCommandResult = true;
+			bCommandResult = true;
 
-			return objCommandResult;
+			return bCommandResult;
 		}
 
 		private void CreateCommandbars()
@@ -357,12 +357,12 @@ namespace SyvoRix.CodeSMART10.SpChecker
 
 			if (!(m_oSpCheckerCOM == null))
 			{
-				bool objIsOptions;
+				bool bIsOptions;
 
 				// False starts a normal check rather than the options path.
-				objIsOptions = false;
+				bIsOptions = false;
 
-				m_oSpCheckerCOM.DoSpellingCheck(ref objIsOptions);
+				m_oSpCheckerCOM.DoSpellingCheck(ref bIsOptions);
 			}
 		}
 
