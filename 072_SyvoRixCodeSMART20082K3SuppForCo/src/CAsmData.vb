@@ -20,10 +20,10 @@ Public Class CAsmData
 
     Private Shared Sub ReadAssemblyName()
         Dim asmX As Assembly = Assembly.LoadFrom(CStr(AppDomain.CurrentDomain.GetData("AssemblyFile")))
-        Dim mtdX() As Type = asmX.GetTypes()
+        Dim myTypes() As Type = asmX.GetTypes()
         ' An assembly with no types throws here, so the result is empty; a first type with no
         ' namespace returns Nothing.
-        AppDomain.CurrentDomain.SetData("AssemblyName", mtdX(0).Namespace)
+        AppDomain.CurrentDomain.SetData("AssemblyName", myTypes(0).Namespace)
     End Sub
 
     Public Function GetTypeFullName(ByVal prjX As EnvDTE.Project, ByVal sType As String) As String
