@@ -92,33 +92,29 @@ namespace SyvoRix.CodeSMART2008_2K5.XmlAnalyzer
             else if (string.CompareOrdinal(CmdName, "ResultPane_BrowseInCode") == 0)
             {
                 {
-                    var withBlock = m_oXMLAnalyzerCOM;
                     iXMLAnalyzerCommand = (int)XmlAnalyzer.EXMLAnalyzerCommands.BrowseInCode;
-                    withBlock.ExecuteCommand(ref iXMLAnalyzerCommand);
+                    m_oXMLAnalyzerCOM.ExecuteCommand(ref iXMLAnalyzerCommand);
                 }
             }
             else if (string.CompareOrdinal(CmdName, "ResultPane_Clear") == 0)
             {
                 {
-                    var withBlock1 = m_oXMLAnalyzerCOM;
                     iXMLAnalyzerCommand = (int)XmlAnalyzer.EXMLAnalyzerCommands.Clear;
-                    withBlock1.ExecuteCommand(ref iXMLAnalyzerCommand);
+                    m_oXMLAnalyzerCOM.ExecuteCommand(ref iXMLAnalyzerCommand);
                 }
             }
             else if (string.CompareOrdinal(CmdName, "ResultPane_GroupBy") == 0)
             {
                 {
-                    var withBlock2 = m_oXMLAnalyzerCOM;
                     iXMLAnalyzerCommand = (int)XmlAnalyzer.EXMLAnalyzerCommands.GroupBy;
-                    withBlock2.ExecuteCommand(ref iXMLAnalyzerCommand);
+                    m_oXMLAnalyzerCOM.ExecuteCommand(ref iXMLAnalyzerCommand);
                 }
             }
             else if (string.CompareOrdinal(CmdName, "ResultPane_GrouByBox") == 0)
             {
                 {
-                    var withBlock3 = m_oXMLAnalyzerCOM;
                     iXMLAnalyzerCommand = (int)XmlAnalyzer.EXMLAnalyzerCommands.GroupByBox;
-                    withBlock3.ExecuteCommand(ref iXMLAnalyzerCommand);
+                    m_oXMLAnalyzerCOM.ExecuteCommand(ref iXMLAnalyzerCommand);
                 }
             }
             else if (string.CompareOrdinal(CmdName, "ResultPane_GroupByField") == 0)
@@ -145,57 +141,50 @@ namespace SyvoRix.CodeSMART2008_2K5.XmlAnalyzer
             else if (string.CompareOrdinal(CmdName, "ResultPane_Hide") == 0)
             {
                 {
-                    var withBlock4 = m_oXMLAnalyzerCOM;
                     iXMLAnalyzerCommand = (int)XmlAnalyzer.EXMLAnalyzerCommands.Hide;
-                    withBlock4.ExecuteCommand(ref iXMLAnalyzerCommand);
+                    m_oXMLAnalyzerCOM.ExecuteCommand(ref iXMLAnalyzerCommand);
                 }
             }
             else if (string.CompareOrdinal(CmdName, "ResultPane_LoadFile") == 0)
             {
                 {
-                    var withBlock5 = m_oXMLAnalyzerCOM;
                     iXMLAnalyzerCommand = (int)XmlAnalyzer.EXMLAnalyzerCommands.LoadFile;
-                    withBlock5.ExecuteCommand(ref iXMLAnalyzerCommand);
+                    m_oXMLAnalyzerCOM.ExecuteCommand(ref iXMLAnalyzerCommand);
                 }
             }
             else if (string.CompareOrdinal(CmdName, "ResultPane_Print") == 0)
             {
                 {
-                    var withBlock6 = m_oXMLAnalyzerCOM;
                     iXMLAnalyzerCommand = (int)XmlAnalyzer.EXMLAnalyzerCommands.PrintPreview;
-                    withBlock6.ExecuteCommand(ref iXMLAnalyzerCommand);
+                    m_oXMLAnalyzerCOM.ExecuteCommand(ref iXMLAnalyzerCommand);
                 }
             }
             else if (string.CompareOrdinal(CmdName, "ResultPane_Refresh") == 0)
             {
                 {
-                    var withBlock7 = m_oXMLAnalyzerCOM;
                     iXMLAnalyzerCommand = (int)XmlAnalyzer.EXMLAnalyzerCommands.Refresh;
-                    withBlock7.ExecuteCommand(ref iXMLAnalyzerCommand);
+                    m_oXMLAnalyzerCOM.ExecuteCommand(ref iXMLAnalyzerCommand);
                 }
             }
             else if (string.CompareOrdinal(CmdName, "ResultPane_SaveFile") == 0)
             {
                 {
-                    var withBlock8 = m_oXMLAnalyzerCOM;
                     iXMLAnalyzerCommand = (int)XmlAnalyzer.EXMLAnalyzerCommands.SaveFile;
-                    withBlock8.ExecuteCommand(ref iXMLAnalyzerCommand);
+                    m_oXMLAnalyzerCOM.ExecuteCommand(ref iXMLAnalyzerCommand);
                 }
             }
             else if (string.CompareOrdinal(CmdName, "ResultPane_ShowFields") == 0)
             {
                 {
-                    var withBlock9 = m_oXMLAnalyzerCOM;
                     iXMLAnalyzerCommand = (int)XmlAnalyzer.EXMLAnalyzerCommands.ShowFileds;
-                    withBlock9.ExecuteCommand(ref iXMLAnalyzerCommand);
+                    m_oXMLAnalyzerCOM.ExecuteCommand(ref iXMLAnalyzerCommand);
                 }
             }
             else if (string.CompareOrdinal(CmdName, "ResultPane_SortBy") == 0)
             {
                 {
-                    var withBlock10 = m_oXMLAnalyzerCOM;
                     iXMLAnalyzerCommand = (int)XmlAnalyzer.EXMLAnalyzerCommands.Sort;
-                    withBlock10.ExecuteCommand(ref iXMLAnalyzerCommand);
+                    m_oXMLAnalyzerCOM.ExecuteCommand(ref iXMLAnalyzerCommand);
                 }
             }
             else
