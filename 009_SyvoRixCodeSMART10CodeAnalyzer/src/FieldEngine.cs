@@ -150,22 +150,22 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 				int iParent = Grammar.GetGrandParent(rawUsage);
 				int iSymInd = Grammar.GetNodeSymbolID(iParent);
 
-				if (iSymInd == (int)VB_SymbolID.QualRefFirstTerm)
+				if (iSymInd == VB_SymbolID.QualRefFirstTerm)
 				{
 					info = new UsageInfo(ceX, rawUsage);
 					info.QualifiedString = Grammar.GetQualifiedString(rawUsage);
 				}
-				else if (iSymInd == (int)VB_SymbolID.QualRefTerm)
+				else if (iSymInd == VB_SymbolID.QualRefTerm)
 				{
 					info = new UsageInfo(ceX, rawUsage);
 					info.QualifiedString = Grammar.GetQualifiedString(rawUsage);
 				}
-				else if (iSymInd == (int) VB_SymbolID.VariableName)
+				else if (iSymInd == VB_SymbolID.VariableName)
 				{
 					int iGrandParent = Grammar.GetGrandParent(iParent);
 					// A variable name under a declarator is the declaration itself, so it is not
 					// counted as a use.
-					if (Grammar.GetNodeSymbolID(iGrandParent) != (int) VB_SymbolID.VariableDeclarator)
+					if (Grammar.GetNodeSymbolID(iGrandParent) != VB_SymbolID.VariableDeclarator)
 					{
 						// do not count a declaration qualified reference itself
 						info = new UsageInfo(ceX, rawUsage);
@@ -220,7 +220,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 
 				// Only identifiers inside a qualified-reference expression count; an identifier
 				// elsewhere adds no usage.
-				if (Grammar.IsChildOf(rawUsage, (int) CSharp_SymbolID.QualRefExpression))
+				if (Grammar.IsChildOf(rawUsage, CSharp_SymbolID.QualRefExpression))
 				{
 					info = new UsageInfo(ceX, rawUsage);
 					info.QualifiedString = Grammar.GetQualifiedString(rawUsage);

@@ -227,48 +227,48 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 			{
 				int iSymbolID = Grammar.GetNodeSymbolID(iParent);
 
-				if (iSymbolID == (int)VB_SymbolID.IfThenStatement ||
-					iSymbolID == (int)VB_SymbolID.ElseIfStatement ||
-					iSymbolID == (int)VB_SymbolID.ElseStatement)
+				if (iSymbolID == VB_SymbolID.IfThenStatement ||
+					iSymbolID == VB_SymbolID.ElseIfStatement ||
+					iSymbolID == VB_SymbolID.ElseStatement)
 				{
 					iEditNestingParent = iParent;
 					break;
 				}
 
-				if (iSymbolID == (int)VB_SymbolID.DoWhileLoopStatement ||
-					iSymbolID == (int)VB_SymbolID.DoUntilLoopStatement ||
-					iSymbolID == (int)VB_SymbolID.DoLoopWhileUntilStatement)
+				if (iSymbolID == VB_SymbolID.DoWhileLoopStatement ||
+					iSymbolID == VB_SymbolID.DoUntilLoopStatement ||
+					iSymbolID == VB_SymbolID.DoLoopWhileUntilStatement)
 				{
 					iEditNestingParent = iParent;
 					break;
 				}
 
-				if (iSymbolID == (int)VB_SymbolID.ForStatement ||
-					iSymbolID == (int)VB_SymbolID.ForEachStatement)
+				if (iSymbolID == VB_SymbolID.ForStatement ||
+					iSymbolID == VB_SymbolID.ForEachStatement)
 				{
 					iEditNestingParent = iParent;
 					break;
 				}
 
-				if (iSymbolID == (int)VB_SymbolID.CaseStatement ||
-					iSymbolID == (int)VB_SymbolID.CaseElseStatement)
+				if (iSymbolID == VB_SymbolID.CaseStatement ||
+					iSymbolID == VB_SymbolID.CaseElseStatement)
 				{
 					iEditNestingParent = iParent;
 					break;
 				}
 
-				if (iSymbolID == (int)VB_SymbolID.TryStatement ||
-					iSymbolID == (int)VB_SymbolID.CatchStatement ||
-					iSymbolID == (int)VB_SymbolID.FinallyStatement)
+				if (iSymbolID == VB_SymbolID.TryStatement ||
+					iSymbolID == VB_SymbolID.CatchStatement ||
+					iSymbolID == VB_SymbolID.FinallyStatement)
 				{
 					iEditNestingParent = iParent;
 					break;
 				}
 
-				if (iSymbolID == (int)VB_SymbolID.WithStatement ||
-					iSymbolID == (int)VB_SymbolID.SyncLockStatement ||
-					iSymbolID == (int)VB_SymbolID.WhileStatement ||
-					iSymbolID == (int)VB_SymbolID.UsingStatement)
+				if (iSymbolID == VB_SymbolID.WithStatement ||
+					iSymbolID == VB_SymbolID.SyncLockStatement ||
+					iSymbolID == VB_SymbolID.WhileStatement ||
+					iSymbolID == VB_SymbolID.UsingStatement)
 				{
 					iEditNestingParent = iParent;
 					break;
@@ -425,11 +425,11 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 			// Any kind other than LocalVar, None included, is looked up as a constant declaration.
 			if (m_kind == DeadCodeKind.LocalVar)
 			{
-				iDeclParent = Grammar.GetDirectParent(m_iNodeIndex, (int)CSharp_SymbolID.LocalVariableDeclaration);
+				iDeclParent = Grammar.GetDirectParent(m_iNodeIndex, CSharp_SymbolID.LocalVariableDeclaration);
 			}
 			else
 			{
-				iDeclParent = Grammar.GetDirectParent(m_iNodeIndex, (int)CSharp_SymbolID.LocalConstantDeclaration);
+				iDeclParent = Grammar.GetDirectParent(m_iNodeIndex, CSharp_SymbolID.LocalConstantDeclaration);
 			}
 			if (iDeclParent == 0)
 			{
@@ -450,11 +450,11 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 			// initializer gives true and a null InitExpr.
 			m_isStringDecl = true;
 
-			int iDeclarator = Grammar.GetDirectParent(m_iNodeIndex, (int)CSharp_SymbolID.VariableDeclarator);
+			int iDeclarator = Grammar.GetDirectParent(m_iNodeIndex, CSharp_SymbolID.VariableDeclarator);
 			// The last child of the declarator is the initializer when there is one.
 			iDeclarator = Grammar.GetChild(iDeclarator, Grammar.GetNumChildren(iDeclarator));
 
-			if (Grammar.GetNodeSymbolID(iDeclarator) != (int)CSharp_SymbolID.VariableInitializer)
+			if (Grammar.GetNodeSymbolID(iDeclarator) != CSharp_SymbolID.VariableInitializer)
 			{
 				return null;
 			}
@@ -468,7 +468,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 		/// <returns></returns>
 		private string GetInitExpr_VB()
 		{
-			int iDeclParent = Grammar.GetDirectParent(m_iNodeIndex, (int)VB_SymbolID.VariableDeclarator);
+			int iDeclParent = Grammar.GetDirectParent(m_iNodeIndex, VB_SymbolID.VariableDeclarator);
 			if (iDeclParent == 0)
 			{
 				// shouldn't happen.
@@ -496,7 +496,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 			// As in C#, the initializer is the declarator's last child when it exists.
 			int iDeclInit = Grammar.GetChild( iDeclParent, Grammar.GetNumChildren(iDeclParent));
 
-			if (Grammar.GetNodeSymbolID(iDeclInit) != (int)VB_SymbolID.VariableInitializer)
+			if (Grammar.GetNodeSymbolID(iDeclInit) != VB_SymbolID.VariableInitializer)
 			{
 				return null;
 			}
