@@ -211,7 +211,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
                 // duplicate values.
                 if ( cv2.Type.AsFullName.Equals( typeof( string ).FullName ) )
                 {
-                  string v = ((object)cv2.InitExpression).ToString();
+                  string v = cv2.InitExpression.ToString();
                   if ( !m_constants.ContainsKey( v ) )
                     m_constants.Add( v, cv2.Name );
                 }

@@ -449,7 +449,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
             // ASPX code behind file
             try
             {
-                piAskedForType = ((object)piX.Collection.Parent) as ProjectItem;
+                piAskedForType = piX.Collection.Parent as ProjectItem;
                 if (piAskedForType != null && piAskedForType.Kind.Equals("{6BB5F8EE-4483-11D3-8BCF-00C04F8EC28C}"))
                 {
                     piParent = piAskedForType;
