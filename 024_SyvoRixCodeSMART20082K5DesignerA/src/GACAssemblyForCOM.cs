@@ -63,9 +63,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
                 }
             }
 
-            Assembly aaa = Assembly.Load(aname);
-
-            return aaa;
+            return Assembly.Load(aname);
 
         }
         private void LoadAssembliesInList()
