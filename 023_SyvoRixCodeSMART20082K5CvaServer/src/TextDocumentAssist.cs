@@ -156,7 +156,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CvaServer
                     return null;
 
                 object p;
-                object docCookie;
+                object docView;
 
                 for (int i = 0; i < actualCount; i++)
                 {
@@ -167,17 +167,17 @@ namespace SyvoRix.CodeSMART2008_2K5.CvaServer
                         Window dteWindow = p as Window;
                         if (dteWindow == window)
                         {
-                            docCookie = null;
+                            docView = null;
                             // Only a code window's primary view is returned. A matching frame with
                             // any other view ends the search with null.
-                            if (frame.GetProperty(WINDOWFRAMEPROP_VIEWHANDLE, out docCookie) == VSConstants.S_OK)
+                            if (frame.GetProperty(WINDOWFRAMEPROP_VIEWHANDLE, out docView) == VSConstants.S_OK)
                             {
-                                if (docCookie != null)
+                                if (docView != null)
                                 {
-                                    IVsCodeWindow xx = docCookie as IVsCodeWindow;
-                                    if (xx != null)
+                                    IVsCodeWindow codeWindow = docView as IVsCodeWindow;
+                                    if (codeWindow != null)
                                     {
-                                        if (xx.GetPrimaryView(out tvAux) == VSConstants.S_OK)
+                                        if (codeWindow.GetPrimaryView(out tvAux) == VSConstants.S_OK)
                                         {
                                             _lastWindow = window;
                                             _lastVsTextView = tvAux;
