@@ -661,8 +661,7 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
             string sgn = Utils.GetSignature(ceX);
 			// Matches by signature text and returns null when no member matches; with duplicates,
 			// the first is returned.
-			MemberInfo retVal = m_members.Find(delegate(MemberInfo m) { return m.Signature == sgn; });
-			return retVal;
+			return m_members.Find(delegate(MemberInfo m) { return m.Signature == sgn; });
         }
     }
 }

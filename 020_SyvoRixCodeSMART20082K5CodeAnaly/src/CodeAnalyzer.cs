@@ -649,8 +649,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
 
         public static int Parse(EnvDTE.CodeElement ceX)
         {
-            int iNode = m_grammar.Parse(ceX);
-            return iNode;
+            return m_grammar.Parse(ceX);
         }
 
         #endregion

@@ -144,8 +144,7 @@ namespace SyvoRix.CodeSMART2008_2K5.CodeAnalyzer
             {
                 TextDocument objTextDoc = (TextDocument)DteMain.ActiveDocument.Object("TextDocument");
                 EditPoint oEditPt = objTextDoc.Selection.ActivePoint.CreateEditPoint();
-                CodeElement cel = oEditPt.get_CodeElement(vsCMElement.vsCMElementFunction);
-                return cel;
+                return oEditPt.get_CodeElement(vsCMElement.vsCMElementFunction);
             }
             catch
             {

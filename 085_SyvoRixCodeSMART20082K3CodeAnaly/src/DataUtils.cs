@@ -125,8 +125,7 @@ namespace SyvoRix.CodeSMART2008_2K3.CodeAnalyzer
             {
                 TextDocument txtDocX = (TextDocument)DteMain.ActiveDocument.Object("TextDocument");
                 EditPoint editX = txtDocX.Selection.ActivePoint.CreateEditPoint();
-                CodeElement ceResult = editX.CodeElement[vsCMElement.vsCMElementFunction];
-                return ceResult;
+                return editX.CodeElement[vsCMElement.vsCMElementFunction];
             }
             catch
             {
