@@ -47,8 +47,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
         }
         public Assembly GetAnAssembly(int index)
         {
-            Assembly assembly = Assembly.Load(m_assemblyNamesList[index]);
-            return assembly;
+            return Assembly.Load(m_assemblyNamesList[index]);
         }
 
         public Assembly GetAnAssemblyFromString(string name)

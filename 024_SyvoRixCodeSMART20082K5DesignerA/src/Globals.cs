@@ -30,8 +30,7 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
         public static string ClearAmp(string sText)
         {
             // Removes every ampersand, for example "E&xit" becomes "Exit".
-            string sFinally = sText.Replace("&", "");
-            return sFinally;
+            return sText.Replace("&", "");
         }
         internal static void ShutdownStaticObjects()
         {

@@ -74,8 +74,7 @@ public StdPicture FromStream(Stream stream)
 	// pixel's colour transparent.
 	bmp.MakeTransparent();
 	
-	StdPicture p=(StdPicture)StdOleImageConverter.ImageToIPicture(bmp);
-	return  p;
+	return (StdPicture)StdOleImageConverter.ImageToIPicture(bmp);
 }
 
 private ArrayList ObtainAllComponents()
@@ -112,8 +111,7 @@ public StdPicture ImageControl(string controlName, bool large)
 		ToolboxBitmapAttribute   attribute = new ToolboxBitmapAttribute (clase);
 		Image image=attribute.GetImage(clase,large);
 	 
-		StdPicture p=(StdPicture)StdOleImageConverter.ImageToIPicture(image);
-		return p;
+		return (StdPicture)StdOleImageConverter.ImageToIPicture(image);
 	}
 	catch{}
 	return null;

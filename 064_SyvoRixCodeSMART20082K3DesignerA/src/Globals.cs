@@ -34,8 +34,7 @@ namespace SyvoRix.CodeSMART2008_2K3.DesignerAnalyzer
         /// </summary>
         public static string ClearAmp(string sText)
         {
-            string sOld = sText.Replace("&", "");
-            return sOld;
+            return sText.Replace("&", "");
         }
 		
         /// <summary>
