@@ -178,7 +178,7 @@ Namespace AppCommandbars
 					' retrieve the selected text
 					Try
 						sText = ""
-						sText = (DirectCast(oDoc, EnvDTE.TextDocument)).Selection.Text
+						sText = oDoc.Selection.Text
 					Catch
 						sText = ""
 					End Try
@@ -244,7 +244,7 @@ Namespace AppCommandbars
 						Try
 							' The edit point is taken before the undo context opens, so a failure
 							' here exits without leaving a context open.
-							oEP = (DirectCast(oDoc, EnvDTE.TextDocument)).Selection.ActivePoint.CreateEditPoint
+							oEP = oDoc.Selection.ActivePoint.CreateEditPoint
 						Catch
 							oEP = Nothing
 						End Try
@@ -259,11 +259,11 @@ Namespace AppCommandbars
 						Try
 							' Any selected text is deleted first, so the buffer replaces the
 							' selection instead of being inserted beside it.
-							If (DirectCast(oDoc, EnvDTE.TextDocument)).Selection.Text.Length > 0 Then
-								Call (DirectCast(oDoc, EnvDTE.TextDocument)).Selection.Delete()
+							If oDoc.Selection.Text.Length > 0 Then
+								Call oDoc.Selection.Delete()
 							End If
 
-							With (DirectCast(oDoc, EnvDTE.TextDocument)).Selection.ActivePoint
+							With oDoc.Selection.ActivePoint
 								nLineCharOffset = .LineCharOffset
 								nVirtualCharOffset = .VirtualCharOffset
 							End With
@@ -279,7 +279,7 @@ Namespace AppCommandbars
 								oEP.Insert(Space(nVirtualCharOffset - nLineCharOffset) & sText)
 								' Only in the padded case is the selection explicitly moved to the
 								' edit point after inserting.
-								Call (DirectCast(oDoc, EnvDTE.TextDocument)).Selection.MoveToPoint(oEP)
+								Call oDoc.Selection.MoveToPoint(oEP)
 							End If
 						Finally
 							GlobalTypes.g_dteMain.UndoContext.Close()
