@@ -2065,8 +2065,8 @@ Partial Friend Class CsAddin
         If GetType(VSConstants.VSStd97CmdID).GUID.Equals(New System.Guid(Guid)) Then
 
             Select Case ID
-                Case CType(VSConstants.VSStd97CmdID.Paste, VSConstants.VSStd97CmdID), _
-                        CType(VSConstants.VSStd97CmdID.Cut, VSConstants.VSStd97CmdID)
+                Case VSConstants.VSStd97CmdID.Paste, _
+                        VSConstants.VSStd97CmdID.Cut
 
                     If g_WindowHandler.ActiveEditorWindowType() = ActiveEditorWindowTypeEnum.wtTextDocument Then
                         If _MultilineClipboardText() Then
@@ -2076,7 +2076,7 @@ Partial Friend Class CsAddin
                 ' After Tools > Options the visual theme is read again, then each existing
                 ' tool window refreshes its visuals. Each refresh has its own Try so that one
                 ' failure does not block the rest.
-                Case CType(VSConstants.VSStd97CmdID.ToolsOptions, VSConstants.VSStd97CmdID)
+                Case VSConstants.VSStd97CmdID.ToolsOptions
                     VtenGoodies.EnvDteToVsip.Instance.AnalyzeVisualTheme()
 
                     Try
