@@ -398,7 +398,7 @@ Partial Friend Class CsAddin
 
         Try
 
-            g_sAppPath = g_oAppSettings_HKCU.GetSetting("Settings", "AppPath", CStr(""))
+            g_sAppPath = g_oAppSettings_HKCU.GetSetting("Settings", "AppPath", "")
 
             If g_sAppPath.Length = 0 Then
 
@@ -592,7 +592,7 @@ Partial Friend Class CsAddin
 
             ' Designer Explorer can be switched off in the Subsystems settings.
             ' g_oDesignerExplorer then stays Nothing.
-            If Not CBool(g_oAppSettings_HKCU.GetSetting("Subsystems", "DisableDesignerExplorer", CInt(0))) Then
+            If Not CBool(g_oAppSettings_HKCU.GetSetting("Subsystems", "DisableDesignerExplorer", 0)) Then
                 g_oDesignerExplorer = _
                     New Various.SubsystemDesigner.DesignerExplorer(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace)
             End If
@@ -609,7 +609,7 @@ Partial Friend Class CsAddin
 
             ' XML comments preview is also optional. It takes g_oCodeEngine, so that engine
             ' must already be set when this runs.
-            If Not CBool(g_oAppSettings_HKCU.GetSetting("Subsystems", "DisablePreviewXMLComments", CInt(0))) Then
+            If Not CBool(g_oAppSettings_HKCU.GetSetting("Subsystems", "DisablePreviewXMLComments", 0)) Then
                 g_oPreviewXML =
                     New Various.SubsystemPreviewXML.PreviewXML(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oCodeEngine)
             End If
@@ -816,7 +816,7 @@ Partial Friend Class CsAddin
                 If Not (g_oCodeManagers Is Nothing) Then
                     sSection = "Settings\ToolWindowsRestore"
                     sEntry = "CodeLibraryExplorer"
-                    vDefault = CInt(0)
+                    vDefault = 0
 
                     If .GetSetting(sSection, sEntry, vDefault) = True Then
 
@@ -824,7 +824,7 @@ Partial Friend Class CsAddin
                         ' section is still the first argument.
                         sEntry = "Settings\ToolWindows"
                         sSection = "ShowCodeLibrary"
-                        vDefault = CInt(0)
+                        vDefault = 0
 
                         If .GetSetting(sEntry, sSection, vDefault) = True Then
                             Try
@@ -832,7 +832,7 @@ Partial Friend Class CsAddin
 
                                 sEntry = "Settings\ToolWindows"
                                 sSection = "AutoHidesCodeLibrary"
-                                vDefault = CInt(0)
+                                vDefault = 0
 
                                 ' The stored 1/0 setting is assigned straight to the Boolean
                                 ' AutoHides property.
@@ -853,13 +853,13 @@ Partial Friend Class CsAddin
                 If Not (g_oSpChecker Is Nothing) Then
                     sEntry = "Settings\ToolWindowsRestore"
                     sSection = "SpellingChecker"
-                    vDefault = CInt(0)
+                    vDefault = 0
 
                     If .GetSetting(sEntry, sSection, vDefault) = True Then
 
                         sSection = "Settings\ToolWindows"
                         sEntry = "ShowSpellingChecker"
-                        vDefault = CInt(0)
+                        vDefault = 0
 
                         If .GetSetting(sSection, sEntry, vDefault) = True Then
                             Try
@@ -867,7 +867,7 @@ Partial Friend Class CsAddin
 
                                 sSection = "Settings\ToolWindows"
                                 sEntry = "AutoHidesSpellingChecker"
-                                vDefault = CInt(0)
+                                vDefault = 0
 
                                 g_oSpChecker.AutoHides = .GetSetting(sSection, sEntry, vDefault)
 
@@ -884,13 +884,13 @@ Partial Friend Class CsAddin
                 If Not (g_oCodeAnalyzer Is Nothing) Then
                     sSection = "Settings\ToolWindowsRestore"
                     sEntry = "CodeAnalyzer"
-                    vDefault = CInt(0)
+                    vDefault = 0
 
                     If .GetSetting(sSection, sEntry, vDefault) = True Then
 
                         sEntry = "Settings\ToolWindows"
                         sSection = "ShowCodeAnalyzer"
-                        vDefault = CInt(0)
+                        vDefault = 0
 
                         If .GetSetting(sEntry, sSection, vDefault) = True Then
                             Try
@@ -898,7 +898,7 @@ Partial Friend Class CsAddin
 
                                 sEntry = "Settings\ToolWindows"
                                 sSection = "AutoHidesCodeAnalyzer"
-                                vDefault = CInt(0)
+                                vDefault = 0
 
                                 g_oCodeAnalyzer.AutoHides = .GetSetting(sEntry, sSection, vDefault)
 
@@ -916,13 +916,13 @@ Partial Friend Class CsAddin
                 If Not (g_oDesignerAnalyzer Is Nothing) Then
                     sSection = "Settings\ToolWindowsRestore"
                     sEntry = "DesignerAnalyzer"
-                    vDefault = CInt(0)
+                    vDefault = 0
 
                     If .GetSetting(sSection, sEntry, vDefault) = True Then
 
                         sEntry = "Settings\ToolWindows"
                         sSection = "ShowDesignerAnalyzer"
-                        vDefault = CInt(0)
+                        vDefault = 0
 
                         If .GetSetting(sEntry, sSection, vDefault) = True Then
                             Try
@@ -930,7 +930,7 @@ Partial Friend Class CsAddin
 
                                 sEntry = "Settings\ToolWindows"
                                 sSection = "AutoHidesDesignerAnalyzer"
-                                vDefault = CInt(0)
+                                vDefault = 0
 
                                 g_oDesignerAnalyzer.AutoHides = .GetSetting(sEntry, sSection, vDefault)
 
@@ -946,13 +946,13 @@ Partial Friend Class CsAddin
                 If Not (g_oRevStr Is Nothing) Then
                     sSection = "Settings\ToolWindowsRestore"
                     sEntry = "ReviewString"
-                    vDefault = CInt(0)
+                    vDefault = 0
 
                     If .GetSetting(sSection, sEntry, vDefault) = True Then
 
                         sEntry = "Settings\ToolWindows"
                         sSection = "ShowRevStr"
-                        vDefault = CInt(0)
+                        vDefault = 0
 
                         If .GetSetting(sEntry, sSection, vDefault) = True Then
                             Try
@@ -960,7 +960,7 @@ Partial Friend Class CsAddin
 
                                 sEntry = "Settings\ToolWindows"
                                 sSection = "AutoHidesRevStr"
-                                vDefault = CInt(0)
+                                vDefault = 0
 
                                 g_oRevStr.AutoHides = .GetSetting(sEntry, sSection, vDefault)
 
@@ -977,13 +977,13 @@ Partial Friend Class CsAddin
                 If Not (g_oXMLAnalyzer Is Nothing) Then
                     sSection = "Settings\ToolWindowsRestore"
                     sEntry = "XMLAnalyzer"
-                    vDefault = CInt(0)
+                    vDefault = 0
 
                     If .GetSetting(sSection, sEntry, vDefault) = True Then
 
                         sEntry = "Settings\ToolWindows"
                         sSection = "ShowXMLAnalyzer"
-                        vDefault = CInt(0)
+                        vDefault = 0
 
                         If .GetSetting(sEntry, sSection, vDefault) = True Then
                             Try
@@ -991,7 +991,7 @@ Partial Friend Class CsAddin
 
                                 sEntry = "Settings\ToolWindows"
                                 sSection = "AutoHidesXMLAnalyzer"
-                                vDefault = CInt(0)
+                                vDefault = 0
 
                                 g_oXMLAnalyzer.AutoHides = .GetSetting(sEntry, sSection, vDefault)
 
@@ -1008,13 +1008,13 @@ Partial Friend Class CsAddin
                 If Not (g_oPreviewXML Is Nothing) Then
                     sSection = "Settings\ToolWindowsRestore"
                     sEntry = "XMLPreview"
-                    vDefault = CInt(0)
+                    vDefault = 0
 
                     If .GetSetting(sSection, sEntry, vDefault) = True Then
 
                         sEntry = "Settings\ToolWindows"
                         sSection = "ShowPreviewXML"
-                        vDefault = CInt(0)
+                        vDefault = 0
 
                         If .GetSetting(sEntry, sSection, vDefault) = True Then
                             Try
@@ -1022,7 +1022,7 @@ Partial Friend Class CsAddin
 
                                 sEntry = "Settings\ToolWindows"
                                 sSection = "AutoHidesPreviewXML"
-                                vDefault = CInt(0)
+                                vDefault = 0
 
                                 g_oPreviewXML.AutoHides = .GetSetting(sEntry, sSection, vDefault)
 
@@ -1039,13 +1039,13 @@ Partial Friend Class CsAddin
                 If Not (g_oBmk Is Nothing) Then
                     sSection = "Settings\ToolWindowsRestore"
                     sEntry = "FindBookmarks"
-                    vDefault = CInt(0)
+                    vDefault = 0
 
                     If .GetSetting(sSection, sEntry, vDefault) = True Then
 
                         sEntry = "Settings\ToolWindows"
                         sSection = "ShowBmk"
-                        vDefault = CInt(0)
+                        vDefault = 0
 
                         If .GetSetting(sEntry, sSection, vDefault) = True Then
                             Try
@@ -1053,7 +1053,7 @@ Partial Friend Class CsAddin
 
                                 sEntry = "Settings\ToolWindows"
                                 sSection = "AutoHidesBmk"
-                                vDefault = CInt(0)
+                                vDefault = 0
 
                                 g_oBmk.AutoHides = .GetSetting(sEntry, sSection, vDefault)
 
@@ -1070,13 +1070,13 @@ Partial Friend Class CsAddin
                 If Not (g_oCodeFlow Is Nothing) Then
                     sSection = "Settings\ToolWindowsRestore"
                     sEntry = "CodeFlowExplorer"
-                    vDefault = CInt(0)
+                    vDefault = 0
 
                     If .GetSetting(sSection, sEntry, vDefault) = True Then
 
                         sEntry = "Settings\ToolWindows"
                         sSection = "ShowCodeFlow"
-                        vDefault = CInt(0)
+                        vDefault = 0
 
                         If .GetSetting(sEntry, sSection, vDefault) = True Then
                             Try
@@ -1084,7 +1084,7 @@ Partial Friend Class CsAddin
 
                                 sSection = "Settings\ToolWindows"
                                 sEntry = "AutoHidesCodeFlow"
-                                vDefault = CInt(0)
+                                vDefault = 0
 
                                 g_oCodeFlow.Window.AutoHides = .GetSetting(sSection, sEntry, vDefault)
 
@@ -1101,13 +1101,13 @@ Partial Friend Class CsAddin
                 If Not (g_oDesignerExplorer Is Nothing) Then
                     sSection = "Settings\ToolWindowsRestore"
                     sEntry = "DesignerExplorer"
-                    vDefault = CInt(0)
+                    vDefault = 0
 
                     If .GetSetting(sSection, sEntry, vDefault) = True Then
 
                         sEntry = "Settings\ToolWindows"
                         sSection = "ShowControlsTree"
-                        vDefault = CInt(0)
+                        vDefault = 0
 
                         If .GetSetting(sEntry, sSection, vDefault) = True Then
                             Try
@@ -1115,7 +1115,7 @@ Partial Friend Class CsAddin
 
                                 sSection = "Settings\ToolWindows"
                                 sEntry = "AutoHidesControlsTree"
-                                vDefault = CInt(0)
+                                vDefault = 0
 
                                 g_oDesignerExplorer.AutoHides = .GetSetting(sSection, sEntry, vDefault)
 
@@ -1132,13 +1132,13 @@ Partial Friend Class CsAddin
                 If Not (g_oXRefs Is Nothing) Then
                     sSection = "Settings\ToolWindowsRestore"
                     sEntry = "FindReferences"
-                    vDefault = CInt(0)
+                    vDefault = 0
 
                     If .GetSetting(sSection, sEntry, vDefault) = True Then
 
                         sEntry = "Settings\ToolWindows"
                         sSection = "ShowFindRefs"
-                        vDefault = CInt(0)
+                        vDefault = 0
 
                         If .GetSetting(sEntry, sSection, vDefault) = True Then
                             Try
@@ -1146,7 +1146,7 @@ Partial Friend Class CsAddin
 
                                 sEntry = "Settings\ToolWindows"
                                 sSection = "AutoHidesFindRefs"
-                                vDefault = CInt(0)
+                                vDefault = 0
 
                                 g_oXRefs.AutoHides = .GetSetting(sEntry, sSection, vDefault)
 
@@ -1165,13 +1165,13 @@ Partial Friend Class CsAddin
                     ' The "&" is part of the stored entry name. It must match the key written
                     ' when the opt-in is set.
                     sEntry = "Find&Replace1"
-                    vDefault = CInt(0)
+                    vDefault = 0
 
                     If .GetSetting(sSection, sEntry, vDefault) = True Then
 
                         sEntry = "Settings\ToolWindows"
                         sSection = "ShowExtFind1"
-                        vDefault = CInt(0)
+                        vDefault = 0
 
                         If .GetSetting(sEntry, sSection, vDefault) = True Then
                             Try
@@ -1179,7 +1179,7 @@ Partial Friend Class CsAddin
 
                                 sEntry = "Settings\ToolWindows"
                                 sSection = "AutoHidesExtFind1"
-                                vDefault = CInt(0)
+                                vDefault = 0
 
                                 g_oExtFind.AutoHides(1) = .GetSetting(sEntry, sSection, vDefault)
 
@@ -1196,13 +1196,13 @@ Partial Friend Class CsAddin
                 If Not (g_oExtFind Is Nothing) Then
                     sSection = "Settings\ToolWindowsRestore"
                     sEntry = "Find&Replace2"
-                    vDefault = CInt(0)
+                    vDefault = 0
 
                     If .GetSetting(sSection, sEntry, vDefault) = True Then
 
                         sEntry = "Settings\ToolWindows"
                         sSection = "ShowExtFind2"
-                        vDefault = CInt(0)
+                        vDefault = 0
 
                         If .GetSetting(sEntry, sSection, vDefault) = True Then
                             Try
@@ -1210,7 +1210,7 @@ Partial Friend Class CsAddin
 
                                 sEntry = "Settings\ToolWindows"
                                 sSection = "AutoHidesExtFind2"
-                                vDefault = CInt(0)
+                                vDefault = 0
 
                                 g_oExtFind.AutoHides(2) = .GetSetting(sEntry, sSection, vDefault)
 
@@ -1558,7 +1558,7 @@ Partial Friend Class CsAddin
         ' For example, "D:\Dic" plus "custom.dic" becomes "D:\Dic\custom.dic".
         If Not sPath.EndsWith("\") Then sPath = sPath & "\"
 
-        sFile = g_oAppSettings_HKCU.GetSetting("Spelling", "CustomDicFile", CStr("custom.dic"))
+        sFile = g_oAppSettings_HKCU.GetSetting("Spelling", "CustomDicFile", "custom.dic")
 
         Try
             ' OpenWrite creates the file if it is missing, so a first run leaves an empty
@@ -1592,7 +1592,7 @@ Partial Friend Class CsAddin
         ' The default folder. Every fallback below writes this value into OfflineDBPath.
         sDefPath = (New DraraRen.CSuppGlobalClass()).MyCsDocsFolder & "Databases\Offline\"
 
-        sPath = g_oAppSettings_HKCU.GetSetting("Databases\Offline", "OfflineDBPath", CStr(""))
+        sPath = g_oAppSettings_HKCU.GetSetting("Databases\Offline", "OfflineDBPath", "")
 
         ' An empty setting is replaced by the default and saved. bUserSelected then stays
         ' False.
@@ -1620,7 +1620,7 @@ Partial Friend Class CsAddin
                 If bUserSelected = True Then
                     ' A path explicitly marked "Yes" as set by the user is never overwritten.
                     ' The error is shown and the whole check stops.
-                    If CStr(g_oAppSettings_HKCU.GetSetting("Databases\Offline", "OfflineDatabaseSetByUser", CStr(""))).Equals("Yes") Then
+                    If CStr(g_oAppSettings_HKCU.GetSetting("Databases\Offline", "OfflineDatabaseSetByUser", "")).Equals("Yes") Then
                         MsgBox("Could not create offline databases location. Tried and failed creating folder: '" _
                             & sPath & "'" & vbCrLf & vbCrLf & "Error message: " & oEx.Message, _
                                 MsgBoxStyle.Critical, "CodeSMART")
@@ -1769,7 +1769,7 @@ Partial Friend Class CsAddin
 
         ' For example, sWhichOne "Team" reads "TeamDbPath" and opens "<path>Team.mdb".
         ' sDtdFile is not used in this method.
-        sPath = g_oAppSettings_HKCU.GetSetting("Databases", sWhichOne & "DbPath", CStr(""))
+        sPath = g_oAppSettings_HKCU.GetSetting("Databases", sWhichOne & "DbPath", "")
         ' 2004-11-19
         ' No longer uses InstallPath. It now works as follows:
         '  if sPath present then
@@ -1787,9 +1787,9 @@ Partial Friend Class CsAddin
                 ' Look for this database once per user
                 ' This insures that we don't constantly be looking for the database.
 
-                sUserPath = g_oAppSettings_HKCU.GetSetting("Databases", sWhichOne & "DbPathSetByUser", CStr(""))
+                sUserPath = g_oAppSettings_HKCU.GetSetting("Databases", sWhichOne & "DbPathSetByUser", "")
                 sVerified = ""
-                sVerified = g_oAppSettings_HKCU.GetSetting("Databases", sWhichOne & "DbPathAlreadyVerified", CStr(""))
+                sVerified = g_oAppSettings_HKCU.GetSetting("Databases", sWhichOne & "DbPathAlreadyVerified", "")
 
                 ' Both flags must be empty before the path is checked. And does not
                 ' short-circuit here, but both operands are plain string lengths.
