@@ -150,10 +150,10 @@ Namespace AppCommandbars
 
                 ' A new CBookmark is created and initialised for every invocation; no instance is
                 ' kept between commands.
-                Dim f As New CBookmark
-                f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
-                f.InsertCSBookmarks(False)
-                f = Nothing
+                Dim oBookmark As New CBookmark
+                oBookmark.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
+                oBookmark.InsertCSBookmarks(False)
+                oBookmark = Nothing
 
             Catch ex1 As SyvoRixException
                 ' Add-in exceptions are rethrown unchanged to the caller; only other exceptions
@@ -179,10 +179,10 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                Dim f As New CBookmark
-                f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
-                f.RemoveCSBookmarks(False)
-                f = Nothing
+                Dim oBookmark As New CBookmark
+                oBookmark.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
+                oBookmark.RemoveCSBookmarks(False)
+                oBookmark = Nothing
 
             Catch ex1 As SyvoRixException
                 Throw
@@ -206,10 +206,10 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                Dim f As New CBookmark
-                f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
-                f.InsertBookmark()
-                f = Nothing
+                Dim oBookmark As New CBookmark
+                oBookmark.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
+                oBookmark.InsertBookmark()
+                oBookmark = Nothing
 
             Catch ex1 As SyvoRixException
                 Throw
@@ -272,12 +272,12 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                Dim f As New CBookmark
-                f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
+                Dim oBookmark As New CBookmark
+                oBookmark.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
                 ' The code-window handlers pass True to CBookmark, while the command and menu path
                 ' passes False; keep these values distinct between the two paths.
-                f.InsertCSBookmarks(True)
-                f = Nothing
+                oBookmark.InsertCSBookmarks(True)
+                oBookmark = Nothing
 
             Catch ex1 As SyvoRixException
                 Throw
@@ -305,10 +305,10 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                Dim f As New CBookmark
-                f.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
-                f.RemoveCSBookmarks(True)
-                f = Nothing
+                Dim oBookmark As New CBookmark
+                oBookmark.Init(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
+                oBookmark.RemoveCSBookmarks(True)
+                oBookmark = Nothing
 
             Catch ex1 As SyvoRixException
                 Throw
