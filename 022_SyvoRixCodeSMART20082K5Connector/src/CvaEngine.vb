@@ -596,9 +596,9 @@ Friend Class CvaEngine
             ' document.
             If ID = 12288 OrElse ID = 6401 OrElse ID = 12289 OrElse ID = 6402 Then
                 If Not (g_oCodeEngine Is Nothing) Then
-                    Dim e As EnvDTE.Document
-                    e = g_dteMain.ActiveDocument
-                    g_oCodeEngine.Refresh(e)
+                    Dim oDoc As EnvDTE.Document
+                    oDoc = g_dteMain.ActiveDocument
+                    g_oCodeEngine.Refresh(oDoc)
                 End If
             End If
         End If
