@@ -135,15 +135,15 @@ Friend Class CbrMcpBuffers
         End Try
 
         Try
-            Dim lX As Short
+            Dim lIdx As Short
             Dim sMcpBuff As String
             Dim oTD As TextDocument
             sMcpBuff = ""
 
             ' The last character of the command name is the buffer index. A non-digit would make
             ' CShort throw, and the generic handler below would report it.
-            lX = CShort(Right(CmdName, 1))
-            If (lX >= 0 And lX <= 9) Then
+            lIdx = CShort(Right(CmdName, 1))
+            If (lIdx >= 0 And lIdx <= 9) Then
                 'get the selected text, if any
                 Try
                     oTD = g_dteMain.ActiveDocument.Object("TextDocument")
@@ -164,7 +164,7 @@ Friend Class CbrMcpBuffers
                 If sMcpBuff.Length = 0 Then Exit Sub
 
                 With New CMCPBuffers
-                    .LetMCPBuffer(g_oDbServer.gDbCode, lX, sMcpBuff)
+                    .LetMCPBuffer(g_oDbServer.gDbCode, lIdx, sMcpBuff)
                 End With
             End If
 
@@ -194,13 +194,13 @@ Friend Class CbrMcpBuffers
             Dim lOffsetLine As Integer
             Dim lOffsetCurrent As Integer
             Dim EPStart As EditPoint
-            Dim lX As Short
+            Dim lIdx As Short
             Dim sMcpBuff As String
             Dim oTD As TextDocument
             sMcpBuff = ""
 
-            lX = CShort(Right(CmdName, 1))
-            If (lX >= 0 And lX <= 9) Then
+            lIdx = CShort(Right(CmdName, 1))
+            If (lIdx >= 0 And lIdx <= 9) Then
                 'get the active text document
                 Try
                     oTD = g_dteMain.ActiveDocument.Object("TextDocument")
@@ -220,7 +220,7 @@ Friend Class CbrMcpBuffers
                 End If
 
                 With New CMCPBuffers
-                    sMcpBuff = .GetMCPBuffer(g_oDbServer.gDbCode, lX)
+                    sMcpBuff = .GetMCPBuffer(g_oDbServer.gDbCode, lIdx)
                 End With
 
                 ' An empty buffer inserts nothing and opens no undo step.
