@@ -6,7 +6,7 @@ Namespace KeyboardHook
     Friend Class KeyAnalyzer
         Public Shared Function KeyIsAlpha(ByVal KeyCode As Short, ByVal Shift As Short) As Boolean
             ' Letters count only with Shift 0 or 1, so 65 with Shift 2 is rejected.
-            If KeyCode < 65 OrElse KeyCode > 90 OrElse (Shift <> 0 AndAlso Shift <> 1) Then
+            If KeyCode < 65 OrElse KeyCode > 90 OrElse (Shift <> 0 AndAlso Shift <> KB_SHIFT_MASK) Then
                 Return False
             End If
             Return True
@@ -21,8 +21,7 @@ Namespace KeyboardHook
         End Function
 
         Public Shared Function KeyIsSpace(ByVal KeyCode As Short, ByVal Shift As Short) As Boolean
-            'Shift = 4 = ctrl - 1 = shift.
-            If KeyCode <> 32 OrElse Shift = 4 Then
+            If KeyCode <> 32 OrElse Shift = KB_ALT_MASK Then
                 Return False
             End If
             Return True
@@ -30,12 +29,12 @@ Namespace KeyboardHook
 
         Public Shared Function KeyIsDelBksp(ByVal KeyCode As Short, ByVal Shift As Short) As Boolean
             ' 8 passes with any Shift. 46 fails only with Shift exactly 4.
-            If KeyCode <> 8 AndAlso (KeyCode <> 46 OrElse Shift = 4) Then Return False 'Shift = 4 = ctrl
+            If KeyCode <> 8 AndAlso (KeyCode <> 46 OrElse Shift = KB_ALT_MASK) Then Return False
             Return True
         End Function
 
         Public Shared Function KeyIsEnter(ByVal KeyCode As Short, ByVal Shift As Short) As Boolean
-            If KeyCode <> 13 OrElse Shift = 4 Then
+            If KeyCode <> 13 OrElse Shift = KB_ALT_MASK Then
                 Return False
             End If
             Return True

@@ -112,13 +112,13 @@ Friend Class KeyAnalyzer
     End Function
     Public Shared Function KeyIsDelBksp(ByVal KeyCode As Short, ByVal Shift As Short) As Boolean
         '** Returns true iff is Backspace or Delete key
-        If KeyCode <> 8 AndAlso (KeyCode <> 46 OrElse Shift = 4) Then Return False
+        If KeyCode <> 8 AndAlso (KeyCode <> 46 OrElse Shift = KB_ALT_MASK) Then Return False
         Return True
         '** end KeyIsDelBksp
     End Function
     Public Shared Function KeyIsEnter(ByVal KeyCode As Short, ByVal Shift As Short) As Boolean
         '** Returns true iff is some Enter key
-        If KeyCode <> 13 OrElse Shift = 4 Then Return False
+        If KeyCode <> 13 OrElse Shift = KB_ALT_MASK Then Return False
         Return True
         '** end KeyIsEnter
     End Function

@@ -111,7 +111,7 @@ Namespace KeyboardHook
   Friend Class KeyAnalyzer
     Public Shared Function KeyIsAlpha(ByVal KeyCode As Short, ByVal Shift As Short) As Boolean
       ' Letters A to Z with no modifier or Shift alone.
-      Return (KeyCode >= 65 AndAlso KeyCode <= 90) AndAlso (Shift = 0 OrElse Shift = 1)
+      Return (KeyCode >= 65 AndAlso KeyCode <= 90) AndAlso (Shift = 0 OrElse Shift = KB_SHIFT_MASK)
     End Function
 
     Public Shared Function KeyIsNumber(ByVal KeyCode As Short, ByVal Shift As Short) As Boolean
