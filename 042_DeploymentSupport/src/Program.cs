@@ -93,12 +93,12 @@ namespace DeploymentSupport
             sFinalizeUninstallFileName = string.Empty;
             sFinalizeInstallFileName = string.Empty;
             RegistryKey
-                currentInstallPath = Registry.LocalMachine.OpenSubKey(@"SOFTWARE\SyvoRix\CodeSMART 10");
+                regkeyInstall = Registry.LocalMachine.OpenSubKey(@"SOFTWARE\SyvoRix\CodeSMART 10");
             try
             {
                 // If the add-in key is missing, the exception is swallowed and the path stays
                 // empty, which later stops install batches from being written.
-                sCsInstallPath = Conversions.ToString(currentInstallPath.GetValue("InstallPath", ""));
+                sCsInstallPath = Conversions.ToString(regkeyInstall.GetValue("InstallPath", ""));
             }
             catch (Exception ex)
             {
@@ -107,14 +107,14 @@ namespace DeploymentSupport
             // The native key is tried first, then the 32-bit view under Wow6432Node for 64-bit
             // Windows. If both are missing, the null key makes GetValue throw, the catch swallows
             // it, and the path stays empty, so IsVersionInstalled is false.
-            currentInstallPath = Registry.LocalMachine.OpenSubKey(string.Format(@"SOFTWARE\Microsoft\VisualStudio\{0}.0", VsVer));
-            if (currentInstallPath == null)
+            regkeyInstall = Registry.LocalMachine.OpenSubKey(string.Format(@"SOFTWARE\Microsoft\VisualStudio\{0}.0", VsVer));
+            if (regkeyInstall == null)
             {
-                currentInstallPath = Registry.LocalMachine.OpenSubKey(string.Format(@"SOFTWARE\Wow6432Node\Microsoft\VisualStudio\{0}.0", VsVer));
+                regkeyInstall = Registry.LocalMachine.OpenSubKey(string.Format(@"SOFTWARE\Wow6432Node\Microsoft\VisualStudio\{0}.0", VsVer));
             }
             try
             {
-                sVsInstallPath = Conversions.ToString(currentInstallPath.GetValue("InstallDir", ""));
+                sVsInstallPath = Conversions.ToString(regkeyInstall.GetValue("InstallDir", ""));
             }
             catch (Exception ex)
             {
@@ -149,7 +149,7 @@ namespace DeploymentSupport
                 sProfilePath;
             RegistryKey
                 regkeyProfiles,
-                profilePath;
+                regkeyProfile;
 
             try
             {
@@ -189,15 +189,15 @@ namespace DeploymentSupport
                 if (asProfiles[nIndex].Length > 8)
                 {
                     sProfilePath = "";
-                    profilePath = regkeyProfiles.OpenSubKey(asProfiles[nIndex]);
+                    regkeyProfile = regkeyProfiles.OpenSubKey(asProfiles[nIndex]);
                     try
                     {
-                        sProfilePath = Conversions.ToString(profilePath.GetValue("ProfileImagePath", ""));
+                        sProfilePath = Conversions.ToString(regkeyProfile.GetValue("ProfileImagePath", ""));
                     }
                     catch (Exception ex)
                     {
                     }
-                    if (profilePath != null) profilePath.Close();
+                    if (regkeyProfile != null) regkeyProfile.Close();
                     if (sProfilePath.Length > 0)
                     {
                         // ProfileImagePath can hold environment variables such as %SystemDrive%,
