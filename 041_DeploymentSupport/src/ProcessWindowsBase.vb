@@ -37,11 +37,11 @@ Public MustInherit Class ProcessWindowsBase
 
     Public Sub New()
         'Read install path from registry
-        Dim regCs2007Key As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\SyvoRix\CodeSMART 2009 for VS.NET")
+        Dim regCsKey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\SyvoRix\CodeSMART 2009 for VS.NET")
         ' If the key is missing, OpenSubKey returns Nothing and GetValue throws. The catch
         ' then leaves the path empty instead of ending the program.
         Try
-            sCsInstallPath = CStr(regCs2007Key.GetValue("InstallPath", ""))
+            sCsInstallPath = CStr(regCsKey.GetValue("InstallPath", ""))
 
         Catch
             'Do nothing
