@@ -205,8 +205,8 @@ Public Class Process
         ' Any failing item is skipped and the loop goes on.
         On Error Resume Next
         Dim oBars As CommandBars
-        Dim objS As EnvDTE.Command
-        Dim objX As Integer
+        Dim oCmd As EnvDTE.Command
+        Dim iIndex As Integer
 
         Dim CommandsToClean As Object
 
@@ -216,15 +216,15 @@ Public Class Process
         CommandsToClean = dteMain.Commands.Count
         ' Counts down because deleting an item shifts the indexes after it. Indexes still to visit
         ' stay valid.
-        For objX = CommandsToClean To 1 Step -1
-            objS = dteMain.Commands.Item(objX, -1)
+        For iIndex = CommandsToClean To 1 Step -1
+            oCmd = dteMain.Commands.Item(iIndex, -1)
             ' Integer percentage, e.g. 50 of 200 gives 25. An empty collection skips the loop, so
             ' there is no division by zero.
             frmX.UpdateStatus(StatusPart & "removing CodeSMART commands (" & (i * 100 \ CommandsToClean).ToString & "%)...")
             i += 1
             If i > CommandsToClean Then i = CommandsToClean
             ' Only commands whose names start with this prefix are deleted.
-            If objS.Name.StartsWith("AxtCs2008_2K3.Connect.") Then objS.Delete()
+            If oCmd.Name.StartsWith("AxtCs2008_2K3.Connect.") Then oCmd.Delete()
         Next
 
         ' Sort out the commandbars
@@ -232,9 +232,9 @@ Public Class Process
         oBars = dteMain.CommandBars
         CommandsToClean = oBars.Count
         ' Counts down for the same reason: RemoveCommandBar shifts later indexes.
-        For objX = oBars.Count To 1 Step -1
+        For iIndex = oBars.Count To 1 Step -1
 
-            Dim CommandBarX As CommandBar = oBars(objX)
+            Dim CommandBarX As CommandBar = oBars(iIndex)
 
             frmX.UpdateStatus(StatusPart & "removing CodeSMART commandbars (" & (i * 100 \ CommandsToClean).ToString & "%)...")
             i += 1
@@ -246,22 +246,22 @@ Public Class Process
                 dteMain.Commands.RemoveCommandBar(CommandBarX)
             ElseIf CommandBarX.Name = "MenuBar" Then
 
-                Dim objB As CommandBarControl
+                Dim oCmdBarControl As CommandBarControl
                 Dim controlCount As Integer = 0
                 Dim controlCountTotal As Integer = CommandBarX.Controls.Count
                 ' Just in case, cycle through all top level items in menubar control
-                For Each objB In CommandBarX.Controls
+                For Each oCmdBarControl In CommandBarX.Controls
                     frmX.UpdateStatus(StatusPart & "removing CodeSMART main menu (" & (controlCount * 100 \ controlCountTotal).ToString & "%)...")
                     controlCount += 1
                     If controlCount > controlCountTotal Then controlCount = controlCountTotal
 
-                    If objB.accName = "CodeSMART" Then
-                        objB.Delete()
+                    If oCmdBarControl.accName = "CodeSMART" Then
+                        oCmdBarControl.Delete()
                         ' Stops right after the delete, so the enumeration does not continue over
                         ' a changed collection.
                         Exit For
                     End If
-                Next objB
+                Next oCmdBarControl
             End If
 
         Next
