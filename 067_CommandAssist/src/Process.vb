@@ -1,7 +1,6 @@
 Option Explicit On
 
 Imports EnvDTE
-Imports EnvDto = EnvDTE.DTE
 Imports Microsoft.Office.Core
 Imports Microsoft.Win32
 Imports Microsoft.VisualBasic
@@ -127,7 +126,7 @@ Public Class Process
     End Sub
 
     Private Sub DoMain_ForVsVersion(ByVal sRegVersionNumber As String, ByVal sPid As String, ByVal sDescriptiveVsVersion As String)
-        Dim dteMain As EnvDto = Nothing
+        Dim dteMain As EnvDTE.DTE = Nothing
 
         Dim CodeSMART_LoadBehavior As Integer = 0
         Dim CodeSMART_CommandPreload As Integer = 0
@@ -200,7 +199,7 @@ Public Class Process
         If Not oKey Is Nothing Then oKey.Close()
     End Sub
 
-    Private Sub RemoveCodeSMART_UI(ByVal dteMain As EnvDto, ByVal StatusPart As String)
+    Private Sub RemoveCodeSMART_UI(ByVal dteMain As EnvDTE.DTE, ByVal StatusPart As String)
 
         ' Any failing item is skipped and the loop goes on.
         On Error Resume Next
