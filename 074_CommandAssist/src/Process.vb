@@ -131,19 +131,19 @@ Public Class Process
             ' re-set the 'Initialized' value in the UI toolbars under 
             ' HKEY_CURRENT_USER\Software\SyvoRix\CodeSMART 10\Settings\Toolbars 
             ' registry so that CodeSMART's UI menus will be re-created upon next startup
-            Dim oBar As RegistryKey = Nothing
+            Dim oKeyToolbar As RegistryKey = Nothing
             Try
                 ' Opened writable so the value can be set. If the key is absent or cannot be
-                ' opened, oBar stays Nothing and the reset is skipped without a message.
-                oBar = Registry.CurrentUser.OpenSubKey("Software\SyvoRix\CodeSMART 10\Settings\Toolbars", True)
+                ' opened, oKeyToolbar stays Nothing and the reset is skipped without a message.
+                oKeyToolbar = Registry.CurrentUser.OpenSubKey("Software\SyvoRix\CodeSMART 10\Settings\Toolbars", True)
             Catch
             End Try
-            If oBar Is Nothing = False Then
+            If oKeyToolbar Is Nothing = False Then
                 Try
-                    oBar.SetValue("Initialized", 0)
+                    oKeyToolbar.SetValue("Initialized", 0)
                 Catch
                 End Try
-                oBar.Close()
+                oKeyToolbar.Close()
             End If
         End If
     End Sub
@@ -154,7 +154,7 @@ Public Class Process
     ''' </summary>
     Private Sub DoMain_ForVsVersion(sRegVersionNumber As String, sPid As String, sDescriptiveVsVersion As String)
         Dim oDte As DTE2 = Nothing
-        Dim iRequestedLoadBehavior As Integer = 0
+        Dim iOriginalLoadBehavior As Integer = 0
         Dim oRegAddInKey As RegistryKey
         Try
             ' Opened writable because both the zeroing and the later restore write through this
@@ -168,7 +168,7 @@ Public Class Process
         If oRegAddInKey Is Nothing = False Then
             ' store VS' LoadBehavior setting for the add-in, 
             ' so we can restore it once we're done.
-            iRequestedLoadBehavior = oRegAddInKey.GetValue("LoadBehavior", 0)
+            iOriginalLoadBehavior = oRegAddInKey.GetValue("LoadBehavior", 0)
 
             ' Set VS's LoadBehavior setting for the add-in to 'Do not load' (=0) here, 
             ' BEFORE instantiating a VS session, 
@@ -179,7 +179,7 @@ Public Class Process
             ' VS would normall raise a prompt to the user if we were only 
             ' to set the Visible attribute of the toolbars to False, 
             ' and vice-versa (Visible to True if set to 'true').
-            If iRequestedLoadBehavior Then
+            If iOriginalLoadBehavior Then
                 Try
                     oRegAddInKey.SetValue("LoadBehavior", 0)
                 Catch oEx As Security.SecurityException
@@ -221,7 +221,7 @@ Public Class Process
         If m_sArgs(2).Equals("/repair") AndAlso oRegAddInKey Is Nothing = False Then
             Try
                 ' Writes back the saved value, which is 0 if the value was missing when read.
-                oRegAddInKey.SetValue("LoadBehavior", iRequestedLoadBehavior)
+                oRegAddInKey.SetValue("LoadBehavior", iOriginalLoadBehavior)
             Catch oEx As Security.SecurityException
                 ExceptionMessage("Security exception while writing to the registry. You will have to manually re-enable CodeSMART from the VS 'Add-in Manager'.", oEx)
             Catch oEx As Exception
