@@ -74,10 +74,8 @@ namespace SyvoRix.CodeSMART2008_2K5.VsPackage
           serviceContainer.AddService(csMarkerProviderCaCodeComplexity.GetType(), csMarkerProviderCaCodeComplexity, true);
           IVsTextMarkerTypeProvider csMarkerProviderCaCodingStandards = new CsMarkerProviderCA_CodingStandards();
           serviceContainer.AddService(csMarkerProviderCaCodingStandards.GetType(), csMarkerProviderCaCodingStandards, true);
-          // This is the provider for the potential-problem markers, despite the shorter variable
-          // name.
-          IVsTextMarkerTypeProvider csMarkerProviderCa = new CsMarkerProviderCA_PotentialProblems();
-          serviceContainer.AddService(csMarkerProviderCa.GetType(), csMarkerProviderCa, true);
+          IVsTextMarkerTypeProvider csMarkerProviderCaPotentialProblems = new CsMarkerProviderCA_PotentialProblems();
+          serviceContainer.AddService(csMarkerProviderCaPotentialProblems.GetType(), csMarkerProviderCaPotentialProblems, true);
           IVsTextMarkerTypeProvider csMarkerProviderCaSpeedOptimizations = new CsMarkerProviderCA_SpeedOptimizations();
           serviceContainer.AddService(csMarkerProviderCaSpeedOptimizations.GetType(), csMarkerProviderCaSpeedOptimizations, true);
           IVsTextMarkerTypeProvider csMarkerProviderReviewStrings = new CsMarkerProviderReviewStrings();
