@@ -127,7 +127,7 @@ Namespace AppCommandbars
         ''' <param name="CmdName">The command name</param>
         ''' -----------------------------------------------------------------------------
         Public Function HandleCommand(ByVal CmdName As String) As Boolean
-            Dim bEstoy As Boolean = True
+            Dim bHandled As Boolean = True
 
             ' False means the name is not one of this class's four commands. True only means the
             ' name was recognized. Failures other than SyvoRixException are reported inside the
@@ -142,10 +142,10 @@ Namespace AppCommandbars
                 Case "SwitchAssignmentValues"
                     Call cbeSwitchAssignmentValues_Click()
                 Case Else
-                    bEstoy = False
+                    bHandled = False
             End Select
 
-            Return bEstoy
+            Return bHandled
 
         End Function
 

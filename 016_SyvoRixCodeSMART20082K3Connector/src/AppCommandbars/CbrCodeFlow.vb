@@ -115,7 +115,7 @@ Namespace AppCommandbars
 		''' </summary>
 		''' -----------------------------------------------------------------------------
 		Public Function HandleCommand(ByVal CmdName As String) As Boolean
-			Dim bEstoy As Boolean = True
+			Dim bHandled As Boolean = True
 			
 			' Returns False only for names this class does not own. True means the name was
 			' recognized, not that the command succeeded, because ordinary exceptions are reported
@@ -126,10 +126,10 @@ Namespace AppCommandbars
 				Case "ParseMethodInCodeFlowExplorer"
 					Call ParseMethod_Click()
 				Case Else
-					bEstoy = False
+					bHandled = False
 			End Select
 			
-			Return bEstoy
+			Return bHandled
 			
 		End Function
 		
