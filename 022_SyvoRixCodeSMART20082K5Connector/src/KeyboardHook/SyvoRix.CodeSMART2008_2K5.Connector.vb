@@ -123,8 +123,8 @@ Namespace KeyboardHook
             Dim AsciiCode As Short = AsciiAndShift Mod 10
             Dim Shift As Int16 = (AsciiAndShift - AsciiCode) / 10
             Dim m_sCharAsKey As String = ""
-            Dim siNewtonAscii As Short
-            Dim siNewtonShift As Short
+            Dim iUSKBKeyCode As Short
+            Dim iUSKBShift As Short
             m_bEscPressed = False
 
             If GlobalTypes.g_oAutoText Is Nothing Then Return
@@ -168,10 +168,10 @@ Namespace KeyboardHook
                 m_oKeyMapCollection.CheckKeyDataExistence(Shift, KeyCode, AsciiCode)
 
                 Try
-                    m_oKeyMapCollection.USKBCharKeyCodeAndShift(KeyCode, AsciiCode, m_sCharAsKey, siNewtonAscii, siNewtonShift)
+                    m_oKeyMapCollection.USKBCharKeyCodeAndShift(KeyCode, AsciiCode, m_sCharAsKey, iUSKBKeyCode, iUSKBShift)
                 Catch
-                    siNewtonAscii = -1 ' CSS 1.2.2  bug #665
-                    siNewtonShift = -1 ' CSS 1.2.2  bug #665
+                    iUSKBKeyCode = -1 ' CSS 1.2.2  bug #665
+                    iUSKBShift = -1 ' CSS 1.2.2  bug #665
                 End Try
             End If
 
@@ -219,35 +219,35 @@ Namespace KeyboardHook
 
                 SignalEditToCodeExplorer(AsciiCode)
 
-            ElseIf KeyAnalyzer.KeyIsNumber(siNewtonAscii, siNewtonShift) Then
-                If siNewtonAscii = 0 Then
+            ElseIf KeyAnalyzer.KeyIsNumber(iUSKBKeyCode, iUSKBShift) Then
+                If iUSKBKeyCode = 0 Then
                     KeyCode = 0
                 End If
                 GlobalTypes.g_oAutoText.GetLastWordEx(m_tdActiveTextDocument, False)
 
                 SignalEditToCodeExplorer(AsciiCode)
 
-            ElseIf m_sLang.Trim.Length > 0 AndAlso m_sLang <> "{B5E9BD32-6D3E-4B5D-925E-8A43B79820B4}" AndAlso g_oXmlCommentsInserter.IsXMLSpecialKey(siNewtonAscii, siNewtonShift, m_sCharAsKey, m_tdActiveTextDocument, m_sLang) Then    ' CSS 1.2.2  bug #666
+            ElseIf m_sLang.Trim.Length > 0 AndAlso m_sLang <> "{B5E9BD32-6D3E-4B5D-925E-8A43B79820B4}" AndAlso g_oXmlCommentsInserter.IsXMLSpecialKey(iUSKBKeyCode, iUSKBShift, m_sCharAsKey, m_tdActiveTextDocument, m_sLang) Then    ' CSS 1.2.2  bug #666
 
                 SignalEditToCodeExplorer(AsciiCode)
                 KeyCode = 0
 
-            ElseIf (siNewtonAscii = 190) And siNewtonShift = 0 Then     ' is it a dot?
+            ElseIf (iUSKBKeyCode = 190) And iUSKBShift = 0 Then     ' is it a dot?
 
                 InsertAutoTextIfNeeded(m_tdActiveTextDocument, KeyCode, True)
 
-            ElseIf siNewtonAscii <> -1 AndAlso siNewtonShift <> -1 Then
+            ElseIf iUSKBKeyCode <> -1 AndAlso iUSKBShift <> -1 Then
 
                 SignalEditToCodeExplorer(AsciiCode)
 
-                If m_sLang.Trim.Length > 0 AndAlso (siNewtonAscii = 57 OrElse siNewtonAscii = 219 OrElse siNewtonAscii = 222) Then
+                If m_sLang.Trim.Length > 0 AndAlso (iUSKBKeyCode = 57 OrElse iUSKBKeyCode = 219 OrElse iUSKBKeyCode = 222) Then
                     ' Only shift value 1 gives True; 0 and every other value give False.
-                    Dim bIsShift As Boolean = IIf(siNewtonShift = 0, False, IIf(siNewtonShift = 1, True, False))
+                    Dim bIsShift As Boolean = IIf(iUSKBShift = 0, False, IIf(iUSKBShift = 1, True, False))
 
-                    g_oAutoBrackets.HandleBracket(m_tdActiveTextDocument, m_sLang, siNewtonAscii, bIsShift)
+                    g_oAutoBrackets.HandleBracket(m_tdActiveTextDocument, m_sLang, iUSKBKeyCode, bIsShift)
                 End If
 
-                If siNewtonAscii = 0 Then
+                If iUSKBKeyCode = 0 Then
                     KeyCode = 0
                 End If
 

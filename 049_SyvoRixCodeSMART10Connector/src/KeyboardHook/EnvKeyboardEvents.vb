@@ -158,12 +158,12 @@ Namespace KeyboardHook
                                             If Not Utility.IdeSupport.IsModalWindowDisplayed(GlobalTypes.g_dteMain) Then
 
                                                 'here we test to see if the entry is NOT any kind of alpha char nor any kind of space nor any kind of delete or backspace
-                                                Dim print_repsB As Int16
-                                                Dim print_repsA As Int16
+                                                Dim iUSKBKeyCode As Int16
+                                                Dim iUSKBShift As Int16
 
                                                 ' Only keys that are not letters, spaces, delete or
                                                 ' backspace are looked up in the keymaps. Letters
-                                                ' and the rest keep print_repsB and print_repsA at
+                                                ' and the rest keep iUSKBKeyCode and iUSKBShift at
                                                 ' 0.
                                                 If KeyAnalyzer.KeyIsAlpha(KeyCode, KEYSHIFT) Then
                                                     'skip keys that are alpha
@@ -182,12 +182,12 @@ Namespace KeyboardHook
 
                                                     'get the char replacement value for the given key
                                                     Try
-                                                        m_oKeyMapCollection.USKBCharKeyCodeAndShift(KeyCode, KEYSHIFT, sKeyChar, print_repsB, print_repsA)
+                                                        m_oKeyMapCollection.USKBCharKeyCodeAndShift(KeyCode, KEYSHIFT, sKeyChar, iUSKBKeyCode, iUSKBShift)
                                                     Catch
                                                         ' -1 marks a failed lookup, which excludes the
                                                         ' bracket branch below.
-                                                        print_repsB = -1
-                                                        print_repsA = -1
+                                                        iUSKBKeyCode = -1
+                                                        iUSKBShift = -1
                                                     End Try
                                                 End If
 
@@ -208,12 +208,12 @@ Namespace KeyboardHook
                                                     ElseIf KeyAnalyzer.KeyIsEnter(KeyCode, KEYSHIFT) Then
                                                         'CASE KEY IS ENTER
 
-                                                    ElseIf KeyAnalyzer.KeyIsNumber(print_repsB, print_repsA) Then
+                                                    ElseIf KeyAnalyzer.KeyIsNumber(iUSKBKeyCode, iUSKBShift) Then
                                                         'CASE KEY IS NUMERIC
                                                         'handle here the case of numeric characters
 
                                                         'this way numbers get included in the last word at the caret position
-                                                        If print_repsB = 0 Then
+                                                        If iUSKBKeyCode = 0 Then
                                                             ' A key that maps to no printable value is returned
                                                             ' as 0.
                                                             KeyCode = 0
@@ -221,26 +221,26 @@ Namespace KeyboardHook
 
                                                         GlobalTypes.g_oAutoText.GetLastWordEx(m_tdActiveTextDocument, False)
 
-                                                    ElseIf m_sLang.Trim.Length > 0 AndAlso m_sLang <> "{B5E9BD32-6D3E-4B5D-925E-8A43B79820B4}" AndAlso GlobalTypes.g_oXmlCommentsInserter.IsXMLSpecialKey(print_repsB, print_repsA, sKeyChar, m_tdActiveTextDocument, m_sLang) Then
+                                                    ElseIf m_sLang.Trim.Length > 0 AndAlso m_sLang <> "{B5E9BD32-6D3E-4B5D-925E-8A43B79820B4}" AndAlso GlobalTypes.g_oXmlCommentsInserter.IsXMLSpecialKey(iUSKBKeyCode, iUSKBShift, sKeyChar, m_tdActiveTextDocument, m_sLang) Then
                                                         'CASE KEY IS AN XML COMMENT SPECIAL KEY
 
                                                         KeyCode = 0
 
-                                                    ElseIf print_repsB = 190 And print_repsA = 0 Then
+                                                    ElseIf iUSKBKeyCode = 190 And iUSKBShift = 0 Then
                                                         'CASE KEY IS PUNCTUATION POINT/FULLSTOP/PERIOD character
 
                                                         InsertAutoTextIfNeeded(m_tdActiveTextDocument, KeyCode, True)
 
-                                                    ElseIf print_repsB <> -1 AndAlso print_repsA <> -1 Then
+                                                    ElseIf iUSKBKeyCode <> -1 AndAlso iUSKBShift <> -1 Then
 
-                                                        If m_sLang.Trim.Length > 0 AndAlso (print_repsB = 57 OrElse print_repsB = 219 OrElse print_repsB = 222) Then
+                                                        If m_sLang.Trim.Length > 0 AndAlso (iUSKBKeyCode = 57 OrElse iUSKBKeyCode = 219 OrElse iUSKBKeyCode = 222) Then
                                                             'CASE KEY IS '('  OR  '['  OR '"'
-                                                            Dim IsLeftBracket As Boolean = CBool(IIf(print_repsA = 0, False, IIf(print_repsA = 1, True, False)))
-                                                            GlobalTypes.g_oAutoBrackets.HandleBracket(m_tdActiveTextDocument, m_sLang, print_repsB, IsLeftBracket)
+                                                            Dim IsLeftBracket As Boolean = CBool(IIf(iUSKBShift = 0, False, IIf(iUSKBShift = 1, True, False)))
+                                                            GlobalTypes.g_oAutoBrackets.HandleBracket(m_tdActiveTextDocument, m_sLang, iUSKBKeyCode, IsLeftBracket)
                                                         End If
 
 
-                                                        If print_repsB = 0 Then
+                                                        If iUSKBKeyCode = 0 Then
                                                             KeyCode = 0
                                                         End If
                                                     ElseIf KeyCode = 9 AndAlso KEYSHIFT = 1 Then
