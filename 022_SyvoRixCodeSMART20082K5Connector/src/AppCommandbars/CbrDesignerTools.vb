@@ -471,7 +471,7 @@ Namespace AppCommandbars
         ''' object also receives the database server and workspace.
         ''' </summary>
         Private Sub HotKeyDesigner()
-            Dim oTO As Various.SubsystemDesigner.HotKey
+            Dim oHotKey As Various.SubsystemDesigner.HotKey
 
             '--- Check if this procedure is IN process.
             If m_HotKeyDesigner_InProcess = True Then
@@ -502,10 +502,10 @@ Namespace AppCommandbars
 
                 '--- Prevent triggering of enter/exit events.
                 If Not (g_oDesignerExplorer Is Nothing) Then g_oDesignerExplorer.StopEventTriggers = True
-                oTO = New Various.SubsystemDesigner.HotKey(g_dteMain, g_oAppSettings_HKCU, g_WindowHandler.ActiveWindow, g_oDbServer, g_oWorkspace, m_HotKeyDesigner_IdleLoadTime)
-                oTO.SetHotKey()
-                oTO.ShutDown()
-                oTO = Nothing
+                oHotKey = New Various.SubsystemDesigner.HotKey(g_dteMain, g_oAppSettings_HKCU, g_WindowHandler.ActiveWindow, g_oDbServer, g_oWorkspace, m_HotKeyDesigner_IdleLoadTime)
+                oHotKey.SetHotKey()
+                oHotKey.ShutDown()
+                oHotKey = Nothing
 
                 '--- Re-enable triggering of enter/exit events.
                 If Not (g_oDesignerExplorer Is Nothing) Then
