@@ -109,9 +109,9 @@ Namespace AppCommandbars
                 CodeWindowProcessings_Stop()
 
                 ' Do insert custom code.
-                Dim sngHandler As New SyvoRix.CodeSMART10.ErrorHandling.ErrorHandling(g_dteMain, g_addinMain, g_oAppSettings_HKCU, _
+                Dim oHandler As New SyvoRix.CodeSMART10.ErrorHandling.ErrorHandling(g_dteMain, g_addinMain, g_oAppSettings_HKCU, _
                       g_oAppSettings_HKLM, g_oDbServer, g_WindowHandler)
-                sngHandler.InsertCustomCode("")
+                oHandler.InsertCustomCode("")
 
             Catch SyvoRixEx As SyvoRix.CodeSMART10.Utility.SyvoRixException : Throw
             Catch Ex As Exception : AxGl.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrCustomCode.CustomCodeInsert", Ex)
@@ -150,9 +150,9 @@ Namespace AppCommandbars
                 CodeWindowProcessings_Stop()
 
                 ' Do remove custom code.
-                Dim sngHandler As New SyvoRix.CodeSMART10.ErrorHandling.ErrorHandling(g_dteMain, g_addinMain, g_oAppSettings_HKCU, _
+                Dim oHandler As New SyvoRix.CodeSMART10.ErrorHandling.ErrorHandling(g_dteMain, g_addinMain, g_oAppSettings_HKCU, _
                       g_oAppSettings_HKLM, g_oDbServer, g_WindowHandler)
-                sngHandler.RemoveCustomCode()
+                oHandler.RemoveCustomCode()
 
             Catch SyvoRixEx As SyvoRix.CodeSMART10.Utility.SyvoRixException : Throw
             Catch Ex As Exception : AxGl.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrCustomCode.CustomCodeRemove", Ex)

@@ -184,15 +184,15 @@ Namespace AppCommandbars
                 ' Do the Tab Order Designer setup.
                 ' When the user clicks on the 'Apply and Close' button the form closes
                 ' and the control is returned to this point.
-                Dim sngTabOrder As New AxTSd.TabOrder(g_dteMain, g_oAppSettings_HKCU, _
+                Dim oTabOrder As New AxTSd.TabOrder(g_dteMain, g_oAppSettings_HKCU, _
                     g_WindowHandler.ActiveWindow, m_intGridHelperHandle)
 
                 ' Set proper tab order.
-                sngTabOrder.SetTabOrder()
+                oTabOrder.SetTabOrder()
 
                 ' Restore the application settings of the TabOrderDesigner.
                 ' This shuts down the Grid Position Helper form if opened by the user.
-                sngTabOrder.ShutDown()
+                oTabOrder.ShutDown()
 
                 ' Start the window selection change event handler.
                 ' This updates the Scroll Map (Document Outline).
@@ -223,12 +223,12 @@ Namespace AppCommandbars
                 End If
 
                 ' Do the controls renamer setup.
-                Dim sngControlsRenamer As New AxTs.QuickControlsRenamer(g_dteMain, g_addinMain, _
+                Dim oControlsRenamer As New AxTs.QuickControlsRenamer(g_dteMain, g_addinMain, _
                     g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace, _
                     g_WindowHandler.ActiveWindow, m_intQuickRenamerHandle)
 
                 ' Show controls and perform renaming.
-                sngControlsRenamer.RenameControls()
+                oControlsRenamer.RenameControls()
 
             Catch SyvoRixEx As SyvoRix.CodeSMART10.Utility.SyvoRixException : Throw
             Catch Ex As Exception : AxGl.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrDesignerTools.BulkControlsRenamer", Ex)
@@ -251,22 +251,22 @@ Namespace AppCommandbars
                 End If
 
                 ' Get the new name and text property of the selected control.
-                Dim sngNameAndText As New AxTs.NewControlSpy(g_dteMain, g_addinMain, _
+                Dim oNameAndText As New AxTs.NewControlSpy(g_dteMain, g_addinMain, _
                       g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_oWorkspace, _
                       g_WindowHandler.ActiveWindow)
 
                 ' Get the event that can notify us the updated control name that we can
                 ' use to force to refresh the treeview.
-                AddHandler sngNameAndText.ApplyChanges, AddressOf OnApplyChanges
+                AddHandler oNameAndText.ApplyChanges, AddressOf OnApplyChanges
 
                 ' Show the dialog.
                 Try
-                    sngNameAndText.HandleSelectedControl(True)
+                    oNameAndText.HandleSelectedControl(True)
                 Finally
-                    RemoveHandler sngNameAndText.ApplyChanges, AddressOf OnApplyChanges
+                    RemoveHandler oNameAndText.ApplyChanges, AddressOf OnApplyChanges
 
                     ' Shutdown.
-                    sngNameAndText.Shutdown()
+                    oNameAndText.Shutdown()
                 End Try
 
             Catch SyvoRixEx As SyvoRix.CodeSMART10.Utility.SyvoRixException : Throw
@@ -279,8 +279,8 @@ Namespace AppCommandbars
         Private Sub DesignerHelper_m()
 
             Try
-                Dim sngCoordinatesForm As New AxTs.ShowCoordinatesForm(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
-                sngCoordinatesForm.GetOption()
+                Dim oCoordinatesForm As New AxTs.ShowCoordinatesForm(g_dteMain, g_addinMain, g_oAppSettings_HKCU)
+                oCoordinatesForm.GetOption()
 
             Catch SyvoRixEx As SyvoRix.CodeSMART10.Utility.SyvoRixException : Throw
             Catch Ex As Exception : AxGl.Utils.ExceptionMessage("Exception caught by the generic procedure handler in: SyvoRix.CodeSMART10.Connector.AppCommandbars.CbrDesignerTools.DesignerHelper_m", Ex)
@@ -323,14 +323,14 @@ Namespace AppCommandbars
                 ' Do the HotKey Helper setup.
                 ' When the user clicks on the 'Apply and Close' button the form closes
                 ' and the control is returned to this point.
-                Dim sngHotKey As New AxTSd.HotKey(g_dteMain, g_oAppSettings_HKCU, _
+                Dim oHotKey As New AxTSd.HotKey(g_dteMain, g_oAppSettings_HKCU, _
                       g_WindowHandler.ActiveWindow, g_oDbServer, g_oWorkspace, m_intHotKeyHelperHandle)
 
                 ' Set the hotkeys.
-                sngHotKey.SetHotKey()
+                oHotKey.SetHotKey()
 
                 ' Restore the application settings of the HotKey Designer.
-                sngHotKey.ShutDown()
+                oHotKey.ShutDown()
 
                 ' Start the window selection change event handler.
                 ' This updates the Scroll Map (Document Outline).
