@@ -458,9 +458,9 @@ Module GlobalTypes
             ' A new ErrorHandling object is built for each request from the shared globals, so
             ' it uses the DTE, settings and database server current at the time of the
             ' request.
-            Dim vErrHandler As New SyvoRix.CodeSMART2008_2K5.ErrorHandling.ErrorHandling(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_WindowHandler)
-            vErrHandler.InsertCustomCode(NodeKey)
-            vErrHandler = Nothing
+            Dim oErrHandler As New SyvoRix.CodeSMART2008_2K5.ErrorHandling.ErrorHandling(g_dteMain, g_addinMain, g_oAppSettings_HKCU, g_oAppSettings_HKLM, g_oDbServer, g_WindowHandler)
+            oErrHandler.InsertCustomCode(NodeKey)
+            oErrHandler = Nothing
         Catch ex As SyvoRix.CodeSMART2008_2K5.Utility.SyvoRixException
             Throw  ' do not re-process syvorix exceptions
 

@@ -246,7 +246,7 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                Dim vOH As New ErrorHandling.ErrorHandling( _
+                Dim oEH As New ErrorHandling.ErrorHandling( _
                                                     g_dteMain, _
                                                     g_addinMain, _
                                                     g_oAppSettings_HKCU, _
@@ -257,7 +257,7 @@ Namespace AppCommandbars
 
                 ' False is the only difference from EncloseSelectionInSpecificTryCatch, which
                 ' passes True.
-                Call vOH.EncloseSelectionInTryCatch(False)
+                Call oEH.EncloseSelectionInTryCatch(False)
 
             Catch ex As SyvoRixException
 
@@ -294,7 +294,7 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                Dim vOH As New ErrorHandling.ErrorHandling( _
+                Dim oEH As New ErrorHandling.ErrorHandling( _
                                                     g_dteMain, _
                                                     g_addinMain, _
                                                     g_oAppSettings_HKCU, _
@@ -303,7 +303,7 @@ Namespace AppCommandbars
                                                     g_WindowHandler _
                                                     )
 
-                Call vOH.EncloseSelectionInTryCatch(True)
+                Call oEH.EncloseSelectionInTryCatch(True)
 
             Catch ex As SyvoRixException
 
@@ -337,7 +337,7 @@ Namespace AppCommandbars
                 Application.DoEvents()
 
 
-                Dim vOH As New ErrorHandling.ErrorHandling( _
+                Dim oEH As New ErrorHandling.ErrorHandling( _
                                                     g_dteMain, _
                                                     g_addinMain, _
                                                     g_oAppSettings_HKCU, _
@@ -348,7 +348,7 @@ Namespace AppCommandbars
 
                 ' No active-document check is made here, unlike the enclose commands, so the
                 ' manager opens whatever document is active or if none is active.
-                Call vOH.OpenTryCatchTemplatesManager()
+                Call oEH.OpenTryCatchTemplatesManager()
 
             Catch ex As SyvoRixException
 
@@ -527,7 +527,7 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                Dim vOH As New ErrorHandling.ErrorHandling( _
+                Dim oEH As New ErrorHandling.ErrorHandling( _
                                                     g_dteMain, _
                                                     g_addinMain, _
                                                     g_oAppSettings_HKCU, _
@@ -538,7 +538,7 @@ Namespace AppCommandbars
 
                 ' False is the only difference from EncloseEachLineInSpecificTryCatch_Menu, which
                 ' passes True.
-                Call vOH.EncloseEachLineInTryCatch(False)
+                Call oEH.EncloseEachLineInTryCatch(False)
 
             Catch ex As SyvoRixException
 
@@ -570,7 +570,7 @@ Namespace AppCommandbars
                     Exit Sub
                 End If
 
-                Dim vOH As New ErrorHandling.ErrorHandling( _
+                Dim oEH As New ErrorHandling.ErrorHandling( _
                                                     g_dteMain, _
                                                     g_addinMain, _
                                                     g_oAppSettings_HKCU, _
@@ -579,7 +579,7 @@ Namespace AppCommandbars
                                                     g_WindowHandler _
                                                     )
 
-                Call vOH.EncloseEachLineInTryCatch(True)
+                Call oEH.EncloseEachLineInTryCatch(True)
 
             Catch ex As SyvoRixException
 
