@@ -584,54 +584,54 @@ Namespace KeyboardHook
         ''' Verifies that the document can be edited
         ''' </summary>
         Private Function CanEditDocument(ByVal docX As EnvDTE.Document) As Boolean
-            Dim bD As Boolean = False
+            Dim bCanEdit As Boolean = False
 
             If Not docX Is Nothing Then
-                bD = Not docX.ReadOnly
+                bCanEdit = Not docX.ReadOnly
 
-                If Not bD Then
+                If Not bCanEdit Then
 
                     ' FileNames is 1-based. A read-only file under source control is always
                     ' treated as editable.
                     If Not docX.ProjectItem Is Nothing AndAlso GlobalTypes.g_dteMain.SourceControl.IsItemUnderSCC(docX.ProjectItem.FileNames(1)) Then
-                        bD = True
+                        bCanEdit = True
                     Else
                         ' Any other read-only file is editable only if the IDE setting allows
                         ' in-memory editing.
-                        bD = m_bCanEditReadOnlyFiles
+                        bCanEdit = m_bCanEditReadOnlyFiles
                     End If
                 End If
             End If
 
-            Return bD
+            Return bCanEdit
         End Function
 
         ''' <summary>
         ''' Gets the current readonly documents behavior
         ''' </summary>
         Private Function GetDocReadOnlyBehavior() As Boolean
-            ' Any failure leaves bV False, so read-only files are then treated as not editable.
+            ' Any failure leaves bResult False, so read-only files are then treated as not editable.
             On Error Resume Next
 
             Dim appsetX As DraraRen.CAppSettings = New DraraRen.CAppSettings
-            Dim bV As Boolean = False
+            Dim bResult As Boolean = False
 
             With appsetX
                 .Init("Microsoft", "VisualStudio")
                 .RootKey = DraraRen.ESettingsRoot.eSettingsRoot_HKeyCurrentUser
-                Dim sR As String = "8.0"
+                Dim sVS As String = "8.0"
 
                 ' Only the 9.0 registry root is detected, and every other root reads the 8.0 key.
                 If GlobalTypes.g_dteMain.RegistryRoot.EndsWith("9.0") Then
-                    sR = "9.0"
+                    sVS = "9.0"
                 Else
                 End If
 
-                bV = CBool(.GetSetting(sR & "\SourceControl", "AllowUncontrolledInMemoryEditing", 0))
+                bResult = CBool(.GetSetting(sVS & "\SourceControl", "AllowUncontrolledInMemoryEditing", 0))
             End With
             appsetX = Nothing
 
-            Return bV
+            Return bResult
         End Function
 
 #End Region
