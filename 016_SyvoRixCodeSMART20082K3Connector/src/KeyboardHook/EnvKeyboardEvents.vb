@@ -909,17 +909,17 @@ Friend Class EnvKeyboardEvents
 
     Private Function GetDocReadOnlyBehavior() As Boolean
 
-        ' Any failure while reading the setting leaves sValue False, which treats read-only files
+        ' Any failure while reading the setting leaves bValue False, which treats read-only files
         ' as not editable.
         On Error Resume Next
 
         Dim settings As CAppSettings
-        Dim sValue As Boolean
+        Dim bValue As Boolean
         Dim oDefaultSetting As Object
         Dim bIsDoVS70 As Boolean
 
         settings = New CAppSettings
-        sValue = False
+        bValue = False
 
         ' Any version string not containing "7.0" reads the 7.1 key.
         bIsDoVS70 = g_dteMain.Version.IndexOf("7.0") >= 0
@@ -930,15 +930,15 @@ Friend Class EnvKeyboardEvents
         If bIsDoVS70 Then
             oDefaultSetting = 0
             ' A missing value falls back to 0, which means False.
-            sValue = settings.GetSetting("7.0\SourceControl", "AllowUncontrolledInMemoryEditing", oDefaultSetting)
+            bValue = settings.GetSetting("7.0\SourceControl", "AllowUncontrolledInMemoryEditing", oDefaultSetting)
         Else
             oDefaultSetting = 0
-            sValue = settings.GetSetting("7.1\SourceControl", "AllowUncontrolledInMemoryEditing", oDefaultSetting)
+            bValue = settings.GetSetting("7.1\SourceControl", "AllowUncontrolledInMemoryEditing", oDefaultSetting)
         End If
 
         settings = Nothing
 
-        Return sValue
+        Return bValue
 
     End Function
 
