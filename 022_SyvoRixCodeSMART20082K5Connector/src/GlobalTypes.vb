@@ -252,16 +252,16 @@ Module GlobalTypes
         Dim bShowEolDetails As Integer
         Dim bShowBranchLines As Integer
         Dim bShowRHS As Integer
-        Dim bRHSColNumber As Integer
+        Dim iRHSColNumber As Integer
         With g_oAppSettings_HKCU
             bEnabled = .GetSetting("CVA", "Enabled", 1)
             bShowEolDetails = .GetSetting("CVA", "ShowEolDetails", 1)
             bShowBranchLines = .GetSetting("CVA", "ShowBranchLines", 1)
             bShowRHS = .GetSetting("CVA", "ShowRHS", 1)
-            bRHSColNumber = .GetSetting("CVA", "RHSCharPos", 80)
+            iRHSColNumber = .GetSetting("CVA", "RHSCharPos", 80)
         End With
         If Not g_oCvaEngine Is Nothing Then _
-            g_oCvaEngine.ResetCvaSettings(bEnabled, bShowEolDetails, bShowBranchLines, bShowRHS, bRHSColNumber)
+            g_oCvaEngine.ResetCvaSettings(bEnabled, bShowEolDetails, bShowBranchLines, bShowRHS, iRHSColNumber)
     End Sub
 
     ' ==================================================================================================
