@@ -253,7 +253,7 @@ Friend Class EnvKeyboardEvents
                     ElseIf lKeyCodeEx = 190 OrElse lKeyCodeEx = 188 OrElse lKeyCodeEx = 186 OrElse lKeyCodeEx = 187 OrElse lKeyCodeEx = 222 Then
                         g_oTextSuggest.ProcessKey(lKeyCodeEx, lModEx, "", "")
 
-                    ElseIf (lKeyCodeEx >= 48 And lKeyCodeEx <= 57) Then
+                    ElseIf (lKeyCodeEx >= System.Windows.Forms.Keys.D0 And lKeyCodeEx <= System.Windows.Forms.Keys.D9) Then
                         g_oTextSuggest.ProcessKey(lKeyCodeEx, lModEx, "", "")
                     Else
                         g_oTextSuggest.ProcessKey(lKeyCodeEx, lModEx, "", "")
@@ -715,10 +715,10 @@ Friend Class EnvKeyboardEvents
     Private Function KeyPriorityLevel_DelBksp(ByVal KeyCode As Short _
         , ByVal Shift As Short) As Boolean
 
-        If KeyCode = 8 Then 'bksp
+        If KeyCode = Keys.Back Then 'bksp
             Return True
 
-        ElseIf KeyCode = 46 Then 'del
+        ElseIf KeyCode = Keys.Delete Then 'del
             If (Shift = 0 Or _
                 Shift = 1) Then
                 Return True
