@@ -117,16 +117,16 @@ Namespace KeyboardHook
 
         Public Function DocumentLanguage(ByVal tdX As TextDocument, Optional ByVal ExceptForCPP As Boolean = False) As String
 
-            Dim sPardrLanguage As String = ""
+            Dim sLanguage As String = ""
             Dim sRes As String = ""
 
             Try
 
-                sPardrLanguage = tdX.Parent.Language
+                sLanguage = tdX.Parent.Language
 
 
                 ' Lowercased so matching ignores case, e.g. "CSharp" matches "csharp".
-                Select Case sPardrLanguage.ToLower
+                Select Case sLanguage.ToLower
 
                     Case "basic", "vb", "vb7"
                         sRes = "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}"
