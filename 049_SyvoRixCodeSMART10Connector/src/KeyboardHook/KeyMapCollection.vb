@@ -193,7 +193,7 @@ Friend Class KeyMapCollection
 
 		Dim _KD As KeyData = Nothing
 		Dim sChar As String = ""
-		Dim LengthIsDifferent As Boolean = False
+		Dim KeyIsDifferent As Boolean = False
 
 		Try
 			If m_bActiveKBIsEnglishUS Then Exit Sub
@@ -216,12 +216,12 @@ Friend Class KeyMapCollection
 			' loop.
 			For Each _KD In m_KeyCollection.Values
 				If _KD.sChar.Equals(sChar) Then
-					LengthIsDifferent = Not _KD.Key.Equals(MakeKey(KeyCode, Shift))
-					If LengthIsDifferent Then Exit For
+					KeyIsDifferent = Not _KD.Key.Equals(MakeKey(KeyCode, Shift))
+					If KeyIsDifferent Then Exit For
 				End If
 			Next
 
-			If LengthIsDifferent Then
+			If KeyIsDifferent Then
 				' The same KeyData instance is updated and added, so its old key also points at
 				' these new values.
 				_KD.KeyCode = KeyCode
