@@ -227,7 +227,7 @@ Namespace KeyboardHook
         ''' Shift.
         ''' </summary>
         Public Sub CheckKeyDataExistence(ByVal iAscii As Short, ByVal KeyCode As Short, ByVal Shift As Short)
-            Dim iDe As KeyData
+            Dim oKeyData As KeyData
             Dim bAddit As Boolean = False
             Try
 
@@ -243,9 +243,9 @@ Namespace KeyboardHook
 
                 'With Caps BC probably not
                 Try
-                    ' A missing key makes iDe Nothing, so sChar throws and the search below runs.
-                    iDe = CType(m_KeyCollection(MakeKey(KeyCode, Shift)), KeyData)
-                    If iDe.sChar.Equals(sChar) Then
+                    ' A missing key makes oKeyData Nothing, so sChar throws and the search below runs.
+                    oKeyData = CType(m_KeyCollection(MakeKey(KeyCode, Shift)), KeyData)
+                    If oKeyData.sChar.Equals(sChar) Then
                         Exit Sub 'Yes, we're done.
                     End If
                 Catch
@@ -256,13 +256,13 @@ Namespace KeyboardHook
                 'With Caps BC probably not
 
                 'Is the Ascii char we want on the current keyboard layout?
-                For Each iDe In m_KeyCollection.Values()
+                For Each oKeyData In m_KeyCollection.Values()
                     ' The first entry with this character under a different key ends the search.
-                    ' iDe keeps that entry after the jump.
-                    If iDe.sChar.Equals(sChar) Then
+                    ' oKeyData keeps that entry after the jump.
+                    If oKeyData.sChar.Equals(sChar) Then
                         'Well, we have it, let's see if its not because of something specific (and plausible) to the language.
                         'Maybe we just haven't found what we want, but found something else with iAscii in it???
-                        bAddit = Not iDe.Key.Equals(MakeKey(KeyCode, Shift))
+                        bAddit = Not oKeyData.Key.Equals(MakeKey(KeyCode, Shift))
                         If bAddit Then
                             GoTo AddIt
                         End If
@@ -285,12 +285,12 @@ AddIt:
 
                 'With Caps BC: Doesn't exist.
 
-                iDe.KeyCode = KeyCode
-                iDe.Shift = Shift
-                iDe.Key = MakeKey(KeyCode, Shift)
+                oKeyData.KeyCode = KeyCode
+                oKeyData.Shift = Shift
+                oKeyData.Key = MakeKey(KeyCode, Shift)
                 ' The same KeyData object stays under its old key too, so both keys resolve to it
                 ' with the new codes.
-                m_KeyCollection.Add(iDe.Key, iDe)
+                m_KeyCollection.Add(oKeyData.Key, oKeyData)
             Catch
             End Try
         End Sub
