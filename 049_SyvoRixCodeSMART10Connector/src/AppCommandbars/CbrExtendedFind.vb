@@ -176,7 +176,7 @@ Namespace AppCommandbars
             End Try
         End Sub
 
-        Private m_running As Boolean
+        Private m_bFindLocalStarted As Boolean
         ''' <summary>
         ''' paneNo picks the results pane, 1 or 2; entireSol widens the search from the current
         ''' document to the solution.
@@ -184,12 +184,12 @@ Namespace AppCommandbars
         Private Sub PerformFindLocally(ByVal entireSol As Boolean, Optional ByVal paneNo As Short = 1)
             'PROCEDURE level control to avoid reentrancy problems
 
-            If m_running Then Return
+            If m_bFindLocalStarted Then Return
             Try
 
                 ' Set before the project check, so a second call arriving while this one runs
                 ' returns at once.
-                m_running = True
+                m_bFindLocalStarted = True
 
                 ' Exit Sub still passes through Finally, so the flag is cleared on this path too.
                 If Not IsProjectOpen(g_dteMain, False) Then Exit Sub
@@ -206,15 +206,15 @@ Namespace AppCommandbars
 
                 'PROCEDURE level control to avoid reentrancy problems
 
-                m_running = False
+                m_bFindLocalStarted = False
             End Try
         End Sub
 
-        Private m_running2 As Boolean
+        Private m_bFindReplaceStarted As Boolean
         Private Sub PerformFindReplace()
             'PROCEDURE level control to avoid reentrancy problems
 
-            If m_running2 Then Return
+            If m_bFindReplaceStarted Then Return
             Try
 
                 ' Only writes a trace; it does not stop the call, and the dialog is still reached
@@ -223,9 +223,9 @@ Namespace AppCommandbars
                     Trace.Write("CS10: goe is null")
                 End If
 
-                ' A separate flag from m_running, so find-replace and find-locally do not block
+                ' A separate flag from m_bFindLocalStarted, so find-replace and find-locally do not block
                 ' each other.
-                m_running2 = True
+                m_bFindReplaceStarted = True
 
                 ' No dialog is shown when no project is open; Finally clears the flag either way.
                 If Not IsProjectOpen(g_dteMain, False) Then Exit Sub
@@ -240,7 +240,7 @@ Namespace AppCommandbars
 
                 'PROCEDURE level control to avoid reentrancy problems
 
-                m_running2 = False
+                m_bFindReplaceStarted = False
             End Try
         End Sub
 #End Region
