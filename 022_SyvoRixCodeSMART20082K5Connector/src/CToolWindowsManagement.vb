@@ -166,7 +166,7 @@ Friend Class CToolWindowsManagement
         m_bCanProcessToolwindows = g_oAppSettings_HKCU.GetSetting("Settings", "ManageToolwindows", 1)
         ' The handler is held in a WithEvents field so the subscription lasts. Commands are
         ' filtered by name in AfterExecute.
-        m_oCmdEvents = g_dteMain.Events.CommandEvents("{00000000-0000-0000-0000-000000000000}", CType(0, Integer))
+        m_oCmdEvents = g_dteMain.Events.CommandEvents("{00000000-0000-0000-0000-000000000000}", 0)
         m_oDebuggerEvents = g_dteMain.Events.DebuggerEvents
         m_wdCodeExplorer = New ToolWindow
         m_wdCodeFlow = New ToolWindow
