@@ -340,19 +340,19 @@ Namespace AppCommandbars
         ''' </summary>
         Private Sub UISetup_AddSpecificCommands()
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-            Dim oCmdr As SolExplorer.SolutionExplorer = New SolExplorer.SolutionExplorer(g_dteMain, g_addinMain)
-            oCmdr.UISetup_AddCommands()
-            oCmdr.Shutdown()
-            oCmdr = Nothing
+            Dim oSolutionExplorer As SolExplorer.SolutionExplorer = New SolExplorer.SolutionExplorer(g_dteMain, g_addinMain)
+            oSolutionExplorer.UISetup_AddCommands()
+            oSolutionExplorer.Shutdown()
+            oSolutionExplorer = Nothing
 
-            Dim oCmdr2 As Various.CodeLibrary = New Various.CodeLibrary(g_dteMain, g_addinMain)
-            oCmdr2.UISetup_AddCommands()
-            oCmdr2.Shutdown()
-            oCmdr2 = Nothing
+            Dim oCodeLibrary As Various.CodeLibrary = New Various.CodeLibrary(g_dteMain, g_addinMain)
+            oCodeLibrary.UISetup_AddCommands()
+            oCodeLibrary.Shutdown()
+            oCodeLibrary = Nothing
 
-            Dim oCmdr3 As Various.SubsystemDesigner.DesignerExplorer = New Various.SubsystemDesigner.DesignerExplorer(g_dteMain, g_addinMain)
-            oCmdr3.UISetup_AddCommands()
-            oCmdr3 = Nothing
+            Dim oDesignerExplorer As Various.SubsystemDesigner.DesignerExplorer = New Various.SubsystemDesigner.DesignerExplorer(g_dteMain, g_addinMain)
+            oDesignerExplorer.UISetup_AddCommands()
+            oDesignerExplorer = Nothing
         End Sub
 
         ''' <summary>
@@ -437,19 +437,19 @@ Namespace AppCommandbars
         ''' </summary>
         Private Sub UISetup_CreateSpecificCommandbars()
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-            Dim oCmdr1 As SolExplorer.SolutionExplorer = New SolExplorer.SolutionExplorer(g_dteMain, g_addinMain)
-            oCmdr1.UISetup_AddCommandbars()
-            oCmdr1.Shutdown()
-            oCmdr1 = Nothing
+            Dim oSolutionExplorer As SolExplorer.SolutionExplorer = New SolExplorer.SolutionExplorer(g_dteMain, g_addinMain)
+            oSolutionExplorer.UISetup_AddCommandbars()
+            oSolutionExplorer.Shutdown()
+            oSolutionExplorer = Nothing
 
-            Dim oCmdr2 As Various.CodeLibrary = New Various.CodeLibrary(g_dteMain, g_addinMain)
-            oCmdr2.UISetup_AddCommandbars()
-            oCmdr2.Shutdown()
-            oCmdr2 = Nothing
+            Dim oCodeLibrary As Various.CodeLibrary = New Various.CodeLibrary(g_dteMain, g_addinMain)
+            oCodeLibrary.UISetup_AddCommandbars()
+            oCodeLibrary.Shutdown()
+            oCodeLibrary = Nothing
 
-            Dim oCmdr3 As Various.SubsystemDesigner.DesignerExplorer = New Various.SubsystemDesigner.DesignerExplorer(g_dteMain, g_addinMain)
-            oCmdr3.UISetup_AddCommandbars()
-            oCmdr3 = Nothing
+            Dim oDesignerExplorer As Various.SubsystemDesigner.DesignerExplorer = New Various.SubsystemDesigner.DesignerExplorer(g_dteMain, g_addinMain)
+            oDesignerExplorer.UISetup_AddCommandbars()
+            oDesignerExplorer = Nothing
         End Sub
         ''' <summary>
         ''' Fills the add-in's top-level menu and returns without adding anything when
