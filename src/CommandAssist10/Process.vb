@@ -272,8 +272,8 @@ Public Class Process
     End Sub
 
     ''' <summary>
-    ''' Stores the action in m_sArgs(2), where DoMain reads it, and only ever sets a version flag.
-    ''' An unknown vsName sets none.
+    ''' Stores the action in m_sArgs(2), where DoMain reads it, and sets the named version's flag
+    ''' alone, so each event processes that version once. An unknown vsName sets none.
     ''' </summary>
     Private Sub frmX_DoProcess(ByVal vsName As String, ByVal IsRepair As Boolean) Handles frmX.DoProcess
         If IsRepair = True Then
@@ -281,6 +281,9 @@ Public Class Process
         Else
             m_sArgs(2) = "/remove"
         End If
+        m_bDevEnv10 = False
+        m_bDevEnv11 = False
+        m_bDevEnv12 = False
         Select Case vsName
             Case "Visual Studio 2010"
                 m_bDevEnv10 = True

@@ -149,4 +149,28 @@ Public Class CommandAssist10Tests
         Assert.Equal(1, RegistryValue(TOOLBARS_KEY, "Initialized"))
     End Sub
 
+    <Fact>
+    Public Sub RepairInTheWindowOfTwoVersionsRunsASessionOfEachOnce()
+        ' Visual Studio 2012 is installed too; both versions share the one stand-in IDE.
+        Const SETUP_KEY_11 As String = "Software\Microsoft\VisualStudio\11.0\Setup"
+        Registry.LocalMachine.CreateSubKey(SETUP_KEY_11).Close()
+        Dim iSessions As Integer = 0
+        AddHandler m_oIde.Events.DTEEvents.OnBeginShutdown, Sub() iSessions += 1
+        Try
+            RunCommandAssist(Sub(oForm)
+                                 Dim oList As ListView = CType(oForm.Controls.Find("lvwListView1", True).Single(), ListView)
+                                 For Each oItem As ListViewItem In oList.Items
+                                     oItem.Checked = True
+                                 Next
+                                 CType(oForm.Controls.Find("btnRepair", True).Single(), Button).PerformClick()
+                             End Sub)
+        Finally
+            Registry.LocalMachine.DeleteSubKey(SETUP_KEY_11, False)
+        End Try
+
+        Assert.Equal(2, iSessions)
+        Assert.Equal({"Other.Connect.Tool"}, m_oIde.CommandNames)
+        Assert.Equal(1, RegistryValue(ADDIN_KEY, "LoadBehavior"))
+    End Sub
+
 End Class
