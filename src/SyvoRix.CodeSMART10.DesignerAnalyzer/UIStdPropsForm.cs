@@ -192,6 +192,7 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer {
 
         private void btnAddControl_Click(object sender, EventArgs e) {
             m_Control.Clear();
+            this.checkedListBox1.Items.Clear();
 
             //
             // specific type

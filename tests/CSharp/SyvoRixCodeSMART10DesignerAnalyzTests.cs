@@ -319,5 +319,36 @@ namespace SyvoRix.Tests
             Assert.Contains("The distance between <btnClose> and the designer left edge is nonstandard: 14 pixels (it should be 12) [btnClose]", rows);
             Assert.Contains("Controls <btnSave> and <btnClose> do not seem to be properly aligned on their 'left' values [btnSave]", rows);
         }
+
+        [Fact]
+        public void StandardPropertiesAddControlListsOnlyTheChosenTypesPropertiesOnce()
+        {
+            string[] listed = null;
+            var timer = new Timer { Interval = 50 };
+            timer.Tick += (s, e) =>
+            {
+                Form window = Application.OpenForms.OfType<UIStdPropsForm>().FirstOrDefault(f => f.Modal && f.Visible);
+                if (window == null)
+                    return;
+                timer.Stop();
+                var types = (ComboBox)window.Controls.Find("cmbControls", true).Single();
+                var addControl = (Button)window.Controls.Find("btnAddControl", true).Single();
+                types.SelectedItem = typeof(Button).AssemblyQualifiedName;
+                addControl.PerformClick();
+                types.SelectedItem = typeof(Label).AssemblyQualifiedName;
+                addControl.PerformClick();
+                listed = ((CheckedListBox)window.Controls.Find("checkedListBox1", true).Single()).Items.Cast<string>().ToArray();
+                window.Close();
+            };
+            timer.Start();
+            var properties = new UIStdPropsForm();
+            if (properties.Init(ide.Dte, settings, new DAO.DBEngine(), workspace, team))
+                properties.ShowForm();
+            properties.Shutdown();
+            timer.Dispose();
+            Assert.Contains("Text", listed);
+            Assert.DoesNotContain("DialogResult", listed);
+            Assert.Equal(listed.Distinct().Count(), listed.Length);
+        }
     }
 }
