@@ -324,13 +324,13 @@ namespace SyvoRix.Tests
         public void StandardPropertiesAddControlListsOnlyTheChosenTypesPropertiesOnce()
         {
             string[] listed = null;
-            var timer = new Timer { Interval = 50 };
-            timer.Tick += (s, e) =>
+            var properties = new UIStdPropsForm();
+            ModalWindows.Answering(() =>
             {
-                Form window = Application.OpenForms.OfType<UIStdPropsForm>().FirstOrDefault(f => f.Modal && f.Visible);
-                if (window == null)
-                    return;
-                timer.Stop();
+                if (properties.Init(ide.Dte, settings, new DAO.DBEngine(), workspace, team))
+                    properties.ShowForm();
+            }, window =>
+            {
                 var types = (ComboBox)window.Controls.Find("cmbControls", true).Single();
                 var addControl = (Button)window.Controls.Find("btnAddControl", true).Single();
                 types.SelectedItem = typeof(Button).AssemblyQualifiedName;
@@ -338,14 +338,8 @@ namespace SyvoRix.Tests
                 types.SelectedItem = typeof(Label).AssemblyQualifiedName;
                 addControl.PerformClick();
                 listed = ((CheckedListBox)window.Controls.Find("checkedListBox1", true).Single()).Items.Cast<string>().ToArray();
-                window.Close();
-            };
-            timer.Start();
-            var properties = new UIStdPropsForm();
-            if (properties.Init(ide.Dte, settings, new DAO.DBEngine(), workspace, team))
-                properties.ShowForm();
+            });
             properties.Shutdown();
-            timer.Dispose();
             Assert.Contains("Text", listed);
             Assert.DoesNotContain("DialogResult", listed);
             Assert.Equal(listed.Distinct().Count(), listed.Length);
