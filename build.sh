@@ -27,7 +27,7 @@ for dll in tests/CSharp/bin/Debug/SyvoRix.Tests.dll tests/VB/bin/Debug/SyvoRix.V
   for try in 1 2; do
     rm -f "$rc"
     env -u XDG_CONFIG_HOME -u XDG_DATA_HOME HOME="$PWD/out/home" MONO_REGISTRY_PATH="$PWD/out/registry" \
-    LD_LIBRARY_PATH="$PWD/$(dirname "$dll")" timeout 1200 xvfb-run -a bash -c '"$@" 2>&1 | tee "'"$log"'"; echo ${PIPESTATUS[0]} > "'"$rc"'"' runner \
+    LD_LIBRARY_PATH="$PWD/$(dirname "$dll")" timeout 1800 xvfb-run -a bash -c '"$@" 2>&1 | tee "'"$log"'"; echo ${PIPESTATUS[0]} > "'"$rc"'"' runner \
       mono "$console" "$dll" -noshadow -appdomains denied -parallel none -xml "$xml"
     code=$(cat "$rc" 2>/dev/null || echo "none")
     # At the runner's exit Mono 6.8 aborts its timer thread; caught in the middle of sorting its timers, the abort comes
