@@ -348,4 +348,19 @@ Public Class SyvoRixCodeSMART20082K5OptionsTests
         Assert.Equal(0, CInt(m_oHKCU.GetSetting("Solution Explorer", "AddToHistoryOnEdit", 1)))
     End Sub
 
+    <Fact>
+    Public Sub TheWorkbenchAndNodeSearchHistoryChoiceIsKept()
+        Dim bSaved, bLoaded As Boolean
+        RunOptions(Sub(f)
+                       ShowPane(f, "ctlPane_SolutionExplorer_ResultPanes")
+                       Dim chkWbNs = Find(Of CheckBox)(f, "chkWbNs")
+                       chkWbNs.Checked = Not chkWbNs.Checked
+                       bSaved = chkWbNs.Checked
+                       Find(Of Button)(f, "cmdOK").PerformClick()
+                   End Sub)
+
+        RunOptions(Sub(f) bLoaded = Find(Of CheckBox)(f, "chkWbNs").Checked)
+        Assert.Equal(bSaved, bLoaded)
+    End Sub
+
 End Class
