@@ -1692,9 +1692,9 @@ Public Class BuildWebComments
                 For j = 0 To stk1.Length - 1
                     sDelim = stk1(j).Trim
                     If sDelim.Length > 0 Then
-                        ' The break is added only once text already exists, so a one-line return
-                        ' has no "<br>". The lines "a", "b", "c" give "ab<br>", CRLF, "c<br>".
-                        XMLOutput.Returns = XMLOutput.Returns & sDelim & IIf(XMLOutput.Returns.Length > 0, "<br>" & vbCrLf, "")
+                        ' The break goes before each line after the first, so a one-line return
+                        ' has no "<br>". The lines "a", "b", "c" give "a<br>", CRLF, "b<br>", CRLF, "c".
+                        XMLOutput.Returns = XMLOutput.Returns & IIf(XMLOutput.Returns.Length > 0, "<br>" & vbCrLf, "") & sDelim
                     End If
                 Next
                 XMLOutput.Returns = XMLOutput.Returns.Trim()

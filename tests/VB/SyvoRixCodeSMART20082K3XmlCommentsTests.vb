@@ -252,6 +252,8 @@ Public Class SyvoRixCodeSMART20082K3XmlCommentsTests
             "    ''' </summary>" & vbCrLf &
             "    Public Class Order" & vbCrLf &
             "        ''' <summary>The sum to pay.</summary>" & vbCrLf &
+            "        ''' <returns>The sum" & vbCrLf &
+            "        ''' of the order.</returns>" & vbCrLf &
             "        Public Function Total(ByVal count As Integer) As Decimal" & vbCrLf &
             "            Return count" & vbCrLf &
             "        End Function" & vbCrLf &
@@ -411,6 +413,7 @@ Public Class SyvoRixCodeSMART20082K3XmlCommentsTests
         Dim sProject As String = Path.Combine(sReport, "Shop")
         Assert.Contains("<FRAME NAME=""BARFRAME"" SRC=""CWP0.HTM"">", File.ReadAllText(Path.Combine(sProject, "Shop.HTM")))
         Assert.Contains("An order of the shop.", File.ReadAllText(Path.Combine(sProject, "CWP3.HTM")))
+        Assert.Contains(">The sum<br>" & vbCrLf & "of the order.</TD>", File.ReadAllText(Path.Combine(sProject, "CWP4.HTM")))
     End Sub
 
     ''' <summary>
