@@ -289,9 +289,9 @@ namespace SyvoRix.CodeSMART10.CodeAnalyzer
 		{
 			if (FoundProject == null)
 			{
-				// Projects of the kind tested here are never matched by name, but their items are
-				// still searched for nested projects.
-				if (prjX.Kind != "{66A26720-8FB5-11D2-AA7E-00C04F688DDE}" && prjX.Name.Equals(SearchedName) == true)
+				// Solution folders are matched by name only in solution-folder scope, which saves the
+				// folder's name; their items are still searched for nested projects.
+				if ((prjX.Kind != "{66A26720-8FB5-11D2-AA7E-00C04F688DDE}" || Options.Scope == OperationScope.scopeSolutionFolder) && prjX.Name.Equals(SearchedName) == true)
 				{
 					FoundProject = prjX;
 					return;
