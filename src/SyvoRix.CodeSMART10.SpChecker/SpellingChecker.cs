@@ -222,8 +222,8 @@ namespace SyvoRix.CodeSMART10.SpChecker
 		}
 
 		/// <summary>
-		/// Any failure is reported and swallowed, so the checking component may still be null
-		/// afterwards; callers test it before use.
+		/// Any failure is reported and swallowed, and the checking component is then left null;
+		/// callers test it before use.
 		/// </summary>
 		public void CreateWindow(bool EmptyGrid = false)
 		{
@@ -256,6 +256,7 @@ namespace SyvoRix.CodeSMART10.SpChecker
 			catch (Exception ex)
 			{
 				Globals.Utils.ExceptionMessage("Exception while creating the 'Spelling Checker' objects.", ex);
+				m_oSpCheckerCOM = null;
 			}
 		}
 
