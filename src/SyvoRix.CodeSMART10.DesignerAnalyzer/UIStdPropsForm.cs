@@ -251,6 +251,8 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer {
             // determine property name
             //
             GridItem dgItem = propGrid.SelectedGridItem;
+            // With no row selected (as in an empty grid) there is no item, or only the grid root.
+            if (dgItem == null || dgItem.Parent == null) return;
             // Climbs to the top-level item under the grid root (labelled with the ControlWrapper
             // type name), so selecting a nested sub-property still removes the whole collected
             // property.
