@@ -237,8 +237,10 @@ namespace SyvoRix.CodeSMART10.DesignerAnalyzer {
             object objX = System.Activator.CreateInstance(tpeX);
 
             foreach (object objI in this.checkedListBox1.CheckedItems) {
-                // Case-sensitive lookup; the names came from the same type's descriptor list.
+                // Case-sensitive lookup; the names were listed for the type chosen at Add Control, so
+                // one the type now chosen lacks is skipped.
                 PropertyDescriptor prc = TypeDescriptor.GetProperties(objX).Find(objI.ToString(), false);
+                if (prc == null) continue;
 
                 PropertyWrapper propW = new PropertyWrapper(prc, prc.GetValue(objX));
                 m_Control.Add(propW);
