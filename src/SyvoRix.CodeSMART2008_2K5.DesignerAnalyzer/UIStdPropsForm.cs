@@ -320,6 +320,11 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
         {
             string strPropertyName;
             GridItem oItem = propGrid.SelectedGridItem;
+            // With no row selected (as in an empty grid) there is no item, or only the grid root.
+            if (oItem == null || oItem.Parent == null)
+            {
+                return;
+            }
             // Climbs to the top-level row directly under the ControlWrapper entry, so choosing a
             // sub-property removes its whole top-level property.
             while (oItem.Parent.Label != typeof(ControlWrapper).FullName)
