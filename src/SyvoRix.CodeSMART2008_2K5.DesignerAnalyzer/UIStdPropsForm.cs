@@ -307,8 +307,13 @@ namespace SyvoRix.CodeSMART2008_2K5.DesignerAnalyzer
             PropertyWrapper pw;
             foreach (object oItem in this.checkedListBox1.CheckedItems)
             {
-                // Find is case-sensitive and matches names listed for the same type.
+                // Find is case-sensitive and matches names listed for the type chosen at Add Control;
+                // one the type now chosen lacks is skipped.
                 pd = TypeDescriptor.GetProperties(obj).Find((string)oItem, false);
+                if (pd == null)
+                {
+                    continue;
+                }
                 pw = new PropertyWrapper(pd, pd.GetValue(obj));
                 this.m_Control.Add(pw);
             }

@@ -235,6 +235,34 @@ namespace SyvoRix.Tests
         }
 
         [Fact]
+        public void StandardPropertiesAddAndRemovePropertyAfterTheTypeChangedOrWithAnEmptyGrid()
+        {
+            string[] added = null;
+            int left = -1;
+            Exception error = null;
+            StandardProperties((tree, window) => error = Record.Exception(() =>
+            {
+                var types = (ComboBox)window.Controls.Find("cmbControls", true).Single();
+                var list = (CheckedListBox)window.Controls.Find("checkedListBox1", true).Single();
+                var grid = (PropertyGrid)window.Controls.Find("propGrid", true).Single();
+                var remove = (Button)window.Controls.Find("btnRemoveProp", true).Single();
+                remove.PerformClick();
+                types.SelectedItem = typeof(Button).AssemblyQualifiedName;
+                ((Button)window.Controls.Find("btnAddControl", true).Single()).PerformClick();
+                list.SetItemChecked(list.Items.IndexOf("DialogResult"), true);
+                list.SetItemChecked(list.Items.IndexOf("Text"), true);
+                types.SelectedItem = typeof(Label).AssemblyQualifiedName;
+                ((Button)window.Controls.Find("btnAddProp", true).Single()).PerformClick();
+                added = grid.SelectedGridItem.Parent.GridItems.Cast<GridItem>().Select(i => i.Label).ToArray();
+                remove.PerformClick();
+                left = System.ComponentModel.TypeDescriptor.GetProperties(grid.SelectedObject).Count;
+            }));
+            Assert.Null(error);
+            Assert.Equal(new[] { "Text" }, added);
+            Assert.Equal(0, left);
+        }
+
+        [Fact]
         public void DesignersBackColorIsCheckedAgainstTheTeamsColorForItsType()
         {
             Rules("AnalyzeNonSystemColor", "AnalyzeBackColor");
